@@ -1,0 +1,4 @@
+Public Interface IUpdate
+    Function Version() As Integer
+    Sub Run(path As String)
+End Interface

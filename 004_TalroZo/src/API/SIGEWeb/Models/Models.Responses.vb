@@ -1,0 +1,7 @@
+Imports ServiceStack
+
+Namespace API.SIGEWeb.Models
+
+
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace API.SIGEWeb.Models
+    Public Enum SigeContabilidadeTipoConta
+        Todos
+        Normal
+        SIGA
+    End Enum
+End Namespace

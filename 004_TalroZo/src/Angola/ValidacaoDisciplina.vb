@@ -1,0 +1,4 @@
+Namespace Angola
+Public Class ValidacaoDisciplina
+End Class
+End Namespace

@@ -1,0 +1,8 @@
+Namespace EducacaoFormacaoAdultos
+''' <summary>
+''' This class declares no members.
+''' </summary>
+Public Class AuxilioService
+
+End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace EnsinoBasico
+Partial Public Class AnaliseService
+
+End Class
+End Namespace

@@ -1,0 +1,14 @@
+Namespace EnsinoBasico.MatrizCurricular.Curso
+	''' <summary>
+	''' Implicit values give MesmoQueOCurso zero and Niveis to Qualitativa 1-5, the same numbers as
+	''' the other TipoAvaliacao enums.
+	''' </summary>
+	Public Enum TipoAvaliacao
+		MesmoQueOCurso
+		Niveis
+		Valores
+		Percentagem
+		Pontos
+		Qualitativa
+	End Enum
+End Namespace

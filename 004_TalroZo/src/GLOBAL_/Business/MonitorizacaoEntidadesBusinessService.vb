@@ -1,0 +1,5 @@
+Namespace GLOBAL_.Business
+Partial Public Class MonitorizacaoEntidadesBusinessService
+
+End Class
+End Namespace

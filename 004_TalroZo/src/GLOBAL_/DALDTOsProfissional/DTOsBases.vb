@@ -1,0 +1,161 @@
+Imports GalmelioDAL
+Imports MilaLia.Core
+Namespace GLOBAL_.DALDTOsProfissional
+    Public Class LinhaNotaBase
+
+        Public Property Processo As String
+        Public Property IdAluno As Integer
+        Public Property Aluno As String
+        Public Property PkDisciplina As Integer
+        Public Property AbrevDisciplina As String
+        Public Property NomeDisciplina As String
+        Public Property Componente As String
+        Public Property PkComponenteFormacao As Integer
+        Public Property Modulo As String
+        Public Property Nota As String
+        Public Property Equivalencia As Boolean
+        Public Property SituacaoInvalida As Boolean
+        Public Property Situacao As Integer
+        Public Property DataNota As String
+        Public Property AnoLetivo As String
+    End Class
+
+    Public Class MediaAluno
+        Public Property Nome As String
+        Public Property Media As Double
+    End Class
+
+    Public Class MediaAlunoDisciplina
+        Public Property Nome As String
+        ''' <summary>
+        ''' Created with the instance, so entries can be added without a null check.
+        ''' </summary>
+        Public Property Medias As New Dictionary(Of String, Double)
+    End Class
+    Public Class MediaCFT
+        Public Property Nome As String
+        Public Property CFT As Double
+    End Class
+    Public Class DadosAlunoSimples
+        Public Property Id As String
+        Public Property Nome As String
+    End Class
+    Public Class AvaliacaoTurmaModulos
+        Public Property Turma As String
+        Public Property Curso As String
+        ''' <summary>
+        ''' Created with the instance, so Add works at once.
+        ''' </summary>
+        Public Property Disciplinas As New List(Of DisciplinaModulos)
+    End Class
+
+
+    Public Class DisciplinaModulos
+        Public Property PkDisciplina As Integer
+        Public Property AbrevDisciplina As String
+        Public Property NomeDisciplina As String
+        Public Property Componente As String
+        Public Property PkComponenteFormacao As Integer
+        Public Property Modulos As New List(Of ModuloAproveitamento)
+    End Class
+
+    Public Class ModuloAproveitamento
+        Public Property Codigo As String
+        ''' <summary>
+        ''' Starts empty, so a module with no grades yields an empty list, not Nothing.
+        ''' </summary>
+        Public Property Notas As New List(Of LinhaNotaBase)
+    End Class
+
+    Public Class DTOCalendarioEpocaRecuperacao
+        Public Property PK_CalendarioEpocaRecuperacao As Integer
+
+        Public Property FK_EpocaRecuperacao As Integer
+        Public Property FK_Disciplina As Integer
+        Public Property FK_Modulo As Integer
+
+        Public Property Codigo_Modulo As String
+
+        Public Property Numero_Modulo As Integer
+
+        Public Property Nome_Modulo As String
+
+        Public Property Data_Prova As String
+        Public Property Hora_Prova As String
+        Public Property Sala_Prova As String
+        Public Property FK_Professor As Integer
+        Public Property Nome_Professor As String
+        ''' <summary>
+        ''' Holds the caller's dictionary by reference, so later changes by the caller show here.
+        ''' </summary>
+        Public Property _DictPKCalendaFKDisciplinasDoMesmoModulo As Dictionary(Of Integer, Integer)
+
+        ''' <summary>
+        ''' Writes the backing fields directly. The only constructor takes every value, so there is
+        ''' no parameterless creation.
+        ''' </summary>
+        Public Sub New(ByVal PKCalendarioEpocaRecuperacao As Integer, ByVal FKEpocaRecuperacao As Integer, ByVal FKDisciplina As Integer, ByVal FKModulo As Integer, ByVal CodigoModulo As String, ByVal NumeroModulo As Integer, ByVal NomeModulo As String, ByVal DataProva As String, ByVal HoraProva As String, ByVal SalaProva As String, ByVal FKProfessor As Integer, ByVal NomeProfessor As String, ByVal DictPKCalendaFKDisciplinasDoMesmoModulo As Dictionary(Of Integer, Integer))
+            _PK_CalendarioEpocaRecuperacao = PKCalendarioEpocaRecuperacao
+            _FK_EpocaRecuperacao = FKEpocaRecuperacao
+            _FK_Disciplina = FKDisciplina
+            _FK_Modulo = FKModulo
+            _Codigo_Modulo = CodigoModulo
+            _Numero_Modulo = NumeroModulo
+            _Nome_Modulo = NomeModulo
+            _Data_Prova = DataProva
+            _Hora_Prova = HoraProva
+            _Sala_Prova = SalaProva
+            _FK_Professor = FKProfessor
+            _Nome_Professor = NomeProfessor
+            _DictPKCalendaFKDisciplinasDoMesmoModulo = DictPKCalendaFKDisciplinasDoMesmoModulo
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Equals and GetHashCode are overridden so these records work as keys in hashed collections
+    ''' such as HashSet or Dictionary.
+    ''' </summary>
+    Public Class DTOHabilitacaoNotasParaEquivalencia
+
+        Public Property PK_Curso As Integer
+        Public Property CursoComAnoConclusao As String
+        Public Property PK_Disciplina As Integer
+
+        Public Property Fk_ComponenteFormacao As Integer
+        Public Property Disciplina As String
+        Public Property PK_ModuloCurricular As Integer
+        Public Property Modulo As String
+        Public Property Nota As String
+        Public Property DataNotaModulo As Nullable(Of Date)
+        Public Property NotaObs As String
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+
+            ' Exact type match, so a derived instance never equals a base instance, and equality
+            ' stays symmetric.
+            If obj Is Nothing OrElse Not Me.GetType().Equals(obj.GetType()) Then Return False
+            Dim tmp As DTOHabilitacaoNotasParaEquivalencia = DirectCast(obj, DTOHabilitacaoNotasParaEquivalencia)
+            ' Both sides must have DataNotaModulo set, because reading Value on an empty Nullable
+            ' throws. Under VB string comparison Nothing equals "", so a NotaObs of Nothing
+            ' matches "" either way.
+            Return (PK_Curso = tmp.PK_Curso AndAlso CursoComAnoConclusao = tmp.CursoComAnoConclusao AndAlso PK_Disciplina = tmp.PK_Disciplina AndAlso Fk_ComponenteFormacao = tmp.Fk_ComponenteFormacao AndAlso Disciplina = tmp.Disciplina AndAlso PK_ModuloCurricular = tmp.PK_ModuloCurricular AndAlso Modulo = tmp.Modulo AndAlso Nota = tmp.Nota AndAlso DataNotaModulo.Value = tmp.DataNotaModulo.Value AndAlso NotaObs = If(tmp.NotaObs Is Nothing, "", tmp.NotaObs))
+
+        End Function
+        Public Overrides Function GetHashCode() As Integer
+            ' Every string field here must be non-Nothing, or GetHashCode throws.
+            ' PK_ModuloCurricular is left out, so records differing only in it share a hash and
+            ' Equals tells them apart. Equal integers cancel under Xor: PK_Curso 5 and
+            ' PK_Disciplina 5 add 0.
+            Return PK_Curso Xor CursoComAnoConclusao.GetHashCode Xor PK_Disciplina Xor Fk_ComponenteFormacao Xor Disciplina.GetHashCode Xor Modulo.GetHashCode Xor Nota.GetHashCode Xor DataNotaModulo.GetHashCode Xor NotaObs.GetHashCode
+        End Function
+    End Class
+
+    Public Class DTOPeriodosFCT
+        Public Property IdPeriodo As Integer
+        Public Property NomePeriodo As String
+        Public Property Inicio As Date
+        Public Property Termo As Date
+        Public Property Ordem As Integer
+    End Class
+
+End Namespace

@@ -1,0 +1,58 @@
+Imports System.ComponentModel
+Namespace QuestionariosCommonObjects
+''' <summary>
+''' Members without a Description attribute display their own name.
+''' </summary>
+Public Enum QTipoAccaoLog
+    Criada
+    Alterada
+    <Description("Submissão")>
+    Submissao
+    <Description("Submissão anulada")>
+    SubmissaoAnulada
+    Encerramento
+    <Description("Encerramento anulado")>
+    EncerramentoAnulado
+    <Description("Eliminar")>
+    Eliminar
+End Enum
+
+''' <summary>
+''' Values are explicit, so renumbering changes the stored integers.
+''' </summary>
+Public Enum QTipoUtilizador
+    Consulta = 0
+    <Description("Diretor de Turma")>
+    DiretorTurma = 1
+    <Description("Orientador CEdu")>
+    Orientador = 2
+    Encaminhador = 3
+    <Description("Equipa de gestão")>
+    EquipaGestao = 4
+    Acompanhante = 5
+    <Description("Administrador CEdu")>
+    AdministradorCEdu = 6
+    <Description("Coordenador DT")>
+    CoordenadorDT = 7
+End Enum
+
+''' <summary>
+''' Numbering starts at 1, so the default value 0 is not a defined member.
+''' </summary>
+Public Enum QTipoDeResposta
+    <Description("Texto")>
+    Texto = 1
+    <Description("Opção única (Caixa de seleção)")>
+    OpcaoUnica = 2
+    <Description("Opção única")>
+    OpcaoUnicaRadioButton = 3
+    <Description("Múltiplas opções")>
+    OpcaoMultipla = 4
+    <Description("Múltiplos registos (texto)")>
+    MultiplaRespostaTextoData = 5
+    <Description("Numérico")>
+    Numerico = 6
+    Data = 7
+End Enum
+
+End Namespace

@@ -1,0 +1,3 @@
+Option Strict Off
+
+Imports System.ServiceModel

@@ -1,0 +1,10 @@
+namespace PAAServices.Data.Models
+{
+    /// <summary>
+    /// Any model that exposes an integer ID.
+    /// </summary>
+    public interface EuTenhoID
+    {
+        int ID { get; set; }
+    }
+}

@@ -1,0 +1,46 @@
+using System;
+using System.Data.SqlClient;
+using System.Security.Policy;
+using PAAServices.Alunos;
+using PAAServices.Barramentos;
+using PAAServices.Calendario;
+using PAAServices.DadosEscola;
+using PAAServices.Documentos;
+using PAAServices.Email;
+using PAAServices.ExportacoesGDE;
+using PAAServices.PlanosAnuais;
+using PAAServices.Shared;
+
+namespace PAAServices
+{
+	class V21 : UpdateBase
+	{
+		protected override string Description
+		{
+			get { return "Atualiza servidor smtp."; }
+		}
+
+		protected override int VersionNumber
+		{
+			get { return 21; }
+		}
+
+		protected override void Run()
+		{
+			try
+			{
+				var de = DadosEscolaService.Get();
+				// Only the exact old host is replaced, so a server the school set by hand is left
+				// alone.
+				if (de.SMTP == "smtp-antigo.example")
+				{
+					de.SMTP = "smtp.example";
+					DadosEscolaService.Save(de);
+				}
+			}
+			catch (Exception e)
+			{
+			}
+		}
+	}
+}

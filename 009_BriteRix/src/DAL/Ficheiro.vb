@@ -1,0 +1,4 @@
+Namespace DAL
+Partial Class Ficheiro
+End Class
+End Namespace

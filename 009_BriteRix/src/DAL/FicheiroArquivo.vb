@@ -1,0 +1,4 @@
+Namespace DAL
+Partial Class FicheiroArquivo
+End Class
+End Namespace

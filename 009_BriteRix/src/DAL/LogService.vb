@@ -1,0 +1,74 @@
+Imports SubSonic
+
+Namespace DAL
+    Public Class LogService
+
+#Region "Regista Logs"
+
+        Public Sub SaveLog(ByVal TipoRegisto As String, ByVal IP As String, ByVal Descricao As String, ByVal NomeFicheiro As String, ByVal Ficheiro As Byte(), ByVal Utilizador As String)
+            Dim L As New Log
+            L.Ip = IP
+            L.Tipo = TipoRegisto
+            L.Descricao = Descricao
+            L.NomeFicheiro = NomeFicheiro
+            ' When no file is given, the Ficheiro column is left unset.
+            If Ficheiro IsNot Nothing Then
+                L.Ficheiro = Ficheiro
+            End If
+
+            ' Caps the user name at 50 characters. Shorter names pass through unchanged.
+            L.Save(Mid(Utilizador, 1, 50))
+        End Sub
+
+        ''' <summary>
+        ''' Logs only for rows that already exist, and only when the grade or the date changes.
+        ''' </summary>
+        Public Sub SaveLogAlteracaoNotas(ByVal M As LinhaMatriculaModulo, ByVal NotaGravar As Double, ByVal DataNotaGravar As String, ByVal TipoRegisto As String, ByVal IP As String, ByVal Utilizador As String)
+            If Not M.IsNew Then
+                Dim DataNotaGravada As String = ""
+                Dim NotaGravada As Double = 0
+                ' A missing grade counts as 0 and a missing date as "". Saving grade 0 with an
+                ' empty date onto such a row writes no log.
+                If M.NotaHasValue Then
+                    NotaGravada = M.Nota
+                End If
+                If M.DataNotaHasValue Then
+                    ' ToShortDateString follows the current culture. DataNotaGravar must use
+                    ' the same format, or every call is logged as a change.
+                    DataNotaGravada = M.DataNota.ToShortDateString
+                End If
+
+                If NotaGravada = NotaGravar And DataNotaGravada = DataNotaGravar Then
+                    Exit Sub
+                End If
+
+                Dim Descricao As String = "Alterou PK:" & M.Pk_LinhaMatriculaModulo & "; "
+                Descricao = Descricao & "FKLinhaMatricula:" & M.Fk_LinhaMatricula & "; "
+                Descricao = Descricao & "FKDistribModulo:" & M.Fk_DistribuicaoModulo & "; "
+                Descricao = Descricao & "NotaGravada:" & NotaGravada & "; "
+                Descricao = Descricao & "DataGravada:" & DataNotaGravada & "; "
+                Descricao = Descricao & "NotaParaGravar:" & NotaGravar & "; "
+                Descricao = Descricao & "DataNotaParaGravar:" & DataNotaGravar & " "
+
+                SaveLog(TipoRegisto, IP, Descricao, "", Nothing, Utilizador)
+            End If
+        End Sub
+#End Region
+
+#Region "Verifica Se Existe Log"
+        ''' <summary>
+        ''' True when at least one log of this type exists.
+        ''' </summary>
+        Public Function CheckLogExiste(ByVal Tipo As String) As Boolean
+            Dim L As New Log(Log.Columns.Tipo, Tipo)
+
+            If L.IsNew Then
+                Return False
+            Else
+                Return True
+            End If
+        End Function
+#End Region
+
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace DAL
+Partial Class Lote
+End Class
+End Namespace

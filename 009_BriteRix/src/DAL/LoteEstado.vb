@@ -1,0 +1,4 @@
+Namespace DAL
+Partial Class LoteEstado
+End Class
+End Namespace

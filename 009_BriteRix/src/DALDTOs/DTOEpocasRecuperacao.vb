@@ -1,0 +1,27 @@
+Imports SubSonic
+Imports BriteRix.DALSubSonic
+
+Namespace DALDTOs
+    ''' <summary>
+    ''' Recovery period for a school and school year. Ano_LectInteiro and AnoLect_Texto are set
+    ''' independently, and nothing here checks that they describe the same year.
+    ''' </summary>
+    Public Class DTOEpocasRecuperacao
+        Property PK_EpocaRecuperacao As Integer
+        Property FK_Escola As Integer
+        Property Ano_LectInteiro As Integer
+        Property AnoLect_Texto As String
+        Property Nome_Epoca As String
+        Property Epoca_Activa As Boolean
+
+        Sub New(ByVal PKEpocaRecuperacao As Integer, ByVal FKEscola As Integer, ByVal AnoLectInteiro As Integer, ByVal AnoLectTexto As String, ByVal NomeEpoca As String, ByVal EpocaActiva As Boolean)
+            _PK_EpocaRecuperacao = PKEpocaRecuperacao
+            _FK_Escola = FKEscola
+            _Ano_LectInteiro = AnoLectInteiro
+            _AnoLect_Texto = AnoLectTexto
+            _Nome_Epoca = NomeEpoca
+            _Epoca_Activa = EpocaActiva
+        End Sub
+
+    End Class
+End Namespace

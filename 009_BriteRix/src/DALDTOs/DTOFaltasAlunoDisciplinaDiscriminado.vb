@@ -1,0 +1,168 @@
+Namespace DALDTOs
+''' <summary>
+''' One absence line with its subject and module data copied in as values. Nothing here looks
+''' anything up, so names and codes reflect the source at construction time.
+''' </summary>
+Public Class DTOFaltasAlunoDisciplinaDiscriminado
+    Private _PK_Aluno As Integer
+    Public Property PK_Aluno() As Integer
+        Get
+            Return _PK_Aluno
+        End Get
+        Set(ByVal value As Integer)
+            _PK_Aluno = value
+        End Set
+    End Property
+
+    Private _PK_LinhaMatriculaFalta As Integer
+    Public Property PK_LinhaMatriculaFalta() As Integer
+        Get
+            Return _PK_LinhaMatriculaFalta
+        End Get
+        Set(ByVal value As Integer)
+            _PK_LinhaMatriculaFalta = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The date of the absence is text and is never parsed here.
+    ''' </summary>
+    Private _Data_Falta As String
+    Public Property Data_Falta() As String
+        Get
+            Return _Data_Falta
+        End Get
+        Set(ByVal value As String)
+            _Data_Falta = value
+        End Set
+    End Property
+
+    Private _FK_TipoFalta As Integer
+    Public Property FK_TipoFalta() As Integer
+        Get
+            Return _FK_TipoFalta
+        End Get
+        Set(ByVal value As Integer)
+            _FK_TipoFalta = value
+        End Set
+    End Property
+
+    Private _Abreviatura_Falta As String
+    Public Property Abreviatura_Falta() As String
+        Get
+            Return _Abreviatura_Falta
+        End Get
+        Set(ByVal value As String)
+            _Abreviatura_Falta = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' ID_TempoLectivo is the key and Tempo_Lectivo the text for the same slot; nothing keeps them
+    ''' consistent.
+    ''' </summary>
+    Private _ID_TempoLectivo As Integer
+    Public Property ID_TempoLectivo() As Integer
+        Get
+            Return _ID_TempoLectivo
+        End Get
+        Set(ByVal value As Integer)
+            _ID_TempoLectivo = value
+        End Set
+    End Property
+
+    Private _Tempo_Lectivo As String
+    Public Property Tempo_Lectivo() As String
+        Get
+            Return _Tempo_Lectivo
+        End Get
+        Set(ByVal value As String)
+            _Tempo_Lectivo = value
+        End Set
+    End Property
+
+    Private _FK_Disciplina As Integer
+    Public Property FK_Disciplina() As Integer
+        Get
+            Return _FK_Disciplina
+        End Get
+        Set(ByVal value As Integer)
+            _FK_Disciplina = value
+        End Set
+    End Property
+    Private _Nome_Disciplina As String
+    Public Property Nome_Disciplina() As String
+        Get
+            Return _Nome_Disciplina
+        End Get
+        Set(ByVal value As String)
+            _Nome_Disciplina = value
+        End Set
+    End Property
+
+    Private _PK_Modulo As Integer
+    Public Property PK_Modulo() As Integer
+        Get
+            Return _PK_Modulo
+        End Get
+        Set(ByVal value As Integer)
+            _PK_Modulo = value
+        End Set
+    End Property
+
+    Private _Codigo_Modulo As String
+    Public Property Codigo_Modulo() As String
+        Get
+            Return _Codigo_Modulo
+        End Get
+        Set(ByVal value As String)
+            _Codigo_Modulo = value
+        End Set
+    End Property
+
+    Private _Descricao_Modulo As String
+    Public Property Descricao_Modulo() As String
+        Get
+            Return _Descricao_Modulo
+        End Get
+        Set(ByVal value As String)
+            _Descricao_Modulo = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Twelve positional parameters, several of the same type next to each other, so swapping e.g.
+    ''' CodigoModulo and DescricaoModulo still compiles.
+    ''' </summary>
+    Public Sub New(
+                ByVal PKAluno As Integer,
+                ByVal PKLinhaMatriculaFalta As Integer,
+                ByVal DataFalta As String,
+                ByVal FKTipoFalta As Integer,
+                ByVal AbreviaturaFalta As String,
+                ByVal IDTempoLectivo As Integer,
+                ByVal TempoLectivo As String,
+                ByVal FKDisciplina As Integer,
+                ByVal NomeDisciplina As String,
+                ByVal PKModulo As Integer,
+                ByVal CodigoModulo As String,
+                ByVal DescricaoModulo As String
+            )
+        _PK_Aluno = PKAluno
+        _PK_LinhaMatriculaFalta = PKLinhaMatriculaFalta
+        _Data_Falta = DataFalta
+        _FK_TipoFalta = FKTipoFalta
+        _Abreviatura_Falta = AbreviaturaFalta
+        _ID_TempoLectivo = IDTempoLectivo
+        _Tempo_Lectivo = TempoLectivo
+        _FK_Disciplina = FKDisciplina
+        ' Assignment order differs from parameter order, with Nome_Disciplina set after
+        ' Codigo_Modulo. Each line writes a different field, so reordering these lines has no
+        ' effect; only the parameter order matters to callers.
+        _PK_Modulo = PKModulo
+        _Codigo_Modulo = CodigoModulo
+        _Nome_Disciplina = NomeDisciplina
+        _Descricao_Modulo = DescricaoModulo
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,4 @@
+Imports SubSonic
+
+Namespace DALDTOs
+End Namespace
