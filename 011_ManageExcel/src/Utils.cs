@@ -17,7 +17,7 @@ namespace ManageExcel
         {
             PretyXLS2007 safeExcel = new PretyXLS2007(new XSSFWorkbook(file));
             // Earlier data rows are cleared so the old rows do not mix with the new ones.
-            for (var j = 1; j < safeExcel.sheet.LastRowNum; j++)
+            for (var j = 1; j <= safeExcel.sheet.LastRowNum; j++)
             {
                 var r = safeExcel.sheet.GetRow(j);
                 if (r != null)

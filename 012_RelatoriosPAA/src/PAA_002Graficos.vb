@@ -130,14 +130,14 @@ Partial Public Class PAA_002Graficos
         ' Set ColorPalette of the series.
         Dim _colors As New ColorPalette
         ' Same eight colours and order as the pie chart; keep both lists in step.
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#8C9DAA")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#035E7B")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#D3D3D3")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#1752A5")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#CCE3DE")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#190B5E")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#6DA3C6")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#18314F")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#8C9DAA")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#035E7B")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#D3D3D3")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#1752A5")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#CCE3DE")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#190B5E")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#6DA3C6")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#18314F")})
 
         graph.Series(0).ColorPalette = _colors
 
@@ -215,14 +215,14 @@ Partial Public Class PAA_002Graficos
         ' Set ColorPalette of the series.
         'cores
         Dim _colors As New ColorPalette
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#8C9DAA")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#035E7B")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#D3D3D3")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#1752A5")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#CCE3DE")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#190B5E")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#6DA3C6")})
-        _colors.AddColors(New Drawing.Color() {ColorTranslator.FromHtml("#18314F")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#8C9DAA")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#035E7B")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#D3D3D3")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#1752A5")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#CCE3DE")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#190B5E")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#6DA3C6")})
+        _colors.AddColors(New System.Drawing.Color() {ColorTranslator.FromHtml("#18314F")})
 
         graph.Series(0).ColorPalette = _colors
 

@@ -3,9 +3,10 @@ namespace MilaLia.Core.Shared
     /// <summary>The maker's applications.</summary>
     public enum AppItem
     {
-        Profissional,
+        none = 0, // no application set (IdsAlunoMatricula)
+        Profissional = 1, // AplicacaoOrigem/AppItem 1 in 004: professional classes
+        EnsinoBasico = 2, // AplicacaoOrigem/AppItem 2 in 004: basic-education classes
         MilaLia,
-        EnsinoBasico,
         Recorrente,
         Inovar,
         Alunos,
@@ -53,7 +54,6 @@ namespace MilaLia.Core.Shared
         SILVIA,
         ProfissionalDeEducacao,
         BasicoSecundario,
-        none,
         Semestres,
         GalmelioGestao,
         Avaliacoes,

@@ -4,10 +4,13 @@ namespace MilaLia.Core.Shared
     public enum BdItem
     {
         Pessoal,
-        Profissional,
-        EnsinoBasico,
-        Ident,
-        Basico,
+        Profissional = 1, // CType(1, BdItem) in 004 reads the professional tables
+        EnsinoBasico = 2, // CType(2, BdItem) in 004 reads DALENSINOBASICO tables
+        Ident = 9, // CType(9, BdItem) in 004 reads DALIDENT.Horario
+        CONTROLO_ACESSOS = 11, // CType(11, BdItem) in 004 reads the ControloAcessos tables
+        MembershipRolesProfiles = 12, // CType(12, BdItem) in 004 reads Utilizador/PerfilDaAplicacao
+        Recorrente = 14, // CType(14, BdItem) in 004: "the recurrent database"
+        Basico = 15,
         FichasIgefe,
         Inovar,
         GLOBAL_,
@@ -21,7 +24,6 @@ namespace MilaLia.Core.Shared
         Mysql,
         Gescom,
         GalmelioDX,
-        Recorrente,
         Administration,
         IGEFE,
         SIGE,
@@ -74,7 +76,6 @@ namespace MilaLia.Core.Shared
         BDBEIRA_MODELO_PROFISSIONAL,
         Enlace,
         REG,
-        MembershipRolesProfiles,
         GalmelioRecbEsc,
         GestaoRecursosHumanos,
         MainBD,
@@ -170,7 +171,6 @@ namespace MilaLia.Core.Shared
         EF_EFA,
         SIGE3_Config,
         InovarEFA,
-        CONTROLO_ACESSOS,
         DIRECAO_FINANCAS_OE,
         DOCUMENTOSOUT,
         CatalogoNacional,

@@ -1,0 +1,72 @@
+// Stand-in for ServiceStack.OrmLite's IOrmLiteDialectProvider and OrmLiteDialectProviderBase: how one database
+// names tables and columns, maps .NET types to column types and opens connections.
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+
+namespace ServiceStack.OrmLite
+{
+    public interface IOrmLiteDialectProvider
+    {
+        string ParamString { get; }
+        IDbConnection CreateConnection(string connectionString, Dictionary<string, string> options);
+        string GetQuotedName(string name);
+        string GetQuotedTableName(ModelDefinition modelDef);
+        string GetQuotedColumnName(string columnName);
+        string GetColumnDefinition(FieldDefinition fieldDef);
+        string ToCreateTableStatement(Type tableType);
+        bool DoesTableExist(IDbCommand dbCmd, string tableName, string schema = null);
+        /// <summary>Appended to an INSERT to read back the generated key.</summary>
+        string SelectIdentitySql { get; }
+    }
+
+    public abstract class OrmLiteDialectProviderBase<TDialect> : IOrmLiteDialectProvider
+        where TDialect : IOrmLiteDialectProvider
+    {
+        public virtual string ParamString => "@";
+
+        public abstract IDbConnection CreateConnection(string connectionString, Dictionary<string, string> options);
+
+        public abstract bool DoesTableExist(IDbCommand dbCmd, string tableName, string schema = null);
+
+        public abstract string SelectIdentitySql { get; }
+
+        /// <summary>Column type per .NET type (Nullable&lt;T&gt; is looked up by its underlying type).</summary>
+        protected abstract string GetColumnTypeDefinition(Type fieldType);
+
+        protected virtual string AutoIncrementDefinition => "AUTOINCREMENT";
+
+        public virtual string GetQuotedName(string name) => "\"" + name + "\"";
+
+        public virtual string GetQuotedTableName(ModelDefinition modelDef) =>
+            string.IsNullOrEmpty(modelDef.Schema)
+                ? GetQuotedName(modelDef.Name)
+                : GetQuotedName(modelDef.Schema) + "." + GetQuotedName(modelDef.Name);
+
+        public virtual string GetQuotedColumnName(string columnName) => GetQuotedName(columnName);
+
+        public virtual string GetColumnDefinition(FieldDefinition fieldDef)
+        {
+            var type = Nullable.GetUnderlyingType(fieldDef.FieldType) ?? fieldDef.FieldType;
+            var sql = GetQuotedColumnName(fieldDef.Name) + " " + GetColumnTypeDefinition(type);
+            if (fieldDef.IsPrimaryKey)
+            {
+                sql += " PRIMARY KEY";
+                if (fieldDef.AutoIncrement) sql += " " + AutoIncrementDefinition;
+            }
+            else
+            {
+                sql += fieldDef.IsNullable ? " NULL" : " NOT NULL";
+            }
+            return sql;
+        }
+
+        public virtual string ToCreateTableStatement(Type tableType)
+        {
+            var modelDef = ModelDefinition.For(tableType);
+            var columns = modelDef.FieldDefinitions.Select(GetColumnDefinition);
+            return "CREATE TABLE " + GetQuotedTableName(modelDef) + " \n(\n  " + string.Join(", \n  ", columns) + " \n); \n";
+        }
+    }
+}

@@ -1,0 +1,32 @@
+// Stand-in for ServiceStack.OrmLite's command helpers: the dialect of a connection, commands and their parameters.
+using System;
+using System.Collections.Generic;
+using System.Data;
+
+namespace ServiceStack.OrmLite
+{
+    public static partial class OrmLiteUtils
+    {
+        /// <summary>The dialect the connection was opened with; plain connections are taken as SQL Server.</summary>
+        public static IOrmLiteDialectProvider GetDialectProvider(this IDbConnection db) =>
+            (db as OrmLiteConnection)?.DialectProvider ?? SqlServerDialect.Provider;
+
+        public static IDbCommand CreateCommand(this IDbConnection db, string sql, IEnumerable<KeyValuePair<string, object>> args = null)
+        {
+            var cmd = db.CreateCommand();
+            cmd.CommandText = sql;
+            if (args != null)
+                foreach (var p in args) cmd.AddParam(p.Key, p.Value);
+            return cmd;
+        }
+
+        public static IDbDataParameter AddParam(this IDbCommand cmd, string name, object value)
+        {
+            var p = cmd.CreateParameter();
+            p.ParameterName = name;
+            p.Value = value ?? DBNull.Value;
+            cmd.Parameters.Add(p);
+            return p;
+        }
+    }
+}

@@ -1,0 +1,28 @@
+// Stand-in for the rendering entry of Telerik Reporting (ReportProcessor, InstanceReportSource).
+// Rendering is not available here: RenderReport refuses with NotSupportedException.
+using System;
+using System.Collections;
+
+namespace Telerik.Reporting
+{
+    public class InstanceReportSource
+    {
+        public Report ReportDocument { get; set; }
+    }
+}
+
+namespace Telerik.Reporting.Processing
+{
+    public class RenderingResult
+    {
+        public byte[] DocumentBytes { get; set; }
+    }
+
+    public class ReportProcessor
+    {
+        public RenderingResult RenderReport(string format, InstanceReportSource reportSource, Hashtable deviceInfo)
+        {
+            throw new NotSupportedException("The Telerik.Reporting stand-in holds reports but does not render them (" + format + ").");
+        }
+    }
+}
