@@ -6,7 +6,6 @@ namespace MilaLia.Gizmox
     using global::Gizmox.WebGUI.Common;
     using global::Gizmox.WebGUI.Common.Resources;
     using global::Gizmox.WebGUI.Forms;
-    using global::Gizmox.WebGUI.Forms.Layout;
     using MilaLia.Core.Extensions;
     using System.Drawing;
     using MilaLia.Gizmox.Style;

@@ -30,7 +30,7 @@ namespace MilaLia.Gizmox.Extensions
 		/// <summary>
 		/// Includes the parent itself when it matches; results come in depth-first order.
 		/// </summary>
-		public static List<T> FindControls<T>(this Control parent) where T : Control
+		public static List<T> FindControls<T>(this Control parent) where T : class, Control
 		{
 			var result = new List<T>();
 			var typedControl = parent as T;
@@ -47,7 +47,7 @@ namespace MilaLia.Gizmox.Extensions
 		/// <summary>
 		/// Returns the first match depth-first, starting with the parent, or null if none.
 		/// </summary>
-		public static T FindControl<T>(this Control parent) where T : Control
+		public static T FindControl<T>(this Control parent) where T : class, Control
 		{
 			var typedControl = parent as T;
 			if (typedControl != null) return typedControl;
@@ -60,7 +60,7 @@ namespace MilaLia.Gizmox.Extensions
 			return default(T);
 		}
 
-		public static T FindControl<T>(this Control parent, string controlName) where T : Control
+		public static T FindControl<T>(this Control parent, string controlName) where T : class, Control
 		{
 			var typedControl = parent as T;
 			// The name comparison is case-sensitive.

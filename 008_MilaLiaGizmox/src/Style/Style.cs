@@ -12,7 +12,7 @@ namespace MilaLia.Gizmox.Style
 	/// CustomTemplate holds space-separated style names. Each name that matches a non-public
 	/// instance method of the styler, ignoring case, is invoked with the control.
 	/// </summary>
-	public abstract class BaseStyle<T> where T : Control
+	public abstract class BaseStyle<T> where T : class, Control
 	{
 		private const string ALREADY_STYLED = "already_styled";
 		protected abstract void ApplyDefaultStyles(T c);
