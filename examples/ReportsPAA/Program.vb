@@ -80,7 +80,6 @@ Module Program
     End Function
 
     Private Function Records(data As Object) As List(Of Object)
-        If TypeOf data Is ObjectDataSource Then data = DirectCast(data, ObjectDataSource).DataSource
         If TypeOf data Is DataTable Then Return DirectCast(data, DataTable).Rows.Cast(Of Object).ToList()
         If TypeOf data Is IEnumerable AndAlso Not TypeOf data Is String Then Return DirectCast(data, IEnumerable).Cast(Of Object).ToList()
         Return New List(Of Object) From {data}

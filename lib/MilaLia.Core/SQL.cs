@@ -9,8 +9,7 @@ namespace MilaLia.Core
 {
     /// <summary>
     /// Runs SQL on SQL Server through System.Data.SqlClient: Q reads a table, X runs a statement.
-    /// The first parameter is separate so that callers can pass one and then an array of more;
-    /// EmptyParam stands for "no parameter" there.
+    /// X also takes one parameter and then an array of more; EmptyParam stands for "no parameter".
     /// </summary>
     public static class SQL
     {
@@ -29,11 +28,6 @@ namespace MilaLia.Core
             return new SqlParameter(ParameterName(name), value ?? DBNull.Value);
         }
 
-        public static SqlParameter Parameter<T>(string name, T value)
-        {
-            return new SqlParameter(ParameterName(name), (object)value ?? DBNull.Value);
-        }
-
         public static DataTable Q(string connectionString, string sql, params SqlParameter[] parameters)
         {
             var table = new DataTable();
@@ -46,19 +40,9 @@ namespace MilaLia.Core
             return table;
         }
 
-        public static DataTable Q(string connectionString, string sql, SqlParameter parameter, params SqlParameter[] parameters)
-        {
-            return Q(connectionString, sql, Join(parameter, parameters));
-        }
-
         public static DataTable Q(BdItem bd, string sql, params SqlParameter[] parameters)
         {
             return Q(RequireConnectionString(bd), sql, parameters);
-        }
-
-        public static DataTable Q(BdItem bd, string sql, SqlParameter parameter, params SqlParameter[] parameters)
-        {
-            return Q(RequireConnectionString(bd), sql, Join(parameter, parameters));
         }
 
         /// <summary>Runs a statement; the number of rows it affected.</summary>
@@ -75,11 +59,6 @@ namespace MilaLia.Core
         public static int X(BdItem bd, string sql, params SqlParameter[] parameters)
         {
             return X(RequireConnectionString(bd), sql, parameters);
-        }
-
-        public static int X(BdItem bd, string sql, SqlParameter parameter, params SqlParameter[] parameters)
-        {
-            return X(RequireConnectionString(bd), sql, Join(parameter, parameters));
         }
 
         private static string ParameterName(string name)

@@ -20,10 +20,5 @@ namespace Nancy
             result = this[binder.Name];
             return true;
         }
-
-        public override IEnumerable<string> GetDynamicMemberNames()
-        {
-            return values.Keys;
-        }
     }
 }

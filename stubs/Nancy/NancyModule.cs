@@ -17,8 +17,6 @@ namespace Nancy
     /// <summary>The request that a route is handling.</summary>
     public class Request
     {
-        public string Method { get; set; }
-        public string Path { get; set; }
         public Stream Body { get; set; }
     }
 

@@ -11,7 +11,7 @@ namespace ServiceStack.DataAnnotations
         public SchemaAttribute(string name) { Name = name; }
     }
 
-    /// <summary>Marks the primary key column (without it, the property named Id, else the first one).</summary>
+    /// <summary>Marks the primary key column.</summary>
     [AttributeUsage(AttributeTargets.Property | AttributeTargets.Field)]
     public class PrimaryKeyAttribute : Attribute { }
 

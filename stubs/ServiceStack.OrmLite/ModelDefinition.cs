@@ -32,7 +32,6 @@ namespace ServiceStack.OrmLite
             var target = Nullable.GetUnderlyingType(FieldType) ?? FieldType;
             object value;
             if (target.IsInstanceOfType(dbValue)) value = dbValue;
-            else if (target == typeof(Guid)) value = new Guid(dbValue.ToString());
             else value = Convert.ChangeType(dbValue, target);
             PropertyInfo.SetValue(instance, value, null);
         }
@@ -40,7 +39,6 @@ namespace ServiceStack.OrmLite
 
     public class ModelDefinition
     {
-        public Type ModelType { get; set; }
         public string Name { get; set; }
         public string Schema { get; set; }
         public List<FieldDefinition> FieldDefinitions { get; } = new List<FieldDefinition>();
@@ -57,7 +55,6 @@ namespace ServiceStack.OrmLite
         {
             var def = new ModelDefinition
             {
-                ModelType = type,
                 Name = type.Name,
                 Schema = type.GetCustomAttribute<SchemaAttribute>()?.Name,
             };
@@ -72,12 +69,6 @@ namespace ServiceStack.OrmLite
                     IsPrimaryKey = pi.IsDefined(typeof(PrimaryKeyAttribute), true),
                     AutoIncrement = pi.IsDefined(typeof(AutoIncrementAttribute), true),
                 });
-            }
-            if (def.PrimaryKey == null && def.FieldDefinitions.Count > 0)
-            {
-                var key = def.FieldDefinitions.FirstOrDefault(f => string.Equals(f.Name, "Id", StringComparison.OrdinalIgnoreCase))
-                          ?? def.FieldDefinitions[0];
-                key.IsPrimaryKey = true;
             }
             return def;
         }

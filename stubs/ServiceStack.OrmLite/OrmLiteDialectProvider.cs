@@ -11,10 +11,8 @@ namespace ServiceStack.OrmLite
     {
         string ParamString { get; }
         IDbConnection CreateConnection(string connectionString, Dictionary<string, string> options);
-        string GetQuotedName(string name);
         string GetQuotedTableName(ModelDefinition modelDef);
         string GetQuotedColumnName(string columnName);
-        string GetColumnDefinition(FieldDefinition fieldDef);
         string ToCreateTableStatement(Type tableType);
         bool DoesTableExist(IDbCommand dbCmd, string tableName, string schema = null);
         /// <summary>Appended to an INSERT to read back the generated key.</summary>

@@ -1,5 +1,5 @@
-// Stand-in for ServiceStack.OrmLite's SqlExpression<T>: turns a LINQ predicate on a model into a WHERE clause
-// whose values travel as parameters.
+// Stand-in for ServiceStack.OrmLite's SqlExpression<T>: turns the callers' predicate on a model (a column equal to a
+// value) into a WHERE clause whose value travels as a parameter.
 using System;
 using System.Collections.Generic;
 using System.Linq.Expressions;
@@ -23,65 +23,29 @@ namespace ServiceStack.OrmLite
         public SqlExpression<T> Where(Expression<Func<T, bool>> predicate)
         {
             _row = predicate.Parameters[0];
-            var sql = Visit(predicate.Body);
-            WhereExpression = WhereExpression == null ? sql : "(" + WhereExpression + " AND " + sql + ")";
+            WhereExpression = Visit(predicate.Body);
             return this;
         }
 
-        /// <summary>" WHERE ..." or an empty string.</summary>
-        public string ToWhereSql() => WhereExpression == null ? "" : " WHERE " + WhereExpression;
+        public string ToWhereSql() => " WHERE " + WhereExpression;
 
+        /// <summary>A column compared for equality with a value (row =&gt; row.Column == value).</summary>
         private string Visit(Expression e)
         {
-            switch (e.NodeType)
+            if (e.NodeType == ExpressionType.Equal)
             {
-                case ExpressionType.AndAlso:
-                case ExpressionType.OrElse:
-                    var b = (BinaryExpression)e;
-                    return "(" + Visit(b.Left) + (e.NodeType == ExpressionType.AndAlso ? " AND " : " OR ") + Visit(b.Right) + ")";
-                case ExpressionType.Equal:
-                case ExpressionType.NotEqual:
-                case ExpressionType.LessThan:
-                case ExpressionType.LessThanOrEqual:
-                case ExpressionType.GreaterThan:
-                case ExpressionType.GreaterThanOrEqual:
-                    return VisitComparison((BinaryExpression)e);
-                case ExpressionType.Not:
-                    return "NOT (" + Visit(((UnaryExpression)e).Operand) + ")";
-                case ExpressionType.Convert when UsesRow(e):
-                    return Visit(((UnaryExpression)e).Operand);
-                case ExpressionType.MemberAccess when UsesRow(e):
-                    var member = (MemberExpression)e;
-                    if (member.Expression != _row)
-                        throw new NotSupportedException("Only the model's own columns can be queried: " + e);
-                    var field = ModelDef.GetFieldDefinition(member.Member.Name)
-                                ?? throw new NotSupportedException(member.Member.Name + " is no column of " + ModelDef.Name);
-                    return DialectProvider.GetQuotedColumnName(field.Name);
+                var b = (BinaryExpression)e;
+                return "(" + Visit(b.Left) + " = " + Visit(b.Right) + ")";
             }
-            if (UsesRow(e))
-                throw new NotSupportedException("Expression not supported: " + e);
-            return AddParam(Evaluate(e));
-        }
-
-        private string VisitComparison(BinaryExpression b)
-        {
-            string op;
-            switch (b.NodeType)
+            if (!UsesRow(e))
+                return AddParam(Evaluate(e));
+            if (e is MemberExpression member && member.Expression == _row)
             {
-                case ExpressionType.Equal: op = "="; break;
-                case ExpressionType.NotEqual: op = "<>"; break;
-                case ExpressionType.LessThan: op = "<"; break;
-                case ExpressionType.LessThanOrEqual: op = "<="; break;
-                case ExpressionType.GreaterThan: op = ">"; break;
-                default: op = ">="; break;
+                var field = ModelDef.GetFieldDefinition(member.Member.Name)
+                            ?? throw new NotSupportedException(member.Member.Name + " is no column of " + ModelDef.Name);
+                return DialectProvider.GetQuotedColumnName(field.Name);
             }
-            // A comparison with null becomes IS [NOT] NULL.
-            foreach (var (side, other) in new[] { (b.Right, b.Left), (b.Left, b.Right) })
-            {
-                if (!UsesRow(side) && Evaluate(side) == null && (op == "=" || op == "<>"))
-                    return Visit(other) + (op == "=" ? " IS NULL" : " IS NOT NULL");
-            }
-            return "(" + Visit(b.Left) + " " + op + " " + Visit(b.Right) + ")";
+            throw new NotSupportedException("Expression not supported: " + e);
         }
 
         private string AddParam(object value)

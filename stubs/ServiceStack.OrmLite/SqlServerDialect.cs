@@ -30,21 +30,11 @@ namespace ServiceStack.OrmLite.SqlServer
 
         protected override string GetColumnTypeDefinition(Type type)
         {
+            // The column types of the models the parts store.
             if (type == typeof(string)) return "VARCHAR(8000)";
             if (type == typeof(int)) return "INTEGER";
-            if (type == typeof(long)) return "BIGINT";
-            if (type == typeof(short)) return "SMALLINT";
-            if (type == typeof(byte)) return "TINYINT";
-            if (type == typeof(bool)) return "BIT";
             if (type == typeof(DateTime)) return "DATETIME";
-            if (type == typeof(DateTimeOffset)) return "DATETIMEOFFSET";
-            if (type == typeof(TimeSpan)) return "TIME";
-            if (type == typeof(decimal)) return "DECIMAL(38,6)";
-            if (type == typeof(double)) return "FLOAT";
-            if (type == typeof(float)) return "REAL";
-            if (type == typeof(Guid)) return "UniqueIdentifier";
-            if (type == typeof(byte[])) return "VARBINARY(MAX)";
-            return "VARCHAR(MAX)";
+            throw new NotSupportedException("No SQL Server column type for " + type);
         }
 
         public override bool DoesTableExist(IDbCommand dbCmd, string tableName, string schema = null)

@@ -11,8 +11,8 @@ using System.Reflection;
 
 namespace Telerik.Reporting
 {
-    public enum SortDirection { Asc, Desc }
-    public enum FilterOperator { Equal, NotEqual }
+    public enum SortDirection { Asc }
+    public enum FilterOperator { Equal }
 
     public class Grouping
     {
@@ -45,8 +45,7 @@ namespace Telerik.Reporting
         public bool Matches(object data, Type functions = null)
         {
             var actual = Convert.ToString(ExpressionEvaluator.Evaluate(Expression, data, functions), CultureInfo.InvariantCulture);
-            bool equal = string.Equals(actual, Value, StringComparison.OrdinalIgnoreCase);
-            return Operator == FilterOperator.Equal ? equal : !equal;
+            return string.Equals(actual, Value, StringComparison.OrdinalIgnoreCase);
         }
     }
 
@@ -116,7 +115,6 @@ namespace Telerik.Reporting
 
         private static object Field(object data, string name)
         {
-            if (data is ObjectDataSource ods) data = ods.DataSource;
             // In a group or report scope (a list of records) a field reads the first record.
             if (data is IEnumerable list && !(data is string)) data = list.Cast<object>().FirstOrDefault();
             if (data == null) return null;

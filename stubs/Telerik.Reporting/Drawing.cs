@@ -6,11 +6,11 @@ using System.Drawing;
 
 namespace Telerik.Reporting.Drawing
 {
-    public enum UnitType { Pixel, Point, Pica, Inch, Mm, Cm }
-    public enum HorizontalAlign { Left, Center, Right, Justify }
-    public enum VerticalAlign { Top, Middle, Bottom }
-    public enum BorderType { None, Solid, Dashed, Dotted, Double }
-    public enum ImageSizeMode { AutoSize, Center, Normal, ScaleProportional, Stretch }
+    public enum UnitType { Pixel, Point, Mm, Cm }
+    public enum HorizontalAlign { Left, Center, Right }
+    public enum VerticalAlign { Top, Middle }
+    public enum BorderType { None, Solid, Double }
+    public enum ImageSizeMode { AutoSize, ScaleProportional, Stretch }
 
     /// <summary>A length with its unit; arithmetic converts the right operand to the left's unit.</summary>
     public struct Unit
@@ -25,30 +25,22 @@ namespace Telerik.Reporting.Drawing
         public static Unit Mm(double value) => new Unit(value, UnitType.Mm);
         public static Unit Point(double value) => new Unit(value, UnitType.Point);
 
-        // Points per unit (1 inch = 72 pt = 96 px = 6 pica = 2.54 cm).
+        // Points per unit (1 inch = 72 pt = 96 px = 2.54 cm).
         private static double PointsPer(UnitType t)
         {
             switch (t)
             {
                 case UnitType.Pixel: return 72.0 / 96.0;
                 case UnitType.Point: return 1;
-                case UnitType.Pica: return 12;
-                case UnitType.Inch: return 72;
                 case UnitType.Mm: return 72 / 25.4;
                 default: return 72 / 2.54;
             }
         }
 
-        public Unit To(UnitType type) => new Unit(Value * PointsPer(Type) / PointsPer(type), type);
+        private Unit To(UnitType type) => new Unit(Value * PointsPer(Type) / PointsPer(type), type);
 
         public static Unit operator +(Unit a, Unit b) => new Unit(a.Value + b.To(a.Type).Value, a.Type);
         public static Unit operator -(Unit a, Unit b) => new Unit(a.Value - b.To(a.Type).Value, a.Type);
-
-        public override string ToString()
-        {
-            string suffix = Type == UnitType.Pixel ? "px" : Type == UnitType.Point ? "pt" : Type.ToString().ToLowerInvariant();
-            return Value.ToString("0.###", System.Globalization.CultureInfo.InvariantCulture) + suffix;
-        }
     }
 
     public struct PointU
@@ -60,8 +52,8 @@ namespace Telerik.Reporting.Drawing
 
     public struct SizeU
     {
-        public Unit Width { get; set; }
-        public Unit Height { get; set; }
+        public Unit Width { get; }
+        public Unit Height { get; }
         public SizeU(Unit width, Unit height) { Width = width; Height = height; }
     }
 
@@ -74,16 +66,14 @@ namespace Telerik.Reporting.Drawing
         public MarginsU(Unit left, Unit right, Unit top, Unit bottom) { Left = left; Right = right; Top = top; Bottom = bottom; }
     }
 
-    /// <summary>A value for each side of a box; a side that was never set gives Default.</summary>
+    /// <summary>A value for each side of a box.</summary>
     public class Sides<T> where T : struct
     {
-        private readonly T?[] sides = new T?[4];
-        private T? value;
-        public T Default { get => value ?? default(T); set => this.value = value; }
-        public T Left { get => sides[0] ?? Default; set => sides[0] = value; }
-        public T Right { get => sides[1] ?? Default; set => sides[1] = value; }
-        public T Top { get => sides[2] ?? Default; set => sides[2] = value; }
-        public T Bottom { get => sides[3] ?? Default; set => sides[3] = value; }
+        public T Default { get; set; }
+        public T Left { get; set; }
+        public T Right { get; set; }
+        public T Top { get; set; }
+        public T Bottom { get; set; }
     }
     public class BorderColor : Sides<Color> { }
     public class BorderStyle : Sides<BorderType> { }
@@ -112,16 +102,12 @@ namespace Telerik.Reporting.Drawing
         public Padding Padding { get; } = new Padding();
     }
 
-    public interface ISelector
-    {
-        bool Selects(object item);
-    }
+    public interface ISelector { }
 
     public class TypeSelector : ISelector
     {
         public Type Type { get; }
         public TypeSelector(Type type) { Type = type; }
-        public bool Selects(object item) => item != null && Type.IsInstanceOfType(item);
     }
 
     public class StyleRule
@@ -139,7 +125,7 @@ namespace Telerik.Reporting.Drawing
 
     public class ColorPalette
     {
-        public List<Color> Colors { get; } = new List<Color>();
-        public void AddColors(params Color[] colors) => Colors.AddRange(colors);
+        private readonly List<Color> colors = new List<Color>();
+        public void AddColors(params Color[] colors) => this.colors.AddRange(colors);
     }
 }

@@ -5,7 +5,7 @@ using Telerik.Reporting.Drawing;
 
 namespace Telerik.Reporting
 {
-    public enum GraphSeriesArrangeMode { Clustered, Overlapped, Stacked, Stacked100 }
+    public enum GraphSeriesArrangeMode { Clustered, Stacked100 }
 
     public class GraphGroup
     {

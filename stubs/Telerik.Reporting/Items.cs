@@ -1,6 +1,5 @@
 // Stand-in for the report items of Telerik Reporting: the report, its sections, groups, text boxes,
 // picture boxes and panels. Each keeps what is set; nothing is laid out or rendered.
-using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
@@ -9,43 +8,23 @@ using Telerik.Reporting.Drawing;
 
 namespace Telerik.Reporting
 {
-    public enum DockingStyle { None, Top, Bottom, Left, Right, Fill }
-    public enum PageBreak { None, Before, After, BeforeAndAfter, Both }
+    public enum DockingStyle { None, Top, Fill }
+    public enum PageBreak { None, BeforeAndAfter, Both }
 
     public class ReportItemCollection : Collection<ReportItemBase>
     {
-        private readonly ReportItemBase owner;
-        public ReportItemCollection(ReportItemBase owner) { this.owner = owner; }
         public void AddRange(IEnumerable<ReportItemBase> items) { foreach (var i in items) Add(i); }
-        protected override void InsertItem(int index, ReportItemBase item)
-        {
-            item.Parent = owner;
-            base.InsertItem(index, item);
-        }
     }
 
     public abstract class ReportItemBase
     {
-        protected ReportItemBase() { Items = new ReportItemCollection(this); }
         public string Name { get; set; }
-        public ReportItemBase Parent { get; internal set; }
-        public ReportItemCollection Items { get; }
+        public ReportItemCollection Items { get; } = new ReportItemCollection();
         public Style Style { get; } = new Style();
         /// <summary>Same as Style.Visible.</summary>
         public bool Visible { get => Style.Visible; set => Style.Visible = value; }
         public List<FormattingRule> ConditionalFormatting { get; } = new List<FormattingRule>();
         public List<Binding> Bindings { get; } = new List<Binding>();
-
-        /// <summary>The report this item is in (the item itself for a report).</summary>
-        public Report Report
-        {
-            get
-            {
-                ReportItemBase i = this;
-                while (i != null && !(i is Report)) i = i.Parent;
-                return (Report)i;
-            }
-        }
     }
 
     public abstract class ReportItem : ReportItemBase
@@ -53,7 +32,6 @@ namespace Telerik.Reporting
         public PointU Location { get; set; }
         public SizeU Size { get; set; }
         public Unit Width { get => Size.Width; set => Size = new SizeU(value, Size.Height); }
-        public Unit Height { get => Size.Height; set => Size = new SizeU(Size.Width, value); }
         public DockingStyle Docking { get; set; }
         public bool KeepTogether { get; set; } = true;
         public string StyleName { get; set; }

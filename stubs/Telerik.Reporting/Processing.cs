@@ -15,7 +15,7 @@ namespace Telerik.Reporting.Processing
 {
     public class RenderingResult
     {
-        public byte[] DocumentBytes { get; set; }
+        public byte[] DocumentBytes { get; }
     }
 
     public class ReportProcessor

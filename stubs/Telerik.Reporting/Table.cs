@@ -7,13 +7,13 @@ namespace Telerik.Reporting
 {
     public class TableBodyColumn
     {
-        public Unit Width { get; set; }
+        public Unit Width { get; }
         public TableBodyColumn(Unit width) { Width = width; }
     }
 
     public class TableBodyRow
     {
-        public Unit Height { get; set; }
+        public Unit Height { get; }
         public TableBodyRow() { }
         public TableBodyRow(Unit height) { Height = height; }
     }

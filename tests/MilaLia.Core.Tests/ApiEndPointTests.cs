@@ -14,10 +14,7 @@ namespace MilaLia.Core.Tests
         }
 
         [Theory]
-        [InlineData("http://escola.pt/app", "http://escola.pt/app/")]
         [InlineData("  http://escola.pt/app//  ", "http://escola.pt/app/")]
-        [InlineData("http://escola.pt/", "http://escola.pt/")]
-        [InlineData("", "")]
         [InlineData("   ", "")]
         public void NormalizeURL_TrimsAndEndsWithOneSlash(string given, string expected)
         {

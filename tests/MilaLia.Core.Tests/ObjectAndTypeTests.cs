@@ -90,9 +90,8 @@ namespace MilaLia.Core.Tests
         public void SqlParameter_NamesAndNulls()
         {
             Assert.Equal("@ano", SQL.Parameter("ano", 2024).ParameterName);
-            Assert.Equal("@ano", SQL.Parameter<int>("@ano", 2024).ParameterName);
+            Assert.Equal("@ano", SQL.Parameter("@ano", 2024).ParameterName);
             Assert.Equal(DBNull.Value, SQL.Parameter("x", null).Value);
-            Assert.Equal(DBNull.Value, SQL.Parameter<string>("x", null).Value);
             Assert.Null(SQL.EmptyParam);
             Assert.Null(SQL.GetConnectionString(BdItem.Reporting));  // not in this program's config
         }

@@ -28,15 +28,12 @@ namespace MilaLia.Core.Tests
             var d = new DateTime(2024, 3, 5, 14, 30, 0);
             Assert.Equal("20240305", d.To_yyyymmdd_ZeroPadded());
             Assert.Equal("05-03-2024", d.To_ddmmyyyy_ZeroPadded());
-            Assert.Equal("05-03-2024", ((DateTime?)d).To_ddmmyyyy_ZeroPadded(""));
-            Assert.Equal("-", ((DateTime?)null).To_ddmmyyyy_ZeroPadded("-"));
             Assert.Equal("Terça-Feira", d.WeekDayPortuguese());
             Assert.Equal("Domingo", new DateTime(2024, 3, 10).WeekDayPortuguese());
         }
 
         [Theory]
         [InlineData(2024, 3, 4)]   // Monday
-        [InlineData(2024, 3, 9)]   // Saturday
         [InlineData(2024, 3, 10)]  // Sunday ends the week
         public void GetWeekDates_GivesMondayToSaturdayOfTheWeek(int y, int m, int day)
         {

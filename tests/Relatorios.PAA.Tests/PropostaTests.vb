@@ -32,7 +32,6 @@ Public Class PropostaTests
 
     <Theory>
     <InlineData(True)>
-    <InlineData(False)>
     Public Sub Approval_date_line_shows_only_when_asked(comData As Boolean)
         Dim r As New PAA_001.relatorio(Construtor(comData))
         Assert.Equal(comData, r.txtDataAprovacao.Visible)

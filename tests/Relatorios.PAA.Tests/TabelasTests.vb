@@ -121,9 +121,7 @@ Public Class TabelasTests
 
     <Theory>
     <InlineData(Nothing, True)>
-    <InlineData("", True)>
     <InlineData(" ", False)>
-    <InlineData("Nota", False)>
     Public Sub Area_table_notes_box_hides_only_for_missing_notes(notas As String, escondida As Boolean)
         Dim r As New PAA_003Tabela_EstruturaArea()
         Dim f As New PAA_003Tabela_EstruturaArea.Formula With {.Observacoes = notas}

@@ -19,12 +19,6 @@ namespace MilaLia.Core.Extensions
             return date.ToString("dd-MM-yyyy", CultureInfo.InvariantCulture);
         }
 
-        /// <summary>"dd-MM-yyyy", or whenNull when there is no date.</summary>
-        public static string To_ddmmyyyy_ZeroPadded(this DateTime? date, string whenNull)
-        {
-            return date.HasValue ? date.Value.To_ddmmyyyy_ZeroPadded() : whenNull;
-        }
-
         private static readonly string[] PortugueseWeekDays =
             { "Domingo", "Segunda-Feira", "Terça-Feira", "Quarta-Feira", "Quinta-Feira", "Sexta-Feira", "Sábado" };
 

@@ -1,6 +1,6 @@
 // Stand-in for Nancy.Hosting.Self's NancyHost: serves the Nancy modules of the program's assemblies
 // over HttpListener. Each request gets a new instance of the module whose route matches; the route's
-// result is written back (a Negotiator's model as JSON, a status code, a string, or any model as JSON).
+// Negotiator is written back (its status code, content type and model as JSON).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -128,20 +128,11 @@ namespace Nancy.Hosting.Self
                 }
                 else
                 {
-                    module.Request = new Request { Method = method, Path = path, Body = context.Request.InputStream };
-                    object result = route.Action(parameters);
-                    status = (int)HttpStatusCode.OK;
-                    if (result is Negotiator)
-                    {
-                        var n = (Negotiator)result;
-                        status = (int)n.StatusCode;
-                        contentType = n.ContentType;
-                        if (n.Model != null) body = JsonConvert.SerializeObject(n.Model);
-                    }
-                    else if (result is HttpStatusCode) status = (int)(HttpStatusCode)result;
-                    else if (result is int) status = (int)result;
-                    else if (result is string) { contentType = "text/html"; body = (string)result; }
-                    else if (result != null) body = JsonConvert.SerializeObject(result);
+                    module.Request = new Request { Body = context.Request.InputStream };
+                    var n = (Negotiator)route.Action(parameters);
+                    status = (int)n.StatusCode;
+                    contentType = n.ContentType;
+                    if (n.Model != null) body = JsonConvert.SerializeObject(n.Model);
                 }
             }
             catch (Exception e)
