@@ -43,8 +43,6 @@ namespace Gizmox.WebGUI.Forms
                 this.inner = inner;
             }
 
-            public int Count => Enumerable.Count(this);
-
             public IEnumerator<Control> GetEnumerator() => inner.OfType<Control>().ToList().GetEnumerator();
 
             IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();

@@ -13,25 +13,16 @@ namespace Gizmox.WebGUI.Forms
     public class Form : SWF.Form, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         Form Control.Form => this;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
-        protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }
 
     public class UserControl : SWF.UserControl, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
 
@@ -47,11 +38,8 @@ namespace Gizmox.WebGUI.Forms
     public class Panel : SWF.Panel, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
         public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
@@ -74,11 +62,9 @@ namespace Gizmox.WebGUI.Forms
     public class FlowLayoutPanel : SWF.FlowLayoutPanel, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
         public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
         public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
@@ -93,7 +79,6 @@ namespace Gizmox.WebGUI.Forms
     public class Label : SWF.Label, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
         public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
@@ -106,12 +91,8 @@ namespace Gizmox.WebGUI.Forms
     public class LinkLabel : SWF.LinkLabel, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }
@@ -123,7 +104,6 @@ namespace Gizmox.WebGUI.Forms
         public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
         public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
@@ -141,12 +121,8 @@ namespace Gizmox.WebGUI.Forms
     public class CheckBox : SWF.CheckBox, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }
@@ -154,12 +130,8 @@ namespace Gizmox.WebGUI.Forms
     public class RadioButton : SWF.RadioButton, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }
@@ -167,12 +139,8 @@ namespace Gizmox.WebGUI.Forms
     public class TextBox : SWF.TextBox, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }
@@ -180,12 +148,8 @@ namespace Gizmox.WebGUI.Forms
     public class ComboBox : SWF.ComboBox, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }
@@ -193,12 +157,8 @@ namespace Gizmox.WebGUI.Forms
     public class DateTimePicker : SWF.DateTimePicker, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }
@@ -206,12 +166,9 @@ namespace Gizmox.WebGUI.Forms
     public class PictureBox : SWF.PictureBox, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
         public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
 
@@ -231,12 +188,8 @@ namespace Gizmox.WebGUI.Forms
     public class ListView : SWF.ListView, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }
@@ -244,12 +197,8 @@ namespace Gizmox.WebGUI.Forms
     public class TabControl : SWF.TabControl, Control, ISupportInitialize
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
 
@@ -262,12 +211,8 @@ namespace Gizmox.WebGUI.Forms
     public class TabPage : SWF.TabPage, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
-        public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
     }

@@ -13,12 +13,9 @@ namespace Gizmox.WebGUI.Forms
     public class DataGridView : SWF.DataGridView, Control
     {
         public string CustomTemplate { get; set; } = "";
-        public string CustomStyle { get; set; } = "";
         public BorderColor BorderColor { get; set; }
         public IContext Context => VWGContext.Current;
         public Form Form => FindForm() as Form;
-        public new DockStyle Dock { get => (DockStyle)base.Dock; set => base.Dock = (SWF.DockStyle)value; }
-        public new AnchorStyles Anchor { get => (AnchorStyles)base.Anchor; set => base.Anchor = (SWF.AnchorStyles)value; }
         Control.ControlCollection Control.Controls => new Control.ControlCollection(Controls);
         protected override SWF.Padding DefaultMargin => SWF.Padding.Empty;
 
@@ -98,10 +95,6 @@ namespace Gizmox.WebGUI.Forms
     /// </summary>
     public class DataGridViewColumn : SWF.DataGridViewColumn
     {
-        public DataGridViewColumn()
-        {
-        }
-
         protected DataGridViewColumn(SWF.DataGridViewCell cellTemplate) : base(cellTemplate)
         {
         }

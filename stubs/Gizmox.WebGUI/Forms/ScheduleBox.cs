@@ -287,21 +287,6 @@ namespace Gizmox.WebGUI.Forms
             owner.Invalidate();
         }
 
-        protected override void SetItem(int index, ScheduleBoxEvent item)
-        {
-            this[index].Owner = null;
-            base.SetItem(index, item);
-            item.Owner = owner;
-            owner.Invalidate();
-        }
-
-        protected override void RemoveItem(int index)
-        {
-            this[index].Owner = null;
-            base.RemoveItem(index);
-            owner.Invalidate();
-        }
-
         protected override void ClearItems()
         {
             foreach (var item in this) item.Owner = null;

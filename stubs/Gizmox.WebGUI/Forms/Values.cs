@@ -1,5 +1,5 @@
 // Stand-in for the Gizmox.WebGUI.Forms value types the designers set: Padding (carried onto the
-// WinForms Padding), BorderColor (kept) and Cursors (the WinForms cursors).
+// WinForms Padding), BorderColor (accepted, not drawn) and Cursors (the WinForms cursors).
 using System.Drawing;
 using SWF = System.Windows.Forms;
 
@@ -18,18 +18,13 @@ namespace Gizmox.WebGUI.Forms
         }
 
         public static implicit operator SWF.Padding(Padding p) => new SWF.Padding(p.Left, p.Top, p.Right, p.Bottom);
-
-        public static implicit operator Padding(SWF.Padding p) => new Padding(p.Left, p.Top, p.Right, p.Bottom);
     }
 
-    /// <summary>The colour of a control's border; WinForms draws no coloured borders, so it is kept.</summary>
+    /// <summary>The colour of a control's border; WinForms draws no coloured borders, so it is only accepted.</summary>
     public struct BorderColor
     {
-        public Color Color { get; }
-
         public BorderColor(Color color)
         {
-            Color = color;
         }
 
         public static implicit operator BorderColor(Color color) => new BorderColor(color);

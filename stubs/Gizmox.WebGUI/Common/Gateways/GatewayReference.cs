@@ -8,14 +8,6 @@ namespace Gizmox.WebGUI.Common.Gateways
     {
         public GatewayReference(Control control, string action)
         {
-            Control = control;
-            Action = action;
         }
-
-        public Control Control { get; }
-
-        public string Action { get; }
-
-        public override string ToString() => Control.Name + "/" + Action;
     }
 }

@@ -66,7 +66,6 @@ namespace Gizmox.WebGUI.Common
         public ImageResourceHandle(byte[] data, string contentType)
         {
             this.data = data;
-            ContentType = contentType;
         }
 
         public ImageResourceHandle(Stream data, string contentType)
@@ -76,10 +75,7 @@ namespace Gizmox.WebGUI.Common
                 data.CopyTo(copy);
                 this.data = copy.ToArray();
             }
-            ContentType = contentType;
         }
-
-        public string ContentType { get; }
 
         protected internal override Stream OpenStream() => data == null ? null : new MemoryStream(data, false);
     }
