@@ -1,0 +1,165 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALPESSOAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the ComunicacaoFaltaDisciplinas table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class ComunicacaoFaltaDisciplina
+		Inherits ActiveRecord(Of ComunicacaoFaltaDisciplina)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("ComunicacaoFaltaDisciplinas", TableType.Table, DataService.GetInstance("SubSonicProviderPessoal"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarFk_ComunicacaoFalta As New TableSchema.TableColumn(schema)
+				colvarFk_ComunicacaoFalta.ColumnName = "FK_ComunicacaoFalta"
+				colvarFk_ComunicacaoFalta.DataType = DbType.Int32
+				colvarFk_ComunicacaoFalta.MaxLength = 0
+				colvarFk_ComunicacaoFalta.AutoIncrement = False
+				colvarFk_ComunicacaoFalta.IsNullable = True
+				colvarFk_ComunicacaoFalta.IsPrimaryKey = False
+				colvarFk_ComunicacaoFalta.IsForeignKey = False
+				colvarFk_ComunicacaoFalta.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ComunicacaoFalta)
+
+				Dim colvarPk_ComunicacaoFaltaDisciplina As New TableSchema.TableColumn(schema)
+				colvarPk_ComunicacaoFaltaDisciplina.ColumnName = "PK_ComunicacaoFaltaDisciplina"
+				colvarPk_ComunicacaoFaltaDisciplina.DataType = DbType.Int32
+				colvarPk_ComunicacaoFaltaDisciplina.MaxLength = 0
+				colvarPk_ComunicacaoFaltaDisciplina.AutoIncrement = True
+				colvarPk_ComunicacaoFaltaDisciplina.IsNullable = False
+				colvarPk_ComunicacaoFaltaDisciplina.IsPrimaryKey = True
+				colvarPk_ComunicacaoFaltaDisciplina.IsForeignKey = False
+				colvarPk_ComunicacaoFaltaDisciplina.IsReadOnly = False
+				schema.Columns.Add(colvarPk_ComunicacaoFaltaDisciplina)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderPessoal").AddSchema("ComunicacaoFaltaDisciplinas", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Fk_ComunicacaoFalta")> _
+		Public Property Fk_ComunicacaoFalta() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_ComunicacaoFalta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ComunicacaoFaltaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta)
+				If Not value Then
+					SetColumnValue(Columns.Fk_ComunicacaoFalta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_ComunicacaoFalta, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_ComunicacaoFaltaDisciplina")> _
+		Public Property Pk_ComunicacaoFaltaDisciplina() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_ComunicacaoFaltaDisciplina)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_ComunicacaoFaltaDisciplina, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Fk_ComunicacaoFaltaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_ComunicacaoFaltaDisciplinaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Fk_ComunicacaoFalta As String = "FK_ComunicacaoFalta"
+			Public Shared Pk_ComunicacaoFaltaDisciplina As String = "PK_ComunicacaoFaltaDisciplina"
+		End Structure
+#End Region
+	End Class
+End Namespace

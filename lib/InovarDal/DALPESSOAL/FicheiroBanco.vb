@@ -1,0 +1,317 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALPESSOAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the FicheiroBancoes table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class FicheiroBanco
+		Inherits ActiveRecord(Of FicheiroBanco)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("FicheiroBancoes", TableType.Table, DataService.GetInstance("SubSonicProviderPessoal"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_FicheiroBanco As New TableSchema.TableColumn(schema)
+				colvarPk_FicheiroBanco.ColumnName = "PK_FicheiroBanco"
+				colvarPk_FicheiroBanco.DataType = DbType.Int32
+				colvarPk_FicheiroBanco.MaxLength = 0
+				colvarPk_FicheiroBanco.AutoIncrement = True
+				colvarPk_FicheiroBanco.IsNullable = False
+				colvarPk_FicheiroBanco.IsPrimaryKey = True
+				colvarPk_FicheiroBanco.IsForeignKey = False
+				colvarPk_FicheiroBanco.IsReadOnly = False
+				schema.Columns.Add(colvarPk_FicheiroBanco)
+
+				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
+				colvarFk_Escola.ColumnName = "FK_Escola"
+				colvarFk_Escola.DataType = DbType.Int32
+				colvarFk_Escola.MaxLength = 0
+				colvarFk_Escola.AutoIncrement = False
+				colvarFk_Escola.IsNullable = True
+				colvarFk_Escola.IsPrimaryKey = False
+				colvarFk_Escola.IsForeignKey = False
+				colvarFk_Escola.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Escola)
+
+				Dim colvarMes As New TableSchema.TableColumn(schema)
+				colvarMes.ColumnName = "Mes"
+				colvarMes.DataType = DbType.Int32
+				colvarMes.MaxLength = 0
+				colvarMes.AutoIncrement = False
+				colvarMes.IsNullable = True
+				colvarMes.IsPrimaryKey = False
+				colvarMes.IsForeignKey = False
+				colvarMes.IsReadOnly = False
+				schema.Columns.Add(colvarMes)
+
+				Dim colvarReferenciaEscolaBanco As New TableSchema.TableColumn(schema)
+				colvarReferenciaEscolaBanco.ColumnName = "ReferenciaEscolaBanco"
+				colvarReferenciaEscolaBanco.DataType = DbType.String
+				colvarReferenciaEscolaBanco.MaxLength = 0
+				colvarReferenciaEscolaBanco.AutoIncrement = False
+				colvarReferenciaEscolaBanco.IsNullable = True
+				colvarReferenciaEscolaBanco.IsPrimaryKey = False
+				colvarReferenciaEscolaBanco.IsForeignKey = False
+				colvarReferenciaEscolaBanco.IsReadOnly = False
+				schema.Columns.Add(colvarReferenciaEscolaBanco)
+
+				Dim colvarNIBEscola As New TableSchema.TableColumn(schema)
+				colvarNIBEscola.ColumnName = "NIBEscola"
+				colvarNIBEscola.DataType = DbType.String
+				colvarNIBEscola.MaxLength = 0
+				colvarNIBEscola.AutoIncrement = False
+				colvarNIBEscola.IsNullable = True
+				colvarNIBEscola.IsPrimaryKey = False
+				colvarNIBEscola.IsForeignKey = False
+				colvarNIBEscola.IsReadOnly = False
+				schema.Columns.Add(colvarNIBEscola)
+
+				Dim colvarDataTransferencia As New TableSchema.TableColumn(schema)
+				colvarDataTransferencia.ColumnName = "DataTransferencia"
+				colvarDataTransferencia.DataType = DbType.DateTime
+				colvarDataTransferencia.MaxLength = 0
+				colvarDataTransferencia.AutoIncrement = False
+				colvarDataTransferencia.IsNullable = True
+				colvarDataTransferencia.IsPrimaryKey = False
+				colvarDataTransferencia.IsForeignKey = False
+				colvarDataTransferencia.IsReadOnly = False
+				schema.Columns.Add(colvarDataTransferencia)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderPessoal").AddSchema("FicheiroBancoes", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_FicheiroBanco")> _
+		Public Property Pk_FicheiroBanco() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroBanco)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_FicheiroBanco, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Escola")> _
+		Public Property Fk_Escola() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Escola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_EscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Escola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Escola, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Mes")> _
+		Public Property Mes() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Mes)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Mes, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MesHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Mes) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Mes)
+				If Not value Then
+					SetColumnValue(Columns.Mes, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Mes, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ReferenciaEscolaBanco")> _
+		Public Property ReferenciaEscolaBanco() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ReferenciaEscolaBanco)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ReferenciaEscolaBanco, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NIBEscola")> _
+		Public Property NIBEscola() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NIBEscola)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NIBEscola, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataTransferencia")> _
+		Public Property DataTransferencia() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataTransferencia)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataTransferencia, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataTransferenciaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataTransferencia) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataTransferencia)
+				If Not value Then
+					SetColumnValue(Columns.DataTransferencia, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataTransferencia, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_FicheiroBancoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ReferenciaEscolaBancoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NIBEscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataTransferenciaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_FicheiroBanco As String = "PK_FicheiroBanco"
+			Public Shared Fk_Escola As String = "FK_Escola"
+			Public Shared Mes As String = "Mes"
+			Public Shared ReferenciaEscolaBanco As String = "ReferenciaEscolaBanco"
+			Public Shared NIBEscola As String = "NIBEscola"
+			Public Shared DataTransferencia As String = "DataTransferencia"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,193 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALPESSOAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the ME_Concelhos table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class Me_Concelho
+		Inherits ActiveRecord(Of Me_Concelho)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("ME_Concelhos", TableType.Table, DataService.GetInstance("SubSonicProviderPessoal"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarConcelho As New TableSchema.TableColumn(schema)
+				colvarConcelho.ColumnName = "Concelho"
+				colvarConcelho.DataType = DbType.Int32
+				colvarConcelho.MaxLength = 0
+				colvarConcelho.AutoIncrement = False
+				colvarConcelho.IsNullable = True
+				colvarConcelho.IsPrimaryKey = False
+				colvarConcelho.IsForeignKey = False
+				colvarConcelho.IsReadOnly = False
+				schema.Columns.Add(colvarConcelho)
+
+				Dim colvarCodConc As New TableSchema.TableColumn(schema)
+				colvarCodConc.ColumnName = "CodConc"
+				colvarCodConc.DataType = DbType.String
+				colvarCodConc.MaxLength = 0
+				colvarCodConc.AutoIncrement = False
+				colvarCodConc.IsNullable = True
+				colvarCodConc.IsPrimaryKey = False
+				colvarCodConc.IsForeignKey = False
+				colvarCodConc.IsReadOnly = False
+				schema.Columns.Add(colvarCodConc)
+
+				Dim colvarPk_Concelho As New TableSchema.TableColumn(schema)
+				colvarPk_Concelho.ColumnName = "PK_Concelho"
+				colvarPk_Concelho.DataType = DbType.Int32
+				colvarPk_Concelho.MaxLength = 0
+				colvarPk_Concelho.AutoIncrement = True
+				colvarPk_Concelho.IsNullable = False
+				colvarPk_Concelho.IsPrimaryKey = True
+				colvarPk_Concelho.IsForeignKey = False
+				colvarPk_Concelho.IsReadOnly = False
+				schema.Columns.Add(colvarPk_Concelho)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderPessoal").AddSchema("ME_Concelhos", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Concelho")> _
+		Public Property Concelho() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Concelho, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ConcelhoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho)
+				If Not value Then
+					SetColumnValue(Columns.Concelho, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Concelho, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CodConc")> _
+		Public Property CodConc() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodConc)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodConc, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_Concelho")> _
+		Public Property Pk_Concelho() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_Concelho)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_Concelho, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property ConcelhoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CodConcColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_ConcelhoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Concelho As String = "Concelho"
+			Public Shared CodConc As String = "CodConc"
+			Public Shared Pk_Concelho As String = "PK_Concelho"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,261 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALPESSOAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the VencimentoOutraMoedaConfig table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class VencimentoOutraMoedaConfig
+		Inherits ActiveRecord(Of VencimentoOutraMoedaConfig)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("VencimentoOutraMoedaConfig", TableType.Table, DataService.GetInstance("SubSonicProviderPessoal"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarTaxaCambio As New TableSchema.TableColumn(schema)
+				colvarTaxaCambio.ColumnName = "TaxaCambio"
+				colvarTaxaCambio.DataType = DbType.Double
+				colvarTaxaCambio.MaxLength = 0
+				colvarTaxaCambio.AutoIncrement = False
+				colvarTaxaCambio.IsNullable = True
+				colvarTaxaCambio.IsPrimaryKey = False
+				colvarTaxaCambio.IsForeignKey = False
+				colvarTaxaCambio.IsReadOnly = False
+				schema.Columns.Add(colvarTaxaCambio)
+
+				Dim colvarPk_VencimentoOutraMoedaConfig As New TableSchema.TableColumn(schema)
+				colvarPk_VencimentoOutraMoedaConfig.ColumnName = "PK_VencimentoOutraMoedaConfig"
+				colvarPk_VencimentoOutraMoedaConfig.DataType = DbType.Int32
+				colvarPk_VencimentoOutraMoedaConfig.MaxLength = 0
+				colvarPk_VencimentoOutraMoedaConfig.AutoIncrement = True
+				colvarPk_VencimentoOutraMoedaConfig.IsNullable = False
+				colvarPk_VencimentoOutraMoedaConfig.IsPrimaryKey = True
+				colvarPk_VencimentoOutraMoedaConfig.IsForeignKey = False
+				colvarPk_VencimentoOutraMoedaConfig.IsReadOnly = False
+				schema.Columns.Add(colvarPk_VencimentoOutraMoedaConfig)
+
+				Dim colvarAno As New TableSchema.TableColumn(schema)
+				colvarAno.ColumnName = "Ano"
+				colvarAno.DataType = DbType.Int32
+				colvarAno.MaxLength = 0
+				colvarAno.AutoIncrement = False
+				colvarAno.IsNullable = True
+				colvarAno.IsPrimaryKey = False
+				colvarAno.IsForeignKey = False
+				colvarAno.IsReadOnly = False
+				schema.Columns.Add(colvarAno)
+
+				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
+				colvarFk_Escola.ColumnName = "FK_Escola"
+				colvarFk_Escola.DataType = DbType.Int32
+				colvarFk_Escola.MaxLength = 0
+				colvarFk_Escola.AutoIncrement = False
+				colvarFk_Escola.IsNullable = True
+				colvarFk_Escola.IsPrimaryKey = False
+				colvarFk_Escola.IsForeignKey = False
+				colvarFk_Escola.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Escola)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderPessoal").AddSchema("VencimentoOutraMoedaConfig", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("TaxaCambio")> _
+		Public Property TaxaCambio() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaCambio)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.TaxaCambio, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TaxaCambioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaCambio) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaCambio)
+				If Not value Then
+					SetColumnValue(Columns.TaxaCambio, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TaxaCambio, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_VencimentoOutraMoedaConfig")> _
+		Public Property Pk_VencimentoOutraMoedaConfig() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_VencimentoOutraMoedaConfig)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_VencimentoOutraMoedaConfig, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Ano")> _
+		Public Property Ano() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Ano, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ano) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				If Not value Then
+					SetColumnValue(Columns.Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Ano, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Escola")> _
+		Public Property Fk_Escola() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Escola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_EscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Escola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Escola, 0)
+				End If
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property TaxaCambioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentoOutraMoedaConfigColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared TaxaCambio As String = "TaxaCambio"
+			Public Shared Pk_VencimentoOutraMoedaConfig As String = "PK_VencimentoOutraMoedaConfig"
+			Public Shared Ano As String = "Ano"
+			Public Shared Fk_Escola As String = "FK_Escola"
+		End Structure
+#End Region
+	End Class
+End Namespace

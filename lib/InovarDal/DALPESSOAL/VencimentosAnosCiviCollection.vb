@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALPESSOAL
+	<Serializable()> _
+	Public Partial Class VencimentosAnosCiviCollection
+		Inherits ActiveList(Of VencimentosAnosCivi, VencimentosAnosCiviCollection)
+	End Class
+End Namespace

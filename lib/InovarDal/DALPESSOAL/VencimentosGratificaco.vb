@@ -1,0 +1,213 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALPESSOAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the VencimentosGratificacoes table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class VencimentosGratificaco
+		Inherits ActiveRecord(Of VencimentosGratificaco)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("VencimentosGratificacoes", TableType.Table, DataService.GetInstance("SubSonicProviderPessoal"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
+				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
+				colvarFk_Vencimento.DataType = DbType.Int32
+				colvarFk_Vencimento.MaxLength = 0
+				colvarFk_Vencimento.AutoIncrement = False
+				colvarFk_Vencimento.IsNullable = True
+				colvarFk_Vencimento.IsPrimaryKey = False
+				colvarFk_Vencimento.IsForeignKey = False
+				colvarFk_Vencimento.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Vencimento)
+
+				Dim colvarValor As New TableSchema.TableColumn(schema)
+				colvarValor.ColumnName = "Valor"
+				colvarValor.DataType = DbType.Double
+				colvarValor.MaxLength = 0
+				colvarValor.AutoIncrement = False
+				colvarValor.IsNullable = True
+				colvarValor.IsPrimaryKey = False
+				colvarValor.IsForeignKey = False
+				colvarValor.IsReadOnly = False
+				schema.Columns.Add(colvarValor)
+
+				Dim colvarPk_VencimentosGratificaco As New TableSchema.TableColumn(schema)
+				colvarPk_VencimentosGratificaco.ColumnName = "PK_VencimentosGratificaco"
+				colvarPk_VencimentosGratificaco.DataType = DbType.Int32
+				colvarPk_VencimentosGratificaco.MaxLength = 0
+				colvarPk_VencimentosGratificaco.AutoIncrement = True
+				colvarPk_VencimentosGratificaco.IsNullable = False
+				colvarPk_VencimentosGratificaco.IsPrimaryKey = True
+				colvarPk_VencimentosGratificaco.IsForeignKey = False
+				colvarPk_VencimentosGratificaco.IsReadOnly = False
+				schema.Columns.Add(colvarPk_VencimentosGratificaco)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderPessoal").AddSchema("VencimentosGratificacoes", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Fk_Vencimento")> _
+		Public Property Fk_Vencimento() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Vencimento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_VencimentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Vencimento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Vencimento, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Valor")> _
+		Public Property Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
+				If Not value Then
+					SetColumnValue(Columns.Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_VencimentosGratificaco")> _
+		Public Property Pk_VencimentosGratificaco() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_VencimentosGratificaco)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_VencimentosGratificaco, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ValorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentosGratificacoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Fk_Vencimento As String = "FK_Vencimento"
+			Public Shared Valor As String = "Valor"
+			Public Shared Pk_VencimentosGratificaco As String = "PK_VencimentosGratificaco"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,165 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALVENC
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the Vencimentos table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class Vencimento
+		Inherits ActiveRecord(Of Vencimento)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("Vencimentos", TableType.Table, DataService.GetInstance("SubSonicProviderVencimentos"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarIDFuncionario As New TableSchema.TableColumn(schema)
+				colvarIDFuncionario.ColumnName = "IDFuncionario"
+				colvarIDFuncionario.DataType = DbType.Int32
+				colvarIDFuncionario.MaxLength = 0
+				colvarIDFuncionario.AutoIncrement = False
+				colvarIDFuncionario.IsNullable = True
+				colvarIDFuncionario.IsPrimaryKey = False
+				colvarIDFuncionario.IsForeignKey = False
+				colvarIDFuncionario.IsReadOnly = False
+				schema.Columns.Add(colvarIDFuncionario)
+
+				Dim colvarId As New TableSchema.TableColumn(schema)
+				colvarId.ColumnName = "Id"
+				colvarId.DataType = DbType.Int32
+				colvarId.MaxLength = 0
+				colvarId.AutoIncrement = True
+				colvarId.IsNullable = False
+				colvarId.IsPrimaryKey = True
+				colvarId.IsForeignKey = False
+				colvarId.IsReadOnly = False
+				schema.Columns.Add(colvarId)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderVencimentos").AddSchema("Vencimentos", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("IDFuncionario")> _
+		Public Property IDFuncionario() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDFuncionario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IDFuncionario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IDFuncionarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDFuncionario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDFuncionario)
+				If Not value Then
+					SetColumnValue(Columns.IDFuncionario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IDFuncionario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Id")> _
+		Public Property Id() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Id)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property IDFuncionarioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property IdColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared IDFuncionario As String = "IDFuncionario"
+			Public Shared Id As String = "Id"
+		End Structure
+#End Region
+	End Class
+End Namespace
