@@ -1,0 +1,269 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALIDENT
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the D_EscalaoAseExtra table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class EscalaoAseExtra
+		Inherits ActiveRecord(Of EscalaoAseExtra)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("D_EscalaoAseExtra", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_EscalaoAseExtra As New TableSchema.TableColumn(schema)
+				colvarPk_EscalaoAseExtra.ColumnName = "PK_EscalaoAseExtra"
+				colvarPk_EscalaoAseExtra.DataType = DbType.Int32
+				colvarPk_EscalaoAseExtra.MaxLength = 0
+				colvarPk_EscalaoAseExtra.AutoIncrement = True
+				colvarPk_EscalaoAseExtra.IsNullable = False
+				colvarPk_EscalaoAseExtra.IsPrimaryKey = True
+				colvarPk_EscalaoAseExtra.IsForeignKey = False
+				colvarPk_EscalaoAseExtra.IsReadOnly = False
+				schema.Columns.Add(colvarPk_EscalaoAseExtra)
+
+				Dim colvarAtivo As New TableSchema.TableColumn(schema)
+				colvarAtivo.ColumnName = "Ativo"
+				colvarAtivo.DataType = DbType.Boolean
+				colvarAtivo.MaxLength = 0
+				colvarAtivo.AutoIncrement = False
+				colvarAtivo.IsNullable = True
+				colvarAtivo.IsPrimaryKey = False
+				colvarAtivo.IsForeignKey = False
+				colvarAtivo.IsReadOnly = False
+				schema.Columns.Add(colvarAtivo)
+
+				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
+				colvarDeletedBy.ColumnName = "DeletedBy"
+				colvarDeletedBy.DataType = DbType.String
+				colvarDeletedBy.MaxLength = 0
+				colvarDeletedBy.AutoIncrement = False
+				colvarDeletedBy.IsNullable = True
+				colvarDeletedBy.IsPrimaryKey = False
+				colvarDeletedBy.IsForeignKey = False
+				colvarDeletedBy.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedBy)
+
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
+
+				Dim colvarEscalao As New TableSchema.TableColumn(schema)
+				colvarEscalao.ColumnName = "Escalao"
+				colvarEscalao.DataType = DbType.String
+				colvarEscalao.MaxLength = 0
+				colvarEscalao.AutoIncrement = False
+				colvarEscalao.IsNullable = True
+				colvarEscalao.IsPrimaryKey = False
+				colvarEscalao.IsForeignKey = False
+				colvarEscalao.IsReadOnly = False
+				schema.Columns.Add(colvarEscalao)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_EscalaoAseExtra", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_EscalaoAseExtra")> _
+		Public Property Pk_EscalaoAseExtra() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_EscalaoAseExtra)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_EscalaoAseExtra, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Ativo")> _
+		Public Property Ativo() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Ativo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Ativo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AtivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Ativo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Ativo)
+				If Not value Then
+					SetColumnValue(Columns.Ativo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Ativo, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DeletedBy")> _
+		Public Property DeletedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.DeletedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.DeletedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DeletedOn")> _
+		Public Property DeletedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DeletedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DeletedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If Not value Then
+					SetColumnValue(Columns.DeletedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Escalao")> _
+		Public Property Escalao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Escalao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Escalao, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_EscalaoAseExtraColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AtivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_EscalaoAseExtra As String = "PK_EscalaoAseExtra"
+			Public Shared Ativo As String = "Ativo"
+			Public Shared DeletedBy As String = "DeletedBy"
+			Public Shared DeletedOn As String = "DeletedOn"
+			Public Shared Escalao As String = "Escalao"
+		End Structure
+#End Region
+	End Class
+End Namespace
