@@ -63,7 +63,7 @@ Partial Class PAA_003Grafico_GlobalPorMomentoRealizacao
         '
         'TextBox1
         '
-        FormattingRule1.Filters.Add(New Telerik.Reporting.Filter("= EscondeObservacoes(fields.ObservacoesGraficoPorMomentoRealizacao)", Telerik.Reporting.FilterOperator.Equal, "true"))
+        FormattingRule1.Filters.Add(New Telerik.Reporting.Filter("= EscondeObservacoes(fields.ObservacoesGraficoCircularGlobal)", Telerik.Reporting.FilterOperator.Equal, "true"))
         FormattingRule1.Style.Visible = False
         Me.TextBox1.ConditionalFormatting.AddRange(New Telerik.Reporting.Drawing.FormattingRule() {FormattingRule1})
         Me.TextBox1.Location = New Telerik.Reporting.Drawing.PointU(Telerik.Reporting.Drawing.Unit.Cm(0.502708375453949R), Telerik.Reporting.Drawing.Unit.Cm(14.100001335144043R))
@@ -113,7 +113,7 @@ Partial Class PAA_003Grafico_GlobalPorMomentoRealizacao
         '
         'TextBox36
         '
-        FormattingRule2.Filters.Add(New Telerik.Reporting.Filter("= EscondeObservacoes(fields.ObservacoesGraficoCircularGlobal)", Telerik.Reporting.FilterOperator.Equal, "true"))
+        FormattingRule2.Filters.Add(New Telerik.Reporting.Filter("= EscondeObservacoes(fields.ObservacoesGraficoPorMomentoRealizacao)", Telerik.Reporting.FilterOperator.Equal, "true"))
         FormattingRule2.Style.Visible = False
         Me.TextBox36.ConditionalFormatting.AddRange(New Telerik.Reporting.Drawing.FormattingRule() {FormattingRule2})
         Me.TextBox36.Location = New Telerik.Reporting.Drawing.PointU(Telerik.Reporting.Drawing.Unit.Cm(0.0R), Telerik.Reporting.Drawing.Unit.Cm(12.29999828338623R))

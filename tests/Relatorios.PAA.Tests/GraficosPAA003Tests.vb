@@ -43,6 +43,14 @@ Public Class GraficosPAA003Tests
     End Sub
 
     <Fact>
+    Public Sub Global_chart_notes_box_hides_on_its_own_note()
+        Dim r As New PAA_003Grafico_GlobalPorMomentoRealizacao()
+        Dim f As New PAA_003Grafico_GlobalPorMomentoRealizacao.formula With {.ObservacoesGraficoCircularGlobal = "Nota"}
+        Assert.False(HiddenByRule(r.TextBox1, f, GetType(PAA_003Grafico_GlobalPorMomentoRealizacao)))
+        Assert.True(HiddenByRule(r.TextBox36, f, GetType(PAA_003Grafico_GlobalPorMomentoRealizacao)))
+    End Sub
+
+    <Fact>
     Public Sub Vertical_bars_draw_the_planned_activities_and_grow_without_notes()
         Dim r As New PAA_003Graficos_PeriodosHomologosBarrasVerticais()
         Dim f As New PAA_003Graficos_PeriodosHomologosBarrasVerticais.formula With {
