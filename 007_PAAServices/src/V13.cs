@@ -1,7 +1,7 @@
 using PAAServices.Atividades;
 using PAAServices.PlanosAnuais;
 using PAAServices.Questionarios;
-using PAAServices.Questionarios.PerguntaComRespostas;
+using static PAAServices.Questionarios.PerguntaComRespostas;
 using PAAServices.Utilizadores;
 using System.Linq;
 using System.Web.Security;

@@ -33,7 +33,7 @@ namespace PAAServices
 				// have Numero 0, leaving inactive ones unnumbered.
 				foreach(var a in atividades.OrderBy(x => x.Id))
 				{
-					if (a.Numero == 0 && a.EstadoAtivade != EstadoAtividade.Inativa)
+					if (a.Numero == 0 && a.EstadoAtivade != EstadoAtivade.Inativa)
 						AtividadeService.Save(a);
 				}
 			}

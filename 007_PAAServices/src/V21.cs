@@ -1,15 +1,9 @@
 using System;
 using System.Data.SqlClient;
 using System.Security.Policy;
-using PAAServices.Alunos;
-using PAAServices.Barramentos;
-using PAAServices.Calendario;
 using PAAServices.DadosEscola;
-using PAAServices.Documentos;
 using PAAServices.Email;
-using PAAServices.ExportacoesGDE;
 using PAAServices.PlanosAnuais;
-using PAAServices.Shared;
 
 namespace PAAServices
 {

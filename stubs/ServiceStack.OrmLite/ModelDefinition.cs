@@ -4,6 +4,7 @@ using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Data;
 using System.Linq;
+using System.Linq.Expressions;
 using System.Reflection;
 using ServiceStack.DataAnnotations;
 
@@ -12,13 +13,21 @@ namespace ServiceStack.OrmLite
     public class FieldDefinition
     {
         public string Name { get; set; }
+        public string Alias { get; set; }
+        /// <summary>The column's name: its [Alias], else the property's name.</summary>
+        public string FieldName => Alias ?? Name;
         public PropertyInfo PropertyInfo { get; set; }
         public Type FieldType { get; set; }
         public bool IsPrimaryKey { get; set; }
         public bool AutoIncrement { get; set; }
+        public bool IsUnique { get; set; }
+        /// <summary>The column's length (strings), when not the dialect's default.</summary>
+        public int? FieldLength { get; set; }
+        /// <summary>The SQL of the column's DEFAULT, when it has one.</summary>
+        public string DefaultValue { get; set; }
 
         /// <summary>Reference types and Nullable&lt;T&gt; may hold NULL; the key never does.</summary>
-        public bool IsNullable => !IsPrimaryKey && (!FieldType.IsValueType || Nullable.GetUnderlyingType(FieldType) != null);
+        public bool IsNullable { get; set; }
 
         public object GetValue(object instance) => PropertyInfo.GetValue(instance, null);
 
@@ -40,12 +49,22 @@ namespace ServiceStack.OrmLite
     public class ModelDefinition
     {
         public string Name { get; set; }
+        public string Alias { get; set; }
+        /// <summary>The table's name: its [Alias], else the class's name.</summary>
+        public string ModelName => Alias ?? Name;
         public string Schema { get; set; }
         public List<FieldDefinition> FieldDefinitions { get; } = new List<FieldDefinition>();
         public FieldDefinition PrimaryKey => FieldDefinitions.FirstOrDefault(f => f.IsPrimaryKey);
 
         public FieldDefinition GetFieldDefinition(string propertyName) =>
             FieldDefinitions.FirstOrDefault(f => f.PropertyInfo.Name == propertyName);
+
+        /// <summary>The field a member access picks (row =&gt; row.Field).</summary>
+        public FieldDefinition GetFieldDefinition<T>(Expression<Func<T, object>> field)
+        {
+            var body = field.Body is UnaryExpression u && u.NodeType == ExpressionType.Convert ? u.Operand : field.Body;
+            return GetFieldDefinition(((MemberExpression)body).Member.Name);
+        }
 
         private static readonly ConcurrentDictionary<Type, ModelDefinition> Cache = new ConcurrentDictionary<Type, ModelDefinition>();
 
@@ -56,6 +75,7 @@ namespace ServiceStack.OrmLite
             var def = new ModelDefinition
             {
                 Name = type.Name,
+                Alias = type.GetCustomAttribute<AliasAttribute>()?.Name,
                 Schema = type.GetCustomAttribute<SchemaAttribute>()?.Name,
             };
             foreach (var pi in type.GetProperties(BindingFlags.Public | BindingFlags.Instance))
@@ -64,12 +84,18 @@ namespace ServiceStack.OrmLite
                 def.FieldDefinitions.Add(new FieldDefinition
                 {
                     Name = pi.Name,
+                    Alias = pi.GetCustomAttribute<AliasAttribute>()?.Name,
                     PropertyInfo = pi,
                     FieldType = pi.PropertyType,
                     IsPrimaryKey = pi.IsDefined(typeof(PrimaryKeyAttribute), true),
                     AutoIncrement = pi.IsDefined(typeof(AutoIncrementAttribute), true),
                 });
             }
+            // Without [PrimaryKey], the [AutoIncrement] field is the key.
+            if (def.PrimaryKey == null)
+                foreach (var f in def.FieldDefinitions.Where(f => f.AutoIncrement)) f.IsPrimaryKey = true;
+            foreach (var f in def.FieldDefinitions)
+                f.IsNullable = !f.IsPrimaryKey && (!f.FieldType.IsValueType || Nullable.GetUnderlyingType(f.FieldType) != null);
             return def;
         }
 
@@ -79,7 +105,7 @@ namespace ServiceStack.OrmLite
             var row = new T();
             for (var i = 0; i < record.FieldCount; i++)
             {
-                var field = FieldDefinitions.FirstOrDefault(f => string.Equals(f.Name, record.GetName(i), StringComparison.OrdinalIgnoreCase));
+                var field = FieldDefinitions.FirstOrDefault(f => string.Equals(f.FieldName, record.GetName(i), StringComparison.OrdinalIgnoreCase));
                 field?.SetValue(row, record.GetValue(i));
             }
             return row;

@@ -17,6 +17,11 @@ namespace ServiceStack.OrmLite
         bool DoesTableExist(IDbCommand dbCmd, string tableName, string schema = null);
         /// <summary>Appended to an INSERT to read back the generated key.</summary>
         string SelectIdentitySql { get; }
+        /// <summary>Reads the last key generated on the connection, by an earlier command.</summary>
+        string LastInsertIdSql { get; }
+        string ToAddColumnStatement(Type modelType, FieldDefinition fieldDef);
+        string ToDropColumnStatement(Type modelType, string columnName);
+        SqlExpression<T> ExpressionVisitor<T>();
     }
 
     public abstract class OrmLiteDialectProviderBase<TDialect> : IOrmLiteDialectProvider
@@ -30,6 +35,10 @@ namespace ServiceStack.OrmLite
 
         public abstract string SelectIdentitySql { get; }
 
+        public abstract string LastInsertIdSql { get; }
+
+        public virtual SqlExpression<T> ExpressionVisitor<T>() => new SqlExpression<T>(this);
+
         /// <summary>Column type per .NET type (Nullable&lt;T&gt; is looked up by its underlying type).</summary>
         protected abstract string GetColumnTypeDefinition(Type fieldType);
 
@@ -39,15 +48,16 @@ namespace ServiceStack.OrmLite
 
         public virtual string GetQuotedTableName(ModelDefinition modelDef) =>
             string.IsNullOrEmpty(modelDef.Schema)
-                ? GetQuotedName(modelDef.Name)
-                : GetQuotedName(modelDef.Schema) + "." + GetQuotedName(modelDef.Name);
+                ? GetQuotedName(modelDef.ModelName)
+                : GetQuotedName(modelDef.Schema) + "." + GetQuotedName(modelDef.ModelName);
 
         public virtual string GetQuotedColumnName(string columnName) => GetQuotedName(columnName);
 
         public virtual string GetColumnDefinition(FieldDefinition fieldDef)
         {
             var type = Nullable.GetUnderlyingType(fieldDef.FieldType) ?? fieldDef.FieldType;
-            var sql = GetQuotedColumnName(fieldDef.Name) + " " + GetColumnTypeDefinition(type);
+            var sql = GetQuotedColumnName(fieldDef.FieldName) + " "
+                      + (type == typeof(string) && fieldDef.FieldLength.HasValue ? "VARCHAR(" + fieldDef.FieldLength + ")" : GetColumnTypeDefinition(type));
             if (fieldDef.IsPrimaryKey)
             {
                 sql += " PRIMARY KEY";
@@ -57,8 +67,15 @@ namespace ServiceStack.OrmLite
             {
                 sql += fieldDef.IsNullable ? " NULL" : " NOT NULL";
             }
+            if (!string.IsNullOrEmpty(fieldDef.DefaultValue)) sql += " DEFAULT (" + fieldDef.DefaultValue + ")";
             return sql;
         }
+
+        public virtual string ToAddColumnStatement(Type modelType, FieldDefinition fieldDef) =>
+            "ALTER TABLE " + GetQuotedTableName(ModelDefinition.For(modelType)) + " ADD " + GetColumnDefinition(fieldDef) + ";";
+
+        public virtual string ToDropColumnStatement(Type modelType, string columnName) =>
+            "ALTER TABLE " + GetQuotedTableName(ModelDefinition.For(modelType)) + " DROP COLUMN " + GetQuotedColumnName(columnName) + ";";
 
         public virtual string ToCreateTableStatement(Type tableType)
         {

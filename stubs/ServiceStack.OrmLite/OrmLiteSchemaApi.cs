@@ -1,4 +1,5 @@
-// Stand-in for ServiceStack.OrmLite's OrmLiteSchemaApi: creates the model's table.
+// Stand-in for ServiceStack.OrmLite's OrmLiteSchemaApi: creates the model's table, adds and drops its columns.
+using System;
 using System.Data;
 
 namespace ServiceStack.OrmLite
@@ -19,6 +20,18 @@ namespace ServiceStack.OrmLite
             using (var cmd = db.CreateCommand(db.GetDialectProvider().ToCreateTableStatement(typeof(T))))
                 cmd.ExecuteNonQuery();
             return true;
+        }
+
+        public static void AddColumn(this IDbConnection db, Type modelType, FieldDefinition fieldDef)
+        {
+            using (var cmd = db.CreateCommand(db.GetDialectProvider().ToAddColumnStatement(modelType, fieldDef)))
+                cmd.ExecuteNonQuery();
+        }
+
+        public static void DropColumn(this IDbConnection db, Type modelType, string columnName)
+        {
+            using (var cmd = db.CreateCommand(db.GetDialectProvider().ToDropColumnStatement(modelType, columnName)))
+                cmd.ExecuteNonQuery();
         }
     }
 }

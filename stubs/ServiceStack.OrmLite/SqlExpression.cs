@@ -1,7 +1,8 @@
-// Stand-in for ServiceStack.OrmLite's SqlExpression<T>: turns the callers' predicate on a model (a column equal to a
-// value) into a WHERE clause whose value travels as a parameter.
+// Stand-in for ServiceStack.OrmLite's SqlExpression<T>: turns the callers' predicate on a model (columns equal to
+// values, joined by AND/OR) into a WHERE clause whose values travel as parameters.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Linq.Expressions;
 
 namespace ServiceStack.OrmLite
@@ -27,15 +28,22 @@ namespace ServiceStack.OrmLite
             return this;
         }
 
-        public string ToWhereSql() => " WHERE " + WhereExpression;
+        /// <summary>The WHERE clause, empty when no predicate was given.</summary>
+        public string ToWhereSql() => WhereExpression == null ? "" : " WHERE " + WhereExpression;
 
-        /// <summary>A column compared for equality with a value (row =&gt; row.Column == value).</summary>
+        /// <summary>The SELECT of every column of the rows that match; its values are in Params.</summary>
+        public string ToSelectStatement() =>
+            "SELECT " + string.Join(", ", ModelDef.FieldDefinitions.Select(f => DialectProvider.GetQuotedColumnName(f.FieldName)))
+            + " FROM " + DialectProvider.GetQuotedTableName(ModelDef) + ToWhereSql();
+
+        /// <summary>A column compared for equality with a value (row =&gt; row.Column == value), and AND/OR of those.</summary>
         private string Visit(Expression e)
         {
-            if (e.NodeType == ExpressionType.Equal)
+            if (e.NodeType == ExpressionType.Equal || e.NodeType == ExpressionType.AndAlso || e.NodeType == ExpressionType.OrElse)
             {
                 var b = (BinaryExpression)e;
-                return "(" + Visit(b.Left) + " = " + Visit(b.Right) + ")";
+                var op = e.NodeType == ExpressionType.Equal ? " = " : e.NodeType == ExpressionType.AndAlso ? " AND " : " OR ";
+                return "(" + Visit(b.Left) + op + Visit(b.Right) + ")";
             }
             if (!UsesRow(e))
                 return AddParam(Evaluate(e));
@@ -43,7 +51,7 @@ namespace ServiceStack.OrmLite
             {
                 var field = ModelDef.GetFieldDefinition(member.Member.Name)
                             ?? throw new NotSupportedException(member.Member.Name + " is no column of " + ModelDef.Name);
-                return DialectProvider.GetQuotedColumnName(field.Name);
+                return DialectProvider.GetQuotedColumnName(field.FieldName);
             }
             throw new NotSupportedException("Expression not supported: " + e);
         }

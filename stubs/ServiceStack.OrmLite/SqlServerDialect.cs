@@ -28,12 +28,17 @@ namespace ServiceStack.OrmLite.SqlServer
 
         public override string SelectIdentitySql => "SELECT SCOPE_IDENTITY()";
 
+        // SCOPE_IDENTITY() is empty in a later batch; @@IDENTITY holds the connection's last key.
+        public override string LastInsertIdSql => "SELECT @@IDENTITY";
+
         protected override string GetColumnTypeDefinition(Type type)
         {
             // The column types of the models the parts store.
             if (type == typeof(string)) return "VARCHAR(8000)";
             if (type == typeof(int)) return "INTEGER";
             if (type == typeof(DateTime)) return "DATETIME";
+            if (type == typeof(bool)) return "BIT";
+            if (type == typeof(byte[])) return "VARBINARY(MAX)";
             throw new NotSupportedException("No SQL Server column type for " + type);
         }
 

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.ServiceModel;
 using System.Linq;
 using PAAServices.Anos;
-using GalmelioDal.DALIDENT;
+using InovarDal.DALIDENT;
 namespace PAAServices.AnosLetivos
 {
     public class AnoLetivoService
@@ -34,7 +34,7 @@ namespace PAAServices.AnosLetivos
 
         public static List<AnoLetivo> Get()
         {
-            var anos = DB.Select()
+            var anos = InovarDal.DALIDENT.DB.Select()
                         .From(AnoLectivo.Schema)
                         .ExecuteAsCollection<AnoLectivoCollection>()
                         .Where(x => x.Ano > 2013)

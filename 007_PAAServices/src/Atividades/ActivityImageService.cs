@@ -1,6 +1,6 @@
 using MilaLia.Core;
 using MilaLia.Core.Shared;
-using PAAServices.Data.Connection;
+using static PAAServices.Data.Connection;
 using PAAServices.Data.Models;
 using ServiceStack.OrmLite;
 using System.Linq;

@@ -1,5 +1,5 @@
 using MilaLia.Core.Extensions;
-using PAAServices.Questionarios.PerguntaComRespostas;
+using static PAAServices.Questionarios.PerguntaComRespostas;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel.DataAnnotations;

@@ -6,8 +6,7 @@ using PAAServices.Anos;
 using PAAServices.Escolas;
 using PAAServices.PlanosAnuais;
 using PAAServices.Questionarios;
-using PAAServices.Questionarios.PerguntaComRespostas;
-using PAAServices.Survey;
+using static PAAServices.Questionarios.PerguntaComRespostas;
 using PAAServices.Turmas;
 using PAAServices.Utilizadores;
 

@@ -27,6 +27,10 @@ namespace PAAServices.Atividades
         [Description("Cancelada (Validada)")]
         CanceladaValidada,
         [Description("Cancelada (Aprovada)")]
-        CanceladaAprovada
+        CanceladaAprovada,
+        [Description("Pendente")]
+        Pendente,
+        [Description("Inativa")]
+        Inativa
     }
 }

@@ -1,4 +1,4 @@
-using PAAServices.Questionarios.PerguntaComRespostas;
+using static PAAServices.Questionarios.PerguntaComRespostas;
 using System.Collections.Generic;
 using System.ComponentModel.DataAnnotations;
 using System.Xml.Serialization;

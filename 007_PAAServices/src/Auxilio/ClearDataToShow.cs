@@ -7,7 +7,7 @@ using MilaLia.Core.Extensions.Data;
 using MilaLia.Core.Shared;
 using System;
 using PAAServices.Turmas;
-using PAAServices.Questionarios.PerguntaComRespostas;
+using static PAAServices.Questionarios.PerguntaComRespostas;
 using PAAServices.Escolas;
 using System.Data;
 using MilaLia.Core;

@@ -1,5 +1,5 @@
 using System;
-using PAAServices.Data.Connection;
+using static PAAServices.Data.Connection;
 using PAAServices.Data.Models;
 using ServiceStack.OrmLite;
 

@@ -1,6 +1,6 @@
 using System.Linq;
 using MilaLia.Core;
-using PAAServices.Data.Connection;
+using static PAAServices.Data.Connection;
 using PAAServices.Data.Models;
 using ServiceStack.OrmLite;
 using System.Data.SqlClient;

@@ -79,6 +79,17 @@ namespace PAAServices.Escolas {
         }
 
         /// <summary>
+        /// The stored schools with these Ids; an Id with no school is skipped.
+        /// </summary>
+        public static List<Escola> GetByIds(IEnumerable<int> ids)
+        {
+            using (ISession session = DB.GetSession())
+            {
+                return session.GetByIds<Escola>(ids.ToArray()).ToList();
+            }
+        }
+
+        /// <summary>
         /// Hard delete, unlike the soft delete used for structures.
         /// </summary>
         public static void Delete(Escola a)

@@ -1,4 +1,6 @@
+using System.Collections.Generic;
 using System.Data;
+using System.Linq;
 using ServiceStack.OrmLite;
 
 namespace PAAServices.Ficheiros
@@ -34,6 +36,24 @@ namespace PAAServices.Ficheiros
                 o.ID = m_o.ID;
             }
             return o;
+        }
+
+        /// <summary>
+        /// The stored files with these IDs, in the order given; an ID with no file is skipped.
+        /// </summary>
+        public static List<Ficheiro> Get(List<int> ids)
+        {
+            var l = new List<Ficheiro>();
+            using (IDbConnection db = PAAServices.Data.Connection.DBFactory.OpenDbConnection())
+            {
+                foreach (var id in ids)
+                {
+                    var m_o = db.Select<PAAServices.Data.Models.Ficheiro>(x => x.ID == id).FirstOrDefault();
+                    if (m_o != null)
+                        l.Add(new Ficheiro { ID = m_o.ID, Nome = m_o.Nome, Conteudo = m_o.Conteudo, Descricao = m_o.Descricao });
+                }
+            }
+            return l;
         }
 
         /// <summary>

@@ -7,7 +7,9 @@ namespace PAAServices.Graficos
     {
         circular,
         barrasPercentagem,
-        barrasAbsolutas
+        barrasAbsolutas,
+        /// <summary>No kind chosen; charted as absolute bars.</summary>
+        Undefined
     }
 
     /// <summary>

@@ -1,11 +1,9 @@
 using System.Collections.Generic;
 using System.Linq;
-using ServiceStack.ServiceInterface;
 using SisoDb.Linq;
 using MilaLia.Core.Extensions.Collections;
 using MilaLia.Core.Extensions.String;
 using System;
-using PAAServices.MySisoDbProvider;
 using System.Web;
 using SisoDb;
 using PAAServices.Atividades;

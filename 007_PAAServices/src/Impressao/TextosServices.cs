@@ -1,6 +1,5 @@
 using MilaLia.Core.Extensions;
 using PAAServices.Graficos;
-using PAAServices.ImportExport;
 using PAAServices.Impressao;
 using System;
 using System.Collections.Generic;

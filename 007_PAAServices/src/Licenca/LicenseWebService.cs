@@ -2,7 +2,7 @@ using MilaLia.Core;
 using MilaLia.Core.Extensions;
 using MilaLia.Core.Extensions.Data;
 using MilaLia.Core.Shared;
-using PAAServices.Data.Connection;
+using static PAAServices.Data.Connection;
 using PAAServices.DadosEscola;
 using PAAServices.Data.Models;
 using ServiceStack.OrmLite;

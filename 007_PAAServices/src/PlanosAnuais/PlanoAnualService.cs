@@ -211,6 +211,17 @@ namespace PAAServices.PlanosAnuais
             return l;
         }
 
+        /// <summary>
+        /// The publication records of these attachments (by IdAnexo).
+        /// </summary>
+        public static List<PublicacaoAnexo> GetDescricoesAnexo(List<int> idsAnexos)
+        {
+            using (ISession ses = DB.GetSession())
+            {
+                return ses.Query<PublicacaoAnexo>().Where(x => idsAnexos.Contains(x.IdAnexo)).ToList();
+            }
+        }
+
         public static AnexoPlano SaveAnexoPlano(AnexoPlano anexo, int idPlano)
         {
             var f = FicheiroService.Save(anexo.rFicheiro);

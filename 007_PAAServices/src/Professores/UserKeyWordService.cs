@@ -2,7 +2,7 @@ using InovarDal;
 using MilaLia.Core.Extensions.Collections;
 using MilaLia.Core.Extensions.Data;
 using PAAServices.Anos;
-using PAAServices.Data.Connection;
+using static PAAServices.Data.Connection;
 using PAAServices.Data.Models;
 using ServiceStack.OrmLite;
 using System;

@@ -5,7 +5,6 @@ using InovarDal.DALIDENT;
 using BriteRix.DAL;
 using InovarRecorrenteDAL.DAL;
 using PAAServices.Anos;
-using PAAServices.AreasResultados;
 using PAAServices.Escolas;
 using PAAServices.Momentos;
 using PAAServices.PlanosAnuais;
@@ -60,6 +59,16 @@ namespace PAAServices.Turmas
                 var turmasa = turmas.Select(x => x).ToList();
                 var turma = turmasa.Find(x => x.App == app);
                 return turma;
+            }
+        }
+        /// <summary>
+        /// The stored classes with these Ids; an Id with no class is skipped.
+        /// </summary>
+        public static List<Turma> GetByIds(IEnumerable<int> ids)
+        {
+            using (ISession session = DB.GetSession())
+            {
+                return session.GetByIds<Turma>(ids.ToArray()).ToList();
             }
         }
         public static void Delete(Turma t)

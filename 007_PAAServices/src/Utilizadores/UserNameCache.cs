@@ -7,7 +7,7 @@ using System.Linq.Expressions;
 using PAAServices.Utilizadores;
 using MilaLia.Core.Extensions;
 using MilaLia.Core.Extensions.Data;
-using GalmelioDal.DALIDENT;
+using InovarDal.DALIDENT;
 
 namespace PAAServices.Utilizadores
 {
@@ -50,7 +50,7 @@ namespace PAAServices.Utilizadores
             hash = new Dictionary<object, string>();
             #region colocar utilizadores de todos
 
-            using (var dtNomes = DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador + " Fk_Utilizador", Professor.Columns.Nome + " Nome")
+            using (var dtNomes = InovarDal.DALIDENT.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador + " Fk_Utilizador", Professor.Columns.Nome + " Nome")
                 .From(LigacaoUtilizadorProfessor.Schema)
                 .InnerJoin(Professor.Pk_ProfessorColumn, LigacaoUtilizadorProfessor.Fk_ProfessorColumn)
                 .ExecuteDataSet().Tables[0])

@@ -7,6 +7,7 @@ using System.Data.SqlClient;
 using System.Linq;
 using MilaLia.Core.Extensions;
 using MilaLia.Core.Extensions.Data;
+using ServiceStack;
 using ServiceStack.Text;
 
 namespace PAAServices.Utilizadores

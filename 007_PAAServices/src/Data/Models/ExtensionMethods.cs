@@ -47,11 +47,12 @@ namespace PAAServices.Data.Models
         {
             // Turns the lambda into a full SELECT through the configured dialect, so the predicate
             // can only use members and operations the expression visitor can translate.
-            var sql = OrmLiteConfig.DialectProvider.ExpressionVisitor<T>()
-                  .Where(predicate)
-                  .ToSelectStatement();
+            var q = OrmLiteConfig.DialectProvider.ExpressionVisitor<T>()
+                  .Where(predicate);
+            var sql = q.ToSelectStatement();
 
             dbCmd.CommandText = sql;
+            foreach (var p in q.Params) dbCmd.AddParam(p.Key, p.Value);
             // The reader is handed to the caller unread, so the caller must close it before
             // running another command on this connection.
             return dbCmd.ExecuteReader();

@@ -15,7 +15,7 @@ namespace PAAServices.Data.Updates
         {
             using (IDbConnection db = Connection.DBFactory.OpenDbConnection())
             {
-                db.CreateTableIfNotExists<Licenca>();
+                db.CreateTableIfNotExists<Models.Licenca>();
             }
         }
     }

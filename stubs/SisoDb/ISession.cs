@@ -1,0 +1,68 @@
+// Stand-in for SisoDb's ISession: reads and writes the documents of the database on one open connection.
+using System;
+using System.Collections.Generic;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Linq.Expressions;
+using SisoDb.Dynamic;
+using SisoDb.Linq;
+
+namespace SisoDb
+{
+    public interface ISession : IDisposable
+    {
+        ISisoQueryable<T> Query<T>() where T : class;
+        T GetById<T>(object id) where T : class;
+        IEnumerable<T> GetByIds<T>(params int[] ids) where T : class;
+        /// <summary>Stores item as a new document and sets its id.</summary>
+        ISession Insert<T>(T item) where T : class;
+        ISession Update<T>(T item) where T : class;
+        ISession DeleteByQuery<T>(Expression<Func<T, bool>> predicate) where T : class;
+    }
+
+    internal class Session : ISession
+    {
+        private readonly SisoDatabase _db;
+        private SqlConnection _cn;
+
+        public Session(SisoDatabase db) { _db = db; }
+
+        private SqlConnection Connection => _cn ?? (_cn = _db.Open());
+
+        internal List<T> ReadAll<T>() where T : class =>
+            StructureTable.For(typeof(T)).Read(Connection).Cast<T>().ToList();
+
+        public ISisoQueryable<T> Query<T>() where T : class => new SisoQueryable<T>(ReadAll<T>);
+
+        public T GetById<T>(object id) where T : class => GetByIds<T>(Convert.ToInt32(id)).FirstOrDefault();
+
+        public IEnumerable<T> GetByIds<T>(params int[] ids) where T : class =>
+            StructureTable.For(typeof(T)).Read(Connection, ids).Cast<T>().ToList();
+
+        public ISession Insert<T>(T item) where T : class
+        {
+            StructureTable.For(typeof(T)).Insert(Connection, item);
+            return this;
+        }
+
+        public ISession Update<T>(T item) where T : class
+        {
+            StructureTable.For(typeof(T)).Update(Connection, item);
+            return this;
+        }
+
+        public ISession DeleteByQuery<T>(Expression<Func<T, bool>> predicate) where T : class
+        {
+            var table = StructureTable.For(typeof(T));
+            foreach (var item in new SisoQueryable<T>(ReadAll<T>).Where(predicate).ToList())
+                table.Delete(Connection, table.GetId(item));
+            return this;
+        }
+
+        public void Dispose()
+        {
+            _cn?.Dispose();
+            _cn = null;
+        }
+    }
+}
