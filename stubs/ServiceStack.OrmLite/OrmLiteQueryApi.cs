@@ -1,6 +1,6 @@
-// Stand-in for ServiceStack.OrmLite's reads by predicate and by id, counts, scalar reads, partial updates and deletes
-// by id (the OrmLite 3 names GetById(s)/GetByIdParam/GetScalar/DeleteByIdParam/DeleteByIds that the data-access
-// layer and its callers use). Predicates are comparisons of a model's columns joined by And/Or/Not (also VB's
+// Stand-in for ServiceStack.OrmLite's reads by predicate and by id, counts, scalar reads and deletes
+// by id (the OrmLite 3 names SelectParam/GetByIds/GetByIdParam/GetScalar/DeleteByIdParam/DeleteByIds that the
+// data-access layer and its callers use). Predicates are comparisons of a model's columns joined by And/Or/Not (also VB's
 // string comparisons, nullable columns, Boolean columns and list.Contains(column)); every value is a parameter.
 using System;
 using System.Collections;
@@ -141,7 +141,7 @@ namespace ServiceStack.OrmLite
             {
                 var field = _modelDef.GetFieldDefinition(member.Member.Name)
                             ?? throw new NotSupportedException(member.Member.Name + " is no column of " + _modelDef.Name);
-                return _dialect.GetQuotedColumnName(field.Name);
+                return _dialect.GetQuotedColumnName(field.FieldName);
             }
             throw new NotSupportedException("Expression not supported: " + e);
         }
@@ -186,7 +186,7 @@ namespace ServiceStack.OrmLite
     public static partial class OrmLiteReadApi
     {
         internal static string SelectFrom(IOrmLiteDialectProvider dialect, ModelDefinition modelDef) =>
-            "SELECT " + string.Join(", ", modelDef.FieldDefinitions.Select(f => dialect.GetQuotedColumnName(f.Name)))
+            "SELECT " + string.Join(", ", modelDef.FieldDefinitions.Select(f => dialect.GetQuotedColumnName(f.FieldName)))
             + " FROM " + dialect.GetQuotedTableName(modelDef);
 
         internal static List<T> Query<T>(IDbConnection db, string sql, IEnumerable<KeyValuePair<string, object>> args) where T : new()
@@ -201,7 +201,7 @@ namespace ServiceStack.OrmLite
         private static string ById(IOrmLiteDialectProvider dialect, ModelDefinition modelDef, List<object> ids, List<KeyValuePair<string, object>> args)
         {
             foreach (var id in ids) args.Add(new KeyValuePair<string, object>(dialect.ParamString + "id" + args.Count, id));
-            return " WHERE " + dialect.GetQuotedColumnName(modelDef.PrimaryKey.Name) + " IN (" + string.Join(",", args.Select(a => a.Key)) + ")";
+            return " WHERE " + dialect.GetQuotedColumnName(modelDef.PrimaryKey.FieldName) + " IN (" + string.Join(",", args.Select(a => a.Key)) + ")";
         }
 
         /// <summary>The rows whose primary key is one of idValues (none for an empty list).</summary>
@@ -234,6 +234,14 @@ namespace ServiceStack.OrmLite
         /// <summary>Deletes the row with that primary key; the number deleted.</summary>
         public static int DeleteByIdParam<T>(this IDbConnection db, object idValue) => db.DeleteByIds<T>(new[] { idValue });
 
+        /// <summary>The rows that match (OrmLite 3's parameterised select).</summary>
+        public static List<T> SelectParam<T>(this IDbConnection db, Expression<Func<T, bool>> predicate) where T : new()
+        {
+            var dialect = db.GetDialectProvider();
+            var args = new List<KeyValuePair<string, object>>();
+            return Query<T>(db, SelectFrom(dialect, ModelDefinition<T>.Definition) + PredicateSql.Where(dialect, predicate, args), args);
+        }
+
         /// <summary>The number of rows that match.</summary>
         public static long Count<T>(this IDbConnection db, Expression<Func<T, bool>> predicate)
         {
@@ -262,43 +270,6 @@ namespace ServiceStack.OrmLite
                 var target = Nullable.GetUnderlyingType(typeof(TKey)) ?? typeof(TKey);
                 return (TKey)(target.IsInstanceOfType(v) ? v : Convert.ChangeType(v, target));
             }
-        }
-    }
-
-    // Select(predicate) and UpdateOnly(model, fields, where) as OrmLite names them; branch p007 adds a plainer
-    // Select and UpdateOnly to the stand-in: one pair stays when both meet.
-    public static partial class OrmLiteReadExpressionsApi
-    {
-        /// <summary>The rows that match.</summary>
-        public static List<T> Select<T>(this IDbConnection db, Expression<Func<T, bool>> predicate) where T : new()
-        {
-            var dialect = db.GetDialectProvider();
-            var args = new List<KeyValuePair<string, object>>();
-            return OrmLiteReadApi.Query<T>(db, OrmLiteReadApi.SelectFrom(dialect, ModelDefinition<T>.Definition) + PredicateSql.Where(dialect, predicate, args), args);
-        }
-    }
-
-    public static partial class OrmLiteWriteExpressionsApi
-    {
-        /// <summary>Writes only the fields onlyFields names (x => new { x.A, x.B }) to the rows that match; the number changed.</summary>
-        public static int UpdateOnly<T>(this IDbConnection db, T obj, Expression<Func<T, object>> onlyFields, Expression<Func<T, bool>> where)
-        {
-            var dialect = db.GetDialectProvider();
-            var modelDef = ModelDefinition<T>.Definition;
-            var body = onlyFields.Body;
-            while (body.NodeType == ExpressionType.Convert) body = ((UnaryExpression)body).Operand;
-            var members = body is NewExpression n ? n.Arguments.ToList() : new List<Expression> { body };
-            var args = new List<KeyValuePair<string, object>>();
-            var names = new PredicateSql(dialect, modelDef, onlyFields, args);
-            var sets = members.Select(m =>
-            {
-                var column = names.Column(m);
-                var field = modelDef.FieldDefinitions.First(f => dialect.GetQuotedColumnName(f.Name) == column);
-                return column + " = " + names.AddParam(field.GetValue(obj));
-            }).ToList();
-            var sql = "UPDATE " + dialect.GetQuotedTableName(modelDef) + " SET " + string.Join(", ", sets) + PredicateSql.Where(dialect, where, args);
-            using (var cmd = db.CreateCommand(sql, args))
-                return cmd.ExecuteNonQuery();
         }
     }
 }

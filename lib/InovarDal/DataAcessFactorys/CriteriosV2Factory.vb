@@ -19,7 +19,7 @@ Namespace DataAcessFactorys
 
         Public Shared Function GetCriterios(idCurriculo As Integer, anoLetivo As Integer, app As Integer) As List(Of CriteriosAvalV2)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of CriteriosAvalV2)(Function(x) x.IDCurriculo = idCurriculo AndAlso x.AnoLetivo = anoLetivo AndAlso x.AplicacaoOrigem = app)
+                Return db.SelectParam(Of CriteriosAvalV2)(Function(x) x.IDCurriculo = idCurriculo AndAlso x.AnoLetivo = anoLetivo AndAlso x.AplicacaoOrigem = app)
             End Using
         End Function
 
@@ -35,7 +35,7 @@ Namespace DataAcessFactorys
         Public Shared Function GetCriterios(idCurriculo As Integer, anoLetivo As Integer, idDisciplina As Integer, idGrupo As Integer, idTipo As Integer,
                                             idAno As Integer, idOrganizacao As Integer, idModulo As Integer, app As Integer) As List(Of CriteriosAvalV2)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of CriteriosAvalV2)(Function(x) x.IDCurriculo = idCurriculo AndAlso x.AnoLetivo = anoLetivo AndAlso x.IDDisciplina = idDisciplina AndAlso
+                Return db.SelectParam(Of CriteriosAvalV2)(Function(x) x.IDCurriculo = idCurriculo AndAlso x.AnoLetivo = anoLetivo AndAlso x.IDDisciplina = idDisciplina AndAlso
                                                          x.IDGrupoOpcaoDisciplinar = idGrupo AndAlso x.IDTipoDisciplina = idTipo AndAlso x.IDAno = idAno AndAlso
                                                          x.IDOrganizacao = idOrganizacao AndAlso x.IDModulo = idModulo AndAlso x.AplicacaoOrigem = app)
             End Using
@@ -51,7 +51,7 @@ Namespace DataAcessFactorys
 
         Public Shared Function GetSubdominios() As List(Of SubDominios)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of SubDominios)(Function(x) True)
+                Return db.Select(Of SubDominios)()
             End Using
         End Function
 
@@ -63,7 +63,7 @@ Namespace DataAcessFactorys
 
         Public Shared Function GetInstrumentosDoProfessor(idProfessor As Integer) As List(Of CriteriosAvalV2Instrumentos)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of CriteriosAvalV2Instrumentos)(Function(x) x.IdProfessor = idProfessor)
+                Return db.SelectParam(Of CriteriosAvalV2Instrumentos)(Function(x) x.IdProfessor = idProfessor)
             End Using
         End Function
 
@@ -85,7 +85,7 @@ Namespace DataAcessFactorys
         Public Shared Function GetAvaliacoes(idTurma As Integer, app As Integer, idDisciplina As Integer, idGrupo As Integer, idTipo As Integer,
                                              idModulo As Integer, idsAlunos As List(Of Integer)) As List(Of CriteriosAvalV2Avaliacao)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Dim l = db.Select(Of CriteriosAvalV2Avaliacao)(Function(x) x.IdTurma = idTurma AndAlso x.Aplicacao = app AndAlso x.IdDisciplina = idDisciplina AndAlso
+                Dim l = db.SelectParam(Of CriteriosAvalV2Avaliacao)(Function(x) x.IdTurma = idTurma AndAlso x.Aplicacao = app AndAlso x.IdDisciplina = idDisciplina AndAlso
                                                                    x.IdGrupo = idGrupo AndAlso x.IdTipo = idTipo AndAlso x.IdModulo = idModulo)
                 If idsAlunos Is Nothing Then Return l
                 Return l.FindAll(Function(x) idsAlunos.Contains(x.IdAluno))
@@ -100,7 +100,7 @@ Namespace DataAcessFactorys
 
         Public Shared Function GetAvaliacoesDoAluno(idTurma As Integer, idAluno As Integer) As List(Of CriteriosAvalV2Avaliacao)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of CriteriosAvalV2Avaliacao)(Function(x) x.IdTurma = idTurma AndAlso x.IdAluno = idAluno)
+                Return db.SelectParam(Of CriteriosAvalV2Avaliacao)(Function(x) x.IdTurma = idTurma AndAlso x.IdAluno = idAluno)
             End Using
         End Function
 
@@ -117,7 +117,7 @@ Namespace DataAcessFactorys
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
                 For Each a In anosCriterios
                     Dim c = a
-                    Dim existente = db.Select(Of AnosCriteriosAvaliacaoSemestres)(Function(x) x.IDCurriculo = c.IDCurriculo AndAlso x.AnoLetivo = c.AnoLetivo AndAlso
+                    Dim existente = db.SelectParam(Of AnosCriteriosAvaliacaoSemestres)(Function(x) x.IDCurriculo = c.IDCurriculo AndAlso x.AnoLetivo = c.AnoLetivo AndAlso
                                                                                       x.IDOrganizacao = c.IDOrganizacao AndAlso x.IDAno = c.IDAno AndAlso
                                                                                       x.IDDisciplina = c.IDDisciplina AndAlso x.IDGrupoOpcaoDisciplinar = c.IDGrupoOpcaoDisciplinar AndAlso
                                                                                       x.IDTipoDisciplina = c.IDTipoDisciplina AndAlso x.IDModulo = c.IDModulo AndAlso
@@ -130,7 +130,7 @@ Namespace DataAcessFactorys
 
         Public Shared Function GetCriteriosByAno(idCurriculo As Integer, idAno As Integer, anoLetivo As Integer, idOrganizacao As Integer, app As Integer) As List(Of AnosCriteriosAvaliacaoSemestres)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of AnosCriteriosAvaliacaoSemestres)(Function(x) x.IDCurriculo = idCurriculo AndAlso x.IDAno = idAno AndAlso x.AnoLetivo = anoLetivo AndAlso
+                Return db.SelectParam(Of AnosCriteriosAvaliacaoSemestres)(Function(x) x.IDCurriculo = idCurriculo AndAlso x.IDAno = idAno AndAlso x.AnoLetivo = anoLetivo AndAlso
                                                                          x.IDOrganizacao = idOrganizacao AndAlso x.AplicacaoOrigem = app)
             End Using
         End Function

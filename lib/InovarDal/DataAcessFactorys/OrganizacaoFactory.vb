@@ -17,13 +17,13 @@ Namespace DataAcessFactorys
 
         Public Shared Function GetByAnoLetivo(anoLetivo As Integer) As List(Of Organizacao)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of Organizacao)(Function(x) x.AnoLetivo = anoLetivo)
+                Return db.SelectParam(Of Organizacao)(Function(x) x.AnoLetivo = anoLetivo)
             End Using
         End Function
 
         Public Shared Function GetDisponiveisByAnoLetivo(anoLetivo As Integer) As List(Of Organizacao)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of Organizacao)(Function(x) x.AnoLetivo = anoLetivo AndAlso x.Disponivel)
+                Return db.SelectParam(Of Organizacao)(Function(x) x.AnoLetivo = anoLetivo AndAlso x.Disponivel)
             End Using
         End Function
 
@@ -54,8 +54,8 @@ Namespace DataAcessFactorys
         ''' <summary>The periods of the organisations, with or without the intermediate moments.</summary>
         Public Shared Function GetPeriodos(idsOrganizacao As List(Of Integer), comIntercalares As Boolean) As List(Of OrganizacaoPeriodo)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                If comIntercalares Then Return db.Select(Of OrganizacaoPeriodo)(Function(x) idsOrganizacao.Contains(x.IdOrganizacao))
-                Return db.Select(Of OrganizacaoPeriodo)(Function(x) idsOrganizacao.Contains(x.IdOrganizacao) AndAlso Not x.Intercalar)
+                If comIntercalares Then Return db.SelectParam(Of OrganizacaoPeriodo)(Function(x) idsOrganizacao.Contains(x.IdOrganizacao))
+                Return db.SelectParam(Of OrganizacaoPeriodo)(Function(x) idsOrganizacao.Contains(x.IdOrganizacao) AndAlso Not x.Intercalar)
             End Using
         End Function
 
@@ -81,14 +81,14 @@ Namespace DataAcessFactorys
         ''' <summary>The intermediate moments that belong to a period.</summary>
         Public Shared Function GetPeriodosIntercalares(idPeriodoBase As Integer) As List(Of OrganizacaoPeriodo)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of OrganizacaoPeriodo)(Function(x) x.IdOrganizacaoPeriodoBase = idPeriodoBase AndAlso x.Intercalar)
+                Return db.SelectParam(Of OrganizacaoPeriodo)(Function(x) x.IdOrganizacaoPeriodoBase = idPeriodoBase AndAlso x.Intercalar)
             End Using
         End Function
 
         ''' <summary>The period marked active in the organisation; Nothing when none is.</summary>
         Public Shared Function GetPeriodoAtivo(idOrganizacao As Integer) As OrganizacaoPeriodo
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                Return db.Select(Of OrganizacaoPeriodo)(Function(x) x.IdOrganizacao = idOrganizacao AndAlso x.Ativo).OrderBy(Function(x) x.Inicio).FirstOrDefault()
+                Return db.SelectParam(Of OrganizacaoPeriodo)(Function(x) x.IdOrganizacao = idOrganizacao AndAlso x.Ativo).OrderBy(Function(x) x.Inicio).FirstOrDefault()
             End Using
         End Function
 
@@ -114,7 +114,7 @@ Namespace DataAcessFactorys
         Public Shared Sub DeletePeriodo(p As OrganizacaoPeriodo)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
                 Dim idBase = p.Id
-                db.DeleteByIds(Of OrganizacaoPeriodo)(db.Select(Of OrganizacaoPeriodo)(Function(x) x.IdOrganizacaoPeriodoBase = idBase).Select(Function(x) x.Id).ToList())
+                db.DeleteByIds(Of OrganizacaoPeriodo)(db.SelectParam(Of OrganizacaoPeriodo)(Function(x) x.IdOrganizacaoPeriodoBase = idBase).Select(Function(x) x.Id).ToList())
                 db.DeleteByIdParam(Of OrganizacaoPeriodo)(p.Id)
             End Using
         End Sub
@@ -122,7 +122,7 @@ Namespace DataAcessFactorys
         ''' <summary>Deletes every period of the organisation.</summary>
         Public Shared Sub DeletePeriodo(idOrganizacao As Integer)
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
-                db.DeleteByIds(Of OrganizacaoPeriodo)(db.Select(Of OrganizacaoPeriodo)(Function(x) x.IdOrganizacao = idOrganizacao).Select(Function(x) x.Id).ToList())
+                db.DeleteByIds(Of OrganizacaoPeriodo)(db.SelectParam(Of OrganizacaoPeriodo)(Function(x) x.IdOrganizacao = idOrganizacao).Select(Function(x) x.Id).ToList())
             End Using
         End Sub
 

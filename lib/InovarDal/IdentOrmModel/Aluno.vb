@@ -1,3 +1,5 @@
+Imports ServiceStack.DataAnnotations
+
 Namespace IdentOrmModel
 
     ''' <summary>Extra data of a student's parent (IdParentesco 1 father, 2 mother).</summary>
@@ -124,7 +126,8 @@ Namespace IdentOrmModel
         Public Property IdEmail As Integer
     End Class
 
-    ''' <summary>How many lessons of a discipline (offer) are expected in an evaluation moment.</summary>
+    ''' <summary>How many lessons of a discipline (offer) are expected in an evaluation moment (basic-education database).</summary>
+    <[Alias]("M_PrevistasSemestral")>
     Public Class PrevistasSemestral
         Inherits OrmBase
 

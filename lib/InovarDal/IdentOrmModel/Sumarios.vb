@@ -1,3 +1,5 @@
+Imports ServiceStack.DataAnnotations
+
 Namespace IdentOrmModel
 
     ''' <summary>A link (or a LusoInfo resource) attached to a lesson summary.</summary>
@@ -17,6 +19,7 @@ Namespace IdentOrmModel
     End Class
 
     ''' <summary>An addendum to a lesson summary of an application (Aplicacao).</summary>
+    <[Alias]("S_SumarioAdenda")>
     Public Class SumarioAdenda
         Inherits OrmBase
 
@@ -27,6 +30,7 @@ Namespace IdentOrmModel
     End Class
 
     ''' <summary>When a student read an addendum.</summary>
+    <[Alias]("S_SumarioAdendaConsulta")>
     Public Class SumarioAdendaConsulta
         Inherits OrmBase
 

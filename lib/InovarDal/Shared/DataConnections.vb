@@ -39,7 +39,7 @@ Public Class IdentDataConnection
 
     Public Shared Function [Select](Of T As {Class, New})(predicate As Expression(Of Func(Of T, Boolean))) As List(Of T)
         Using db = DBFactory.OpenDbConnection()
-            Return db.Select(predicate)
+            Return db.SelectParam(predicate)
         End Using
     End Function
 
@@ -51,7 +51,7 @@ Public Class IdentDataConnection
 
     Public Shared Function FirstOrDefault(Of T As {Class, New})(predicate As Expression(Of Func(Of T, Boolean))) As T
         Using db = DBFactory.OpenDbConnection()
-            Return db.Select(predicate).FirstOrDefault()
+            Return db.SelectParam(predicate).FirstOrDefault()
         End Using
     End Function
 

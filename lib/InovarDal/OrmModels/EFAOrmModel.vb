@@ -1,0 +1,100 @@
+Imports ServiceStack.DataAnnotations
+
+Namespace EFAOrmModel
+
+    ''' <summary>A class of adult education (EFA).</summary>
+    <[Alias]("EFA_Turma")>
+    Public Class Turma
+        Inherits OrmBase
+
+        Public Property IdEscola As Integer
+        Public Property Designacao As String
+        Public Property NomeReferencial As String
+        Public Property IdTipologia As Integer
+        Public Property Inicio As Date
+        Public Property Fim As Date
+    End Class
+
+    ''' <summary>A student's enrolment in an EFA class.</summary>
+    <[Alias]("EFA_Matricula")>
+    Public Class Matricula
+        Inherits OrmBase
+
+        Public Property IdTurma As Integer
+        Public Property IdAluno As Integer
+        Public Property IdEncarregadoEduc As Integer
+        Public Property DataMatricula As Date
+    End Class
+
+    ''' <summary>A module of a class: a school module, a UFCD or a module of the school's own course.</summary>
+    <[Alias]("EFA_TurmaModulo")>
+    Public Class TurmaModulo
+        Inherits OrmBase
+
+        Public Property IdTurma As Integer
+        Public Property IdModuloEscolar As Integer
+        Public Property IdModuloUFCD As Integer
+        Public Property IdModuloProprio As Integer
+    End Class
+
+    ''' <summary>A teacher of a module of a class.</summary>
+    <[Alias]("EFA_TurmaModuloProfessor")>
+    Public Class TurmaModuloProfessor
+        Inherits OrmBase
+
+        Public Property IdTurmaModulo As Integer
+        Public Property IdProfessor As Integer
+    End Class
+
+    ''' <summary>A student's result in a module of the class.</summary>
+    <[Alias]("EFA_MatriculaModulo")>
+    Public Class MatriculaModulo
+        Inherits OrmBase
+
+        Public Property IdMatricula As Integer
+        Public Property IdModuloEscolar As Integer
+        Public Property IdModuloUFCD As Integer
+        Public Property IdModuloProprio As Integer
+    End Class
+
+    ''' <summary>An area (discipline) of the school's own course.</summary>
+    <[Alias]("EFA_CursoProprioArea")>
+    Public Class CursoProprioArea
+        Inherits OrmBase
+    End Class
+
+    ''' <summary>A module of the school's own course.</summary>
+    <[Alias]("EFA_CursoProprioModulo")>
+    Public Class CursoProprioModulo
+        Inherits OrmBase
+
+        Public Property IdCursoProprioArea As Integer
+        Public Property Codigo As String
+        Public Property Descricao As String
+        Public Property Carga As Integer
+    End Class
+
+    ''' <summary>A lesson summary of an EFA class.</summary>
+    <[Alias]("EFA_Sumario")>
+    Public Class Sumario
+        Inherits OrmBase
+
+        Public Property IdTurma As Integer
+        Public Property IdDisciplina As Integer
+        Public Property IdModulo As Integer
+        Public Property Data As Date
+    End Class
+
+    ''' <summary>A student's absence from a summarised lesson.</summary>
+    <[Alias]("EFA_SumarioAusencia")>
+    Public Class SumarioAusencia
+        Inherits OrmBase
+
+        Public Property IdSumario As Integer
+        Public Property IdAluno As Integer
+        Public Property IdModulo As Integer
+        Public Property Justificada As Boolean
+        Public Property Recuperada As Boolean
+    End Class
+
+End Namespace
