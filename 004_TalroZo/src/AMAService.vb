@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 Public Class AMAService
 

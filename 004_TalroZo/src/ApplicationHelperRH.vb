@@ -2,8 +2,8 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports System.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALVENC
+Imports InovarDal
+Imports InovarDal.DALVENC
 Imports SubSonic
 Imports System.Web
 

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

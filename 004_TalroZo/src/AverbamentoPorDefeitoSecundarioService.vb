@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 
 Public Class AverbamentoPorDefeitoSecundarioService
 

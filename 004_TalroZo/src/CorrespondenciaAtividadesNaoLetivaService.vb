@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core

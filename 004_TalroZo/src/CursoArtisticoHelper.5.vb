@@ -1,8 +1,8 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper
-Imports GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports ServiceStack.Text

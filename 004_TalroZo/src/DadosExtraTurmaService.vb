@@ -1,7 +1,7 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DataStructRegular
+Imports InovarDal.IdentOrmModel
 Imports TalroZo.DadosExtraTurmaService
 Imports TalroZo.GLOBAL_
 Imports TalroZo.PeriodosConfiguraveis

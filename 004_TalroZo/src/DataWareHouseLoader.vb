@@ -2,9 +2,9 @@ Imports System.Linq
 Imports System.Linq.Expressions
 Imports System.Runtime.CompilerServices
 Imports DW.WareHouse
-Imports GalmelioDal.DALENSINO
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALENSINO
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 Imports TalroZo.GLOBAL_.JsonHelpers
 Imports MilaLia.Core
 Imports MilaLia.Core.Debug
@@ -23,11 +23,11 @@ Imports StructDatas = TalroZo.LoaderHelperDataStructs
 Imports ConversionHelper = TalroZo.LoaderHelperDataStructs.ConversionHelper
 Imports Newtonsoft.Json
 Imports Beef2DAL.Rh_Contrato
-Imports GalmelioDal
+Imports InovarDal
 Imports Beef2 = DW.GalmelioDados.DadosIdentificacao
-Imports GalmelioDal.DALRecorrente
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
-Imports GalmelioDal.SCOL_Online
+Imports InovarDal.DALRecorrente
+Imports InovarDal.DALEducacaoFormacaoAdultos
+Imports InovarDal.SCOL_Online
 Imports System.Security.Cryptography
 Imports MilaLia.Datas
 Imports MilaLia.Core.Text

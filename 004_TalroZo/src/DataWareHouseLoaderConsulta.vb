@@ -1,8 +1,8 @@
 Imports DW
 Imports DW.Entities
 Imports Newtonsoft.Json
-Imports GalmelioDal.ImagensOrmModel
-Imports GalmelioDal.ImagensDataConnection
+Imports InovarDal.ImagensOrmModel
+Imports InovarDal.ImagensDataConnection
 Imports System.Data
 Imports SubSonic
 Imports ServiceStack.OrmLite

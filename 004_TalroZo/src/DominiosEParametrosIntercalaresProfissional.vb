@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports TalroZo.DTODominiosEParametros
 Imports TalroZo.EnsinoBasico

@@ -1,5 +1,5 @@
 Imports System.Web.Security
-Imports GalmelioDal
+Imports InovarDal
 
 #Region "PASSWORD SERVICE"
 

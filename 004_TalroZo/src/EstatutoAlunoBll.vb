@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 
 ''' <summary>
 ''' Saves a student's corrective measures and recovery tests, one record per enrolment and module.

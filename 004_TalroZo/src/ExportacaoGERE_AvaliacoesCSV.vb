@@ -4,7 +4,7 @@ Imports DW
 Imports DW.Entities
 Imports DWCalculos
 Imports System.Data
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections

@@ -1,9 +1,9 @@
 Imports i9.ExcelManager
-Imports GalmelioDal
-Imports GalmelioDal.DALCAD
-Imports GalmelioDal.DALENT
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
+Imports InovarDal
+Imports InovarDal.DALCAD
+Imports InovarDal.DALENT
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
 Imports MilaLia.Core
 Imports MilaLia.Core.Auth
 Imports MilaLia.Core.Extensions
@@ -12,7 +12,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Web
 Imports BriteRix
-Imports GalmelioRecorrenteDAL.DAL
+Imports InovarRecorrenteDAL.DAL
 Imports TalroZo.DALDTOs
 Imports RecorrenteService
 Imports System.Globalization

@@ -1,6 +1,6 @@
 Imports ServiceStack.OrmLite
 Imports System.Data
-Imports GalmelioDal
+Imports InovarDal
 
 Public Module ExternsionMethods
 

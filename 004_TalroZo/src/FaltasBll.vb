@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 
 Public Class FaltasBll

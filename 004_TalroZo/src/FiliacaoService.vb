@@ -1,8 +1,8 @@
-Imports GalmelioDal
-Imports GalmelioDal.IdentDataConnection
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.IdentDataConnection
+Imports InovarDal.IdentOrmModel
 Imports ServiceStack.OrmLite
-Imports GalmelioDal.Utils
+Imports InovarDal.Utils
 
 Public Class FiliacaoService
 

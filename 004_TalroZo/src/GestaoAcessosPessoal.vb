@@ -1,6 +1,6 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions.Collections

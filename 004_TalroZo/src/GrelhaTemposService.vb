@@ -1,6 +1,6 @@
 Imports TalroZo.EnsinoBasico
 Imports MilaLia.Auxilio
-Imports GalmelioDal
+Imports InovarDal
 
 Public Class GrelhaTemposService
 

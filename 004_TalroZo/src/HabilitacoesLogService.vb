@@ -1,9 +1,9 @@
 Imports Microsoft.VisualBasic
 Imports System.Collections.Generic
-Imports GalmelioDal
-Imports GalmelioDal.IdentDataConnection
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.IdentDataConnection
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DALIDENT
 Imports SubSonic
 Imports ServiceStack.Text
 

@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALGERAL
-Imports GalmelioDal.DALMISI
+Imports InovarDal
+Imports InovarDal.DALGERAL
+Imports InovarDal.DALMISI
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Collections.Lists

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports i9.ExcelManager
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data

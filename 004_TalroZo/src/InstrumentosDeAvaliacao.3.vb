@@ -1,6 +1,6 @@
 Imports System.Data.SqlTypes
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.ModelosDeInstrumentosDeAvaliacao
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.ModelosDeInstrumentosDeAvaliacao
 Imports TalroZo.ModelosDeInstrumentosDeAvaliacao
 Imports System.Data.OleDb
 Imports BriteRix.DAL

@@ -1,12 +1,12 @@
 Imports DW
 Imports MilaLia.Core.Extensions.Collections.Dictionaries
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core
 Imports BriteRix
-Imports DALMISI = GalmelioDal.DALMISI
-Imports DALIDENT = GalmelioDal.DALIDENT
+Imports DALMISI = InovarDal.DALMISI
+Imports DALIDENT = InovarDal.DALIDENT
 
 Public Class LoaderHelpers
 

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared

@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 Imports System.Data.SqlClient
 Imports System.Linq
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.GalmelioServiceInclude

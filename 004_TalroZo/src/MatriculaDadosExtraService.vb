@@ -1,7 +1,7 @@
-Imports GalmelioDal
-Imports GalmelioDal.IdentDataConnection
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.Utils
+Imports InovarDal
+Imports InovarDal.IdentDataConnection
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.Utils
 Imports ServiceStack.OrmLite
 Imports MilaLia.Core.Shared
 Imports TalroZo.EnsinoBasico

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 ''' <summary>
 ''' Course–subject matrix entry. Equals is not overridden, so compare instances by value with

@@ -1,7 +1,7 @@
 Imports SubSonic.sugar
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
-Imports GalmelioDal
+Imports InovarDal
 Imports ServiceStack.Text
 Imports TalroZo.DALDTOsSASE
 

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoSecundario
 Imports SubSonic
 Public Class OrdenacaoDisciplinas

@@ -1,8 +1,8 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data

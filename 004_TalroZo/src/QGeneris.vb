@@ -1,4 +1,4 @@
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 Imports MilaLia.Core.Extensions
 
 ''' <summary>

@@ -1,4 +1,4 @@
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 
 Public Class QGenerisResponse
     Inherits QQuestionarioRespostas

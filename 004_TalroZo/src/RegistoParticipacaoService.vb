@@ -1,5 +1,5 @@
 Imports MilaLia.Core
-Imports GalmelioDal
+Imports InovarDal
 
 Public Class RegistoParticipacaoService
 

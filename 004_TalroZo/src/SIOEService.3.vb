@@ -2,9 +2,9 @@ Imports System.Linq.Expressions
 Imports System.Web.Script.Services
 Imports CategoriaModel
 Imports ESC_EscolasManager.Versao2015
-Imports GalmelioDal.DALCOMMON
-Imports GalmelioDal.DALPESSOAL
-Imports DALPESSOAL = GalmelioDal.DALPESSOAL
+Imports InovarDal.DALCOMMON
+Imports InovarDal.DALPESSOAL
+Imports DALPESSOAL = InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.[Shared]

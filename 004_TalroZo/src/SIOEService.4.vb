@@ -16,7 +16,7 @@ Imports MilaLia.Core.Shared
 Imports MilaLia.CriteriosAvaliacao
 Imports ClosedXML.Excel
 Imports BriteRix
-Imports GalmelioRecorrenteDAL
+Imports InovarRecorrenteDAL
 Imports Telerik.Reporting
 Imports Telerik.Services.WebDAV
 Imports TrabalhadorModel

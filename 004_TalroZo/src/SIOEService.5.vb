@@ -1,8 +1,8 @@
 Imports TalroZo.GLOBAL_
 Imports TalroZo.GLOBAL_.UtilService
 Imports TalroZo.Pessoal
-Imports GalmelioDal.DALGESTREC
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALGESTREC
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions

@@ -1,7 +1,7 @@
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.SQL
 Imports System.Data
-Imports GalmelioDal.DataAcessFactorys
+Imports InovarDal.DataAcessFactorys
 
 ''' <summary>
 ''' Results are cached in Shared dictionaries for the life of the process. A False result is

@@ -1,6 +1,6 @@
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.GalmelioDbml.GalmelioDB
-Imports GalmelioDal.GalmelioModel
+Imports InovarDal.DataStructRegular
+Imports InovarDal.GalmelioDbml.GalmelioDB
+Imports InovarDal.GalmelioModel
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions

@@ -1,8 +1,8 @@
 Imports System.Data.SqlClient
 Imports i9.Services
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DataStructRegular
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

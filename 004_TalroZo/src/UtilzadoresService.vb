@@ -3,8 +3,8 @@ Imports System.Security.Cryptography
 Imports System.Web
 Imports System.Web.UI.WebControls
 Imports System.IO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.MatriculaGuest
+Imports InovarDal.DALIDENT
+Imports InovarDal.MatriculaGuest
 Imports SubSonic.Sugar
 
 Imports MembershipRolesProfiles.PasswordSecurity

@@ -1,7 +1,7 @@
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace AcessoMenusPessoal
 

@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core.Extensions
 Imports TalroZo.Matricula.DTO

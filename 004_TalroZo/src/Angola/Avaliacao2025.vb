@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports ServiceStack.Text
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

@@ -1,8 +1,8 @@
 Imports System.Data
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports BriteRix.DALPROFISSIONAL
-Imports GalmelioDal
-Imports GalmelioRecorrenteDAL.DALRECORRENTE
+Imports InovarDal
+Imports InovarRecorrenteDAL.DALRECORRENTE
 Imports System.Linq
 Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core.Shared

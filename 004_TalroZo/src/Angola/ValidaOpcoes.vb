@@ -1,5 +1,5 @@
 Imports CalculoDeAverbamentosAngola
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Collections
 

@@ -1,5 +1,5 @@
 Imports i9.Services
-Imports GalmelioDal.DataConnection
+Imports InovarDal.DataConnection
 Imports ServiceStack.OrmLite
 
 Namespace AppServices

@@ -1,8 +1,8 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper
 Imports System.ServiceModel
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal
 Imports i9.relatorios.consulta
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions

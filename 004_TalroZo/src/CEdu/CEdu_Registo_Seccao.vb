@@ -1,4 +1,4 @@
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 
 Namespace CEdu
 Public Enum CEdu_Registo_Seccao_Estado

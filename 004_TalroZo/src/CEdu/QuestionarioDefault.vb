@@ -1,4 +1,4 @@
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 Namespace CEdu
 Partial Public Class QuestionarioDefault
     ''' <summary>

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal
+Imports InovarDal.QuestionariosCommonObjects
 
 Namespace CEdu
 Public Class CEdu_QuestionarioService

@@ -1,6 +1,6 @@
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,5 +1,5 @@
 Imports SubSonic
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 
 Namespace CadernetaDoAluno
 Public Class CadernetaConfigService

@@ -1,6 +1,6 @@
-Imports GalmelioDal.SubSonicHelper.ConnString
-Imports GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper.ConnString
+Imports InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions.Data

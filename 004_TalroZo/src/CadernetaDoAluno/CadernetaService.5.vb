@@ -1,8 +1,8 @@
 Imports System.Data.SqlClient
 Imports MilaLia.Auxilio
 Imports SubSonic
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Interfaces.Json
 Imports MilaLia.Core.Interfaces
 Imports MilaLia.Core.Extensions.Data

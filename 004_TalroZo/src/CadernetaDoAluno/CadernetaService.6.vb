@@ -3,8 +3,8 @@ Imports System.Data
 Imports System.Data.SqlClient
 Imports ICSharpCode.SharpZipLib.Zip
 Imports Ionic.Zip
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Auxilio
 Imports MilaLia.Avaliacoes.Common
 Imports MilaLia.Core

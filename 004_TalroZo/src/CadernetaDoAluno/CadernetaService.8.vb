@@ -1,6 +1,6 @@
 Imports SubSonic
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs

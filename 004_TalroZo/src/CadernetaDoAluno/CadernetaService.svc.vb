@@ -4,8 +4,8 @@ Imports System.Data.SqlClient
 Imports System.Dynamic
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core
-Imports GalmelioDal.Extensions.Planos
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.Extensions.Planos
+Imports InovarDal.DALENSINOBASICO
 Imports ServiceStack.OrmLite
 Imports ServiceStack.DataAnnotations
 Imports TalroZo.DALDTOs

@@ -1,7 +1,7 @@
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.CadernetaDoAluno.BusinessLayer
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions.Data
 Namespace CadernetaDoAluno
 ''' <summary>

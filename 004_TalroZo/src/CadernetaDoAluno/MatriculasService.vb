@@ -1,7 +1,7 @@
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper
 
 Namespace CadernetaDoAluno
 ''' <summary>

@@ -8,8 +8,8 @@ Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 
 
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data

@@ -1,6 +1,6 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.CadernetaDoAluno.BusinessLayer
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions

@@ -1,6 +1,6 @@
 Imports SubSonic
-Imports GalmelioDal
-Imports GalmelioDal.Enumerados
+Imports InovarDal
+Imports InovarDal.Enumerados
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions
 Imports TalroZo.Core.Extensions
 Imports TalroZo.DALDTOs

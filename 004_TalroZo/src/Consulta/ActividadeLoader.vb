@@ -1,6 +1,6 @@
 Imports SubSonic
 Imports System.Data
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.GLOBAL_.UtilService
 
 Namespace Consulta

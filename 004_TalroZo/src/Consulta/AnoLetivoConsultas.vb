@@ -1,4 +1,4 @@
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal.DataStructRegular
 Namespace Consulta
 Public Class AnoLetivoConsultas
     Property Periodo As Integer

@@ -1,7 +1,7 @@
 Imports MilaLia.Core
 Imports System.Runtime.CompilerServices
 Imports System.Web.Routing
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data

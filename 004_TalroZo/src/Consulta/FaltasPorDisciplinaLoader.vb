@@ -1,6 +1,6 @@
 Imports ICSharpCode.SharpZipLib.Zip.Compression
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.EnsinoBasico.Configuracao
 Imports BriteRix.DAL

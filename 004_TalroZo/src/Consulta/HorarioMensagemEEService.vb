@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.IdentDataConnection
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.IdentDataConnection
+Imports InovarDal.IdentOrmModel
 Imports MilaLia.Core.Shared
 Imports BriteRix.DAL
 Imports TalroZo.EnsinoBasico

@@ -3,7 +3,7 @@ Imports MilaLia.Core
 Imports System.Data.SqlClient
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioRecorrenteDAL.DAL
+Imports InovarRecorrenteDAL.DAL
 Imports SubSonic
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data.DataTables

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DataStructs
+Imports InovarDal.DataStructs
 
 Namespace Consulta
 Public Class DTInfoLoader

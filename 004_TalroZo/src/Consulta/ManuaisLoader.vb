@@ -4,7 +4,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Web.UI
 Imports System.Data
 
-Imports GalmelioDal
+Imports InovarDal
 Imports System.Web
 Imports System.Web.UI.WebControls
 Imports System.Web.UI

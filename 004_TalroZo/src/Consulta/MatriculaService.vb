@@ -1,7 +1,7 @@
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports DAL = BriteRix.DAL
 
 Namespace Consulta

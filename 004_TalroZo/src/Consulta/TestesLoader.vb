@@ -7,7 +7,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Enums
 Imports MilaLia.Core.Shared
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports ModelosDeInstrumentosDeAvaliacao
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico

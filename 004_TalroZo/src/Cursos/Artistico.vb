@@ -1,4 +1,4 @@
-Imports GalmelioDal.ArtisticoDisciplinasHelper
+Imports InovarDal.ArtisticoDisciplinasHelper
 
 Namespace Cursos
 

@@ -1,7 +1,7 @@
 Imports TalroZo.DALDTOs
 Imports System
 Imports System.Collections.Generic
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 Namespace DALDTOs
 ''' <summary>

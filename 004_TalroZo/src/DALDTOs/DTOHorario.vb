@@ -1,7 +1,7 @@
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports BriteRix.DAL
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 

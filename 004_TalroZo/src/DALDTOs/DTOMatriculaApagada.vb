@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 
 Namespace DALDTOs
 

@@ -1,5 +1,5 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 Namespace DALDTOs
     ''' <summary>

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.DTOs
 Imports MilaLia.Core.Shared
 Imports TalroZo.EnsinoBasico.ParametroAvaliacao

@@ -1,6 +1,6 @@
-Imports GalmelioDal.COM
+Imports InovarDal.COM
 Imports TalroZo.OFICIOS
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 Namespace DALDTOs
     Public Class OficiosViewModel

@@ -1,4 +1,4 @@
-Imports GalmelioDAL
+Imports InovarDal
 Namespace DALDTOsSASE
 ''' <summary>
 ''' One stock entry, with the error text recorded for it. Both a Date and a text movement date are

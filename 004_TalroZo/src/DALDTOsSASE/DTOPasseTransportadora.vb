@@ -2,7 +2,7 @@ Imports MilaLia.Avaliacoes
 Imports MilaLia.Core
 Imports MilaLia.Core.Web
 Imports galnevex.endpoint.api
-Imports GalmelioRecorrenteDAL
+Imports InovarRecorrenteDAL
 Imports System.ComponentModel.DataAnnotations
 
 Namespace DALDTOsSASE

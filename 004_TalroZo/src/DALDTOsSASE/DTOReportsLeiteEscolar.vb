@@ -1,4 +1,4 @@
-Imports GalmelioDAL.Utils
+Imports InovarDal.Utils
 
 Namespace DALDTOsSASE
 ''' <summary>

@@ -1,5 +1,5 @@
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal
+Imports InovarDal.IdentOrmModel
+Imports InovarDal
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections

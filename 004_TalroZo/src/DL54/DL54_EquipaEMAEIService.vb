@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace DL54
 Public Class DL54_EquipaEMAEIService

@@ -1,4 +1,4 @@
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal.IdentOrmModel
 Imports TalroZo.DALDTOs
 
 Namespace DL54

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal
+Imports InovarDal.QuestionariosCommonObjects
 
 Namespace DL54
 

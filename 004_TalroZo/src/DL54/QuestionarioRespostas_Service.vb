@@ -1,8 +1,8 @@
 Imports SubSonic
-Imports GalmelioDal.IdentDataConnection
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal.IdentDataConnection
+Imports InovarDal.IdentOrmModel
 Imports ServiceStack.OrmLite
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 Imports System.Linq.Expressions
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico

@@ -1,9 +1,9 @@
 Option Strict Off
 
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DataAcessFactorys
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DataAcessFactorys
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions.Collections

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
 Imports DAL = BriteRix.DAL
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]

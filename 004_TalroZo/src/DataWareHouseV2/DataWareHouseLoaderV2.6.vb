@@ -1,5 +1,5 @@
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.Properties
+Imports InovarDal.DataStructRegular
+Imports InovarDal.Properties
 Imports TalroZo.DALDTOs
 Imports System.Data.SqlClient
 

@@ -1,5 +1,5 @@
 Imports ICSharpCode.SharpZipLib.GZip
-Imports GalmelioDal
+Imports InovarDal
 Imports BriteRix
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections

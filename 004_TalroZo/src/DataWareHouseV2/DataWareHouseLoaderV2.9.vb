@@ -1,5 +1,5 @@
 Imports System.ServiceModel.Channels
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.DataWareHouseV2.DW.WareHouse
 Imports TalroZo.DALDTOs

@@ -7,14 +7,14 @@ Imports ICSharpCode.SharpZipLib.Zip
 Imports TalroZo.DataWareHouseV2.LoaderHelperDataStructs
 Imports TalroZo.DataWareHouseV2.DataWareHouseLoaderV2.ProfissionalDateExtraTermosData
 Imports TalroZo.DataWareHouseV2.LoaderHelperExcelHelper
-Imports GalmelioDal
-Imports GalmelioDal.subsonichelper
+Imports InovarDal
+Imports InovarDal.subsonichelper
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data.DataRows
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALProfissional
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALProfissional
 
 Imports ServiceStack.OrmLite
 Imports SubSonic.querybuilders

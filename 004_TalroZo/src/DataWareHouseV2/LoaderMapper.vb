@@ -1,7 +1,7 @@
 Imports System.Data
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports Newtonsoft.Json

@@ -1,8 +1,8 @@
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.ImagensOrmModel
+Imports InovarDal
+Imports InovarDal.ImagensOrmModel
 Imports ServiceStack.OrmLite
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data

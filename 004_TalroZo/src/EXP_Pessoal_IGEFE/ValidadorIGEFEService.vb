@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]

@@ -1,9 +1,9 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports SubSonic
 Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
+Imports InovarDal.DALEducacaoFormacaoAdultos
 
 Namespace EducacaoFormacaoAdultos
 Public Class ActasService

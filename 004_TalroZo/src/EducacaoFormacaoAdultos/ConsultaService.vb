@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal
+Imports InovarDal.DALIDENT
+Imports InovarDal
 Imports MilaLia.Core
 
 Namespace EducacaoFormacaoAdultos

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
+Imports InovarDal.DALEducacaoFormacaoAdultos
 Imports SubSonic
 
 Namespace EducacaoFormacaoAdultos

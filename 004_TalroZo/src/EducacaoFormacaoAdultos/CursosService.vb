@@ -1,7 +1,7 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.EFAOrmModel
+Imports InovarDal
+Imports InovarDal.DALEducacaoFormacaoAdultos
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.EFAOrmModel
 Imports MilaLia.Core
 Imports ServiceStack
 Imports System.Web.HttpContext

@@ -1,8 +1,8 @@
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
+Imports InovarDal.DALEducacaoFormacaoAdultos
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions.Collections
-Imports GalmelioDal.EFAOrmModel
+Imports InovarDal.EFAOrmModel
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core
 

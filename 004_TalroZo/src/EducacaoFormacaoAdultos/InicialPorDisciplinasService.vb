@@ -1,13 +1,13 @@
 Imports System.Collections.Generic
-Imports GalmelioDal
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.EFAOrmModel
+Imports InovarDal
+Imports InovarDal.DALEducacaoFormacaoAdultos
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarDal.EFAOrmModel
 Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.DALDTOs
 Imports i9.relatorios.consulta.BuComum
-Imports GalmelioDal.DataAcessFactorys
+Imports InovarDal.DataAcessFactorys
 
 Imports MilaLia.Core
 

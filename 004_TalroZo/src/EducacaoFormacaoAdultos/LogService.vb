@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALEducacaoFormacaoAdultos.DB
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
+Imports InovarDal
+Imports InovarDal.DALEducacaoFormacaoAdultos.DB
+Imports InovarDal.DALEducacaoFormacaoAdultos
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports SubSonic

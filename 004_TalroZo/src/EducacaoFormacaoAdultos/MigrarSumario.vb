@@ -2,8 +2,8 @@ Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALEducacaoFormacaoAdultos
+Imports InovarDal.DALMISI
 Imports MilaLia.Core.Extensions
 Imports SubSonic
 

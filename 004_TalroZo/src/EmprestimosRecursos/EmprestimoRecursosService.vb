@@ -1,8 +1,8 @@
-Imports GalmelioDal
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
 Imports ServiceStack.OrmLite
 Imports MilaLia.Core.Extensions.Dates
-Imports GalmelioDal.IdentDataConnection
+Imports InovarDal.IdentDataConnection
 Imports System.Data
 
 Namespace EmprestimosRecursos

@@ -1,8 +1,8 @@
 Option Strict Off
 Imports System.Web
 Imports MilaLia.Core
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

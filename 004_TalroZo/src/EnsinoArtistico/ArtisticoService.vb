@@ -1,9 +1,9 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOARTISTICO
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALGLOBAL
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALUTILIZADOR
+Imports InovarDal
+Imports InovarDal.DALENSINOARTISTICO
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALGLOBAL
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALUTILIZADOR
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.AlunosOrmModel
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.AlunosOrmModel
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
@@ -10,7 +10,7 @@ Imports TalroZo.EnsinoArtistico.DTO
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.DALDTOs
 Imports ServiceStack.Text
-Imports Curso = GalmelioDal.DALENSINOBASICO.Curso
+Imports Curso = InovarDal.DALENSINOBASICO.Curso
 
 Namespace EnsinoArtistico
 ''' <summary>

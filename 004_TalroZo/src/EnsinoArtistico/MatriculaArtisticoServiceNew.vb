@@ -7,9 +7,9 @@ Imports TalroZo.EnsinoBasico
 Imports TalroZo.EnsinoSecundario
 Imports TalroZo.EnsinoSecundario.FaltasService
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

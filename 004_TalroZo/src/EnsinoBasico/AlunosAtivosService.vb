@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports Dto = GalmelioDal.DALIDENT
+Imports Dto = InovarDal.DALIDENT
 Imports System.Security
 Imports System.Data.SqlClient
 Imports System.Linq

@@ -4,15 +4,15 @@ Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 
 Imports System.Security.AccessControl
-Imports GalmelioDal.DALABASTECIMENTO
-Imports GalmelioDal.DALALUNOS
-Imports GalmelioDal.DALCONSOLIDACAODADOS
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALEXTERNAL
-Imports GalmelioDal.DALGERALOUTRAS
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALIMAGENS
-Imports GalmelioDal.DAVINCI
+Imports InovarDal.DALABASTECIMENTO
+Imports InovarDal.DALALUNOS
+Imports InovarDal.DALCONSOLIDACAODADOS
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALEXTERNAL
+Imports InovarDal.DALGERALOUTRAS
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALIMAGENS
+Imports InovarDal.DAVINCI
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.ADI
 Imports TalroZo.ADI.DALDTOs

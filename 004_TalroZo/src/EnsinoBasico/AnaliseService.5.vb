@@ -1,6 +1,6 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_.UtilService
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections

@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Avaliacoes.Model.Avaliacoes
 Imports MilaLia.Core.Extensions
 Imports TalroZo.EnsinoBasico

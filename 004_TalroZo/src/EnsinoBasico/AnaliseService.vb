@@ -1,7 +1,7 @@
 Imports SubSonic
-Imports GalmelioDal.SubSonicHelper.ConnString
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal
+Imports InovarDal.SubSonicHelper.ConnString
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal
 Imports MilaLia
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions

@@ -1,6 +1,6 @@
 Imports System.Linq
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Avaliacoes
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions

@@ -1,6 +1,6 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports SubSonic
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,8 +1,8 @@
 Imports System.Collections.Generic
 Imports System.Data.SqlClient
 Imports System.Linq
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections.Dictionaries
 Imports MilaLia.Core.Extensions.Data

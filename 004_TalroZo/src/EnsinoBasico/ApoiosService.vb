@@ -1,7 +1,7 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
@@ -11,7 +11,7 @@ Imports TalroZo.DALDTOs
 Imports TalroZo.Semestres
 Imports SisoDb.Sql2005
 Imports SubSonic
-Imports DALIDENTCFG = GalmelioDal.ClassesDAL.IdentConfigs
+Imports DALIDENTCFG = InovarDal.ClassesDAL.IdentConfigs
 
 
 Namespace EnsinoBasico

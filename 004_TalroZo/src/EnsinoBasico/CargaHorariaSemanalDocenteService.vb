@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared

@@ -1,4 +1,4 @@
-Imports LorroTix
+Imports InovarDal
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.GLOBAL_
 

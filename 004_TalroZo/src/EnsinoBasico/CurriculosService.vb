@@ -1,8 +1,8 @@
 Imports Newtonsoft.Json.Linq
 Imports SubSonic
 
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 
 Imports MilaLia.Core
 

@@ -5,8 +5,8 @@ Imports System.Web
 Imports TalroZo.I9.Web
 Imports Newtonsoft.Json
 Imports CrystalDecisions.Shared
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal
 Imports MilaLia.E360WsProxy
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections

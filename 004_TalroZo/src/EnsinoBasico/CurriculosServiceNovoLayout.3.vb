@@ -1,6 +1,6 @@
 Imports System.Data.Common
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Enumeradores
 Imports MilaLia.Core.Extensions

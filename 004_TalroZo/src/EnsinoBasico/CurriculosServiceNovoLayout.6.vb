@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports MilaLia.Core
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports System.Linq
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

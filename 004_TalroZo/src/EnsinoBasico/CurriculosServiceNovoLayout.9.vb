@@ -1,7 +1,7 @@
 Imports System.Runtime.CompilerServices
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.Extensions
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.Utils.UtilsSubSonic
 Imports SubSonic

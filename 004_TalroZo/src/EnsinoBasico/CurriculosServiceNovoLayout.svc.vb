@@ -5,13 +5,13 @@ Imports System.ServiceModel
 Imports TalroZo.DALDTOs
 Imports System.Web.Script.Services
 
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal
 Imports SubSonic
 Imports DALDTOs
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 
 

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports System.Web
 Imports Newtonsoft.Json.Linq
 Imports Newtonsoft

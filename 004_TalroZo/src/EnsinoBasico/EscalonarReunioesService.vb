@@ -1,7 +1,7 @@
 Option Strict On
 Imports System.Linq
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports BriteRix
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions

@@ -1,17 +1,17 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports TalroZo.EnsinoBasico
-Imports GalmelioDal
+Imports InovarDal
 Imports System.Data.SqlClient
 Imports SubSonic
-Imports GalmelioDal.subsonichelper
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.subsonichelper
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
 Imports System.ServiceModel
 Imports Microsoft.VisualBasic.FileIO.TextFieldParser
 Imports Newtonsoft.Json
 Imports MilaLia.Core
-Imports Schema = GalmelioDal.DALENSINOBASICO
+Imports Schema = InovarDal.DALENSINOBASICO
 
 Namespace EnsinoBasico
     ''' <summary>

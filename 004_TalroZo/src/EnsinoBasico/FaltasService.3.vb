@@ -1,6 +1,6 @@
 Option Explicit On
 
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal.DataStructRegular
 Imports MilaLia
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections

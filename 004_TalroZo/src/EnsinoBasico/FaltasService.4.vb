@@ -1,8 +1,8 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports TalroZo.GLOBAL_.Extensoes
-Imports TipoFaltum = GalmelioDal.DALMISI.TipoFaltum
-Imports IdentAluno = GalmelioDal.DALIDENT.IdentAluno
+Imports TipoFaltum = InovarDal.DALMISI.TipoFaltum
+Imports IdentAluno = InovarDal.DALIDENT.IdentAluno
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Web

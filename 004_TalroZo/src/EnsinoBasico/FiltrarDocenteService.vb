@@ -3,8 +3,8 @@ Imports MilaLia.Core.Extensions.Data.DataTables
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Shared.BdItem
 Imports BD = MilaLia.Core.Shared.BdItem
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 
 Namespace EnsinoBasico
 Public Class FiltrarDocenteService

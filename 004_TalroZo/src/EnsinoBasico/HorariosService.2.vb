@@ -2,8 +2,8 @@ Imports TalroZo.EnsinoBasico.LocalDTOs
 Imports System.Data.SqlClient
 Imports SubSonic
 Imports System.Linq
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions.Data

@@ -1,10 +1,10 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.SubSonicHelper
-Imports GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DataStructRegular
+Imports InovarDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Shared

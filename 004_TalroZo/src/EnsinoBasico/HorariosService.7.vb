@@ -8,7 +8,7 @@ Imports galnevex.Services.Cache
 Imports MilaLia.Core.Extensions
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace EnsinoBasico
 Partial Public Class HorariosService

@@ -1,6 +1,6 @@
 Imports ICSharpCode.SharpZipLib.Zip
-Imports GalmelioDal
-Imports GalmelioDal.DALIMAGENS
+Imports InovarDal
+Imports InovarDal.DALIMAGENS
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Web
 Imports MilaLia.Core.SQL

@@ -1,11 +1,11 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.DataSolver
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal.DALIMAGENS
+Imports InovarDal.DALIMAGENS
 
 Namespace EnsinoBasico
 Public Class ImagensServiceNovoLayout

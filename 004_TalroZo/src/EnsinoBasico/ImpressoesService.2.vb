@@ -6,8 +6,8 @@ Imports System.Security.Cryptography
 Imports MilaLia.Reporting
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico.Impressao
 Imports SubSonic

@@ -5,8 +5,8 @@ Imports TalroZo.RelatoriosProcessings
 Imports Relatorios.Common
 Imports Relatorios.Common.Reports
 Imports Relatorios.Common.Enums
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections

@@ -1,12 +1,12 @@
 Imports TalroZo.DALDTOs
 Imports System.Data
 Imports TalroZo.EnsinoBasico.TurmaService
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Shared
 Imports System.Linq
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Extensions
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports System.Collections.Generic
 Imports MilaLia.Core
 Imports TalroZo.GLOBAL_

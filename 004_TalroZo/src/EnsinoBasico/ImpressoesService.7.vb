@@ -1,9 +1,9 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.DALABS
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALPROFISSIONAL
+Imports InovarDal
+Imports InovarDal.DALABS
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALPROFISSIONAL
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared

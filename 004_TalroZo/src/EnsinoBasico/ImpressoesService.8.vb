@@ -1,10 +1,10 @@
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 
-Imports GalmelioDal
-Imports GalmelioDal.DAL
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DAL
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]

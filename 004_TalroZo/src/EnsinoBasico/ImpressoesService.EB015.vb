@@ -1,10 +1,10 @@
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions
 Imports SubSonic.Extensions
-Imports GalmelioDal.SubSonicHelper
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal
+Imports InovarDal.SubSonicHelper
+Imports InovarDal.DALMISI
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal
 Imports System.Runtime.CompilerServices
 Imports System.Data.SqlClient
 Imports MilaLia

@@ -7,7 +7,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports System.Linq.Expressions
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico.FaltasService
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports System.Data.SqlClient
 
 Namespace EnsinoBasico

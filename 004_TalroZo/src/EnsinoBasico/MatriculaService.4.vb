@@ -4,8 +4,8 @@ Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 
 Namespace EnsinoBasico
 Partial Public Class MatriculaService

@@ -3,9 +3,9 @@ Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico.Vocacional
 Imports TalroZo.EnsinoBasico.Turma
 Imports TalroZo.Cursos
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALMISI
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALMISI
 Imports System.Linq.Expressions
 Imports SubSonic.Extensions
 Imports SubSonic

@@ -1,11 +1,11 @@
 Imports Newtonsoft.Json
 Imports SubSonic
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.ModalidadesHelper
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALMISI
+Imports InovarDal.DALENSINOBASICO
 Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data

@@ -1,6 +1,6 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.EnsinoBasico
 Imports System.Data.SqlClient
 Imports System.Data

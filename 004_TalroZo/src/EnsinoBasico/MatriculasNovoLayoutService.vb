@@ -1,9 +1,9 @@
 Imports System.Data.SqlClient
 Imports i9.Services.CredentialManager
 Imports i9.Services.SafeNet
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DataStructRegular
 Imports MilaLia.Avaliacoes
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
@@ -24,7 +24,7 @@ Imports TalroZo.UtilService
 Imports Newtonsoft.Json
 Imports SubSonic
 Imports ICSharpCode.SharpZipLib.Zip
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal.SubSonicHelper.ConnString
 Imports System.ComponentModel.DataAnnotations
 
 Namespace EnsinoBasico

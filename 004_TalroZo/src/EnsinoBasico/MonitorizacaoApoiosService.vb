@@ -4,8 +4,8 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.GLOBAL_.MonitorizacaoSumarios
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALIDENT
 Imports BriteRix
 Namespace EnsinoBasico
 Public Class MonitorizacaoApoiosService

@@ -1,10 +1,10 @@
 Imports TalroZo.GLOBAL_
 Imports TalroZo.GLOBAL_.MonitorizacaoSumarios
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 
 Namespace EnsinoBasico

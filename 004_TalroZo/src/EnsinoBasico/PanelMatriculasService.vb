@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.[Shared]
 Imports TalroZo.EnsinoBasico.SimNaoService

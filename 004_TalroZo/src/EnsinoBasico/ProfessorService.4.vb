@@ -1,9 +1,9 @@
 Imports Telerik.Reporting
 Imports Telerik.Reporting.Processing 
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.GLOBAL_
-Imports vb4 = GalmelioDal.DALIDENT.DBUpdateAutoIndexCommand
+Imports vb4 = InovarDal.DALIDENT.DBUpdateAutoIndexCommand
 Imports System.Data.SqlClient
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports System.Web
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,15 +1,15 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 
-Imports GalmelioDal
+Imports InovarDal
 Imports System.Data.SqlClient
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports System.Web.UI.WebControls
 Imports Newtonsoft.Json
-Imports GalmelioDal.DALCONTABILIDADE
+Imports InovarDal.DALCONTABILIDADE
 Imports Newtonsoft.Json.Serialization
 Imports MilaLia.AvaliacoesDal
 Imports TalroZo.DAL.Gestores

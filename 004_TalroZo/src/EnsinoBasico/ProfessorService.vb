@@ -1,13 +1,13 @@
 Imports System.Data.OleDb
 Imports Excel
-Imports GalmelioDal
-Imports GalmelioDal.model
+Imports InovarDal
+Imports InovarDal.model
 Imports Ionic.Zip
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALALUNO
-Imports GalmelioDal.DALNEE
+Imports InovarDal.DALMISI
+Imports InovarDal.DALALUNO
+Imports InovarDal.DALNEE
 Imports TalroZo.DALDTOs
 
 

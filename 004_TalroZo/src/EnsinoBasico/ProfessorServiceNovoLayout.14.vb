@@ -1,12 +1,12 @@
 Option Strict Off
 Imports DataWareHouse.Disciplinas
 Imports Faturacao
-Imports GalmelioDal.DALCAELUM
-Imports GalmelioDal.DALDATAWAREHOUSE
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALENSINOSECUNDARIO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALInfraEstruturas
+Imports InovarDal.DALCAELUM
+Imports InovarDal.DALDATAWAREHOUSE
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOSECUNDARIO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALInfraEstruturas
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Shared

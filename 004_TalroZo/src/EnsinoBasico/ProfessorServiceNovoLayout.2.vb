@@ -2,8 +2,8 @@ Option Strict On
 Option Explicit On
 Imports SubSonic
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core

@@ -5,7 +5,7 @@ Imports TalroZo.EnsinoBasico.Vocacional
 Imports System.Linq.Expressions
 Imports System.Web.UI
 Imports Faturacao
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Auxilio
 Imports MilaLia.Core
 Imports MilaLia.E360WsProxy

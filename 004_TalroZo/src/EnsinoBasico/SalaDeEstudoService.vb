@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDAL.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions.Data
 

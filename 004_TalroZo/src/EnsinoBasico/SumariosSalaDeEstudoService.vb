@@ -1,6 +1,6 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 
 Namespace EnsinoBasico
 Public Class SumariosSalaDeEstudoService

@@ -1,8 +1,8 @@
 Imports SubSonic
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports TalroZo.MOD_ALUNOS
 Imports TalroZo.GLOBAL_.UtilService
 Imports MilaLia.Core

@@ -1,6 +1,6 @@
 Imports System.Web.UI
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Utilizadores
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Shared

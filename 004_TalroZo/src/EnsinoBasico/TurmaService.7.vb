@@ -1,8 +1,8 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports SubSonic
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 

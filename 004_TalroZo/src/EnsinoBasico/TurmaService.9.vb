@@ -1,7 +1,7 @@
-Imports LorroTix
-Imports LorroTix.DALENSINOBASICO
-Imports LorroTix.DALIDENT
-Imports LorroTix.DataStructRegular
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DataStructRegular
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Namespace EnsinoBasico

@@ -1,9 +1,9 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports System.Collections.Generic
 Imports System.Linq
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions
 Imports System.Data
 

@@ -1,13 +1,13 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports TalroZo.GLOBAL_.UtilService
 Imports TalroZo.EnsinoBasico.Vocacional
 Imports System.ServiceModel
 Imports TalroZo.EnsinoBasico.Assiduidades.DTO.Pautas
-Imports GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
+Imports InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions

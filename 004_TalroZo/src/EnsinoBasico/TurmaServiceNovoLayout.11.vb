@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 Imports TalroZo.DALDTOs
 Imports System.Data.SqlClient
 Imports TalroZo.GLOBAL_

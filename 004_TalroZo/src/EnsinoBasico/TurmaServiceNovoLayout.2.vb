@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 Imports System.Runtime.CompilerServices
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions

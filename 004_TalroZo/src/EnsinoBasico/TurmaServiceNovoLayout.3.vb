@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs

@@ -3,12 +3,12 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALMISI
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALMISI
 Imports SubSonic
-Imports GalmelioDal.DALGlobal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALGlobal
+Imports InovarDal.DALIDENT
 Imports TalroZo.DALDTOs
 
 Namespace EnsinoBasico

@@ -1,11 +1,11 @@
 Option Strict Off
-Imports GalmelioDal.IdentOrmSubSonic
+Imports InovarDal.IdentOrmSubSonic
 Imports TalroZo.Utils
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.AlunosOrmModel
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.AlunosOrmModel
 Imports System.Data.SqlClient
 Imports SubSonic
 Imports MilaLia.Core
@@ -15,7 +15,7 @@ Imports MilaLia.Core.Localization
 Imports TalroZo.GLOBAL_.Enumerados
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DataAcessFactorys
+Imports InovarDal.DataAcessFactorys
 Imports TalroZo.GLOBAL_
 Namespace EnsinoBasico
 Partial Public Class TurmaServiceNovoLayout

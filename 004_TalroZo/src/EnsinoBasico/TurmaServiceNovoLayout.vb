@@ -1,10 +1,10 @@
 Imports System.Text.RegularExpressions
 Imports System.Web.UI.WebControls
 Imports ICSharpCode.SharpZipLib.Zip
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia
 Imports MilaLia.Avaliacoes
 Imports MilaLia.Avaliacoes.Services

@@ -1,8 +1,8 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports System.Web
 Imports System.Web.Caching
 Imports System.Data.SqlClient
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions.Data

@@ -1,8 +1,8 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports System.Data
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 
 Namespace EnsinoSecundario
 ''' <summary>

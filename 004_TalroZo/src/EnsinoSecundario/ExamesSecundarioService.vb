@@ -1,10 +1,10 @@
 Imports CeC_Encoding
 Imports galnevex.relatorios.consulta.Badis
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DataAcessFactorys
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DataAcessFactorys
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections

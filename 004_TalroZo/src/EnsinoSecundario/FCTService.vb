@@ -1,5 +1,5 @@
-Imports GalmelioDAL.DALIDENT
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
 
 Namespace EnsinoSecundario

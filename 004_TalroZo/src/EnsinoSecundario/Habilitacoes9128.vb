@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALIDENT
 
 Namespace EnsinoSecundario
 Public Class Habilitacoes9128

@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

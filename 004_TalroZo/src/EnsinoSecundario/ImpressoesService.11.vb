@@ -1,5 +1,5 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,7 +1,7 @@
 Imports Newtonsoft.Json
 Imports SubSonic
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

@@ -12,9 +12,9 @@ Imports System.IdentityModel.Selectors
 Imports galnevex.Services
 Imports SubSonic
 Imports MilaLia.Alunos
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections

@@ -9,8 +9,8 @@ Imports TalroZo.EnsinoSecundario.Enums
 Imports ServiceStack
 Imports SubSonic
 Imports SubSonic.Sugar
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_.AlunoService
 Imports TalroZo.Semestres
 

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALIDENT
 Imports TalroZo.DALDTOs
 Imports SisoDb.Sql2005.Sql2005DbQueryContext
 Imports i9.Services.CredentialManager
@@ -8,7 +8,7 @@ Imports System.Data.SqlClient
 Imports SisoDb
 Imports System.Web
 Imports TalroZo.DALDTOs.DTOBOIdentAluno
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal.IdentOrmModel
 Imports ServiceStack.OrmLite
 Imports System.Security.Principal
 Imports galnevex.endpoint.api.Services
@@ -18,7 +18,7 @@ Imports MilaLia.Core.BO
 Imports MilaLia.Notificacoes
 Imports ServiceStack.Text
 Imports MilaLia.Core
-Imports GalmelioDal.OrmLiteExtensions
+Imports InovarDal.OrmLiteExtensions
 Imports BelmeRex.API.BO
 Imports ServiceStack.OrmLite.SqlServer
 Imports SubSonic

@@ -1,6 +1,6 @@
 Imports MilaLia.Auxilio
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Shared
 Imports System.Web
 Imports MilaLia.Core
@@ -13,8 +13,8 @@ Imports MilaLia.Core.EntitySubModels
 Imports Relatorios.Common
 Imports System.Math
 Imports TalroZo.EnsinoBasico.Pauta
-Imports GalmelioDal.DALAVALIACOES
-Imports GalmelioDal.DataAcessFactorys
+Imports InovarDal.DALAVALIACOES
+Imports InovarDal.DataAcessFactorys
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 

@@ -1,9 +1,9 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoVocacional
 Imports System.Linq
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

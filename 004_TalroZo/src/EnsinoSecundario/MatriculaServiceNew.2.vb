@@ -4,9 +4,9 @@ Imports i9.relatorios.consulta
 
 Imports MilaLia.Auxilio
 
-Imports GalmelioDal.DALSECUNDARIO
-Imports GalmelioDal.DALGERAL
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALSECUNDARIO
+Imports InovarDal.DALGERAL
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico

@@ -2,8 +2,8 @@ Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
-Imports GalmelioDAL
-Imports GalmelioDAL.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 
 Namespace EnsinoSecundario
 Partial Public Class MatriculaServiceNew

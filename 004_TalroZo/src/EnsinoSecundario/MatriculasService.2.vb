@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Avaliacoes
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections

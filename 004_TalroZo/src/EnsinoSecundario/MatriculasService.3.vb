@@ -1,16 +1,16 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
 Imports System.Data.Common
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports System.Runtime.CompilerServices
 Imports TalroZo.EnsinoBasico
 Imports System.Linq
 Imports MilaLia.Core
 Imports MilaLia = MilaLia.Core.Utilities
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Validos
-Imports Acesso = GalmelioDal.UserProfileManager
+Imports Acesso = InovarDal.UserProfileManager
 Imports MilaLia.Core.Extensions.DateTimes
 Imports CrystalDecisions.CrystalReports.Engine
 Imports galnevex.Services

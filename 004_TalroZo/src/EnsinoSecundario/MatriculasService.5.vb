@@ -1,7 +1,7 @@
 Imports System.Linq
-Imports GalmelioDal
+Imports InovarDal
 Imports SubSonic
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

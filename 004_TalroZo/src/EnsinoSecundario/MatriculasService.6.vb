@@ -2,9 +2,9 @@
 
 Imports Faturacao.EnsinoSecundario.MensalidadesSecundario
 Imports Faturacao.EscalaoSocial
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALENSINOBASICO.Tables
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO.Tables
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -24,8 +24,8 @@ Imports System.Web
 Imports MilaLia.E360WsProxy.AddUtilizadorToGroupResponse
 Imports ServiceStack.Logging
 Imports TalroZo.DALDTOs.Auxilio
-Imports EstruturaTabelas = GalmelioDal.DALENSINOBASICO
-Imports DALIDENT = GalmelioDal.DALIDENT
+Imports EstruturaTabelas = InovarDal.DALENSINOBASICO
+Imports DALIDENT = InovarDal.DALIDENT
 Imports Amazon.Runtime
 Imports System.Web.Hosting
 

@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core
 Imports TalroZo.DALDTOs

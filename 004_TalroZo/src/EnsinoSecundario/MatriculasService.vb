@@ -9,9 +9,9 @@ Imports System.Runtime.CompilerServices
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.DALDTOs
 Imports SubSonic
 

@@ -1,5 +1,5 @@
 Imports System.Web.Security
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Auxilio
 Imports MilaLia.Core.Web

@@ -2,9 +2,9 @@ Imports MilaLia
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
 Imports TalroZo.DALDTOs
 
 Namespace EnsinoSecundario

@@ -1,8 +1,8 @@
 Imports System.Collections.Generic
-Imports GalmelioDal.DALFormacoes
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALFormacoes
+Imports InovarDal.DALIDENT
 Imports System.Linq
-Imports DALMISI = GalmelioDal.DALMISI
+Imports DALMISI = InovarDal.DALMISI
 
 Namespace Formacoes
     ''' <summary>

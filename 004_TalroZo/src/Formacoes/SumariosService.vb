@@ -1,6 +1,6 @@
 Imports SubSonic
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace Formacoes
 Public Class SumariosService

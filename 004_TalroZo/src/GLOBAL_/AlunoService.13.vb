@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports SubSonic
 Imports System.Text
 Imports System.Linq.Expressions
@@ -9,8 +9,8 @@ Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports System.ComponentModel.DataAnnotations
 Imports System.Data
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALProfissionais
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALProfissionais
 Imports System.Linq
 Imports MilaLia.Core.Web
 

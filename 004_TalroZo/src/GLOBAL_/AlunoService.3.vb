@@ -1,9 +1,9 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports DALPROFISSIONAL = BriteRix.DAL
-Imports DALRECORRENTES = GalmelioRecorrenteDAL.DAL
+Imports DALRECORRENTES = InovarRecorrenteDAL.DAL
 
 Namespace GLOBAL_
 Partial Public Class AlunoService

@@ -1,9 +1,9 @@
 Imports MilaLia.Core
 Imports System.Linq
 Imports SubSonic
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal
-Imports GalmelioDal.DALFormacoes
+Imports InovarDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALFormacoes
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALIMAGENS
+Imports InovarDal.DALIMAGENS
 Imports MilaLia.Core.Extensions.Enums
 Namespace GLOBAL_
 

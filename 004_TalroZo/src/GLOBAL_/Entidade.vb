@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports SubSonic
-Imports GalmelioDAL
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 
 
 

@@ -1,10 +1,10 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports galnevex.Services
 Imports SubSonic
 Imports MilaLia.Core
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.ConstantesGlobais
 Imports TalroZo.EnsinoBasico
 

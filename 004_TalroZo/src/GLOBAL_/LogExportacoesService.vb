@@ -1,6 +1,6 @@
 Imports System.IO
 Imports MilaLia.Core.Extensions
-Imports GalmelioDal.DALIMAGENS
+Imports InovarDal.DALIMAGENS
 Imports SubSonic
 
 Namespace GLOBAL_

@@ -12,9 +12,9 @@ Imports GalmelioWS.DAO.eVALP1DAO
 Imports GalmelioWS.DTO.eVALP1DTO
 Imports ServiceStack.Text
 
-Imports GalmelioDal
-Imports GalmelioDal.DBVIEWS
-Imports GalmelioDal.M_MISI
+Imports InovarDal
+Imports InovarDal.DBVIEWS
+Imports InovarDal.M_MISI
 
 Namespace GLOBAL_
     Partial Public Class MISIService

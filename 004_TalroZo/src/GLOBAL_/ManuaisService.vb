@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports SubSonic
 Imports System.Runtime.CompilerServices
 Imports MilaLia.Core.Extensions.Collections

@@ -1,7 +1,7 @@
 Imports TalroZo.DALDTOs
 Imports DAL = BriteRix.DAL
-Imports DALRec = GalmelioRecorrenteDAL.DAL
-Imports DALMISI = GalmelioDal.DALMISI
+Imports DALRec = InovarRecorrenteDAL.DAL
+Imports DALMISI = InovarDal.DALMISI
 
 Namespace GLOBAL_
 Public Class MatriculaService

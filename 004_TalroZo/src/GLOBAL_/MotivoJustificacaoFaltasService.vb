@@ -1,6 +1,6 @@
 Imports System.Web
 Imports System.Linq
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs

@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace GLOBAL_
 Public Class SumariosAnexosService

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALIDENT
 
 Imports System.Web.Security
 Imports TalroZo.GLOBAL_.Mensagens
@@ -10,7 +10,7 @@ Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Utilizadores
 
-Imports GalmelioDal.Utils
+Imports InovarDal.Utils
 
 Namespace GLOBAL_
 

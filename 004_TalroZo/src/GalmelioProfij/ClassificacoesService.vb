@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports TalroZo.DALDTOs

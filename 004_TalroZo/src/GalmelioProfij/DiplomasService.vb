@@ -1,8 +1,8 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
 
 Namespace GalmelioProfij

@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALIMAGENS
-Imports GalmelioDal
+Imports InovarDal.DALIMAGENS
+Imports InovarDal
 Imports SubSonic
 
 Namespace GalmelioProfij

@@ -3,8 +3,8 @@ Imports TalroZo.GLOBAL_
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports System.Linq
 Imports TalroZo.EnsinoBasico
 

@@ -1,8 +1,8 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data.DataTables
 Imports System.Collections.Generic
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs

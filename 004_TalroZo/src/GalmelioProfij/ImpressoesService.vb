@@ -1,9 +1,9 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Dates
@@ -11,7 +11,7 @@ Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 Imports System.Linq
-Imports GalmelioDal.DALPROFISSIONAL
+Imports InovarDal.DALPROFISSIONAL
 Imports Relatorios.Alunos
 
 Namespace GalmelioProfij

@@ -1,9 +1,9 @@
 Imports Newtonsoft.Json
-Imports GalmelioDal
+Imports InovarDal
 Imports i9.Services
 Imports TalroZo.GalmelioProfij.ProfessorService
 Imports System.Web
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
 Imports Newtonsoft.Json.Linq
 Imports TalroZo.DALDTOs

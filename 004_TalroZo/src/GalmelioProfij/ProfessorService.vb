@@ -1,9 +1,9 @@
 #Region "Imports"
-Imports GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal
+Imports InovarDal.DALIDENT
+Imports InovarDal
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core

@@ -1,11 +1,11 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports System.Collections.Generic
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal.SubSonicHelper
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper.ConnString
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
 Imports System.Data.SqlClient

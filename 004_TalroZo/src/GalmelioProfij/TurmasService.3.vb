@@ -1,6 +1,6 @@
 Imports System.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_

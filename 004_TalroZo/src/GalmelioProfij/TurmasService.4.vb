@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports System.Linq
 Imports System.Collections.Generic
 Imports System.Web
@@ -11,7 +11,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal
+Imports InovarDal
 Imports SubSonic
 
 Namespace GalmelioProfij

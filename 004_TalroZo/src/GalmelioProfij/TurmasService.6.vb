@@ -1,5 +1,5 @@
 Imports System.Web
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs

@@ -2,7 +2,7 @@ Imports System.Collections.Generic
 Imports System.Data.OleDb
 Imports System.Linq
 Imports System.Web
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data

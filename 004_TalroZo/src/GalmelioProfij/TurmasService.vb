@@ -1,7 +1,7 @@
 Imports MilaLia.Core.SQL
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Auxilio
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core
 Imports TalroZo.GLOBAL_

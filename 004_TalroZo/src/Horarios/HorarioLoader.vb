@@ -1,7 +1,7 @@
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports TalroZo.GLOBAL_.MonitorizacaoSumarios
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions

@@ -1,7 +1,7 @@
 Imports System.Data.Common
 Imports SubSonic
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 Namespace IOStudentGalmelio
     ''' <summary>

@@ -1,6 +1,6 @@
 #Region " Imports "
 
-Imports GalmelioDal
+Imports InovarDal
 
 #End Region
 

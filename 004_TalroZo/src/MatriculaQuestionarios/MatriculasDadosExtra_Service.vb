@@ -1,5 +1,5 @@
-Imports GalmelioDal.QuestionariosCommonObjects
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.QuestionariosCommonObjects
+Imports InovarDal.DALIDENT
 Imports SisoDb
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs

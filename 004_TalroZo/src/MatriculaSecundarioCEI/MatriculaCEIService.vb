@@ -1,6 +1,6 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
 
 Namespace MatriculaSecundarioCEI

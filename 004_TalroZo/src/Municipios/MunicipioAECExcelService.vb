@@ -1,10 +1,10 @@
 Imports System.Data.SqlClient
-Imports GalmelioDAL
+Imports InovarDal
 Imports System.Collections.Generic
 Imports System.Web
 Imports MilaLia.Core
 Imports System.Runtime.Caching
-Imports GalmelioDAL.DB.DataContext
+Imports InovarDal.DB.DataContext
 
 Namespace Municipios
 Public Class MunicipioAECExcelService

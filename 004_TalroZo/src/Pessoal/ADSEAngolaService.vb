@@ -1,12 +1,12 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports SubSonic
 Imports System.Xml.Linq
 Imports System.Data.SqlClient
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.Pessoal.UtilVencimentosService
 
 Namespace Pessoal

@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALVENC
-Imports GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
+Imports InovarDal.DALVENC
+Imports InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
 Imports Milalia.Core.SQL
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data

@@ -2,8 +2,8 @@ Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions.Data
 
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.SubSonicHelper
 
 Imports System
 Imports System.Linq

@@ -9,8 +9,8 @@ Imports MilaLia.Core.SQL.convert
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Shared
 
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.SubSonicHelper
 
 Imports MilaLia.Core.Extensions.Data.DataRows
 Imports MilaLia.Core.SQL.BD

@@ -1,13 +1,13 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal
+Imports InovarDal.DALPESSOAL
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 
 Imports TalroZo.GLOBAL_
 Imports TalroZo.EmailService
 Imports TalroZo.ConfigService
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Shared
 

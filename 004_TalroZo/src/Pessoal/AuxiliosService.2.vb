@@ -4,9 +4,9 @@ Imports System.ServiceModel
 Imports System.ServiceModel.Activation
 Imports SubSonic
 Imports System.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.NUCLEOS
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.NUCLEOS
 Imports System.Data.SqlClient
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsPESSOAL

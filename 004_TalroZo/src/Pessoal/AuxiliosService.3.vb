@@ -4,15 +4,15 @@ Imports System.Data.OleDb
 Imports galnevex.MVCProject
 Imports MilaLia.Core
 Imports SubSonic
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonicHelper
 Imports System.Data.SqlClient
 
 Imports TalroZo.GLOBAL_
 
 Imports MilaLia.Avaliacoes
-Imports GalmelioDal.DALGERAL
-Imports GalmelioDal.SGPSCALPENDA
+Imports InovarDal.DALGERAL
+Imports InovarDal.SGPSCALPENDA
 
 
 Imports MilaLia.Reporting
@@ -24,7 +24,7 @@ Imports Comunicacao
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsPESSOAL
 Imports galnevex.Services
-Imports GalmelioDal.DALFRC
+Imports InovarDal.DALFRC
 
 Namespace Pessoal
 

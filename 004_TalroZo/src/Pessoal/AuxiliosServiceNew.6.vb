@@ -1,6 +1,6 @@
 Option Strict Off
 
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports TalroZo.GLOBAL_.UtilService
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsPESSOAL

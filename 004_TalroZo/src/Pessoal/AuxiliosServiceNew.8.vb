@@ -3,8 +3,8 @@ Imports i9.Services
 Imports System.Collections.Generic
 Imports System.Data.SqlClient
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal
-Imports GalmelioDal.Entities
+Imports InovarDal
+Imports InovarDal.Entities
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]

@@ -1,7 +1,7 @@
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace Pessoal
 Public Class CargosService

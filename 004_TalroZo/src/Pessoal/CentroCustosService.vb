@@ -1,6 +1,6 @@
 Imports TalroZo.DALDTOs
 Imports SubSonic
-Imports GalmelioDal.DALVENC
+Imports InovarDal.DALVENC
 
 Namespace Pessoal
     Public Class CentroCustosService

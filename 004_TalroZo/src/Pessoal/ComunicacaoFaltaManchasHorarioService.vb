@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
-Imports GalmelioDal.PessoalOrmModel
+Imports InovarDal.PessoalOrmModel
 Imports ServiceStack.OrmLite
-Imports PessoalDataConnection = GalmelioDal.PessoalDataConnection
+Imports PessoalDataConnection = InovarDal.PessoalDataConnection
 
 Namespace Pessoal
 Public Class ComunicacaoFaltaManchasHorarioService

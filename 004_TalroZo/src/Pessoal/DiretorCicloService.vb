@@ -2,8 +2,8 @@ Imports System.Collections.Generic
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOsPESSOAL
 Imports SubSonic
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 
 Namespace Pessoal
     Public Class DiretorCicloService

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
+Imports InovarDal
+Imports InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs

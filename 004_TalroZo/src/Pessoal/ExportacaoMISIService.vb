@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALVENC
+Imports InovarDal
+Imports InovarDal.DALVENC
 Imports SubSonic
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core

@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
@@ -8,7 +8,7 @@ Imports MilaLia.Auxilio.Enumeradores
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
-Imports GalmelioDal.DALIgefe
+Imports InovarDal.DALIgefe
 Imports ServiceStack.Text
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Ionic.Zip

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_.UtilService

@@ -4,8 +4,8 @@ Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.SubSonicHelper
-Imports GalmelioDal
+Imports InovarDal.SubSonicHelper
+Imports InovarDal
 Imports i9
 Imports TalroZo.DALDTOs.Pessoal
 

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports SubSonic

@@ -1,7 +1,7 @@
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports TalroZo.DALDTOs

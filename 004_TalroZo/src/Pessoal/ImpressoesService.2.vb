@@ -6,7 +6,7 @@ Imports TalroZo.VENCIMENTOS
 Imports SubSonic
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 

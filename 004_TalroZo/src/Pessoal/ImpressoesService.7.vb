@@ -1,6 +1,6 @@
-Imports GalmelioDal.DALAVA
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALAVA
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.DALMISI
 
 Imports MilaLia.Auxilio
 

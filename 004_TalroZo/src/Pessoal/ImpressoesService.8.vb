@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core.Extensions.Data.DataRows
 Imports MilaLia.Core.Extensions.Data.DataTables
 Imports TalroZo.DALDTOs

@@ -3,8 +3,8 @@ Imports MilaLia.Core
 Imports TalroZo.DALDTOs
 Imports SisoDb
 Imports SubSonic
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 
 Imports System.Data.OleDb
 Imports TalroZo.GLOBAL_

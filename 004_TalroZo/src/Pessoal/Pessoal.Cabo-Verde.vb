@@ -18,7 +18,7 @@ Imports MilaLia.Core.Shared
 Imports TalroZo.DALDTOs.DadosAbertos
 Imports TalroZo.GLOBAL_.UtilService
 Imports TalroZo.Pessoal.PessoalService
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports galnevex.Services.CredentialManager
 
 Namespace Pessoal

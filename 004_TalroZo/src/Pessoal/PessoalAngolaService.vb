@@ -4,10 +4,10 @@ Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports System.Runtime.CompilerServices
 Imports Faturacao
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 
 Namespace Pessoal

@@ -1,5 +1,5 @@
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions

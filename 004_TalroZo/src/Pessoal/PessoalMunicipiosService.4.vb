@@ -1,6 +1,6 @@
 Imports System.Data
 Imports System.Data.SqlClient
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared

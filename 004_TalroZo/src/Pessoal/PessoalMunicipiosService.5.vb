@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsPESSOAL
 Imports MilaLia.Core

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core.CONSTAPPSETTINGS
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 

@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
@@ -6,7 +6,7 @@ Imports SubSonic
 Imports System.Data
 Imports MilaLia.Auxilio
 Imports MilaLia.Utilizadores
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports ICSharpCode.SharpZipLib.Zip
 Imports MilaLia
 Imports Newtonsoft.Json

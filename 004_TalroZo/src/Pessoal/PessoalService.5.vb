@@ -1,12 +1,12 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 Imports SubSonic
-Imports TabelaPessoal = GalmelioDal.DALPESSOAL.Pessoal
+Imports TabelaPessoal = InovarDal.DALPESSOAL.Pessoal
 
 Namespace Pessoal
     Partial Public Class PessoalService

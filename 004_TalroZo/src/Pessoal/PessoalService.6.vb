@@ -1,7 +1,7 @@
 Imports galnevex.DataContracts
 Imports Ionic.Zip
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Auxilio.DB
 Imports MilaLia.Contratacao.DB
 Imports MilaLia.Core

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports SubSonic.Utilities
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

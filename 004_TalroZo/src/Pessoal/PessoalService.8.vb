@@ -6,9 +6,9 @@ Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports TalroZo.Integracoes
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonicHelper.ConnString
 Imports System.Drawing
 Imports MilaLia.Core
 

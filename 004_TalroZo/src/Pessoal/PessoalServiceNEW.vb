@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core.Extensions
 Imports TalroZo.DALDTOs
 

@@ -1,9 +1,9 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.DALDTOAvaliacoes

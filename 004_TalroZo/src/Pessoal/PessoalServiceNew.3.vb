@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports Newtonsoft.Json
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.SubSonicHelper
 Imports System.IO
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsPESSOAL
@@ -11,7 +11,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Utilizadores
-Imports GalmelioDal.ServiceDataModel
+Imports InovarDal.ServiceDataModel
 Imports System.Text.RegularExpressions
 Imports TalroZo.DALDTOsContrato
 

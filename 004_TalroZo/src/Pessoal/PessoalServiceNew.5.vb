@@ -2,9 +2,9 @@ Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonicHelper.ConnString
 
 Namespace Pessoal
 Partial Public Class PessoalServiceNew

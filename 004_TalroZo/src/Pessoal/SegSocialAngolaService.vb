@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions
 Imports TalroZo.GLOBAL_

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALVENC
+Imports InovarDal.DALVENC
 Imports Milalia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs

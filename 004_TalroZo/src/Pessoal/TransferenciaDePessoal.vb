@@ -1,5 +1,5 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports Ionic.Zip
 
 Namespace Pessoal

@@ -3,7 +3,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.GLOBAL_.UtilService
-Imports DAO = GalmelioDal.DALPESSOAL
+Imports DAO = InovarDal.DALPESSOAL
 
 Namespace Pessoal
 

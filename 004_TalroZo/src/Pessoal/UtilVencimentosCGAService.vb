@@ -1,7 +1,7 @@
 Imports System.ComponentModel.DataAnnotations
 Imports System.Security.Cryptography
 
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -3,14 +3,14 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
+Imports InovarDal
 
 Imports System.Data.SqlClient
 
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper
 
 Imports SubSonic
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 
 
 Namespace Pessoal

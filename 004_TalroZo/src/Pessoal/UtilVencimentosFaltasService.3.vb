@@ -1,8 +1,8 @@
 Imports System.Collections.Generic
 Imports galnevex.DAL
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.GLOBAL_
 Imports System.IO
 Imports MilaLia.Utilizadores

@@ -1,7 +1,7 @@
 Imports SubSonic
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions

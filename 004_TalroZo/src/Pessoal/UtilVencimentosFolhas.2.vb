@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Utilizadores
 Imports TalroZo.DALDTOs

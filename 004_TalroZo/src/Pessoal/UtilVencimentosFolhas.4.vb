@@ -1,9 +1,9 @@
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports SubSonic
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.DALDTOs
 
 Namespace Pessoal

@@ -1,9 +1,9 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.DBDatabase
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.DBDatabase
 Imports SubSonic
-Imports GalmelioDal.SubSonicHelper
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports TalroZo.GLOBAL_

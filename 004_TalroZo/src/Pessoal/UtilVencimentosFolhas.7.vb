@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Namespace Pessoal

@@ -2,8 +2,8 @@ Option Explicit On
 Option Strict On
 
 Imports IgefeLIB.Services
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOsPESSOAL

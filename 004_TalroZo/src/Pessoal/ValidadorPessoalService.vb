@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.GLOBAL_
 

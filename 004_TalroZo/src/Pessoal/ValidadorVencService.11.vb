@@ -1,7 +1,7 @@
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports SubSonic
 Imports MilaLia.Core
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.GLOBAL_
 Imports System.Data.SqlClient
 Imports TalroZo.MUDIFS

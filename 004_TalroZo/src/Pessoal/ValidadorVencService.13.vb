@@ -1,10 +1,10 @@
 Imports TalroZo.DALDTOsPESSOAL
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports System.Data
 Imports TalroZo.GLOBAL_
 Imports TalroZo.PessoalService

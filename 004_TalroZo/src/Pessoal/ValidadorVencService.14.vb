@@ -3,7 +3,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 
 Imports System.Data.SqlClient
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.SQL
 Imports TalroZo.AppCode.Enumerados
 Imports TalroZo.GLOBAL_

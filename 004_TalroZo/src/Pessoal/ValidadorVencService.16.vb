@@ -1,7 +1,7 @@
 Imports TalroZo.DALDTOsPESSOAL
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonicHelper
 Imports TalroZo.GLOBAL_
 Imports System.Data.SqlClient
 Imports MilaLia.Core

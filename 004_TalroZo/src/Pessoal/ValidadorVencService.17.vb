@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.Pessoal

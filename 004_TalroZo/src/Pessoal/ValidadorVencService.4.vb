@@ -1,14 +1,14 @@
 Imports Newtonsoft.Json
 Imports System.Data
 Imports System.Data.SqlClient
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports System.Web
 
-Imports GalmelioDal.DALPESSOAL
-Imports GalmelioDal.SubSonic
+Imports InovarDal.DALPESSOAL
+Imports InovarDal.SubSonic
 Imports SubSonic
 
 Namespace Pessoal

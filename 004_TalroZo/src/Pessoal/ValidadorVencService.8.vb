@@ -1,7 +1,7 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsPESSOAL
-Imports GalmelioDal
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports SubSonic
 Imports System.Data
 Imports System.Data.SqlClient

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports TalroZo.DALDTOsPESSOAL
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia
 
 Namespace Pessoal

@@ -1,8 +1,8 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.SubSonicHelper
 
 Namespace Pessoal
 Partial Public Class ValidadorVencService

@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports System.Web
 Imports Ionic.Zip
 

@@ -1,6 +1,6 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports Newtonsoft.Json
 

@@ -1,5 +1,5 @@
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOsPESSOAL
 Imports MilaLia.Core.Extensions.Data

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALPESSOAL
+Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports TalroZo.DALDTOs

@@ -1,6 +1,6 @@
 Imports SubSonic
-Imports GalmelioDal
-Imports GalmelioDal.DALVENC
+Imports InovarDal
+Imports InovarDal.DALVENC
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.GLOBAL_

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALIDENT
 
 Namespace Profissional
 Public Class DominiosService

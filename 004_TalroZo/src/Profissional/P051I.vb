@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALENSINOSECUNDARIO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOSECUNDARIO
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Shared
 Imports MilaLia.Reporting

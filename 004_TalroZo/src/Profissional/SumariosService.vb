@@ -1,6 +1,6 @@
 Imports BriteRix
 
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 Imports BriteRix.DAL
 Imports TalroZo.EnsinoBasico

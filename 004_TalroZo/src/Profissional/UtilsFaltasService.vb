@@ -3,7 +3,7 @@ Imports System.ServiceModel.Web
 Imports System.Web.Script.Serialization
 Imports System.Web.UI
 Imports System.IO.StringReader
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Shared
 Imports MilaLia.Auxilio
 Imports MilaLia.Utilizadores

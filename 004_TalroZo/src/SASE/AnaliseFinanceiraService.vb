@@ -1,10 +1,10 @@
-Imports GalmelioDal.Interface
+Imports InovarDal.Interface
 Imports SubSonic
-Imports GalmelioDAL.SASE
+Imports InovarDal.SASE
 Imports TalroZo.DALDTOsSASE
 Imports TalroZo.guiao
-Imports GalmelioDal
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALSASE
 Imports System.Web
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data

@@ -2,8 +2,8 @@ Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports Rows = MilaLia.Core.Extensions.Data.DataRows
-Imports GalmelioDal
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALSASE
 Imports TalroZo.DALDTOsSASE
 Imports ContabilidadeDAL.DAL
 Imports SubSonic

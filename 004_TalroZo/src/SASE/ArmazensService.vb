@@ -1,11 +1,11 @@
-Imports GalmelioDal.DALSASE
+Imports InovarDal.DALSASE
 Imports TalroZo.DALDTOsSASE
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions.Data
 Imports SubSonic
-Imports IdentDB = GalmelioDal.DALIDENT.DB
-Imports EscolasAgrupamento = GalmelioDal.DALIDENT.EscolasAgrupamento
+Imports IdentDB = InovarDal.DALIDENT.DB
+Imports EscolasAgrupamento = InovarDal.DALIDENT.EscolasAgrupamento
 
 Namespace SASE
 

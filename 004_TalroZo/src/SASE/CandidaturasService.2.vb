@@ -2,9 +2,9 @@ Imports System.Data.SqlClient
 
 Imports SubSonic
 Imports Subsonic.Utilities
-Imports GalmelioDal
-Imports GalmelioDal.Utility
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.Utility
+Imports InovarDal.DALSASE
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsSASE
 

@@ -1,15 +1,15 @@
 Option Strict Off
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.[Shared]
 Imports TalroZo.DALDTOsSASE
-Imports GalmelioDal.DALSASE
+Imports InovarDal.DALSASE
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
 Imports BriteRix.DAL
 
 Namespace SASE
@@ -216,7 +216,7 @@ Partial Public Class CandidaturasService
             ' another year stays "<S/D>".
             SQL4 &= "WHERE (" & Escalo.AnoLectivoColumn.QualifiedName & " = @AnoLetivo ) "
             SQL4 &= "AND (" & Escalo.Pk_EscalaoColumn.QualifiedName & " IN " & UtilService.BuildIN(lEscaloes, "") & ") "
-            Dim res04 As DataTable = SQL.Q(Global.GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Sase, SQL4, SQL.Parameter("AnoLetivo", AnoLetivo))
+            Dim res04 As DataTable = SQL.Q(Global.InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Sase, SQL4, SQL.Parameter("AnoLetivo", AnoLetivo))
             dicAbrevEscalao = res04.ToDictionary(Of Integer, String)("Pk_Escalao", "Abreviatura")
         End If
 

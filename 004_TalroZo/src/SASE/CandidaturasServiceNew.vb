@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports BriteRix
 Imports TalroZo.DALDTOsSASE
 Imports MilaLia.Core

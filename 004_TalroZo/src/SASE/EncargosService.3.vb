@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALSASE
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,8 +1,8 @@
 Imports TalroZo.SIGE3WebServiceConn
-Imports GalmelioDal.DALSASE
+Imports InovarDal.DALSASE
 Imports System.Web.UI.WebControls
 Imports Emprestimo.BLL
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal.SubSonicHelper
 Imports Utils
 Imports Ionic.Zip
 Imports TalroZo.CredentialManagerService

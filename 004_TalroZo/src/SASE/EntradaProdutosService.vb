@@ -1,6 +1,6 @@
 Imports System.ServiceModel
-Imports GalmelioDal
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALSASE
 Imports MilaLia.Core
 Imports TalroZo.DALDTOsSASE
 Imports SisoDb

@@ -1,10 +1,10 @@
 Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Web
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarDal.DALSASE
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections

@@ -2,7 +2,7 @@ Option Strict On
 Imports MilaLia.Core
 Imports TalroZo.Sige3ws36
 Imports System.Web
-Imports GalmelioDal.DTOs
+Imports InovarDal.DTOs
 
 Namespace SASE
     

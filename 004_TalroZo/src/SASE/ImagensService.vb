@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALIMAGENS
+Imports InovarDal.DALIMAGENS
 Imports SubSonic
 Imports TalroZo.DALDTOs
 Imports TalroZo.DALDTOsSASE

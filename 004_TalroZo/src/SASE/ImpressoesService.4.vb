@@ -7,9 +7,9 @@ Imports Telerik.Reporting.Drawing
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports CK = MilaLia.Core.Extensions.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALSASE
-Imports GlobalsSASE = GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALSASE
+Imports GlobalsSASE = InovarDal.DALSASE
 Imports TalroZo.DALDTOsSASE
 Imports SubSonic
 

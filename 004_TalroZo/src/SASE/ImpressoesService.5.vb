@@ -10,7 +10,7 @@ Imports System.Linq
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports i9.Services.CredentialManager
-Imports GalmelioDal.DALSASE
+Imports InovarDal.DALSASE
 Imports MilaLia.Core.Extensions.DBAux
 Imports TalroZo.SASE
 Imports TalroZo.DALDTOsSASE

@@ -3,9 +3,9 @@ Imports SubSonic
 Imports TalroZo.DALDTOsSASE
 Imports TalroZo.REFEITORIO.Senhas
 Imports MilaLia.Utilizadores
-Imports GalmelioDal.DALSASE
-Imports GalmelioDal
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALMISI
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Web.Imagens
 Imports OTPNET

@@ -6,8 +6,8 @@ Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALSASE
 Imports TalroZo.GLOBAL_
 
 Namespace SASE

@@ -1,7 +1,7 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALSASE
 Imports SubSonic
 Imports MilaLia.Utilizadores
 

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALSASE
+Imports InovarDal
+Imports InovarDal.DALSASE
 Imports TalroZo.DALDTOsSASE
 Imports MilaLia.Core.Extensions.Collections
 

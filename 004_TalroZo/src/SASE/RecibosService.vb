@@ -1,7 +1,7 @@
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal.DALSASE
+Imports InovarDal.DALSASE
 Imports TalroZo.DALDTOsSASE
 Imports SubSonic
 

@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
-Imports GalmelioDal
-Imports GalmelioDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,9 +1,9 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports SubSonic
 Imports System.Web
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOsSASE
-Imports GalmelioDal.DALSASE
+Imports InovarDal.DALSASE
 
 Namespace SASE
     Partial Public Class RefeitorioService

@@ -4,9 +4,9 @@ Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Utilizadores
-Imports GalmelioDal.DALSASE
-Imports GalmelioDal.DALIMAGENS
-Imports GalmelioDal
+Imports InovarDal.DALSASE
+Imports InovarDal.DALIMAGENS
+Imports InovarDal
 Imports TalroZo.SASE
 
 Namespace SASE

@@ -1,6 +1,6 @@
 Imports System.Collections.Generic
 Imports System.Data
-Imports GalmelioDal
+Imports InovarDal
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOsSASE

@@ -1,7 +1,7 @@
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
-Imports Ident = GalmelioDal.DALIDENT
+Imports InovarDal
+Imports Ident = InovarDal.DALIDENT
 Imports DALPROF = BriteRix.DAL
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions

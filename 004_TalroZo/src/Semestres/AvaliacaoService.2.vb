@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.MODELS.EnsinoBasico.DTO
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.MODELS.EnsinoBasico.DTO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

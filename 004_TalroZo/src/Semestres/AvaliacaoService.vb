@@ -1,9 +1,9 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
 Imports i9.relatorios.consulta
 Imports i9.Services
-Imports GalmelioDal
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

@@ -1,10 +1,10 @@
 Imports System.Web
-Imports GalmelioDal
+Imports InovarDal
 
-Imports GalmelioDal.AlunosOrmModel
-Imports GalmelioDal.OrmBase
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DataAcessFactorys
+Imports InovarDal.AlunosOrmModel
+Imports InovarDal.OrmBase
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DataAcessFactorys
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core

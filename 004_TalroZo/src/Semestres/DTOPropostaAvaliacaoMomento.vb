@@ -1,4 +1,4 @@
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal.IdentOrmModel
 
 Namespace Semestres
     Public Class DTOPropostaAvaliacaoMomento

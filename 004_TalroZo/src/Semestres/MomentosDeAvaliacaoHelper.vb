@@ -1,9 +1,9 @@
 Option Strict On
 
-Imports GalmelioDal
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.DataStructRegular
+Imports InovarDal.IdentOrmModel
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.Semestres

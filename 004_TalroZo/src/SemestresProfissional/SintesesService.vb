@@ -1,6 +1,6 @@
 Imports TalroZo.Semestres
 Imports BriteRix.DAL
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal.IdentOrmModel
 Imports MilaLia.Avaliacoes.V3
 Imports ServiceStack.Text
 Imports MilaLia.Avaliacoes.Avaliacoes.Base

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.ServiceModel;
 using System.Linq;
 using PAAServices.Anos;
-using GalmelioDal.DALIDENT;
+using InovarDal.DALIDENT;
 namespace PAAServices.AnosLetivos
 {
     public class AnoLetivoService

@@ -2,8 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Linq;
-using GalmelioDal.DALENSINOBASICO;
-using GalmelioDal.DALIDENT;
+using InovarDal.DALENSINOBASICO;
+using InovarDal.DALIDENT;
 using MilaLia.Core;
 using MilaLia.Core.Extensions.Collections;
 using MilaLia.Core.Extensions.Data;
@@ -61,8 +61,8 @@ namespace PAAServices.Turmas
                 // A student can have several enrolment lines with different statuses. They count
                 // as enrolled if any line has status 1; e.g. statuses {2, 1} give true and {2, 3}
                 // give false.
-                var isAlunoMatriculado = alunosMatriculados.Select(GalmelioRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno + " = " + idAluno)
-                                                           .Distinct(GalmelioRecorrenteDAL.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula)
+                var isAlunoMatriculado = alunosMatriculados.Select(InovarRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno + " = " + idAluno)
+                                                           .Distinct(InovarRecorrenteDAL.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula)
                                                            .Contains(1);
 
                 var aluno = alunosDaTurma.Find(x => x.Pk_IdentAluno == idAluno);
@@ -162,13 +162,13 @@ namespace PAAServices.Turmas
         /// </summary>
         public static List<AlunoNaTurma> GetAlunosTurmaRecorrente(int idTurma, List<AlunoNaTurma> alunoJaNaTurma)
         {
-            var alunosMatriculados = BriteRix.DAL.DB.Select(GalmelioRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno, GalmelioRecorrenteDAL.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula).From(GalmelioRecorrenteDAL.DAL.Matricula.Schema)
-                .InnerJoin(GalmelioRecorrenteDAL.DAL.LinhaMatricula.Fk_MatriculaColumn, BriteRix.DAL.Matricula.Pk_MatriculaColumn)
-                .InnerJoin(GalmelioRecorrenteDAL.DAL.OfertaTurno.Pk_OfertaTurnoColumn, BriteRix.DAL.LinhaMatricula.Fk_OfertaTurnoColumn)
-                .InnerJoin(GalmelioRecorrenteDAL.DAL.OfertaCurricular.Pk_OfertaCurricularColumn, BriteRix.DAL.OfertaTurno.Fk_OfertaCurricularColumn)
-                .Where(GalmelioRecorrenteDAL.DAL.OfertaCurricular.Columns.Fk_Turma).IsEqualTo(idTurma)
+            var alunosMatriculados = BriteRix.DAL.DB.Select(InovarRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno, InovarRecorrenteDAL.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula).From(InovarRecorrenteDAL.DAL.Matricula.Schema)
+                .InnerJoin(InovarRecorrenteDAL.DAL.LinhaMatricula.Fk_MatriculaColumn, BriteRix.DAL.Matricula.Pk_MatriculaColumn)
+                .InnerJoin(InovarRecorrenteDAL.DAL.OfertaTurno.Pk_OfertaTurnoColumn, BriteRix.DAL.LinhaMatricula.Fk_OfertaTurnoColumn)
+                .InnerJoin(InovarRecorrenteDAL.DAL.OfertaCurricular.Pk_OfertaCurricularColumn, BriteRix.DAL.OfertaTurno.Fk_OfertaCurricularColumn)
+                .Where(InovarRecorrenteDAL.DAL.OfertaCurricular.Columns.Fk_Turma).IsEqualTo(idTurma)
                 .ExecuteDataSet().Tables[0];
-            var alunos = alunosMatriculados.Distinct(GalmelioRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno);
+            var alunos = alunosMatriculados.Distinct(InovarRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno);
 
             if (alunos.Count() == 0)
             {
@@ -181,8 +181,8 @@ namespace PAAServices.Turmas
             {
                 var al = alunoJaNaTurma.Find(x => x.ExternalID == idAluno);
 
-                var todosEstadosAluno = alunosMatriculados.Select(GalmelioRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno + " = " + idAluno)
-                                                          .Distinct(GalmelioRecorrenteDAL.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula);
+                var todosEstadosAluno = alunosMatriculados.Select(InovarRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno + " = " + idAluno)
+                                                          .Distinct(InovarRecorrenteDAL.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula);
 
                 // Statuses 6 and 7 count as enrolled here, and any one line in either status is
                 // enough.
@@ -222,7 +222,7 @@ namespace PAAServices.Turmas
         /// </summary>
         public static List<AlunoNaTurma> GetAlunosTurmaEFA(int idTurma, List<AlunoNaTurma> alunoJaNaTurma)
         {
-            var alunosMatriculados = new GalmelioDal.DALEducacaoFormacaoAdultos.MatriculaCollection().Where(GalmelioDal.DALEducacaoFormacaoAdultos.Matricula.Columns.Fk_Turma, idTurma).Load();
+            var alunosMatriculados = new InovarDal.DALEducacaoFormacaoAdultos.MatriculaCollection().Where(InovarDal.DALEducacaoFormacaoAdultos.Matricula.Columns.Fk_Turma, idTurma).Load();
 
             // Distinct is keyed by the basic-education Matricula column name, applied to the
             // adult-education collection.

@@ -7,7 +7,7 @@ using System.Linq.Expressions;
 using PAAServices.Utilizadores;
 using MilaLia.Core.Extensions;
 using MilaLia.Core.Extensions.Data;
-using GalmelioDal.DALIDENT;
+using InovarDal.DALIDENT;
 
 namespace PAAServices.Utilizadores
 {

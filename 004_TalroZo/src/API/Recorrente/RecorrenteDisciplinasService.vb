@@ -1,4 +1,4 @@
-Imports GalmelioRecorrenteDAL.DAL
+Imports InovarRecorrenteDAL.DAL
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data.DataRows
 Imports TalroZo.GLOBAL_

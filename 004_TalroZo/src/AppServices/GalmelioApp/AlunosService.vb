@@ -1,7 +1,7 @@
-Imports GalmelioDal.DAL_EB
+Imports InovarDal.DAL_EB
 Imports TalroZo.EnsinoBasico
 Imports BriteRix
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 Namespace AppServices.GalmelioApp
 Public Class AlunosService

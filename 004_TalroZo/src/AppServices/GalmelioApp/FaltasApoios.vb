@@ -1,6 +1,6 @@
 Imports System.Web
-Imports GalmelioDal.DAL_EB
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DAL_EB
+Imports InovarDal.DALIDENT
 Imports MilaLia.Avaliacoes
 Imports BriteRix
 Imports TalroZo.DALDTOs

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALMISI
 Imports TalroZo.AppServices.Models
 
 Namespace AppServices.GalmelioApp

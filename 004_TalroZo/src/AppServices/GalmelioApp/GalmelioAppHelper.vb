@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_
 
 Namespace AppServices.GalmelioApp

@@ -6,7 +6,7 @@ Imports TalroZo.EnsinoBasico.Vocacional
 Imports TalroZo.GLOBAL_
 Imports TalroZo.GLOBAL_.GalmelioBaseService
 Imports TalroZo.GLOBAL_.Profissional
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 

@@ -1,6 +1,6 @@
 Imports TalroZo.BELVONO.V2.Entidades
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Web
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

@@ -1,5 +1,5 @@
 Imports DW
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions.Data
 
 Namespace BELVONO.V3

@@ -1,9 +1,9 @@
 Imports TalroZo.Consulta
 Imports TalroZo.Semestres
 Imports MilaLia.Core.Shared
-Imports GalmelioDal
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.IdentOrmModel
 
 Namespace Consulta.Conf
 ''' <summary>

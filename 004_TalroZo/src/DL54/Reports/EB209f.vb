@@ -1,8 +1,8 @@
 Imports MilaLia.Core.Extensions
 Imports Relatorios.Alunos.SubQuestionarios_Perguntas
-Imports GalmelioDal.QuestionariosCommonObjects
-Imports GalmelioDal
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal.QuestionariosCommonObjects
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
 Imports DL54Service = TalroZo.DL54.DL54_Service
 Imports DL54Service_PorAplicacao = TalroZo.DL54.DL54_Service_PorAplicacao
 Imports RTPService = TalroZo.DL54.DL54_QuestionarioService

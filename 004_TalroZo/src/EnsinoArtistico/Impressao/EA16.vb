@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 Imports System.Linq
 Imports System.Data
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 Imports SubSonic
 Imports TalroZo.EnsinoBasico

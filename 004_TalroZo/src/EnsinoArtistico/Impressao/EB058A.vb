@@ -1,5 +1,5 @@
 Imports System.Data
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 Imports SubSonic
 

@@ -1,5 +1,5 @@
 Imports TalroZo.EnsinoBasico.Turma
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 Namespace EnsinoBasico.Habilitacao
 Public Class AnoLectivo

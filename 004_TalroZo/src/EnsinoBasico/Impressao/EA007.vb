@@ -1,9 +1,9 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALIMAGENS
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALSEC
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALIMAGENS
+Imports InovarDal.DALMISI
+Imports InovarDal.DALSEC
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Reporting
@@ -113,7 +113,7 @@ Namespace EnsinoBasico.Impressao
                     .TurmaAnterior = turmaAluno.Designacao,
                     .Id = data.Id,
                     .NIFEE = EncEdnc.Nif.ToString(),
-                    .PreEscolar = _PorFaseAno(Global.GalmelioDal.Shared.Enumerados.NivelEnsino.Pre),
+                    .PreEscolar = _PorFaseAno(Global.InovarDal.Shared.Enumerados.NivelEnsino.Pre),
                     .PriAno = item.Fk_Nivel = 5,
                     .SegAno = item.Fk_Nivel = 6,
                     .TerAno = item.Fk_Nivel = 7,

@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALMISI
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALMISI
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions

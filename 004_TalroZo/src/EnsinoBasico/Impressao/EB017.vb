@@ -2,10 +2,10 @@ Imports Relatorios.Profissional.SubLegenda
 Imports MembershipRolesProfiles.RGPD
 Imports TalroZo.RGPD_Helper
 Imports TalroZo.DALDTOs
-Imports LorroTix.DALENSINOBASICO
-Imports LorroTix.DALIDENT
-Imports LorroTix.DALMISI
-Imports Imagens = LorroTix.DALIMAGENS
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports Imagens = InovarDal.DALIMAGENS
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Reporting

@@ -1,6 +1,6 @@
 Imports TalroZo.GLOBAL_
 Imports Relatorios.Alunos
-Imports GalmelioDal
+Imports InovarDal
 
 
 Namespace EnsinoBasico.Impressao

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.SqlQueuing
+Imports InovarDal
+Imports InovarDal.SqlQueuing
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Dates

@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 
 Namespace EnsinoBasico.Impressao
     Public Class EB028D

@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Extensions

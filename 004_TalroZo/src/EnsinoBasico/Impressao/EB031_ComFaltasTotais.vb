@@ -1,7 +1,7 @@
 #Region "Imports"
 
 Imports System.Linq
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Extensions

@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 Imports System.Data
 Imports System.Linq
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Reporting

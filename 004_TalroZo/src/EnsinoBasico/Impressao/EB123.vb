@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 Imports System.Web
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Reporting
 

@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DataStructRegular
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

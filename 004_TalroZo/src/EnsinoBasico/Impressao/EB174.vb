@@ -3,8 +3,8 @@ Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Reporting
 Imports System.Linq.Expressions
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico.Impressao
 Imports TalroZo.EnsinoBasico.Professor
 Imports TalroZo.GLOBAL_

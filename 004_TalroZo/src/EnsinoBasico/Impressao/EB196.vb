@@ -3,7 +3,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
 Imports MilaLia.Reporting
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace EnsinoBasico.Impressao
 

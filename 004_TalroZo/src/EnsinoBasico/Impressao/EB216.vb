@@ -1,11 +1,11 @@
-Imports LorroTix
-Imports LorroTix.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports Telerik.Reporting
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports TalroZo.Municipios.MunicipioAECService
 Imports MilaLia.Core.SQL
-Imports LorroTix.DALIDENT
+Imports InovarDal.DALIDENT
 Imports TalroZo.SharedServices.UtilitiesService
 Imports System.Data.SqlClient
 Imports TalroZo.Municipios

@@ -5,7 +5,7 @@ Imports System.Collections.Generic
 Imports System.Linq
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal
+Imports InovarDal
 
 #End Region
 

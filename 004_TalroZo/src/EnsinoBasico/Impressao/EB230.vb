@@ -1,8 +1,8 @@
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Shared
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
 Imports Telerik.Reporting
 
 Namespace EnsinoBasico.Impressao

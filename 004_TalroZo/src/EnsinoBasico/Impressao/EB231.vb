@@ -1,13 +1,13 @@
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DALMISI
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Images
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Dates
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace EnsinoBasico.Impressao
     ''' <summary>

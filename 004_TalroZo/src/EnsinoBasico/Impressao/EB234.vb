@@ -1,8 +1,8 @@
 Imports System.Drawing
 Imports System.IO
 Imports System.Net
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIMAGENS
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIMAGENS
 Imports MilaLia.Core.Shared
 Imports TalroZo.DALDTOs
 

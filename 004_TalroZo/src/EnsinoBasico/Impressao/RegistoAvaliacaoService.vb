@@ -1,5 +1,5 @@
-Imports GalmelioDal.DALACADEMICO
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALACADEMICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_

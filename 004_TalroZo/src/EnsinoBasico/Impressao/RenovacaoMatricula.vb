@@ -1,15 +1,15 @@
 Imports Relatorios.Common
 Imports Telerik.Reporting
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DataStructRegular
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Reporting
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 Imports Relatorios.Alunos
 
 Namespace EnsinoBasico.Impressao

@@ -1,5 +1,5 @@
 Imports System.ComponentModel.DataAnnotations
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

@@ -1,7 +1,7 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.[Shared]
-Imports GalmelioDal
+Imports InovarDal
 
 
 Namespace EnsinoBasico.Log

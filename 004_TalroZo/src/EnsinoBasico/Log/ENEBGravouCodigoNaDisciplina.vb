@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Collections.Dictionaries
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions.StringExt

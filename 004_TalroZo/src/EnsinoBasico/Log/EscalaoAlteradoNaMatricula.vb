@@ -1,9 +1,9 @@
 Imports System.Linq
 Imports i9.Services.Models
-Imports GalmelioDal
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.DTOs
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.DTOs
+Imports InovarDal.IdentOrmModel
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Dates

@@ -1,6 +1,6 @@
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
 Imports ApiFiltro = TalroZo.API.Filtro

@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports GalmelioDal
+Imports InovarDal
 Imports System.Web.HttpContext
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions

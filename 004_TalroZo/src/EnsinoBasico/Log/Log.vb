@@ -1,7 +1,7 @@
 Imports Newtonsoft.Json
 Imports MilaLia.Core.Extensions
 Imports SubSonic
-Imports DTable = GalmelioDal
+Imports DTable = InovarDal
 
 Namespace EnsinoBasico.Log
 

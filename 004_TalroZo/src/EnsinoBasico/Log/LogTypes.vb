@@ -1,5 +1,5 @@
-Imports GalmelioDAL
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
 

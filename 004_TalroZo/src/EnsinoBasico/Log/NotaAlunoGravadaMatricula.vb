@@ -1,5 +1,5 @@
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
 

@@ -5,7 +5,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports BriteRix
-Imports dDalIdent = GalmelioDal.DALIDENT
+Imports dDalIdent = InovarDal.DALIDENT
 
 
 Namespace EnsinoBasico.Log

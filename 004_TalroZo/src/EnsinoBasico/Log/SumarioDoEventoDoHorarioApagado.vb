@@ -1,10 +1,10 @@
-Imports GalmelioDal.CONFIG
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALGINASIO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALISSUE
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALSECUNDARIO
+Imports InovarDal.CONFIG
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALGINASIO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALISSUE
+Imports InovarDal.DALMISI
+Imports InovarDal.DALSECUNDARIO
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
 Imports SisoDb

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_
 
 Namespace EnsinoBasico.Vocacional

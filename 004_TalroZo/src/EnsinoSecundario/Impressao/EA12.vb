@@ -2,11 +2,11 @@ Imports MilaLia.Reporting
 Imports Telerik.Reporting
 Imports TalroZo.DALDTOs
 Imports Relatorios.Profissional
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALIMAGENS
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarDal.DALIMAGENS
 Imports i9.Services
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]

@@ -4,10 +4,10 @@ Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.EnsinoBasico.Impressao
 Imports TalroZo.EnsinoBasico
 Imports MilaLia.Reporting
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
 Imports TalroZo.GLOBAL_
 Imports Relatorios.Alunos
 Imports TalroZo.DALDTOs

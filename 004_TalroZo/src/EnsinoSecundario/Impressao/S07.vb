@@ -1,7 +1,7 @@
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
-Imports LorroTix
-Imports LorroTix.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions
 
 Namespace EnsinoSecundario.Impressao

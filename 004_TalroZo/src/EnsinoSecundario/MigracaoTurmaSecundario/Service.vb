@@ -1,8 +1,8 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal.DataStructRegular
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections

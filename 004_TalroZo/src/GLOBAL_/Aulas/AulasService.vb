@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports TalroZo.GLOBAL_.Aulas
 Imports TalroZo.GLOBAL_.MonitorizacaoSumarios
 Imports TalroZo.EnsinoBasico
-Imports GalmelioDal
+Imports InovarDal
 Imports DALProf = BriteRix.DAL
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL

@@ -1,4 +1,4 @@
-Imports GalmelioDAL
+Imports InovarDal
 Imports MilaLia.Core
 Namespace GLOBAL_.DALDTOsProfissional
     Public Class LinhaNotaBase

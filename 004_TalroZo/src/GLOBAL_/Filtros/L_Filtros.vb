@@ -2,7 +2,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
-Imports GalmelioDal
+Imports InovarDal
 Imports System.ComponentModel
 Imports TalroZo.EnsinoBasico
 

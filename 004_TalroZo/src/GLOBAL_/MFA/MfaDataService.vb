@@ -1,10 +1,10 @@
-Imports GalmelioDal
-Imports GalmelioDal.UtilizadoresOrmModel
+Imports InovarDal
+Imports InovarDal.UtilizadoresOrmModel
 Imports ServiceStack.OrmLite
 Imports System.Data
 Imports System.Security.Cryptography
 Imports i9.Services.Encryption
-Imports GalmelioDal.GlobalInfo
+Imports InovarDal.GlobalInfo
 Imports i9.Services.CredentialManager
 Imports TalroZo.EnsinoBasico
 Namespace GLOBAL_.MFA

@@ -1,7 +1,7 @@
 Imports System.Data
 Imports ServiceStack.OrmLite
-Imports GalmelioDal
-Imports GalmelioDal.UtilizadoresOrmModel
+Imports InovarDal
+Imports InovarDal.UtilizadoresOrmModel
 Imports TalroZo.GLOBAL_.MFA.MfaLogService
 
 Namespace GLOBAL_.MFA

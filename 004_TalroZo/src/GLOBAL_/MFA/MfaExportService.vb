@@ -1,7 +1,7 @@
 Imports System.Data
 Imports ServiceStack.OrmLite
-Imports GalmelioDal
-Imports GalmelioDal.UtilizadoresOrmModel
+Imports InovarDal
+Imports InovarDal.UtilizadoresOrmModel
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared

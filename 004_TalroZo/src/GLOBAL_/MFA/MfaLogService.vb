@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.UtilizadoresOrmModel
+Imports InovarDal
+Imports InovarDal.UtilizadoresOrmModel
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared

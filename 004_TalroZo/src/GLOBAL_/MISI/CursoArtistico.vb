@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALMISI
+Imports InovarDal
+Imports InovarDal.DALMISI
 
 Namespace GLOBAL_.MISI
 

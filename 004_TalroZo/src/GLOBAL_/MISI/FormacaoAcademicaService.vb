@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALMISI
 
 Namespace GLOBAL_.MISI
 

@@ -1,4 +1,4 @@
-Imports GalmelioDal.DALMISI
+Imports InovarDal.DALMISI
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 

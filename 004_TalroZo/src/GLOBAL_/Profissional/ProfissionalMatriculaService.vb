@@ -1,6 +1,6 @@
 Imports clsFaturacao
 Imports System.Runtime.CompilerServices
-Imports GalmelioDal
+Imports InovarDal
 Imports SubSonic
 Imports BriteRix.DAL
 Imports TalroZo.DALDTO

@@ -6,7 +6,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Services
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 
 
 Namespace GLOBAL_.Profissional

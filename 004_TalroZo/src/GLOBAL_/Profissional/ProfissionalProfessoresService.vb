@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports BriteRix

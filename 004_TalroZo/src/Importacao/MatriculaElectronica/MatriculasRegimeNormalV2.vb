@@ -1,7 +1,7 @@
 Imports TalroZo.GLOBAL_
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports System.Xml
 
 Namespace Importacao.MatriculaElectronica

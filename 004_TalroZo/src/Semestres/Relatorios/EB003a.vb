@@ -1,9 +1,9 @@
 Imports System.Data
 Imports System.Data.SqlClient
 Imports MilaLia.Core.Extensions.Collections
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal.IdentOrmModel
 Imports TalroZo.Semestres.CRUD
 Imports TalroZo.EnsinoBasico
 

@@ -1,8 +1,8 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.DataStructRegular
+Imports InovarDal.IdentOrmModel
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

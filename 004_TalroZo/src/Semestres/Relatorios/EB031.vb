@@ -1,9 +1,9 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALMISI
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.DataStructRegular
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Dates

@@ -1,6 +1,6 @@
 Imports System.Web
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.EnsinoSecundario

@@ -1,6 +1,6 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.IdentOrmModel
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico

@@ -1,5 +1,5 @@
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DALENSINOBASICO
 
 Namespace Semestres.Relatorios
 Public Class EB061a

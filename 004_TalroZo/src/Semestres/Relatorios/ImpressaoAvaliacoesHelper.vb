@@ -1,5 +1,5 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Avaliacoes
 Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core

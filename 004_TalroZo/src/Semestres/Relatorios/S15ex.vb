@@ -1,13 +1,13 @@
 Imports System.Web.UI
-Imports GalmelioDal
+Imports InovarDal
 Imports System.Transactions
 Imports TalroZo.AvaliacoesGlobals
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.EnsinoSecundario
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports TalroZo.SBO
 
 

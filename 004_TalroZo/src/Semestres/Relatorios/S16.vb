@@ -1,8 +1,8 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 Imports System.Transactions
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
 
 Imports TalroZo.EnsinoBasico
 

@@ -1,7 +1,7 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.IdentOrmModel
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoSecundario
 Imports TalroZo.GLOBAL_.UtilService

@@ -1,10 +1,10 @@
 Imports System.Data.SqlClient
 Imports System.Diagnostics.CodeAnalysis
 Imports System.Web.Caching
-Imports GalmelioDal
-Imports GalmelioDal.DAO
-Imports GalmelioDal.DALEducacaoFormacaoAdultos
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal
+Imports InovarDal.DAO
+Imports InovarDal.DALEducacaoFormacaoAdultos
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

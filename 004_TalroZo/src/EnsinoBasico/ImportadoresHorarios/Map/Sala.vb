@@ -1,6 +1,6 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDAL.subSonicHelper
+Imports InovarDal.subSonicHelper
 
 Namespace EnsinoBasico.ImportadoresHorarios.Map
 Friend Class Sala

@@ -1,7 +1,7 @@
 Imports MilaLia.Core
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDAL.subsonicHelper
+Imports InovarDal.subsonicHelper
 Namespace EnsinoBasico.ImportadoresHorarios.Map
 ''' <summary>
 ''' Maps imported class identifiers to M_Turma keys for one school year.

@@ -2,10 +2,10 @@ Imports TalroZo.EnsinoBasico.MatrizCurricular.Curso.DTO
 Imports TalroZo.GLOBAL_.MISI
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal
-Imports GalmelioDal.DALMISI
+Imports InovarDal
+Imports InovarDal.DALMISI
 Imports TalroZo.EnsinoBasico.Vocacional
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_
 
 Namespace EnsinoBasico.MatrizCurricular.Curso

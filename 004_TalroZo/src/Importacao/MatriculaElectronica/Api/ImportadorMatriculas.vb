@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports GalmelioDal
+Imports InovarDal
 Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.API.PortalMatriculas
 Imports TalroZo.API.PortalMatriculas.Models

@@ -1,8 +1,8 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.SubSonicHelper
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.DALIDENT
 Imports TalroZo.GLOBAL_
 Imports BriteRix
 Imports TalroZo.Importacao.MatriculaElectronica.DTO

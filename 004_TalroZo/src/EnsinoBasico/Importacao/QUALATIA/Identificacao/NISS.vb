@@ -1,4 +1,4 @@
-Imports GalmelioDal
+Imports InovarDal
 
 Namespace EnsinoBasico.Importacao.QUALATIA.Identificacao
     Public Class NISS
