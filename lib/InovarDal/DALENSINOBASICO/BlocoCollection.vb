@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class BlocoCollection
+		Inherits ActiveList(Of Bloco, BlocoCollection)
+	End Class
+End Namespace

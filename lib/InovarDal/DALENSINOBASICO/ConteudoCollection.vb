@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class ConteudoCollection
+		Inherits ActiveList(Of Conteudo, ConteudoCollection)
+	End Class
+End Namespace

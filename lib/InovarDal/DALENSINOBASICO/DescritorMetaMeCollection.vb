@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class DescritorMetaMeCollection
+		Inherits ActiveList(Of DescritorMetaMe, DescritorMetaMeCollection)
+	End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class DificuldadeCollection
+		Inherits ActiveList(Of Dificuldade, DificuldadeCollection)
+	End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class LinhaMatriculaCollection
+		Inherits ActiveList(Of LinhaMatricula, LinhaMatriculaCollection)
+	End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class LinhaMatriculaNotasIntercalareCollection
+		Inherits ActiveList(Of LinhaMatriculaNotasIntercalare, LinhaMatriculaNotasIntercalareCollection)
+	End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class ParametroAvaliacaoNotumCollection
+		Inherits ActiveList(Of ParametroAvaliacaoNotum, ParametroAvaliacaoNotumCollection)
+	End Class
+End Namespace

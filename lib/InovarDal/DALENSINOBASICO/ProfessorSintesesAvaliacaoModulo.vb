@@ -1,0 +1,345 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALENSINOBASICO
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the P_ProfessorSintesesAvaliacaoModulos table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class ProfessorSintesesAvaliacaoModulo
+		Inherits ActiveRecord(Of ProfessorSintesesAvaliacaoModulo)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("P_ProfessorSintesesAvaliacaoModulos", TableType.Table, DataService.GetInstance("SubSonicProviderEnsinoBasico"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_ProfessorSinteseAvaliacao As New TableSchema.TableColumn(schema)
+				colvarPk_ProfessorSinteseAvaliacao.ColumnName = "PK_ProfessorSinteseAvaliacao"
+				colvarPk_ProfessorSinteseAvaliacao.DataType = DbType.Int32
+				colvarPk_ProfessorSinteseAvaliacao.MaxLength = 0
+				colvarPk_ProfessorSinteseAvaliacao.AutoIncrement = True
+				colvarPk_ProfessorSinteseAvaliacao.IsNullable = False
+				colvarPk_ProfessorSinteseAvaliacao.IsPrimaryKey = True
+				colvarPk_ProfessorSinteseAvaliacao.IsForeignKey = False
+				colvarPk_ProfessorSinteseAvaliacao.IsReadOnly = False
+				schema.Columns.Add(colvarPk_ProfessorSinteseAvaliacao)
+
+				Dim colvarFk_LinhaMatriculaNota As New TableSchema.TableColumn(schema)
+				colvarFk_LinhaMatriculaNota.ColumnName = "FK_LinhaMatriculaNota"
+				colvarFk_LinhaMatriculaNota.DataType = DbType.Int32
+				colvarFk_LinhaMatriculaNota.MaxLength = 0
+				colvarFk_LinhaMatriculaNota.AutoIncrement = False
+				colvarFk_LinhaMatriculaNota.IsNullable = True
+				colvarFk_LinhaMatriculaNota.IsPrimaryKey = False
+				colvarFk_LinhaMatriculaNota.IsForeignKey = False
+				colvarFk_LinhaMatriculaNota.IsReadOnly = False
+				schema.Columns.Add(colvarFk_LinhaMatriculaNota)
+
+				Dim colvarFk_ParametroCurriculoModulo As New TableSchema.TableColumn(schema)
+				colvarFk_ParametroCurriculoModulo.ColumnName = "FK_ParametroCurriculoModulo"
+				colvarFk_ParametroCurriculoModulo.DataType = DbType.Int32
+				colvarFk_ParametroCurriculoModulo.MaxLength = 0
+				colvarFk_ParametroCurriculoModulo.AutoIncrement = False
+				colvarFk_ParametroCurriculoModulo.IsNullable = True
+				colvarFk_ParametroCurriculoModulo.IsPrimaryKey = False
+				colvarFk_ParametroCurriculoModulo.IsForeignKey = False
+				colvarFk_ParametroCurriculoModulo.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ParametroCurriculoModulo)
+
+				Dim colvarNota As New TableSchema.TableColumn(schema)
+				colvarNota.ColumnName = "Nota"
+				colvarNota.DataType = DbType.String
+				colvarNota.MaxLength = 0
+				colvarNota.AutoIncrement = False
+				colvarNota.IsNullable = True
+				colvarNota.IsPrimaryKey = False
+				colvarNota.IsForeignKey = False
+				colvarNota.IsReadOnly = False
+				schema.Columns.Add(colvarNota)
+
+				Dim colvarNotaDescricao As New TableSchema.TableColumn(schema)
+				colvarNotaDescricao.ColumnName = "NotaDescricao"
+				colvarNotaDescricao.DataType = DbType.String
+				colvarNotaDescricao.MaxLength = 0
+				colvarNotaDescricao.AutoIncrement = False
+				colvarNotaDescricao.IsNullable = True
+				colvarNotaDescricao.IsPrimaryKey = False
+				colvarNotaDescricao.IsForeignKey = False
+				colvarNotaDescricao.IsReadOnly = False
+				schema.Columns.Add(colvarNotaDescricao)
+
+				Dim colvarNotaPositiva As New TableSchema.TableColumn(schema)
+				colvarNotaPositiva.ColumnName = "NotaPositiva"
+				colvarNotaPositiva.DataType = DbType.String
+				colvarNotaPositiva.MaxLength = 0
+				colvarNotaPositiva.AutoIncrement = False
+				colvarNotaPositiva.IsNullable = True
+				colvarNotaPositiva.IsPrimaryKey = False
+				colvarNotaPositiva.IsForeignKey = False
+				colvarNotaPositiva.IsReadOnly = False
+				schema.Columns.Add(colvarNotaPositiva)
+
+				Dim colvarPeriodo As New TableSchema.TableColumn(schema)
+				colvarPeriodo.ColumnName = "Periodo"
+				colvarPeriodo.DataType = DbType.Int32
+				colvarPeriodo.MaxLength = 0
+				colvarPeriodo.AutoIncrement = False
+				colvarPeriodo.IsNullable = True
+				colvarPeriodo.IsPrimaryKey = False
+				colvarPeriodo.IsForeignKey = False
+				colvarPeriodo.IsReadOnly = False
+				schema.Columns.Add(colvarPeriodo)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("P_ProfessorSintesesAvaliacaoModulos", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_ProfessorSinteseAvaliacao")> _
+		Public Property Pk_ProfessorSinteseAvaliacao() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_ProfessorSinteseAvaliacao)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_ProfessorSinteseAvaliacao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_LinhaMatriculaNota")> _
+		Public Property Fk_LinhaMatriculaNota() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_LinhaMatriculaNota)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_LinhaMatriculaNota, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_LinhaMatriculaNotaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_LinhaMatriculaNota) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_LinhaMatriculaNota)
+				If Not value Then
+					SetColumnValue(Columns.Fk_LinhaMatriculaNota, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_LinhaMatriculaNota, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_ParametroCurriculoModulo")> _
+		Public Property Fk_ParametroCurriculoModulo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ParametroCurriculoModulo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_ParametroCurriculoModulo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ParametroCurriculoModuloHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ParametroCurriculoModulo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ParametroCurriculoModulo)
+				If Not value Then
+					SetColumnValue(Columns.Fk_ParametroCurriculoModulo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_ParametroCurriculoModulo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Nota")> _
+		Public Property Nota() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nota)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nota, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NotaDescricao")> _
+		Public Property NotaDescricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NotaDescricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NotaDescricao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NotaPositiva")> _
+		Public Property NotaPositiva() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NotaPositiva)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NotaPositiva, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Periodo")> _
+		Public Property Periodo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Periodo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PeriodoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo)
+				If Not value Then
+					SetColumnValue(Columns.Periodo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Periodo, 0)
+				End If
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_ProfessorSinteseAvaliacaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_LinhaMatriculaNotaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_ParametroCurriculoModuloColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NotaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NotaDescricaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NotaPositivaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property PeriodoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_ProfessorSinteseAvaliacao As String = "PK_ProfessorSinteseAvaliacao"
+			Public Shared Fk_LinhaMatriculaNota As String = "FK_LinhaMatriculaNota"
+			Public Shared Fk_ParametroCurriculoModulo As String = "FK_ParametroCurriculoModulo"
+			Public Shared Nota As String = "Nota"
+			Public Shared NotaDescricao As String = "NotaDescricao"
+			Public Shared NotaPositiva As String = "NotaPositiva"
+			Public Shared Periodo As String = "Periodo"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class ProfessorSintesesDominiosAvaliacaoIntercalarCollection
+		Inherits ActiveList(Of ProfessorSintesesDominiosAvaliacaoIntercalar, ProfessorSintesesDominiosAvaliacaoIntercalarCollection)
+	End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class RestricoesAnosReunioCollection
+		Inherits ActiveList(Of RestricoesAnosReunio, RestricoesAnosReunioCollection)
+	End Class
+End Namespace

@@ -1,0 +1,393 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALENSINOBASICO
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the M_SintesesGlobaisFinalCaderneta table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class SintesesGlobaisFinalCadernetum
+		Inherits ActiveRecord(Of SintesesGlobaisFinalCadernetum)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("M_SintesesGlobaisFinalCaderneta", TableType.Table, DataService.GetInstance("SubSonicProviderEnsinoBasico"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_StinteseGlobaisFinal As New TableSchema.TableColumn(schema)
+				colvarPk_StinteseGlobaisFinal.ColumnName = "PK_StinteseGlobaisFinal"
+				colvarPk_StinteseGlobaisFinal.DataType = DbType.Int32
+				colvarPk_StinteseGlobaisFinal.MaxLength = 0
+				colvarPk_StinteseGlobaisFinal.AutoIncrement = True
+				colvarPk_StinteseGlobaisFinal.IsNullable = False
+				colvarPk_StinteseGlobaisFinal.IsPrimaryKey = True
+				colvarPk_StinteseGlobaisFinal.IsForeignKey = False
+				colvarPk_StinteseGlobaisFinal.IsReadOnly = False
+				schema.Columns.Add(colvarPk_StinteseGlobaisFinal)
+
+				Dim colvarAnoLectivo As New TableSchema.TableColumn(schema)
+				colvarAnoLectivo.ColumnName = "AnoLectivo"
+				colvarAnoLectivo.DataType = DbType.Int32
+				colvarAnoLectivo.MaxLength = 0
+				colvarAnoLectivo.AutoIncrement = False
+				colvarAnoLectivo.IsNullable = True
+				colvarAnoLectivo.IsPrimaryKey = False
+				colvarAnoLectivo.IsForeignKey = False
+				colvarAnoLectivo.IsReadOnly = False
+				schema.Columns.Add(colvarAnoLectivo)
+
+				Dim colvarFk_Matricula As New TableSchema.TableColumn(schema)
+				colvarFk_Matricula.ColumnName = "FK_Matricula"
+				colvarFk_Matricula.DataType = DbType.Int32
+				colvarFk_Matricula.MaxLength = 0
+				colvarFk_Matricula.AutoIncrement = False
+				colvarFk_Matricula.IsNullable = True
+				colvarFk_Matricula.IsPrimaryKey = False
+				colvarFk_Matricula.IsForeignKey = False
+				colvarFk_Matricula.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Matricula)
+
+				Dim colvarSinteseGlobalFinalPeriodo1 As New TableSchema.TableColumn(schema)
+				colvarSinteseGlobalFinalPeriodo1.ColumnName = "SinteseGlobalFinalPeriodo1"
+				colvarSinteseGlobalFinalPeriodo1.DataType = DbType.String
+				colvarSinteseGlobalFinalPeriodo1.MaxLength = 0
+				colvarSinteseGlobalFinalPeriodo1.AutoIncrement = False
+				colvarSinteseGlobalFinalPeriodo1.IsNullable = True
+				colvarSinteseGlobalFinalPeriodo1.IsPrimaryKey = False
+				colvarSinteseGlobalFinalPeriodo1.IsForeignKey = False
+				colvarSinteseGlobalFinalPeriodo1.IsReadOnly = False
+				schema.Columns.Add(colvarSinteseGlobalFinalPeriodo1)
+
+				Dim colvarSinteseGlobalFinalPeriodo2 As New TableSchema.TableColumn(schema)
+				colvarSinteseGlobalFinalPeriodo2.ColumnName = "SinteseGlobalFinalPeriodo2"
+				colvarSinteseGlobalFinalPeriodo2.DataType = DbType.String
+				colvarSinteseGlobalFinalPeriodo2.MaxLength = 0
+				colvarSinteseGlobalFinalPeriodo2.AutoIncrement = False
+				colvarSinteseGlobalFinalPeriodo2.IsNullable = True
+				colvarSinteseGlobalFinalPeriodo2.IsPrimaryKey = False
+				colvarSinteseGlobalFinalPeriodo2.IsForeignKey = False
+				colvarSinteseGlobalFinalPeriodo2.IsReadOnly = False
+				schema.Columns.Add(colvarSinteseGlobalFinalPeriodo2)
+
+				Dim colvarSinteseGlobalFinalPeriodo3 As New TableSchema.TableColumn(schema)
+				colvarSinteseGlobalFinalPeriodo3.ColumnName = "SinteseGlobalFinalPeriodo3"
+				colvarSinteseGlobalFinalPeriodo3.DataType = DbType.String
+				colvarSinteseGlobalFinalPeriodo3.MaxLength = 0
+				colvarSinteseGlobalFinalPeriodo3.AutoIncrement = False
+				colvarSinteseGlobalFinalPeriodo3.IsNullable = True
+				colvarSinteseGlobalFinalPeriodo3.IsPrimaryKey = False
+				colvarSinteseGlobalFinalPeriodo3.IsForeignKey = False
+				colvarSinteseGlobalFinalPeriodo3.IsReadOnly = False
+				schema.Columns.Add(colvarSinteseGlobalFinalPeriodo3)
+
+				Dim colvarFk_ConfiguracoesSintesesCaderneta As New TableSchema.TableColumn(schema)
+				colvarFk_ConfiguracoesSintesesCaderneta.ColumnName = "FK_ConfiguracoesSintesesCaderneta"
+				colvarFk_ConfiguracoesSintesesCaderneta.DataType = DbType.Int32
+				colvarFk_ConfiguracoesSintesesCaderneta.MaxLength = 0
+				colvarFk_ConfiguracoesSintesesCaderneta.AutoIncrement = False
+				colvarFk_ConfiguracoesSintesesCaderneta.IsNullable = True
+				colvarFk_ConfiguracoesSintesesCaderneta.IsPrimaryKey = False
+				colvarFk_ConfiguracoesSintesesCaderneta.IsForeignKey = False
+				colvarFk_ConfiguracoesSintesesCaderneta.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ConfiguracoesSintesesCaderneta)
+
+				Dim colvarFk_Aluno As New TableSchema.TableColumn(schema)
+				colvarFk_Aluno.ColumnName = "FK_Aluno"
+				colvarFk_Aluno.DataType = DbType.Int32
+				colvarFk_Aluno.MaxLength = 0
+				colvarFk_Aluno.AutoIncrement = False
+				colvarFk_Aluno.IsNullable = True
+				colvarFk_Aluno.IsPrimaryKey = False
+				colvarFk_Aluno.IsForeignKey = False
+				colvarFk_Aluno.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Aluno)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_SintesesGlobaisFinalCaderneta", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_StinteseGlobaisFinal")> _
+		Public Property Pk_StinteseGlobaisFinal() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_StinteseGlobaisFinal)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_StinteseGlobaisFinal, value)
+			End Set
+		End Property
+
+		<XmlAttribute("AnoLectivo")> _
+		Public Property AnoLectivo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLectivo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.AnoLectivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoLectivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLectivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLectivo)
+				If Not value Then
+					SetColumnValue(Columns.AnoLectivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AnoLectivo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Matricula")> _
+		Public Property Fk_Matricula() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Matricula, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_MatriculaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Matricula, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Matricula, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SinteseGlobalFinalPeriodo1")> _
+		Public Property SinteseGlobalFinalPeriodo1() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.SinteseGlobalFinalPeriodo1)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.SinteseGlobalFinalPeriodo1, value)
+			End Set
+		End Property
+
+		<XmlAttribute("SinteseGlobalFinalPeriodo2")> _
+		Public Property SinteseGlobalFinalPeriodo2() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.SinteseGlobalFinalPeriodo2)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.SinteseGlobalFinalPeriodo2, value)
+			End Set
+		End Property
+
+		<XmlAttribute("SinteseGlobalFinalPeriodo3")> _
+		Public Property SinteseGlobalFinalPeriodo3() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.SinteseGlobalFinalPeriodo3)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.SinteseGlobalFinalPeriodo3, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_ConfiguracoesSintesesCaderneta")> _
+		Public Property Fk_ConfiguracoesSintesesCaderneta() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ConfiguracoesSintesesCaderneta)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_ConfiguracoesSintesesCaderneta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ConfiguracoesSintesesCadernetaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ConfiguracoesSintesesCaderneta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ConfiguracoesSintesesCaderneta)
+				If Not value Then
+					SetColumnValue(Columns.Fk_ConfiguracoesSintesesCaderneta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_ConfiguracoesSintesesCaderneta, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Aluno")> _
+		Public Property Fk_Aluno() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Aluno, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_AlunoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Aluno, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Aluno, 0)
+				End If
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_StinteseGlobaisFinalColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AnoLectivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_MatriculaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property SinteseGlobalFinalPeriodo1Column() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property SinteseGlobalFinalPeriodo2Column() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property SinteseGlobalFinalPeriodo3Column() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_ConfiguracoesSintesesCadernetaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_AlunoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_StinteseGlobaisFinal As String = "PK_StinteseGlobaisFinal"
+			Public Shared AnoLectivo As String = "AnoLectivo"
+			Public Shared Fk_Matricula As String = "FK_Matricula"
+			Public Shared SinteseGlobalFinalPeriodo1 As String = "SinteseGlobalFinalPeriodo1"
+			Public Shared SinteseGlobalFinalPeriodo2 As String = "SinteseGlobalFinalPeriodo2"
+			Public Shared SinteseGlobalFinalPeriodo3 As String = "SinteseGlobalFinalPeriodo3"
+			Public Shared Fk_ConfiguracoesSintesesCaderneta As String = "FK_ConfiguracoesSintesesCaderneta"
+			Public Shared Fk_Aluno As String = "FK_Aluno"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,213 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALENSINOBASICO
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the P_SumarioActNaoLetivaMotivoNaoNumerado table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class SumarioActNaoLetivaMotivoNaoNumerado
+		Inherits ActiveRecord(Of SumarioActNaoLetivaMotivoNaoNumerado)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("P_SumarioActNaoLetivaMotivoNaoNumerado", TableType.Table, DataService.GetInstance("SubSonicProviderEnsinoBasico"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_SumarioActNaoLetivaMotivoNaoNumerado As New TableSchema.TableColumn(schema)
+				colvarPk_SumarioActNaoLetivaMotivoNaoNumerado.ColumnName = "PK_SumarioActNaoLetivaMotivoNaoNumerado"
+				colvarPk_SumarioActNaoLetivaMotivoNaoNumerado.DataType = DbType.Int32
+				colvarPk_SumarioActNaoLetivaMotivoNaoNumerado.MaxLength = 0
+				colvarPk_SumarioActNaoLetivaMotivoNaoNumerado.AutoIncrement = True
+				colvarPk_SumarioActNaoLetivaMotivoNaoNumerado.IsNullable = False
+				colvarPk_SumarioActNaoLetivaMotivoNaoNumerado.IsPrimaryKey = True
+				colvarPk_SumarioActNaoLetivaMotivoNaoNumerado.IsForeignKey = False
+				colvarPk_SumarioActNaoLetivaMotivoNaoNumerado.IsReadOnly = False
+				schema.Columns.Add(colvarPk_SumarioActNaoLetivaMotivoNaoNumerado)
+
+				Dim colvarFk_Sumario As New TableSchema.TableColumn(schema)
+				colvarFk_Sumario.ColumnName = "FK_Sumario"
+				colvarFk_Sumario.DataType = DbType.Int32
+				colvarFk_Sumario.MaxLength = 0
+				colvarFk_Sumario.AutoIncrement = False
+				colvarFk_Sumario.IsNullable = True
+				colvarFk_Sumario.IsPrimaryKey = False
+				colvarFk_Sumario.IsForeignKey = False
+				colvarFk_Sumario.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Sumario)
+
+				Dim colvarFk_Motivo As New TableSchema.TableColumn(schema)
+				colvarFk_Motivo.ColumnName = "FK_Motivo"
+				colvarFk_Motivo.DataType = DbType.Int32
+				colvarFk_Motivo.MaxLength = 0
+				colvarFk_Motivo.AutoIncrement = False
+				colvarFk_Motivo.IsNullable = True
+				colvarFk_Motivo.IsPrimaryKey = False
+				colvarFk_Motivo.IsForeignKey = False
+				colvarFk_Motivo.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Motivo)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("P_SumarioActNaoLetivaMotivoNaoNumerado", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_SumarioActNaoLetivaMotivoNaoNumerado")> _
+		Public Property Pk_SumarioActNaoLetivaMotivoNaoNumerado() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_SumarioActNaoLetivaMotivoNaoNumerado)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_SumarioActNaoLetivaMotivoNaoNumerado, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Sumario")> _
+		Public Property Fk_Sumario() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Sumario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Sumario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_SumarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Sumario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Sumario)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Sumario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Sumario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Motivo")> _
+		Public Property Fk_Motivo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Motivo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Motivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_MotivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Motivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Motivo)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Motivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Motivo, 0)
+				End If
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_SumarioActNaoLetivaMotivoNaoNumeradoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_SumarioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_MotivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_SumarioActNaoLetivaMotivoNaoNumerado As String = "PK_SumarioActNaoLetivaMotivoNaoNumerado"
+			Public Shared Fk_Sumario As String = "FK_Sumario"
+			Public Shared Fk_Motivo As String = "FK_Motivo"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALENSINOBASICO
+	<Serializable()> _
+	Public Partial Class SumariosNaoIntegradoCollection
+		Inherits ActiveList(Of SumariosNaoIntegrado, SumariosNaoIntegradoCollection)
+	End Class
+End Namespace
