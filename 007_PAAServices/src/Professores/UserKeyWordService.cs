@@ -1,4 +1,6 @@
 using InovarDal;
+using DALENSINOBASICO = InovarDal.DALENSINOBASICO;
+using DALIDENT = InovarDal.DALIDENT;
 using MilaLia.Core.Extensions.Collections;
 using MilaLia.Core.Extensions.Data;
 using PAAServices.Anos;
