@@ -9,6 +9,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 
 Imports System.Data.SqlClient
+Imports InovarDal.SubSonicHelper
 
 
 Partial Public Class CursoArtisticoHelper

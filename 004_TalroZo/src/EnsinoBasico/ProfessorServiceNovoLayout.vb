@@ -11,6 +11,7 @@ Imports TalroZo.GLOBAL_
 Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Extensions.Nullable
 Imports MilaLia.Core.Extensions.Data
+Imports InovarDal
 
 Namespace EnsinoBasico
     Partial Public Class ProfessorServiceNovoLayout

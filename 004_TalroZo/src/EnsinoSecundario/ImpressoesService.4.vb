@@ -7,6 +7,7 @@ Imports MilaLia.Relatorios
 Imports System.Runtime.CompilerServices
 Imports Telerik.Reporting
 Imports Telerik.Reporting.Processing
+Imports InovarDal
 
 Namespace EnsinoSecundario
 Partial Public Class ImpressoesService

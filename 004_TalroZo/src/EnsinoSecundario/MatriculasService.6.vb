@@ -4,7 +4,6 @@ Imports Faturacao.EnsinoSecundario.MensalidadesSecundario
 Imports Faturacao.EscalaoSocial
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
-Imports InovarDal.DALENSINOBASICO.Tables
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

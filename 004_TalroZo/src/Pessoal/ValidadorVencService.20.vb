@@ -8,6 +8,7 @@ Imports SubSonic
 Imports TalroZo.GLOBAL_.UtilService
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
+Imports InovarDal
 
 Namespace Pessoal
 Partial Public Class ValidadorVencService

@@ -330,7 +330,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota1PIntercalarPositiva As New TableSchema.TableColumn(schema)
 				colvarNota1PIntercalarPositiva.ColumnName = "Nota1PIntercalarPositiva"
-				colvarNota1PIntercalarPositiva.DataType = DbType.String
+				colvarNota1PIntercalarPositiva.DataType = DbType.Boolean
 				colvarNota1PIntercalarPositiva.MaxLength = 0
 				colvarNota1PIntercalarPositiva.AutoIncrement = False
 				colvarNota1PIntercalarPositiva.IsNullable = True
@@ -341,7 +341,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota1PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota1PPositiva.ColumnName = "Nota1PPositiva"
-				colvarNota1PPositiva.DataType = DbType.String
+				colvarNota1PPositiva.DataType = DbType.Boolean
 				colvarNota1PPositiva.MaxLength = 0
 				colvarNota1PPositiva.AutoIncrement = False
 				colvarNota1PPositiva.IsNullable = True
@@ -407,7 +407,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota2PIntercalarPositiva As New TableSchema.TableColumn(schema)
 				colvarNota2PIntercalarPositiva.ColumnName = "Nota2PIntercalarPositiva"
-				colvarNota2PIntercalarPositiva.DataType = DbType.String
+				colvarNota2PIntercalarPositiva.DataType = DbType.Boolean
 				colvarNota2PIntercalarPositiva.MaxLength = 0
 				colvarNota2PIntercalarPositiva.AutoIncrement = False
 				colvarNota2PIntercalarPositiva.IsNullable = True
@@ -418,7 +418,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota2PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota2PPositiva.ColumnName = "Nota2PPositiva"
-				colvarNota2PPositiva.DataType = DbType.String
+				colvarNota2PPositiva.DataType = DbType.Boolean
 				colvarNota2PPositiva.MaxLength = 0
 				colvarNota2PPositiva.AutoIncrement = False
 				colvarNota2PPositiva.IsNullable = True
@@ -484,7 +484,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota3PIntercalarPositiva As New TableSchema.TableColumn(schema)
 				colvarNota3PIntercalarPositiva.ColumnName = "Nota3PIntercalarPositiva"
-				colvarNota3PIntercalarPositiva.DataType = DbType.String
+				colvarNota3PIntercalarPositiva.DataType = DbType.Boolean
 				colvarNota3PIntercalarPositiva.MaxLength = 0
 				colvarNota3PIntercalarPositiva.AutoIncrement = False
 				colvarNota3PIntercalarPositiva.IsNullable = True
@@ -495,7 +495,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota3PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota3PPositiva.ColumnName = "Nota3PPositiva"
-				colvarNota3PPositiva.DataType = DbType.String
+				colvarNota3PPositiva.DataType = DbType.Boolean
 				colvarNota3PPositiva.MaxLength = 0
 				colvarNota3PPositiva.AutoIncrement = False
 				colvarNota3PPositiva.IsNullable = True
@@ -517,7 +517,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasAssistidas1P As New TableSchema.TableColumn(schema)
 				colvarAulasAssistidas1P.ColumnName = "AulasAssistidas1P"
-				colvarAulasAssistidas1P.DataType = DbType.String
+				colvarAulasAssistidas1P.DataType = DbType.Int32
 				colvarAulasAssistidas1P.MaxLength = 0
 				colvarAulasAssistidas1P.AutoIncrement = False
 				colvarAulasAssistidas1P.IsNullable = True
@@ -528,7 +528,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasDadas1P As New TableSchema.TableColumn(schema)
 				colvarAulasDadas1P.ColumnName = "AulasDadas1P"
-				colvarAulasDadas1P.DataType = DbType.String
+				colvarAulasDadas1P.DataType = DbType.Int32
 				colvarAulasDadas1P.MaxLength = 0
 				colvarAulasDadas1P.AutoIncrement = False
 				colvarAulasDadas1P.IsNullable = True
@@ -539,7 +539,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasPrevistas1P As New TableSchema.TableColumn(schema)
 				colvarAulasPrevistas1P.ColumnName = "AulasPrevistas1P"
-				colvarAulasPrevistas1P.DataType = DbType.String
+				colvarAulasPrevistas1P.DataType = DbType.Int32
 				colvarAulasPrevistas1P.MaxLength = 0
 				colvarAulasPrevistas1P.AutoIncrement = False
 				colvarAulasPrevistas1P.IsNullable = True
@@ -550,7 +550,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasAssistidas2P As New TableSchema.TableColumn(schema)
 				colvarAulasAssistidas2P.ColumnName = "AulasAssistidas2P"
-				colvarAulasAssistidas2P.DataType = DbType.String
+				colvarAulasAssistidas2P.DataType = DbType.Int32
 				colvarAulasAssistidas2P.MaxLength = 0
 				colvarAulasAssistidas2P.AutoIncrement = False
 				colvarAulasAssistidas2P.IsNullable = True
@@ -561,7 +561,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasDadas2P As New TableSchema.TableColumn(schema)
 				colvarAulasDadas2P.ColumnName = "AulasDadas2P"
-				colvarAulasDadas2P.DataType = DbType.String
+				colvarAulasDadas2P.DataType = DbType.Int32
 				colvarAulasDadas2P.MaxLength = 0
 				colvarAulasDadas2P.AutoIncrement = False
 				colvarAulasDadas2P.IsNullable = True
@@ -572,7 +572,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasPrevistas2P As New TableSchema.TableColumn(schema)
 				colvarAulasPrevistas2P.ColumnName = "AulasPrevistas2P"
-				colvarAulasPrevistas2P.DataType = DbType.String
+				colvarAulasPrevistas2P.DataType = DbType.Int32
 				colvarAulasPrevistas2P.MaxLength = 0
 				colvarAulasPrevistas2P.AutoIncrement = False
 				colvarAulasPrevistas2P.IsNullable = True
@@ -583,7 +583,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasAssistidas3P As New TableSchema.TableColumn(schema)
 				colvarAulasAssistidas3P.ColumnName = "AulasAssistidas3P"
-				colvarAulasAssistidas3P.DataType = DbType.String
+				colvarAulasAssistidas3P.DataType = DbType.Int32
 				colvarAulasAssistidas3P.MaxLength = 0
 				colvarAulasAssistidas3P.AutoIncrement = False
 				colvarAulasAssistidas3P.IsNullable = True
@@ -594,7 +594,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasDadas3P As New TableSchema.TableColumn(schema)
 				colvarAulasDadas3P.ColumnName = "AulasDadas3P"
-				colvarAulasDadas3P.DataType = DbType.String
+				colvarAulasDadas3P.DataType = DbType.Int32
 				colvarAulasDadas3P.MaxLength = 0
 				colvarAulasDadas3P.AutoIncrement = False
 				colvarAulasDadas3P.IsNullable = True
@@ -605,7 +605,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulasPrevistas3P As New TableSchema.TableColumn(schema)
 				colvarAulasPrevistas3P.ColumnName = "AulasPrevistas3P"
-				colvarAulasPrevistas3P.DataType = DbType.String
+				colvarAulasPrevistas3P.DataType = DbType.Int32
 				colvarAulasPrevistas3P.MaxLength = 0
 				colvarAulasPrevistas3P.AutoIncrement = False
 				colvarAulasPrevistas3P.IsNullable = True
@@ -1107,22 +1107,62 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota1PIntercalarPositiva")> _
-		Public Property Nota1PIntercalarPositiva() As String
+		Public Property Nota1PIntercalarPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota1PIntercalarPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PIntercalarPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota1PIntercalarPositiva, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Nota1PPositiva")> _
-		Public Property Nota1PPositiva() As String
+		<XmlIgnore()> _
+		Public Property Nota1PIntercalarPositivaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota1PPositiva)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PIntercalarPositiva) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PIntercalarPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota1PIntercalarPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota1PIntercalarPositiva, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Nota1PPositiva")> _
+		Public Property Nota1PPositiva() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota1PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota1PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota1PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota1PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -1177,22 +1217,62 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota2PIntercalarPositiva")> _
-		Public Property Nota2PIntercalarPositiva() As String
+		Public Property Nota2PIntercalarPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota2PIntercalarPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PIntercalarPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota2PIntercalarPositiva, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Nota2PPositiva")> _
-		Public Property Nota2PPositiva() As String
+		<XmlIgnore()> _
+		Public Property Nota2PIntercalarPositivaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota2PPositiva)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PIntercalarPositiva) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PIntercalarPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota2PIntercalarPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota2PIntercalarPositiva, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Nota2PPositiva")> _
+		Public Property Nota2PPositiva() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota2PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota2PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota2PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota2PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -1247,22 +1327,62 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota3PIntercalarPositiva")> _
-		Public Property Nota3PIntercalarPositiva() As String
+		Public Property Nota3PIntercalarPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota3PIntercalarPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PIntercalarPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota3PIntercalarPositiva, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Nota3PPositiva")> _
-		Public Property Nota3PPositiva() As String
+		<XmlIgnore()> _
+		Public Property Nota3PIntercalarPositivaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota3PPositiva)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PIntercalarPositiva) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PIntercalarPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota3PIntercalarPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota3PIntercalarPositiva, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Nota3PPositiva")> _
+		Public Property Nota3PPositiva() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota3PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota3PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota3PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota3PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -1297,92 +1417,272 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("AulasAssistidas1P")> _
-		Public Property AulasAssistidas1P() As String
+		Public Property AulasAssistidas1P() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasAssistidas1P)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas1P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasAssistidas1P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AulasDadas1P")> _
-		Public Property AulasDadas1P() As String
+		<XmlIgnore()> _
+		Public Property AulasAssistidas1PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasDadas1P)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas1P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas1P)
+				If Not value Then
+					SetColumnValue(Columns.AulasAssistidas1P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasAssistidas1P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AulasDadas1P")> _
+		Public Property AulasDadas1P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas1P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasDadas1P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AulasPrevistas1P")> _
-		Public Property AulasPrevistas1P() As String
+		<XmlIgnore()> _
+		Public Property AulasDadas1PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasPrevistas1P)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas1P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas1P)
+				If Not value Then
+					SetColumnValue(Columns.AulasDadas1P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasDadas1P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AulasPrevistas1P")> _
+		Public Property AulasPrevistas1P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas1P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasPrevistas1P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AulasAssistidas2P")> _
-		Public Property AulasAssistidas2P() As String
+		<XmlIgnore()> _
+		Public Property AulasPrevistas1PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasAssistidas2P)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas1P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas1P)
+				If Not value Then
+					SetColumnValue(Columns.AulasPrevistas1P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasPrevistas1P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AulasAssistidas2P")> _
+		Public Property AulasAssistidas2P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas2P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasAssistidas2P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AulasDadas2P")> _
-		Public Property AulasDadas2P() As String
+		<XmlIgnore()> _
+		Public Property AulasAssistidas2PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasDadas2P)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas2P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas2P)
+				If Not value Then
+					SetColumnValue(Columns.AulasAssistidas2P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasAssistidas2P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AulasDadas2P")> _
+		Public Property AulasDadas2P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas2P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasDadas2P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AulasPrevistas2P")> _
-		Public Property AulasPrevistas2P() As String
+		<XmlIgnore()> _
+		Public Property AulasDadas2PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasPrevistas2P)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas2P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas2P)
+				If Not value Then
+					SetColumnValue(Columns.AulasDadas2P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasDadas2P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AulasPrevistas2P")> _
+		Public Property AulasPrevistas2P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas2P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasPrevistas2P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AulasAssistidas3P")> _
-		Public Property AulasAssistidas3P() As String
+		<XmlIgnore()> _
+		Public Property AulasPrevistas2PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasAssistidas3P)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas2P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas2P)
+				If Not value Then
+					SetColumnValue(Columns.AulasPrevistas2P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasPrevistas2P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AulasAssistidas3P")> _
+		Public Property AulasAssistidas3P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas3P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasAssistidas3P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AulasDadas3P")> _
-		Public Property AulasDadas3P() As String
+		<XmlIgnore()> _
+		Public Property AulasAssistidas3PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasDadas3P)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas3P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasAssistidas3P)
+				If Not value Then
+					SetColumnValue(Columns.AulasAssistidas3P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasAssistidas3P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AulasDadas3P")> _
+		Public Property AulasDadas3P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas3P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasDadas3P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AulasPrevistas3P")> _
-		Public Property AulasPrevistas3P() As String
+		<XmlIgnore()> _
+		Public Property AulasDadas3PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulasPrevistas3P)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas3P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasDadas3P)
+				If Not value Then
+					SetColumnValue(Columns.AulasDadas3P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasDadas3P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AulasPrevistas3P")> _
+		Public Property AulasPrevistas3P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas3P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AulasPrevistas3P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AulasPrevistas3PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas3P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AulasPrevistas3P)
+				If Not value Then
+					SetColumnValue(Columns.AulasPrevistas3P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulasPrevistas3P, 0)
+				End If
 			End Set
 		End Property
 #End Region

@@ -77,7 +77,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarBlocoX As New TableSchema.TableColumn(schema)
 				colvarBlocoX.ColumnName = "BlocoX"
-				colvarBlocoX.DataType = DbType.String
+				colvarBlocoX.DataType = DbType.Int32
 				colvarBlocoX.MaxLength = 0
 				colvarBlocoX.AutoIncrement = False
 				colvarBlocoX.IsNullable = True
@@ -120,12 +120,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("BlocoX")> _
-		Public Property BlocoX() As String
+		Public Property BlocoX() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.BlocoX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.BlocoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.BlocoX, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property BlocoXHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.BlocoX) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.BlocoX)
+				If Not value Then
+					SetColumnValue(Columns.BlocoX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.BlocoX, 0)
+				End If
 			End Set
 		End Property
 

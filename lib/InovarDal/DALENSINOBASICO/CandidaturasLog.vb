@@ -176,7 +176,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarRepetente_Inicial As New TableSchema.TableColumn(schema)
 				colvarRepetente_Inicial.ColumnName = "Repetente_Inicial"
-				colvarRepetente_Inicial.DataType = DbType.String
+				colvarRepetente_Inicial.DataType = DbType.Boolean
 				colvarRepetente_Inicial.MaxLength = 0
 				colvarRepetente_Inicial.AutoIncrement = False
 				colvarRepetente_Inicial.IsNullable = True
@@ -220,7 +220,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMudouEscalaoManual_Inicial As New TableSchema.TableColumn(schema)
 				colvarMudouEscalaoManual_Inicial.ColumnName = "MudouEscalaoManual_Inicial"
-				colvarMudouEscalaoManual_Inicial.DataType = DbType.String
+				colvarMudouEscalaoManual_Inicial.DataType = DbType.Boolean
 				colvarMudouEscalaoManual_Inicial.MaxLength = 0
 				colvarMudouEscalaoManual_Inicial.AutoIncrement = False
 				colvarMudouEscalaoManual_Inicial.IsNullable = True
@@ -231,7 +231,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFichaIncompleta_Inicial As New TableSchema.TableColumn(schema)
 				colvarFichaIncompleta_Inicial.ColumnName = "FichaIncompleta_Inicial"
-				colvarFichaIncompleta_Inicial.DataType = DbType.String
+				colvarFichaIncompleta_Inicial.DataType = DbType.Boolean
 				colvarFichaIncompleta_Inicial.MaxLength = 0
 				colvarFichaIncompleta_Inicial.AutoIncrement = False
 				colvarFichaIncompleta_Inicial.IsNullable = True
@@ -253,7 +253,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarEmprestimoLivros_Inicial As New TableSchema.TableColumn(schema)
 				colvarEmprestimoLivros_Inicial.ColumnName = "EmprestimoLivros_Inicial"
-				colvarEmprestimoLivros_Inicial.DataType = DbType.String
+				colvarEmprestimoLivros_Inicial.DataType = DbType.Boolean
 				colvarEmprestimoLivros_Inicial.MaxLength = 0
 				colvarEmprestimoLivros_Inicial.AutoIncrement = False
 				colvarEmprestimoLivros_Inicial.IsNullable = True
@@ -264,7 +264,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSemLivros_Inicial As New TableSchema.TableColumn(schema)
 				colvarSemLivros_Inicial.ColumnName = "SemLivros_Inicial"
-				colvarSemLivros_Inicial.DataType = DbType.String
+				colvarSemLivros_Inicial.DataType = DbType.Boolean
 				colvarSemLivros_Inicial.MaxLength = 0
 				colvarSemLivros_Inicial.AutoIncrement = False
 				colvarSemLivros_Inicial.IsNullable = True
@@ -275,7 +275,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarInstitucionalizado_Inicial As New TableSchema.TableColumn(schema)
 				colvarInstitucionalizado_Inicial.ColumnName = "Institucionalizado_Inicial"
-				colvarInstitucionalizado_Inicial.DataType = DbType.String
+				colvarInstitucionalizado_Inicial.DataType = DbType.Boolean
 				colvarInstitucionalizado_Inicial.MaxLength = 0
 				colvarInstitucionalizado_Inicial.AutoIncrement = False
 				colvarInstitucionalizado_Inicial.IsNullable = True
@@ -286,7 +286,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarRsi_Inicial As New TableSchema.TableColumn(schema)
 				colvarRsi_Inicial.ColumnName = "Rsi_Inicial"
-				colvarRsi_Inicial.DataType = DbType.String
+				colvarRsi_Inicial.DataType = DbType.Boolean
 				colvarRsi_Inicial.MaxLength = 0
 				colvarRsi_Inicial.AutoIncrement = False
 				colvarRsi_Inicial.IsNullable = True
@@ -319,7 +319,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNaoAtribuirAse_Inicial As New TableSchema.TableColumn(schema)
 				colvarNaoAtribuirAse_Inicial.ColumnName = "NaoAtribuirAse_Inicial"
-				colvarNaoAtribuirAse_Inicial.DataType = DbType.String
+				colvarNaoAtribuirAse_Inicial.DataType = DbType.Boolean
 				colvarNaoAtribuirAse_Inicial.MaxLength = 0
 				colvarNaoAtribuirAse_Inicial.AutoIncrement = False
 				colvarNaoAtribuirAse_Inicial.IsNullable = True
@@ -440,7 +440,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarRepetente_Atual As New TableSchema.TableColumn(schema)
 				colvarRepetente_Atual.ColumnName = "Repetente_Atual"
-				colvarRepetente_Atual.DataType = DbType.String
+				colvarRepetente_Atual.DataType = DbType.Boolean
 				colvarRepetente_Atual.MaxLength = 0
 				colvarRepetente_Atual.AutoIncrement = False
 				colvarRepetente_Atual.IsNullable = True
@@ -484,7 +484,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMudouEscalaoManual_Atual As New TableSchema.TableColumn(schema)
 				colvarMudouEscalaoManual_Atual.ColumnName = "MudouEscalaoManual_Atual"
-				colvarMudouEscalaoManual_Atual.DataType = DbType.String
+				colvarMudouEscalaoManual_Atual.DataType = DbType.Boolean
 				colvarMudouEscalaoManual_Atual.MaxLength = 0
 				colvarMudouEscalaoManual_Atual.AutoIncrement = False
 				colvarMudouEscalaoManual_Atual.IsNullable = True
@@ -495,7 +495,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFichaIncompleta_Atual As New TableSchema.TableColumn(schema)
 				colvarFichaIncompleta_Atual.ColumnName = "FichaIncompleta_Atual"
-				colvarFichaIncompleta_Atual.DataType = DbType.String
+				colvarFichaIncompleta_Atual.DataType = DbType.Boolean
 				colvarFichaIncompleta_Atual.MaxLength = 0
 				colvarFichaIncompleta_Atual.AutoIncrement = False
 				colvarFichaIncompleta_Atual.IsNullable = True
@@ -517,7 +517,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarEmprestimoLivros_Atual As New TableSchema.TableColumn(schema)
 				colvarEmprestimoLivros_Atual.ColumnName = "EmprestimoLivros_Atual"
-				colvarEmprestimoLivros_Atual.DataType = DbType.String
+				colvarEmprestimoLivros_Atual.DataType = DbType.Boolean
 				colvarEmprestimoLivros_Atual.MaxLength = 0
 				colvarEmprestimoLivros_Atual.AutoIncrement = False
 				colvarEmprestimoLivros_Atual.IsNullable = True
@@ -528,7 +528,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSemLivros_Atual As New TableSchema.TableColumn(schema)
 				colvarSemLivros_Atual.ColumnName = "SemLivros_Atual"
-				colvarSemLivros_Atual.DataType = DbType.String
+				colvarSemLivros_Atual.DataType = DbType.Boolean
 				colvarSemLivros_Atual.MaxLength = 0
 				colvarSemLivros_Atual.AutoIncrement = False
 				colvarSemLivros_Atual.IsNullable = True
@@ -539,7 +539,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarInstitucionalizado_Atual As New TableSchema.TableColumn(schema)
 				colvarInstitucionalizado_Atual.ColumnName = "Institucionalizado_Atual"
-				colvarInstitucionalizado_Atual.DataType = DbType.String
+				colvarInstitucionalizado_Atual.DataType = DbType.Boolean
 				colvarInstitucionalizado_Atual.MaxLength = 0
 				colvarInstitucionalizado_Atual.AutoIncrement = False
 				colvarInstitucionalizado_Atual.IsNullable = True
@@ -550,7 +550,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarRsi_Atual As New TableSchema.TableColumn(schema)
 				colvarRsi_Atual.ColumnName = "Rsi_Atual"
-				colvarRsi_Atual.DataType = DbType.String
+				colvarRsi_Atual.DataType = DbType.Boolean
 				colvarRsi_Atual.MaxLength = 0
 				colvarRsi_Atual.AutoIncrement = False
 				colvarRsi_Atual.IsNullable = True
@@ -583,7 +583,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNaoAtribuirAse_Atual As New TableSchema.TableColumn(schema)
 				colvarNaoAtribuirAse_Atual.ColumnName = "NaoAtribuirAse_Atual"
-				colvarNaoAtribuirAse_Atual.DataType = DbType.String
+				colvarNaoAtribuirAse_Atual.DataType = DbType.Boolean
 				colvarNaoAtribuirAse_Atual.MaxLength = 0
 				colvarNaoAtribuirAse_Atual.AutoIncrement = False
 				colvarNaoAtribuirAse_Atual.IsNullable = True
@@ -911,12 +911,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Repetente_Inicial")> _
-		Public Property Repetente_Inicial() As String
+		Public Property Repetente_Inicial() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Repetente_Inicial)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Repetente_Inicial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Repetente_Inicial, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Repetente_InicialHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Repetente_Inicial) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Repetente_Inicial)
+				If Not value Then
+					SetColumnValue(Columns.Repetente_Inicial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Repetente_Inicial, False)
+				End If
 			End Set
 		End Property
 
@@ -1011,22 +1031,62 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("MudouEscalaoManual_Inicial")> _
-		Public Property MudouEscalaoManual_Inicial() As String
+		Public Property MudouEscalaoManual_Inicial() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.MudouEscalaoManual_Inicial)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudouEscalaoManual_Inicial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.MudouEscalaoManual_Inicial, value)
 			End Set
 		End Property
 
-		<XmlAttribute("FichaIncompleta_Inicial")> _
-		Public Property FichaIncompleta_Inicial() As String
+		<XmlIgnore()> _
+		Public Property MudouEscalaoManual_InicialHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.FichaIncompleta_Inicial)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MudouEscalaoManual_Inicial) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudouEscalaoManual_Inicial)
+				If Not value Then
+					SetColumnValue(Columns.MudouEscalaoManual_Inicial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MudouEscalaoManual_Inicial, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("FichaIncompleta_Inicial")> _
+		Public Property FichaIncompleta_Inicial() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FichaIncompleta_Inicial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.FichaIncompleta_Inicial, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FichaIncompleta_InicialHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.FichaIncompleta_Inicial) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FichaIncompleta_Inicial)
+				If Not value Then
+					SetColumnValue(Columns.FichaIncompleta_Inicial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FichaIncompleta_Inicial, False)
+				End If
 			End Set
 		End Property
 
@@ -1041,42 +1101,122 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("EmprestimoLivros_Inicial")> _
-		Public Property EmprestimoLivros_Inicial() As String
+		Public Property EmprestimoLivros_Inicial() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.EmprestimoLivros_Inicial)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EmprestimoLivros_Inicial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.EmprestimoLivros_Inicial, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SemLivros_Inicial")> _
-		Public Property SemLivros_Inicial() As String
+		<XmlIgnore()> _
+		Public Property EmprestimoLivros_InicialHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SemLivros_Inicial)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.EmprestimoLivros_Inicial) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EmprestimoLivros_Inicial)
+				If Not value Then
+					SetColumnValue(Columns.EmprestimoLivros_Inicial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EmprestimoLivros_Inicial, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SemLivros_Inicial")> _
+		Public Property SemLivros_Inicial() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SemLivros_Inicial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.SemLivros_Inicial, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Institucionalizado_Inicial")> _
-		Public Property Institucionalizado_Inicial() As String
+		<XmlIgnore()> _
+		Public Property SemLivros_InicialHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Institucionalizado_Inicial)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SemLivros_Inicial) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SemLivros_Inicial)
+				If Not value Then
+					SetColumnValue(Columns.SemLivros_Inicial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SemLivros_Inicial, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Institucionalizado_Inicial")> _
+		Public Property Institucionalizado_Inicial() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Institucionalizado_Inicial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Institucionalizado_Inicial, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Rsi_Inicial")> _
-		Public Property Rsi_Inicial() As String
+		<XmlIgnore()> _
+		Public Property Institucionalizado_InicialHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Rsi_Inicial)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Institucionalizado_Inicial) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Institucionalizado_Inicial)
+				If Not value Then
+					SetColumnValue(Columns.Institucionalizado_Inicial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Institucionalizado_Inicial, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Rsi_Inicial")> _
+		Public Property Rsi_Inicial() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rsi_Inicial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Rsi_Inicial, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Rsi_InicialHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Rsi_Inicial) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rsi_Inicial)
+				If Not value Then
+					SetColumnValue(Columns.Rsi_Inicial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Rsi_Inicial, False)
+				End If
 			End Set
 		End Property
 
@@ -1121,12 +1261,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("NaoAtribuirAse_Inicial")> _
-		Public Property NaoAtribuirAse_Inicial() As String
+		Public Property NaoAtribuirAse_Inicial() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.NaoAtribuirAse_Inicial)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NaoAtribuirAse_Inicial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.NaoAtribuirAse_Inicial, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NaoAtribuirAse_InicialHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.NaoAtribuirAse_Inicial) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NaoAtribuirAse_Inicial)
+				If Not value Then
+					SetColumnValue(Columns.NaoAtribuirAse_Inicial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NaoAtribuirAse_Inicial, False)
+				End If
 			End Set
 		End Property
 
@@ -1311,12 +1471,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Repetente_Atual")> _
-		Public Property Repetente_Atual() As String
+		Public Property Repetente_Atual() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Repetente_Atual)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Repetente_Atual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Repetente_Atual, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Repetente_AtualHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Repetente_Atual) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Repetente_Atual)
+				If Not value Then
+					SetColumnValue(Columns.Repetente_Atual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Repetente_Atual, False)
+				End If
 			End Set
 		End Property
 
@@ -1411,22 +1591,62 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("MudouEscalaoManual_Atual")> _
-		Public Property MudouEscalaoManual_Atual() As String
+		Public Property MudouEscalaoManual_Atual() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.MudouEscalaoManual_Atual)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudouEscalaoManual_Atual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.MudouEscalaoManual_Atual, value)
 			End Set
 		End Property
 
-		<XmlAttribute("FichaIncompleta_Atual")> _
-		Public Property FichaIncompleta_Atual() As String
+		<XmlIgnore()> _
+		Public Property MudouEscalaoManual_AtualHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.FichaIncompleta_Atual)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MudouEscalaoManual_Atual) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudouEscalaoManual_Atual)
+				If Not value Then
+					SetColumnValue(Columns.MudouEscalaoManual_Atual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MudouEscalaoManual_Atual, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("FichaIncompleta_Atual")> _
+		Public Property FichaIncompleta_Atual() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FichaIncompleta_Atual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.FichaIncompleta_Atual, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FichaIncompleta_AtualHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.FichaIncompleta_Atual) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FichaIncompleta_Atual)
+				If Not value Then
+					SetColumnValue(Columns.FichaIncompleta_Atual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FichaIncompleta_Atual, False)
+				End If
 			End Set
 		End Property
 
@@ -1441,42 +1661,122 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("EmprestimoLivros_Atual")> _
-		Public Property EmprestimoLivros_Atual() As String
+		Public Property EmprestimoLivros_Atual() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.EmprestimoLivros_Atual)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EmprestimoLivros_Atual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.EmprestimoLivros_Atual, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SemLivros_Atual")> _
-		Public Property SemLivros_Atual() As String
+		<XmlIgnore()> _
+		Public Property EmprestimoLivros_AtualHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SemLivros_Atual)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.EmprestimoLivros_Atual) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EmprestimoLivros_Atual)
+				If Not value Then
+					SetColumnValue(Columns.EmprestimoLivros_Atual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EmprestimoLivros_Atual, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SemLivros_Atual")> _
+		Public Property SemLivros_Atual() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SemLivros_Atual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.SemLivros_Atual, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Institucionalizado_Atual")> _
-		Public Property Institucionalizado_Atual() As String
+		<XmlIgnore()> _
+		Public Property SemLivros_AtualHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Institucionalizado_Atual)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SemLivros_Atual) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SemLivros_Atual)
+				If Not value Then
+					SetColumnValue(Columns.SemLivros_Atual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SemLivros_Atual, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Institucionalizado_Atual")> _
+		Public Property Institucionalizado_Atual() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Institucionalizado_Atual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Institucionalizado_Atual, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Rsi_Atual")> _
-		Public Property Rsi_Atual() As String
+		<XmlIgnore()> _
+		Public Property Institucionalizado_AtualHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Rsi_Atual)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Institucionalizado_Atual) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Institucionalizado_Atual)
+				If Not value Then
+					SetColumnValue(Columns.Institucionalizado_Atual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Institucionalizado_Atual, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Rsi_Atual")> _
+		Public Property Rsi_Atual() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rsi_Atual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Rsi_Atual, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Rsi_AtualHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Rsi_Atual) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rsi_Atual)
+				If Not value Then
+					SetColumnValue(Columns.Rsi_Atual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Rsi_Atual, False)
+				End If
 			End Set
 		End Property
 
@@ -1521,12 +1821,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("NaoAtribuirAse_Atual")> _
-		Public Property NaoAtribuirAse_Atual() As String
+		Public Property NaoAtribuirAse_Atual() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.NaoAtribuirAse_Atual)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NaoAtribuirAse_Atual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.NaoAtribuirAse_Atual, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NaoAtribuirAse_AtualHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.NaoAtribuirAse_Atual) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NaoAtribuirAse_Atual)
+				If Not value Then
+					SetColumnValue(Columns.NaoAtribuirAse_Atual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NaoAtribuirAse_Atual, False)
+				End If
 			End Set
 		End Property
 

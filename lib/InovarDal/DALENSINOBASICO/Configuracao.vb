@@ -143,7 +143,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarOrdenarPautasAlfabeticamente As New TableSchema.TableColumn(schema)
 				colvarOrdenarPautasAlfabeticamente.ColumnName = "OrdenarPautasAlfabeticamente"
-				colvarOrdenarPautasAlfabeticamente.DataType = DbType.String
+				colvarOrdenarPautasAlfabeticamente.DataType = DbType.Boolean
 				colvarOrdenarPautasAlfabeticamente.MaxLength = 0
 				colvarOrdenarPautasAlfabeticamente.AutoIncrement = False
 				colvarOrdenarPautasAlfabeticamente.IsNullable = True
@@ -326,12 +326,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("OrdenarPautasAlfabeticamente")> _
-		Public Property OrdenarPautasAlfabeticamente() As String
+		Public Property OrdenarPautasAlfabeticamente() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.OrdenarPautasAlfabeticamente)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.OrdenarPautasAlfabeticamente, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property OrdenarPautasAlfabeticamenteHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente)
+				If Not value Then
+					SetColumnValue(Columns.OrdenarPautasAlfabeticamente, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.OrdenarPautasAlfabeticamente, False)
+				End If
 			End Set
 		End Property
 

@@ -396,7 +396,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPosicaoDominioFormacaoY As New TableSchema.TableColumn(schema)
 				colvarPosicaoDominioFormacaoY.ColumnName = "PosicaoDominioFormacaoY"
-				colvarPosicaoDominioFormacaoY.DataType = DbType.String
+				colvarPosicaoDominioFormacaoY.DataType = DbType.Int32
 				colvarPosicaoDominioFormacaoY.MaxLength = 0
 				colvarPosicaoDominioFormacaoY.AutoIncrement = False
 				colvarPosicaoDominioFormacaoY.IsNullable = True
@@ -407,7 +407,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPosicaoDuracaoY As New TableSchema.TableColumn(schema)
 				colvarPosicaoDuracaoY.ColumnName = "PosicaoDuracaoY"
-				colvarPosicaoDuracaoY.DataType = DbType.String
+				colvarPosicaoDuracaoY.DataType = DbType.Int32
 				colvarPosicaoDuracaoY.MaxLength = 0
 				colvarPosicaoDuracaoY.AutoIncrement = False
 				colvarPosicaoDuracaoY.IsNullable = True
@@ -418,7 +418,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPosicaoClassicacaoY As New TableSchema.TableColumn(schema)
 				colvarPosicaoClassicacaoY.ColumnName = "PosicaoClassicacaoY"
-				colvarPosicaoClassicacaoY.DataType = DbType.String
+				colvarPosicaoClassicacaoY.DataType = DbType.Int32
 				colvarPosicaoClassicacaoY.MaxLength = 0
 				colvarPosicaoClassicacaoY.AutoIncrement = False
 				colvarPosicaoClassicacaoY.IsNullable = True
@@ -429,7 +429,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNomeDiplomadoX As New TableSchema.TableColumn(schema)
 				colvarNomeDiplomadoX.ColumnName = "NomeDiplomadoX"
-				colvarNomeDiplomadoX.DataType = DbType.String
+				colvarNomeDiplomadoX.DataType = DbType.Int32
 				colvarNomeDiplomadoX.MaxLength = 0
 				colvarNomeDiplomadoX.AutoIncrement = False
 				colvarNomeDiplomadoX.IsNullable = True
@@ -440,7 +440,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNomeDiplomadoY As New TableSchema.TableColumn(schema)
 				colvarNomeDiplomadoY.ColumnName = "NomeDiplomadoY"
-				colvarNomeDiplomadoY.DataType = DbType.String
+				colvarNomeDiplomadoY.DataType = DbType.Int32
 				colvarNomeDiplomadoY.MaxLength = 0
 				colvarNomeDiplomadoY.AutoIncrement = False
 				colvarNomeDiplomadoY.IsNullable = True
@@ -451,7 +451,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarConcelhoDiplomadoX As New TableSchema.TableColumn(schema)
 				colvarConcelhoDiplomadoX.ColumnName = "ConcelhoDiplomadoX"
-				colvarConcelhoDiplomadoX.DataType = DbType.String
+				colvarConcelhoDiplomadoX.DataType = DbType.Int32
 				colvarConcelhoDiplomadoX.MaxLength = 0
 				colvarConcelhoDiplomadoX.AutoIncrement = False
 				colvarConcelhoDiplomadoX.IsNullable = True
@@ -462,7 +462,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarConcelhoDiplomadoY As New TableSchema.TableColumn(schema)
 				colvarConcelhoDiplomadoY.ColumnName = "ConcelhoDiplomadoY"
-				colvarConcelhoDiplomadoY.DataType = DbType.String
+				colvarConcelhoDiplomadoY.DataType = DbType.Int32
 				colvarConcelhoDiplomadoY.MaxLength = 0
 				colvarConcelhoDiplomadoY.AutoIncrement = False
 				colvarConcelhoDiplomadoY.IsNullable = True
@@ -473,7 +473,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDataNascimentoDiplomadoX As New TableSchema.TableColumn(schema)
 				colvarDataNascimentoDiplomadoX.ColumnName = "DataNascimentoDiplomadoX"
-				colvarDataNascimentoDiplomadoX.DataType = DbType.DateTime
+				colvarDataNascimentoDiplomadoX.DataType = DbType.Int32
 				colvarDataNascimentoDiplomadoX.MaxLength = 0
 				colvarDataNascimentoDiplomadoX.AutoIncrement = False
 				colvarDataNascimentoDiplomadoX.IsNullable = True
@@ -484,7 +484,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDataNascimentoDiplomadoY As New TableSchema.TableColumn(schema)
 				colvarDataNascimentoDiplomadoY.ColumnName = "DataNascimentoDiplomadoY"
-				colvarDataNascimentoDiplomadoY.DataType = DbType.DateTime
+				colvarDataNascimentoDiplomadoY.DataType = DbType.Int32
 				colvarDataNascimentoDiplomadoY.MaxLength = 0
 				colvarDataNascimentoDiplomadoY.AutoIncrement = False
 				colvarDataNascimentoDiplomadoY.IsNullable = True
@@ -517,7 +517,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarLocalCCX As New TableSchema.TableColumn(schema)
 				colvarLocalCCX.ColumnName = "LocalCCX"
-				colvarLocalCCX.DataType = DbType.String
+				colvarLocalCCX.DataType = DbType.Int32
 				colvarLocalCCX.MaxLength = 0
 				colvarLocalCCX.AutoIncrement = False
 				colvarLocalCCX.IsNullable = True
@@ -528,7 +528,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarLocalCCY As New TableSchema.TableColumn(schema)
 				colvarLocalCCY.ColumnName = "LocalCCY"
-				colvarLocalCCY.DataType = DbType.String
+				colvarLocalCCY.DataType = DbType.Int32
 				colvarLocalCCY.MaxLength = 0
 				colvarLocalCCY.AutoIncrement = False
 				colvarLocalCCY.IsNullable = True
@@ -539,7 +539,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDataCCX As New TableSchema.TableColumn(schema)
 				colvarDataCCX.ColumnName = "DataCCX"
-				colvarDataCCX.DataType = DbType.DateTime
+				colvarDataCCX.DataType = DbType.Int32
 				colvarDataCCX.MaxLength = 0
 				colvarDataCCX.AutoIncrement = False
 				colvarDataCCX.IsNullable = True
@@ -550,7 +550,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDataCCY As New TableSchema.TableColumn(schema)
 				colvarDataCCY.ColumnName = "DataCCY"
-				colvarDataCCY.DataType = DbType.DateTime
+				colvarDataCCY.DataType = DbType.Int32
 				colvarDataCCY.MaxLength = 0
 				colvarDataCCY.AutoIncrement = False
 				colvarDataCCY.IsNullable = True
@@ -561,7 +561,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarEscolaX As New TableSchema.TableColumn(schema)
 				colvarEscolaX.ColumnName = "EscolaX"
-				colvarEscolaX.DataType = DbType.String
+				colvarEscolaX.DataType = DbType.Int32
 				colvarEscolaX.MaxLength = 0
 				colvarEscolaX.AutoIncrement = False
 				colvarEscolaX.IsNullable = True
@@ -572,7 +572,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarEscolaY As New TableSchema.TableColumn(schema)
 				colvarEscolaY.ColumnName = "EscolaY"
-				colvarEscolaY.DataType = DbType.String
+				colvarEscolaY.DataType = DbType.Int32
 				colvarEscolaY.MaxLength = 0
 				colvarEscolaY.AutoIncrement = False
 				colvarEscolaY.IsNullable = True
@@ -583,7 +583,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarProfissaoX As New TableSchema.TableColumn(schema)
 				colvarProfissaoX.ColumnName = "ProfissaoX"
-				colvarProfissaoX.DataType = DbType.String
+				colvarProfissaoX.DataType = DbType.Int32
 				colvarProfissaoX.MaxLength = 0
 				colvarProfissaoX.AutoIncrement = False
 				colvarProfissaoX.IsNullable = True
@@ -594,7 +594,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarProfissaoY As New TableSchema.TableColumn(schema)
 				colvarProfissaoY.ColumnName = "ProfissaoY"
-				colvarProfissaoY.DataType = DbType.String
+				colvarProfissaoY.DataType = DbType.Int32
 				colvarProfissaoY.MaxLength = 0
 				colvarProfissaoY.AutoIncrement = False
 				colvarProfissaoY.IsNullable = True
@@ -627,7 +627,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarTipoX As New TableSchema.TableColumn(schema)
 				colvarTipoX.ColumnName = "TipoX"
-				colvarTipoX.DataType = DbType.String
+				colvarTipoX.DataType = DbType.Int32
 				colvarTipoX.MaxLength = 0
 				colvarTipoX.AutoIncrement = False
 				colvarTipoX.IsNullable = True
@@ -638,7 +638,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarTipoY As New TableSchema.TableColumn(schema)
 				colvarTipoY.ColumnName = "TipoY"
-				colvarTipoY.DataType = DbType.String
+				colvarTipoY.DataType = DbType.Int32
 				colvarTipoY.MaxLength = 0
 				colvarTipoY.AutoIncrement = False
 				colvarTipoY.IsNullable = True
@@ -649,7 +649,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPortariaX As New TableSchema.TableColumn(schema)
 				colvarPortariaX.ColumnName = "PortariaX"
-				colvarPortariaX.DataType = DbType.String
+				colvarPortariaX.DataType = DbType.Int32
 				colvarPortariaX.MaxLength = 0
 				colvarPortariaX.AutoIncrement = False
 				colvarPortariaX.IsNullable = True
@@ -660,7 +660,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPortariaY As New TableSchema.TableColumn(schema)
 				colvarPortariaY.ColumnName = "PortariaY"
-				colvarPortariaY.DataType = DbType.String
+				colvarPortariaY.DataType = DbType.Int32
 				colvarPortariaY.MaxLength = 0
 				colvarPortariaY.AutoIncrement = False
 				colvarPortariaY.IsNullable = True
@@ -982,86 +982,226 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("PosicaoDominioFormacaoY")> _
-		Public Property PosicaoDominioFormacaoY() As String
+		Public Property PosicaoDominioFormacaoY() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoDominioFormacaoY)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.PosicaoDominioFormacaoY, value)
-			End Set
-		End Property
-
-		<XmlAttribute("PosicaoDuracaoY")> _
-		Public Property PosicaoDuracaoY() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoDuracaoY)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.PosicaoDuracaoY, value)
-			End Set
-		End Property
-
-		<XmlAttribute("PosicaoClassicacaoY")> _
-		Public Property PosicaoClassicacaoY() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoClassicacaoY)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.PosicaoClassicacaoY, value)
-			End Set
-		End Property
-
-		<XmlAttribute("NomeDiplomadoX")> _
-		Public Property NomeDiplomadoX() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NomeDiplomadoX)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NomeDiplomadoX, value)
-			End Set
-		End Property
-
-		<XmlAttribute("NomeDiplomadoY")> _
-		Public Property NomeDiplomadoY() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NomeDiplomadoY)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NomeDiplomadoY, value)
-			End Set
-		End Property
-
-		<XmlAttribute("ConcelhoDiplomadoX")> _
-		Public Property ConcelhoDiplomadoX() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.ConcelhoDiplomadoX)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.ConcelhoDiplomadoX, value)
-			End Set
-		End Property
-
-		<XmlAttribute("ConcelhoDiplomadoY")> _
-		Public Property ConcelhoDiplomadoY() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.ConcelhoDiplomadoY)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.ConcelhoDiplomadoY, value)
-			End Set
-		End Property
-
-		<XmlAttribute("DataNascimentoDiplomadoX")> _
-		Public Property DataNascimentoDiplomadoX() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimentoDiplomadoX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.PosicaoDominioFormacaoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PosicaoDominioFormacaoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoDominioFormacaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoDominioFormacaoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoDuracaoY")> _
+		Public Property PosicaoDuracaoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.PosicaoDuracaoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PosicaoDuracaoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoDuracaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoDuracaoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoClassicacaoY")> _
+		Public Property PosicaoClassicacaoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.PosicaoClassicacaoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PosicaoClassicacaoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoClassicacaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoClassicacaoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NomeDiplomadoX")> _
+		Public Property NomeDiplomadoX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NomeDiplomadoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NomeDiplomadoX, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NomeDiplomadoXHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NomeDiplomadoX) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NomeDiplomadoX)
+				If Not value Then
+					SetColumnValue(Columns.NomeDiplomadoX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NomeDiplomadoX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NomeDiplomadoY")> _
+		Public Property NomeDiplomadoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NomeDiplomadoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NomeDiplomadoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NomeDiplomadoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NomeDiplomadoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NomeDiplomadoY)
+				If Not value Then
+					SetColumnValue(Columns.NomeDiplomadoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NomeDiplomadoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ConcelhoDiplomadoX")> _
+		Public Property ConcelhoDiplomadoX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ConcelhoDiplomadoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.ConcelhoDiplomadoX, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ConcelhoDiplomadoXHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ConcelhoDiplomadoX) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ConcelhoDiplomadoX)
+				If Not value Then
+					SetColumnValue(Columns.ConcelhoDiplomadoX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ConcelhoDiplomadoX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ConcelhoDiplomadoY")> _
+		Public Property ConcelhoDiplomadoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ConcelhoDiplomadoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.ConcelhoDiplomadoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ConcelhoDiplomadoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ConcelhoDiplomadoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ConcelhoDiplomadoY)
+				If Not value Then
+					SetColumnValue(Columns.ConcelhoDiplomadoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ConcelhoDiplomadoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataNascimentoDiplomadoX")> _
+		Public Property DataNascimentoDiplomadoX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataNascimentoDiplomadoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DataNascimentoDiplomadoX, value)
 			End Set
 		End Property
@@ -1069,29 +1209,29 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DataNascimentoDiplomadoXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimentoDiplomadoX) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DataNascimentoDiplomadoX) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimentoDiplomadoX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataNascimentoDiplomadoX)
 				If Not value Then
 					SetColumnValue(Columns.DataNascimentoDiplomadoX, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataNascimentoDiplomadoX, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DataNascimentoDiplomadoX, 0)
 				End If
 			End Set
 		End Property
 
 		<XmlAttribute("DataNascimentoDiplomadoY")> _
-		Public Property DataNascimentoDiplomadoY() As DateTime
+		Public Property DataNascimentoDiplomadoY() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimentoDiplomadoY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataNascimentoDiplomadoY)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DataNascimentoDiplomadoY, value)
 			End Set
 		End Property
@@ -1099,14 +1239,14 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DataNascimentoDiplomadoYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimentoDiplomadoY) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DataNascimentoDiplomadoY) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimentoDiplomadoY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataNascimentoDiplomadoY)
 				If Not value Then
 					SetColumnValue(Columns.DataNascimentoDiplomadoY, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataNascimentoDiplomadoY, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DataNascimentoDiplomadoY, 0)
 				End If
 			End Set
 		End Property
@@ -1172,36 +1312,76 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("LocalCCX")> _
-		Public Property LocalCCX() As String
+		Public Property LocalCCX() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.LocalCCX)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.LocalCCX, value)
-			End Set
-		End Property
-
-		<XmlAttribute("LocalCCY")> _
-		Public Property LocalCCY() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.LocalCCY)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.LocalCCY, value)
-			End Set
-		End Property
-
-		<XmlAttribute("DataCCX")> _
-		Public Property DataCCX() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataCCX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCCX)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.LocalCCX, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property LocalCCXHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCCX) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCCX)
+				If Not value Then
+					SetColumnValue(Columns.LocalCCX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.LocalCCX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("LocalCCY")> _
+		Public Property LocalCCY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCCY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.LocalCCY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property LocalCCYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCCY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCCY)
+				If Not value Then
+					SetColumnValue(Columns.LocalCCY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.LocalCCY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataCCX")> _
+		Public Property DataCCX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataCCX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DataCCX, value)
 			End Set
 		End Property
@@ -1209,29 +1389,29 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DataCCXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataCCX) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DataCCX) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataCCX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataCCX)
 				If Not value Then
 					SetColumnValue(Columns.DataCCX, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataCCX, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DataCCX, 0)
 				End If
 			End Set
 		End Property
 
 		<XmlAttribute("DataCCY")> _
-		Public Property DataCCY() As DateTime
+		Public Property DataCCY() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataCCY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataCCY)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DataCCY, value)
 			End Set
 		End Property
@@ -1239,55 +1419,135 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DataCCYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataCCY) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DataCCY) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataCCY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataCCY)
 				If Not value Then
 					SetColumnValue(Columns.DataCCY, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataCCY, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DataCCY, 0)
 				End If
 			End Set
 		End Property
 
 		<XmlAttribute("EscolaX")> _
-		Public Property EscolaX() As String
+		Public Property EscolaX() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.EscolaX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscolaX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.EscolaX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("EscolaY")> _
-		Public Property EscolaY() As String
+		<XmlIgnore()> _
+		Public Property EscolaXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.EscolaY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscolaX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscolaX)
+				If Not value Then
+					SetColumnValue(Columns.EscolaX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EscolaX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("EscolaY")> _
+		Public Property EscolaY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscolaY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.EscolaY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("ProfissaoX")> _
-		Public Property ProfissaoX() As String
+		<XmlIgnore()> _
+		Public Property EscolaYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ProfissaoX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscolaY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscolaY)
+				If Not value Then
+					SetColumnValue(Columns.EscolaY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EscolaY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ProfissaoX")> _
+		Public Property ProfissaoX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ProfissaoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ProfissaoX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("ProfissaoY")> _
-		Public Property ProfissaoY() As String
+		<XmlIgnore()> _
+		Public Property ProfissaoXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ProfissaoY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ProfissaoX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ProfissaoX)
+				If Not value Then
+					SetColumnValue(Columns.ProfissaoX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ProfissaoX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ProfissaoY")> _
+		Public Property ProfissaoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ProfissaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ProfissaoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ProfissaoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ProfissaoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ProfissaoY)
+				If Not value Then
+					SetColumnValue(Columns.ProfissaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ProfissaoY, 0)
+				End If
 			End Set
 		End Property
 
@@ -1352,42 +1612,122 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("TipoX")> _
-		Public Property TipoX() As String
+		Public Property TipoX() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.TipoX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.TipoX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("TipoY")> _
-		Public Property TipoY() As String
+		<XmlIgnore()> _
+		Public Property TipoXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.TipoY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoX)
+				If Not value Then
+					SetColumnValue(Columns.TipoX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TipoX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TipoY")> _
+		Public Property TipoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.TipoY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("PortariaX")> _
-		Public Property PortariaX() As String
+		<XmlIgnore()> _
+		Public Property TipoYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.PortariaX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoY)
+				If Not value Then
+					SetColumnValue(Columns.TipoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TipoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PortariaX")> _
+		Public Property PortariaX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PortariaX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.PortariaX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("PortariaY")> _
-		Public Property PortariaY() As String
+		<XmlIgnore()> _
+		Public Property PortariaXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.PortariaY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PortariaX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PortariaX)
+				If Not value Then
+					SetColumnValue(Columns.PortariaX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PortariaX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PortariaY")> _
+		Public Property PortariaY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PortariaY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.PortariaY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PortariaYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PortariaY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PortariaY)
+				If Not value Then
+					SetColumnValue(Columns.PortariaY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PortariaY, 0)
+				End If
 			End Set
 		End Property
 #End Region

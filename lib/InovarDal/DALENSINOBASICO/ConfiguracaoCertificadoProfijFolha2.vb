@@ -77,7 +77,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDataPAFX As New TableSchema.TableColumn(schema)
 				colvarDataPAFX.ColumnName = "DataPAFX"
-				colvarDataPAFX.DataType = DbType.DateTime
+				colvarDataPAFX.DataType = DbType.Int32
 				colvarDataPAFX.MaxLength = 0
 				colvarDataPAFX.AutoIncrement = False
 				colvarDataPAFX.IsNullable = True
@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDataPAFY As New TableSchema.TableColumn(schema)
 				colvarDataPAFY.ColumnName = "DataPAFY"
-				colvarDataPAFY.DataType = DbType.DateTime
+				colvarDataPAFY.DataType = DbType.Int32
 				colvarDataPAFY.MaxLength = 0
 				colvarDataPAFY.AutoIncrement = False
 				colvarDataPAFY.IsNullable = True
@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNotaPAFX As New TableSchema.TableColumn(schema)
 				colvarNotaPAFX.ColumnName = "NotaPAFX"
-				colvarNotaPAFX.DataType = DbType.String
+				colvarNotaPAFX.DataType = DbType.Int32
 				colvarNotaPAFX.MaxLength = 0
 				colvarNotaPAFX.AutoIncrement = False
 				colvarNotaPAFX.IsNullable = True
@@ -110,7 +110,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNotaPAFY As New TableSchema.TableColumn(schema)
 				colvarNotaPAFY.ColumnName = "NotaPAFY"
-				colvarNotaPAFY.DataType = DbType.String
+				colvarNotaPAFY.DataType = DbType.Int32
 				colvarNotaPAFY.MaxLength = 0
 				colvarNotaPAFY.AutoIncrement = False
 				colvarNotaPAFY.IsNullable = True
@@ -121,7 +121,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDataConclusaoX As New TableSchema.TableColumn(schema)
 				colvarDataConclusaoX.ColumnName = "DataConclusaoX"
-				colvarDataConclusaoX.DataType = DbType.DateTime
+				colvarDataConclusaoX.DataType = DbType.Int32
 				colvarDataConclusaoX.MaxLength = 0
 				colvarDataConclusaoX.AutoIncrement = False
 				colvarDataConclusaoX.IsNullable = True
@@ -132,7 +132,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDataConclusaoY As New TableSchema.TableColumn(schema)
 				colvarDataConclusaoY.ColumnName = "DataConclusaoY"
-				colvarDataConclusaoY.DataType = DbType.DateTime
+				colvarDataConclusaoY.DataType = DbType.Int32
 				colvarDataConclusaoY.MaxLength = 0
 				colvarDataConclusaoY.AutoIncrement = False
 				colvarDataConclusaoY.IsNullable = True
@@ -143,7 +143,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMediaFinalX As New TableSchema.TableColumn(schema)
 				colvarMediaFinalX.ColumnName = "MediaFinalX"
-				colvarMediaFinalX.DataType = DbType.Decimal
+				colvarMediaFinalX.DataType = DbType.Int32
 				colvarMediaFinalX.MaxLength = 0
 				colvarMediaFinalX.AutoIncrement = False
 				colvarMediaFinalX.IsNullable = True
@@ -154,7 +154,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMediaFinalY As New TableSchema.TableColumn(schema)
 				colvarMediaFinalY.ColumnName = "MediaFinalY"
-				colvarMediaFinalY.DataType = DbType.Decimal
+				colvarMediaFinalY.DataType = DbType.Int32
 				colvarMediaFinalY.MaxLength = 0
 				colvarMediaFinalY.AutoIncrement = False
 				colvarMediaFinalY.IsNullable = True
@@ -165,7 +165,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPosicaoNivelProfissionalX As New TableSchema.TableColumn(schema)
 				colvarPosicaoNivelProfissionalX.ColumnName = "PosicaoNivelProfissionalX"
-				colvarPosicaoNivelProfissionalX.DataType = DbType.String
+				colvarPosicaoNivelProfissionalX.DataType = DbType.Int32
 				colvarPosicaoNivelProfissionalX.MaxLength = 0
 				colvarPosicaoNivelProfissionalX.AutoIncrement = False
 				colvarPosicaoNivelProfissionalX.IsNullable = True
@@ -176,7 +176,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPosicaoNivelProfissionalY As New TableSchema.TableColumn(schema)
 				colvarPosicaoNivelProfissionalY.ColumnName = "PosicaoNivelProfissionalY"
-				colvarPosicaoNivelProfissionalY.DataType = DbType.String
+				colvarPosicaoNivelProfissionalY.DataType = DbType.Int32
 				colvarPosicaoNivelProfissionalY.MaxLength = 0
 				colvarPosicaoNivelProfissionalY.AutoIncrement = False
 				colvarPosicaoNivelProfissionalY.IsNullable = True
@@ -187,7 +187,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarLocalCertificadoX As New TableSchema.TableColumn(schema)
 				colvarLocalCertificadoX.ColumnName = "LocalCertificadoX"
-				colvarLocalCertificadoX.DataType = DbType.String
+				colvarLocalCertificadoX.DataType = DbType.Int32
 				colvarLocalCertificadoX.MaxLength = 0
 				colvarLocalCertificadoX.AutoIncrement = False
 				colvarLocalCertificadoX.IsNullable = True
@@ -198,7 +198,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarLocalCertificadoY As New TableSchema.TableColumn(schema)
 				colvarLocalCertificadoY.ColumnName = "LocalCertificadoY"
-				colvarLocalCertificadoY.DataType = DbType.String
+				colvarLocalCertificadoY.DataType = DbType.Int32
 				colvarLocalCertificadoY.MaxLength = 0
 				colvarLocalCertificadoY.AutoIncrement = False
 				colvarLocalCertificadoY.IsNullable = True
@@ -209,7 +209,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDiaDataCertificadoX As New TableSchema.TableColumn(schema)
 				colvarDiaDataCertificadoX.ColumnName = "DiaDataCertificadoX"
-				colvarDiaDataCertificadoX.DataType = DbType.String
+				colvarDiaDataCertificadoX.DataType = DbType.Int32
 				colvarDiaDataCertificadoX.MaxLength = 0
 				colvarDiaDataCertificadoX.AutoIncrement = False
 				colvarDiaDataCertificadoX.IsNullable = True
@@ -220,7 +220,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDiaDataCertificadoY As New TableSchema.TableColumn(schema)
 				colvarDiaDataCertificadoY.ColumnName = "DiaDataCertificadoY"
-				colvarDiaDataCertificadoY.DataType = DbType.String
+				colvarDiaDataCertificadoY.DataType = DbType.Int32
 				colvarDiaDataCertificadoY.MaxLength = 0
 				colvarDiaDataCertificadoY.AutoIncrement = False
 				colvarDiaDataCertificadoY.IsNullable = True
@@ -231,7 +231,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMesDataCertificadoX As New TableSchema.TableColumn(schema)
 				colvarMesDataCertificadoX.ColumnName = "MesDataCertificadoX"
-				colvarMesDataCertificadoX.DataType = DbType.String
+				colvarMesDataCertificadoX.DataType = DbType.Int32
 				colvarMesDataCertificadoX.MaxLength = 0
 				colvarMesDataCertificadoX.AutoIncrement = False
 				colvarMesDataCertificadoX.IsNullable = True
@@ -242,7 +242,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMesDataCertificadoY As New TableSchema.TableColumn(schema)
 				colvarMesDataCertificadoY.ColumnName = "MesDataCertificadoY"
-				colvarMesDataCertificadoY.DataType = DbType.String
+				colvarMesDataCertificadoY.DataType = DbType.Int32
 				colvarMesDataCertificadoY.MaxLength = 0
 				colvarMesDataCertificadoY.AutoIncrement = False
 				colvarMesDataCertificadoY.IsNullable = True
@@ -693,7 +693,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPosicaoDominioFormacaoY As New TableSchema.TableColumn(schema)
 				colvarPosicaoDominioFormacaoY.ColumnName = "PosicaoDominioFormacaoY"
-				colvarPosicaoDominioFormacaoY.DataType = DbType.String
+				colvarPosicaoDominioFormacaoY.DataType = DbType.Int32
 				colvarPosicaoDominioFormacaoY.MaxLength = 0
 				colvarPosicaoDominioFormacaoY.AutoIncrement = False
 				colvarPosicaoDominioFormacaoY.IsNullable = True
@@ -704,7 +704,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPosicaoClassicacaoY As New TableSchema.TableColumn(schema)
 				colvarPosicaoClassicacaoY.ColumnName = "PosicaoClassicacaoY"
-				colvarPosicaoClassicacaoY.DataType = DbType.String
+				colvarPosicaoClassicacaoY.DataType = DbType.Int32
 				colvarPosicaoClassicacaoY.MaxLength = 0
 				colvarPosicaoClassicacaoY.AutoIncrement = False
 				colvarPosicaoClassicacaoY.IsNullable = True
@@ -715,7 +715,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPosicaoDuracaoY As New TableSchema.TableColumn(schema)
 				colvarPosicaoDuracaoY.ColumnName = "PosicaoDuracaoY"
-				colvarPosicaoDuracaoY.DataType = DbType.String
+				colvarPosicaoDuracaoY.DataType = DbType.Int32
 				colvarPosicaoDuracaoY.MaxLength = 0
 				colvarPosicaoDuracaoY.AutoIncrement = False
 				colvarPosicaoDuracaoY.IsNullable = True
@@ -747,16 +747,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("DataPAFX")> _
-		Public Property DataPAFX() As DateTime
+		Public Property DataPAFX() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPAFX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataPAFX)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DataPAFX, value)
 			End Set
 		End Property
@@ -764,29 +764,29 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DataPAFXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPAFX) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DataPAFX) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPAFX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataPAFX)
 				If Not value Then
 					SetColumnValue(Columns.DataPAFX, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataPAFX, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DataPAFX, 0)
 				End If
 			End Set
 		End Property
 
 		<XmlAttribute("DataPAFY")> _
-		Public Property DataPAFY() As DateTime
+		Public Property DataPAFY() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPAFY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataPAFY)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DataPAFY, value)
 			End Set
 		End Property
@@ -794,49 +794,89 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DataPAFYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPAFY) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DataPAFY) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPAFY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataPAFY)
 				If Not value Then
 					SetColumnValue(Columns.DataPAFY, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataPAFY, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DataPAFY, 0)
 				End If
 			End Set
 		End Property
 
 		<XmlAttribute("NotaPAFX")> _
-		Public Property NotaPAFX() As String
+		Public Property NotaPAFX() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.NotaPAFX)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NotaPAFX, value)
-			End Set
-		End Property
-
-		<XmlAttribute("NotaPAFY")> _
-		Public Property NotaPAFY() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NotaPAFY)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NotaPAFY, value)
-			End Set
-		End Property
-
-		<XmlAttribute("DataConclusaoX")> _
-		Public Property DataConclusaoX() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusaoX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NotaPAFX)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NotaPAFX, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NotaPAFXHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NotaPAFX) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NotaPAFX)
+				If Not value Then
+					SetColumnValue(Columns.NotaPAFX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NotaPAFX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NotaPAFY")> _
+		Public Property NotaPAFY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NotaPAFY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NotaPAFY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NotaPAFYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NotaPAFY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NotaPAFY)
+				If Not value Then
+					SetColumnValue(Columns.NotaPAFY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NotaPAFY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataConclusaoX")> _
+		Public Property DataConclusaoX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataConclusaoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DataConclusaoX, value)
 			End Set
 		End Property
@@ -844,29 +884,29 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DataConclusaoXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusaoX) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DataConclusaoX) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusaoX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataConclusaoX)
 				If Not value Then
 					SetColumnValue(Columns.DataConclusaoX, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataConclusaoX, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DataConclusaoX, 0)
 				End If
 			End Set
 		End Property
 
 		<XmlAttribute("DataConclusaoY")> _
-		Public Property DataConclusaoY() As DateTime
+		Public Property DataConclusaoY() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusaoY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataConclusaoY)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DataConclusaoY, value)
 			End Set
 		End Property
@@ -874,29 +914,29 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DataConclusaoYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusaoY) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DataConclusaoY) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusaoY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DataConclusaoY)
 				If Not value Then
 					SetColumnValue(Columns.DataConclusaoY, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataConclusaoY, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DataConclusaoY, 0)
 				End If
 			End Set
 		End Property
 
 		<XmlAttribute("MediaFinalX")> _
-		Public Property MediaFinalX() As Decimal
+		Public Property MediaFinalX() As Integer
 			Get
-				Dim columnValue As Nullable(Of Decimal) = GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaFinalX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MediaFinalX)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Decimal)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.MediaFinalX, value)
 			End Set
 		End Property
@@ -904,10 +944,10 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property MediaFinalXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaFinalX) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.MediaFinalX) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Decimal) = GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaFinalX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MediaFinalX)
 				If Not value Then
 					SetColumnValue(Columns.MediaFinalX, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -917,16 +957,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("MediaFinalY")> _
-		Public Property MediaFinalY() As Decimal
+		Public Property MediaFinalY() As Integer
 			Get
-				Dim columnValue As Nullable(Of Decimal) = GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaFinalY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MediaFinalY)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Decimal)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.MediaFinalY, value)
 			End Set
 		End Property
@@ -934,10 +974,10 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property MediaFinalYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaFinalY) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.MediaFinalY) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Decimal) = GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaFinalY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MediaFinalY)
 				If Not value Then
 					SetColumnValue(Columns.MediaFinalY, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -947,82 +987,242 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("PosicaoNivelProfissionalX")> _
-		Public Property PosicaoNivelProfissionalX() As String
+		Public Property PosicaoNivelProfissionalX() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoNivelProfissionalX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoNivelProfissionalX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.PosicaoNivelProfissionalX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("PosicaoNivelProfissionalY")> _
-		Public Property PosicaoNivelProfissionalY() As String
+		<XmlIgnore()> _
+		Public Property PosicaoNivelProfissionalXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoNivelProfissionalY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoNivelProfissionalX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoNivelProfissionalX)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoNivelProfissionalX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoNivelProfissionalX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoNivelProfissionalY")> _
+		Public Property PosicaoNivelProfissionalY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoNivelProfissionalY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.PosicaoNivelProfissionalY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("LocalCertificadoX")> _
-		Public Property LocalCertificadoX() As String
+		<XmlIgnore()> _
+		Public Property PosicaoNivelProfissionalYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.LocalCertificadoX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoNivelProfissionalY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoNivelProfissionalY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoNivelProfissionalY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoNivelProfissionalY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("LocalCertificadoX")> _
+		Public Property LocalCertificadoX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCertificadoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.LocalCertificadoX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("LocalCertificadoY")> _
-		Public Property LocalCertificadoY() As String
+		<XmlIgnore()> _
+		Public Property LocalCertificadoXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.LocalCertificadoY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCertificadoX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCertificadoX)
+				If Not value Then
+					SetColumnValue(Columns.LocalCertificadoX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.LocalCertificadoX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("LocalCertificadoY")> _
+		Public Property LocalCertificadoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCertificadoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.LocalCertificadoY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("DiaDataCertificadoX")> _
-		Public Property DiaDataCertificadoX() As String
+		<XmlIgnore()> _
+		Public Property LocalCertificadoYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DiaDataCertificadoX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCertificadoY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.LocalCertificadoY)
+				If Not value Then
+					SetColumnValue(Columns.LocalCertificadoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.LocalCertificadoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DiaDataCertificadoX")> _
+		Public Property DiaDataCertificadoX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DiaDataCertificadoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DiaDataCertificadoX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("DiaDataCertificadoY")> _
-		Public Property DiaDataCertificadoY() As String
+		<XmlIgnore()> _
+		Public Property DiaDataCertificadoXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DiaDataCertificadoY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DiaDataCertificadoX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DiaDataCertificadoX)
+				If Not value Then
+					SetColumnValue(Columns.DiaDataCertificadoX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DiaDataCertificadoX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DiaDataCertificadoY")> _
+		Public Property DiaDataCertificadoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DiaDataCertificadoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DiaDataCertificadoY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("MesDataCertificadoX")> _
-		Public Property MesDataCertificadoX() As String
+		<XmlIgnore()> _
+		Public Property DiaDataCertificadoYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.MesDataCertificadoX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DiaDataCertificadoY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DiaDataCertificadoY)
+				If Not value Then
+					SetColumnValue(Columns.DiaDataCertificadoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DiaDataCertificadoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("MesDataCertificadoX")> _
+		Public Property MesDataCertificadoX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MesDataCertificadoX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.MesDataCertificadoX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("MesDataCertificadoY")> _
-		Public Property MesDataCertificadoY() As String
+		<XmlIgnore()> _
+		Public Property MesDataCertificadoXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.MesDataCertificadoY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.MesDataCertificadoX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MesDataCertificadoX)
+				If Not value Then
+					SetColumnValue(Columns.MesDataCertificadoX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MesDataCertificadoX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("MesDataCertificadoY")> _
+		Public Property MesDataCertificadoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MesDataCertificadoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.MesDataCertificadoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MesDataCertificadoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.MesDataCertificadoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MesDataCertificadoY)
+				If Not value Then
+					SetColumnValue(Columns.MesDataCertificadoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MesDataCertificadoY, 0)
+				End If
 			End Set
 		End Property
 
@@ -1467,32 +1667,92 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("PosicaoDominioFormacaoY")> _
-		Public Property PosicaoDominioFormacaoY() As String
+		Public Property PosicaoDominioFormacaoY() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoDominioFormacaoY)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.PosicaoDominioFormacaoY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("PosicaoClassicacaoY")> _
-		Public Property PosicaoClassicacaoY() As String
+		<XmlIgnore()> _
+		Public Property PosicaoDominioFormacaoYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoClassicacaoY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoDominioFormacaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoDominioFormacaoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoClassicacaoY")> _
+		Public Property PosicaoClassicacaoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.PosicaoClassicacaoY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("PosicaoDuracaoY")> _
-		Public Property PosicaoDuracaoY() As String
+		<XmlIgnore()> _
+		Public Property PosicaoClassicacaoYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoDuracaoY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoClassicacaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoClassicacaoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoDuracaoY")> _
+		Public Property PosicaoDuracaoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.PosicaoDuracaoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PosicaoDuracaoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoDuracaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoDuracaoY, 0)
+				End If
 			End Set
 		End Property
 #End Region

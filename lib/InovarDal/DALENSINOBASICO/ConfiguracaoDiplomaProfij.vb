@@ -77,7 +77,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAcademicYearPositionX As New TableSchema.TableColumn(schema)
 				colvarAcademicYearPositionX.ColumnName = "AcademicYearPositionX"
-				colvarAcademicYearPositionX.DataType = DbType.String
+				colvarAcademicYearPositionX.DataType = DbType.Int32
 				colvarAcademicYearPositionX.MaxLength = 0
 				colvarAcademicYearPositionX.AutoIncrement = False
 				colvarAcademicYearPositionX.IsNullable = True
@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAcademicYearPositionY As New TableSchema.TableColumn(schema)
 				colvarAcademicYearPositionY.ColumnName = "AcademicYearPositionY"
-				colvarAcademicYearPositionY.DataType = DbType.String
+				colvarAcademicYearPositionY.DataType = DbType.Int32
 				colvarAcademicYearPositionY.MaxLength = 0
 				colvarAcademicYearPositionY.AutoIncrement = False
 				colvarAcademicYearPositionY.IsNullable = True
@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarApprovingAuthorityPositionPartOneX As New TableSchema.TableColumn(schema)
 				colvarApprovingAuthorityPositionPartOneX.ColumnName = "ApprovingAuthorityPositionPartOneX"
-				colvarApprovingAuthorityPositionPartOneX.DataType = DbType.String
+				colvarApprovingAuthorityPositionPartOneX.DataType = DbType.Int32
 				colvarApprovingAuthorityPositionPartOneX.MaxLength = 0
 				colvarApprovingAuthorityPositionPartOneX.AutoIncrement = False
 				colvarApprovingAuthorityPositionPartOneX.IsNullable = True
@@ -110,7 +110,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarApprovingAuthorityPositionPartOneY As New TableSchema.TableColumn(schema)
 				colvarApprovingAuthorityPositionPartOneY.ColumnName = "ApprovingAuthorityPositionPartOneY"
-				colvarApprovingAuthorityPositionPartOneY.DataType = DbType.String
+				colvarApprovingAuthorityPositionPartOneY.DataType = DbType.Int32
 				colvarApprovingAuthorityPositionPartOneY.MaxLength = 0
 				colvarApprovingAuthorityPositionPartOneY.AutoIncrement = False
 				colvarApprovingAuthorityPositionPartOneY.IsNullable = True
@@ -121,7 +121,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarApprovingAuthorityPositionPartTowX As New TableSchema.TableColumn(schema)
 				colvarApprovingAuthorityPositionPartTowX.ColumnName = "ApprovingAuthorityPositionPartTowX"
-				colvarApprovingAuthorityPositionPartTowX.DataType = DbType.String
+				colvarApprovingAuthorityPositionPartTowX.DataType = DbType.Int32
 				colvarApprovingAuthorityPositionPartTowX.MaxLength = 0
 				colvarApprovingAuthorityPositionPartTowX.AutoIncrement = False
 				colvarApprovingAuthorityPositionPartTowX.IsNullable = True
@@ -132,7 +132,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarApprovingAuthorityPositionPartTowY As New TableSchema.TableColumn(schema)
 				colvarApprovingAuthorityPositionPartTowY.ColumnName = "ApprovingAuthorityPositionPartTowY"
-				colvarApprovingAuthorityPositionPartTowY.DataType = DbType.String
+				colvarApprovingAuthorityPositionPartTowY.DataType = DbType.Int32
 				colvarApprovingAuthorityPositionPartTowY.MaxLength = 0
 				colvarApprovingAuthorityPositionPartTowY.AutoIncrement = False
 				colvarApprovingAuthorityPositionPartTowY.IsNullable = True
@@ -143,7 +143,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarBirthDatePositionX As New TableSchema.TableColumn(schema)
 				colvarBirthDatePositionX.ColumnName = "BirthDatePositionX"
-				colvarBirthDatePositionX.DataType = DbType.String
+				colvarBirthDatePositionX.DataType = DbType.Int32
 				colvarBirthDatePositionX.MaxLength = 0
 				colvarBirthDatePositionX.AutoIncrement = False
 				colvarBirthDatePositionX.IsNullable = True
@@ -154,7 +154,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarBirthDatePositionY As New TableSchema.TableColumn(schema)
 				colvarBirthDatePositionY.ColumnName = "BirthDatePositionY"
-				colvarBirthDatePositionY.DataType = DbType.String
+				colvarBirthDatePositionY.DataType = DbType.Int32
 				colvarBirthDatePositionY.MaxLength = 0
 				colvarBirthDatePositionY.AutoIncrement = False
 				colvarBirthDatePositionY.IsNullable = True
@@ -165,7 +165,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCertificateNumberPositionX As New TableSchema.TableColumn(schema)
 				colvarCertificateNumberPositionX.ColumnName = "CertificateNumberPositionX"
-				colvarCertificateNumberPositionX.DataType = DbType.String
+				colvarCertificateNumberPositionX.DataType = DbType.Int32
 				colvarCertificateNumberPositionX.MaxLength = 0
 				colvarCertificateNumberPositionX.AutoIncrement = False
 				colvarCertificateNumberPositionX.IsNullable = True
@@ -176,7 +176,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCertificateNumberPositionY As New TableSchema.TableColumn(schema)
 				colvarCertificateNumberPositionY.ColumnName = "CertificateNumberPositionY"
-				colvarCertificateNumberPositionY.DataType = DbType.String
+				colvarCertificateNumberPositionY.DataType = DbType.Int32
 				colvarCertificateNumberPositionY.MaxLength = 0
 				colvarCertificateNumberPositionY.AutoIncrement = False
 				colvarCertificateNumberPositionY.IsNullable = True
@@ -187,7 +187,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCourseLevelPositionX As New TableSchema.TableColumn(schema)
 				colvarCourseLevelPositionX.ColumnName = "CourseLevelPositionX"
-				colvarCourseLevelPositionX.DataType = DbType.String
+				colvarCourseLevelPositionX.DataType = DbType.Int32
 				colvarCourseLevelPositionX.MaxLength = 0
 				colvarCourseLevelPositionX.AutoIncrement = False
 				colvarCourseLevelPositionX.IsNullable = True
@@ -198,7 +198,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCourseLevelPositionY As New TableSchema.TableColumn(schema)
 				colvarCourseLevelPositionY.ColumnName = "CourseLevelPositionY"
-				colvarCourseLevelPositionY.DataType = DbType.String
+				colvarCourseLevelPositionY.DataType = DbType.Int32
 				colvarCourseLevelPositionY.MaxLength = 0
 				colvarCourseLevelPositionY.AutoIncrement = False
 				colvarCourseLevelPositionY.IsNullable = True
@@ -209,7 +209,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCourseNamePositionX As New TableSchema.TableColumn(schema)
 				colvarCourseNamePositionX.ColumnName = "CourseNamePositionX"
-				colvarCourseNamePositionX.DataType = DbType.String
+				colvarCourseNamePositionX.DataType = DbType.Int32
 				colvarCourseNamePositionX.MaxLength = 0
 				colvarCourseNamePositionX.AutoIncrement = False
 				colvarCourseNamePositionX.IsNullable = True
@@ -220,7 +220,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCourseNamePositionY As New TableSchema.TableColumn(schema)
 				colvarCourseNamePositionY.ColumnName = "CourseNamePositionY"
-				colvarCourseNamePositionY.DataType = DbType.String
+				colvarCourseNamePositionY.DataType = DbType.Int32
 				colvarCourseNamePositionY.MaxLength = 0
 				colvarCourseNamePositionY.AutoIncrement = False
 				colvarCourseNamePositionY.IsNullable = True
@@ -231,7 +231,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCourseTypePositionX As New TableSchema.TableColumn(schema)
 				colvarCourseTypePositionX.ColumnName = "CourseTypePositionX"
-				colvarCourseTypePositionX.DataType = DbType.String
+				colvarCourseTypePositionX.DataType = DbType.Int32
 				colvarCourseTypePositionX.MaxLength = 0
 				colvarCourseTypePositionX.AutoIncrement = False
 				colvarCourseTypePositionX.IsNullable = True
@@ -242,7 +242,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCourseTypePositionY As New TableSchema.TableColumn(schema)
 				colvarCourseTypePositionY.ColumnName = "CourseTypePositionY"
-				colvarCourseTypePositionY.DataType = DbType.String
+				colvarCourseTypePositionY.DataType = DbType.Int32
 				colvarCourseTypePositionY.MaxLength = 0
 				colvarCourseTypePositionY.AutoIncrement = False
 				colvarCourseTypePositionY.IsNullable = True
@@ -253,7 +253,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDateOfConclusionPositionDayX As New TableSchema.TableColumn(schema)
 				colvarDateOfConclusionPositionDayX.ColumnName = "DateOfConclusionPositionDayX"
-				colvarDateOfConclusionPositionDayX.DataType = DbType.String
+				colvarDateOfConclusionPositionDayX.DataType = DbType.Int32
 				colvarDateOfConclusionPositionDayX.MaxLength = 0
 				colvarDateOfConclusionPositionDayX.AutoIncrement = False
 				colvarDateOfConclusionPositionDayX.IsNullable = True
@@ -264,7 +264,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDateOfConclusionPositionDayY As New TableSchema.TableColumn(schema)
 				colvarDateOfConclusionPositionDayY.ColumnName = "DateOfConclusionPositionDayY"
-				colvarDateOfConclusionPositionDayY.DataType = DbType.String
+				colvarDateOfConclusionPositionDayY.DataType = DbType.Int32
 				colvarDateOfConclusionPositionDayY.MaxLength = 0
 				colvarDateOfConclusionPositionDayY.AutoIncrement = False
 				colvarDateOfConclusionPositionDayY.IsNullable = True
@@ -275,7 +275,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDateOfConclusionPositionMounthX As New TableSchema.TableColumn(schema)
 				colvarDateOfConclusionPositionMounthX.ColumnName = "DateOfConclusionPositionMounthX"
-				colvarDateOfConclusionPositionMounthX.DataType = DbType.String
+				colvarDateOfConclusionPositionMounthX.DataType = DbType.Int32
 				colvarDateOfConclusionPositionMounthX.MaxLength = 0
 				colvarDateOfConclusionPositionMounthX.AutoIncrement = False
 				colvarDateOfConclusionPositionMounthX.IsNullable = True
@@ -286,7 +286,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDateOfConclusionPositionMounthY As New TableSchema.TableColumn(schema)
 				colvarDateOfConclusionPositionMounthY.ColumnName = "DateOfConclusionPositionMounthY"
-				colvarDateOfConclusionPositionMounthY.DataType = DbType.String
+				colvarDateOfConclusionPositionMounthY.DataType = DbType.Int32
 				colvarDateOfConclusionPositionMounthY.MaxLength = 0
 				colvarDateOfConclusionPositionMounthY.AutoIncrement = False
 				colvarDateOfConclusionPositionMounthY.IsNullable = True
@@ -297,7 +297,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDateOfConclusionPositionYearX As New TableSchema.TableColumn(schema)
 				colvarDateOfConclusionPositionYearX.ColumnName = "DateOfConclusionPositionYearX"
-				colvarDateOfConclusionPositionYearX.DataType = DbType.String
+				colvarDateOfConclusionPositionYearX.DataType = DbType.Int32
 				colvarDateOfConclusionPositionYearX.MaxLength = 0
 				colvarDateOfConclusionPositionYearX.AutoIncrement = False
 				colvarDateOfConclusionPositionYearX.IsNullable = True
@@ -308,7 +308,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDateOfConclusionPositionYearY As New TableSchema.TableColumn(schema)
 				colvarDateOfConclusionPositionYearY.ColumnName = "DateOfConclusionPositionYearY"
-				colvarDateOfConclusionPositionYearY.DataType = DbType.String
+				colvarDateOfConclusionPositionYearY.DataType = DbType.Int32
 				colvarDateOfConclusionPositionYearY.MaxLength = 0
 				colvarDateOfConclusionPositionYearY.AutoIncrement = False
 				colvarDateOfConclusionPositionYearY.IsNullable = True
@@ -319,7 +319,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFinalAverageNumericPositionX As New TableSchema.TableColumn(schema)
 				colvarFinalAverageNumericPositionX.ColumnName = "FinalAverageNumericPositionX"
-				colvarFinalAverageNumericPositionX.DataType = DbType.String
+				colvarFinalAverageNumericPositionX.DataType = DbType.Int32
 				colvarFinalAverageNumericPositionX.MaxLength = 0
 				colvarFinalAverageNumericPositionX.AutoIncrement = False
 				colvarFinalAverageNumericPositionX.IsNullable = True
@@ -330,7 +330,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFinalAverageNumericPositionY As New TableSchema.TableColumn(schema)
 				colvarFinalAverageNumericPositionY.ColumnName = "FinalAverageNumericPositionY"
-				colvarFinalAverageNumericPositionY.DataType = DbType.String
+				colvarFinalAverageNumericPositionY.DataType = DbType.Int32
 				colvarFinalAverageNumericPositionY.MaxLength = 0
 				colvarFinalAverageNumericPositionY.AutoIncrement = False
 				colvarFinalAverageNumericPositionY.IsNullable = True
@@ -341,7 +341,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFinalAverageTextPositionX As New TableSchema.TableColumn(schema)
 				colvarFinalAverageTextPositionX.ColumnName = "FinalAverageTextPositionX"
-				colvarFinalAverageTextPositionX.DataType = DbType.String
+				colvarFinalAverageTextPositionX.DataType = DbType.Int32
 				colvarFinalAverageTextPositionX.MaxLength = 0
 				colvarFinalAverageTextPositionX.AutoIncrement = False
 				colvarFinalAverageTextPositionX.IsNullable = True
@@ -352,7 +352,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFinalAverageTextPositionY As New TableSchema.TableColumn(schema)
 				colvarFinalAverageTextPositionY.ColumnName = "FinalAverageTextPositionY"
-				colvarFinalAverageTextPositionY.DataType = DbType.String
+				colvarFinalAverageTextPositionY.DataType = DbType.Int32
 				colvarFinalAverageTextPositionY.MaxLength = 0
 				colvarFinalAverageTextPositionY.AutoIncrement = False
 				colvarFinalAverageTextPositionY.IsNullable = True
@@ -429,7 +429,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNamePositionX As New TableSchema.TableColumn(schema)
 				colvarNamePositionX.ColumnName = "NamePositionX"
-				colvarNamePositionX.DataType = DbType.String
+				colvarNamePositionX.DataType = DbType.Int32
 				colvarNamePositionX.MaxLength = 0
 				colvarNamePositionX.AutoIncrement = False
 				colvarNamePositionX.IsNullable = True
@@ -440,7 +440,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNamePositionY As New TableSchema.TableColumn(schema)
 				colvarNamePositionY.ColumnName = "NamePositionY"
-				colvarNamePositionY.DataType = DbType.String
+				colvarNamePositionY.DataType = DbType.Int32
 				colvarNamePositionY.MaxLength = 0
 				colvarNamePositionY.AutoIncrement = False
 				colvarNamePositionY.IsNullable = True
@@ -451,7 +451,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarParishPositionX As New TableSchema.TableColumn(schema)
 				colvarParishPositionX.ColumnName = "ParishPositionX"
-				colvarParishPositionX.DataType = DbType.String
+				colvarParishPositionX.DataType = DbType.Int32
 				colvarParishPositionX.MaxLength = 0
 				colvarParishPositionX.AutoIncrement = False
 				colvarParishPositionX.IsNullable = True
@@ -462,7 +462,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarParishPositionY As New TableSchema.TableColumn(schema)
 				colvarParishPositionY.ColumnName = "ParishPositionY"
-				colvarParishPositionY.DataType = DbType.String
+				colvarParishPositionY.DataType = DbType.Int32
 				colvarParishPositionY.MaxLength = 0
 				colvarParishPositionY.AutoIncrement = False
 				colvarParishPositionY.IsNullable = True
@@ -473,7 +473,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSchoolNamePositionX As New TableSchema.TableColumn(schema)
 				colvarSchoolNamePositionX.ColumnName = "SchoolNamePositionX"
-				colvarSchoolNamePositionX.DataType = DbType.String
+				colvarSchoolNamePositionX.DataType = DbType.Int32
 				colvarSchoolNamePositionX.MaxLength = 0
 				colvarSchoolNamePositionX.AutoIncrement = False
 				colvarSchoolNamePositionX.IsNullable = True
@@ -484,7 +484,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSchoolNamePositionY As New TableSchema.TableColumn(schema)
 				colvarSchoolNamePositionY.ColumnName = "SchoolNamePositionY"
-				colvarSchoolNamePositionY.DataType = DbType.String
+				colvarSchoolNamePositionY.DataType = DbType.Int32
 				colvarSchoolNamePositionY.MaxLength = 0
 				colvarSchoolNamePositionY.AutoIncrement = False
 				colvarSchoolNamePositionY.IsNullable = True
@@ -495,7 +495,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSeriePositionX As New TableSchema.TableColumn(schema)
 				colvarSeriePositionX.ColumnName = "SeriePositionX"
-				colvarSeriePositionX.DataType = DbType.String
+				colvarSeriePositionX.DataType = DbType.Int32
 				colvarSeriePositionX.MaxLength = 0
 				colvarSeriePositionX.AutoIncrement = False
 				colvarSeriePositionX.IsNullable = True
@@ -506,7 +506,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSeriePositionY As New TableSchema.TableColumn(schema)
 				colvarSeriePositionY.ColumnName = "SeriePositionY"
-				colvarSeriePositionY.DataType = DbType.String
+				colvarSeriePositionY.DataType = DbType.Int32
 				colvarSeriePositionY.MaxLength = 0
 				colvarSeriePositionY.AutoIncrement = False
 				colvarSeriePositionY.IsNullable = True
@@ -517,7 +517,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSheetPositionX As New TableSchema.TableColumn(schema)
 				colvarSheetPositionX.ColumnName = "SheetPositionX"
-				colvarSheetPositionX.DataType = DbType.String
+				colvarSheetPositionX.DataType = DbType.Int32
 				colvarSheetPositionX.MaxLength = 0
 				colvarSheetPositionX.AutoIncrement = False
 				colvarSheetPositionX.IsNullable = True
@@ -528,7 +528,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSheetPositionY As New TableSchema.TableColumn(schema)
 				colvarSheetPositionY.ColumnName = "SheetPositionY"
-				colvarSheetPositionY.DataType = DbType.String
+				colvarSheetPositionY.DataType = DbType.Int32
 				colvarSheetPositionY.MaxLength = 0
 				colvarSheetPositionY.AutoIncrement = False
 				colvarSheetPositionY.IsNullable = True
@@ -539,7 +539,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarTownPositionX As New TableSchema.TableColumn(schema)
 				colvarTownPositionX.ColumnName = "TownPositionX"
-				colvarTownPositionX.DataType = DbType.String
+				colvarTownPositionX.DataType = DbType.Int32
 				colvarTownPositionX.MaxLength = 0
 				colvarTownPositionX.AutoIncrement = False
 				colvarTownPositionX.IsNullable = True
@@ -550,7 +550,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarTownPositionY As New TableSchema.TableColumn(schema)
 				colvarTownPositionY.ColumnName = "TownPositionY"
-				colvarTownPositionY.DataType = DbType.String
+				colvarTownPositionY.DataType = DbType.Int32
 				colvarTownPositionY.MaxLength = 0
 				colvarTownPositionY.AutoIncrement = False
 				colvarTownPositionY.IsNullable = True
@@ -582,262 +582,782 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("AcademicYearPositionX")> _
-		Public Property AcademicYearPositionX() As String
+		Public Property AcademicYearPositionX() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.AcademicYearPositionX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AcademicYearPositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AcademicYearPositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("AcademicYearPositionY")> _
-		Public Property AcademicYearPositionY() As String
+		<XmlIgnore()> _
+		Public Property AcademicYearPositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AcademicYearPositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AcademicYearPositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AcademicYearPositionX)
+				If Not value Then
+					SetColumnValue(Columns.AcademicYearPositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AcademicYearPositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AcademicYearPositionY")> _
+		Public Property AcademicYearPositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AcademicYearPositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.AcademicYearPositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("ApprovingAuthorityPositionPartOneX")> _
-		Public Property ApprovingAuthorityPositionPartOneX() As String
+		<XmlIgnore()> _
+		Public Property AcademicYearPositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ApprovingAuthorityPositionPartOneX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AcademicYearPositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AcademicYearPositionY)
+				If Not value Then
+					SetColumnValue(Columns.AcademicYearPositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AcademicYearPositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ApprovingAuthorityPositionPartOneX")> _
+		Public Property ApprovingAuthorityPositionPartOneX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartOneX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ApprovingAuthorityPositionPartOneX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("ApprovingAuthorityPositionPartOneY")> _
-		Public Property ApprovingAuthorityPositionPartOneY() As String
+		<XmlIgnore()> _
+		Public Property ApprovingAuthorityPositionPartOneXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ApprovingAuthorityPositionPartOneY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartOneX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartOneX)
+				If Not value Then
+					SetColumnValue(Columns.ApprovingAuthorityPositionPartOneX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ApprovingAuthorityPositionPartOneX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ApprovingAuthorityPositionPartOneY")> _
+		Public Property ApprovingAuthorityPositionPartOneY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartOneY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ApprovingAuthorityPositionPartOneY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("ApprovingAuthorityPositionPartTowX")> _
-		Public Property ApprovingAuthorityPositionPartTowX() As String
+		<XmlIgnore()> _
+		Public Property ApprovingAuthorityPositionPartOneYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ApprovingAuthorityPositionPartTowX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartOneY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartOneY)
+				If Not value Then
+					SetColumnValue(Columns.ApprovingAuthorityPositionPartOneY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ApprovingAuthorityPositionPartOneY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ApprovingAuthorityPositionPartTowX")> _
+		Public Property ApprovingAuthorityPositionPartTowX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartTowX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ApprovingAuthorityPositionPartTowX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("ApprovingAuthorityPositionPartTowY")> _
-		Public Property ApprovingAuthorityPositionPartTowY() As String
+		<XmlIgnore()> _
+		Public Property ApprovingAuthorityPositionPartTowXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ApprovingAuthorityPositionPartTowY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartTowX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartTowX)
+				If Not value Then
+					SetColumnValue(Columns.ApprovingAuthorityPositionPartTowX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ApprovingAuthorityPositionPartTowX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ApprovingAuthorityPositionPartTowY")> _
+		Public Property ApprovingAuthorityPositionPartTowY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartTowY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ApprovingAuthorityPositionPartTowY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("BirthDatePositionX")> _
-		Public Property BirthDatePositionX() As String
+		<XmlIgnore()> _
+		Public Property ApprovingAuthorityPositionPartTowYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.BirthDatePositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartTowY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ApprovingAuthorityPositionPartTowY)
+				If Not value Then
+					SetColumnValue(Columns.ApprovingAuthorityPositionPartTowY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ApprovingAuthorityPositionPartTowY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("BirthDatePositionX")> _
+		Public Property BirthDatePositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.BirthDatePositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.BirthDatePositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("BirthDatePositionY")> _
-		Public Property BirthDatePositionY() As String
+		<XmlIgnore()> _
+		Public Property BirthDatePositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.BirthDatePositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.BirthDatePositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.BirthDatePositionX)
+				If Not value Then
+					SetColumnValue(Columns.BirthDatePositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.BirthDatePositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("BirthDatePositionY")> _
+		Public Property BirthDatePositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.BirthDatePositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.BirthDatePositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("CertificateNumberPositionX")> _
-		Public Property CertificateNumberPositionX() As String
+		<XmlIgnore()> _
+		Public Property BirthDatePositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CertificateNumberPositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.BirthDatePositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.BirthDatePositionY)
+				If Not value Then
+					SetColumnValue(Columns.BirthDatePositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.BirthDatePositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CertificateNumberPositionX")> _
+		Public Property CertificateNumberPositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CertificateNumberPositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CertificateNumberPositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("CertificateNumberPositionY")> _
-		Public Property CertificateNumberPositionY() As String
+		<XmlIgnore()> _
+		Public Property CertificateNumberPositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CertificateNumberPositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CertificateNumberPositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CertificateNumberPositionX)
+				If Not value Then
+					SetColumnValue(Columns.CertificateNumberPositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CertificateNumberPositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CertificateNumberPositionY")> _
+		Public Property CertificateNumberPositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CertificateNumberPositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CertificateNumberPositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("CourseLevelPositionX")> _
-		Public Property CourseLevelPositionX() As String
+		<XmlIgnore()> _
+		Public Property CertificateNumberPositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CourseLevelPositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CertificateNumberPositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CertificateNumberPositionY)
+				If Not value Then
+					SetColumnValue(Columns.CertificateNumberPositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CertificateNumberPositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CourseLevelPositionX")> _
+		Public Property CourseLevelPositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseLevelPositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CourseLevelPositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("CourseLevelPositionY")> _
-		Public Property CourseLevelPositionY() As String
+		<XmlIgnore()> _
+		Public Property CourseLevelPositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CourseLevelPositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CourseLevelPositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseLevelPositionX)
+				If Not value Then
+					SetColumnValue(Columns.CourseLevelPositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CourseLevelPositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CourseLevelPositionY")> _
+		Public Property CourseLevelPositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseLevelPositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CourseLevelPositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("CourseNamePositionX")> _
-		Public Property CourseNamePositionX() As String
+		<XmlIgnore()> _
+		Public Property CourseLevelPositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CourseNamePositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CourseLevelPositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseLevelPositionY)
+				If Not value Then
+					SetColumnValue(Columns.CourseLevelPositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CourseLevelPositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CourseNamePositionX")> _
+		Public Property CourseNamePositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseNamePositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CourseNamePositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("CourseNamePositionY")> _
-		Public Property CourseNamePositionY() As String
+		<XmlIgnore()> _
+		Public Property CourseNamePositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CourseNamePositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CourseNamePositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseNamePositionX)
+				If Not value Then
+					SetColumnValue(Columns.CourseNamePositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CourseNamePositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CourseNamePositionY")> _
+		Public Property CourseNamePositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseNamePositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CourseNamePositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("CourseTypePositionX")> _
-		Public Property CourseTypePositionX() As String
+		<XmlIgnore()> _
+		Public Property CourseNamePositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CourseTypePositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CourseNamePositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseNamePositionY)
+				If Not value Then
+					SetColumnValue(Columns.CourseNamePositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CourseNamePositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CourseTypePositionX")> _
+		Public Property CourseTypePositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseTypePositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CourseTypePositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("CourseTypePositionY")> _
-		Public Property CourseTypePositionY() As String
+		<XmlIgnore()> _
+		Public Property CourseTypePositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CourseTypePositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CourseTypePositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseTypePositionX)
+				If Not value Then
+					SetColumnValue(Columns.CourseTypePositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CourseTypePositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CourseTypePositionY")> _
+		Public Property CourseTypePositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseTypePositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CourseTypePositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("DateOfConclusionPositionDayX")> _
-		Public Property DateOfConclusionPositionDayX() As String
+		<XmlIgnore()> _
+		Public Property CourseTypePositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DateOfConclusionPositionDayX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CourseTypePositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CourseTypePositionY)
+				If Not value Then
+					SetColumnValue(Columns.CourseTypePositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CourseTypePositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DateOfConclusionPositionDayX")> _
+		Public Property DateOfConclusionPositionDayX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionDayX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DateOfConclusionPositionDayX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("DateOfConclusionPositionDayY")> _
-		Public Property DateOfConclusionPositionDayY() As String
+		<XmlIgnore()> _
+		Public Property DateOfConclusionPositionDayXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DateOfConclusionPositionDayY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionDayX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionDayX)
+				If Not value Then
+					SetColumnValue(Columns.DateOfConclusionPositionDayX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DateOfConclusionPositionDayX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DateOfConclusionPositionDayY")> _
+		Public Property DateOfConclusionPositionDayY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionDayY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DateOfConclusionPositionDayY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("DateOfConclusionPositionMounthX")> _
-		Public Property DateOfConclusionPositionMounthX() As String
+		<XmlIgnore()> _
+		Public Property DateOfConclusionPositionDayYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DateOfConclusionPositionMounthX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionDayY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionDayY)
+				If Not value Then
+					SetColumnValue(Columns.DateOfConclusionPositionDayY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DateOfConclusionPositionDayY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DateOfConclusionPositionMounthX")> _
+		Public Property DateOfConclusionPositionMounthX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionMounthX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DateOfConclusionPositionMounthX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("DateOfConclusionPositionMounthY")> _
-		Public Property DateOfConclusionPositionMounthY() As String
+		<XmlIgnore()> _
+		Public Property DateOfConclusionPositionMounthXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DateOfConclusionPositionMounthY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionMounthX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionMounthX)
+				If Not value Then
+					SetColumnValue(Columns.DateOfConclusionPositionMounthX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DateOfConclusionPositionMounthX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DateOfConclusionPositionMounthY")> _
+		Public Property DateOfConclusionPositionMounthY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionMounthY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DateOfConclusionPositionMounthY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("DateOfConclusionPositionYearX")> _
-		Public Property DateOfConclusionPositionYearX() As String
+		<XmlIgnore()> _
+		Public Property DateOfConclusionPositionMounthYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DateOfConclusionPositionYearX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionMounthY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionMounthY)
+				If Not value Then
+					SetColumnValue(Columns.DateOfConclusionPositionMounthY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DateOfConclusionPositionMounthY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DateOfConclusionPositionYearX")> _
+		Public Property DateOfConclusionPositionYearX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionYearX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DateOfConclusionPositionYearX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("DateOfConclusionPositionYearY")> _
-		Public Property DateOfConclusionPositionYearY() As String
+		<XmlIgnore()> _
+		Public Property DateOfConclusionPositionYearXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DateOfConclusionPositionYearY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionYearX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionYearX)
+				If Not value Then
+					SetColumnValue(Columns.DateOfConclusionPositionYearX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DateOfConclusionPositionYearX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DateOfConclusionPositionYearY")> _
+		Public Property DateOfConclusionPositionYearY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionYearY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.DateOfConclusionPositionYearY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("FinalAverageNumericPositionX")> _
-		Public Property FinalAverageNumericPositionX() As String
+		<XmlIgnore()> _
+		Public Property DateOfConclusionPositionYearYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.FinalAverageNumericPositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionYearY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DateOfConclusionPositionYearY)
+				If Not value Then
+					SetColumnValue(Columns.DateOfConclusionPositionYearY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DateOfConclusionPositionYearY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("FinalAverageNumericPositionX")> _
+		Public Property FinalAverageNumericPositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageNumericPositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.FinalAverageNumericPositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("FinalAverageNumericPositionY")> _
-		Public Property FinalAverageNumericPositionY() As String
+		<XmlIgnore()> _
+		Public Property FinalAverageNumericPositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.FinalAverageNumericPositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageNumericPositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageNumericPositionX)
+				If Not value Then
+					SetColumnValue(Columns.FinalAverageNumericPositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FinalAverageNumericPositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("FinalAverageNumericPositionY")> _
+		Public Property FinalAverageNumericPositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageNumericPositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.FinalAverageNumericPositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("FinalAverageTextPositionX")> _
-		Public Property FinalAverageTextPositionX() As String
+		<XmlIgnore()> _
+		Public Property FinalAverageNumericPositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.FinalAverageTextPositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageNumericPositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageNumericPositionY)
+				If Not value Then
+					SetColumnValue(Columns.FinalAverageNumericPositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FinalAverageNumericPositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("FinalAverageTextPositionX")> _
+		Public Property FinalAverageTextPositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageTextPositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.FinalAverageTextPositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("FinalAverageTextPositionY")> _
-		Public Property FinalAverageTextPositionY() As String
+		<XmlIgnore()> _
+		Public Property FinalAverageTextPositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.FinalAverageTextPositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageTextPositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageTextPositionX)
+				If Not value Then
+					SetColumnValue(Columns.FinalAverageTextPositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FinalAverageTextPositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("FinalAverageTextPositionY")> _
+		Public Property FinalAverageTextPositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageTextPositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.FinalAverageTextPositionY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FinalAverageTextPositionYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageTextPositionY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FinalAverageTextPositionY)
+				If Not value Then
+					SetColumnValue(Columns.FinalAverageTextPositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FinalAverageTextPositionY, 0)
+				End If
 			End Set
 		End Property
 
@@ -1022,122 +1542,362 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("NamePositionX")> _
-		Public Property NamePositionX() As String
+		Public Property NamePositionX() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.NamePositionX)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NamePositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.NamePositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("NamePositionY")> _
-		Public Property NamePositionY() As String
+		<XmlIgnore()> _
+		Public Property NamePositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.NamePositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NamePositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NamePositionX)
+				If Not value Then
+					SetColumnValue(Columns.NamePositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NamePositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NamePositionY")> _
+		Public Property NamePositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NamePositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.NamePositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("ParishPositionX")> _
-		Public Property ParishPositionX() As String
+		<XmlIgnore()> _
+		Public Property NamePositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ParishPositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NamePositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NamePositionY)
+				If Not value Then
+					SetColumnValue(Columns.NamePositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NamePositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ParishPositionX")> _
+		Public Property ParishPositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ParishPositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ParishPositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("ParishPositionY")> _
-		Public Property ParishPositionY() As String
+		<XmlIgnore()> _
+		Public Property ParishPositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ParishPositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ParishPositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ParishPositionX)
+				If Not value Then
+					SetColumnValue(Columns.ParishPositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ParishPositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ParishPositionY")> _
+		Public Property ParishPositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ParishPositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ParishPositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SchoolNamePositionX")> _
-		Public Property SchoolNamePositionX() As String
+		<XmlIgnore()> _
+		Public Property ParishPositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SchoolNamePositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ParishPositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ParishPositionY)
+				If Not value Then
+					SetColumnValue(Columns.ParishPositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ParishPositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SchoolNamePositionX")> _
+		Public Property SchoolNamePositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SchoolNamePositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.SchoolNamePositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SchoolNamePositionY")> _
-		Public Property SchoolNamePositionY() As String
+		<XmlIgnore()> _
+		Public Property SchoolNamePositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SchoolNamePositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.SchoolNamePositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SchoolNamePositionX)
+				If Not value Then
+					SetColumnValue(Columns.SchoolNamePositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SchoolNamePositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SchoolNamePositionY")> _
+		Public Property SchoolNamePositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SchoolNamePositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.SchoolNamePositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SeriePositionX")> _
-		Public Property SeriePositionX() As String
+		<XmlIgnore()> _
+		Public Property SchoolNamePositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SeriePositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.SchoolNamePositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SchoolNamePositionY)
+				If Not value Then
+					SetColumnValue(Columns.SchoolNamePositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SchoolNamePositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SeriePositionX")> _
+		Public Property SeriePositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SeriePositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.SeriePositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SeriePositionY")> _
-		Public Property SeriePositionY() As String
+		<XmlIgnore()> _
+		Public Property SeriePositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SeriePositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.SeriePositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SeriePositionX)
+				If Not value Then
+					SetColumnValue(Columns.SeriePositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SeriePositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SeriePositionY")> _
+		Public Property SeriePositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SeriePositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.SeriePositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SheetPositionX")> _
-		Public Property SheetPositionX() As String
+		<XmlIgnore()> _
+		Public Property SeriePositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SheetPositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.SeriePositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SeriePositionY)
+				If Not value Then
+					SetColumnValue(Columns.SeriePositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SeriePositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SheetPositionX")> _
+		Public Property SheetPositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SheetPositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.SheetPositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SheetPositionY")> _
-		Public Property SheetPositionY() As String
+		<XmlIgnore()> _
+		Public Property SheetPositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SheetPositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.SheetPositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SheetPositionX)
+				If Not value Then
+					SetColumnValue(Columns.SheetPositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SheetPositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SheetPositionY")> _
+		Public Property SheetPositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SheetPositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.SheetPositionY, value)
 			End Set
 		End Property
 
-		<XmlAttribute("TownPositionX")> _
-		Public Property TownPositionX() As String
+		<XmlIgnore()> _
+		Public Property SheetPositionYHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.TownPositionX)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.SheetPositionY) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.SheetPositionY)
+				If Not value Then
+					SetColumnValue(Columns.SheetPositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SheetPositionY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TownPositionX")> _
+		Public Property TownPositionX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TownPositionX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.TownPositionX, value)
 			End Set
 		End Property
 
-		<XmlAttribute("TownPositionY")> _
-		Public Property TownPositionY() As String
+		<XmlIgnore()> _
+		Public Property TownPositionXHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.TownPositionY)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TownPositionX) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TownPositionX)
+				If Not value Then
+					SetColumnValue(Columns.TownPositionX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TownPositionX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TownPositionY")> _
+		Public Property TownPositionY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TownPositionY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.TownPositionY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TownPositionYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TownPositionY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TownPositionY)
+				If Not value Then
+					SetColumnValue(Columns.TownPositionY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TownPositionY, 0)
+				End If
 			End Set
 		End Property
 #End Region

@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAvaliaPorMetas As New TableSchema.TableColumn(schema)
 				colvarAvaliaPorMetas.ColumnName = "AvaliaPorMetas"
-				colvarAvaliaPorMetas.DataType = DbType.String
+				colvarAvaliaPorMetas.DataType = DbType.Boolean
 				colvarAvaliaPorMetas.MaxLength = 0
 				colvarAvaliaPorMetas.AutoIncrement = False
 				colvarAvaliaPorMetas.IsNullable = True
@@ -191,12 +191,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("AvaliaPorMetas")> _
-		Public Property AvaliaPorMetas() As String
+		Public Property AvaliaPorMetas() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AvaliaPorMetas)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AvaliaPorMetas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.AvaliaPorMetas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AvaliaPorMetasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AvaliaPorMetas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AvaliaPorMetas)
+				If Not value Then
+					SetColumnValue(Columns.AvaliaPorMetas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AvaliaPorMetas, False)
+				End If
 			End Set
 		End Property
 #End Region

@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarRelacionaComDescritor As New TableSchema.TableColumn(schema)
 				colvarRelacionaComDescritor.ColumnName = "RelacionaComDescritor"
-				colvarRelacionaComDescritor.DataType = DbType.String
+				colvarRelacionaComDescritor.DataType = DbType.Boolean
 				colvarRelacionaComDescritor.MaxLength = 0
 				colvarRelacionaComDescritor.AutoIncrement = False
 				colvarRelacionaComDescritor.IsNullable = True
@@ -110,7 +110,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarRelacionaComConteudo As New TableSchema.TableColumn(schema)
 				colvarRelacionaComConteudo.ColumnName = "RelacionaComConteudo"
-				colvarRelacionaComConteudo.DataType = DbType.String
+				colvarRelacionaComConteudo.DataType = DbType.Boolean
 				colvarRelacionaComConteudo.MaxLength = 0
 				colvarRelacionaComConteudo.AutoIncrement = False
 				colvarRelacionaComConteudo.IsNullable = True
@@ -121,7 +121,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarRelacionaComDominio As New TableSchema.TableColumn(schema)
 				colvarRelacionaComDominio.ColumnName = "RelacionaComDominio"
-				colvarRelacionaComDominio.DataType = DbType.String
+				colvarRelacionaComDominio.DataType = DbType.Boolean
 				colvarRelacionaComDominio.MaxLength = 0
 				colvarRelacionaComDominio.AutoIncrement = False
 				colvarRelacionaComDominio.IsNullable = True
@@ -213,32 +213,92 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("RelacionaComDescritor")> _
-		Public Property RelacionaComDescritor() As String
+		Public Property RelacionaComDescritor() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.RelacionaComDescritor)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComDescritor)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.RelacionaComDescritor, value)
 			End Set
 		End Property
 
-		<XmlAttribute("RelacionaComConteudo")> _
-		Public Property RelacionaComConteudo() As String
+		<XmlIgnore()> _
+		Public Property RelacionaComDescritorHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.RelacionaComConteudo)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComDescritor) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComDescritor)
+				If Not value Then
+					SetColumnValue(Columns.RelacionaComDescritor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RelacionaComDescritor, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RelacionaComConteudo")> _
+		Public Property RelacionaComConteudo() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComConteudo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.RelacionaComConteudo, value)
 			End Set
 		End Property
 
-		<XmlAttribute("RelacionaComDominio")> _
-		Public Property RelacionaComDominio() As String
+		<XmlIgnore()> _
+		Public Property RelacionaComConteudoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.RelacionaComDominio)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComConteudo) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComConteudo)
+				If Not value Then
+					SetColumnValue(Columns.RelacionaComConteudo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RelacionaComConteudo, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RelacionaComDominio")> _
+		Public Property RelacionaComDominio() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComDominio)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.RelacionaComDominio, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RelacionaComDominioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComDominio) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RelacionaComDominio)
+				If Not value Then
+					SetColumnValue(Columns.RelacionaComDominio, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RelacionaComDominio, False)
+				End If
 			End Set
 		End Property
 #End Region

@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPlanificaPorDiaETempo As New TableSchema.TableColumn(schema)
 				colvarPlanificaPorDiaETempo.ColumnName = "PlanificaPorDiaETempo"
-				colvarPlanificaPorDiaETempo.DataType = DbType.String
+				colvarPlanificaPorDiaETempo.DataType = DbType.Boolean
 				colvarPlanificaPorDiaETempo.MaxLength = 0
 				colvarPlanificaPorDiaETempo.AutoIncrement = False
 				colvarPlanificaPorDiaETempo.IsNullable = True
@@ -150,12 +150,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("PlanificaPorDiaETempo")> _
-		Public Property PlanificaPorDiaETempo() As String
+		Public Property PlanificaPorDiaETempo() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.PlanificaPorDiaETempo)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PlanificaPorDiaETempo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.PlanificaPorDiaETempo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PlanificaPorDiaETempoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PlanificaPorDiaETempo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PlanificaPorDiaETempo)
+				If Not value Then
+					SetColumnValue(Columns.PlanificaPorDiaETempo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PlanificaPorDiaETempo, False)
+				End If
 			End Set
 		End Property
 #End Region

@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSintesesesIntercalaresActivas As New TableSchema.TableColumn(schema)
 				colvarSintesesesIntercalaresActivas.ColumnName = "SintesesesIntercalaresActivas"
-				colvarSintesesesIntercalaresActivas.DataType = DbType.String
+				colvarSintesesesIntercalaresActivas.DataType = DbType.Boolean
 				colvarSintesesesIntercalaresActivas.MaxLength = 0
 				colvarSintesesesIntercalaresActivas.AutoIncrement = False
 				colvarSintesesesIntercalaresActivas.IsNullable = True
@@ -110,7 +110,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSintesesesFinaisActivas As New TableSchema.TableColumn(schema)
 				colvarSintesesesFinaisActivas.ColumnName = "SintesesesFinaisActivas"
-				colvarSintesesesFinaisActivas.DataType = DbType.String
+				colvarSintesesesFinaisActivas.DataType = DbType.Boolean
 				colvarSintesesesFinaisActivas.MaxLength = 0
 				colvarSintesesesFinaisActivas.AutoIncrement = False
 				colvarSintesesesFinaisActivas.IsNullable = True
@@ -268,22 +268,62 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("SintesesesIntercalaresActivas")> _
-		Public Property SintesesesIntercalaresActivas() As String
+		Public Property SintesesesIntercalaresActivas() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SintesesesIntercalaresActivas)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SintesesesIntercalaresActivas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.SintesesesIntercalaresActivas, value)
 			End Set
 		End Property
 
-		<XmlAttribute("SintesesesFinaisActivas")> _
-		Public Property SintesesesFinaisActivas() As String
+		<XmlIgnore()> _
+		Public Property SintesesesIntercalaresActivasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SintesesesFinaisActivas)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SintesesesIntercalaresActivas) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SintesesesIntercalaresActivas)
+				If Not value Then
+					SetColumnValue(Columns.SintesesesIntercalaresActivas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SintesesesIntercalaresActivas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SintesesesFinaisActivas")> _
+		Public Property SintesesesFinaisActivas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SintesesesFinaisActivas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.SintesesesFinaisActivas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property SintesesesFinaisActivasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SintesesesFinaisActivas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SintesesesFinaisActivas)
+				If Not value Then
+					SetColumnValue(Columns.SintesesesFinaisActivas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SintesesesFinaisActivas, False)
+				End If
 			End Set
 		End Property
 

@@ -132,7 +132,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCursoComUC As New TableSchema.TableColumn(schema)
 				colvarCursoComUC.ColumnName = "CursoComUC"
-				colvarCursoComUC.DataType = DbType.String
+				colvarCursoComUC.DataType = DbType.Boolean
 				colvarCursoComUC.MaxLength = 0
 				colvarCursoComUC.AutoIncrement = False
 				colvarCursoComUC.IsNullable = True
@@ -393,12 +393,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("CursoComUC")> _
-		Public Property CursoComUC() As String
+		Public Property CursoComUC() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.CursoComUC)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.CursoComUC)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.CursoComUC, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CursoComUCHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.CursoComUC) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.CursoComUC)
+				If Not value Then
+					SetColumnValue(Columns.CursoComUC, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CursoComUC, False)
+				End If
 			End Set
 		End Property
 

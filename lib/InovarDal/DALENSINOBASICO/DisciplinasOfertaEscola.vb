@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso7Ano As New TableSchema.TableColumn(schema)
 				colvarUso7Ano.ColumnName = "Uso7Ano"
-				colvarUso7Ano.DataType = DbType.String
+				colvarUso7Ano.DataType = DbType.Boolean
 				colvarUso7Ano.MaxLength = 0
 				colvarUso7Ano.AutoIncrement = False
 				colvarUso7Ano.IsNullable = True
@@ -110,7 +110,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso7AnoComp As New TableSchema.TableColumn(schema)
 				colvarUso7AnoComp.ColumnName = "Uso7AnoComp"
-				colvarUso7AnoComp.DataType = DbType.String
+				colvarUso7AnoComp.DataType = DbType.Boolean
 				colvarUso7AnoComp.MaxLength = 0
 				colvarUso7AnoComp.AutoIncrement = False
 				colvarUso7AnoComp.IsNullable = True
@@ -121,7 +121,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso8Ano As New TableSchema.TableColumn(schema)
 				colvarUso8Ano.ColumnName = "Uso8Ano"
-				colvarUso8Ano.DataType = DbType.String
+				colvarUso8Ano.DataType = DbType.Boolean
 				colvarUso8Ano.MaxLength = 0
 				colvarUso8Ano.AutoIncrement = False
 				colvarUso8Ano.IsNullable = True
@@ -132,7 +132,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso8AnoComp As New TableSchema.TableColumn(schema)
 				colvarUso8AnoComp.ColumnName = "Uso8AnoComp"
-				colvarUso8AnoComp.DataType = DbType.String
+				colvarUso8AnoComp.DataType = DbType.Boolean
 				colvarUso8AnoComp.MaxLength = 0
 				colvarUso8AnoComp.AutoIncrement = False
 				colvarUso8AnoComp.IsNullable = True
@@ -143,7 +143,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso9Ano As New TableSchema.TableColumn(schema)
 				colvarUso9Ano.ColumnName = "Uso9Ano"
-				colvarUso9Ano.DataType = DbType.String
+				colvarUso9Ano.DataType = DbType.Boolean
 				colvarUso9Ano.MaxLength = 0
 				colvarUso9Ano.AutoIncrement = False
 				colvarUso9Ano.IsNullable = True
@@ -154,7 +154,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso9AnoComp As New TableSchema.TableColumn(schema)
 				colvarUso9AnoComp.ColumnName = "Uso9AnoComp"
-				colvarUso9AnoComp.DataType = DbType.String
+				colvarUso9AnoComp.DataType = DbType.Boolean
 				colvarUso9AnoComp.MaxLength = 0
 				colvarUso9AnoComp.AutoIncrement = False
 				colvarUso9AnoComp.IsNullable = True
@@ -246,62 +246,182 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Uso7Ano")> _
-		Public Property Uso7Ano() As String
+		Public Property Uso7Ano() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso7Ano)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso7Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso7Ano, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Uso7AnoComp")> _
-		Public Property Uso7AnoComp() As String
+		<XmlIgnore()> _
+		Public Property Uso7AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso7AnoComp)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso7Ano) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso7Ano)
+				If Not value Then
+					SetColumnValue(Columns.Uso7Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso7Ano, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Uso7AnoComp")> _
+		Public Property Uso7AnoComp() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso7AnoComp)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso7AnoComp, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Uso8Ano")> _
-		Public Property Uso8Ano() As String
+		<XmlIgnore()> _
+		Public Property Uso7AnoCompHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso8Ano)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso7AnoComp) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso7AnoComp)
+				If Not value Then
+					SetColumnValue(Columns.Uso7AnoComp, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso7AnoComp, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Uso8Ano")> _
+		Public Property Uso8Ano() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso8Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso8Ano, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Uso8AnoComp")> _
-		Public Property Uso8AnoComp() As String
+		<XmlIgnore()> _
+		Public Property Uso8AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso8AnoComp)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso8Ano) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso8Ano)
+				If Not value Then
+					SetColumnValue(Columns.Uso8Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso8Ano, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Uso8AnoComp")> _
+		Public Property Uso8AnoComp() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso8AnoComp)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso8AnoComp, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Uso9Ano")> _
-		Public Property Uso9Ano() As String
+		<XmlIgnore()> _
+		Public Property Uso8AnoCompHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso9Ano)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso8AnoComp) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso8AnoComp)
+				If Not value Then
+					SetColumnValue(Columns.Uso8AnoComp, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso8AnoComp, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Uso9Ano")> _
+		Public Property Uso9Ano() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso9Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso9Ano, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Uso9AnoComp")> _
-		Public Property Uso9AnoComp() As String
+		<XmlIgnore()> _
+		Public Property Uso9AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso9AnoComp)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso9Ano) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso9Ano)
+				If Not value Then
+					SetColumnValue(Columns.Uso9Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso9Ano, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Uso9AnoComp")> _
+		Public Property Uso9AnoComp() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso9AnoComp)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso9AnoComp, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Uso9AnoCompHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso9AnoComp) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso9AnoComp)
+				If Not value Then
+					SetColumnValue(Columns.Uso9AnoComp, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso9AnoComp, False)
+				End If
 			End Set
 		End Property
 #End Region

@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarBloq10Ano As New TableSchema.TableColumn(schema)
 				colvarBloq10Ano.ColumnName = "Bloq10Ano"
-				colvarBloq10Ano.DataType = DbType.String
+				colvarBloq10Ano.DataType = DbType.Boolean
 				colvarBloq10Ano.MaxLength = 0
 				colvarBloq10Ano.AutoIncrement = False
 				colvarBloq10Ano.IsNullable = True
@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarBloq11Ano As New TableSchema.TableColumn(schema)
 				colvarBloq11Ano.ColumnName = "Bloq11Ano"
-				colvarBloq11Ano.DataType = DbType.String
+				colvarBloq11Ano.DataType = DbType.Boolean
 				colvarBloq11Ano.MaxLength = 0
 				colvarBloq11Ano.AutoIncrement = False
 				colvarBloq11Ano.IsNullable = True
@@ -110,7 +110,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarBloq12Ano As New TableSchema.TableColumn(schema)
 				colvarBloq12Ano.ColumnName = "Bloq12Ano"
-				colvarBloq12Ano.DataType = DbType.String
+				colvarBloq12Ano.DataType = DbType.Boolean
 				colvarBloq12Ano.MaxLength = 0
 				colvarBloq12Ano.AutoIncrement = False
 				colvarBloq12Ano.IsNullable = True
@@ -165,7 +165,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso10Ano As New TableSchema.TableColumn(schema)
 				colvarUso10Ano.ColumnName = "Uso10Ano"
-				colvarUso10Ano.DataType = DbType.String
+				colvarUso10Ano.DataType = DbType.Boolean
 				colvarUso10Ano.MaxLength = 0
 				colvarUso10Ano.AutoIncrement = False
 				colvarUso10Ano.IsNullable = True
@@ -176,7 +176,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso11Ano As New TableSchema.TableColumn(schema)
 				colvarUso11Ano.ColumnName = "Uso11Ano"
-				colvarUso11Ano.DataType = DbType.String
+				colvarUso11Ano.DataType = DbType.Boolean
 				colvarUso11Ano.MaxLength = 0
 				colvarUso11Ano.AutoIncrement = False
 				colvarUso11Ano.IsNullable = True
@@ -187,7 +187,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarUso12Ano As New TableSchema.TableColumn(schema)
 				colvarUso12Ano.ColumnName = "Uso12Ano"
-				colvarUso12Ano.DataType = DbType.String
+				colvarUso12Ano.DataType = DbType.Boolean
 				colvarUso12Ano.MaxLength = 0
 				colvarUso12Ano.AutoIncrement = False
 				colvarUso12Ano.IsNullable = True
@@ -249,32 +249,92 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Bloq10Ano")> _
-		Public Property Bloq10Ano() As String
+		Public Property Bloq10Ano() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Bloq10Ano)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq10Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Bloq10Ano, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Bloq11Ano")> _
-		Public Property Bloq11Ano() As String
+		<XmlIgnore()> _
+		Public Property Bloq10AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Bloq11Ano)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq10Ano) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq10Ano)
+				If Not value Then
+					SetColumnValue(Columns.Bloq10Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Bloq10Ano, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Bloq11Ano")> _
+		Public Property Bloq11Ano() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq11Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Bloq11Ano, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Bloq12Ano")> _
-		Public Property Bloq12Ano() As String
+		<XmlIgnore()> _
+		Public Property Bloq11AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Bloq12Ano)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq11Ano) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq11Ano)
+				If Not value Then
+					SetColumnValue(Columns.Bloq11Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Bloq11Ano, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Bloq12Ano")> _
+		Public Property Bloq12Ano() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq12Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Bloq12Ano, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Bloq12AnoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq12Ano) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Bloq12Ano)
+				If Not value Then
+					SetColumnValue(Columns.Bloq12Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Bloq12Ano, False)
+				End If
 			End Set
 		End Property
 
@@ -379,32 +439,92 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Uso10Ano")> _
-		Public Property Uso10Ano() As String
+		Public Property Uso10Ano() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso10Ano)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso10Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso10Ano, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Uso11Ano")> _
-		Public Property Uso11Ano() As String
+		<XmlIgnore()> _
+		Public Property Uso10AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso11Ano)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso10Ano) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso10Ano)
+				If Not value Then
+					SetColumnValue(Columns.Uso10Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso10Ano, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Uso11Ano")> _
+		Public Property Uso11Ano() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso11Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso11Ano, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Uso12Ano")> _
-		Public Property Uso12Ano() As String
+		<XmlIgnore()> _
+		Public Property Uso11AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Uso12Ano)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso11Ano) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso11Ano)
+				If Not value Then
+					SetColumnValue(Columns.Uso11Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso11Ano, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Uso12Ano")> _
+		Public Property Uso12Ano() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso12Ano)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Uso12Ano, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Uso12AnoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso12Ano) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Uso12Ano)
+				If Not value Then
+					SetColumnValue(Columns.Uso12Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Uso12Ano, False)
+				End If
 			End Set
 		End Property
 #End Region

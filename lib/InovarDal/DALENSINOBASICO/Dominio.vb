@@ -143,7 +143,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMigrado As New TableSchema.TableColumn(schema)
 				colvarMigrado.ColumnName = "Migrado"
-				colvarMigrado.DataType = DbType.String
+				colvarMigrado.DataType = DbType.Boolean
 				colvarMigrado.MaxLength = 0
 				colvarMigrado.AutoIncrement = False
 				colvarMigrado.IsNullable = True
@@ -335,12 +335,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Migrado")> _
-		Public Property Migrado() As String
+		Public Property Migrado() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Migrado)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Migrado)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Migrado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MigradoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Migrado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Migrado)
+				If Not value Then
+					SetColumnValue(Columns.Migrado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Migrado, False)
+				End If
 			End Set
 		End Property
 #End Region

@@ -209,7 +209,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota1PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota1PPositiva.ColumnName = "Nota1PPositiva"
-				colvarNota1PPositiva.DataType = DbType.String
+				colvarNota1PPositiva.DataType = DbType.Boolean
 				colvarNota1PPositiva.MaxLength = 0
 				colvarNota1PPositiva.AutoIncrement = False
 				colvarNota1PPositiva.IsNullable = True
@@ -253,7 +253,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota2PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota2PPositiva.ColumnName = "Nota2PPositiva"
-				colvarNota2PPositiva.DataType = DbType.String
+				colvarNota2PPositiva.DataType = DbType.Boolean
 				colvarNota2PPositiva.MaxLength = 0
 				colvarNota2PPositiva.AutoIncrement = False
 				colvarNota2PPositiva.IsNullable = True
@@ -297,7 +297,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota3PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota3PPositiva.ColumnName = "Nota3PPositiva"
-				colvarNota3PPositiva.DataType = DbType.String
+				colvarNota3PPositiva.DataType = DbType.Boolean
 				colvarNota3PPositiva.MaxLength = 0
 				colvarNota3PPositiva.AutoIncrement = False
 				colvarNota3PPositiva.IsNullable = True
@@ -363,7 +363,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNotaProposta1PPositiva As New TableSchema.TableColumn(schema)
 				colvarNotaProposta1PPositiva.ColumnName = "NotaProposta1PPositiva"
-				colvarNotaProposta1PPositiva.DataType = DbType.String
+				colvarNotaProposta1PPositiva.DataType = DbType.Boolean
 				colvarNotaProposta1PPositiva.MaxLength = 0
 				colvarNotaProposta1PPositiva.AutoIncrement = False
 				colvarNotaProposta1PPositiva.IsNullable = True
@@ -396,7 +396,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNotaProposta2PPositiva As New TableSchema.TableColumn(schema)
 				colvarNotaProposta2PPositiva.ColumnName = "NotaProposta2PPositiva"
-				colvarNotaProposta2PPositiva.DataType = DbType.String
+				colvarNotaProposta2PPositiva.DataType = DbType.Boolean
 				colvarNotaProposta2PPositiva.MaxLength = 0
 				colvarNotaProposta2PPositiva.AutoIncrement = False
 				colvarNotaProposta2PPositiva.IsNullable = True
@@ -429,7 +429,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNotaProposta3PPositiva As New TableSchema.TableColumn(schema)
 				colvarNotaProposta3PPositiva.ColumnName = "NotaProposta3PPositiva"
-				colvarNotaProposta3PPositiva.DataType = DbType.String
+				colvarNotaProposta3PPositiva.DataType = DbType.Boolean
 				colvarNotaProposta3PPositiva.MaxLength = 0
 				colvarNotaProposta3PPositiva.AutoIncrement = False
 				colvarNotaProposta3PPositiva.IsNullable = True
@@ -851,12 +851,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota1PPositiva")> _
-		Public Property Nota1PPositiva() As String
+		Public Property Nota1PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota1PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota1PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota1PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota1PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota1PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -891,12 +911,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota2PPositiva")> _
-		Public Property Nota2PPositiva() As String
+		Public Property Nota2PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota2PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota2PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota2PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota2PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota2PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -931,12 +971,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota3PPositiva")> _
-		Public Property Nota3PPositiva() As String
+		Public Property Nota3PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota3PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota3PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota3PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota3PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota3PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -991,12 +1051,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("NotaProposta1PPositiva")> _
-		Public Property NotaProposta1PPositiva() As String
+		Public Property NotaProposta1PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.NotaProposta1PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta1PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.NotaProposta1PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NotaProposta1PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta1PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta1PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.NotaProposta1PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NotaProposta1PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -1021,12 +1101,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("NotaProposta2PPositiva")> _
-		Public Property NotaProposta2PPositiva() As String
+		Public Property NotaProposta2PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.NotaProposta2PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta2PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.NotaProposta2PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NotaProposta2PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta2PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta2PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.NotaProposta2PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NotaProposta2PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -1051,12 +1151,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("NotaProposta3PPositiva")> _
-		Public Property NotaProposta3PPositiva() As String
+		Public Property NotaProposta3PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.NotaProposta3PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta3PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.NotaProposta3PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NotaProposta3PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta3PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaProposta3PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.NotaProposta3PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NotaProposta3PPositiva, False)
+				End If
 			End Set
 		End Property
 

@@ -176,7 +176,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota1PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota1PPositiva.ColumnName = "Nota1PPositiva"
-				colvarNota1PPositiva.DataType = DbType.String
+				colvarNota1PPositiva.DataType = DbType.Boolean
 				colvarNota1PPositiva.MaxLength = 0
 				colvarNota1PPositiva.AutoIncrement = False
 				colvarNota1PPositiva.IsNullable = True
@@ -209,7 +209,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota2PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota2PPositiva.ColumnName = "Nota2PPositiva"
-				colvarNota2PPositiva.DataType = DbType.String
+				colvarNota2PPositiva.DataType = DbType.Boolean
 				colvarNota2PPositiva.MaxLength = 0
 				colvarNota2PPositiva.AutoIncrement = False
 				colvarNota2PPositiva.IsNullable = True
@@ -242,7 +242,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNota3PPositiva As New TableSchema.TableColumn(schema)
 				colvarNota3PPositiva.ColumnName = "Nota3PPositiva"
-				colvarNota3PPositiva.DataType = DbType.String
+				colvarNota3PPositiva.DataType = DbType.Boolean
 				colvarNota3PPositiva.MaxLength = 0
 				colvarNota3PPositiva.AutoIncrement = False
 				colvarNota3PPositiva.IsNullable = True
@@ -504,12 +504,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota1PPositiva")> _
-		Public Property Nota1PPositiva() As String
+		Public Property Nota1PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota1PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota1PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota1PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota1PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota1PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota1PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -534,12 +554,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota2PPositiva")> _
-		Public Property Nota2PPositiva() As String
+		Public Property Nota2PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota2PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota2PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota2PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota2PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota2PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota2PPositiva, False)
+				End If
 			End Set
 		End Property
 
@@ -564,12 +604,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Nota3PPositiva")> _
-		Public Property Nota3PPositiva() As String
+		Public Property Nota3PPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Nota3PPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Nota3PPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Nota3PPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Nota3PPositiva)
+				If Not value Then
+					SetColumnValue(Columns.Nota3PPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nota3PPositiva, False)
+				End If
 			End Set
 		End Property
 #End Region

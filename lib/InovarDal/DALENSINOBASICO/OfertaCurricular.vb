@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarExcepcaoPontualidade As New TableSchema.TableColumn(schema)
 				colvarExcepcaoPontualidade.ColumnName = "ExcepcaoPontualidade"
-				colvarExcepcaoPontualidade.DataType = DbType.String
+				colvarExcepcaoPontualidade.DataType = DbType.Boolean
 				colvarExcepcaoPontualidade.MaxLength = 0
 				colvarExcepcaoPontualidade.AutoIncrement = False
 				colvarExcepcaoPontualidade.IsNullable = True
@@ -238,12 +238,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("ExcepcaoPontualidade")> _
-		Public Property ExcepcaoPontualidade() As String
+		Public Property ExcepcaoPontualidade() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ExcepcaoPontualidade)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExcepcaoPontualidade)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.ExcepcaoPontualidade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ExcepcaoPontualidadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ExcepcaoPontualidade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExcepcaoPontualidade)
+				If Not value Then
+					SetColumnValue(Columns.ExcepcaoPontualidade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ExcepcaoPontualidade, False)
+				End If
 			End Set
 		End Property
 

@@ -110,7 +110,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarIntercalares1PBloqueadas As New TableSchema.TableColumn(schema)
 				colvarIntercalares1PBloqueadas.ColumnName = "Intercalares1PBloqueadas"
-				colvarIntercalares1PBloqueadas.DataType = DbType.String
+				colvarIntercalares1PBloqueadas.DataType = DbType.Boolean
 				colvarIntercalares1PBloqueadas.MaxLength = 0
 				colvarIntercalares1PBloqueadas.AutoIncrement = False
 				colvarIntercalares1PBloqueadas.IsNullable = True
@@ -121,7 +121,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarIntercalares1P As New TableSchema.TableColumn(schema)
 				colvarIntercalares1P.ColumnName = "Intercalares1P"
-				colvarIntercalares1P.DataType = DbType.String
+				colvarIntercalares1P.DataType = DbType.Int32
 				colvarIntercalares1P.MaxLength = 0
 				colvarIntercalares1P.AutoIncrement = False
 				colvarIntercalares1P.IsNullable = True
@@ -132,7 +132,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarIntercalares2PBloqueadas As New TableSchema.TableColumn(schema)
 				colvarIntercalares2PBloqueadas.ColumnName = "Intercalares2PBloqueadas"
-				colvarIntercalares2PBloqueadas.DataType = DbType.String
+				colvarIntercalares2PBloqueadas.DataType = DbType.Boolean
 				colvarIntercalares2PBloqueadas.MaxLength = 0
 				colvarIntercalares2PBloqueadas.AutoIncrement = False
 				colvarIntercalares2PBloqueadas.IsNullable = True
@@ -143,7 +143,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarIntercalares2P As New TableSchema.TableColumn(schema)
 				colvarIntercalares2P.ColumnName = "Intercalares2P"
-				colvarIntercalares2P.DataType = DbType.String
+				colvarIntercalares2P.DataType = DbType.Int32
 				colvarIntercalares2P.MaxLength = 0
 				colvarIntercalares2P.AutoIncrement = False
 				colvarIntercalares2P.IsNullable = True
@@ -154,7 +154,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarIntercalares3PBloqueadas As New TableSchema.TableColumn(schema)
 				colvarIntercalares3PBloqueadas.ColumnName = "Intercalares3PBloqueadas"
-				colvarIntercalares3PBloqueadas.DataType = DbType.String
+				colvarIntercalares3PBloqueadas.DataType = DbType.Boolean
 				colvarIntercalares3PBloqueadas.MaxLength = 0
 				colvarIntercalares3PBloqueadas.AutoIncrement = False
 				colvarIntercalares3PBloqueadas.IsNullable = True
@@ -165,7 +165,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarIntercalares3P As New TableSchema.TableColumn(schema)
 				colvarIntercalares3P.ColumnName = "Intercalares3P"
-				colvarIntercalares3P.DataType = DbType.String
+				colvarIntercalares3P.DataType = DbType.Int32
 				colvarIntercalares3P.MaxLength = 0
 				colvarIntercalares3P.AutoIncrement = False
 				colvarIntercalares3P.IsNullable = True
@@ -176,7 +176,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPrevistas1PBloqueadas As New TableSchema.TableColumn(schema)
 				colvarPrevistas1PBloqueadas.ColumnName = "Previstas1PBloqueadas"
-				colvarPrevistas1PBloqueadas.DataType = DbType.String
+				colvarPrevistas1PBloqueadas.DataType = DbType.Boolean
 				colvarPrevistas1PBloqueadas.MaxLength = 0
 				colvarPrevistas1PBloqueadas.AutoIncrement = False
 				colvarPrevistas1PBloqueadas.IsNullable = True
@@ -187,7 +187,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPrevistas1P As New TableSchema.TableColumn(schema)
 				colvarPrevistas1P.ColumnName = "Previstas1P"
-				colvarPrevistas1P.DataType = DbType.String
+				colvarPrevistas1P.DataType = DbType.Int32
 				colvarPrevistas1P.MaxLength = 0
 				colvarPrevistas1P.AutoIncrement = False
 				colvarPrevistas1P.IsNullable = True
@@ -198,7 +198,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPrevistas2PBloqueadas As New TableSchema.TableColumn(schema)
 				colvarPrevistas2PBloqueadas.ColumnName = "Previstas2PBloqueadas"
-				colvarPrevistas2PBloqueadas.DataType = DbType.String
+				colvarPrevistas2PBloqueadas.DataType = DbType.Boolean
 				colvarPrevistas2PBloqueadas.MaxLength = 0
 				colvarPrevistas2PBloqueadas.AutoIncrement = False
 				colvarPrevistas2PBloqueadas.IsNullable = True
@@ -209,7 +209,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPrevistas2P As New TableSchema.TableColumn(schema)
 				colvarPrevistas2P.ColumnName = "Previstas2P"
-				colvarPrevistas2P.DataType = DbType.String
+				colvarPrevistas2P.DataType = DbType.Int32
 				colvarPrevistas2P.MaxLength = 0
 				colvarPrevistas2P.AutoIncrement = False
 				colvarPrevistas2P.IsNullable = True
@@ -220,7 +220,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPrevistas3PBloqueadas As New TableSchema.TableColumn(schema)
 				colvarPrevistas3PBloqueadas.ColumnName = "Previstas3PBloqueadas"
-				colvarPrevistas3PBloqueadas.DataType = DbType.String
+				colvarPrevistas3PBloqueadas.DataType = DbType.Boolean
 				colvarPrevistas3PBloqueadas.MaxLength = 0
 				colvarPrevistas3PBloqueadas.AutoIncrement = False
 				colvarPrevistas3PBloqueadas.IsNullable = True
@@ -231,7 +231,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPrevistas3P As New TableSchema.TableColumn(schema)
 				colvarPrevistas3P.ColumnName = "Previstas3P"
-				colvarPrevistas3P.DataType = DbType.String
+				colvarPrevistas3P.DataType = DbType.Int32
 				colvarPrevistas3P.MaxLength = 0
 				colvarPrevistas3P.AutoIncrement = False
 				colvarPrevistas3P.IsNullable = True
@@ -353,122 +353,362 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Intercalares1PBloqueadas")> _
-		Public Property Intercalares1PBloqueadas() As String
+		Public Property Intercalares1PBloqueadas() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Intercalares1PBloqueadas)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares1PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Intercalares1PBloqueadas, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Intercalares1P")> _
-		Public Property Intercalares1P() As String
+		<XmlIgnore()> _
+		Public Property Intercalares1PBloqueadasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Intercalares1P)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares1PBloqueadas) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares1PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares1PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares1PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares1P")> _
+		Public Property Intercalares1P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares1P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Intercalares1P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Intercalares2PBloqueadas")> _
-		Public Property Intercalares2PBloqueadas() As String
+		<XmlIgnore()> _
+		Public Property Intercalares1PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Intercalares2PBloqueadas)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares1P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares1P)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares1P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares1P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares2PBloqueadas")> _
+		Public Property Intercalares2PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares2PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Intercalares2PBloqueadas, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Intercalares2P")> _
-		Public Property Intercalares2P() As String
+		<XmlIgnore()> _
+		Public Property Intercalares2PBloqueadasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Intercalares2P)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares2PBloqueadas) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares2PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares2PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares2PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares2P")> _
+		Public Property Intercalares2P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares2P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Intercalares2P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Intercalares3PBloqueadas")> _
-		Public Property Intercalares3PBloqueadas() As String
+		<XmlIgnore()> _
+		Public Property Intercalares2PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Intercalares3PBloqueadas)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares2P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares2P)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares2P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares2P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares3PBloqueadas")> _
+		Public Property Intercalares3PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares3PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Intercalares3PBloqueadas, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Intercalares3P")> _
-		Public Property Intercalares3P() As String
+		<XmlIgnore()> _
+		Public Property Intercalares3PBloqueadasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Intercalares3P)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares3PBloqueadas) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares3PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares3PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares3PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares3P")> _
+		Public Property Intercalares3P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares3P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Intercalares3P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Previstas1PBloqueadas")> _
-		Public Property Previstas1PBloqueadas() As String
+		<XmlIgnore()> _
+		Public Property Intercalares3PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Previstas1PBloqueadas)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares3P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares3P)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares3P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares3P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas1PBloqueadas")> _
+		Public Property Previstas1PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas1PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Previstas1PBloqueadas, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Previstas1P")> _
-		Public Property Previstas1P() As String
+		<XmlIgnore()> _
+		Public Property Previstas1PBloqueadasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Previstas1P)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas1PBloqueadas) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas1PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Previstas1PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas1PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas1P")> _
+		Public Property Previstas1P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas1P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Previstas1P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Previstas2PBloqueadas")> _
-		Public Property Previstas2PBloqueadas() As String
+		<XmlIgnore()> _
+		Public Property Previstas1PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Previstas2PBloqueadas)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas1P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas1P)
+				If Not value Then
+					SetColumnValue(Columns.Previstas1P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas1P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas2PBloqueadas")> _
+		Public Property Previstas2PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas2PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Previstas2PBloqueadas, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Previstas2P")> _
-		Public Property Previstas2P() As String
+		<XmlIgnore()> _
+		Public Property Previstas2PBloqueadasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Previstas2P)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas2PBloqueadas) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas2PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Previstas2PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas2PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas2P")> _
+		Public Property Previstas2P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas2P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Previstas2P, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Previstas3PBloqueadas")> _
-		Public Property Previstas3PBloqueadas() As String
+		<XmlIgnore()> _
+		Public Property Previstas2PHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Previstas3PBloqueadas)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas2P) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas2P)
+				If Not value Then
+					SetColumnValue(Columns.Previstas2P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas2P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas3PBloqueadas")> _
+		Public Property Previstas3PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas3PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Previstas3PBloqueadas, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Previstas3P")> _
-		Public Property Previstas3P() As String
+		<XmlIgnore()> _
+		Public Property Previstas3PBloqueadasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Previstas3P)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas3PBloqueadas) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas3PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Previstas3PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas3PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas3P")> _
+		Public Property Previstas3P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas3P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Previstas3P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Previstas3PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas3P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas3P)
+				If Not value Then
+					SetColumnValue(Columns.Previstas3P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas3P, 0)
+				End If
 			End Set
 		End Property
 #End Region

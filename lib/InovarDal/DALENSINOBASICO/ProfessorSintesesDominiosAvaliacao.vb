@@ -132,7 +132,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNotaPositiva As New TableSchema.TableColumn(schema)
 				colvarNotaPositiva.ColumnName = "NotaPositiva"
-				colvarNotaPositiva.DataType = DbType.String
+				colvarNotaPositiva.DataType = DbType.Boolean
 				colvarNotaPositiva.MaxLength = 0
 				colvarNotaPositiva.AutoIncrement = False
 				colvarNotaPositiva.IsNullable = True
@@ -307,12 +307,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("NotaPositiva")> _
-		Public Property NotaPositiva() As String
+		Public Property NotaPositiva() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.NotaPositiva)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaPositiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.NotaPositiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NotaPositivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaPositiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NotaPositiva)
+				If Not value Then
+					SetColumnValue(Columns.NotaPositiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NotaPositiva, False)
+				End If
 			End Set
 		End Property
 

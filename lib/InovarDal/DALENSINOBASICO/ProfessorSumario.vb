@@ -77,7 +77,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAulaComParteAssincrona As New TableSchema.TableColumn(schema)
 				colvarAulaComParteAssincrona.ColumnName = "AulaComParteAssincrona"
-				colvarAulaComParteAssincrona.DataType = DbType.String
+				colvarAulaComParteAssincrona.DataType = DbType.Boolean
 				colvarAulaComParteAssincrona.MaxLength = 0
 				colvarAulaComParteAssincrona.AutoIncrement = False
 				colvarAulaComParteAssincrona.IsNullable = True
@@ -384,12 +384,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("AulaComParteAssincrona")> _
-		Public Property AulaComParteAssincrona() As String
+		Public Property AulaComParteAssincrona() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AulaComParteAssincrona)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AulaComParteAssincrona)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.AulaComParteAssincrona, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AulaComParteAssincronaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AulaComParteAssincrona) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AulaComParteAssincrona)
+				If Not value Then
+					SetColumnValue(Columns.AulaComParteAssincrona, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AulaComParteAssincrona, False)
+				End If
 			End Set
 		End Property
 

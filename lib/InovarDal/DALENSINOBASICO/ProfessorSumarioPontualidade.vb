@@ -121,7 +121,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPontualidadePeloDiretorCiclo As New TableSchema.TableColumn(schema)
 				colvarPontualidadePeloDiretorCiclo.ColumnName = "PontualidadePeloDiretorCiclo"
-				colvarPontualidadePeloDiretorCiclo.DataType = DbType.String
+				colvarPontualidadePeloDiretorCiclo.DataType = DbType.Boolean
 				colvarPontualidadePeloDiretorCiclo.MaxLength = 0
 				colvarPontualidadePeloDiretorCiclo.AutoIncrement = False
 				colvarPontualidadePeloDiretorCiclo.IsNullable = True
@@ -233,12 +233,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("PontualidadePeloDiretorCiclo")> _
-		Public Property PontualidadePeloDiretorCiclo() As String
+		Public Property PontualidadePeloDiretorCiclo() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.PontualidadePeloDiretorCiclo)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PontualidadePeloDiretorCiclo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.PontualidadePeloDiretorCiclo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PontualidadePeloDiretorCicloHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PontualidadePeloDiretorCiclo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PontualidadePeloDiretorCiclo)
+				If Not value Then
+					SetColumnValue(Columns.PontualidadePeloDiretorCiclo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PontualidadePeloDiretorCiclo, False)
+				End If
 			End Set
 		End Property
 #End Region

@@ -220,7 +220,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarPublicarObservacao As New TableSchema.TableColumn(schema)
 				colvarPublicarObservacao.ColumnName = "PublicarObservacao"
-				colvarPublicarObservacao.DataType = DbType.String
+				colvarPublicarObservacao.DataType = DbType.Boolean
 				colvarPublicarObservacao.MaxLength = 0
 				colvarPublicarObservacao.AutoIncrement = False
 				colvarPublicarObservacao.IsNullable = True
@@ -604,12 +604,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("PublicarObservacao")> _
-		Public Property PublicarObservacao() As String
+		Public Property PublicarObservacao() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.PublicarObservacao)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PublicarObservacao)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.PublicarObservacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PublicarObservacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PublicarObservacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PublicarObservacao)
+				If Not value Then
+					SetColumnValue(Columns.PublicarObservacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PublicarObservacao, False)
+				End If
 			End Set
 		End Property
 

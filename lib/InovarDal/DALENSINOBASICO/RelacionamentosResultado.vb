@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarSoUsaNivelDeEnsino As New TableSchema.TableColumn(schema)
 				colvarSoUsaNivelDeEnsino.ColumnName = "SoUsaNivelDeEnsino"
-				colvarSoUsaNivelDeEnsino.DataType = DbType.String
+				colvarSoUsaNivelDeEnsino.DataType = DbType.Boolean
 				colvarSoUsaNivelDeEnsino.MaxLength = 0
 				colvarSoUsaNivelDeEnsino.AutoIncrement = False
 				colvarSoUsaNivelDeEnsino.IsNullable = True
@@ -150,12 +150,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("SoUsaNivelDeEnsino")> _
-		Public Property SoUsaNivelDeEnsino() As String
+		Public Property SoUsaNivelDeEnsino() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.SoUsaNivelDeEnsino)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SoUsaNivelDeEnsino)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.SoUsaNivelDeEnsino, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property SoUsaNivelDeEnsinoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SoUsaNivelDeEnsino) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SoUsaNivelDeEnsino)
+				If Not value Then
+					SetColumnValue(Columns.SoUsaNivelDeEnsino, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SoUsaNivelDeEnsino, False)
+				End If
 			End Set
 		End Property
 #End Region

@@ -2,8 +2,15 @@ Namespace SubSonicHelper
 ''' <summary>
 ''' The connection string of each database, read through its SubSonic provider, whose name is also the name of the
 ''' connection string in the running program's config (SubSonicProviderEnsinoBasico, SubSonicProviderIdentificacao, ...).
+''' A module, so that files importing InovarDal.SubSonicHelper reach SubsonicProviderHelpers without ConnString.
 ''' </summary>
-Public Class ConnString
+Public Module ConnString
+
+    Public ReadOnly Property Basico As String
+        Get
+            Return SubsonicProviderHelpers.Basico
+        End Get
+    End Property
 
     Public Class SubsonicProviderHelpers
 
@@ -100,5 +107,5 @@ Public Class ConnString
 
     End Class
 
-End Class
+End Module
 End Namespace

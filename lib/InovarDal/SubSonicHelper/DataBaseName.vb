@@ -5,6 +5,12 @@ Namespace SubSonicHelper
 ''' </summary>
 Public Class DataBaseName
 
+    Public Shared ReadOnly Property Ident As String
+        Get
+            Return SubsonicProviderHelpers.Ident
+        End Get
+    End Property
+
     Public Class SubsonicProviderHelpers
 
         Public Shared ReadOnly Property Basico As String

@@ -32,6 +32,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions.Threading
 Imports MilaLia.Reporting
+Imports InovarDal
 
 Namespace EnsinoBasico.Impressao
 

@@ -32,6 +32,7 @@ Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions.Threading
 Imports InovarDal.DALENSINOBASICO.Impressao
 Imports Extensions = i9.Services.Extensions
+Imports InovarDal
 
 Namespace EnsinoBasico.Impressao
 

@@ -10,6 +10,7 @@ Imports InovarDal.DALIDENT
 Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports System.Data.SqlClient
+Imports InovarDal
 
 Namespace EnsinoBasico.Impressao
 Public Class EB031A

@@ -14,6 +14,7 @@ Imports TalroZo.EducacaoFormacaoAdultos
 Imports TalroZo.EnsinoBasico.AnoLectivo
 Imports TalroZo.EnsinoBasico.AnoLectivo.TempoLectivo.Grelha
 Imports TalroZo.EnsinoBasico.AnoLectivo.TempoLectivo.Grelha.DTO
+Imports InovarDal.SubSonicHelper
 
 Namespace EnsinoBasico.ImportadoresHorarios.Map
 

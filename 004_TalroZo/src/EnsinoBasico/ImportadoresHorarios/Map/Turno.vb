@@ -1,4 +1,5 @@
 Imports MilaLia.Core
+Imports InovarDal.SubSonicHelper
 Namespace EnsinoBasico.ImportadoresHorarios.Map
 Public Class Turno
     Inherits BdMapBase
