@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALSASE
+	<Serializable()> _
+	Public Partial Class AnoEconomicoSaldoInicialCollection
+		Inherits ActiveList(Of AnoEconomicoSaldoInicial, AnoEconomicoSaldoInicialCollection)
+	End Class
+End Namespace

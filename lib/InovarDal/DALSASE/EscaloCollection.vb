@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALSASE
+	<Serializable()> _
+	Public Partial Class EscaloCollection
+		Inherits ActiveList(Of Escalo, EscaloCollection)
+	End Class
+End Namespace

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALSASE
+	<Serializable()> _
+	Public Partial Class IvaCollection
+		Inherits ActiveList(Of Iva, IvaCollection)
+	End Class
+End Namespace

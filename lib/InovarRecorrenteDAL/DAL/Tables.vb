@@ -1,0 +1,30 @@
+Namespace DAL
+	Public Structure Tables
+		Public x As Integer
+		Public Shared Curso As String = "C_Curso"
+		Public Shared Disciplina As String = "C_Disciplina"
+		Public Shared DistribuicaoCurricular As String = "C_DistribuicaoCurricular"
+		Public Shared MatrizCurricular As String = "C_MatrizCurricular"
+		Public Shared AnoLectivo As String = "D_AnoLectivo"
+		Public Shared AnoLectivoTempoLectivo As String = "D_AnoLectivoTempoLectivo"
+		Public Shared Configuracao As String = "D_Configuracao"
+		Public Shared EncarregadoEducacao As String = "D_EncarregadoEducacao"
+		Public Shared Escola As String = "D_Escola"
+		Public Shared EscolasMISI As String = "D_EscolasMISI"
+		Public Shared NomeAnoEscolar As String = "D_NomeAnoEscolar"
+		Public Shared SituacaoMatricula As String = "D_SituacaoMatricula"
+		Public Shared TipologiaEscolaMISI As String = "D_TipologiaEscolaMISI"
+		Public Shared VersaoWeb As String = "D_VersaoWeb"
+		Public Shared HabilitacoesRecorrente As String = "M_HabilitacoesRecorrente"
+		Public Shared HabilitacoesRecorrenteDisciplina As String = "M_HabilitacoesRecorrenteDisciplina"
+		Public Shared LinhaMatricula As String = "M_LinhaMatricula"
+		Public Shared Matricula As String = "M_Matricula"
+		Public Shared MatriculaTransferida As String = "M_MatriculaTransferida"
+		Public Shared OfertaCurricular As String = "M_OfertaCurricular"
+		Public Shared OfertaTurno As String = "M_OfertaTurno"
+		Public Shared ProfessorTurno As String = "M_ProfessorTurno"
+		Public Shared Turma As String = "M_Turma"
+		Public Shared ProfessorCargaHorarium As String = "P_ProfessorCargaHoraria"
+		Public Shared ProfessorSumario As String = "P_ProfessorSumario"
+	End Structure
+End Namespace
