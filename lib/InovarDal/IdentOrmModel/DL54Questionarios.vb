@@ -17,13 +17,6 @@ Namespace IdentOrmModel
         Public Property IDQuestionario As String
         Public Property IdAluno As Integer
         Public Property Data As Date?
-
-        ''' <summary>Not stored yet.</summary>
-        Public ReadOnly Property IsNew As Boolean
-            Get
-                Return Id = 0
-            End Get
-        End Property
     End Class
 
 End Namespace

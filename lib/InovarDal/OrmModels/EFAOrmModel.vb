@@ -13,6 +13,13 @@ Namespace EFAOrmModel
         Public Property IdTipologia As Integer
         Public Property Inicio As Date
         Public Property Fim As Date
+        ''' <summary>The reference code of the course; empty when the class has no technological training.</summary>
+        Public Property CodReferencial As String
+        Public Property IdCursoProprio As Integer
+        Public Property IdDocenteMediador As Integer
+        ''' <summary>The foreign language of the class.</summary>
+        Public Property LE As String
+        Public Property Financiada As Boolean
     End Class
 
     ''' <summary>A student's enrolment in an EFA class.</summary>
@@ -24,6 +31,8 @@ Namespace EFAOrmModel
         Public Property IdAluno As Integer
         Public Property IdEncarregadoEduc As Integer
         Public Property DataMatricula As Date
+        Public Property Fk_Situacao As Integer
+        Public Property EscalaoASE As String
     End Class
 
     ''' <summary>A module of a class: a school module, a UFCD or a module of the school's own course.</summary>
@@ -55,12 +64,20 @@ Namespace EFAOrmModel
         Public Property IdModuloEscolar As Integer
         Public Property IdModuloUFCD As Integer
         Public Property IdModuloProprio As Integer
+        Public Property Data As Date?
+        Public Property Avaliacao As String
+        Public Property Cerificado As Boolean
+        ''' <summary>Credited from an earlier qualification; not graded in the class.</summary>
+        Public Property Habilitacao As Boolean
     End Class
 
     ''' <summary>An area (discipline) of the school's own course.</summary>
     <[Alias]("EFA_CursoProprioArea")>
     Public Class CursoProprioArea
         Inherits OrmBase
+
+        Public Property Descricao As String
+        Public Property Sigla As String
     End Class
 
     ''' <summary>A module of the school's own course.</summary>
@@ -82,7 +99,11 @@ Namespace EFAOrmModel
         Public Property IdTurma As Integer
         Public Property IdDisciplina As Integer
         Public Property IdModulo As Integer
+        Public Property IdProfessor As Integer
         Public Property Data As Date
+        Public Property Inicio As Date
+        Public Property Fim As Date
+        Public Property Texto As String
     End Class
 
     ''' <summary>A student's absence from a summarised lesson.</summary>
@@ -95,6 +116,8 @@ Namespace EFAOrmModel
         Public Property IdModulo As Integer
         Public Property Justificada As Boolean
         Public Property Recuperada As Boolean
+        ''' <summary>The hours missed (hh:mm), when not the whole lesson.</summary>
+        Public Property HorasAusencia As String
     End Class
 
 End Namespace

@@ -12,6 +12,13 @@ Public Class OrmBase
     Public Property ModifiedBy As String
     Public Property ModifiedOn As Date?
 
+    ''' <summary>Not stored yet (Id 0).</summary>
+    Public ReadOnly Property IsNew As Boolean
+        Get
+            Return Id = 0
+        End Get
+    End Property
+
     ''' <summary>
     ''' A row not stored yet (Id 0) gets Created*, every save gets Modified*. Write-only, so OrmLite
     ''' maps no column to it.
