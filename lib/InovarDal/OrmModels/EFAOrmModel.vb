@@ -20,6 +20,8 @@ Namespace EFAOrmModel
         ''' <summary>The foreign language of the class.</summary>
         Public Property LE As String
         Public Property Financiada As Boolean
+        ''' <summary>The class's extra settings, as JSON by key.</summary>
+        Public Property DadosExtra As String
     End Class
 
     ''' <summary>A student's enrolment in an EFA class.</summary>
@@ -118,6 +120,10 @@ Namespace EFAOrmModel
         Public Property Recuperada As Boolean
         ''' <summary>The hours missed (hh:mm), when not the whole lesson.</summary>
         Public Property HorasAusencia As String
+    End Class
+
+    ''' <summary>The summary settings of an EFA class, kept in its extra data.</summary>
+    Public Class ConfigTurmaEFASumario
     End Class
 
 End Namespace

@@ -22,6 +22,27 @@ Public Class OrmConnection
             Return _factory
         End Get
     End Property
+
+    ''' <summary>Runs the caller's SQL with the properties of parametros as parameters; each row filled into a T by column name.</summary>
+    Public Function SqlList(Of T As New)(sql As String, parametros As Object) As List(Of T)
+        Dim args As New List(Of KeyValuePair(Of String, Object))
+        If parametros IsNot Nothing Then
+            For Each p In parametros.GetType().GetProperties()
+                args.Add(New KeyValuePair(Of String, Object)("@" & p.Name, p.GetValue(parametros, Nothing)))
+            Next
+        End If
+        Dim rows As New List(Of T)
+        Using db = Factory.OpenDbConnection()
+            Using cmd = db.CreateCommand(sql, args)
+                Using reader = cmd.ExecuteReader()
+                    While reader.Read()
+                        rows.Add(ModelDefinition(Of T).Definition.Populate(Of T)(reader))
+                    End While
+                End Using
+            End Using
+        End Using
+        Return rows
+    End Function
 End Class
 
 ''' <summary>
@@ -31,11 +52,12 @@ End Class
 Public Class IdentDataConnection
     Private Shared ReadOnly Connection As New OrmConnection(BdItem.Identificacao)
 
-    Public Shared ReadOnly Property DBFactory As OrmLiteConnectionFactory
-        Get
-            Return Connection.Factory
-        End Get
-    End Property
+    ''' <summary>Opens connections to the database (Using db = DBFactory.OpenDbConnection()).</summary>
+    Public Class DBFactory
+        Public Shared Function OpenDbConnection() As IDbConnection
+            Return Connection.Factory.OpenDbConnection()
+        End Function
+    End Class
 
     Public Shared Function [Select](Of T As {Class, New})(predicate As Expression(Of Func(Of T, Boolean))) As List(Of T)
         Using db = DBFactory.OpenDbConnection()
@@ -99,42 +121,51 @@ End Class
 Public Class ImagensDataConnection
     Private Shared ReadOnly Connection As New OrmConnection(BdItem.Imagens)
 
-    Public Shared ReadOnly Property DBFactory As OrmLiteConnectionFactory
-        Get
-            Return Connection.Factory
-        End Get
-    End Property
+    ''' <summary>Opens connections to the database (Using db = DBFactory.OpenDbConnection()).</summary>
+    Public Class DBFactory
+        Public Shared Function OpenDbConnection() As IDbConnection
+            Return Connection.Factory.OpenDbConnection()
+        End Function
+
+        ''' <summary>The rows of the caller's SQL as T, the properties of parametros (an anonymous object) as @ parameters.</summary>
+        Public Shared Function SqlList(Of T As New)(sql As String, Optional parametros As Object = Nothing) As List(Of T)
+            Return Connection.SqlList(Of T)(sql, parametros)
+        End Function
+    End Class
 End Class
 
 ''' <summary>The students' database (AlunosOrmModel).</summary>
 Public Class AlunosDataConnection
     Private Shared ReadOnly Connection As New OrmConnection(BdItem.Alunos)
 
-    Public Shared ReadOnly Property DBFactory As OrmLiteConnectionFactory
-        Get
-            Return Connection.Factory
-        End Get
-    End Property
+    ''' <summary>Opens connections to the database (Using db = DBFactory.OpenDbConnection()).</summary>
+    Public Class DBFactory
+        Public Shared Function OpenDbConnection() As IDbConnection
+            Return Connection.Factory.OpenDbConnection()
+        End Function
+    End Class
 End Class
 
 ''' <summary>The users' database (UtilizadoresOrmModel).</summary>
 Public Class UtilizadoresDataConnection
     Private Shared ReadOnly Connection As New OrmConnection(BdItem.UTILIZADORES_GALMELIO)
 
-    Public Shared ReadOnly Property DBFactory As OrmLiteConnectionFactory
-        Get
-            Return Connection.Factory
-        End Get
-    End Property
+    ''' <summary>Opens connections to the database (Using db = DBFactory.OpenDbConnection()).</summary>
+    Public Class DBFactory
+        Public Shared Function OpenDbConnection() As IDbConnection
+            Return Connection.Factory.OpenDbConnection()
+        End Function
+    End Class
 End Class
 
 ''' <summary>The adult education database (EFAOrmModel).</summary>
 Public Class EFADataConnection
     Private Shared ReadOnly Connection As New OrmConnection(BdItem.INOVAR_EFA)
 
-    Public Shared ReadOnly Property DBFactory As OrmLiteConnectionFactory
-        Get
-            Return Connection.Factory
-        End Get
-    End Property
+    ''' <summary>Opens connections to the database (Using db = DBFactory.OpenDbConnection()).</summary>
+    Public Class DBFactory
+        Public Shared Function OpenDbConnection() As IDbConnection
+            Return Connection.Factory.OpenDbConnection()
+        End Function
+    End Class
 End Class
