@@ -64,16 +64,16 @@ Namespace DALIDENT
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_BoletimVacinas As New TableSchema.TableColumn(schema)
-				colvarPk_BoletimVacinas.ColumnName = "PK_BoletimVacinas"
-				colvarPk_BoletimVacinas.DataType = DbType.Int32
-				colvarPk_BoletimVacinas.MaxLength = 0
-				colvarPk_BoletimVacinas.AutoIncrement = True
-				colvarPk_BoletimVacinas.IsNullable = False
-				colvarPk_BoletimVacinas.IsPrimaryKey = True
-				colvarPk_BoletimVacinas.IsForeignKey = False
-				colvarPk_BoletimVacinas.IsReadOnly = False
-				schema.Columns.Add(colvarPk_BoletimVacinas)
+				Dim colvarPk_BoletimVacina As New TableSchema.TableColumn(schema)
+				colvarPk_BoletimVacina.ColumnName = "PK_BoletimVacina"
+				colvarPk_BoletimVacina.DataType = DbType.Int32
+				colvarPk_BoletimVacina.MaxLength = 0
+				colvarPk_BoletimVacina.AutoIncrement = True
+				colvarPk_BoletimVacina.IsNullable = False
+				colvarPk_BoletimVacina.IsPrimaryKey = True
+				colvarPk_BoletimVacina.IsForeignKey = False
+				colvarPk_BoletimVacina.IsReadOnly = False
+				schema.Columns.Add(colvarPk_BoletimVacina)
 
 				Dim colvarAtrasada As New TableSchema.TableColumn(schema)
 				colvarAtrasada.ColumnName = "Atrasada"
@@ -141,17 +141,6 @@ Namespace DALIDENT
 				colvarId_Vacina.IsReadOnly = False
 				schema.Columns.Add(colvarId_Vacina)
 
-				Dim colvarPk_BoletimVacina As New TableSchema.TableColumn(schema)
-				colvarPk_BoletimVacina.ColumnName = "PK_BoletimVacina"
-				colvarPk_BoletimVacina.DataType = DbType.Int32
-				colvarPk_BoletimVacina.MaxLength = 0
-				colvarPk_BoletimVacina.AutoIncrement = False
-				colvarPk_BoletimVacina.IsNullable = True
-				colvarPk_BoletimVacina.IsPrimaryKey = False
-				colvarPk_BoletimVacina.IsForeignKey = False
-				colvarPk_BoletimVacina.IsReadOnly = False
-				schema.Columns.Add(colvarPk_BoletimVacina)
-
 				Dim colvarProxima_Dose As New TableSchema.TableColumn(schema)
 				colvarProxima_Dose.ColumnName = "Proxima_Dose"
 				colvarProxima_Dose.DataType = DbType.DateTime
@@ -197,13 +186,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_BoletimVacinas")> _
-		Public Property Pk_BoletimVacinas() As Integer
+		<XmlAttribute("Pk_BoletimVacina")> _
+		Public Property Pk_BoletimVacina() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_BoletimVacinas)
+				Return GetColumnValue(Of Integer)(Columns.Pk_BoletimVacina)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_BoletimVacinas, value)
+				SetColumnValue(Columns.Pk_BoletimVacina, value)
 			End Set
 		End Property
 
@@ -387,36 +376,6 @@ Namespace DALIDENT
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_BoletimVacina")> _
-		Public Property Pk_BoletimVacina() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_BoletimVacina)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_BoletimVacina, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Pk_BoletimVacinaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_BoletimVacina) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_BoletimVacina)
-				If Not value Then
-					SetColumnValue(Columns.Pk_BoletimVacina, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Pk_BoletimVacina, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Proxima_Dose")> _
 		Public Property Proxima_Dose() As DateTime
 			Get
@@ -509,7 +468,7 @@ Namespace DALIDENT
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_BoletimVacinasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_BoletimVacinaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -551,27 +510,21 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_BoletimVacinaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Proxima_DoseColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Proxima_DoseColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TerminadaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TerminadaColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(9)
-			End Get
-		End Property
-
 		Public Shared ReadOnly Property Ultima_DoseColumn() As TableSchema.TableColumn
 			Get
-				Return Schema.Columns(10)
+				Return Schema.Columns(9)
 			End Get
 		End Property
 
@@ -580,14 +533,13 @@ Namespace DALIDENT
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_BoletimVacinas As String = "PK_BoletimVacinas"
+			Public Shared Pk_BoletimVacina As String = "PK_BoletimVacina"
 			Public Shared Atrasada As String = "Atrasada"
 			Public Shared Data_Hora_Alt As String = "Data_Hora_Alt"
 			Public Shared Id_Aluno As String = "Id_Aluno"
 			Public Shared Id_Posto As String = "Id_Posto"
 			Public Shared Id_Utilizador As String = "Id_Utilizador"
 			Public Shared Id_Vacina As String = "Id_Vacina"
-			Public Shared Pk_BoletimVacina As String = "PK_BoletimVacina"
 			Public Shared Proxima_Dose As String = "Proxima_Dose"
 			Public Shared Terminada As String = "Terminada"
 			Public Shared Ultima_Dose As String = "Ultima_Dose"

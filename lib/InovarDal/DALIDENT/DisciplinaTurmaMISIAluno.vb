@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_DisciplinaTurmaMISIAluno table.
+	''' This is an ActiveRecord class which wraps the D_DisciplinaTurmaMISIAlunos table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DisciplinaTurmaMISIAluno
@@ -60,20 +60,20 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_DisciplinaTurmaMISIAluno", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_DisciplinaTurmaMISIAlunos", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_DisciplinaTurmaMISIAluno As New TableSchema.TableColumn(schema)
-				colvarPk_DisciplinaTurmaMISIAluno.ColumnName = "PK_DisciplinaTurmaMISIAluno"
-				colvarPk_DisciplinaTurmaMISIAluno.DataType = DbType.Int32
-				colvarPk_DisciplinaTurmaMISIAluno.MaxLength = 0
-				colvarPk_DisciplinaTurmaMISIAluno.AutoIncrement = True
-				colvarPk_DisciplinaTurmaMISIAluno.IsNullable = False
-				colvarPk_DisciplinaTurmaMISIAluno.IsPrimaryKey = True
-				colvarPk_DisciplinaTurmaMISIAluno.IsForeignKey = False
-				colvarPk_DisciplinaTurmaMISIAluno.IsReadOnly = False
-				schema.Columns.Add(colvarPk_DisciplinaTurmaMISIAluno)
+				Dim colvarPk_DisciplinaTurmaMISIAlunos As New TableSchema.TableColumn(schema)
+				colvarPk_DisciplinaTurmaMISIAlunos.ColumnName = "PK_DisciplinaTurmaMISIAlunos"
+				colvarPk_DisciplinaTurmaMISIAlunos.DataType = DbType.Int32
+				colvarPk_DisciplinaTurmaMISIAlunos.MaxLength = 0
+				colvarPk_DisciplinaTurmaMISIAlunos.AutoIncrement = True
+				colvarPk_DisciplinaTurmaMISIAlunos.IsNullable = False
+				colvarPk_DisciplinaTurmaMISIAlunos.IsPrimaryKey = True
+				colvarPk_DisciplinaTurmaMISIAlunos.IsForeignKey = False
+				colvarPk_DisciplinaTurmaMISIAlunos.IsReadOnly = False
+				schema.Columns.Add(colvarPk_DisciplinaTurmaMISIAlunos)
 
 				Dim colvarFk_Matricula As New TableSchema.TableColumn(schema)
 				colvarFk_Matricula.ColumnName = "FK_Matricula"
@@ -134,19 +134,8 @@ Namespace DALIDENT
 				colvarParametroDisciplina.IsReadOnly = False
 				schema.Columns.Add(colvarParametroDisciplina)
 
-				Dim colvarPk_DisciplinaTurmaMISIAlunos As New TableSchema.TableColumn(schema)
-				colvarPk_DisciplinaTurmaMISIAlunos.ColumnName = "PK_DisciplinaTurmaMISIAlunos"
-				colvarPk_DisciplinaTurmaMISIAlunos.DataType = DbType.Int32
-				colvarPk_DisciplinaTurmaMISIAlunos.MaxLength = 0
-				colvarPk_DisciplinaTurmaMISIAlunos.AutoIncrement = False
-				colvarPk_DisciplinaTurmaMISIAlunos.IsNullable = True
-				colvarPk_DisciplinaTurmaMISIAlunos.IsPrimaryKey = False
-				colvarPk_DisciplinaTurmaMISIAlunos.IsForeignKey = False
-				colvarPk_DisciplinaTurmaMISIAlunos.IsReadOnly = False
-				schema.Columns.Add(colvarPk_DisciplinaTurmaMISIAlunos)
-
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_DisciplinaTurmaMISIAluno", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_DisciplinaTurmaMISIAlunos", schema)
 			End If
 		End Sub
 
@@ -157,13 +146,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_DisciplinaTurmaMISIAluno")> _
-		Public Property Pk_DisciplinaTurmaMISIAluno() As Integer
+		<XmlAttribute("Pk_DisciplinaTurmaMISIAlunos")> _
+		Public Property Pk_DisciplinaTurmaMISIAlunos() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_DisciplinaTurmaMISIAluno)
+				Return GetColumnValue(Of Integer)(Columns.Pk_DisciplinaTurmaMISIAlunos)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_DisciplinaTurmaMISIAluno, value)
+				SetColumnValue(Columns.Pk_DisciplinaTurmaMISIAlunos, value)
 			End Set
 		End Property
 
@@ -296,40 +285,10 @@ Namespace DALIDENT
 				SetColumnValue(Columns.ParametroDisciplina, value)
 			End Set
 		End Property
-
-		<XmlAttribute("Pk_DisciplinaTurmaMISIAlunos")> _
-		Public Property Pk_DisciplinaTurmaMISIAlunos() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_DisciplinaTurmaMISIAlunos)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_DisciplinaTurmaMISIAlunos, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Pk_DisciplinaTurmaMISIAlunosHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_DisciplinaTurmaMISIAlunos) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_DisciplinaTurmaMISIAlunos)
-				If Not value Then
-					SetColumnValue(Columns.Pk_DisciplinaTurmaMISIAlunos, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Pk_DisciplinaTurmaMISIAlunos, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_DisciplinaTurmaMISIAlunoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_DisciplinaTurmaMISIAlunosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -365,24 +324,17 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_DisciplinaTurmaMISIAlunosColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(6)
-			End Get
-		End Property
-
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_DisciplinaTurmaMISIAluno As String = "PK_DisciplinaTurmaMISIAluno"
+			Public Shared Pk_DisciplinaTurmaMISIAlunos As String = "PK_DisciplinaTurmaMISIAlunos"
 			Public Shared Fk_Matricula As String = "FK_Matricula"
 			Public Shared Fk_MatrizCurricular As String = "FK_MatrizCurricular"
 			Public Shared Fk_OfertaCurricular As String = "FK_OfertaCurricular"
 			Public Shared Fk_Turma As String = "FK_Turma"
 			Public Shared ParametroDisciplina As String = "ParametroDisciplina"
-			Public Shared Pk_DisciplinaTurmaMISIAlunos As String = "PK_DisciplinaTurmaMISIAlunos"
 		End Structure
 #End Region
 	End Class

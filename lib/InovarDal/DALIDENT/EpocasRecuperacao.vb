@@ -64,16 +64,16 @@ Namespace DALIDENT
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_EpocasRecuperacao As New TableSchema.TableColumn(schema)
-				colvarPk_EpocasRecuperacao.ColumnName = "PK_EpocasRecuperacao"
-				colvarPk_EpocasRecuperacao.DataType = DbType.Int32
-				colvarPk_EpocasRecuperacao.MaxLength = 0
-				colvarPk_EpocasRecuperacao.AutoIncrement = True
-				colvarPk_EpocasRecuperacao.IsNullable = False
-				colvarPk_EpocasRecuperacao.IsPrimaryKey = True
-				colvarPk_EpocasRecuperacao.IsForeignKey = False
-				colvarPk_EpocasRecuperacao.IsReadOnly = False
-				schema.Columns.Add(colvarPk_EpocasRecuperacao)
+				Dim colvarPk_EpocaRecuperacao As New TableSchema.TableColumn(schema)
+				colvarPk_EpocaRecuperacao.ColumnName = "PK_EpocaRecuperacao"
+				colvarPk_EpocaRecuperacao.DataType = DbType.Int32
+				colvarPk_EpocaRecuperacao.MaxLength = 0
+				colvarPk_EpocaRecuperacao.AutoIncrement = True
+				colvarPk_EpocaRecuperacao.IsNullable = False
+				colvarPk_EpocaRecuperacao.IsPrimaryKey = True
+				colvarPk_EpocaRecuperacao.IsForeignKey = False
+				colvarPk_EpocaRecuperacao.IsReadOnly = False
+				schema.Columns.Add(colvarPk_EpocaRecuperacao)
 
 				Dim colvarActivo As New TableSchema.TableColumn(schema)
 				colvarActivo.ColumnName = "Activo"
@@ -109,17 +109,6 @@ Namespace DALIDENT
 				colvarFk_Escola.ForeignKeyTableName = "D_Escola"
 				schema.Columns.Add(colvarFk_Escola)
 
-				Dim colvarPk_EpocaRecuperacao As New TableSchema.TableColumn(schema)
-				colvarPk_EpocaRecuperacao.ColumnName = "PK_EpocaRecuperacao"
-				colvarPk_EpocaRecuperacao.DataType = DbType.Int32
-				colvarPk_EpocaRecuperacao.MaxLength = 0
-				colvarPk_EpocaRecuperacao.AutoIncrement = False
-				colvarPk_EpocaRecuperacao.IsNullable = True
-				colvarPk_EpocaRecuperacao.IsPrimaryKey = False
-				colvarPk_EpocaRecuperacao.IsForeignKey = False
-				colvarPk_EpocaRecuperacao.IsReadOnly = False
-				schema.Columns.Add(colvarPk_EpocaRecuperacao)
-
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_EpocasRecuperacao", schema)
 			End If
@@ -132,13 +121,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_EpocasRecuperacao")> _
-		Public Property Pk_EpocasRecuperacao() As Integer
+		<XmlAttribute("Pk_EpocaRecuperacao")> _
+		Public Property Pk_EpocaRecuperacao() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_EpocasRecuperacao)
+				Return GetColumnValue(Of Integer)(Columns.Pk_EpocaRecuperacao)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_EpocasRecuperacao, value)
+				SetColumnValue(Columns.Pk_EpocaRecuperacao, value)
 			End Set
 		End Property
 
@@ -231,40 +220,10 @@ Namespace DALIDENT
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("Pk_EpocaRecuperacao")> _
-		Public Property Pk_EpocaRecuperacao() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_EpocaRecuperacao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_EpocaRecuperacao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Pk_EpocaRecuperacaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_EpocaRecuperacao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_EpocaRecuperacao)
-				If Not value Then
-					SetColumnValue(Columns.Pk_EpocaRecuperacao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Pk_EpocaRecuperacao, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_EpocasRecuperacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_EpocaRecuperacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -288,22 +247,15 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_EpocaRecuperacaoColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(4)
-			End Get
-		End Property
-
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_EpocasRecuperacao As String = "PK_EpocasRecuperacao"
+			Public Shared Pk_EpocaRecuperacao As String = "PK_EpocaRecuperacao"
 			Public Shared Activo As String = "Activo"
 			Public Shared Ano As String = "Ano"
 			Public Shared Fk_Escola As String = "FK_Escola"
-			Public Shared Pk_EpocaRecuperacao As String = "PK_EpocaRecuperacao"
 		End Structure
 #End Region
 	End Class

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_HabilitacaoVocacionalModuloes table.
+	''' This is an ActiveRecord class which wraps the D_HabilitacaoVocacionalModulo table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class HabilitacaoVocacionalModulo
@@ -60,20 +60,20 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_HabilitacaoVocacionalModuloes", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_HabilitacaoVocacionalModulo", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_HabilitacaoVocacionalModuloes As New TableSchema.TableColumn(schema)
-				colvarPk_HabilitacaoVocacionalModuloes.ColumnName = "PK_HabilitacaoVocacionalModuloes"
-				colvarPk_HabilitacaoVocacionalModuloes.DataType = DbType.Int32
-				colvarPk_HabilitacaoVocacionalModuloes.MaxLength = 0
-				colvarPk_HabilitacaoVocacionalModuloes.AutoIncrement = True
-				colvarPk_HabilitacaoVocacionalModuloes.IsNullable = False
-				colvarPk_HabilitacaoVocacionalModuloes.IsPrimaryKey = True
-				colvarPk_HabilitacaoVocacionalModuloes.IsForeignKey = False
-				colvarPk_HabilitacaoVocacionalModuloes.IsReadOnly = False
-				schema.Columns.Add(colvarPk_HabilitacaoVocacionalModuloes)
+				Dim colvarPk_HabilitacaoVocacionalModulo As New TableSchema.TableColumn(schema)
+				colvarPk_HabilitacaoVocacionalModulo.ColumnName = "PK_HabilitacaoVocacionalModulo"
+				colvarPk_HabilitacaoVocacionalModulo.DataType = DbType.Int32
+				colvarPk_HabilitacaoVocacionalModulo.MaxLength = 0
+				colvarPk_HabilitacaoVocacionalModulo.AutoIncrement = True
+				colvarPk_HabilitacaoVocacionalModulo.IsNullable = False
+				colvarPk_HabilitacaoVocacionalModulo.IsPrimaryKey = True
+				colvarPk_HabilitacaoVocacionalModulo.IsForeignKey = False
+				colvarPk_HabilitacaoVocacionalModulo.IsReadOnly = False
+				schema.Columns.Add(colvarPk_HabilitacaoVocacionalModulo)
 
 				Dim colvarAno As New TableSchema.TableColumn(schema)
 				colvarAno.ColumnName = "Ano"
@@ -167,7 +167,7 @@ Namespace DALIDENT
 				schema.Columns.Add(colvarRegistoManual)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_HabilitacaoVocacionalModuloes", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_HabilitacaoVocacionalModulo", schema)
 			End If
 		End Sub
 
@@ -178,13 +178,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_HabilitacaoVocacionalModuloes")> _
-		Public Property Pk_HabilitacaoVocacionalModuloes() As Integer
+		<XmlAttribute("Pk_HabilitacaoVocacionalModulo")> _
+		Public Property Pk_HabilitacaoVocacionalModulo() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_HabilitacaoVocacionalModuloes)
+				Return GetColumnValue(Of Integer)(Columns.Pk_HabilitacaoVocacionalModulo)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_HabilitacaoVocacionalModuloes, value)
+				SetColumnValue(Columns.Pk_HabilitacaoVocacionalModulo, value)
 			End Set
 		End Property
 
@@ -390,7 +390,7 @@ Namespace DALIDENT
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_HabilitacaoVocacionalModuloesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_HabilitacaoVocacionalModuloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -449,7 +449,7 @@ Namespace DALIDENT
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_HabilitacaoVocacionalModuloes As String = "PK_HabilitacaoVocacionalModuloes"
+			Public Shared Pk_HabilitacaoVocacionalModulo As String = "PK_HabilitacaoVocacionalModulo"
 			Public Shared Ano As String = "Ano"
 			Public Shared DataNotaModulo As String = "DataNotaModulo"
 			Public Shared Fk_Ano As String = "FK_Ano"

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_Habilitacoes1Cicloes table.
+	''' This is an ActiveRecord class which wraps the D_Habilitacoes1Ciclo table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Habilitacoes1Ciclo
@@ -60,20 +60,20 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_Habilitacoes1Cicloes", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_Habilitacoes1Ciclo", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_Habilitacoes1Cicloes As New TableSchema.TableColumn(schema)
-				colvarPk_Habilitacoes1Cicloes.ColumnName = "PK_Habilitacoes1Cicloes"
-				colvarPk_Habilitacoes1Cicloes.DataType = DbType.Int32
-				colvarPk_Habilitacoes1Cicloes.MaxLength = 0
-				colvarPk_Habilitacoes1Cicloes.AutoIncrement = True
-				colvarPk_Habilitacoes1Cicloes.IsNullable = False
-				colvarPk_Habilitacoes1Cicloes.IsPrimaryKey = True
-				colvarPk_Habilitacoes1Cicloes.IsForeignKey = False
-				colvarPk_Habilitacoes1Cicloes.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Habilitacoes1Cicloes)
+				Dim colvarPk_Habilitacoes1Ciclo As New TableSchema.TableColumn(schema)
+				colvarPk_Habilitacoes1Ciclo.ColumnName = "PK_Habilitacoes1Ciclo"
+				colvarPk_Habilitacoes1Ciclo.DataType = DbType.Int32
+				colvarPk_Habilitacoes1Ciclo.MaxLength = 0
+				colvarPk_Habilitacoes1Ciclo.AutoIncrement = True
+				colvarPk_Habilitacoes1Ciclo.IsNullable = False
+				colvarPk_Habilitacoes1Ciclo.IsPrimaryKey = True
+				colvarPk_Habilitacoes1Ciclo.IsForeignKey = False
+				colvarPk_Habilitacoes1Ciclo.IsReadOnly = False
+				schema.Columns.Add(colvarPk_Habilitacoes1Ciclo)
 
 				Dim colvarAnoLect1Ano As New TableSchema.TableColumn(schema)
 				colvarAnoLect1Ano.ColumnName = "AnoLect1Ano"
@@ -143,19 +143,8 @@ Namespace DALIDENT
 				colvarFk_Curriculo.ForeignKeyTableName = "D_Curriculoes"
 				schema.Columns.Add(colvarFk_Curriculo)
 
-				Dim colvarPk_Habilitacoes1Ciclo As New TableSchema.TableColumn(schema)
-				colvarPk_Habilitacoes1Ciclo.ColumnName = "PK_Habilitacoes1Ciclo"
-				colvarPk_Habilitacoes1Ciclo.DataType = DbType.Int32
-				colvarPk_Habilitacoes1Ciclo.MaxLength = 0
-				colvarPk_Habilitacoes1Ciclo.AutoIncrement = False
-				colvarPk_Habilitacoes1Ciclo.IsNullable = True
-				colvarPk_Habilitacoes1Ciclo.IsPrimaryKey = False
-				colvarPk_Habilitacoes1Ciclo.IsForeignKey = False
-				colvarPk_Habilitacoes1Ciclo.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Habilitacoes1Ciclo)
-
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Habilitacoes1Cicloes", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Habilitacoes1Ciclo", schema)
 			End If
 		End Sub
 
@@ -166,13 +155,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_Habilitacoes1Cicloes")> _
-		Public Property Pk_Habilitacoes1Cicloes() As Integer
+		<XmlAttribute("Pk_Habilitacoes1Ciclo")> _
+		Public Property Pk_Habilitacoes1Ciclo() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Habilitacoes1Cicloes)
+				Return GetColumnValue(Of Integer)(Columns.Pk_Habilitacoes1Ciclo)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Habilitacoes1Cicloes, value)
+				SetColumnValue(Columns.Pk_Habilitacoes1Ciclo, value)
 			End Set
 		End Property
 
@@ -275,40 +264,10 @@ Namespace DALIDENT
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("Pk_Habilitacoes1Ciclo")> _
-		Public Property Pk_Habilitacoes1Ciclo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes1Ciclo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Habilitacoes1Ciclo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Pk_Habilitacoes1CicloHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes1Ciclo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes1Ciclo)
-				If Not value Then
-					SetColumnValue(Columns.Pk_Habilitacoes1Ciclo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Pk_Habilitacoes1Ciclo, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_Habilitacoes1CicloesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_Habilitacoes1CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -350,25 +309,18 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_Habilitacoes1CicloColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(7)
-			End Get
-		End Property
-
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_Habilitacoes1Cicloes As String = "PK_Habilitacoes1Cicloes"
+			Public Shared Pk_Habilitacoes1Ciclo As String = "PK_Habilitacoes1Ciclo"
 			Public Shared AnoLect1Ano As String = "AnoLect1Ano"
 			Public Shared AnoLect2Ano As String = "AnoLect2Ano"
 			Public Shared AnoLect3Ano As String = "AnoLect3Ano"
 			Public Shared AnoLect4Ano As String = "AnoLect4Ano"
 			Public Shared Fk_Aluno As String = "FK_Aluno"
 			Public Shared Fk_Curriculo As String = "FK_Curriculo"
-			Public Shared Pk_Habilitacoes1Ciclo As String = "PK_Habilitacoes1Ciclo"
 		End Structure
 #End Region
 	End Class

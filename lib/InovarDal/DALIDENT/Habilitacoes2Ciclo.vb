@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_Habilitacoes2Cicloes table.
+	''' This is an ActiveRecord class which wraps the D_Habilitacoes2Ciclo table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Habilitacoes2Ciclo
@@ -60,20 +60,20 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_Habilitacoes2Cicloes", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_Habilitacoes2Ciclo", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_Habilitacoes2Cicloes As New TableSchema.TableColumn(schema)
-				colvarPk_Habilitacoes2Cicloes.ColumnName = "PK_Habilitacoes2Cicloes"
-				colvarPk_Habilitacoes2Cicloes.DataType = DbType.Int32
-				colvarPk_Habilitacoes2Cicloes.MaxLength = 0
-				colvarPk_Habilitacoes2Cicloes.AutoIncrement = True
-				colvarPk_Habilitacoes2Cicloes.IsNullable = False
-				colvarPk_Habilitacoes2Cicloes.IsPrimaryKey = True
-				colvarPk_Habilitacoes2Cicloes.IsForeignKey = False
-				colvarPk_Habilitacoes2Cicloes.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Habilitacoes2Cicloes)
+				Dim colvarPk_Habilitacoes2Ciclo As New TableSchema.TableColumn(schema)
+				colvarPk_Habilitacoes2Ciclo.ColumnName = "PK_Habilitacoes2Ciclo"
+				colvarPk_Habilitacoes2Ciclo.DataType = DbType.Int32
+				colvarPk_Habilitacoes2Ciclo.MaxLength = 0
+				colvarPk_Habilitacoes2Ciclo.AutoIncrement = True
+				colvarPk_Habilitacoes2Ciclo.IsNullable = False
+				colvarPk_Habilitacoes2Ciclo.IsPrimaryKey = True
+				colvarPk_Habilitacoes2Ciclo.IsForeignKey = False
+				colvarPk_Habilitacoes2Ciclo.IsReadOnly = False
+				schema.Columns.Add(colvarPk_Habilitacoes2Ciclo)
 
 				Dim colvarAnoLect5Ano As New TableSchema.TableColumn(schema)
 				colvarAnoLect5Ano.ColumnName = "AnoLect5Ano"
@@ -154,19 +154,8 @@ Namespace DALIDENT
 				colvarNomeCurriculo.IsReadOnly = False
 				schema.Columns.Add(colvarNomeCurriculo)
 
-				Dim colvarPk_Habilitacoes2Ciclo As New TableSchema.TableColumn(schema)
-				colvarPk_Habilitacoes2Ciclo.ColumnName = "PK_Habilitacoes2Ciclo"
-				colvarPk_Habilitacoes2Ciclo.DataType = DbType.Int32
-				colvarPk_Habilitacoes2Ciclo.MaxLength = 0
-				colvarPk_Habilitacoes2Ciclo.AutoIncrement = False
-				colvarPk_Habilitacoes2Ciclo.IsNullable = True
-				colvarPk_Habilitacoes2Ciclo.IsPrimaryKey = False
-				colvarPk_Habilitacoes2Ciclo.IsForeignKey = False
-				colvarPk_Habilitacoes2Ciclo.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Habilitacoes2Ciclo)
-
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Habilitacoes2Cicloes", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Habilitacoes2Ciclo", schema)
 			End If
 		End Sub
 
@@ -177,13 +166,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_Habilitacoes2Cicloes")> _
-		Public Property Pk_Habilitacoes2Cicloes() As Integer
+		<XmlAttribute("Pk_Habilitacoes2Ciclo")> _
+		Public Property Pk_Habilitacoes2Ciclo() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Habilitacoes2Cicloes)
+				Return GetColumnValue(Of Integer)(Columns.Pk_Habilitacoes2Ciclo)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Habilitacoes2Cicloes, value)
+				SetColumnValue(Columns.Pk_Habilitacoes2Ciclo, value)
 			End Set
 		End Property
 
@@ -296,40 +285,10 @@ Namespace DALIDENT
 				SetColumnValue(Columns.NomeCurriculo, value)
 			End Set
 		End Property
-
-		<XmlAttribute("Pk_Habilitacoes2Ciclo")> _
-		Public Property Pk_Habilitacoes2Ciclo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes2Ciclo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Habilitacoes2Ciclo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Pk_Habilitacoes2CicloHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes2Ciclo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes2Ciclo)
-				If Not value Then
-					SetColumnValue(Columns.Pk_Habilitacoes2Ciclo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Pk_Habilitacoes2Ciclo, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_Habilitacoes2CicloesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_Habilitacoes2CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -377,18 +336,12 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_Habilitacoes2CicloColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(8)
-			End Get
-		End Property
-
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_Habilitacoes2Cicloes As String = "PK_Habilitacoes2Cicloes"
+			Public Shared Pk_Habilitacoes2Ciclo As String = "PK_Habilitacoes2Ciclo"
 			Public Shared AnoLect5Ano As String = "AnoLect5Ano"
 			Public Shared AnoLect5AnoTexto As String = "AnoLect5AnoTexto"
 			Public Shared AnoLect6Ano As String = "AnoLect6Ano"
@@ -396,7 +349,6 @@ Namespace DALIDENT
 			Public Shared Fk_Aluno As String = "FK_Aluno"
 			Public Shared Fk_Curriculo As String = "FK_Curriculo"
 			Public Shared NomeCurriculo As String = "NomeCurriculo"
-			Public Shared Pk_Habilitacoes2Ciclo As String = "PK_Habilitacoes2Ciclo"
 		End Structure
 #End Region
 	End Class

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_Habilitacoes3Cicloes table.
+	''' This is an ActiveRecord class which wraps the D_Habilitacoes3Ciclo table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Habilitacoes3Ciclo
@@ -60,20 +60,20 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_Habilitacoes3Cicloes", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_Habilitacoes3Ciclo", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_Habilitacoes3Cicloes As New TableSchema.TableColumn(schema)
-				colvarPk_Habilitacoes3Cicloes.ColumnName = "PK_Habilitacoes3Cicloes"
-				colvarPk_Habilitacoes3Cicloes.DataType = DbType.Int32
-				colvarPk_Habilitacoes3Cicloes.MaxLength = 0
-				colvarPk_Habilitacoes3Cicloes.AutoIncrement = True
-				colvarPk_Habilitacoes3Cicloes.IsNullable = False
-				colvarPk_Habilitacoes3Cicloes.IsPrimaryKey = True
-				colvarPk_Habilitacoes3Cicloes.IsForeignKey = False
-				colvarPk_Habilitacoes3Cicloes.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Habilitacoes3Cicloes)
+				Dim colvarPk_Habilitacoes3Ciclo As New TableSchema.TableColumn(schema)
+				colvarPk_Habilitacoes3Ciclo.ColumnName = "PK_Habilitacoes3Ciclo"
+				colvarPk_Habilitacoes3Ciclo.DataType = DbType.Int32
+				colvarPk_Habilitacoes3Ciclo.MaxLength = 0
+				colvarPk_Habilitacoes3Ciclo.AutoIncrement = True
+				colvarPk_Habilitacoes3Ciclo.IsNullable = False
+				colvarPk_Habilitacoes3Ciclo.IsPrimaryKey = True
+				colvarPk_Habilitacoes3Ciclo.IsForeignKey = False
+				colvarPk_Habilitacoes3Ciclo.IsReadOnly = False
+				schema.Columns.Add(colvarPk_Habilitacoes3Ciclo)
 
 				Dim colvarAnoLect7Ano As New TableSchema.TableColumn(schema)
 				colvarAnoLect7Ano.ColumnName = "AnoLect7Ano"
@@ -220,19 +220,8 @@ Namespace DALIDENT
 				colvarNomeCurriculo.IsReadOnly = False
 				schema.Columns.Add(colvarNomeCurriculo)
 
-				Dim colvarPk_Habilitacoes3Ciclo As New TableSchema.TableColumn(schema)
-				colvarPk_Habilitacoes3Ciclo.ColumnName = "PK_Habilitacoes3Ciclo"
-				colvarPk_Habilitacoes3Ciclo.DataType = DbType.Int32
-				colvarPk_Habilitacoes3Ciclo.MaxLength = 0
-				colvarPk_Habilitacoes3Ciclo.AutoIncrement = False
-				colvarPk_Habilitacoes3Ciclo.IsNullable = True
-				colvarPk_Habilitacoes3Ciclo.IsPrimaryKey = False
-				colvarPk_Habilitacoes3Ciclo.IsForeignKey = False
-				colvarPk_Habilitacoes3Ciclo.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Habilitacoes3Ciclo)
-
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Habilitacoes3Cicloes", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Habilitacoes3Ciclo", schema)
 			End If
 		End Sub
 
@@ -243,13 +232,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_Habilitacoes3Cicloes")> _
-		Public Property Pk_Habilitacoes3Cicloes() As Integer
+		<XmlAttribute("Pk_Habilitacoes3Ciclo")> _
+		Public Property Pk_Habilitacoes3Ciclo() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Habilitacoes3Cicloes)
+				Return GetColumnValue(Of Integer)(Columns.Pk_Habilitacoes3Ciclo)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Habilitacoes3Cicloes, value)
+				SetColumnValue(Columns.Pk_Habilitacoes3Ciclo, value)
 			End Set
 		End Property
 
@@ -462,40 +451,10 @@ Namespace DALIDENT
 				SetColumnValue(Columns.NomeCurriculo, value)
 			End Set
 		End Property
-
-		<XmlAttribute("Pk_Habilitacoes3Ciclo")> _
-		Public Property Pk_Habilitacoes3Ciclo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes3Ciclo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Habilitacoes3Ciclo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Pk_Habilitacoes3CicloHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes3Ciclo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_Habilitacoes3Ciclo)
-				If Not value Then
-					SetColumnValue(Columns.Pk_Habilitacoes3Ciclo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Pk_Habilitacoes3Ciclo, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_Habilitacoes3CicloesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_Habilitacoes3CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -579,18 +538,12 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_Habilitacoes3CicloColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(14)
-			End Get
-		End Property
-
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_Habilitacoes3Cicloes As String = "PK_Habilitacoes3Cicloes"
+			Public Shared Pk_Habilitacoes3Ciclo As String = "PK_Habilitacoes3Ciclo"
 			Public Shared AnoLect7Ano As String = "AnoLect7Ano"
 			Public Shared AnoLect7AnoTexto As String = "AnoLect7AnoTexto"
 			Public Shared AnoLect8Ano As String = "AnoLect8Ano"
@@ -604,7 +557,6 @@ Namespace DALIDENT
 			Public Shared Livro As String = "Livro"
 			Public Shared Media As String = "Media"
 			Public Shared NomeCurriculo As String = "NomeCurriculo"
-			Public Shared Pk_Habilitacoes3Ciclo As String = "PK_Habilitacoes3Ciclo"
 		End Structure
 #End Region
 	End Class

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_HabilitacoesArtisticoes table.
+	''' This is an ActiveRecord class which wraps the D_HabilitacoesArtistico table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class HabilitacoesArtistico
@@ -60,20 +60,20 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_HabilitacoesArtisticoes", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_HabilitacoesArtistico", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_HabilitacoesArtisticoes As New TableSchema.TableColumn(schema)
-				colvarPk_HabilitacoesArtisticoes.ColumnName = "PK_HabilitacoesArtisticoes"
-				colvarPk_HabilitacoesArtisticoes.DataType = DbType.Int32
-				colvarPk_HabilitacoesArtisticoes.MaxLength = 0
-				colvarPk_HabilitacoesArtisticoes.AutoIncrement = True
-				colvarPk_HabilitacoesArtisticoes.IsNullable = False
-				colvarPk_HabilitacoesArtisticoes.IsPrimaryKey = True
-				colvarPk_HabilitacoesArtisticoes.IsForeignKey = False
-				colvarPk_HabilitacoesArtisticoes.IsReadOnly = False
-				schema.Columns.Add(colvarPk_HabilitacoesArtisticoes)
+				Dim colvarPk_HabilitacoesArtistico As New TableSchema.TableColumn(schema)
+				colvarPk_HabilitacoesArtistico.ColumnName = "PK_HabilitacoesArtistico"
+				colvarPk_HabilitacoesArtistico.DataType = DbType.Int32
+				colvarPk_HabilitacoesArtistico.MaxLength = 0
+				colvarPk_HabilitacoesArtistico.AutoIncrement = True
+				colvarPk_HabilitacoesArtistico.IsNullable = False
+				colvarPk_HabilitacoesArtistico.IsPrimaryKey = True
+				colvarPk_HabilitacoesArtistico.IsForeignKey = False
+				colvarPk_HabilitacoesArtistico.IsReadOnly = False
+				schema.Columns.Add(colvarPk_HabilitacoesArtistico)
 
 				Dim colvarAnoLetivo As New TableSchema.TableColumn(schema)
 				colvarAnoLetivo.ColumnName = "AnoLetivo"
@@ -166,7 +166,7 @@ Namespace DALIDENT
 				schema.Columns.Add(colvarNotaExame)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_HabilitacoesArtisticoes", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_HabilitacoesArtistico", schema)
 			End If
 		End Sub
 
@@ -177,13 +177,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_HabilitacoesArtisticoes")> _
-		Public Property Pk_HabilitacoesArtisticoes() As Integer
+		<XmlAttribute("Pk_HabilitacoesArtistico")> _
+		Public Property Pk_HabilitacoesArtistico() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_HabilitacoesArtisticoes)
+				Return GetColumnValue(Of Integer)(Columns.Pk_HabilitacoesArtistico)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_HabilitacoesArtisticoes, value)
+				SetColumnValue(Columns.Pk_HabilitacoesArtistico, value)
 			End Set
 		End Property
 
@@ -369,7 +369,7 @@ Namespace DALIDENT
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_HabilitacoesArtisticoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_HabilitacoesArtisticoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -428,7 +428,7 @@ Namespace DALIDENT
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_HabilitacoesArtisticoes As String = "PK_HabilitacoesArtisticoes"
+			Public Shared Pk_HabilitacoesArtistico As String = "PK_HabilitacoesArtistico"
 			Public Shared AnoLetivo As String = "AnoLetivo"
 			Public Shared DisciplinaTexto As String = "DisciplinaTexto"
 			Public Shared Fk_Disciplina As String = "FK_Disciplina"

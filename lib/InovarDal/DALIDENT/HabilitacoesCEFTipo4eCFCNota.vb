@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_HabilitacoesCEFTipo4eCFCNota table.
+	''' This is an ActiveRecord class which wraps the D_HabilitacoesCEFTipo4eCFCNotas table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class HabilitacoesCEFTipo4eCFCNota
@@ -60,20 +60,20 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_HabilitacoesCEFTipo4eCFCNota", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_HabilitacoesCEFTipo4eCFCNotas", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_HabilitacoesCEFTipo4eCFCNota As New TableSchema.TableColumn(schema)
-				colvarPk_HabilitacoesCEFTipo4eCFCNota.ColumnName = "PK_HabilitacoesCEFTipo4eCFCNota"
-				colvarPk_HabilitacoesCEFTipo4eCFCNota.DataType = DbType.Int32
-				colvarPk_HabilitacoesCEFTipo4eCFCNota.MaxLength = 0
-				colvarPk_HabilitacoesCEFTipo4eCFCNota.AutoIncrement = True
-				colvarPk_HabilitacoesCEFTipo4eCFCNota.IsNullable = False
-				colvarPk_HabilitacoesCEFTipo4eCFCNota.IsPrimaryKey = True
-				colvarPk_HabilitacoesCEFTipo4eCFCNota.IsForeignKey = False
-				colvarPk_HabilitacoesCEFTipo4eCFCNota.IsReadOnly = False
-				schema.Columns.Add(colvarPk_HabilitacoesCEFTipo4eCFCNota)
+				Dim colvarPk_HabilitacoesCEFTipo4eCFCNotas As New TableSchema.TableColumn(schema)
+				colvarPk_HabilitacoesCEFTipo4eCFCNotas.ColumnName = "PK_HabilitacoesCEFTipo4eCFCNotas"
+				colvarPk_HabilitacoesCEFTipo4eCFCNotas.DataType = DbType.Int32
+				colvarPk_HabilitacoesCEFTipo4eCFCNotas.MaxLength = 0
+				colvarPk_HabilitacoesCEFTipo4eCFCNotas.AutoIncrement = True
+				colvarPk_HabilitacoesCEFTipo4eCFCNotas.IsNullable = False
+				colvarPk_HabilitacoesCEFTipo4eCFCNotas.IsPrimaryKey = True
+				colvarPk_HabilitacoesCEFTipo4eCFCNotas.IsForeignKey = False
+				colvarPk_HabilitacoesCEFTipo4eCFCNotas.IsReadOnly = False
+				schema.Columns.Add(colvarPk_HabilitacoesCEFTipo4eCFCNotas)
 
 				Dim colvarDisciplina As New TableSchema.TableColumn(schema)
 				colvarDisciplina.ColumnName = "Disciplina"
@@ -165,17 +165,6 @@ Namespace DALIDENT
 				colvarOrdem.IsReadOnly = False
 				schema.Columns.Add(colvarOrdem)
 
-				Dim colvarPk_HabilitacoesCEFTipo4eCFCNotas As New TableSchema.TableColumn(schema)
-				colvarPk_HabilitacoesCEFTipo4eCFCNotas.ColumnName = "PK_HabilitacoesCEFTipo4eCFCNotas"
-				colvarPk_HabilitacoesCEFTipo4eCFCNotas.DataType = DbType.Int32
-				colvarPk_HabilitacoesCEFTipo4eCFCNotas.MaxLength = 0
-				colvarPk_HabilitacoesCEFTipo4eCFCNotas.AutoIncrement = False
-				colvarPk_HabilitacoesCEFTipo4eCFCNotas.IsNullable = True
-				colvarPk_HabilitacoesCEFTipo4eCFCNotas.IsPrimaryKey = False
-				colvarPk_HabilitacoesCEFTipo4eCFCNotas.IsForeignKey = False
-				colvarPk_HabilitacoesCEFTipo4eCFCNotas.IsReadOnly = False
-				schema.Columns.Add(colvarPk_HabilitacoesCEFTipo4eCFCNotas)
-
 				Dim colvarRegistoManual As New TableSchema.TableColumn(schema)
 				colvarRegistoManual.ColumnName = "RegistoManual"
 				colvarRegistoManual.DataType = DbType.Boolean
@@ -188,7 +177,7 @@ Namespace DALIDENT
 				schema.Columns.Add(colvarRegistoManual)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_HabilitacoesCEFTipo4eCFCNota", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_HabilitacoesCEFTipo4eCFCNotas", schema)
 			End If
 		End Sub
 
@@ -199,13 +188,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_HabilitacoesCEFTipo4eCFCNota")> _
-		Public Property Pk_HabilitacoesCEFTipo4eCFCNota() As Integer
+		<XmlAttribute("Pk_HabilitacoesCEFTipo4eCFCNotas")> _
+		Public Property Pk_HabilitacoesCEFTipo4eCFCNotas() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_HabilitacoesCEFTipo4eCFCNota)
+				Return GetColumnValue(Of Integer)(Columns.Pk_HabilitacoesCEFTipo4eCFCNotas)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_HabilitacoesCEFTipo4eCFCNota, value)
+				SetColumnValue(Columns.Pk_HabilitacoesCEFTipo4eCFCNotas, value)
 			End Set
 		End Property
 
@@ -389,36 +378,6 @@ Namespace DALIDENT
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_HabilitacoesCEFTipo4eCFCNotas")> _
-		Public Property Pk_HabilitacoesCEFTipo4eCFCNotas() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_HabilitacoesCEFTipo4eCFCNotas)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_HabilitacoesCEFTipo4eCFCNotas, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Pk_HabilitacoesCEFTipo4eCFCNotasHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_HabilitacoesCEFTipo4eCFCNotas) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_HabilitacoesCEFTipo4eCFCNotas)
-				If Not value Then
-					SetColumnValue(Columns.Pk_HabilitacoesCEFTipo4eCFCNotas, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Pk_HabilitacoesCEFTipo4eCFCNotas, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("RegistoManual")> _
 		Public Property RegistoManual() As Boolean
 			Get
@@ -451,7 +410,7 @@ Namespace DALIDENT
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_HabilitacoesCEFTipo4eCFCNotaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_HabilitacoesCEFTipo4eCFCNotasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -505,15 +464,9 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_HabilitacoesCEFTipo4eCFCNotasColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(9)
-			End Get
-		End Property
-
 		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
 			Get
-				Return Schema.Columns(10)
+				Return Schema.Columns(9)
 			End Get
 		End Property
 
@@ -522,7 +475,7 @@ Namespace DALIDENT
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_HabilitacoesCEFTipo4eCFCNota As String = "PK_HabilitacoesCEFTipo4eCFCNota"
+			Public Shared Pk_HabilitacoesCEFTipo4eCFCNotas As String = "PK_HabilitacoesCEFTipo4eCFCNotas"
 			Public Shared Disciplina As String = "Disciplina"
 			Public Shared Fk_Disciplina As String = "FK_Disciplina"
 			Public Shared Fk_HabilitacoesCEFTipo4eCFC As String = "FK_HabilitacoesCEFTipo4eCFC"
@@ -531,7 +484,6 @@ Namespace DALIDENT
 			Public Shared Nota As String = "Nota"
 			Public Shared NotaExame As String = "NotaExame"
 			Public Shared Ordem As String = "Ordem"
-			Public Shared Pk_HabilitacoesCEFTipo4eCFCNotas As String = "PK_HabilitacoesCEFTipo4eCFCNotas"
 			Public Shared RegistoManual As String = "RegistoManual"
 		End Structure
 #End Region

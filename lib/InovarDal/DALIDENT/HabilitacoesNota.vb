@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_HabilitacoesNota table.
+	''' This is an ActiveRecord class which wraps the D_HabilitacoesNotas table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class HabilitacoesNota
@@ -60,20 +60,20 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_HabilitacoesNota", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_HabilitacoesNotas", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_HabilitacoesNota As New TableSchema.TableColumn(schema)
-				colvarPk_HabilitacoesNota.ColumnName = "PK_HabilitacoesNota"
-				colvarPk_HabilitacoesNota.DataType = DbType.Int32
-				colvarPk_HabilitacoesNota.MaxLength = 0
-				colvarPk_HabilitacoesNota.AutoIncrement = True
-				colvarPk_HabilitacoesNota.IsNullable = False
-				colvarPk_HabilitacoesNota.IsPrimaryKey = True
-				colvarPk_HabilitacoesNota.IsForeignKey = False
-				colvarPk_HabilitacoesNota.IsReadOnly = False
-				schema.Columns.Add(colvarPk_HabilitacoesNota)
+				Dim colvarPk_HabilitacoesNotas As New TableSchema.TableColumn(schema)
+				colvarPk_HabilitacoesNotas.ColumnName = "PK_HabilitacoesNotas"
+				colvarPk_HabilitacoesNotas.DataType = DbType.Int32
+				colvarPk_HabilitacoesNotas.MaxLength = 0
+				colvarPk_HabilitacoesNotas.AutoIncrement = True
+				colvarPk_HabilitacoesNotas.IsNullable = False
+				colvarPk_HabilitacoesNotas.IsPrimaryKey = True
+				colvarPk_HabilitacoesNotas.IsForeignKey = False
+				colvarPk_HabilitacoesNotas.IsReadOnly = False
+				schema.Columns.Add(colvarPk_HabilitacoesNotas)
 
 				Dim colvarDisciplina As New TableSchema.TableColumn(schema)
 				colvarDisciplina.ColumnName = "Disciplina"
@@ -165,17 +165,6 @@ Namespace DALIDENT
 				colvarOrdem.IsReadOnly = False
 				schema.Columns.Add(colvarOrdem)
 
-				Dim colvarPk_HabilitacoesNotas As New TableSchema.TableColumn(schema)
-				colvarPk_HabilitacoesNotas.ColumnName = "PK_HabilitacoesNotas"
-				colvarPk_HabilitacoesNotas.DataType = DbType.Int32
-				colvarPk_HabilitacoesNotas.MaxLength = 0
-				colvarPk_HabilitacoesNotas.AutoIncrement = False
-				colvarPk_HabilitacoesNotas.IsNullable = True
-				colvarPk_HabilitacoesNotas.IsPrimaryKey = False
-				colvarPk_HabilitacoesNotas.IsForeignKey = False
-				colvarPk_HabilitacoesNotas.IsReadOnly = False
-				schema.Columns.Add(colvarPk_HabilitacoesNotas)
-
 				Dim colvarRegistoManual As New TableSchema.TableColumn(schema)
 				colvarRegistoManual.ColumnName = "RegistoManual"
 				colvarRegistoManual.DataType = DbType.Boolean
@@ -188,7 +177,7 @@ Namespace DALIDENT
 				schema.Columns.Add(colvarRegistoManual)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_HabilitacoesNota", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_HabilitacoesNotas", schema)
 			End If
 		End Sub
 
@@ -199,13 +188,13 @@ Namespace DALIDENT
 
 #Region "Props"
 
-		<XmlAttribute("Pk_HabilitacoesNota")> _
-		Public Property Pk_HabilitacoesNota() As Integer
+		<XmlAttribute("Pk_HabilitacoesNotas")> _
+		Public Property Pk_HabilitacoesNotas() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_HabilitacoesNota)
+				Return GetColumnValue(Of Integer)(Columns.Pk_HabilitacoesNotas)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_HabilitacoesNota, value)
+				SetColumnValue(Columns.Pk_HabilitacoesNotas, value)
 			End Set
 		End Property
 
@@ -389,36 +378,6 @@ Namespace DALIDENT
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_HabilitacoesNotas")> _
-		Public Property Pk_HabilitacoesNotas() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_HabilitacoesNotas)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_HabilitacoesNotas, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Pk_HabilitacoesNotasHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_HabilitacoesNotas) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_HabilitacoesNotas)
-				If Not value Then
-					SetColumnValue(Columns.Pk_HabilitacoesNotas, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Pk_HabilitacoesNotas, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("RegistoManual")> _
 		Public Property RegistoManual() As Boolean
 			Get
@@ -451,7 +410,7 @@ Namespace DALIDENT
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_HabilitacoesNotaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_HabilitacoesNotasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -505,15 +464,9 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_HabilitacoesNotasColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(9)
-			End Get
-		End Property
-
 		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
 			Get
-				Return Schema.Columns(10)
+				Return Schema.Columns(9)
 			End Get
 		End Property
 
@@ -522,7 +475,7 @@ Namespace DALIDENT
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_HabilitacoesNota As String = "PK_HabilitacoesNota"
+			Public Shared Pk_HabilitacoesNotas As String = "PK_HabilitacoesNotas"
 			Public Shared Disciplina As String = "Disciplina"
 			Public Shared Fk_Disciplina As String = "FK_Disciplina"
 			Public Shared Fk_Habilitacoes As String = "FK_Habilitacoes"
@@ -531,7 +484,6 @@ Namespace DALIDENT
 			Public Shared Nota As String = "Nota"
 			Public Shared NotaExame As String = "NotaExame"
 			Public Shared Ordem As String = "Ordem"
-			Public Shared Pk_HabilitacoesNotas As String = "PK_HabilitacoesNotas"
 			Public Shared RegistoManual As String = "RegistoManual"
 		End Structure
 #End Region

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_LinhaConfiguracoesSumario table.
+	''' This is an ActiveRecord class which wraps the D_LinhaConfiguracoesSumarios table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class LinhaConfiguracoesSumario
@@ -60,7 +60,7 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_LinhaConfiguracoesSumario", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_LinhaConfiguracoesSumarios", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -122,7 +122,7 @@ Namespace DALIDENT
 				schema.Columns.Add(colvarNumeroMaximoMinutosParaFazerSumario)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_LinhaConfiguracoesSumario", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_LinhaConfiguracoesSumarios", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIDENT
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the D_Parentescoes table.
+	''' This is an ActiveRecord class which wraps the D_Parentesco table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Parentesco
@@ -60,7 +60,7 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_Parentescoes", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("D_Parentesco", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -87,7 +87,7 @@ Namespace DALIDENT
 				schema.Columns.Add(colvarDescricao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Parentescoes", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Parentesco", schema)
 			End If
 		End Sub
 
