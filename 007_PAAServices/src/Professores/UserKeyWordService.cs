@@ -1,8 +1,10 @@
 using InovarDal;
+using DALENSINOBASICO = InovarDal.DALENSINOBASICO;
+using DALIDENT = InovarDal.DALIDENT;
 using MilaLia.Core.Extensions.Collections;
 using MilaLia.Core.Extensions.Data;
 using PAAServices.Anos;
-using PAAServices.Data.Connection;
+using static PAAServices.Data.Connection;
 using PAAServices.Data.Models;
 using ServiceStack.OrmLite;
 using System;
