@@ -97,6 +97,17 @@ Namespace DALPESSOAL
 				colvarDescricaoGrupo.IsReadOnly = False
 				schema.Columns.Add(colvarDescricaoGrupo)
 
+				Dim colvarIDCategoria As New TableSchema.TableColumn(schema)
+				colvarIDCategoria.ColumnName = "IDCategoria"
+				colvarIDCategoria.DataType = DbType.Int32
+				colvarIDCategoria.MaxLength = 0
+				colvarIDCategoria.AutoIncrement = False
+				colvarIDCategoria.IsNullable = True
+				colvarIDCategoria.IsPrimaryKey = False
+				colvarIDCategoria.IsForeignKey = False
+				colvarIDCategoria.IsReadOnly = False
+				schema.Columns.Add(colvarIDCategoria)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("CodigosGrupos", schema)
 			End If
@@ -138,6 +149,36 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.DescricaoGrupo, value)
 			End Set
 		End Property
+
+		<XmlAttribute("IDCategoria")> _
+		Public Property IDCategoria() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDCategoria)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IDCategoria, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IDCategoriaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDCategoria) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDCategoria)
+				If Not value Then
+					SetColumnValue(Columns.IDCategoria, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IDCategoria, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -159,6 +200,12 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property IDCategoriaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -167,6 +214,7 @@ Namespace DALPESSOAL
 			Public Shared CodGrupo As String = "CodGrupo"
 			Public Shared Pk_CodigoGrupo As String = "PK_CodigoGrupo"
 			Public Shared DescricaoGrupo As String = "DescricaoGrupo"
+			Public Shared IDCategoria As String = "IDCategoria"
 		End Structure
 #End Region
 	End Class

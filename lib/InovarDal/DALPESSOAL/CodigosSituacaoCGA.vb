@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarCodigo As New TableSchema.TableColumn(schema)
-				colvarCodigo.ColumnName = "Codigo"
-				colvarCodigo.DataType = DbType.String
-				colvarCodigo.MaxLength = 0
-				colvarCodigo.AutoIncrement = False
-				colvarCodigo.IsNullable = True
-				colvarCodigo.IsPrimaryKey = False
-				colvarCodigo.IsForeignKey = False
-				colvarCodigo.IsReadOnly = False
-				schema.Columns.Add(colvarCodigo)
-
 				Dim colvarPk_CodigoSituacaoCGA As New TableSchema.TableColumn(schema)
 				colvarPk_CodigoSituacaoCGA.ColumnName = "PK_CodigoSituacaoCGA"
 				colvarPk_CodigoSituacaoCGA.DataType = DbType.Int32
@@ -85,6 +74,17 @@ Namespace DALPESSOAL
 				colvarPk_CodigoSituacaoCGA.IsForeignKey = False
 				colvarPk_CodigoSituacaoCGA.IsReadOnly = False
 				schema.Columns.Add(colvarPk_CodigoSituacaoCGA)
+
+				Dim colvarCodigo As New TableSchema.TableColumn(schema)
+				colvarCodigo.ColumnName = "Codigo"
+				colvarCodigo.DataType = DbType.String
+				colvarCodigo.MaxLength = 0
+				colvarCodigo.AutoIncrement = False
+				colvarCodigo.IsNullable = True
+				colvarCodigo.IsPrimaryKey = False
+				colvarCodigo.IsForeignKey = False
+				colvarCodigo.IsReadOnly = False
+				schema.Columns.Add(colvarCodigo)
 
 				Dim colvarTipo As New TableSchema.TableColumn(schema)
 				colvarTipo.ColumnName = "Tipo"
@@ -120,16 +120,6 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
-		<XmlAttribute("Codigo")> _
-		Public Property Codigo() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Codigo)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Codigo, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_CodigoSituacaoCGA")> _
 		Public Property Pk_CodigoSituacaoCGA() As Integer
 			Get
@@ -137,6 +127,16 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_CodigoSituacaoCGA, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Codigo")> _
+		Public Property Codigo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Codigo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Codigo, value)
 			End Set
 		End Property
 
@@ -182,13 +182,13 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property CodigoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_CodigoSituacaoCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_CodigoSituacaoCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -211,8 +211,8 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Codigo As String = "Codigo"
 			Public Shared Pk_CodigoSituacaoCGA As String = "PK_CodigoSituacaoCGA"
+			Public Shared Codigo As String = "Codigo"
 			Public Shared Tipo As String = "Tipo"
 			Public Shared Designacao As String = "Designacao"
 		End Structure

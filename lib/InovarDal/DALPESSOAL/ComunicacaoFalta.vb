@@ -108,6 +108,39 @@ Namespace DALPESSOAL
 				colvarHoras.IsReadOnly = False
 				schema.Columns.Add(colvarHoras)
 
+				Dim colvarMeioDia As New TableSchema.TableColumn(schema)
+				colvarMeioDia.ColumnName = "MeioDia"
+				colvarMeioDia.DataType = DbType.Boolean
+				colvarMeioDia.MaxLength = 0
+				colvarMeioDia.AutoIncrement = False
+				colvarMeioDia.IsNullable = True
+				colvarMeioDia.IsPrimaryKey = False
+				colvarMeioDia.IsForeignKey = False
+				colvarMeioDia.IsReadOnly = False
+				schema.Columns.Add(colvarMeioDia)
+
+				Dim colvarFk_Funcionario As New TableSchema.TableColumn(schema)
+				colvarFk_Funcionario.ColumnName = "FK_Funcionario"
+				colvarFk_Funcionario.DataType = DbType.Int32
+				colvarFk_Funcionario.MaxLength = 0
+				colvarFk_Funcionario.AutoIncrement = False
+				colvarFk_Funcionario.IsNullable = True
+				colvarFk_Funcionario.IsPrimaryKey = False
+				colvarFk_Funcionario.IsForeignKey = False
+				colvarFk_Funcionario.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Funcionario)
+
+				Dim colvarTempos As New TableSchema.TableColumn(schema)
+				colvarTempos.ColumnName = "Tempos"
+				colvarTempos.DataType = DbType.Int32
+				colvarTempos.MaxLength = 0
+				colvarTempos.AutoIncrement = False
+				colvarTempos.IsNullable = True
+				colvarTempos.IsPrimaryKey = False
+				colvarTempos.IsForeignKey = False
+				colvarTempos.IsReadOnly = False
+				schema.Columns.Add(colvarTempos)
+
 				Dim colvarTipoFalta As New TableSchema.TableColumn(schema)
 				colvarTipoFalta.ColumnName = "TipoFalta"
 				colvarTipoFalta.DataType = DbType.String
@@ -141,27 +174,27 @@ Namespace DALPESSOAL
 				colvarDataAutorizacao.IsReadOnly = False
 				schema.Columns.Add(colvarDataAutorizacao)
 
-				Dim colvarMeioDia As New TableSchema.TableColumn(schema)
-				colvarMeioDia.ColumnName = "MeioDia"
-				colvarMeioDia.DataType = DbType.Boolean
-				colvarMeioDia.MaxLength = 0
-				colvarMeioDia.AutoIncrement = False
-				colvarMeioDia.IsNullable = True
-				colvarMeioDia.IsPrimaryKey = False
-				colvarMeioDia.IsForeignKey = False
-				colvarMeioDia.IsReadOnly = False
-				schema.Columns.Add(colvarMeioDia)
+				Dim colvarDespacho As New TableSchema.TableColumn(schema)
+				colvarDespacho.ColumnName = "Despacho"
+				colvarDespacho.DataType = DbType.String
+				colvarDespacho.MaxLength = 0
+				colvarDespacho.AutoIncrement = False
+				colvarDespacho.IsNullable = True
+				colvarDespacho.IsPrimaryKey = False
+				colvarDespacho.IsForeignKey = False
+				colvarDespacho.IsReadOnly = False
+				schema.Columns.Add(colvarDespacho)
 
-				Dim colvarTempos As New TableSchema.TableColumn(schema)
-				colvarTempos.ColumnName = "Tempos"
-				colvarTempos.DataType = DbType.Int32
-				colvarTempos.MaxLength = 0
-				colvarTempos.AutoIncrement = False
-				colvarTempos.IsNullable = True
-				colvarTempos.IsPrimaryKey = False
-				colvarTempos.IsForeignKey = False
-				colvarTempos.IsReadOnly = False
-				schema.Columns.Add(colvarTempos)
+				Dim colvarIDFalta As New TableSchema.TableColumn(schema)
+				colvarIDFalta.ColumnName = "IDFalta"
+				colvarIDFalta.DataType = DbType.Int32
+				colvarIDFalta.MaxLength = 0
+				colvarIDFalta.AutoIncrement = False
+				colvarIDFalta.IsNullable = True
+				colvarIDFalta.IsPrimaryKey = False
+				colvarIDFalta.IsForeignKey = False
+				colvarIDFalta.IsReadOnly = False
+				schema.Columns.Add(colvarIDFalta)
 
 				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
 				colvarCreatedOn.ColumnName = "CreatedOn"
@@ -185,17 +218,6 @@ Namespace DALPESSOAL
 				colvarObservacoesAutorizacao.IsReadOnly = False
 				schema.Columns.Add(colvarObservacoesAutorizacao)
 
-				Dim colvarDespacho As New TableSchema.TableColumn(schema)
-				colvarDespacho.ColumnName = "Despacho"
-				colvarDespacho.DataType = DbType.String
-				colvarDespacho.MaxLength = 0
-				colvarDespacho.AutoIncrement = False
-				colvarDespacho.IsNullable = True
-				colvarDespacho.IsPrimaryKey = False
-				colvarDespacho.IsForeignKey = False
-				colvarDespacho.IsReadOnly = False
-				schema.Columns.Add(colvarDespacho)
-
 				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
 				colvarObservacoes.ColumnName = "Observacoes"
 				colvarObservacoes.DataType = DbType.String
@@ -218,27 +240,16 @@ Namespace DALPESSOAL
 				colvarEntregouPlano.IsReadOnly = False
 				schema.Columns.Add(colvarEntregouPlano)
 
-				Dim colvarIDFalta As New TableSchema.TableColumn(schema)
-				colvarIDFalta.ColumnName = "IDFalta"
-				colvarIDFalta.DataType = DbType.Int32
-				colvarIDFalta.MaxLength = 0
-				colvarIDFalta.AutoIncrement = False
-				colvarIDFalta.IsNullable = True
-				colvarIDFalta.IsPrimaryKey = False
-				colvarIDFalta.IsForeignKey = False
-				colvarIDFalta.IsReadOnly = False
-				schema.Columns.Add(colvarIDFalta)
-
-				Dim colvarFk_Funcionario As New TableSchema.TableColumn(schema)
-				colvarFk_Funcionario.ColumnName = "FK_Funcionario"
-				colvarFk_Funcionario.DataType = DbType.Int32
-				colvarFk_Funcionario.MaxLength = 0
-				colvarFk_Funcionario.AutoIncrement = False
-				colvarFk_Funcionario.IsNullable = True
-				colvarFk_Funcionario.IsPrimaryKey = False
-				colvarFk_Funcionario.IsForeignKey = False
-				colvarFk_Funcionario.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Funcionario)
+				Dim colvarFk_ClassificacaoFalta As New TableSchema.TableColumn(schema)
+				colvarFk_ClassificacaoFalta.ColumnName = "FK_ClassificacaoFalta"
+				colvarFk_ClassificacaoFalta.DataType = DbType.Int32
+				colvarFk_ClassificacaoFalta.MaxLength = 0
+				colvarFk_ClassificacaoFalta.AutoIncrement = False
+				colvarFk_ClassificacaoFalta.IsNullable = True
+				colvarFk_ClassificacaoFalta.IsPrimaryKey = False
+				colvarFk_ClassificacaoFalta.IsForeignKey = False
+				colvarFk_ClassificacaoFalta.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ClassificacaoFalta)
 
 				Dim colvarSegFaltaDia As New TableSchema.TableColumn(schema)
 				colvarSegFaltaDia.ColumnName = "SegFaltaDia"
@@ -316,17 +327,6 @@ Namespace DALPESSOAL
 				colvarNumConvencao.IsForeignKey = False
 				colvarNumConvencao.IsReadOnly = False
 				schema.Columns.Add(colvarNumConvencao)
-
-				Dim colvarFk_ClassificacaoFalta As New TableSchema.TableColumn(schema)
-				colvarFk_ClassificacaoFalta.ColumnName = "FK_ClassificacaoFalta"
-				colvarFk_ClassificacaoFalta.DataType = DbType.Int32
-				colvarFk_ClassificacaoFalta.MaxLength = 0
-				colvarFk_ClassificacaoFalta.AutoIncrement = False
-				colvarFk_ClassificacaoFalta.IsNullable = True
-				colvarFk_ClassificacaoFalta.IsPrimaryKey = False
-				colvarFk_ClassificacaoFalta.IsForeignKey = False
-				colvarFk_ClassificacaoFalta.IsReadOnly = False
-				schema.Columns.Add(colvarFk_ClassificacaoFalta)
 
 				Dim colvarUtilizadorSA As New TableSchema.TableColumn(schema)
 				colvarUtilizadorSA.ColumnName = "UtilizadorSA"
@@ -486,6 +486,96 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("MeioDia")> _
+		Public Property MeioDia() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.MeioDia, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MeioDiaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia)
+				If Not value Then
+					SetColumnValue(Columns.MeioDia, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MeioDia, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Funcionario")> _
+		Public Property Fk_Funcionario() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Funcionario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Funcionario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_FuncionarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Funcionario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Funcionario)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Funcionario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Funcionario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Tempos")> _
+		Public Property Tempos() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tempos)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Tempos, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemposHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Tempos) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tempos)
+				If Not value Then
+					SetColumnValue(Columns.Tempos, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Tempos, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("TipoFalta")> _
 		Public Property TipoFalta() As String
 			Get
@@ -556,40 +646,20 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("MeioDia")> _
-		Public Property MeioDia() As Boolean
+		<XmlAttribute("Despacho")> _
+		Public Property Despacho() As String
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Despacho)
 			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.MeioDia, value)
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Despacho, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property MeioDiaHasValue() As Boolean
+		<XmlAttribute("IDFalta")> _
+		Public Property IDFalta() As Integer
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia)
-				If Not value Then
-					SetColumnValue(Columns.MeioDia, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.MeioDia, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Tempos")> _
-		Public Property Tempos() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tempos)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDFalta)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -597,21 +667,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Tempos, value)
+				SetColumnValue(Columns.IDFalta, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property TemposHasValue() As Boolean
+		Public Property IDFaltaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Tempos) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDFalta) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tempos)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDFalta)
 				If Not value Then
-					SetColumnValue(Columns.Tempos, Nothing)
+					SetColumnValue(Columns.IDFalta, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Tempos, 0)
+					SetColumnValue(Columns.IDFalta, 0)
 				End If
 			End Set
 		End Property
@@ -656,16 +726,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Despacho")> _
-		Public Property Despacho() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Despacho)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Despacho, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Observacoes")> _
 		Public Property Observacoes() As String
 			Get
@@ -706,10 +766,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("IDFalta")> _
-		Public Property IDFalta() As Integer
+		<XmlAttribute("Fk_ClassificacaoFalta")> _
+		Public Property Fk_ClassificacaoFalta() As Integer
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDFalta)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ClassificacaoFalta)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -717,51 +777,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.IDFalta, value)
+				SetColumnValue(Columns.Fk_ClassificacaoFalta, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property IDFaltaHasValue() As Boolean
+		Public Property Fk_ClassificacaoFaltaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDFalta) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ClassificacaoFalta) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDFalta)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ClassificacaoFalta)
 				If Not value Then
-					SetColumnValue(Columns.IDFalta, Nothing)
+					SetColumnValue(Columns.Fk_ClassificacaoFalta, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.IDFalta, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Funcionario")> _
-		Public Property Fk_Funcionario() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Funcionario)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Funcionario, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_FuncionarioHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Funcionario) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Funcionario)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Funcionario, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Funcionario, 0)
+					SetColumnValue(Columns.Fk_ClassificacaoFalta, 0)
 				End If
 			End Set
 		End Property
@@ -916,36 +946,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_ClassificacaoFalta")> _
-		Public Property Fk_ClassificacaoFalta() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ClassificacaoFalta)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_ClassificacaoFalta, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_ClassificacaoFaltaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ClassificacaoFalta) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ClassificacaoFalta)
-				If Not value Then
-					SetColumnValue(Columns.Fk_ClassificacaoFalta, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_ClassificacaoFalta, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("UtilizadorSA")> _
 		Public Property UtilizadorSA() As String
 			Get
@@ -1052,121 +1052,121 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MeioDiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property GrupoComunicacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_FuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataAutorizacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemposColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MeioDiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemposColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrupoComunicacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataAutorizacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesAutorizacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DespachoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DespachoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EntregouPlanoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesAutorizacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IDFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_FuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EntregouPlanoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SegFaltaDiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_ClassificacaoFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MotivoFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SegFaltaDiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumDiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MotivoFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataDespachoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumDiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CedulaMedicoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataDespachoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ConvencaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CedulaMedicoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumConvencaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ConvencaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_ClassificacaoFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumConvencaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
@@ -1217,18 +1217,19 @@ Namespace DALPESSOAL
 			Public Shared Pk_ComunicacaoFaltas As String = "PK_ComunicacaoFaltas"
 			Public Shared Autorizacao As String = "Autorizacao"
 			Public Shared Horas As String = "Horas"
+			Public Shared MeioDia As String = "MeioDia"
+			Public Shared Fk_Funcionario As String = "FK_Funcionario"
+			Public Shared Tempos As String = "Tempos"
 			Public Shared TipoFalta As String = "TipoFalta"
 			Public Shared GrupoComunicacao As String = "GrupoComunicacao"
 			Public Shared DataAutorizacao As String = "DataAutorizacao"
-			Public Shared MeioDia As String = "MeioDia"
-			Public Shared Tempos As String = "Tempos"
+			Public Shared Despacho As String = "Despacho"
+			Public Shared IDFalta As String = "IDFalta"
 			Public Shared CreatedOn As String = "CreatedOn"
 			Public Shared ObservacoesAutorizacao As String = "ObservacoesAutorizacao"
-			Public Shared Despacho As String = "Despacho"
 			Public Shared Observacoes As String = "Observacoes"
 			Public Shared EntregouPlano As String = "EntregouPlano"
-			Public Shared IDFalta As String = "IDFalta"
-			Public Shared Fk_Funcionario As String = "FK_Funcionario"
+			Public Shared Fk_ClassificacaoFalta As String = "FK_ClassificacaoFalta"
 			Public Shared SegFaltaDia As String = "SegFaltaDia"
 			Public Shared MotivoFalta As String = "MotivoFalta"
 			Public Shared NumDias As String = "NumDias"
@@ -1236,7 +1237,6 @@ Namespace DALPESSOAL
 			Public Shared CedulaMedico As String = "CedulaMedico"
 			Public Shared Convencao As String = "Convencao"
 			Public Shared NumConvencao As String = "NumConvencao"
-			Public Shared Fk_ClassificacaoFalta As String = "FK_ClassificacaoFalta"
 			Public Shared UtilizadorSA As String = "UtilizadorSA"
 			Public Shared UtilizadorAutorizacao As String = "UtilizadorAutorizacao"
 			Public Shared ObservacoesDespacho As String = "ObservacoesDespacho"

@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_ComunicacaoFalta.IsReadOnly = False
 				schema.Columns.Add(colvarFk_ComunicacaoFalta)
 
+				Dim colvarTurma_Disciplina As New TableSchema.TableColumn(schema)
+				colvarTurma_Disciplina.ColumnName = "Turma_Disciplina"
+				colvarTurma_Disciplina.DataType = DbType.String
+				colvarTurma_Disciplina.MaxLength = 0
+				colvarTurma_Disciplina.AutoIncrement = False
+				colvarTurma_Disciplina.IsNullable = True
+				colvarTurma_Disciplina.IsPrimaryKey = False
+				colvarTurma_Disciplina.IsForeignKey = False
+				colvarTurma_Disciplina.IsReadOnly = False
+				schema.Columns.Add(colvarTurma_Disciplina)
+
 				Dim colvarPk_ComunicacaoFaltaDisciplina As New TableSchema.TableColumn(schema)
 				colvarPk_ComunicacaoFaltaDisciplina.ColumnName = "PK_ComunicacaoFaltaDisciplina"
 				colvarPk_ComunicacaoFaltaDisciplina.DataType = DbType.Int32
@@ -128,6 +139,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Turma_Disciplina")> _
+		Public Property Turma_Disciplina() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Turma_Disciplina)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Turma_Disciplina, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_ComunicacaoFaltaDisciplina")> _
 		Public Property Pk_ComunicacaoFaltaDisciplina() As Integer
 			Get
@@ -146,9 +167,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_ComunicacaoFaltaDisciplinaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Turma_DisciplinaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_ComunicacaoFaltaDisciplinaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -158,6 +185,7 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_ComunicacaoFalta As String = "FK_ComunicacaoFalta"
+			Public Shared Turma_Disciplina As String = "Turma_Disciplina"
 			Public Shared Pk_ComunicacaoFaltaDisciplina As String = "PK_ComunicacaoFaltaDisciplina"
 		End Structure
 #End Region

@@ -86,6 +86,28 @@ Namespace DALPESSOAL
 				colvarSmtp.IsReadOnly = False
 				schema.Columns.Add(colvarSmtp)
 
+				Dim colvarLoginContaMail As New TableSchema.TableColumn(schema)
+				colvarLoginContaMail.ColumnName = "LoginContaMail"
+				colvarLoginContaMail.DataType = DbType.String
+				colvarLoginContaMail.MaxLength = 0
+				colvarLoginContaMail.AutoIncrement = False
+				colvarLoginContaMail.IsNullable = True
+				colvarLoginContaMail.IsPrimaryKey = False
+				colvarLoginContaMail.IsForeignKey = False
+				colvarLoginContaMail.IsReadOnly = False
+				schema.Columns.Add(colvarLoginContaMail)
+
+				Dim colvarPasswContaMail As New TableSchema.TableColumn(schema)
+				colvarPasswContaMail.ColumnName = "PasswContaMail"
+				colvarPasswContaMail.DataType = DbType.String
+				colvarPasswContaMail.MaxLength = 0
+				colvarPasswContaMail.AutoIncrement = False
+				colvarPasswContaMail.IsNullable = True
+				colvarPasswContaMail.IsPrimaryKey = False
+				colvarPasswContaMail.IsForeignKey = False
+				colvarPasswContaMail.IsReadOnly = False
+				schema.Columns.Add(colvarPasswContaMail)
+
 				Dim colvarLigefe As New TableSchema.TableColumn(schema)
 				colvarLigefe.ColumnName = "Ligefe"
 				colvarLigefe.DataType = DbType.String
@@ -130,6 +152,50 @@ Namespace DALPESSOAL
 				colvarAniversario_Assunto.IsReadOnly = False
 				schema.Columns.Add(colvarAniversario_Assunto)
 
+				Dim colvarAniversario_Texto As New TableSchema.TableColumn(schema)
+				colvarAniversario_Texto.ColumnName = "Aniversario_Texto"
+				colvarAniversario_Texto.DataType = DbType.String
+				colvarAniversario_Texto.MaxLength = 0
+				colvarAniversario_Texto.AutoIncrement = False
+				colvarAniversario_Texto.IsNullable = True
+				colvarAniversario_Texto.IsPrimaryKey = False
+				colvarAniversario_Texto.IsForeignKey = False
+				colvarAniversario_Texto.IsReadOnly = False
+				schema.Columns.Add(colvarAniversario_Texto)
+
+				Dim colvarAutenticacaoMail As New TableSchema.TableColumn(schema)
+				colvarAutenticacaoMail.ColumnName = "AutenticacaoMail"
+				colvarAutenticacaoMail.DataType = DbType.String
+				colvarAutenticacaoMail.MaxLength = 0
+				colvarAutenticacaoMail.AutoIncrement = False
+				colvarAutenticacaoMail.IsNullable = True
+				colvarAutenticacaoMail.IsPrimaryKey = False
+				colvarAutenticacaoMail.IsForeignKey = False
+				colvarAutenticacaoMail.IsReadOnly = False
+				schema.Columns.Add(colvarAutenticacaoMail)
+
+				Dim colvarPortaSMTP As New TableSchema.TableColumn(schema)
+				colvarPortaSMTP.ColumnName = "PortaSMTP"
+				colvarPortaSMTP.DataType = DbType.String
+				colvarPortaSMTP.MaxLength = 0
+				colvarPortaSMTP.AutoIncrement = False
+				colvarPortaSMTP.IsNullable = True
+				colvarPortaSMTP.IsPrimaryKey = False
+				colvarPortaSMTP.IsForeignKey = False
+				colvarPortaSMTP.IsReadOnly = False
+				schema.Columns.Add(colvarPortaSMTP)
+
+				Dim colvarRemetenteAlternativoEmail As New TableSchema.TableColumn(schema)
+				colvarRemetenteAlternativoEmail.ColumnName = "RemetenteAlternativoEmail"
+				colvarRemetenteAlternativoEmail.DataType = DbType.String
+				colvarRemetenteAlternativoEmail.MaxLength = 0
+				colvarRemetenteAlternativoEmail.AutoIncrement = False
+				colvarRemetenteAlternativoEmail.IsNullable = True
+				colvarRemetenteAlternativoEmail.IsPrimaryKey = False
+				colvarRemetenteAlternativoEmail.IsForeignKey = False
+				colvarRemetenteAlternativoEmail.IsReadOnly = False
+				schema.Columns.Add(colvarRemetenteAlternativoEmail)
+
 				Dim colvarExportaDadosParaSIGA As New TableSchema.TableColumn(schema)
 				colvarExportaDadosParaSIGA.ColumnName = "ExportaDadosParaSIGA"
 				colvarExportaDadosParaSIGA.DataType = DbType.Boolean
@@ -152,28 +218,6 @@ Namespace DALPESSOAL
 				colvarEndPointSigaFaltas.IsReadOnly = False
 				schema.Columns.Add(colvarEndPointSigaFaltas)
 
-				Dim colvarAniversario_Texto As New TableSchema.TableColumn(schema)
-				colvarAniversario_Texto.ColumnName = "Aniversario_Texto"
-				colvarAniversario_Texto.DataType = DbType.String
-				colvarAniversario_Texto.MaxLength = 0
-				colvarAniversario_Texto.AutoIncrement = False
-				colvarAniversario_Texto.IsNullable = True
-				colvarAniversario_Texto.IsPrimaryKey = False
-				colvarAniversario_Texto.IsForeignKey = False
-				colvarAniversario_Texto.IsReadOnly = False
-				schema.Columns.Add(colvarAniversario_Texto)
-
-				Dim colvarRemetenteAlternativoEmail As New TableSchema.TableColumn(schema)
-				colvarRemetenteAlternativoEmail.ColumnName = "RemetenteAlternativoEmail"
-				colvarRemetenteAlternativoEmail.DataType = DbType.String
-				colvarRemetenteAlternativoEmail.MaxLength = 0
-				colvarRemetenteAlternativoEmail.AutoIncrement = False
-				colvarRemetenteAlternativoEmail.IsNullable = True
-				colvarRemetenteAlternativoEmail.IsPrimaryKey = False
-				colvarRemetenteAlternativoEmail.IsForeignKey = False
-				colvarRemetenteAlternativoEmail.IsReadOnly = False
-				schema.Columns.Add(colvarRemetenteAlternativoEmail)
-
 				Dim colvarEmailAniversarioHoraEnvio As New TableSchema.TableColumn(schema)
 				colvarEmailAniversarioHoraEnvio.ColumnName = "EmailAniversarioHoraEnvio"
 				colvarEmailAniversarioHoraEnvio.DataType = DbType.String
@@ -184,72 +228,6 @@ Namespace DALPESSOAL
 				colvarEmailAniversarioHoraEnvio.IsForeignKey = False
 				colvarEmailAniversarioHoraEnvio.IsReadOnly = False
 				schema.Columns.Add(colvarEmailAniversarioHoraEnvio)
-
-				Dim colvarAutenticacaoMail As New TableSchema.TableColumn(schema)
-				colvarAutenticacaoMail.ColumnName = "AutenticacaoMail"
-				colvarAutenticacaoMail.DataType = DbType.String
-				colvarAutenticacaoMail.MaxLength = 0
-				colvarAutenticacaoMail.AutoIncrement = False
-				colvarAutenticacaoMail.IsNullable = True
-				colvarAutenticacaoMail.IsPrimaryKey = False
-				colvarAutenticacaoMail.IsForeignKey = False
-				colvarAutenticacaoMail.IsReadOnly = False
-				schema.Columns.Add(colvarAutenticacaoMail)
-
-				Dim colvarEmailResponderPara As New TableSchema.TableColumn(schema)
-				colvarEmailResponderPara.ColumnName = "EmailResponderPara"
-				colvarEmailResponderPara.DataType = DbType.String
-				colvarEmailResponderPara.MaxLength = 0
-				colvarEmailResponderPara.AutoIncrement = False
-				colvarEmailResponderPara.IsNullable = True
-				colvarEmailResponderPara.IsPrimaryKey = False
-				colvarEmailResponderPara.IsForeignKey = False
-				colvarEmailResponderPara.IsReadOnly = False
-				schema.Columns.Add(colvarEmailResponderPara)
-
-				Dim colvarTemposDoHorarioCompl22Horas As New TableSchema.TableColumn(schema)
-				colvarTemposDoHorarioCompl22Horas.ColumnName = "TemposDoHorarioCompl22Horas"
-				colvarTemposDoHorarioCompl22Horas.DataType = DbType.Double
-				colvarTemposDoHorarioCompl22Horas.MaxLength = 0
-				colvarTemposDoHorarioCompl22Horas.AutoIncrement = False
-				colvarTemposDoHorarioCompl22Horas.IsNullable = True
-				colvarTemposDoHorarioCompl22Horas.IsPrimaryKey = False
-				colvarTemposDoHorarioCompl22Horas.IsForeignKey = False
-				colvarTemposDoHorarioCompl22Horas.IsReadOnly = False
-				schema.Columns.Add(colvarTemposDoHorarioCompl22Horas)
-
-				Dim colvarLoginContaMail As New TableSchema.TableColumn(schema)
-				colvarLoginContaMail.ColumnName = "LoginContaMail"
-				colvarLoginContaMail.DataType = DbType.String
-				colvarLoginContaMail.MaxLength = 0
-				colvarLoginContaMail.AutoIncrement = False
-				colvarLoginContaMail.IsNullable = True
-				colvarLoginContaMail.IsPrimaryKey = False
-				colvarLoginContaMail.IsForeignKey = False
-				colvarLoginContaMail.IsReadOnly = False
-				schema.Columns.Add(colvarLoginContaMail)
-
-				Dim colvarPasswContaMail As New TableSchema.TableColumn(schema)
-				colvarPasswContaMail.ColumnName = "PasswContaMail"
-				colvarPasswContaMail.DataType = DbType.String
-				colvarPasswContaMail.MaxLength = 0
-				colvarPasswContaMail.AutoIncrement = False
-				colvarPasswContaMail.IsNullable = True
-				colvarPasswContaMail.IsPrimaryKey = False
-				colvarPasswContaMail.IsForeignKey = False
-				colvarPasswContaMail.IsReadOnly = False
-				schema.Columns.Add(colvarPasswContaMail)
-
-				Dim colvarEmailAniversarioConfigHora As New TableSchema.TableColumn(schema)
-				colvarEmailAniversarioConfigHora.ColumnName = "EmailAniversarioConfigHora"
-				colvarEmailAniversarioConfigHora.DataType = DbType.Boolean
-				colvarEmailAniversarioConfigHora.MaxLength = 0
-				colvarEmailAniversarioConfigHora.AutoIncrement = False
-				colvarEmailAniversarioConfigHora.IsNullable = True
-				colvarEmailAniversarioConfigHora.IsPrimaryKey = False
-				colvarEmailAniversarioConfigHora.IsForeignKey = False
-				colvarEmailAniversarioConfigHora.IsReadOnly = False
-				schema.Columns.Add(colvarEmailAniversarioConfigHora)
 
 				Dim colvarLoginSigaFaltas As New TableSchema.TableColumn(schema)
 				colvarLoginSigaFaltas.ColumnName = "LoginSigaFaltas"
@@ -272,6 +250,39 @@ Namespace DALPESSOAL
 				colvarPasswSigaFaltas.IsForeignKey = False
 				colvarPasswSigaFaltas.IsReadOnly = False
 				schema.Columns.Add(colvarPasswSigaFaltas)
+
+				Dim colvarEmailResponderPara As New TableSchema.TableColumn(schema)
+				colvarEmailResponderPara.ColumnName = "EmailResponderPara"
+				colvarEmailResponderPara.DataType = DbType.String
+				colvarEmailResponderPara.MaxLength = 0
+				colvarEmailResponderPara.AutoIncrement = False
+				colvarEmailResponderPara.IsNullable = True
+				colvarEmailResponderPara.IsPrimaryKey = False
+				colvarEmailResponderPara.IsForeignKey = False
+				colvarEmailResponderPara.IsReadOnly = False
+				schema.Columns.Add(colvarEmailResponderPara)
+
+				Dim colvarTemposDoHorarioCompl22Horas As New TableSchema.TableColumn(schema)
+				colvarTemposDoHorarioCompl22Horas.ColumnName = "TemposDoHorarioCompl22Horas"
+				colvarTemposDoHorarioCompl22Horas.DataType = DbType.Int32
+				colvarTemposDoHorarioCompl22Horas.MaxLength = 0
+				colvarTemposDoHorarioCompl22Horas.AutoIncrement = False
+				colvarTemposDoHorarioCompl22Horas.IsNullable = True
+				colvarTemposDoHorarioCompl22Horas.IsPrimaryKey = False
+				colvarTemposDoHorarioCompl22Horas.IsForeignKey = False
+				colvarTemposDoHorarioCompl22Horas.IsReadOnly = False
+				schema.Columns.Add(colvarTemposDoHorarioCompl22Horas)
+
+				Dim colvarEmailAniversarioConfigHora As New TableSchema.TableColumn(schema)
+				colvarEmailAniversarioConfigHora.ColumnName = "EmailAniversarioConfigHora"
+				colvarEmailAniversarioConfigHora.DataType = DbType.Boolean
+				colvarEmailAniversarioConfigHora.MaxLength = 0
+				colvarEmailAniversarioConfigHora.AutoIncrement = False
+				colvarEmailAniversarioConfigHora.IsNullable = True
+				colvarEmailAniversarioConfigHora.IsPrimaryKey = False
+				colvarEmailAniversarioConfigHora.IsForeignKey = False
+				colvarEmailAniversarioConfigHora.IsReadOnly = False
+				schema.Columns.Add(colvarEmailAniversarioConfigHora)
 
 				Dim colvarTrataNumDiasSSHorIncompletos As New TableSchema.TableColumn(schema)
 				colvarTrataNumDiasSSHorIncompletos.ColumnName = "TrataNumDiasSSHorIncompletos"
@@ -327,6 +338,26 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("LoginContaMail")> _
+		Public Property LoginContaMail() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.LoginContaMail)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.LoginContaMail, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PasswContaMail")> _
+		Public Property PasswContaMail() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.PasswContaMail)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.PasswContaMail, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Ligefe")> _
 		Public Property Ligefe() As String
 			Get
@@ -364,6 +395,46 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Aniversario_Assunto, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Aniversario_Texto")> _
+		Public Property Aniversario_Texto() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Aniversario_Texto)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Aniversario_Texto, value)
+			End Set
+		End Property
+
+		<XmlAttribute("AutenticacaoMail")> _
+		Public Property AutenticacaoMail() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.AutenticacaoMail)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.AutenticacaoMail, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PortaSMTP")> _
+		Public Property PortaSMTP() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.PortaSMTP)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.PortaSMTP, value)
+			End Set
+		End Property
+
+		<XmlAttribute("RemetenteAlternativoEmail")> _
+		Public Property RemetenteAlternativoEmail() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.RemetenteAlternativoEmail)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.RemetenteAlternativoEmail, value)
 			End Set
 		End Property
 
@@ -407,26 +478,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Aniversario_Texto")> _
-		Public Property Aniversario_Texto() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Aniversario_Texto)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Aniversario_Texto, value)
-			End Set
-		End Property
-
-		<XmlAttribute("RemetenteAlternativoEmail")> _
-		Public Property RemetenteAlternativoEmail() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.RemetenteAlternativoEmail)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.RemetenteAlternativoEmail, value)
-			End Set
-		End Property
-
 		<XmlAttribute("EmailAniversarioHoraEnvio")> _
 		Public Property EmailAniversarioHoraEnvio() As String
 			Get
@@ -437,13 +488,23 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("AutenticacaoMail")> _
-		Public Property AutenticacaoMail() As String
+		<XmlAttribute("LoginSigaFaltas")> _
+		Public Property LoginSigaFaltas() As String
 			Get
-				Return GetColumnValue(Of String)(Columns.AutenticacaoMail)
+				Return GetColumnValue(Of String)(Columns.LoginSigaFaltas)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.AutenticacaoMail, value)
+				SetColumnValue(Columns.LoginSigaFaltas, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PasswSigaFaltas")> _
+		Public Property PasswSigaFaltas() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.PasswSigaFaltas)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.PasswSigaFaltas, value)
 			End Set
 		End Property
 
@@ -458,16 +519,16 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("TemposDoHorarioCompl22Horas")> _
-		Public Property TemposDoHorarioCompl22Horas() As Double
+		Public Property TemposDoHorarioCompl22Horas() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TemposDoHorarioCompl22Horas)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TemposDoHorarioCompl22Horas)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.TemposDoHorarioCompl22Horas, value)
 			End Set
 		End Property
@@ -475,35 +536,15 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property TemposDoHorarioCompl22HorasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TemposDoHorarioCompl22Horas) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TemposDoHorarioCompl22Horas) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TemposDoHorarioCompl22Horas)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TemposDoHorarioCompl22Horas)
 				If Not value Then
 					SetColumnValue(Columns.TemposDoHorarioCompl22Horas, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.TemposDoHorarioCompl22Horas, 0)
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("LoginContaMail")> _
-		Public Property LoginContaMail() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.LoginContaMail)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.LoginContaMail, value)
-			End Set
-		End Property
-
-		<XmlAttribute("PasswContaMail")> _
-		Public Property PasswContaMail() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.PasswContaMail)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.PasswContaMail, value)
 			End Set
 		End Property
 
@@ -534,26 +575,6 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.EmailAniversarioConfigHora, False)
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("LoginSigaFaltas")> _
-		Public Property LoginSigaFaltas() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.LoginSigaFaltas)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.LoginSigaFaltas, value)
-			End Set
-		End Property
-
-		<XmlAttribute("PasswSigaFaltas")> _
-		Public Property PasswSigaFaltas() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.PasswSigaFaltas)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.PasswSigaFaltas, value)
 			End Set
 		End Property
 
@@ -611,37 +632,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LigefeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LoginContaMailColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PigefeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PasswContaMailColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Aniversario_EmailCCColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LigefeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Aniversario_AssuntoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PigefeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExportaDadosParaSIGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Aniversario_EmailCCColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EndPointSigaFaltasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Aniversario_AssuntoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
@@ -653,75 +674,81 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RemetenteAlternativoEmailColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AutenticacaoMailColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailAniversarioHoraEnvioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PortaSMTPColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AutenticacaoMailColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RemetenteAlternativoEmailColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailResponderParaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExportaDadosParaSIGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemposDoHorarioCompl22HorasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EndPointSigaFaltasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LoginContaMailColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailAniversarioHoraEnvioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PasswContaMailColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LoginSigaFaltasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailAniversarioConfigHoraColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PasswSigaFaltasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LoginSigaFaltasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailResponderParaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PasswSigaFaltasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemposDoHorarioCompl22HorasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TrataNumDiasSSHorIncompletosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailAniversarioConfigHoraColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_ConfigColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TrataNumDiasSSHorIncompletosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_ConfigColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(21)
 			End Get
 		End Property
 
@@ -732,23 +759,24 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared PortalUnicardSIGE As String = "PortalUnicardSIGE"
 			Public Shared Smtp As String = "Smtp"
+			Public Shared LoginContaMail As String = "LoginContaMail"
+			Public Shared PasswContaMail As String = "PasswContaMail"
 			Public Shared Ligefe As String = "Ligefe"
 			Public Shared Pigefe As String = "Pigefe"
 			Public Shared Aniversario_EmailCC As String = "Aniversario_EmailCC"
 			Public Shared Aniversario_Assunto As String = "Aniversario_Assunto"
+			Public Shared Aniversario_Texto As String = "Aniversario_Texto"
+			Public Shared AutenticacaoMail As String = "AutenticacaoMail"
+			Public Shared PortaSMTP As String = "PortaSMTP"
+			Public Shared RemetenteAlternativoEmail As String = "RemetenteAlternativoEmail"
 			Public Shared ExportaDadosParaSIGA As String = "ExportaDadosParaSIGA"
 			Public Shared EndPointSigaFaltas As String = "EndPointSigaFaltas"
-			Public Shared Aniversario_Texto As String = "Aniversario_Texto"
-			Public Shared RemetenteAlternativoEmail As String = "RemetenteAlternativoEmail"
 			Public Shared EmailAniversarioHoraEnvio As String = "EmailAniversarioHoraEnvio"
-			Public Shared AutenticacaoMail As String = "AutenticacaoMail"
-			Public Shared EmailResponderPara As String = "EmailResponderPara"
-			Public Shared TemposDoHorarioCompl22Horas As String = "TemposDoHorarioCompl22Horas"
-			Public Shared LoginContaMail As String = "LoginContaMail"
-			Public Shared PasswContaMail As String = "PasswContaMail"
-			Public Shared EmailAniversarioConfigHora As String = "EmailAniversarioConfigHora"
 			Public Shared LoginSigaFaltas As String = "LoginSigaFaltas"
 			Public Shared PasswSigaFaltas As String = "PasswSigaFaltas"
+			Public Shared EmailResponderPara As String = "EmailResponderPara"
+			Public Shared TemposDoHorarioCompl22Horas As String = "TemposDoHorarioCompl22Horas"
+			Public Shared EmailAniversarioConfigHora As String = "EmailAniversarioConfigHora"
 			Public Shared TrataNumDiasSSHorIncompletos As String = "TrataNumDiasSSHorIncompletos"
 			Public Shared Pk_Config As String = "PK_Config"
 		End Structure

@@ -75,17 +75,6 @@ Namespace DALPESSOAL
 				colvarPk_Convencao.IsReadOnly = False
 				schema.Columns.Add(colvarPk_Convencao)
 
-				Dim colvarConvencao As New TableSchema.TableColumn(schema)
-				colvarConvencao.ColumnName = "Convencao"
-				colvarConvencao.DataType = DbType.String
-				colvarConvencao.MaxLength = 0
-				colvarConvencao.AutoIncrement = False
-				colvarConvencao.IsNullable = True
-				colvarConvencao.IsPrimaryKey = False
-				colvarConvencao.IsForeignKey = False
-				colvarConvencao.IsReadOnly = False
-				schema.Columns.Add(colvarConvencao)
-
 				Dim colvarTipo As New TableSchema.TableColumn(schema)
 				colvarTipo.ColumnName = "Tipo"
 				colvarTipo.DataType = DbType.Int32
@@ -96,6 +85,17 @@ Namespace DALPESSOAL
 				colvarTipo.IsForeignKey = False
 				colvarTipo.IsReadOnly = False
 				schema.Columns.Add(colvarTipo)
+
+				Dim colvarConvencao As New TableSchema.TableColumn(schema)
+				colvarConvencao.ColumnName = "Convencao"
+				colvarConvencao.DataType = DbType.String
+				colvarConvencao.MaxLength = 0
+				colvarConvencao.AutoIncrement = False
+				colvarConvencao.IsNullable = True
+				colvarConvencao.IsPrimaryKey = False
+				colvarConvencao.IsForeignKey = False
+				colvarConvencao.IsReadOnly = False
+				schema.Columns.Add(colvarConvencao)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("ConvencaoMedico", schema)
@@ -116,16 +116,6 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_Convencao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Convencao")> _
-		Public Property Convencao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Convencao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Convencao, value)
 			End Set
 		End Property
 
@@ -158,6 +148,16 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Convencao")> _
+		Public Property Convencao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Convencao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Convencao, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -167,13 +167,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ConvencaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ConvencaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -185,8 +185,8 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_Convencao As String = "PK_Convencao"
-			Public Shared Convencao As String = "Convencao"
 			Public Shared Tipo As String = "Tipo"
+			Public Shared Convencao As String = "Convencao"
 		End Structure
 #End Region
 	End Class

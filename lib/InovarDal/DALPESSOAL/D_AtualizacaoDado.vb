@@ -86,28 +86,6 @@ Namespace DALPESSOAL
 				colvarDataSubmissao.IsReadOnly = False
 				schema.Columns.Add(colvarDataSubmissao)
 
-				Dim colvarPedidoTratado As New TableSchema.TableColumn(schema)
-				colvarPedidoTratado.ColumnName = "PedidoTratado"
-				colvarPedidoTratado.DataType = DbType.Boolean
-				colvarPedidoTratado.MaxLength = 0
-				colvarPedidoTratado.AutoIncrement = False
-				colvarPedidoTratado.IsNullable = True
-				colvarPedidoTratado.IsPrimaryKey = False
-				colvarPedidoTratado.IsForeignKey = False
-				colvarPedidoTratado.IsReadOnly = False
-				schema.Columns.Add(colvarPedidoTratado)
-
-				Dim colvarMotivoRecusouPedido As New TableSchema.TableColumn(schema)
-				colvarMotivoRecusouPedido.ColumnName = "MotivoRecusouPedido"
-				colvarMotivoRecusouPedido.DataType = DbType.String
-				colvarMotivoRecusouPedido.MaxLength = 0
-				colvarMotivoRecusouPedido.AutoIncrement = False
-				colvarMotivoRecusouPedido.IsNullable = True
-				colvarMotivoRecusouPedido.IsPrimaryKey = False
-				colvarMotivoRecusouPedido.IsForeignKey = False
-				colvarMotivoRecusouPedido.IsReadOnly = False
-				schema.Columns.Add(colvarMotivoRecusouPedido)
-
 				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
 				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
 				colvarFk_Pessoal.DataType = DbType.Int32
@@ -118,17 +96,6 @@ Namespace DALPESSOAL
 				colvarFk_Pessoal.IsForeignKey = False
 				colvarFk_Pessoal.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Pessoal)
-
-				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
-				colvarDeletedOn.ColumnName = "DeletedOn"
-				colvarDeletedOn.DataType = DbType.DateTime
-				colvarDeletedOn.MaxLength = 0
-				colvarDeletedOn.AutoIncrement = False
-				colvarDeletedOn.IsNullable = True
-				colvarDeletedOn.IsPrimaryKey = False
-				colvarDeletedOn.IsForeignKey = False
-				colvarDeletedOn.IsReadOnly = False
-				schema.Columns.Add(colvarDeletedOn)
 
 				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
 				colvarObservacoes.ColumnName = "Observacoes"
@@ -141,6 +108,17 @@ Namespace DALPESSOAL
 				colvarObservacoes.IsReadOnly = False
 				schema.Columns.Add(colvarObservacoes)
 
+				Dim colvarPedidoTratado As New TableSchema.TableColumn(schema)
+				colvarPedidoTratado.ColumnName = "PedidoTratado"
+				colvarPedidoTratado.DataType = DbType.Boolean
+				colvarPedidoTratado.MaxLength = 0
+				colvarPedidoTratado.AutoIncrement = False
+				colvarPedidoTratado.IsNullable = True
+				colvarPedidoTratado.IsPrimaryKey = False
+				colvarPedidoTratado.IsForeignKey = False
+				colvarPedidoTratado.IsReadOnly = False
+				schema.Columns.Add(colvarPedidoTratado)
+
 				Dim colvarDataPedidoTratado As New TableSchema.TableColumn(schema)
 				colvarDataPedidoTratado.ColumnName = "DataPedidoTratado"
 				colvarDataPedidoTratado.DataType = DbType.DateTime
@@ -151,6 +129,28 @@ Namespace DALPESSOAL
 				colvarDataPedidoTratado.IsForeignKey = False
 				colvarDataPedidoTratado.IsReadOnly = False
 				schema.Columns.Add(colvarDataPedidoTratado)
+
+				Dim colvarMotivoRecusouPedido As New TableSchema.TableColumn(schema)
+				colvarMotivoRecusouPedido.ColumnName = "MotivoRecusouPedido"
+				colvarMotivoRecusouPedido.DataType = DbType.String
+				colvarMotivoRecusouPedido.MaxLength = 0
+				colvarMotivoRecusouPedido.AutoIncrement = False
+				colvarMotivoRecusouPedido.IsNullable = True
+				colvarMotivoRecusouPedido.IsPrimaryKey = False
+				colvarMotivoRecusouPedido.IsForeignKey = False
+				colvarMotivoRecusouPedido.IsReadOnly = False
+				schema.Columns.Add(colvarMotivoRecusouPedido)
+
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("D_AtualizacaoDados", schema)
@@ -204,46 +204,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("PedidoTratado")> _
-		Public Property PedidoTratado() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.PedidoTratado, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property PedidoTratadoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
-				If Not value Then
-					SetColumnValue(Columns.PedidoTratado, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.PedidoTratado, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("MotivoRecusouPedido")> _
-		Public Property MotivoRecusouPedido() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.MotivoRecusouPedido)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.MotivoRecusouPedido, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Fk_Pessoal")> _
 		Public Property Fk_Pessoal() As Integer
 			Get
@@ -274,36 +234,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DeletedOn")> _
-		Public Property DeletedOn() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DeletedOn, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DeletedOnHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
-				If Not value Then
-					SetColumnValue(Columns.DeletedOn, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Observacoes")> _
 		Public Property Observacoes() As String
 			Get
@@ -311,6 +241,36 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Observacoes, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PedidoTratado")> _
+		Public Property PedidoTratado() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.PedidoTratado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PedidoTratadoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
+				If Not value Then
+					SetColumnValue(Columns.PedidoTratado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PedidoTratado, False)
+				End If
 			End Set
 		End Property
 
@@ -343,6 +303,46 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("MotivoRecusouPedido")> _
+		Public Property MotivoRecusouPedido() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.MotivoRecusouPedido)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.MotivoRecusouPedido, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DeletedOn")> _
+		Public Property DeletedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DeletedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DeletedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If Not value Then
+					SetColumnValue(Columns.DeletedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -358,37 +358,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PedidoTratadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MotivoRecusouPedidoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PedidoTratadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataPedidoTratadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MotivoRecusouPedidoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataPedidoTratadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
@@ -401,12 +401,12 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Pk_AtualizacaoDados As String = "PK_AtualizacaoDados"
 			Public Shared DataSubmissao As String = "DataSubmissao"
-			Public Shared PedidoTratado As String = "PedidoTratado"
-			Public Shared MotivoRecusouPedido As String = "MotivoRecusouPedido"
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
-			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared Observacoes As String = "Observacoes"
+			Public Shared PedidoTratado As String = "PedidoTratado"
 			Public Shared DataPedidoTratado As String = "DataPedidoTratado"
+			Public Shared MotivoRecusouPedido As String = "MotivoRecusouPedido"
+			Public Shared DeletedOn As String = "DeletedOn"
 		End Structure
 #End Region
 	End Class

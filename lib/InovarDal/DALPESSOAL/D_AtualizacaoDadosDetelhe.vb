@@ -251,50 +251,6 @@ Namespace DALPESSOAL
 				colvarValorDate.IsReadOnly = False
 				schema.Columns.Add(colvarValorDate)
 
-				Dim colvarFk_AcaoFormacao As New TableSchema.TableColumn(schema)
-				colvarFk_AcaoFormacao.ColumnName = "FK_AcaoFormacao"
-				colvarFk_AcaoFormacao.DataType = DbType.Int32
-				colvarFk_AcaoFormacao.MaxLength = 0
-				colvarFk_AcaoFormacao.AutoIncrement = False
-				colvarFk_AcaoFormacao.IsNullable = True
-				colvarFk_AcaoFormacao.IsPrimaryKey = False
-				colvarFk_AcaoFormacao.IsForeignKey = False
-				colvarFk_AcaoFormacao.IsReadOnly = False
-				schema.Columns.Add(colvarFk_AcaoFormacao)
-
-				Dim colvarNomeFicheiro As New TableSchema.TableColumn(schema)
-				colvarNomeFicheiro.ColumnName = "NomeFicheiro"
-				colvarNomeFicheiro.DataType = DbType.String
-				colvarNomeFicheiro.MaxLength = 0
-				colvarNomeFicheiro.AutoIncrement = False
-				colvarNomeFicheiro.IsNullable = True
-				colvarNomeFicheiro.IsPrimaryKey = False
-				colvarNomeFicheiro.IsForeignKey = False
-				colvarNomeFicheiro.IsReadOnly = False
-				schema.Columns.Add(colvarNomeFicheiro)
-
-				Dim colvarDescricaoFicheiro As New TableSchema.TableColumn(schema)
-				colvarDescricaoFicheiro.ColumnName = "DescricaoFicheiro"
-				colvarDescricaoFicheiro.DataType = DbType.String
-				colvarDescricaoFicheiro.MaxLength = 0
-				colvarDescricaoFicheiro.AutoIncrement = False
-				colvarDescricaoFicheiro.IsNullable = True
-				colvarDescricaoFicheiro.IsPrimaryKey = False
-				colvarDescricaoFicheiro.IsForeignKey = False
-				colvarDescricaoFicheiro.IsReadOnly = False
-				schema.Columns.Add(colvarDescricaoFicheiro)
-
-				Dim colvarDocumento As New TableSchema.TableColumn(schema)
-				colvarDocumento.ColumnName = "Documento"
-				colvarDocumento.DataType = DbType.String
-				colvarDocumento.MaxLength = 0
-				colvarDocumento.AutoIncrement = False
-				colvarDocumento.IsNullable = True
-				colvarDocumento.IsPrimaryKey = False
-				colvarDocumento.IsForeignKey = False
-				colvarDocumento.IsReadOnly = False
-				schema.Columns.Add(colvarDocumento)
-
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("D_AtualizacaoDadosDetelhes", schema)
 			End If
@@ -696,66 +652,6 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("Fk_AcaoFormacao")> _
-		Public Property Fk_AcaoFormacao() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_AcaoFormacao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_AcaoFormacao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_AcaoFormacaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_AcaoFormacao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_AcaoFormacao)
-				If Not value Then
-					SetColumnValue(Columns.Fk_AcaoFormacao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_AcaoFormacao, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("NomeFicheiro")> _
-		Public Property NomeFicheiro() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NomeFicheiro)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NomeFicheiro, value)
-			End Set
-		End Property
-
-		<XmlAttribute("DescricaoFicheiro")> _
-		Public Property DescricaoFicheiro() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.DescricaoFicheiro)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.DescricaoFicheiro, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Documento")> _
-		Public Property Documento() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Documento)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Documento, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -861,30 +757,6 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_AcaoFormacaoColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(17)
-			End Get
-		End Property
-
-		Public Shared ReadOnly Property NomeFicheiroColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(18)
-			End Get
-		End Property
-
-		Public Shared ReadOnly Property DescricaoFicheiroColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(19)
-			End Get
-		End Property
-
-		Public Shared ReadOnly Property DocumentoColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(20)
-			End Get
-		End Property
-
 #End Region
 
 #Region "Columns Struct"
@@ -907,10 +779,6 @@ Namespace DALPESSOAL
 			Public Shared ValorINT As String = "ValorINT"
 			Public Shared ValorFloat As String = "ValorFloat"
 			Public Shared ValorDate As String = "ValorDate"
-			Public Shared Fk_AcaoFormacao As String = "FK_AcaoFormacao"
-			Public Shared NomeFicheiro As String = "NomeFicheiro"
-			Public Shared DescricaoFicheiro As String = "DescricaoFicheiro"
-			Public Shared Documento As String = "Documento"
 		End Structure
 #End Region
 	End Class

@@ -86,17 +86,6 @@ Namespace DALPESSOAL
 				colvarTipoLOG.IsReadOnly = False
 				schema.Columns.Add(colvarTipoLOG)
 
-				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
-				colvarCreatedBy.ColumnName = "CreatedBy"
-				colvarCreatedBy.DataType = DbType.String
-				colvarCreatedBy.MaxLength = 0
-				colvarCreatedBy.AutoIncrement = False
-				colvarCreatedBy.IsNullable = True
-				colvarCreatedBy.IsPrimaryKey = False
-				colvarCreatedBy.IsForeignKey = False
-				colvarCreatedBy.IsReadOnly = False
-				schema.Columns.Add(colvarCreatedBy)
-
 				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
 				colvarCreatedOn.ColumnName = "CreatedOn"
 				colvarCreatedOn.DataType = DbType.DateTime
@@ -107,6 +96,17 @@ Namespace DALPESSOAL
 				colvarCreatedOn.IsForeignKey = False
 				colvarCreatedOn.IsReadOnly = False
 				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
+				colvarCreatedBy.ColumnName = "CreatedBy"
+				colvarCreatedBy.DataType = DbType.String
+				colvarCreatedBy.MaxLength = 0
+				colvarCreatedBy.AutoIncrement = False
+				colvarCreatedBy.IsNullable = True
+				colvarCreatedBy.IsPrimaryKey = False
+				colvarCreatedBy.IsForeignKey = False
+				colvarCreatedBy.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedBy)
 
 				Dim colvarPk_Log As New TableSchema.TableColumn(schema)
 				colvarPk_Log.ColumnName = "PK_Log"
@@ -151,16 +151,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("CreatedBy")> _
-		Public Property CreatedBy() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CreatedBy)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CreatedBy, value)
-			End Set
-		End Property
-
 		<XmlAttribute("CreatedOn")> _
 		Public Property CreatedOn() As DateTime
 			Get
@@ -191,6 +181,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("CreatedBy")> _
+		Public Property CreatedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CreatedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CreatedBy, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_Log")> _
 		Public Property Pk_Log() As Integer
 			Get
@@ -215,13 +215,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -240,8 +240,8 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared RegistoLOG As String = "RegistoLOG"
 			Public Shared TipoLOG As String = "TipoLOG"
-			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared Pk_Log As String = "PK_Log"
 		End Structure
 #End Region

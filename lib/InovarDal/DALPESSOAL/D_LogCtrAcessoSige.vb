@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarPk_LogCtrAcessoSige As New TableSchema.TableColumn(schema)
+				colvarPk_LogCtrAcessoSige.ColumnName = "PK_LogCtrAcessoSige"
+				colvarPk_LogCtrAcessoSige.DataType = DbType.Int32
+				colvarPk_LogCtrAcessoSige.MaxLength = 0
+				colvarPk_LogCtrAcessoSige.AutoIncrement = True
+				colvarPk_LogCtrAcessoSige.IsNullable = False
+				colvarPk_LogCtrAcessoSige.IsPrimaryKey = True
+				colvarPk_LogCtrAcessoSige.IsForeignKey = False
+				colvarPk_LogCtrAcessoSige.IsReadOnly = False
+				schema.Columns.Add(colvarPk_LogCtrAcessoSige)
+
 				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
 				colvarDeletedOn.ColumnName = "DeletedOn"
 				colvarDeletedOn.DataType = DbType.DateTime
@@ -85,17 +96,6 @@ Namespace DALPESSOAL
 				colvarDia.IsForeignKey = False
 				colvarDia.IsReadOnly = False
 				schema.Columns.Add(colvarDia)
-
-				Dim colvarPk_LogCtrAcessoSige As New TableSchema.TableColumn(schema)
-				colvarPk_LogCtrAcessoSige.ColumnName = "PK_LogCtrAcessoSige"
-				colvarPk_LogCtrAcessoSige.DataType = DbType.Int32
-				colvarPk_LogCtrAcessoSige.MaxLength = 0
-				colvarPk_LogCtrAcessoSige.AutoIncrement = True
-				colvarPk_LogCtrAcessoSige.IsNullable = False
-				colvarPk_LogCtrAcessoSige.IsPrimaryKey = True
-				colvarPk_LogCtrAcessoSige.IsForeignKey = False
-				colvarPk_LogCtrAcessoSige.IsReadOnly = False
-				schema.Columns.Add(colvarPk_LogCtrAcessoSige)
 
 				Dim colvarTipoUtilizadores As New TableSchema.TableColumn(schema)
 				colvarTipoUtilizadores.ColumnName = "TipoUtilizadores"
@@ -130,6 +130,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Pk_LogCtrAcessoSige")> _
+		Public Property Pk_LogCtrAcessoSige() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_LogCtrAcessoSige)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_LogCtrAcessoSige, value)
+			End Set
+		End Property
 
 		<XmlAttribute("DeletedOn")> _
 		Public Property DeletedOn() As DateTime
@@ -191,16 +201,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_LogCtrAcessoSige")> _
-		Public Property Pk_LogCtrAcessoSige() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_LogCtrAcessoSige)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_LogCtrAcessoSige, value)
-			End Set
-		End Property
-
 		<XmlAttribute("TipoUtilizadores")> _
 		Public Property TipoUtilizadores() As String
 			Get
@@ -223,19 +223,19 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_LogCtrAcessoSigeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_LogCtrAcessoSigeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -258,9 +258,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Pk_LogCtrAcessoSige As String = "PK_LogCtrAcessoSige"
 			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared Dia As String = "Dia"
-			Public Shared Pk_LogCtrAcessoSige As String = "PK_LogCtrAcessoSige"
 			Public Shared TipoUtilizadores As String = "TipoUtilizadores"
 			Public Shared DeletedBy As String = "DeletedBy"
 		End Structure

@@ -64,6 +64,28 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
+				Dim colvarDia As New TableSchema.TableColumn(schema)
+				colvarDia.ColumnName = "Dia"
+				colvarDia.DataType = DbType.DateTime
+				colvarDia.MaxLength = 0
+				colvarDia.AutoIncrement = False
+				colvarDia.IsNullable = True
+				colvarDia.IsPrimaryKey = False
+				colvarDia.IsForeignKey = False
+				colvarDia.IsReadOnly = False
+				schema.Columns.Add(colvarDia)
+
 				Dim colvarSentido As New TableSchema.TableColumn(schema)
 				colvarSentido.ColumnName = "Sentido"
 				colvarSentido.DataType = DbType.String
@@ -108,17 +130,6 @@ Namespace DALPESSOAL
 				colvarFk_LogCtrAcessoSige.IsReadOnly = False
 				schema.Columns.Add(colvarFk_LogCtrAcessoSige)
 
-				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
-				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.Int32
-				colvarFk_Pessoal.MaxLength = 0
-				colvarFk_Pessoal.AutoIncrement = False
-				colvarFk_Pessoal.IsNullable = True
-				colvarFk_Pessoal.IsPrimaryKey = False
-				colvarFk_Pessoal.IsForeignKey = False
-				colvarFk_Pessoal.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Pessoal)
-
 				Dim colvarAutorizado As New TableSchema.TableColumn(schema)
 				colvarAutorizado.ColumnName = "Autorizado"
 				colvarAutorizado.DataType = DbType.Boolean
@@ -130,16 +141,16 @@ Namespace DALPESSOAL
 				colvarAutorizado.IsReadOnly = False
 				schema.Columns.Add(colvarAutorizado)
 
-				Dim colvarDia As New TableSchema.TableColumn(schema)
-				colvarDia.ColumnName = "Dia"
-				colvarDia.DataType = DbType.DateTime
-				colvarDia.MaxLength = 0
-				colvarDia.AutoIncrement = False
-				colvarDia.IsNullable = True
-				colvarDia.IsPrimaryKey = False
-				colvarDia.IsForeignKey = False
-				colvarDia.IsReadOnly = False
-				schema.Columns.Add(colvarDia)
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
 
 				Dim colvarLocal As New TableSchema.TableColumn(schema)
 				colvarLocal.ColumnName = "Local"
@@ -230,6 +241,66 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Dia")> _
+		Public Property Dia() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.Dia, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DiaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia)
+				If Not value Then
+					SetColumnValue(Columns.Dia, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Dia, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Sentido")> _
 		Public Property Sentido() As String
 			Get
@@ -310,36 +381,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_Pessoal")> _
-		Public Property Fk_Pessoal() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Pessoal, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_PessoalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Pessoal, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Pessoal, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Autorizado")> _
 		Public Property Autorizado() As Boolean
 			Get
@@ -370,10 +411,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Dia")> _
-		Public Property Dia() As DateTime
+		<XmlAttribute("DeletedOn")> _
+		Public Property DeletedOn() As DateTime
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
 				If columnValue Is Nothing Then
 					Return New DateTime(1900, 1, 1)
 				Else
@@ -381,21 +422,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.Dia, value)
+				SetColumnValue(Columns.DeletedOn, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property DiaHasValue() As Boolean
+		Public Property DeletedOnHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
 				If Not value Then
-					SetColumnValue(Columns.Dia, Nothing)
+					SetColumnValue(Columns.DeletedOn, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Dia, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -492,87 +533,93 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property SentidoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PontoAcessoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IdsigeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SentidoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_LogCtrAcessoSigeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PontoAcessoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdsigeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AutorizadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_LogCtrAcessoSigeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AutorizadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LocalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ResultadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LocalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property UtilizadorExternalIDColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ResultadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property UtilizadorExternalIDColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NifColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RegistoJaTratadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NifColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_LogCtrAcessoSigeDetailColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RegistoJaTratadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_LogCtrAcessoSigeDetailColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(14)
 			End Get
 		End Property
 
@@ -581,13 +628,14 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared Dia As String = "Dia"
 			Public Shared Sentido As String = "Sentido"
 			Public Shared PontoAcesso As String = "PontoAcesso"
 			Public Shared Idsige As String = "Idsige"
 			Public Shared Fk_LogCtrAcessoSige As String = "FK_LogCtrAcessoSige"
-			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Autorizado As String = "Autorizado"
-			Public Shared Dia As String = "Dia"
+			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared Local As String = "Local"
 			Public Shared Resultado As String = "Resultado"
 			Public Shared UtilizadorExternalID As String = "UtilizadorExternalID"

@@ -75,6 +75,50 @@ Namespace DALPESSOAL
 				colvarPk_PedidoTransferenciaFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarPk_PedidoTransferenciaFuncionario)
 
+				Dim colvarNif As New TableSchema.TableColumn(schema)
+				colvarNif.ColumnName = "Nif"
+				colvarNif.DataType = DbType.String
+				colvarNif.MaxLength = 0
+				colvarNif.AutoIncrement = False
+				colvarNif.IsNullable = True
+				colvarNif.IsPrimaryKey = False
+				colvarNif.IsForeignKey = False
+				colvarNif.IsReadOnly = False
+				schema.Columns.Add(colvarNif)
+
+				Dim colvarTexto As New TableSchema.TableColumn(schema)
+				colvarTexto.ColumnName = "Texto"
+				colvarTexto.DataType = DbType.String
+				colvarTexto.MaxLength = 0
+				colvarTexto.AutoIncrement = False
+				colvarTexto.IsNullable = True
+				colvarTexto.IsPrimaryKey = False
+				colvarTexto.IsForeignKey = False
+				colvarTexto.IsReadOnly = False
+				schema.Columns.Add(colvarTexto)
+
+				Dim colvarPedidoEnviado As New TableSchema.TableColumn(schema)
+				colvarPedidoEnviado.ColumnName = "PedidoEnviado"
+				colvarPedidoEnviado.DataType = DbType.Boolean
+				colvarPedidoEnviado.MaxLength = 0
+				colvarPedidoEnviado.AutoIncrement = False
+				colvarPedidoEnviado.IsNullable = True
+				colvarPedidoEnviado.IsPrimaryKey = False
+				colvarPedidoEnviado.IsForeignKey = False
+				colvarPedidoEnviado.IsReadOnly = False
+				schema.Columns.Add(colvarPedidoEnviado)
+
+				Dim colvarCodigoEscola As New TableSchema.TableColumn(schema)
+				colvarCodigoEscola.ColumnName = "CodigoEscola"
+				colvarCodigoEscola.DataType = DbType.String
+				colvarCodigoEscola.MaxLength = 0
+				colvarCodigoEscola.AutoIncrement = False
+				colvarCodigoEscola.IsNullable = True
+				colvarCodigoEscola.IsPrimaryKey = False
+				colvarCodigoEscola.IsForeignKey = False
+				colvarCodigoEscola.IsReadOnly = False
+				schema.Columns.Add(colvarCodigoEscola)
+
 				Dim colvarNomeEscola As New TableSchema.TableColumn(schema)
 				colvarNomeEscola.ColumnName = "NomeEscola"
 				colvarNomeEscola.DataType = DbType.String
@@ -96,6 +140,17 @@ Namespace DALPESSOAL
 				colvarDataSubmissaoRececao.IsForeignKey = False
 				colvarDataSubmissaoRececao.IsReadOnly = False
 				schema.Columns.Add(colvarDataSubmissaoRececao)
+
+				Dim colvarPedidoTratado As New TableSchema.TableColumn(schema)
+				colvarPedidoTratado.ColumnName = "PedidoTratado"
+				colvarPedidoTratado.DataType = DbType.Boolean
+				colvarPedidoTratado.MaxLength = 0
+				colvarPedidoTratado.AutoIncrement = False
+				colvarPedidoTratado.IsNullable = True
+				colvarPedidoTratado.IsPrimaryKey = False
+				colvarPedidoTratado.IsForeignKey = False
+				colvarPedidoTratado.IsReadOnly = False
+				schema.Columns.Add(colvarPedidoTratado)
 
 				Dim colvarDataPedidoTratado As New TableSchema.TableColumn(schema)
 				colvarDataPedidoTratado.ColumnName = "DataPedidoTratado"
@@ -130,61 +185,6 @@ Namespace DALPESSOAL
 				colvarDeletedOn.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedOn)
 
-				Dim colvarNif As New TableSchema.TableColumn(schema)
-				colvarNif.ColumnName = "Nif"
-				colvarNif.DataType = DbType.String
-				colvarNif.MaxLength = 0
-				colvarNif.AutoIncrement = False
-				colvarNif.IsNullable = True
-				colvarNif.IsPrimaryKey = False
-				colvarNif.IsForeignKey = False
-				colvarNif.IsReadOnly = False
-				schema.Columns.Add(colvarNif)
-
-				Dim colvarTexto As New TableSchema.TableColumn(schema)
-				colvarTexto.ColumnName = "Texto"
-				colvarTexto.DataType = DbType.String
-				colvarTexto.MaxLength = 0
-				colvarTexto.AutoIncrement = False
-				colvarTexto.IsNullable = True
-				colvarTexto.IsPrimaryKey = False
-				colvarTexto.IsForeignKey = False
-				colvarTexto.IsReadOnly = False
-				schema.Columns.Add(colvarTexto)
-
-				Dim colvarPedidoTratado As New TableSchema.TableColumn(schema)
-				colvarPedidoTratado.ColumnName = "PedidoTratado"
-				colvarPedidoTratado.DataType = DbType.Boolean
-				colvarPedidoTratado.MaxLength = 0
-				colvarPedidoTratado.AutoIncrement = False
-				colvarPedidoTratado.IsNullable = True
-				colvarPedidoTratado.IsPrimaryKey = False
-				colvarPedidoTratado.IsForeignKey = False
-				colvarPedidoTratado.IsReadOnly = False
-				schema.Columns.Add(colvarPedidoTratado)
-
-				Dim colvarPedidoEnviado As New TableSchema.TableColumn(schema)
-				colvarPedidoEnviado.ColumnName = "PedidoEnviado"
-				colvarPedidoEnviado.DataType = DbType.Boolean
-				colvarPedidoEnviado.MaxLength = 0
-				colvarPedidoEnviado.AutoIncrement = False
-				colvarPedidoEnviado.IsNullable = True
-				colvarPedidoEnviado.IsPrimaryKey = False
-				colvarPedidoEnviado.IsForeignKey = False
-				colvarPedidoEnviado.IsReadOnly = False
-				schema.Columns.Add(colvarPedidoEnviado)
-
-				Dim colvarCodigoEscola As New TableSchema.TableColumn(schema)
-				colvarCodigoEscola.ColumnName = "CodigoEscola"
-				colvarCodigoEscola.DataType = DbType.String
-				colvarCodigoEscola.MaxLength = 0
-				colvarCodigoEscola.AutoIncrement = False
-				colvarCodigoEscola.IsNullable = True
-				colvarCodigoEscola.IsPrimaryKey = False
-				colvarCodigoEscola.IsForeignKey = False
-				colvarCodigoEscola.IsReadOnly = False
-				schema.Columns.Add(colvarCodigoEscola)
-
 				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
 				colvarDeletedBy.ColumnName = "DeletedBy"
 				colvarDeletedBy.DataType = DbType.String
@@ -215,6 +215,66 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_PedidoTransferenciaFuncionario, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Nif")> _
+		Public Property Nif() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nif)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nif, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Texto")> _
+		Public Property Texto() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Texto)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Texto, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PedidoEnviado")> _
+		Public Property PedidoEnviado() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoEnviado)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.PedidoEnviado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PedidoEnviadoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoEnviado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoEnviado)
+				If Not value Then
+					SetColumnValue(Columns.PedidoEnviado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PedidoEnviado, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CodigoEscola")> _
+		Public Property CodigoEscola() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodigoEscola)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodigoEscola, value)
 			End Set
 		End Property
 
@@ -254,6 +314,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.DataSubmissaoRececao, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DataSubmissaoRececao, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PedidoTratado")> _
+		Public Property PedidoTratado() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.PedidoTratado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PedidoTratadoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
+				If Not value Then
+					SetColumnValue(Columns.PedidoTratado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PedidoTratado, False)
 				End If
 			End Set
 		End Property
@@ -348,96 +438,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Nif")> _
-		Public Property Nif() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Nif)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Nif, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Texto")> _
-		Public Property Texto() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Texto)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Texto, value)
-			End Set
-		End Property
-
-		<XmlAttribute("PedidoTratado")> _
-		Public Property PedidoTratado() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.PedidoTratado, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property PedidoTratadoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
-				If Not value Then
-					SetColumnValue(Columns.PedidoTratado, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.PedidoTratado, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("PedidoEnviado")> _
-		Public Property PedidoEnviado() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoEnviado)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.PedidoEnviado, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property PedidoEnviadoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoEnviado) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoEnviado)
-				If Not value Then
-					SetColumnValue(Columns.PedidoEnviado, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.PedidoEnviado, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("CodigoEscola")> _
-		Public Property CodigoEscola() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CodigoEscola)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CodigoEscola, value)
-			End Set
-		End Property
-
 		<XmlAttribute("DeletedBy")> _
 		Public Property DeletedBy() As String
 			Get
@@ -456,61 +456,61 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NifColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataSubmissaoRececaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TextoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataPedidoTratadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PedidoEnviadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalTratouPedidoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NifColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataSubmissaoRececaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TextoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PedidoTratadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PedidoTratadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataPedidoTratadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PedidoEnviadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalTratouPedidoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodigoEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
@@ -528,16 +528,16 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_PedidoTransferenciaFuncionario As String = "PK_PedidoTransferenciaFuncionario"
+			Public Shared Nif As String = "Nif"
+			Public Shared Texto As String = "Texto"
+			Public Shared PedidoEnviado As String = "PedidoEnviado"
+			Public Shared CodigoEscola As String = "CodigoEscola"
 			Public Shared NomeEscola As String = "NomeEscola"
 			Public Shared DataSubmissaoRececao As String = "DataSubmissaoRececao"
+			Public Shared PedidoTratado As String = "PedidoTratado"
 			Public Shared DataPedidoTratado As String = "DataPedidoTratado"
 			Public Shared Fk_PessoalTratouPedido As String = "FK_PessoalTratouPedido"
 			Public Shared DeletedOn As String = "DeletedOn"
-			Public Shared Nif As String = "Nif"
-			Public Shared Texto As String = "Texto"
-			Public Shared PedidoTratado As String = "PedidoTratado"
-			Public Shared PedidoEnviado As String = "PedidoEnviado"
-			Public Shared CodigoEscola As String = "CodigoEscola"
 			Public Shared DeletedBy As String = "DeletedBy"
 		End Structure
 #End Region

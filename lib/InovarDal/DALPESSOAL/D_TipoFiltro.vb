@@ -75,17 +75,6 @@ Namespace DALPESSOAL
 				colvarPk_TipoFiltro.IsReadOnly = False
 				schema.Columns.Add(colvarPk_TipoFiltro)
 
-				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
-				colvarDeletedOn.ColumnName = "DeletedOn"
-				colvarDeletedOn.DataType = DbType.DateTime
-				colvarDeletedOn.MaxLength = 0
-				colvarDeletedOn.AutoIncrement = False
-				colvarDeletedOn.IsNullable = True
-				colvarDeletedOn.IsPrimaryKey = False
-				colvarDeletedOn.IsForeignKey = False
-				colvarDeletedOn.IsReadOnly = False
-				schema.Columns.Add(colvarDeletedOn)
-
 				Dim colvarDescricao As New TableSchema.TableColumn(schema)
 				colvarDescricao.ColumnName = "Descricao"
 				colvarDescricao.DataType = DbType.String
@@ -96,6 +85,17 @@ Namespace DALPESSOAL
 				colvarDescricao.IsForeignKey = False
 				colvarDescricao.IsReadOnly = False
 				schema.Columns.Add(colvarDescricao)
+
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
 
 				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
 				colvarDeletedBy.ColumnName = "DeletedBy"
@@ -130,6 +130,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Descricao")> _
+		Public Property Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Descricao, value)
+			End Set
+		End Property
+
 		<XmlAttribute("DeletedOn")> _
 		Public Property DeletedOn() As DateTime
 			Get
@@ -160,16 +170,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Descricao")> _
-		Public Property Descricao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Descricao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Descricao, value)
-			End Set
-		End Property
-
 		<XmlAttribute("DeletedBy")> _
 		Public Property DeletedBy() As String
 			Get
@@ -188,13 +188,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -212,8 +212,8 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_TipoFiltro As String = "PK_TipoFiltro"
-			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared Descricao As String = "Descricao"
+			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared DeletedBy As String = "DeletedBy"
 		End Structure
 #End Region

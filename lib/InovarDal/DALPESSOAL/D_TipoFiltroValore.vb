@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_TipoFiltro.IsReadOnly = False
 				schema.Columns.Add(colvarFk_TipoFiltro)
 
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
+
 				Dim colvarColunaVis As New TableSchema.TableColumn(schema)
 				colvarColunaVis.ColumnName = "ColunaVis"
 				colvarColunaVis.DataType = DbType.Boolean
@@ -190,6 +201,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_TipoFiltro, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_TipoFiltro, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DeletedOn")> _
+		Public Property DeletedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DeletedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DeletedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If Not value Then
+					SetColumnValue(Columns.DeletedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -352,45 +393,51 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ColunaVisColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ColunaPosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ColunaVisColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ColunaColColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ColunaPosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ColunaValColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ColunaColColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ColunaOpColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ColunaValColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ColunaOrdColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ColunaOpColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_TipoFiltroValoreColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ColunaOrdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_TipoFiltroValoreColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
 			End Get
 		End Property
 
@@ -400,6 +447,7 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_TipoFiltro As String = "FK_TipoFiltro"
+			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared ColunaVis As String = "ColunaVis"
 			Public Shared ColunaPos As String = "ColunaPos"
 			Public Shared ColunaCol As String = "ColunaCol"

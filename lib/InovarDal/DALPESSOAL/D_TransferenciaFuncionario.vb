@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarPk_TransferenciaFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarPk_TransferenciaFuncionario)
 
+				Dim colvarEnvioDeFicheiro As New TableSchema.TableColumn(schema)
+				colvarEnvioDeFicheiro.ColumnName = "EnvioDeFicheiro"
+				colvarEnvioDeFicheiro.DataType = DbType.String
+				colvarEnvioDeFicheiro.MaxLength = 0
+				colvarEnvioDeFicheiro.AutoIncrement = False
+				colvarEnvioDeFicheiro.IsNullable = True
+				colvarEnvioDeFicheiro.IsPrimaryKey = False
+				colvarEnvioDeFicheiro.IsForeignKey = False
+				colvarEnvioDeFicheiro.IsReadOnly = False
+				schema.Columns.Add(colvarEnvioDeFicheiro)
+
 				Dim colvarNomeFuncionario As New TableSchema.TableColumn(schema)
 				colvarNomeFuncionario.ColumnName = "NomeFuncionario"
 				colvarNomeFuncionario.DataType = DbType.String
@@ -96,6 +107,17 @@ Namespace DALPESSOAL
 				colvarNomeFuncionario.IsForeignKey = False
 				colvarNomeFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarNomeFuncionario)
+
+				Dim colvarCodigoEscola As New TableSchema.TableColumn(schema)
+				colvarCodigoEscola.ColumnName = "CodigoEscola"
+				colvarCodigoEscola.DataType = DbType.String
+				colvarCodigoEscola.MaxLength = 0
+				colvarCodigoEscola.AutoIncrement = False
+				colvarCodigoEscola.IsNullable = True
+				colvarCodigoEscola.IsPrimaryKey = False
+				colvarCodigoEscola.IsForeignKey = False
+				colvarCodigoEscola.IsReadOnly = False
+				schema.Columns.Add(colvarCodigoEscola)
 
 				Dim colvarNomeEscola As New TableSchema.TableColumn(schema)
 				colvarNomeEscola.ColumnName = "NomeEscola"
@@ -108,6 +130,17 @@ Namespace DALPESSOAL
 				colvarNomeEscola.IsReadOnly = False
 				schema.Columns.Add(colvarNomeEscola)
 
+				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
+				colvarObservacoes.ColumnName = "Observacoes"
+				colvarObservacoes.DataType = DbType.String
+				colvarObservacoes.MaxLength = 0
+				colvarObservacoes.AutoIncrement = False
+				colvarObservacoes.IsNullable = True
+				colvarObservacoes.IsPrimaryKey = False
+				colvarObservacoes.IsForeignKey = False
+				colvarObservacoes.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoes)
+
 				Dim colvarDataSubmissaoRececao As New TableSchema.TableColumn(schema)
 				colvarDataSubmissaoRececao.ColumnName = "DataSubmissaoRececao"
 				colvarDataSubmissaoRececao.DataType = DbType.DateTime
@@ -119,6 +152,17 @@ Namespace DALPESSOAL
 				colvarDataSubmissaoRececao.IsReadOnly = False
 				schema.Columns.Add(colvarDataSubmissaoRececao)
 
+				Dim colvarPedidoTratado As New TableSchema.TableColumn(schema)
+				colvarPedidoTratado.ColumnName = "PedidoTratado"
+				colvarPedidoTratado.DataType = DbType.Boolean
+				colvarPedidoTratado.MaxLength = 0
+				colvarPedidoTratado.AutoIncrement = False
+				colvarPedidoTratado.IsNullable = True
+				colvarPedidoTratado.IsPrimaryKey = False
+				colvarPedidoTratado.IsForeignKey = False
+				colvarPedidoTratado.IsReadOnly = False
+				schema.Columns.Add(colvarPedidoTratado)
+
 				Dim colvarDataPedidoTratado As New TableSchema.TableColumn(schema)
 				colvarDataPedidoTratado.ColumnName = "DataPedidoTratado"
 				colvarDataPedidoTratado.DataType = DbType.DateTime
@@ -129,6 +173,17 @@ Namespace DALPESSOAL
 				colvarDataPedidoTratado.IsForeignKey = False
 				colvarDataPedidoTratado.IsReadOnly = False
 				schema.Columns.Add(colvarDataPedidoTratado)
+
+				Dim colvarFk_PessoalTratouPedido As New TableSchema.TableColumn(schema)
+				colvarFk_PessoalTratouPedido.ColumnName = "FK_PessoalTratouPedido"
+				colvarFk_PessoalTratouPedido.DataType = DbType.Int32
+				colvarFk_PessoalTratouPedido.MaxLength = 0
+				colvarFk_PessoalTratouPedido.AutoIncrement = False
+				colvarFk_PessoalTratouPedido.IsNullable = True
+				colvarFk_PessoalTratouPedido.IsPrimaryKey = False
+				colvarFk_PessoalTratouPedido.IsForeignKey = False
+				colvarFk_PessoalTratouPedido.IsReadOnly = False
+				schema.Columns.Add(colvarFk_PessoalTratouPedido)
 
 				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
 				colvarDeletedOn.ColumnName = "DeletedOn"
@@ -152,28 +207,6 @@ Namespace DALPESSOAL
 				colvarModifiedBy.IsReadOnly = False
 				schema.Columns.Add(colvarModifiedBy)
 
-				Dim colvarPedidoTratado As New TableSchema.TableColumn(schema)
-				colvarPedidoTratado.ColumnName = "PedidoTratado"
-				colvarPedidoTratado.DataType = DbType.Boolean
-				colvarPedidoTratado.MaxLength = 0
-				colvarPedidoTratado.AutoIncrement = False
-				colvarPedidoTratado.IsNullable = True
-				colvarPedidoTratado.IsPrimaryKey = False
-				colvarPedidoTratado.IsForeignKey = False
-				colvarPedidoTratado.IsReadOnly = False
-				schema.Columns.Add(colvarPedidoTratado)
-
-				Dim colvarFk_PessoalTratouPedido As New TableSchema.TableColumn(schema)
-				colvarFk_PessoalTratouPedido.ColumnName = "FK_PessoalTratouPedido"
-				colvarFk_PessoalTratouPedido.DataType = DbType.Int32
-				colvarFk_PessoalTratouPedido.MaxLength = 0
-				colvarFk_PessoalTratouPedido.AutoIncrement = False
-				colvarFk_PessoalTratouPedido.IsNullable = True
-				colvarFk_PessoalTratouPedido.IsPrimaryKey = False
-				colvarFk_PessoalTratouPedido.IsForeignKey = False
-				colvarFk_PessoalTratouPedido.IsReadOnly = False
-				schema.Columns.Add(colvarFk_PessoalTratouPedido)
-
 				Dim colvarDados As New TableSchema.TableColumn(schema)
 				colvarDados.ColumnName = "Dados"
 				colvarDados.DataType = DbType.Int32
@@ -184,39 +217,6 @@ Namespace DALPESSOAL
 				colvarDados.IsForeignKey = False
 				colvarDados.IsReadOnly = False
 				schema.Columns.Add(colvarDados)
-
-				Dim colvarEnvioDeFicheiro As New TableSchema.TableColumn(schema)
-				colvarEnvioDeFicheiro.ColumnName = "EnvioDeFicheiro"
-				colvarEnvioDeFicheiro.DataType = DbType.String
-				colvarEnvioDeFicheiro.MaxLength = 0
-				colvarEnvioDeFicheiro.AutoIncrement = False
-				colvarEnvioDeFicheiro.IsNullable = True
-				colvarEnvioDeFicheiro.IsPrimaryKey = False
-				colvarEnvioDeFicheiro.IsForeignKey = False
-				colvarEnvioDeFicheiro.IsReadOnly = False
-				schema.Columns.Add(colvarEnvioDeFicheiro)
-
-				Dim colvarCodigoEscola As New TableSchema.TableColumn(schema)
-				colvarCodigoEscola.ColumnName = "CodigoEscola"
-				colvarCodigoEscola.DataType = DbType.String
-				colvarCodigoEscola.MaxLength = 0
-				colvarCodigoEscola.AutoIncrement = False
-				colvarCodigoEscola.IsNullable = True
-				colvarCodigoEscola.IsPrimaryKey = False
-				colvarCodigoEscola.IsForeignKey = False
-				colvarCodigoEscola.IsReadOnly = False
-				schema.Columns.Add(colvarCodigoEscola)
-
-				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
-				colvarObservacoes.ColumnName = "Observacoes"
-				colvarObservacoes.DataType = DbType.String
-				colvarObservacoes.MaxLength = 0
-				colvarObservacoes.AutoIncrement = False
-				colvarObservacoes.IsNullable = True
-				colvarObservacoes.IsPrimaryKey = False
-				colvarObservacoes.IsForeignKey = False
-				colvarObservacoes.IsReadOnly = False
-				schema.Columns.Add(colvarObservacoes)
 
 				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
 				colvarDeletedBy.ColumnName = "DeletedBy"
@@ -281,6 +281,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("EnvioDeFicheiro")> _
+		Public Property EnvioDeFicheiro() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EnvioDeFicheiro)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EnvioDeFicheiro, value)
+			End Set
+		End Property
+
 		<XmlAttribute("NomeFuncionario")> _
 		Public Property NomeFuncionario() As String
 			Get
@@ -291,6 +301,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("CodigoEscola")> _
+		Public Property CodigoEscola() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodigoEscola)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodigoEscola, value)
+			End Set
+		End Property
+
 		<XmlAttribute("NomeEscola")> _
 		Public Property NomeEscola() As String
 			Get
@@ -298,6 +318,16 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.NomeEscola, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacoes, value)
 			End Set
 		End Property
 
@@ -331,6 +361,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("PedidoTratado")> _
+		Public Property PedidoTratado() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.PedidoTratado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PedidoTratadoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
+				If Not value Then
+					SetColumnValue(Columns.PedidoTratado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PedidoTratado, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("DataPedidoTratado")> _
 		Public Property DataPedidoTratado() As DateTime
 			Get
@@ -357,6 +417,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.DataPedidoTratado, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DataPedidoTratado, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_PessoalTratouPedido")> _
+		Public Property Fk_PessoalTratouPedido() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTratouPedido)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_PessoalTratouPedido, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalTratouPedidoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTratouPedido) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTratouPedido)
+				If Not value Then
+					SetColumnValue(Columns.Fk_PessoalTratouPedido, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_PessoalTratouPedido, 0)
 				End If
 			End Set
 		End Property
@@ -401,66 +491,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("PedidoTratado")> _
-		Public Property PedidoTratado() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.PedidoTratado, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property PedidoTratadoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PedidoTratado)
-				If Not value Then
-					SetColumnValue(Columns.PedidoTratado, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.PedidoTratado, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_PessoalTratouPedido")> _
-		Public Property Fk_PessoalTratouPedido() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTratouPedido)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_PessoalTratouPedido, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_PessoalTratouPedidoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTratouPedido) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTratouPedido)
-				If Not value Then
-					SetColumnValue(Columns.Fk_PessoalTratouPedido, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_PessoalTratouPedido, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Dados")> _
 		Public Property Dados() As Integer
 			Get
@@ -491,36 +521,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("EnvioDeFicheiro")> _
-		Public Property EnvioDeFicheiro() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.EnvioDeFicheiro)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.EnvioDeFicheiro, value)
-			End Set
-		End Property
-
-		<XmlAttribute("CodigoEscola")> _
-		Public Property CodigoEscola() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CodigoEscola)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CodigoEscola, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Observacoes")> _
-		Public Property Observacoes() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Observacoes)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Observacoes, value)
-			End Set
-		End Property
-
 		<XmlAttribute("DeletedBy")> _
 		Public Property DeletedBy() As String
 			Get
@@ -545,37 +545,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EnvioDeFicheiroColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataSubmissaoRececaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataPedidoTratadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ModifiedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataSubmissaoRececaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
@@ -587,31 +587,31 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalTratouPedidoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataPedidoTratadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DadosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalTratouPedidoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EnvioDeFicheiroColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodigoEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ModifiedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DadosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
@@ -630,18 +630,18 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Pk_TransferenciaFuncionario As String = "PK_TransferenciaFuncionario"
+			Public Shared EnvioDeFicheiro As String = "EnvioDeFicheiro"
 			Public Shared NomeFuncionario As String = "NomeFuncionario"
+			Public Shared CodigoEscola As String = "CodigoEscola"
 			Public Shared NomeEscola As String = "NomeEscola"
+			Public Shared Observacoes As String = "Observacoes"
 			Public Shared DataSubmissaoRececao As String = "DataSubmissaoRececao"
+			Public Shared PedidoTratado As String = "PedidoTratado"
 			Public Shared DataPedidoTratado As String = "DataPedidoTratado"
+			Public Shared Fk_PessoalTratouPedido As String = "FK_PessoalTratouPedido"
 			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared ModifiedBy As String = "ModifiedBy"
-			Public Shared PedidoTratado As String = "PedidoTratado"
-			Public Shared Fk_PessoalTratouPedido As String = "FK_PessoalTratouPedido"
 			Public Shared Dados As String = "Dados"
-			Public Shared EnvioDeFicheiro As String = "EnvioDeFicheiro"
-			Public Shared CodigoEscola As String = "CodigoEscola"
-			Public Shared Observacoes As String = "Observacoes"
 			Public Shared DeletedBy As String = "DeletedBy"
 		End Structure
 #End Region

@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarTipoDesconto As New TableSchema.TableColumn(schema)
-				colvarTipoDesconto.ColumnName = "TipoDesconto"
-				colvarTipoDesconto.DataType = DbType.Int32
-				colvarTipoDesconto.MaxLength = 0
-				colvarTipoDesconto.AutoIncrement = False
-				colvarTipoDesconto.IsNullable = True
-				colvarTipoDesconto.IsPrimaryKey = False
-				colvarTipoDesconto.IsForeignKey = False
-				colvarTipoDesconto.IsReadOnly = False
-				schema.Columns.Add(colvarTipoDesconto)
-
 				Dim colvarPk_Desconto As New TableSchema.TableColumn(schema)
 				colvarPk_Desconto.ColumnName = "PK_Desconto"
 				colvarPk_Desconto.DataType = DbType.Int32
@@ -86,16 +75,16 @@ Namespace DALPESSOAL
 				colvarPk_Desconto.IsReadOnly = False
 				schema.Columns.Add(colvarPk_Desconto)
 
-				Dim colvarOrdem As New TableSchema.TableColumn(schema)
-				colvarOrdem.ColumnName = "Ordem"
-				colvarOrdem.DataType = DbType.Int32
-				colvarOrdem.MaxLength = 0
-				colvarOrdem.AutoIncrement = False
-				colvarOrdem.IsNullable = True
-				colvarOrdem.IsPrimaryKey = False
-				colvarOrdem.IsForeignKey = False
-				colvarOrdem.IsReadOnly = False
-				schema.Columns.Add(colvarOrdem)
+				Dim colvarTipoDesconto As New TableSchema.TableColumn(schema)
+				colvarTipoDesconto.ColumnName = "TipoDesconto"
+				colvarTipoDesconto.DataType = DbType.Int32
+				colvarTipoDesconto.MaxLength = 0
+				colvarTipoDesconto.AutoIncrement = False
+				colvarTipoDesconto.IsNullable = True
+				colvarTipoDesconto.IsPrimaryKey = False
+				colvarTipoDesconto.IsForeignKey = False
+				colvarTipoDesconto.IsReadOnly = False
+				schema.Columns.Add(colvarTipoDesconto)
 
 				Dim colvarDescontoX As New TableSchema.TableColumn(schema)
 				colvarDescontoX.ColumnName = "DescontoX"
@@ -108,6 +97,17 @@ Namespace DALPESSOAL
 				colvarDescontoX.IsReadOnly = False
 				schema.Columns.Add(colvarDescontoX)
 
+				Dim colvarOrdem As New TableSchema.TableColumn(schema)
+				colvarOrdem.ColumnName = "Ordem"
+				colvarOrdem.DataType = DbType.Int32
+				colvarOrdem.MaxLength = 0
+				colvarOrdem.AutoIncrement = False
+				colvarOrdem.IsNullable = True
+				colvarOrdem.IsPrimaryKey = False
+				colvarOrdem.IsForeignKey = False
+				colvarOrdem.IsReadOnly = False
+				schema.Columns.Add(colvarOrdem)
+
 				Dim colvarDescricao As New TableSchema.TableColumn(schema)
 				colvarDescricao.ColumnName = "Descricao"
 				colvarDescricao.DataType = DbType.String
@@ -118,6 +118,17 @@ Namespace DALPESSOAL
 				colvarDescricao.IsForeignKey = False
 				colvarDescricao.IsReadOnly = False
 				schema.Columns.Add(colvarDescricao)
+
+				Dim colvarEmail As New TableSchema.TableColumn(schema)
+				colvarEmail.ColumnName = "Email"
+				colvarEmail.DataType = DbType.String
+				colvarEmail.MaxLength = 0
+				colvarEmail.AutoIncrement = False
+				colvarEmail.IsNullable = True
+				colvarEmail.IsPrimaryKey = False
+				colvarEmail.IsForeignKey = False
+				colvarEmail.IsReadOnly = False
+				schema.Columns.Add(colvarEmail)
 
 				Dim colvarDescontaValorPercent As New TableSchema.TableColumn(schema)
 				colvarDescontaValorPercent.ColumnName = "DescontaValorPercent"
@@ -141,6 +152,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Pk_Desconto")> _
+		Public Property Pk_Desconto() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_Desconto)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_Desconto, value)
+			End Set
+		End Property
 
 		<XmlAttribute("TipoDesconto")> _
 		Public Property TipoDesconto() As Integer
@@ -172,13 +193,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_Desconto")> _
-		Public Property Pk_Desconto() As Integer
+		<XmlAttribute("DescontoX")> _
+		Public Property DescontoX() As String
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Desconto)
+				Return GetColumnValue(Of String)(Columns.DescontoX)
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Desconto, value)
+			Set(ByVal value As String)
+				SetColumnValue(Columns.DescontoX, value)
 			End Set
 		End Property
 
@@ -212,16 +233,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DescontoX")> _
-		Public Property DescontoX() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.DescontoX)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.DescontoX, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Descricao")> _
 		Public Property Descricao() As String
 			Get
@@ -229,6 +240,16 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Descricao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Email")> _
+		Public Property Email() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Email)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Email, value)
 			End Set
 		End Property
 
@@ -264,25 +285,25 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property TipoDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_DescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_DescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property OrdemColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property OrdemColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -294,9 +315,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontaValorPercentColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DescontaValorPercentColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -305,11 +332,12 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared TipoDesconto As String = "TipoDesconto"
 			Public Shared Pk_Desconto As String = "PK_Desconto"
-			Public Shared Ordem As String = "Ordem"
+			Public Shared TipoDesconto As String = "TipoDesconto"
 			Public Shared DescontoX As String = "DescontoX"
+			Public Shared Ordem As String = "Ordem"
 			Public Shared Descricao As String = "Descricao"
+			Public Shared Email As String = "Email"
 			Public Shared DescontaValorPercent As String = "DescontaValorPercent"
 		End Structure
 #End Region

@@ -75,17 +75,6 @@ Namespace DALPESSOAL
 				colvarFk_PessoalDocente.IsReadOnly = False
 				schema.Columns.Add(colvarFk_PessoalDocente)
 
-				Dim colvarPk_DiretorCicloDocente As New TableSchema.TableColumn(schema)
-				colvarPk_DiretorCicloDocente.ColumnName = "PK_DiretorCicloDocente"
-				colvarPk_DiretorCicloDocente.DataType = DbType.Int32
-				colvarPk_DiretorCicloDocente.MaxLength = 0
-				colvarPk_DiretorCicloDocente.AutoIncrement = True
-				colvarPk_DiretorCicloDocente.IsNullable = False
-				colvarPk_DiretorCicloDocente.IsPrimaryKey = True
-				colvarPk_DiretorCicloDocente.IsForeignKey = False
-				colvarPk_DiretorCicloDocente.IsReadOnly = False
-				schema.Columns.Add(colvarPk_DiretorCicloDocente)
-
 				Dim colvarFk_DiretorCiclo As New TableSchema.TableColumn(schema)
 				colvarFk_DiretorCiclo.ColumnName = "FK_DiretorCiclo"
 				colvarFk_DiretorCiclo.DataType = DbType.Int32
@@ -96,6 +85,17 @@ Namespace DALPESSOAL
 				colvarFk_DiretorCiclo.IsForeignKey = False
 				colvarFk_DiretorCiclo.IsReadOnly = False
 				schema.Columns.Add(colvarFk_DiretorCiclo)
+
+				Dim colvarPk_DiretorCicloDocente As New TableSchema.TableColumn(schema)
+				colvarPk_DiretorCicloDocente.ColumnName = "PK_DiretorCicloDocente"
+				colvarPk_DiretorCicloDocente.DataType = DbType.Int32
+				colvarPk_DiretorCicloDocente.MaxLength = 0
+				colvarPk_DiretorCicloDocente.AutoIncrement = True
+				colvarPk_DiretorCicloDocente.IsNullable = False
+				colvarPk_DiretorCicloDocente.IsPrimaryKey = True
+				colvarPk_DiretorCicloDocente.IsForeignKey = False
+				colvarPk_DiretorCicloDocente.IsReadOnly = False
+				schema.Columns.Add(colvarPk_DiretorCicloDocente)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("DiretorCicloDocentes", schema)
@@ -139,16 +139,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_DiretorCicloDocente")> _
-		Public Property Pk_DiretorCicloDocente() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_DiretorCicloDocente)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_DiretorCicloDocente, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Fk_DiretorCiclo")> _
 		Public Property Fk_DiretorCiclo() As Integer
 			Get
@@ -178,6 +168,16 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Pk_DiretorCicloDocente")> _
+		Public Property Pk_DiretorCicloDocente() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_DiretorCicloDocente)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_DiretorCicloDocente, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -187,13 +187,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_DiretorCicloDocenteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_DiretorCicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_DiretorCicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_DiretorCicloDocenteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -205,8 +205,8 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_PessoalDocente As String = "FK_PessoalDocente"
-			Public Shared Pk_DiretorCicloDocente As String = "PK_DiretorCicloDocente"
 			Public Shared Fk_DiretorCiclo As String = "FK_DiretorCiclo"
+			Public Shared Pk_DiretorCicloDocente As String = "PK_DiretorCicloDocente"
 		End Structure
 #End Region
 	End Class

@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarDia.IsReadOnly = False
 				schema.Columns.Add(colvarDia)
 
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
 				Dim colvarEnvioComSucesso As New TableSchema.TableColumn(schema)
 				colvarEnvioComSucesso.ColumnName = "EnvioComSucesso"
 				colvarEnvioComSucesso.DataType = DbType.Boolean
@@ -108,16 +119,27 @@ Namespace DALPESSOAL
 				colvarEmailCC.IsReadOnly = False
 				schema.Columns.Add(colvarEmailCC)
 
-				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
-				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.Int32
-				colvarFk_Pessoal.MaxLength = 0
-				colvarFk_Pessoal.AutoIncrement = False
-				colvarFk_Pessoal.IsNullable = True
-				colvarFk_Pessoal.IsPrimaryKey = False
-				colvarFk_Pessoal.IsForeignKey = False
-				colvarFk_Pessoal.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Pessoal)
+				Dim colvarErroEnvio As New TableSchema.TableColumn(schema)
+				colvarErroEnvio.ColumnName = "ErroEnvio"
+				colvarErroEnvio.DataType = DbType.String
+				colvarErroEnvio.MaxLength = 0
+				colvarErroEnvio.AutoIncrement = False
+				colvarErroEnvio.IsNullable = True
+				colvarErroEnvio.IsPrimaryKey = False
+				colvarErroEnvio.IsForeignKey = False
+				colvarErroEnvio.IsReadOnly = False
+				schema.Columns.Add(colvarErroEnvio)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
 
 				Dim colvarEmailDe As New TableSchema.TableColumn(schema)
 				colvarEmailDe.ColumnName = "EmailDe"
@@ -140,17 +162,6 @@ Namespace DALPESSOAL
 				colvarEmailPara.IsForeignKey = False
 				colvarEmailPara.IsReadOnly = False
 				schema.Columns.Add(colvarEmailPara)
-
-				Dim colvarErroEnvio As New TableSchema.TableColumn(schema)
-				colvarErroEnvio.ColumnName = "ErroEnvio"
-				colvarErroEnvio.DataType = DbType.String
-				colvarErroEnvio.MaxLength = 0
-				colvarErroEnvio.AutoIncrement = False
-				colvarErroEnvio.IsNullable = True
-				colvarErroEnvio.IsPrimaryKey = False
-				colvarErroEnvio.IsForeignKey = False
-				colvarErroEnvio.IsReadOnly = False
-				schema.Columns.Add(colvarErroEnvio)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("E_EmailAniversarios", schema)
@@ -190,6 +201,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Dia, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Dia, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
 				End If
 			End Set
 		End Property
@@ -244,32 +285,42 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_Pessoal")> _
-		Public Property Fk_Pessoal() As Integer
+		<XmlAttribute("ErroEnvio")> _
+		Public Property ErroEnvio() As String
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				Return GetColumnValue(Of String)(Columns.ErroEnvio)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ErroEnvio, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
 				If columnValue Is Nothing Then
-					Return 0
+					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Pessoal, value)
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Fk_PessoalHasValue() As Boolean
+		Public Property CreatedOnHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
 				If Not value Then
-					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+					SetColumnValue(Columns.CreatedOn, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Pessoal, 0)
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -293,16 +344,6 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.EmailPara, value)
 			End Set
 		End Property
-
-		<XmlAttribute("ErroEnvio")> _
-		Public Property ErroEnvio() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.ErroEnvio)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.ErroEnvio, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -312,45 +353,51 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EnvioComSucessoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_EmailAniversarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EnvioComSucessoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailCCColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_EmailAniversarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailCCColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailDeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ErroEnvioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailParaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ErroEnvioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailDeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property EmailParaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
 			End Get
 		End Property
 
@@ -360,13 +407,14 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Dia As String = "Dia"
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared EnvioComSucesso As String = "EnvioComSucesso"
 			Public Shared Pk_EmailAniversario As String = "PK_EmailAniversario"
 			Public Shared EmailCC As String = "EmailCC"
-			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared ErroEnvio As String = "ErroEnvio"
+			Public Shared CreatedOn As String = "CreatedOn"
 			Public Shared EmailDe As String = "EmailDe"
 			Public Shared EmailPara As String = "EmailPara"
-			Public Shared ErroEnvio As String = "ErroEnvio"
 		End Structure
 #End Region
 	End Class

@@ -86,17 +86,6 @@ Namespace DALPESSOAL
 				colvarVencimento.IsReadOnly = False
 				schema.Columns.Add(colvarVencimento)
 
-				Dim colvarPk_Escaloes As New TableSchema.TableColumn(schema)
-				colvarPk_Escaloes.ColumnName = "PK_Escaloes"
-				colvarPk_Escaloes.DataType = DbType.Int32
-				colvarPk_Escaloes.MaxLength = 0
-				colvarPk_Escaloes.AutoIncrement = True
-				colvarPk_Escaloes.IsNullable = False
-				colvarPk_Escaloes.IsPrimaryKey = True
-				colvarPk_Escaloes.IsForeignKey = False
-				colvarPk_Escaloes.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Escaloes)
-
 				Dim colvarEscalao As New TableSchema.TableColumn(schema)
 				colvarEscalao.ColumnName = "Escalao"
 				colvarEscalao.DataType = DbType.String
@@ -119,16 +108,16 @@ Namespace DALPESSOAL
 				colvarIDGrupoEscalao.IsReadOnly = False
 				schema.Columns.Add(colvarIDGrupoEscalao)
 
-				Dim colvarAdicional As New TableSchema.TableColumn(schema)
-				colvarAdicional.ColumnName = "Adicional"
-				colvarAdicional.DataType = DbType.Boolean
-				colvarAdicional.MaxLength = 0
-				colvarAdicional.AutoIncrement = False
-				colvarAdicional.IsNullable = True
-				colvarAdicional.IsPrimaryKey = False
-				colvarAdicional.IsForeignKey = False
-				colvarAdicional.IsReadOnly = False
-				schema.Columns.Add(colvarAdicional)
+				Dim colvarPk_Escaloes As New TableSchema.TableColumn(schema)
+				colvarPk_Escaloes.ColumnName = "PK_Escaloes"
+				colvarPk_Escaloes.DataType = DbType.Int32
+				colvarPk_Escaloes.MaxLength = 0
+				colvarPk_Escaloes.AutoIncrement = True
+				colvarPk_Escaloes.IsNullable = False
+				colvarPk_Escaloes.IsPrimaryKey = True
+				colvarPk_Escaloes.IsForeignKey = False
+				colvarPk_Escaloes.IsReadOnly = False
+				schema.Columns.Add(colvarPk_Escaloes)
 
 				Dim colvarPosicaoRemuneratoria As New TableSchema.TableColumn(schema)
 				colvarPosicaoRemuneratoria.ColumnName = "PosicaoRemuneratoria"
@@ -151,6 +140,17 @@ Namespace DALPESSOAL
 				colvarAnos.IsForeignKey = False
 				colvarAnos.IsReadOnly = False
 				schema.Columns.Add(colvarAnos)
+
+				Dim colvarAdicional As New TableSchema.TableColumn(schema)
+				colvarAdicional.ColumnName = "Adicional"
+				colvarAdicional.DataType = DbType.Boolean
+				colvarAdicional.MaxLength = 0
+				colvarAdicional.AutoIncrement = False
+				colvarAdicional.IsNullable = True
+				colvarAdicional.IsPrimaryKey = False
+				colvarAdicional.IsForeignKey = False
+				colvarAdicional.IsReadOnly = False
+				schema.Columns.Add(colvarAdicional)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("Escaloes", schema)
@@ -224,16 +224,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_Escaloes")> _
-		Public Property Pk_Escaloes() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Escaloes)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Escaloes, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Escalao")> _
 		Public Property Escalao() As String
 			Get
@@ -274,6 +264,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Pk_Escaloes")> _
+		Public Property Pk_Escaloes() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_Escaloes)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_Escaloes, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoRemuneratoria")> _
+		Public Property PosicaoRemuneratoria() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.PosicaoRemuneratoria)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.PosicaoRemuneratoria, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Anos")> _
+		Public Property Anos() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Anos)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Anos, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Adicional")> _
 		Public Property Adicional() As Boolean
 			Get
@@ -303,26 +323,6 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("PosicaoRemuneratoria")> _
-		Public Property PosicaoRemuneratoria() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.PosicaoRemuneratoria)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.PosicaoRemuneratoria, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Anos")> _
-		Public Property Anos() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Anos)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Anos, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -338,37 +338,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_EscaloesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDGrupoEscalaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IDGrupoEscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_EscaloesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AdicionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PosicaoRemuneratoriaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PosicaoRemuneratoriaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AdicionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
@@ -381,12 +381,12 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Indice As String = "Indice"
 			Public Shared Vencimento As String = "Vencimento"
-			Public Shared Pk_Escaloes As String = "PK_Escaloes"
 			Public Shared Escalao As String = "Escalao"
 			Public Shared IDGrupoEscalao As String = "IDGrupoEscalao"
-			Public Shared Adicional As String = "Adicional"
+			Public Shared Pk_Escaloes As String = "PK_Escaloes"
 			Public Shared PosicaoRemuneratoria As String = "PosicaoRemuneratoria"
 			Public Shared Anos As String = "Anos"
+			Public Shared Adicional As String = "Adicional"
 		End Structure
 #End Region
 	End Class

@@ -64,16 +64,16 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarNIFRepresentanteLegal As New TableSchema.TableColumn(schema)
-				colvarNIFRepresentanteLegal.ColumnName = "NIFRepresentanteLegal"
-				colvarNIFRepresentanteLegal.DataType = DbType.String
-				colvarNIFRepresentanteLegal.MaxLength = 0
-				colvarNIFRepresentanteLegal.AutoIncrement = False
-				colvarNIFRepresentanteLegal.IsNullable = True
-				colvarNIFRepresentanteLegal.IsPrimaryKey = False
-				colvarNIFRepresentanteLegal.IsForeignKey = False
-				colvarNIFRepresentanteLegal.IsReadOnly = False
-				schema.Columns.Add(colvarNIFRepresentanteLegal)
+				Dim colvarCodigoEscolaMISI As New TableSchema.TableColumn(schema)
+				colvarCodigoEscolaMISI.ColumnName = "CodigoEscolaMISI"
+				colvarCodigoEscolaMISI.DataType = DbType.String
+				colvarCodigoEscolaMISI.MaxLength = 0
+				colvarCodigoEscolaMISI.AutoIncrement = False
+				colvarCodigoEscolaMISI.IsNullable = True
+				colvarCodigoEscolaMISI.IsPrimaryKey = False
+				colvarCodigoEscolaMISI.IsForeignKey = False
+				colvarCodigoEscolaMISI.IsReadOnly = False
+				schema.Columns.Add(colvarCodigoEscolaMISI)
 
 				Dim colvarNomeEscolaImpressao As New TableSchema.TableColumn(schema)
 				colvarNomeEscolaImpressao.ColumnName = "NomeEscolaImpressao"
@@ -86,16 +86,16 @@ Namespace DALPESSOAL
 				colvarNomeEscolaImpressao.IsReadOnly = False
 				schema.Columns.Add(colvarNomeEscolaImpressao)
 
-				Dim colvarCodigoEscolaMISI As New TableSchema.TableColumn(schema)
-				colvarCodigoEscolaMISI.ColumnName = "CodigoEscolaMISI"
-				colvarCodigoEscolaMISI.DataType = DbType.String
-				colvarCodigoEscolaMISI.MaxLength = 0
-				colvarCodigoEscolaMISI.AutoIncrement = False
-				colvarCodigoEscolaMISI.IsNullable = True
-				colvarCodigoEscolaMISI.IsPrimaryKey = False
-				colvarCodigoEscolaMISI.IsForeignKey = False
-				colvarCodigoEscolaMISI.IsReadOnly = False
-				schema.Columns.Add(colvarCodigoEscolaMISI)
+				Dim colvarNIFRepresentanteLegal As New TableSchema.TableColumn(schema)
+				colvarNIFRepresentanteLegal.ColumnName = "NIFRepresentanteLegal"
+				colvarNIFRepresentanteLegal.DataType = DbType.String
+				colvarNIFRepresentanteLegal.MaxLength = 0
+				colvarNIFRepresentanteLegal.AutoIncrement = False
+				colvarNIFRepresentanteLegal.IsNullable = True
+				colvarNIFRepresentanteLegal.IsPrimaryKey = False
+				colvarNIFRepresentanteLegal.IsForeignKey = False
+				colvarNIFRepresentanteLegal.IsReadOnly = False
+				schema.Columns.Add(colvarNIFRepresentanteLegal)
 
 				Dim colvarEmail As New TableSchema.TableColumn(schema)
 				colvarEmail.ColumnName = "Email"
@@ -130,6 +130,17 @@ Namespace DALPESSOAL
 				colvarNomeEscola.IsReadOnly = False
 				schema.Columns.Add(colvarNomeEscola)
 
+				Dim colvarNif As New TableSchema.TableColumn(schema)
+				colvarNif.ColumnName = "Nif"
+				colvarNif.DataType = DbType.String
+				colvarNif.MaxLength = 0
+				colvarNif.AutoIncrement = False
+				colvarNif.IsNullable = True
+				colvarNif.IsPrimaryKey = False
+				colvarNif.IsForeignKey = False
+				colvarNif.IsReadOnly = False
+				schema.Columns.Add(colvarNif)
+
 				Dim colvarPk_Escola As New TableSchema.TableColumn(schema)
 				colvarPk_Escola.ColumnName = "PK_Escola"
 				colvarPk_Escola.DataType = DbType.Int32
@@ -153,13 +164,13 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
-		<XmlAttribute("NIFRepresentanteLegal")> _
-		Public Property NIFRepresentanteLegal() As String
+		<XmlAttribute("CodigoEscolaMISI")> _
+		Public Property CodigoEscolaMISI() As String
 			Get
-				Return GetColumnValue(Of String)(Columns.NIFRepresentanteLegal)
+				Return GetColumnValue(Of String)(Columns.CodigoEscolaMISI)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.NIFRepresentanteLegal, value)
+				SetColumnValue(Columns.CodigoEscolaMISI, value)
 			End Set
 		End Property
 
@@ -173,13 +184,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("CodigoEscolaMISI")> _
-		Public Property CodigoEscolaMISI() As String
+		<XmlAttribute("NIFRepresentanteLegal")> _
+		Public Property NIFRepresentanteLegal() As String
 			Get
-				Return GetColumnValue(Of String)(Columns.CodigoEscolaMISI)
+				Return GetColumnValue(Of String)(Columns.NIFRepresentanteLegal)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.CodigoEscolaMISI, value)
+				SetColumnValue(Columns.NIFRepresentanteLegal, value)
 			End Set
 		End Property
 
@@ -213,6 +224,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Nif")> _
+		Public Property Nif() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nif)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nif, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_Escola")> _
 		Public Property Pk_Escola() As Integer
 			Get
@@ -225,7 +246,7 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property NIFRepresentanteLegalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoEscolaMISIColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -237,7 +258,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodigoEscolaMISIColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NIFRepresentanteLegalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -261,9 +282,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NifColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_EscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
 			End Get
 		End Property
 
@@ -272,12 +299,13 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared NIFRepresentanteLegal As String = "NIFRepresentanteLegal"
-			Public Shared NomeEscolaImpressao As String = "NomeEscolaImpressao"
 			Public Shared CodigoEscolaMISI As String = "CodigoEscolaMISI"
+			Public Shared NomeEscolaImpressao As String = "NomeEscolaImpressao"
+			Public Shared NIFRepresentanteLegal As String = "NIFRepresentanteLegal"
 			Public Shared Email As String = "Email"
 			Public Shared Nc As String = "Nc"
 			Public Shared NomeEscola As String = "NomeEscola"
+			Public Shared Nif As String = "Nif"
 			Public Shared Pk_Escola As String = "PK_Escola"
 		End Structure
 #End Region

@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarResultadoIGEFE As New TableSchema.TableColumn(schema)
+				colvarResultadoIGEFE.ColumnName = "ResultadoIGEFE"
+				colvarResultadoIGEFE.DataType = DbType.String
+				colvarResultadoIGEFE.MaxLength = 0
+				colvarResultadoIGEFE.AutoIncrement = False
+				colvarResultadoIGEFE.IsNullable = True
+				colvarResultadoIGEFE.IsPrimaryKey = False
+				colvarResultadoIGEFE.IsForeignKey = False
+				colvarResultadoIGEFE.IsReadOnly = False
+				schema.Columns.Add(colvarResultadoIGEFE)
+
 				Dim colvarEnviouFicheiro As New TableSchema.TableColumn(schema)
 				colvarEnviouFicheiro.ColumnName = "EnviouFicheiro"
 				colvarEnviouFicheiro.DataType = DbType.Boolean
@@ -85,17 +96,6 @@ Namespace DALPESSOAL
 				colvarEnvioComSucesso.IsForeignKey = False
 				colvarEnvioComSucesso.IsReadOnly = False
 				schema.Columns.Add(colvarEnvioComSucesso)
-
-				Dim colvarResultadoIGEFE As New TableSchema.TableColumn(schema)
-				colvarResultadoIGEFE.ColumnName = "ResultadoIGEFE"
-				colvarResultadoIGEFE.DataType = DbType.String
-				colvarResultadoIGEFE.MaxLength = 0
-				colvarResultadoIGEFE.AutoIncrement = False
-				colvarResultadoIGEFE.IsNullable = True
-				colvarResultadoIGEFE.IsPrimaryKey = False
-				colvarResultadoIGEFE.IsForeignKey = False
-				colvarResultadoIGEFE.IsReadOnly = False
-				schema.Columns.Add(colvarResultadoIGEFE)
 
 				Dim colvarPk_ExportacaoMISILOG As New TableSchema.TableColumn(schema)
 				colvarPk_ExportacaoMISILOG.ColumnName = "PK_ExportacaoMISILOG"
@@ -119,6 +119,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("ResultadoIGEFE")> _
+		Public Property ResultadoIGEFE() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ResultadoIGEFE)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ResultadoIGEFE, value)
+			End Set
+		End Property
 
 		<XmlAttribute("EnviouFicheiro")> _
 		Public Property EnviouFicheiro() As Boolean
@@ -180,16 +190,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("ResultadoIGEFE")> _
-		Public Property ResultadoIGEFE() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.ResultadoIGEFE)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.ResultadoIGEFE, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_ExportacaoMISILOG")> _
 		Public Property Pk_ExportacaoMISILOG() As Integer
 			Get
@@ -202,19 +202,19 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property EnviouFicheiroColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ResultadoIGEFEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EnvioComSucessoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EnviouFicheiroColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ResultadoIGEFEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EnvioComSucessoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -231,9 +231,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared ResultadoIGEFE As String = "ResultadoIGEFE"
 			Public Shared EnviouFicheiro As String = "EnviouFicheiro"
 			Public Shared EnvioComSucesso As String = "EnvioComSucesso"
-			Public Shared ResultadoIGEFE As String = "ResultadoIGEFE"
 			Public Shared Pk_ExportacaoMISILOG As String = "PK_ExportacaoMISILOG"
 		End Structure
 #End Region

@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarDataFalta As New TableSchema.TableColumn(schema)
-				colvarDataFalta.ColumnName = "DataFalta"
-				colvarDataFalta.DataType = DbType.DateTime
-				colvarDataFalta.MaxLength = 0
-				colvarDataFalta.AutoIncrement = False
-				colvarDataFalta.IsNullable = True
-				colvarDataFalta.IsPrimaryKey = False
-				colvarDataFalta.IsForeignKey = False
-				colvarDataFalta.IsReadOnly = False
-				schema.Columns.Add(colvarDataFalta)
-
 				Dim colvarFk_Funcionario As New TableSchema.TableColumn(schema)
 				colvarFk_Funcionario.ColumnName = "FK_Funcionario"
 				colvarFk_Funcionario.DataType = DbType.Int32
@@ -86,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Funcionario.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Funcionario)
 
+				Dim colvarDataFalta As New TableSchema.TableColumn(schema)
+				colvarDataFalta.ColumnName = "DataFalta"
+				colvarDataFalta.DataType = DbType.DateTime
+				colvarDataFalta.MaxLength = 0
+				colvarDataFalta.AutoIncrement = False
+				colvarDataFalta.IsNullable = True
+				colvarDataFalta.IsPrimaryKey = False
+				colvarDataFalta.IsForeignKey = False
+				colvarDataFalta.IsReadOnly = False
+				schema.Columns.Add(colvarDataFalta)
+
 				Dim colvarFk_FaltaFuncionario As New TableSchema.TableColumn(schema)
 				colvarFk_FaltaFuncionario.ColumnName = "FK_FaltaFuncionario"
 				colvarFk_FaltaFuncionario.DataType = DbType.Int32
@@ -96,6 +96,28 @@ Namespace DALPESSOAL
 				colvarFk_FaltaFuncionario.IsForeignKey = False
 				colvarFk_FaltaFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarFk_FaltaFuncionario)
+
+				Dim colvarFk_ExpEnvioMunicipio As New TableSchema.TableColumn(schema)
+				colvarFk_ExpEnvioMunicipio.ColumnName = "FK_ExpEnvioMunicipio"
+				colvarFk_ExpEnvioMunicipio.DataType = DbType.Int32
+				colvarFk_ExpEnvioMunicipio.MaxLength = 0
+				colvarFk_ExpEnvioMunicipio.AutoIncrement = False
+				colvarFk_ExpEnvioMunicipio.IsNullable = True
+				colvarFk_ExpEnvioMunicipio.IsPrimaryKey = False
+				colvarFk_ExpEnvioMunicipio.IsForeignKey = False
+				colvarFk_ExpEnvioMunicipio.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ExpEnvioMunicipio)
+
+				Dim colvarDataApagada As New TableSchema.TableColumn(schema)
+				colvarDataApagada.ColumnName = "DataApagada"
+				colvarDataApagada.DataType = DbType.DateTime
+				colvarDataApagada.MaxLength = 0
+				colvarDataApagada.AutoIncrement = False
+				colvarDataApagada.IsNullable = True
+				colvarDataApagada.IsPrimaryKey = False
+				colvarDataApagada.IsForeignKey = False
+				colvarDataApagada.IsReadOnly = False
+				schema.Columns.Add(colvarDataApagada)
 
 				Dim colvarFuncionario As New TableSchema.TableColumn(schema)
 				colvarFuncionario.ColumnName = "Funcionario"
@@ -119,28 +141,6 @@ Namespace DALPESSOAL
 				colvarIDFalta.IsReadOnly = False
 				schema.Columns.Add(colvarIDFalta)
 
-				Dim colvarDataApagada As New TableSchema.TableColumn(schema)
-				colvarDataApagada.ColumnName = "DataApagada"
-				colvarDataApagada.DataType = DbType.DateTime
-				colvarDataApagada.MaxLength = 0
-				colvarDataApagada.AutoIncrement = False
-				colvarDataApagada.IsNullable = True
-				colvarDataApagada.IsPrimaryKey = False
-				colvarDataApagada.IsForeignKey = False
-				colvarDataApagada.IsReadOnly = False
-				schema.Columns.Add(colvarDataApagada)
-
-				Dim colvarFk_ExpEnvioMunicipio As New TableSchema.TableColumn(schema)
-				colvarFk_ExpEnvioMunicipio.ColumnName = "FK_ExpEnvioMunicipio"
-				colvarFk_ExpEnvioMunicipio.DataType = DbType.Int32
-				colvarFk_ExpEnvioMunicipio.MaxLength = 0
-				colvarFk_ExpEnvioMunicipio.AutoIncrement = False
-				colvarFk_ExpEnvioMunicipio.IsNullable = True
-				colvarFk_ExpEnvioMunicipio.IsPrimaryKey = False
-				colvarFk_ExpEnvioMunicipio.IsForeignKey = False
-				colvarFk_ExpEnvioMunicipio.IsReadOnly = False
-				schema.Columns.Add(colvarFk_ExpEnvioMunicipio)
-
 				Dim colvarPk_FaltasApagada As New TableSchema.TableColumn(schema)
 				colvarPk_FaltasApagada.ColumnName = "PK_FaltasApagada"
 				colvarPk_FaltasApagada.DataType = DbType.Int32
@@ -163,36 +163,6 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
-
-		<XmlAttribute("DataFalta")> _
-		Public Property DataFalta() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFalta)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataFalta, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataFaltaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFalta) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFalta)
-				If Not value Then
-					SetColumnValue(Columns.DataFalta, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataFalta, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
 
 		<XmlAttribute("Fk_Funcionario")> _
 		Public Property Fk_Funcionario() As Integer
@@ -224,6 +194,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("DataFalta")> _
+		Public Property DataFalta() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFalta)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataFalta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataFaltaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFalta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFalta)
+				If Not value Then
+					SetColumnValue(Columns.DataFalta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataFalta, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Fk_FaltaFuncionario")> _
 		Public Property Fk_FaltaFuncionario() As Integer
 			Get
@@ -250,6 +250,66 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_FaltaFuncionario, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_FaltaFuncionario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_ExpEnvioMunicipio")> _
+		Public Property Fk_ExpEnvioMunicipio() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ExpEnvioMunicipio)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_ExpEnvioMunicipio, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ExpEnvioMunicipioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ExpEnvioMunicipio) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ExpEnvioMunicipio)
+				If Not value Then
+					SetColumnValue(Columns.Fk_ExpEnvioMunicipio, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_ExpEnvioMunicipio, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataApagada")> _
+		Public Property DataApagada() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataApagada)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataApagada, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataApagadaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataApagada) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataApagada)
+				If Not value Then
+					SetColumnValue(Columns.DataApagada, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataApagada, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -294,66 +354,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DataApagada")> _
-		Public Property DataApagada() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataApagada)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataApagada, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataApagadaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataApagada) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataApagada)
-				If Not value Then
-					SetColumnValue(Columns.DataApagada, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataApagada, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_ExpEnvioMunicipio")> _
-		Public Property Fk_ExpEnvioMunicipio() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ExpEnvioMunicipio)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_ExpEnvioMunicipio, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_ExpEnvioMunicipioHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ExpEnvioMunicipio) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ExpEnvioMunicipio)
-				If Not value Then
-					SetColumnValue(Columns.Fk_ExpEnvioMunicipio, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_ExpEnvioMunicipio, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_FaltasApagada")> _
 		Public Property Pk_FaltasApagada() As Integer
 			Get
@@ -366,13 +366,13 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property DataFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_FuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_FuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -384,25 +384,25 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_ExpEnvioMunicipioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IDFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataApagadaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataApagadaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_ExpEnvioMunicipioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
@@ -419,13 +419,13 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared DataFalta As String = "DataFalta"
 			Public Shared Fk_Funcionario As String = "FK_Funcionario"
+			Public Shared DataFalta As String = "DataFalta"
 			Public Shared Fk_FaltaFuncionario As String = "FK_FaltaFuncionario"
+			Public Shared Fk_ExpEnvioMunicipio As String = "FK_ExpEnvioMunicipio"
+			Public Shared DataApagada As String = "DataApagada"
 			Public Shared Funcionario As String = "Funcionario"
 			Public Shared IDFalta As String = "IDFalta"
-			Public Shared DataApagada As String = "DataApagada"
-			Public Shared Fk_ExpEnvioMunicipio As String = "FK_ExpEnvioMunicipio"
 			Public Shared Pk_FaltasApagada As String = "PK_FaltasApagada"
 		End Structure
 #End Region

@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Falta.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Falta)
 
+				Dim colvarRc_SubRef As New TableSchema.TableColumn(schema)
+				colvarRc_SubRef.ColumnName = "Rc_SubRef"
+				colvarRc_SubRef.DataType = DbType.Boolean
+				colvarRc_SubRef.MaxLength = 0
+				colvarRc_SubRef.AutoIncrement = False
+				colvarRc_SubRef.IsNullable = True
+				colvarRc_SubRef.IsPrimaryKey = False
+				colvarRc_SubRef.IsForeignKey = False
+				colvarRc_SubRef.IsReadOnly = False
+				schema.Columns.Add(colvarRc_SubRef)
+
 				Dim colvarRc_Parentalidade As New TableSchema.TableColumn(schema)
 				colvarRc_Parentalidade.ColumnName = "Rc_Parentalidade"
 				colvarRc_Parentalidade.DataType = DbType.Boolean
@@ -86,6 +97,17 @@ Namespace DALPESSOAL
 				colvarRc_Parentalidade.IsReadOnly = False
 				schema.Columns.Add(colvarRc_Parentalidade)
 
+				Dim colvarRss_SubRef As New TableSchema.TableColumn(schema)
+				colvarRss_SubRef.ColumnName = "Rss_SubRef"
+				colvarRss_SubRef.DataType = DbType.Boolean
+				colvarRss_SubRef.MaxLength = 0
+				colvarRss_SubRef.AutoIncrement = False
+				colvarRss_SubRef.IsNullable = True
+				colvarRss_SubRef.IsPrimaryKey = False
+				colvarRss_SubRef.IsForeignKey = False
+				colvarRss_SubRef.IsReadOnly = False
+				schema.Columns.Add(colvarRss_SubRef)
+
 				Dim colvarRss_Parentalidade As New TableSchema.TableColumn(schema)
 				colvarRss_Parentalidade.ColumnName = "Rss_Parentalidade"
 				colvarRss_Parentalidade.DataType = DbType.Boolean
@@ -96,28 +118,6 @@ Namespace DALPESSOAL
 				colvarRss_Parentalidade.IsForeignKey = False
 				colvarRss_Parentalidade.IsReadOnly = False
 				schema.Columns.Add(colvarRss_Parentalidade)
-
-				Dim colvarPk_FaltaDescontaVencimento As New TableSchema.TableColumn(schema)
-				colvarPk_FaltaDescontaVencimento.ColumnName = "PK_FaltaDescontaVencimento"
-				colvarPk_FaltaDescontaVencimento.DataType = DbType.Int32
-				colvarPk_FaltaDescontaVencimento.MaxLength = 0
-				colvarPk_FaltaDescontaVencimento.AutoIncrement = True
-				colvarPk_FaltaDescontaVencimento.IsNullable = False
-				colvarPk_FaltaDescontaVencimento.IsPrimaryKey = True
-				colvarPk_FaltaDescontaVencimento.IsForeignKey = False
-				colvarPk_FaltaDescontaVencimento.IsReadOnly = False
-				schema.Columns.Add(colvarPk_FaltaDescontaVencimento)
-
-				Dim colvarRc_SubRef As New TableSchema.TableColumn(schema)
-				colvarRc_SubRef.ColumnName = "Rc_SubRef"
-				colvarRc_SubRef.DataType = DbType.Boolean
-				colvarRc_SubRef.MaxLength = 0
-				colvarRc_SubRef.AutoIncrement = False
-				colvarRc_SubRef.IsNullable = True
-				colvarRc_SubRef.IsPrimaryKey = False
-				colvarRc_SubRef.IsForeignKey = False
-				colvarRc_SubRef.IsReadOnly = False
-				schema.Columns.Add(colvarRc_SubRef)
 
 				Dim colvarRc_Vencimento As New TableSchema.TableColumn(schema)
 				colvarRc_Vencimento.ColumnName = "Rc_Vencimento"
@@ -174,28 +174,6 @@ Namespace DALPESSOAL
 				colvarRc_Cga.IsReadOnly = False
 				schema.Columns.Add(colvarRc_Cga)
 
-				Dim colvarRc_Adse As New TableSchema.TableColumn(schema)
-				colvarRc_Adse.ColumnName = "Rc_Adse"
-				colvarRc_Adse.DataType = DbType.Boolean
-				colvarRc_Adse.MaxLength = 0
-				colvarRc_Adse.AutoIncrement = False
-				colvarRc_Adse.IsNullable = True
-				colvarRc_Adse.IsPrimaryKey = False
-				colvarRc_Adse.IsForeignKey = False
-				colvarRc_Adse.IsReadOnly = False
-				schema.Columns.Add(colvarRc_Adse)
-
-				Dim colvarRss_SubRef As New TableSchema.TableColumn(schema)
-				colvarRss_SubRef.ColumnName = "Rss_SubRef"
-				colvarRss_SubRef.DataType = DbType.Boolean
-				colvarRss_SubRef.MaxLength = 0
-				colvarRss_SubRef.AutoIncrement = False
-				colvarRss_SubRef.IsNullable = True
-				colvarRss_SubRef.IsPrimaryKey = False
-				colvarRss_SubRef.IsForeignKey = False
-				colvarRss_SubRef.IsReadOnly = False
-				schema.Columns.Add(colvarRss_SubRef)
-
 				Dim colvarRss_Vencimento As New TableSchema.TableColumn(schema)
 				colvarRss_Vencimento.ColumnName = "Rss_Vencimento"
 				colvarRss_Vencimento.DataType = DbType.Boolean
@@ -250,6 +228,28 @@ Namespace DALPESSOAL
 				colvarRss_Ss.IsForeignKey = False
 				colvarRss_Ss.IsReadOnly = False
 				schema.Columns.Add(colvarRss_Ss)
+
+				Dim colvarPk_FaltaDescontaVencimento As New TableSchema.TableColumn(schema)
+				colvarPk_FaltaDescontaVencimento.ColumnName = "PK_FaltaDescontaVencimento"
+				colvarPk_FaltaDescontaVencimento.DataType = DbType.Int32
+				colvarPk_FaltaDescontaVencimento.MaxLength = 0
+				colvarPk_FaltaDescontaVencimento.AutoIncrement = True
+				colvarPk_FaltaDescontaVencimento.IsNullable = False
+				colvarPk_FaltaDescontaVencimento.IsPrimaryKey = True
+				colvarPk_FaltaDescontaVencimento.IsForeignKey = False
+				colvarPk_FaltaDescontaVencimento.IsReadOnly = False
+				schema.Columns.Add(colvarPk_FaltaDescontaVencimento)
+
+				Dim colvarRc_Adse As New TableSchema.TableColumn(schema)
+				colvarRc_Adse.ColumnName = "Rc_Adse"
+				colvarRc_Adse.DataType = DbType.Boolean
+				colvarRc_Adse.MaxLength = 0
+				colvarRc_Adse.AutoIncrement = False
+				colvarRc_Adse.IsNullable = True
+				colvarRc_Adse.IsPrimaryKey = False
+				colvarRc_Adse.IsForeignKey = False
+				colvarRc_Adse.IsReadOnly = False
+				schema.Columns.Add(colvarRc_Adse)
 
 				Dim colvarRss_Adse As New TableSchema.TableColumn(schema)
 				colvarRss_Adse.ColumnName = "Rss_Adse"
@@ -315,6 +315,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Rc_SubRef")> _
+		Public Property Rc_SubRef() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_SubRef)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Rc_SubRef, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Rc_SubRefHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_SubRef) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_SubRef)
+				If Not value Then
+					SetColumnValue(Columns.Rc_SubRef, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Rc_SubRef, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Rc_Parentalidade")> _
 		Public Property Rc_Parentalidade() As Boolean
 			Get
@@ -345,6 +375,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Rss_SubRef")> _
+		Public Property Rss_SubRef() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rss_SubRef)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Rss_SubRef, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Rss_SubRefHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Rss_SubRef) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rss_SubRef)
+				If Not value Then
+					SetColumnValue(Columns.Rss_SubRef, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Rss_SubRef, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Rss_Parentalidade")> _
 		Public Property Rss_Parentalidade() As Boolean
 			Get
@@ -371,46 +431,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Rss_Parentalidade, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Rss_Parentalidade, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Pk_FaltaDescontaVencimento")> _
-		Public Property Pk_FaltaDescontaVencimento() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_FaltaDescontaVencimento)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_FaltaDescontaVencimento, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Rc_SubRef")> _
-		Public Property Rc_SubRef() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_SubRef)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.Rc_SubRef, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Rc_SubRefHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_SubRef) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_SubRef)
-				If Not value Then
-					SetColumnValue(Columns.Rc_SubRef, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Rc_SubRef, False)
 				End If
 			End Set
 		End Property
@@ -565,66 +585,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Rc_Adse")> _
-		Public Property Rc_Adse() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_Adse)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.Rc_Adse, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Rc_AdseHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_Adse) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_Adse)
-				If Not value Then
-					SetColumnValue(Columns.Rc_Adse, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Rc_Adse, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Rss_SubRef")> _
-		Public Property Rss_SubRef() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rss_SubRef)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.Rss_SubRef, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Rss_SubRefHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Rss_SubRef) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rss_SubRef)
-				If Not value Then
-					SetColumnValue(Columns.Rss_SubRef, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Rss_SubRef, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Rss_Vencimento")> _
 		Public Property Rss_Vencimento() As Boolean
 			Get
@@ -775,6 +735,46 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Pk_FaltaDescontaVencimento")> _
+		Public Property Pk_FaltaDescontaVencimento() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_FaltaDescontaVencimento)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_FaltaDescontaVencimento, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Rc_Adse")> _
+		Public Property Rc_Adse() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_Adse)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Rc_Adse, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Rc_AdseHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_Adse) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Rc_Adse)
+				If Not value Then
+					SetColumnValue(Columns.Rc_Adse, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Rc_Adse, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Rss_Adse")> _
 		Public Property Rss_Adse() As Boolean
 			Get
@@ -843,25 +843,25 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rc_ParentalidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rc_SubRefColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rss_ParentalidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rc_ParentalidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FaltaDescontaVencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rss_SubRefColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rc_SubRefColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rss_ParentalidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -897,43 +897,43 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rc_AdseColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rss_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rss_SubRefColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rss_DoencaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rss_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rss_ParentalidadeTipoTaxaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rss_DoencaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rss_InjustificadaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rss_ParentalidadeTipoTaxaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rss_SsColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rss_InjustificadaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FaltaDescontaVencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Rss_SsColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Rc_AdseColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
@@ -957,22 +957,22 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_Falta As String = "FK_Falta"
-			Public Shared Rc_Parentalidade As String = "Rc_Parentalidade"
-			Public Shared Rss_Parentalidade As String = "Rss_Parentalidade"
-			Public Shared Pk_FaltaDescontaVencimento As String = "PK_FaltaDescontaVencimento"
 			Public Shared Rc_SubRef As String = "Rc_SubRef"
+			Public Shared Rc_Parentalidade As String = "Rc_Parentalidade"
+			Public Shared Rss_SubRef As String = "Rss_SubRef"
+			Public Shared Rss_Parentalidade As String = "Rss_Parentalidade"
 			Public Shared Rc_Vencimento As String = "Rc_Vencimento"
 			Public Shared Rc_Doenca As String = "Rc_Doenca"
 			Public Shared Rc_ParentalidadeTipoTaxa As String = "Rc_ParentalidadeTipoTaxa"
 			Public Shared Rc_Injustificada As String = "Rc_Injustificada"
 			Public Shared Rc_Cga As String = "Rc_Cga"
-			Public Shared Rc_Adse As String = "Rc_Adse"
-			Public Shared Rss_SubRef As String = "Rss_SubRef"
 			Public Shared Rss_Vencimento As String = "Rss_Vencimento"
 			Public Shared Rss_Doenca As String = "Rss_Doenca"
 			Public Shared Rss_ParentalidadeTipoTaxa As String = "Rss_ParentalidadeTipoTaxa"
 			Public Shared Rss_Injustificada As String = "Rss_Injustificada"
 			Public Shared Rss_Ss As String = "Rss_Ss"
+			Public Shared Pk_FaltaDescontaVencimento As String = "PK_FaltaDescontaVencimento"
+			Public Shared Rc_Adse As String = "Rc_Adse"
 			Public Shared Rss_Adse As String = "Rss_Adse"
 			Public Shared Fk_Escola As String = "FK_Escola"
 		End Structure

@@ -75,28 +75,6 @@ Namespace DALPESSOAL
 				colvarData_Falta.IsReadOnly = False
 				schema.Columns.Add(colvarData_Falta)
 
-				Dim colvarMeioDia As New TableSchema.TableColumn(schema)
-				colvarMeioDia.ColumnName = "MeioDia"
-				colvarMeioDia.DataType = DbType.Boolean
-				colvarMeioDia.MaxLength = 0
-				colvarMeioDia.AutoIncrement = False
-				colvarMeioDia.IsNullable = True
-				colvarMeioDia.IsPrimaryKey = False
-				colvarMeioDia.IsForeignKey = False
-				colvarMeioDia.IsReadOnly = False
-				schema.Columns.Add(colvarMeioDia)
-
-				Dim colvarId_Funcionario As New TableSchema.TableColumn(schema)
-				colvarId_Funcionario.ColumnName = "ID_Funcionario"
-				colvarId_Funcionario.DataType = DbType.Int32
-				colvarId_Funcionario.MaxLength = 0
-				colvarId_Funcionario.AutoIncrement = False
-				colvarId_Funcionario.IsNullable = True
-				colvarId_Funcionario.IsPrimaryKey = False
-				colvarId_Funcionario.IsForeignKey = False
-				colvarId_Funcionario.IsReadOnly = False
-				schema.Columns.Add(colvarId_Funcionario)
-
 				Dim colvarHoras As New TableSchema.TableColumn(schema)
 				colvarHoras.ColumnName = "Horas"
 				colvarHoras.DataType = DbType.Int32
@@ -108,6 +86,28 @@ Namespace DALPESSOAL
 				colvarHoras.IsReadOnly = False
 				schema.Columns.Add(colvarHoras)
 
+				Dim colvarId_Falta As New TableSchema.TableColumn(schema)
+				colvarId_Falta.ColumnName = "ID_Falta"
+				colvarId_Falta.DataType = DbType.Int32
+				colvarId_Falta.MaxLength = 0
+				colvarId_Falta.AutoIncrement = False
+				colvarId_Falta.IsNullable = True
+				colvarId_Falta.IsPrimaryKey = False
+				colvarId_Falta.IsForeignKey = False
+				colvarId_Falta.IsReadOnly = False
+				schema.Columns.Add(colvarId_Falta)
+
+				Dim colvarMeioDia As New TableSchema.TableColumn(schema)
+				colvarMeioDia.ColumnName = "MeioDia"
+				colvarMeioDia.DataType = DbType.Boolean
+				colvarMeioDia.MaxLength = 0
+				colvarMeioDia.AutoIncrement = False
+				colvarMeioDia.IsNullable = True
+				colvarMeioDia.IsPrimaryKey = False
+				colvarMeioDia.IsForeignKey = False
+				colvarMeioDia.IsReadOnly = False
+				schema.Columns.Add(colvarMeioDia)
+
 				Dim colvarTempo As New TableSchema.TableColumn(schema)
 				colvarTempo.ColumnName = "Tempo"
 				colvarTempo.DataType = DbType.Int32
@@ -118,6 +118,17 @@ Namespace DALPESSOAL
 				colvarTempo.IsForeignKey = False
 				colvarTempo.IsReadOnly = False
 				schema.Columns.Add(colvarTempo)
+
+				Dim colvarId_Funcionario As New TableSchema.TableColumn(schema)
+				colvarId_Funcionario.ColumnName = "ID_Funcionario"
+				colvarId_Funcionario.DataType = DbType.Int32
+				colvarId_Funcionario.MaxLength = 0
+				colvarId_Funcionario.AutoIncrement = False
+				colvarId_Funcionario.IsNullable = True
+				colvarId_Funcionario.IsPrimaryKey = False
+				colvarId_Funcionario.IsForeignKey = False
+				colvarId_Funcionario.IsReadOnly = False
+				schema.Columns.Add(colvarId_Funcionario)
 
 				Dim colvarPk_FaltaFuncionario As New TableSchema.TableColumn(schema)
 				colvarPk_FaltaFuncionario.ColumnName = "PK_FaltaFuncionario"
@@ -141,16 +152,16 @@ Namespace DALPESSOAL
 				colvarFk_Vencimento.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Vencimento)
 
-				Dim colvarId_Falta As New TableSchema.TableColumn(schema)
-				colvarId_Falta.ColumnName = "ID_Falta"
-				colvarId_Falta.DataType = DbType.Int32
-				colvarId_Falta.MaxLength = 0
-				colvarId_Falta.AutoIncrement = False
-				colvarId_Falta.IsNullable = True
-				colvarId_Falta.IsPrimaryKey = False
-				colvarId_Falta.IsForeignKey = False
-				colvarId_Falta.IsReadOnly = False
-				schema.Columns.Add(colvarId_Falta)
+				Dim colvarFk_ComunicacaoFalta As New TableSchema.TableColumn(schema)
+				colvarFk_ComunicacaoFalta.ColumnName = "FK_ComunicacaoFalta"
+				colvarFk_ComunicacaoFalta.DataType = DbType.Int32
+				colvarFk_ComunicacaoFalta.MaxLength = 0
+				colvarFk_ComunicacaoFalta.AutoIncrement = False
+				colvarFk_ComunicacaoFalta.IsNullable = True
+				colvarFk_ComunicacaoFalta.IsPrimaryKey = False
+				colvarFk_ComunicacaoFalta.IsForeignKey = False
+				colvarFk_ComunicacaoFalta.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ComunicacaoFalta)
 
 				Dim colvarGrupoRegistoFalta As New TableSchema.TableColumn(schema)
 				colvarGrupoRegistoFalta.ColumnName = "GrupoRegistoFalta"
@@ -196,16 +207,27 @@ Namespace DALPESSOAL
 				colvarFk_MunicipioExpFaltasLOG.IsReadOnly = False
 				schema.Columns.Add(colvarFk_MunicipioExpFaltasLOG)
 
-				Dim colvarFk_ComunicacaoFalta As New TableSchema.TableColumn(schema)
-				colvarFk_ComunicacaoFalta.ColumnName = "FK_ComunicacaoFalta"
-				colvarFk_ComunicacaoFalta.DataType = DbType.Int32
-				colvarFk_ComunicacaoFalta.MaxLength = 0
-				colvarFk_ComunicacaoFalta.AutoIncrement = False
-				colvarFk_ComunicacaoFalta.IsNullable = True
-				colvarFk_ComunicacaoFalta.IsPrimaryKey = False
-				colvarFk_ComunicacaoFalta.IsForeignKey = False
-				colvarFk_ComunicacaoFalta.IsReadOnly = False
-				schema.Columns.Add(colvarFk_ComunicacaoFalta)
+				Dim colvarFaltaComponenteLetiva As New TableSchema.TableColumn(schema)
+				colvarFaltaComponenteLetiva.ColumnName = "FaltaComponenteLetiva"
+				colvarFaltaComponenteLetiva.DataType = DbType.Boolean
+				colvarFaltaComponenteLetiva.MaxLength = 0
+				colvarFaltaComponenteLetiva.AutoIncrement = False
+				colvarFaltaComponenteLetiva.IsNullable = True
+				colvarFaltaComponenteLetiva.IsPrimaryKey = False
+				colvarFaltaComponenteLetiva.IsForeignKey = False
+				colvarFaltaComponenteLetiva.IsReadOnly = False
+				schema.Columns.Add(colvarFaltaComponenteLetiva)
+
+				Dim colvarRectificarRegistoFalta As New TableSchema.TableColumn(schema)
+				colvarRectificarRegistoFalta.ColumnName = "RectificarRegistoFalta"
+				colvarRectificarRegistoFalta.DataType = DbType.Boolean
+				colvarRectificarRegistoFalta.MaxLength = 0
+				colvarRectificarRegistoFalta.AutoIncrement = False
+				colvarRectificarRegistoFalta.IsNullable = True
+				colvarRectificarRegistoFalta.IsPrimaryKey = False
+				colvarRectificarRegistoFalta.IsForeignKey = False
+				colvarRectificarRegistoFalta.IsReadOnly = False
+				schema.Columns.Add(colvarRectificarRegistoFalta)
 
 				Dim colvarAnoCivil As New TableSchema.TableColumn(schema)
 				colvarAnoCivil.ColumnName = "AnoCivil"
@@ -229,17 +251,6 @@ Namespace DALPESSOAL
 				colvarDeferido.IsReadOnly = False
 				schema.Columns.Add(colvarDeferido)
 
-				Dim colvarRectificarRegistoFalta As New TableSchema.TableColumn(schema)
-				colvarRectificarRegistoFalta.ColumnName = "RectificarRegistoFalta"
-				colvarRectificarRegistoFalta.DataType = DbType.Boolean
-				colvarRectificarRegistoFalta.MaxLength = 0
-				colvarRectificarRegistoFalta.AutoIncrement = False
-				colvarRectificarRegistoFalta.IsNullable = True
-				colvarRectificarRegistoFalta.IsPrimaryKey = False
-				colvarRectificarRegistoFalta.IsForeignKey = False
-				colvarRectificarRegistoFalta.IsReadOnly = False
-				schema.Columns.Add(colvarRectificarRegistoFalta)
-
 				Dim colvarMotivoFalta As New TableSchema.TableColumn(schema)
 				colvarMotivoFalta.ColumnName = "MotivoFalta"
 				colvarMotivoFalta.DataType = DbType.String
@@ -262,17 +273,6 @@ Namespace DALPESSOAL
 				colvarCreatedOn.IsReadOnly = False
 				schema.Columns.Add(colvarCreatedOn)
 
-				Dim colvarFaltaComponenteLetiva As New TableSchema.TableColumn(schema)
-				colvarFaltaComponenteLetiva.ColumnName = "FaltaComponenteLetiva"
-				colvarFaltaComponenteLetiva.DataType = DbType.Boolean
-				colvarFaltaComponenteLetiva.MaxLength = 0
-				colvarFaltaComponenteLetiva.AutoIncrement = False
-				colvarFaltaComponenteLetiva.IsNullable = True
-				colvarFaltaComponenteLetiva.IsPrimaryKey = False
-				colvarFaltaComponenteLetiva.IsForeignKey = False
-				colvarFaltaComponenteLetiva.IsReadOnly = False
-				schema.Columns.Add(colvarFaltaComponenteLetiva)
-
 				Dim colvarInformServicos As New TableSchema.TableColumn(schema)
 				colvarInformServicos.ColumnName = "InformServicos"
 				colvarInformServicos.DataType = DbType.String
@@ -286,7 +286,7 @@ Namespace DALPESSOAL
 
 				Dim colvarJustificada As New TableSchema.TableColumn(schema)
 				colvarJustificada.ColumnName = "Justificada"
-				colvarJustificada.DataType = DbType.String
+				colvarJustificada.DataType = DbType.Boolean
 				colvarJustificada.MaxLength = 0
 				colvarJustificada.AutoIncrement = False
 				colvarJustificada.IsNullable = True
@@ -297,7 +297,7 @@ Namespace DALPESSOAL
 
 				Dim colvarJustificacaoWeb As New TableSchema.TableColumn(schema)
 				colvarJustificacaoWeb.ColumnName = "JustificacaoWeb"
-				colvarJustificacaoWeb.DataType = DbType.String
+				colvarJustificacaoWeb.DataType = DbType.Boolean
 				colvarJustificacaoWeb.MaxLength = 0
 				colvarJustificacaoWeb.AutoIncrement = False
 				colvarJustificacaoWeb.IsNullable = True
@@ -316,6 +316,17 @@ Namespace DALPESSOAL
 				colvarDataInformServicos.IsForeignKey = False
 				colvarDataInformServicos.IsReadOnly = False
 				schema.Columns.Add(colvarDataInformServicos)
+
+				Dim colvarObservacoesSA As New TableSchema.TableColumn(schema)
+				colvarObservacoesSA.ColumnName = "ObservacoesSA"
+				colvarObservacoesSA.DataType = DbType.String
+				colvarObservacoesSA.MaxLength = 0
+				colvarObservacoesSA.AutoIncrement = False
+				colvarObservacoesSA.IsNullable = True
+				colvarObservacoesSA.IsPrimaryKey = False
+				colvarObservacoesSA.IsForeignKey = False
+				colvarObservacoesSA.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoesSA)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("FaltasFuncionarios", schema)
@@ -359,66 +370,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("MeioDia")> _
-		Public Property MeioDia() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.MeioDia, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property MeioDiaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia)
-				If Not value Then
-					SetColumnValue(Columns.MeioDia, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.MeioDia, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Id_Funcionario")> _
-		Public Property Id_Funcionario() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Funcionario)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Id_Funcionario, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Id_FuncionarioHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Funcionario) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Funcionario)
-				If Not value Then
-					SetColumnValue(Columns.Id_Funcionario, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Id_Funcionario, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Horas")> _
 		Public Property Horas() As Integer
 			Get
@@ -449,6 +400,66 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Id_Falta")> _
+		Public Property Id_Falta() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Falta)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id_Falta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Id_FaltaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Falta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Falta)
+				If Not value Then
+					SetColumnValue(Columns.Id_Falta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Id_Falta, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("MeioDia")> _
+		Public Property MeioDia() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.MeioDia, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MeioDiaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MeioDia)
+				If Not value Then
+					SetColumnValue(Columns.MeioDia, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MeioDia, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Tempo")> _
 		Public Property Tempo() As Integer
 			Get
@@ -475,6 +486,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Tempo, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Tempo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Id_Funcionario")> _
+		Public Property Id_Funcionario() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Funcionario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id_Funcionario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Id_FuncionarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Funcionario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Funcionario)
+				If Not value Then
+					SetColumnValue(Columns.Id_Funcionario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Id_Funcionario, 0)
 				End If
 			End Set
 		End Property
@@ -519,10 +560,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Id_Falta")> _
-		Public Property Id_Falta() As Integer
+		<XmlAttribute("Fk_ComunicacaoFalta")> _
+		Public Property Fk_ComunicacaoFalta() As Integer
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Falta)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -530,21 +571,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Id_Falta, value)
+				SetColumnValue(Columns.Fk_ComunicacaoFalta, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Id_FaltaHasValue() As Boolean
+		Public Property Fk_ComunicacaoFaltaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Falta) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Falta)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta)
 				If Not value Then
-					SetColumnValue(Columns.Id_Falta, Nothing)
+					SetColumnValue(Columns.Fk_ComunicacaoFalta, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Id_Falta, 0)
+					SetColumnValue(Columns.Fk_ComunicacaoFalta, 0)
 				End If
 			End Set
 		End Property
@@ -669,32 +710,62 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_ComunicacaoFalta")> _
-		Public Property Fk_ComunicacaoFalta() As Integer
+		<XmlAttribute("FaltaComponenteLetiva")> _
+		Public Property FaltaComponenteLetiva() As Boolean
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FaltaComponenteLetiva)
 				If columnValue Is Nothing Then
-					Return 0
+					Return False
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_ComunicacaoFalta, value)
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.FaltaComponenteLetiva, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Fk_ComunicacaoFaltaHasValue() As Boolean
+		Public Property FaltaComponenteLetivaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.FaltaComponenteLetiva) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ComunicacaoFalta)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FaltaComponenteLetiva)
 				If Not value Then
-					SetColumnValue(Columns.Fk_ComunicacaoFalta, Nothing)
+					SetColumnValue(Columns.FaltaComponenteLetiva, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_ComunicacaoFalta, 0)
+					SetColumnValue(Columns.FaltaComponenteLetiva, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RectificarRegistoFalta")> _
+		Public Property RectificarRegistoFalta() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RectificarRegistoFalta)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.RectificarRegistoFalta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RectificarRegistoFaltaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RectificarRegistoFalta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RectificarRegistoFalta)
+				If Not value Then
+					SetColumnValue(Columns.RectificarRegistoFalta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RectificarRegistoFalta, False)
 				End If
 			End Set
 		End Property
@@ -759,36 +830,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("RectificarRegistoFalta")> _
-		Public Property RectificarRegistoFalta() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RectificarRegistoFalta)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.RectificarRegistoFalta, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property RectificarRegistoFaltaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RectificarRegistoFalta) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RectificarRegistoFalta)
-				If Not value Then
-					SetColumnValue(Columns.RectificarRegistoFalta, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RectificarRegistoFalta, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("MotivoFalta")> _
 		Public Property MotivoFalta() As String
 			Get
@@ -829,36 +870,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("FaltaComponenteLetiva")> _
-		Public Property FaltaComponenteLetiva() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FaltaComponenteLetiva)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.FaltaComponenteLetiva, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property FaltaComponenteLetivaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.FaltaComponenteLetiva) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FaltaComponenteLetiva)
-				If Not value Then
-					SetColumnValue(Columns.FaltaComponenteLetiva, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.FaltaComponenteLetiva, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("InformServicos")> _
 		Public Property InformServicos() As String
 			Get
@@ -870,22 +881,62 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("Justificada")> _
-		Public Property Justificada() As String
+		Public Property Justificada() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Justificada)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Justificada)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Justificada, value)
 			End Set
 		End Property
 
-		<XmlAttribute("JustificacaoWeb")> _
-		Public Property JustificacaoWeb() As String
+		<XmlIgnore()> _
+		Public Property JustificadaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.JustificacaoWeb)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Justificada) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Justificada)
+				If Not value Then
+					SetColumnValue(Columns.Justificada, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Justificada, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("JustificacaoWeb")> _
+		Public Property JustificacaoWeb() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.JustificacaoWeb)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.JustificacaoWeb, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property JustificacaoWebHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.JustificacaoWeb) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.JustificacaoWeb)
+				If Not value Then
+					SetColumnValue(Columns.JustificacaoWeb, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.JustificacaoWeb, False)
+				End If
 			End Set
 		End Property
 
@@ -918,6 +969,16 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("ObservacoesSA")> _
+		Public Property ObservacoesSA() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ObservacoesSA)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ObservacoesSA, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -927,19 +988,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MeioDiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Id_FuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Id_FaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MeioDiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -951,85 +1012,85 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FaltaFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Id_FuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FaltaFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Id_FaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property GrupoRegistoFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_ComunicacaoFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FaltaSegDiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrupoRegistoFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataDeferidoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FaltaSegDiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_MunicipioExpFaltasLOGColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataDeferidoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_ComunicacaoFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_MunicipioExpFaltasLOGColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoCivilColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FaltaComponenteLetivaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeferidoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RectificarRegistoFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RectificarRegistoFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoCivilColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MotivoFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeferidoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MotivoFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FaltaComponenteLetivaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
@@ -1059,34 +1120,41 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property ObservacoesSAColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(23)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Data_Falta As String = "Data_Falta"
-			Public Shared MeioDia As String = "MeioDia"
-			Public Shared Id_Funcionario As String = "ID_Funcionario"
 			Public Shared Horas As String = "Horas"
+			Public Shared Id_Falta As String = "ID_Falta"
+			Public Shared MeioDia As String = "MeioDia"
 			Public Shared Tempo As String = "Tempo"
+			Public Shared Id_Funcionario As String = "ID_Funcionario"
 			Public Shared Pk_FaltaFuncionario As String = "PK_FaltaFuncionario"
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
-			Public Shared Id_Falta As String = "ID_Falta"
+			Public Shared Fk_ComunicacaoFalta As String = "FK_ComunicacaoFalta"
 			Public Shared GrupoRegistoFalta As String = "GrupoRegistoFalta"
 			Public Shared FaltaSegDia As String = "FaltaSegDia"
 			Public Shared DataDeferido As String = "DataDeferido"
 			Public Shared Fk_MunicipioExpFaltasLOG As String = "FK_MunicipioExpFaltasLOG"
-			Public Shared Fk_ComunicacaoFalta As String = "FK_ComunicacaoFalta"
+			Public Shared FaltaComponenteLetiva As String = "FaltaComponenteLetiva"
+			Public Shared RectificarRegistoFalta As String = "RectificarRegistoFalta"
 			Public Shared AnoCivil As String = "AnoCivil"
 			Public Shared Deferido As String = "Deferido"
-			Public Shared RectificarRegistoFalta As String = "RectificarRegistoFalta"
 			Public Shared MotivoFalta As String = "MotivoFalta"
 			Public Shared CreatedOn As String = "CreatedOn"
-			Public Shared FaltaComponenteLetiva As String = "FaltaComponenteLetiva"
 			Public Shared InformServicos As String = "InformServicos"
 			Public Shared Justificada As String = "Justificada"
 			Public Shared JustificacaoWeb As String = "JustificacaoWeb"
 			Public Shared DataInformServicos As String = "DataInformServicos"
+			Public Shared ObservacoesSA As String = "ObservacoesSA"
 		End Structure
 #End Region
 	End Class

@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarFk_Escola.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Escola)
 
+				Dim colvarAno As New TableSchema.TableColumn(schema)
+				colvarAno.ColumnName = "Ano"
+				colvarAno.DataType = DbType.Int32
+				colvarAno.MaxLength = 0
+				colvarAno.AutoIncrement = False
+				colvarAno.IsNullable = True
+				colvarAno.IsPrimaryKey = False
+				colvarAno.IsForeignKey = False
+				colvarAno.IsReadOnly = False
+				schema.Columns.Add(colvarAno)
+
 				Dim colvarMes As New TableSchema.TableColumn(schema)
 				colvarMes.ColumnName = "Mes"
 				colvarMes.DataType = DbType.Int32
@@ -178,6 +189,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_Escola, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_Escola, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Ano")> _
+		Public Property Ano() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Ano, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ano) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				If Not value Then
+					SetColumnValue(Columns.Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Ano, 0)
 				End If
 			End Set
 		End Property
@@ -276,27 +317,33 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ReferenciaEscolaBancoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NIBEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ReferenciaEscolaBancoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataTransferenciaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NIBEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataTransferenciaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -307,6 +354,7 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Pk_FicheiroBanco As String = "PK_FicheiroBanco"
 			Public Shared Fk_Escola As String = "FK_Escola"
+			Public Shared Ano As String = "Ano"
 			Public Shared Mes As String = "Mes"
 			Public Shared ReferenciaEscolaBanco As String = "ReferenciaEscolaBanco"
 			Public Shared NIBEscola As String = "NIBEscola"

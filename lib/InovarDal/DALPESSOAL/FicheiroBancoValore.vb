@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Pessoal.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Pessoal)
 
+				Dim colvarNumeroProcesso As New TableSchema.TableColumn(schema)
+				colvarNumeroProcesso.ColumnName = "NumeroProcesso"
+				colvarNumeroProcesso.DataType = DbType.String
+				colvarNumeroProcesso.MaxLength = 0
+				colvarNumeroProcesso.AutoIncrement = False
+				colvarNumeroProcesso.IsNullable = True
+				colvarNumeroProcesso.IsPrimaryKey = False
+				colvarNumeroProcesso.IsForeignKey = False
+				colvarNumeroProcesso.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroProcesso)
+
 				Dim colvarNomeFuncionario As New TableSchema.TableColumn(schema)
 				colvarNomeFuncionario.ColumnName = "NomeFuncionario"
 				colvarNomeFuncionario.DataType = DbType.String
@@ -86,6 +97,17 @@ Namespace DALPESSOAL
 				colvarNomeFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarNomeFuncionario)
 
+				Dim colvarAbonosValor As New TableSchema.TableColumn(schema)
+				colvarAbonosValor.ColumnName = "AbonosValor"
+				colvarAbonosValor.DataType = DbType.Double
+				colvarAbonosValor.MaxLength = 0
+				colvarAbonosValor.AutoIncrement = False
+				colvarAbonosValor.IsNullable = True
+				colvarAbonosValor.IsPrimaryKey = False
+				colvarAbonosValor.IsForeignKey = False
+				colvarAbonosValor.IsReadOnly = False
+				schema.Columns.Add(colvarAbonosValor)
+
 				Dim colvarDescontosValor As New TableSchema.TableColumn(schema)
 				colvarDescontosValor.ColumnName = "DescontosValor"
 				colvarDescontosValor.DataType = DbType.Double
@@ -96,6 +118,28 @@ Namespace DALPESSOAL
 				colvarDescontosValor.IsForeignKey = False
 				colvarDescontosValor.IsReadOnly = False
 				schema.Columns.Add(colvarDescontosValor)
+
+				Dim colvarReceberValor As New TableSchema.TableColumn(schema)
+				colvarReceberValor.ColumnName = "ReceberValor"
+				colvarReceberValor.DataType = DbType.Double
+				colvarReceberValor.MaxLength = 0
+				colvarReceberValor.AutoIncrement = False
+				colvarReceberValor.IsNullable = True
+				colvarReceberValor.IsPrimaryKey = False
+				colvarReceberValor.IsForeignKey = False
+				colvarReceberValor.IsReadOnly = False
+				schema.Columns.Add(colvarReceberValor)
+
+				Dim colvarFk_FicheiroBanco As New TableSchema.TableColumn(schema)
+				colvarFk_FicheiroBanco.ColumnName = "FK_FicheiroBanco"
+				colvarFk_FicheiroBanco.DataType = DbType.Int32
+				colvarFk_FicheiroBanco.MaxLength = 0
+				colvarFk_FicheiroBanco.AutoIncrement = False
+				colvarFk_FicheiroBanco.IsNullable = True
+				colvarFk_FicheiroBanco.IsPrimaryKey = False
+				colvarFk_FicheiroBanco.IsForeignKey = False
+				colvarFk_FicheiroBanco.IsReadOnly = False
+				schema.Columns.Add(colvarFk_FicheiroBanco)
 
 				Dim colvarPk_FicheiroBancoValore As New TableSchema.TableColumn(schema)
 				colvarPk_FicheiroBancoValore.ColumnName = "PK_FicheiroBancoValore"
@@ -150,6 +194,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("NumeroProcesso")> _
+		Public Property NumeroProcesso() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NumeroProcesso)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NumeroProcesso, value)
+			End Set
+		End Property
+
 		<XmlAttribute("NomeFuncionario")> _
 		Public Property NomeFuncionario() As String
 			Get
@@ -157,6 +211,36 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.NomeFuncionario, value)
+			End Set
+		End Property
+
+		<XmlAttribute("AbonosValor")> _
+		Public Property AbonosValor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AbonosValor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.AbonosValor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AbonosValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.AbonosValor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AbonosValor)
+				If Not value Then
+					SetColumnValue(Columns.AbonosValor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AbonosValor, 0)
+				End If
 			End Set
 		End Property
 
@@ -190,6 +274,66 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("ReceberValor")> _
+		Public Property ReceberValor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ReceberValor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ReceberValor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ReceberValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ReceberValor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ReceberValor)
+				If Not value Then
+					SetColumnValue(Columns.ReceberValor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ReceberValor, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_FicheiroBanco")> _
+		Public Property Fk_FicheiroBanco() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FicheiroBanco)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_FicheiroBanco, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_FicheiroBancoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FicheiroBanco) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FicheiroBanco)
+				If Not value Then
+					SetColumnValue(Columns.Fk_FicheiroBanco, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_FicheiroBanco, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_FicheiroBancoValore")> _
 		Public Property Pk_FicheiroBancoValore() As Integer
 			Get
@@ -208,21 +352,45 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroProcessoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontosValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FicheiroBancoValoreColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AbonosValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DescontosValorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ReceberValorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_FicheiroBancoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_FicheiroBancoValoreColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
 			End Get
 		End Property
 
@@ -232,8 +400,12 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared NumeroProcesso As String = "NumeroProcesso"
 			Public Shared NomeFuncionario As String = "NomeFuncionario"
+			Public Shared AbonosValor As String = "AbonosValor"
 			Public Shared DescontosValor As String = "DescontosValor"
+			Public Shared ReceberValor As String = "ReceberValor"
+			Public Shared Fk_FicheiroBanco As String = "FK_FicheiroBanco"
 			Public Shared Pk_FicheiroBancoValore As String = "PK_FicheiroBancoValore"
 		End Structure
 #End Region

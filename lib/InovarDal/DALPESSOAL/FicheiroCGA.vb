@@ -64,16 +64,16 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
-				colvarFk_Escola.ColumnName = "FK_Escola"
-				colvarFk_Escola.DataType = DbType.Int32
-				colvarFk_Escola.MaxLength = 0
-				colvarFk_Escola.AutoIncrement = False
-				colvarFk_Escola.IsNullable = True
-				colvarFk_Escola.IsPrimaryKey = False
-				colvarFk_Escola.IsForeignKey = False
-				colvarFk_Escola.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Escola)
+				Dim colvarPk_FicheiroCGA As New TableSchema.TableColumn(schema)
+				colvarPk_FicheiroCGA.ColumnName = "PK_FicheiroCGA"
+				colvarPk_FicheiroCGA.DataType = DbType.Int32
+				colvarPk_FicheiroCGA.MaxLength = 0
+				colvarPk_FicheiroCGA.AutoIncrement = True
+				colvarPk_FicheiroCGA.IsNullable = False
+				colvarPk_FicheiroCGA.IsPrimaryKey = True
+				colvarPk_FicheiroCGA.IsForeignKey = False
+				colvarPk_FicheiroCGA.IsReadOnly = False
+				schema.Columns.Add(colvarPk_FicheiroCGA)
 
 				Dim colvarAno As New TableSchema.TableColumn(schema)
 				colvarAno.ColumnName = "Ano"
@@ -86,17 +86,6 @@ Namespace DALPESSOAL
 				colvarAno.IsReadOnly = False
 				schema.Columns.Add(colvarAno)
 
-				Dim colvarPk_FicheiroCGA As New TableSchema.TableColumn(schema)
-				colvarPk_FicheiroCGA.ColumnName = "PK_FicheiroCGA"
-				colvarPk_FicheiroCGA.DataType = DbType.Int32
-				colvarPk_FicheiroCGA.MaxLength = 0
-				colvarPk_FicheiroCGA.AutoIncrement = True
-				colvarPk_FicheiroCGA.IsNullable = False
-				colvarPk_FicheiroCGA.IsPrimaryKey = True
-				colvarPk_FicheiroCGA.IsForeignKey = False
-				colvarPk_FicheiroCGA.IsReadOnly = False
-				schema.Columns.Add(colvarPk_FicheiroCGA)
-
 				Dim colvarMes As New TableSchema.TableColumn(schema)
 				colvarMes.ColumnName = "Mes"
 				colvarMes.DataType = DbType.Int32
@@ -107,6 +96,17 @@ Namespace DALPESSOAL
 				colvarMes.IsForeignKey = False
 				colvarMes.IsReadOnly = False
 				schema.Columns.Add(colvarMes)
+
+				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
+				colvarFk_Escola.ColumnName = "FK_Escola"
+				colvarFk_Escola.DataType = DbType.Int32
+				colvarFk_Escola.MaxLength = 0
+				colvarFk_Escola.AutoIncrement = False
+				colvarFk_Escola.IsNullable = True
+				colvarFk_Escola.IsPrimaryKey = False
+				colvarFk_Escola.IsForeignKey = False
+				colvarFk_Escola.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Escola)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("FicheiroCGA", schema)
@@ -120,33 +120,13 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
-		<XmlAttribute("Fk_Escola")> _
-		Public Property Fk_Escola() As Integer
+		<XmlAttribute("Pk_FicheiroCGA")> _
+		Public Property Pk_FicheiroCGA() As Integer
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroCGA)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Escola, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_EscolaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Escola, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Escola, 0)
-				End If
+				SetColumnValue(Columns.Pk_FicheiroCGA, value)
 			End Set
 		End Property
 
@@ -180,16 +160,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_FicheiroCGA")> _
-		Public Property Pk_FicheiroCGA() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroCGA)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_FicheiroCGA, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Mes")> _
 		Public Property Mes() As Integer
 			Get
@@ -219,10 +189,40 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_Escola")> _
+		Public Property Fk_Escola() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Escola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_EscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Escola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Escola, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FicheiroCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -234,13 +234,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FicheiroCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -251,10 +251,10 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Fk_Escola As String = "FK_Escola"
-			Public Shared Ano As String = "Ano"
 			Public Shared Pk_FicheiroCGA As String = "PK_FicheiroCGA"
+			Public Shared Ano As String = "Ano"
 			Public Shared Mes As String = "Mes"
+			Public Shared Fk_Escola As String = "FK_Escola"
 		End Structure
 #End Region
 	End Class

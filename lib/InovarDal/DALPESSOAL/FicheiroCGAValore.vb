@@ -130,6 +130,17 @@ Namespace DALPESSOAL
 				colvarDataEfeito.IsReadOnly = False
 				schema.Columns.Add(colvarDataEfeito)
 
+				Dim colvarHorarioCompleto As New TableSchema.TableColumn(schema)
+				colvarHorarioCompleto.ColumnName = "HorarioCompleto"
+				colvarHorarioCompleto.DataType = DbType.String
+				colvarHorarioCompleto.MaxLength = 0
+				colvarHorarioCompleto.AutoIncrement = False
+				colvarHorarioCompleto.IsNullable = True
+				colvarHorarioCompleto.IsPrimaryKey = False
+				colvarHorarioCompleto.IsForeignKey = False
+				colvarHorarioCompleto.IsReadOnly = False
+				schema.Columns.Add(colvarHorarioCompleto)
+
 				Dim colvarPk_FicheiroCGAValor As New TableSchema.TableColumn(schema)
 				colvarPk_FicheiroCGAValor.ColumnName = "PK_FicheiroCGAValor"
 				colvarPk_FicheiroCGAValor.DataType = DbType.Int32
@@ -184,17 +195,6 @@ Namespace DALPESSOAL
 				colvarHorarioParcial.IsForeignKey = False
 				colvarHorarioParcial.IsReadOnly = False
 				schema.Columns.Add(colvarHorarioParcial)
-
-				Dim colvarHorarioCompleto As New TableSchema.TableColumn(schema)
-				colvarHorarioCompleto.ColumnName = "HorarioCompleto"
-				colvarHorarioCompleto.DataType = DbType.String
-				colvarHorarioCompleto.MaxLength = 0
-				colvarHorarioCompleto.AutoIncrement = False
-				colvarHorarioCompleto.IsNullable = True
-				colvarHorarioCompleto.IsPrimaryKey = False
-				colvarHorarioCompleto.IsForeignKey = False
-				colvarHorarioCompleto.IsReadOnly = False
-				schema.Columns.Add(colvarHorarioCompleto)
 
 				Dim colvarCategoriaProfissional As New TableSchema.TableColumn(schema)
 				colvarCategoriaProfissional.ColumnName = "CategoriaProfissional"
@@ -535,6 +535,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("HorarioCompleto")> _
+		Public Property HorarioCompleto() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.HorarioCompleto)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.HorarioCompleto, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_FicheiroCGAValor")> _
 		Public Property Pk_FicheiroCGAValor() As Integer
 			Get
@@ -602,16 +612,6 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.HorarioParcial, value)
-			End Set
-		End Property
-
-		<XmlAttribute("HorarioCompleto")> _
-		Public Property HorarioCompleto() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.HorarioCompleto)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.HorarioCompleto, value)
 			End Set
 		End Property
 
@@ -1143,37 +1143,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FicheiroCGAValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorarioCompletoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FicheiroCGAValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MovimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroDiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MovimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorarioParcialColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroDiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorarioCompletoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorarioParcialColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
@@ -1292,12 +1292,12 @@ Namespace DALPESSOAL
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared NomeBeneficiario As String = "NomeBeneficiario"
 			Public Shared DataEfeito As String = "DataEfeito"
+			Public Shared HorarioCompleto As String = "HorarioCompleto"
 			Public Shared Pk_FicheiroCGAValor As String = "PK_FicheiroCGAValor"
 			Public Shared NumeroCGA As String = "NumeroCGA"
 			Public Shared Movimento As String = "Movimento"
 			Public Shared NumeroDias As String = "NumeroDias"
 			Public Shared HorarioParcial As String = "HorarioParcial"
-			Public Shared HorarioCompleto As String = "HorarioCompleto"
 			Public Shared CategoriaProfissional As String = "CategoriaProfissional"
 			Public Shared Remuneracao111Valor As String = "Remuneracao111Valor"
 			Public Shared Quota111Valor As String = "Quota111Valor"

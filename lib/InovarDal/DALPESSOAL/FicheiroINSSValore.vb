@@ -75,72 +75,6 @@ Namespace DALPESSOAL
 				colvarFk_FicheiroINSS.IsReadOnly = False
 				schema.Columns.Add(colvarFk_FicheiroINSS)
 
-				Dim colvarDataEvento As New TableSchema.TableColumn(schema)
-				colvarDataEvento.ColumnName = "DataEvento"
-				colvarDataEvento.DataType = DbType.DateTime
-				colvarDataEvento.MaxLength = 0
-				colvarDataEvento.AutoIncrement = False
-				colvarDataEvento.IsNullable = True
-				colvarDataEvento.IsPrimaryKey = False
-				colvarDataEvento.IsForeignKey = False
-				colvarDataEvento.IsReadOnly = False
-				schema.Columns.Add(colvarDataEvento)
-
-				Dim colvarPk_FicheiroINSSValor As New TableSchema.TableColumn(schema)
-				colvarPk_FicheiroINSSValor.ColumnName = "PK_FicheiroINSSValor"
-				colvarPk_FicheiroINSSValor.DataType = DbType.Int32
-				colvarPk_FicheiroINSSValor.MaxLength = 0
-				colvarPk_FicheiroINSSValor.AutoIncrement = True
-				colvarPk_FicheiroINSSValor.IsNullable = False
-				colvarPk_FicheiroINSSValor.IsPrimaryKey = True
-				colvarPk_FicheiroINSSValor.IsForeignKey = False
-				colvarPk_FicheiroINSSValor.IsReadOnly = False
-				schema.Columns.Add(colvarPk_FicheiroINSSValor)
-
-				Dim colvarNomeBeneficiario As New TableSchema.TableColumn(schema)
-				colvarNomeBeneficiario.ColumnName = "NomeBeneficiario"
-				colvarNomeBeneficiario.DataType = DbType.String
-				colvarNomeBeneficiario.MaxLength = 0
-				colvarNomeBeneficiario.AutoIncrement = False
-				colvarNomeBeneficiario.IsNullable = True
-				colvarNomeBeneficiario.IsPrimaryKey = False
-				colvarNomeBeneficiario.IsForeignKey = False
-				colvarNomeBeneficiario.IsReadOnly = False
-				schema.Columns.Add(colvarNomeBeneficiario)
-
-				Dim colvarValorSubFerias As New TableSchema.TableColumn(schema)
-				colvarValorSubFerias.ColumnName = "ValorSubFerias"
-				colvarValorSubFerias.DataType = DbType.Double
-				colvarValorSubFerias.MaxLength = 0
-				colvarValorSubFerias.AutoIncrement = False
-				colvarValorSubFerias.IsNullable = True
-				colvarValorSubFerias.IsPrimaryKey = False
-				colvarValorSubFerias.IsForeignKey = False
-				colvarValorSubFerias.IsReadOnly = False
-				schema.Columns.Add(colvarValorSubFerias)
-
-				Dim colvarTipoEvento As New TableSchema.TableColumn(schema)
-				colvarTipoEvento.ColumnName = "TipoEvento"
-				colvarTipoEvento.DataType = DbType.Int32
-				colvarTipoEvento.MaxLength = 0
-				colvarTipoEvento.AutoIncrement = False
-				colvarTipoEvento.IsNullable = True
-				colvarTipoEvento.IsPrimaryKey = False
-				colvarTipoEvento.IsForeignKey = False
-				colvarTipoEvento.IsReadOnly = False
-				schema.Columns.Add(colvarTipoEvento)
-
-				Dim colvarValorDescontoEntidade As New TableSchema.TableColumn(schema)
-				colvarValorDescontoEntidade.ColumnName = "ValorDescontoEntidade"
-				colvarValorDescontoEntidade.DataType = DbType.Double
-				colvarValorDescontoEntidade.MaxLength = 0
-				colvarValorDescontoEntidade.AutoIncrement = False
-				colvarValorDescontoEntidade.IsNullable = True
-				colvarValorDescontoEntidade.IsPrimaryKey = False
-				colvarValorDescontoEntidade.IsForeignKey = False
-				colvarValorDescontoEntidade.IsReadOnly = False
-				schema.Columns.Add(colvarValorDescontoEntidade)
-
 				Dim colvarNumeroDias As New TableSchema.TableColumn(schema)
 				colvarNumeroDias.ColumnName = "NumeroDias"
 				colvarNumeroDias.DataType = DbType.Double
@@ -151,61 +85,6 @@ Namespace DALPESSOAL
 				colvarNumeroDias.IsForeignKey = False
 				colvarNumeroDias.IsReadOnly = False
 				schema.Columns.Add(colvarNumeroDias)
-
-				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
-				colvarObservacoes.ColumnName = "Observacoes"
-				colvarObservacoes.DataType = DbType.String
-				colvarObservacoes.MaxLength = 0
-				colvarObservacoes.AutoIncrement = False
-				colvarObservacoes.IsNullable = True
-				colvarObservacoes.IsPrimaryKey = False
-				colvarObservacoes.IsForeignKey = False
-				colvarObservacoes.IsReadOnly = False
-				schema.Columns.Add(colvarObservacoes)
-
-				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
-				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
-				colvarFk_Vencimento.DataType = DbType.Int32
-				colvarFk_Vencimento.MaxLength = 0
-				colvarFk_Vencimento.AutoIncrement = False
-				colvarFk_Vencimento.IsNullable = True
-				colvarFk_Vencimento.IsPrimaryKey = False
-				colvarFk_Vencimento.IsForeignKey = False
-				colvarFk_Vencimento.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Vencimento)
-
-				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
-				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.Int32
-				colvarFk_Pessoal.MaxLength = 0
-				colvarFk_Pessoal.AutoIncrement = False
-				colvarFk_Pessoal.IsNullable = True
-				colvarFk_Pessoal.IsPrimaryKey = False
-				colvarFk_Pessoal.IsForeignKey = False
-				colvarFk_Pessoal.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Pessoal)
-
-				Dim colvarNumeroProcesso As New TableSchema.TableColumn(schema)
-				colvarNumeroProcesso.ColumnName = "NumeroProcesso"
-				colvarNumeroProcesso.DataType = DbType.Int32
-				colvarNumeroProcesso.MaxLength = 0
-				colvarNumeroProcesso.AutoIncrement = False
-				colvarNumeroProcesso.IsNullable = True
-				colvarNumeroProcesso.IsPrimaryKey = False
-				colvarNumeroProcesso.IsForeignKey = False
-				colvarNumeroProcesso.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroProcesso)
-
-				Dim colvarNumeroINSS As New TableSchema.TableColumn(schema)
-				colvarNumeroINSS.ColumnName = "NumeroINSS"
-				colvarNumeroINSS.DataType = DbType.String
-				colvarNumeroINSS.MaxLength = 0
-				colvarNumeroINSS.AutoIncrement = False
-				colvarNumeroINSS.IsNullable = True
-				colvarNumeroINSS.IsPrimaryKey = False
-				colvarNumeroINSS.IsForeignKey = False
-				colvarNumeroINSS.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroINSS)
 
 				Dim colvarValorRemuneracao As New TableSchema.TableColumn(schema)
 				colvarValorRemuneracao.ColumnName = "ValorRemuneracao"
@@ -229,16 +108,38 @@ Namespace DALPESSOAL
 				colvarValorComisaoBonus.IsReadOnly = False
 				schema.Columns.Add(colvarValorComisaoBonus)
 
-				Dim colvarRegistoManual As New TableSchema.TableColumn(schema)
-				colvarRegistoManual.ColumnName = "RegistoManual"
-				colvarRegistoManual.DataType = DbType.Boolean
-				colvarRegistoManual.MaxLength = 0
-				colvarRegistoManual.AutoIncrement = False
-				colvarRegistoManual.IsNullable = True
-				colvarRegistoManual.IsPrimaryKey = False
-				colvarRegistoManual.IsForeignKey = False
-				colvarRegistoManual.IsReadOnly = False
-				schema.Columns.Add(colvarRegistoManual)
+				Dim colvarValorSubFerias As New TableSchema.TableColumn(schema)
+				colvarValorSubFerias.ColumnName = "ValorSubFerias"
+				colvarValorSubFerias.DataType = DbType.Double
+				colvarValorSubFerias.MaxLength = 0
+				colvarValorSubFerias.AutoIncrement = False
+				colvarValorSubFerias.IsNullable = True
+				colvarValorSubFerias.IsPrimaryKey = False
+				colvarValorSubFerias.IsForeignKey = False
+				colvarValorSubFerias.IsReadOnly = False
+				schema.Columns.Add(colvarValorSubFerias)
+
+				Dim colvarTipoEvento As New TableSchema.TableColumn(schema)
+				colvarTipoEvento.ColumnName = "TipoEvento"
+				colvarTipoEvento.DataType = DbType.Int32
+				colvarTipoEvento.MaxLength = 0
+				colvarTipoEvento.AutoIncrement = False
+				colvarTipoEvento.IsNullable = True
+				colvarTipoEvento.IsPrimaryKey = False
+				colvarTipoEvento.IsForeignKey = False
+				colvarTipoEvento.IsReadOnly = False
+				schema.Columns.Add(colvarTipoEvento)
+
+				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
+				colvarObservacoes.ColumnName = "Observacoes"
+				colvarObservacoes.DataType = DbType.String
+				colvarObservacoes.MaxLength = 0
+				colvarObservacoes.AutoIncrement = False
+				colvarObservacoes.IsNullable = True
+				colvarObservacoes.IsPrimaryKey = False
+				colvarObservacoes.IsForeignKey = False
+				colvarObservacoes.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoes)
 
 				Dim colvarCategoria As New TableSchema.TableColumn(schema)
 				colvarCategoria.ColumnName = "Categoria"
@@ -284,6 +185,105 @@ Namespace DALPESSOAL
 				colvarValorDescontoFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarValorDescontoFuncionario)
 
+				Dim colvarValorDescontoEntidade As New TableSchema.TableColumn(schema)
+				colvarValorDescontoEntidade.ColumnName = "ValorDescontoEntidade"
+				colvarValorDescontoEntidade.DataType = DbType.Double
+				colvarValorDescontoEntidade.MaxLength = 0
+				colvarValorDescontoEntidade.AutoIncrement = False
+				colvarValorDescontoEntidade.IsNullable = True
+				colvarValorDescontoEntidade.IsPrimaryKey = False
+				colvarValorDescontoEntidade.IsForeignKey = False
+				colvarValorDescontoEntidade.IsReadOnly = False
+				schema.Columns.Add(colvarValorDescontoEntidade)
+
+				Dim colvarDataEvento As New TableSchema.TableColumn(schema)
+				colvarDataEvento.ColumnName = "DataEvento"
+				colvarDataEvento.DataType = DbType.DateTime
+				colvarDataEvento.MaxLength = 0
+				colvarDataEvento.AutoIncrement = False
+				colvarDataEvento.IsNullable = True
+				colvarDataEvento.IsPrimaryKey = False
+				colvarDataEvento.IsForeignKey = False
+				colvarDataEvento.IsReadOnly = False
+				schema.Columns.Add(colvarDataEvento)
+
+				Dim colvarPk_FicheiroINSSValor As New TableSchema.TableColumn(schema)
+				colvarPk_FicheiroINSSValor.ColumnName = "PK_FicheiroINSSValor"
+				colvarPk_FicheiroINSSValor.DataType = DbType.Int32
+				colvarPk_FicheiroINSSValor.MaxLength = 0
+				colvarPk_FicheiroINSSValor.AutoIncrement = True
+				colvarPk_FicheiroINSSValor.IsNullable = False
+				colvarPk_FicheiroINSSValor.IsPrimaryKey = True
+				colvarPk_FicheiroINSSValor.IsForeignKey = False
+				colvarPk_FicheiroINSSValor.IsReadOnly = False
+				schema.Columns.Add(colvarPk_FicheiroINSSValor)
+
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
+				Dim colvarNomeBeneficiario As New TableSchema.TableColumn(schema)
+				colvarNomeBeneficiario.ColumnName = "NomeBeneficiario"
+				colvarNomeBeneficiario.DataType = DbType.String
+				colvarNomeBeneficiario.MaxLength = 0
+				colvarNomeBeneficiario.AutoIncrement = False
+				colvarNomeBeneficiario.IsNullable = True
+				colvarNomeBeneficiario.IsPrimaryKey = False
+				colvarNomeBeneficiario.IsForeignKey = False
+				colvarNomeBeneficiario.IsReadOnly = False
+				schema.Columns.Add(colvarNomeBeneficiario)
+
+				Dim colvarNumeroINSS As New TableSchema.TableColumn(schema)
+				colvarNumeroINSS.ColumnName = "NumeroINSS"
+				colvarNumeroINSS.DataType = DbType.String
+				colvarNumeroINSS.MaxLength = 0
+				colvarNumeroINSS.AutoIncrement = False
+				colvarNumeroINSS.IsNullable = True
+				colvarNumeroINSS.IsPrimaryKey = False
+				colvarNumeroINSS.IsForeignKey = False
+				colvarNumeroINSS.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroINSS)
+
+				Dim colvarNumeroProcesso As New TableSchema.TableColumn(schema)
+				colvarNumeroProcesso.ColumnName = "NumeroProcesso"
+				colvarNumeroProcesso.DataType = DbType.Int32
+				colvarNumeroProcesso.MaxLength = 0
+				colvarNumeroProcesso.AutoIncrement = False
+				colvarNumeroProcesso.IsNullable = True
+				colvarNumeroProcesso.IsPrimaryKey = False
+				colvarNumeroProcesso.IsForeignKey = False
+				colvarNumeroProcesso.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroProcesso)
+
+				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
+				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
+				colvarFk_Vencimento.DataType = DbType.Int32
+				colvarFk_Vencimento.MaxLength = 0
+				colvarFk_Vencimento.AutoIncrement = False
+				colvarFk_Vencimento.IsNullable = True
+				colvarFk_Vencimento.IsPrimaryKey = False
+				colvarFk_Vencimento.IsForeignKey = False
+				colvarFk_Vencimento.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Vencimento)
+
+				Dim colvarRegistoManual As New TableSchema.TableColumn(schema)
+				colvarRegistoManual.ColumnName = "RegistoManual"
+				colvarRegistoManual.DataType = DbType.Boolean
+				colvarRegistoManual.MaxLength = 0
+				colvarRegistoManual.AutoIncrement = False
+				colvarRegistoManual.IsNullable = True
+				colvarRegistoManual.IsPrimaryKey = False
+				colvarRegistoManual.IsForeignKey = False
+				colvarRegistoManual.IsReadOnly = False
+				schema.Columns.Add(colvarRegistoManual)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("FicheiroINSSValores", schema)
 			End If
@@ -326,146 +326,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DataEvento")> _
-		Public Property DataEvento() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEvento)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataEvento, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataEventoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEvento) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEvento)
-				If Not value Then
-					SetColumnValue(Columns.DataEvento, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataEvento, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Pk_FicheiroINSSValor")> _
-		Public Property Pk_FicheiroINSSValor() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroINSSValor)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_FicheiroINSSValor, value)
-			End Set
-		End Property
-
-		<XmlAttribute("NomeBeneficiario")> _
-		Public Property NomeBeneficiario() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NomeBeneficiario)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NomeBeneficiario, value)
-			End Set
-		End Property
-
-		<XmlAttribute("ValorSubFerias")> _
-		Public Property ValorSubFerias() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorSubFerias)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorSubFerias, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorSubFeriasHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorSubFerias) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorSubFerias)
-				If Not value Then
-					SetColumnValue(Columns.ValorSubFerias, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorSubFerias, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("TipoEvento")> _
-		Public Property TipoEvento() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEvento)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.TipoEvento, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TipoEventoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEvento) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEvento)
-				If Not value Then
-					SetColumnValue(Columns.TipoEvento, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TipoEvento, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ValorDescontoEntidade")> _
-		Public Property ValorDescontoEntidade() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoEntidade)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorDescontoEntidade, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorDescontoEntidadeHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoEntidade) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoEntidade)
-				If Not value Then
-					SetColumnValue(Columns.ValorDescontoEntidade, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorDescontoEntidade, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("NumeroDias")> _
 		Public Property NumeroDias() As Double
 			Get
@@ -493,116 +353,6 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.NumeroDias, 0)
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Observacoes")> _
-		Public Property Observacoes() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Observacoes)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Observacoes, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Vencimento")> _
-		Public Property Fk_Vencimento() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Vencimento, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_VencimentoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Vencimento, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Vencimento, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Pessoal")> _
-		Public Property Fk_Pessoal() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Pessoal, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_PessoalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Pessoal, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Pessoal, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("NumeroProcesso")> _
-		Public Property NumeroProcesso() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroProcesso)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.NumeroProcesso, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NumeroProcessoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroProcesso) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroProcesso)
-				If Not value Then
-					SetColumnValue(Columns.NumeroProcesso, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.NumeroProcesso, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("NumeroINSS")> _
-		Public Property NumeroINSS() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NumeroINSS)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NumeroINSS, value)
 			End Set
 		End Property
 
@@ -666,33 +416,73 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("RegistoManual")> _
-		Public Property RegistoManual() As Boolean
+		<XmlAttribute("ValorSubFerias")> _
+		Public Property ValorSubFerias() As Double
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RegistoManual)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorSubFerias)
 				If columnValue Is Nothing Then
-					Return False
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.RegistoManual, value)
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorSubFerias, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property RegistoManualHasValue() As Boolean
+		Public Property ValorSubFeriasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RegistoManual) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorSubFerias) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RegistoManual)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorSubFerias)
 				If Not value Then
-					SetColumnValue(Columns.RegistoManual, Nothing)
+					SetColumnValue(Columns.ValorSubFerias, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RegistoManual, False)
+					SetColumnValue(Columns.ValorSubFerias, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TipoEvento")> _
+		Public Property TipoEvento() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEvento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.TipoEvento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TipoEventoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEvento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEvento)
+				If Not value Then
+					SetColumnValue(Columns.TipoEvento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TipoEvento, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacoes, value)
 			End Set
 		End Property
 
@@ -795,6 +585,216 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("ValorDescontoEntidade")> _
+		Public Property ValorDescontoEntidade() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoEntidade)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorDescontoEntidade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorDescontoEntidadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoEntidade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoEntidade)
+				If Not value Then
+					SetColumnValue(Columns.ValorDescontoEntidade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorDescontoEntidade, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataEvento")> _
+		Public Property DataEvento() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEvento)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataEvento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataEventoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEvento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEvento)
+				If Not value Then
+					SetColumnValue(Columns.DataEvento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataEvento, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_FicheiroINSSValor")> _
+		Public Property Pk_FicheiroINSSValor() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroINSSValor)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_FicheiroINSSValor, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NomeBeneficiario")> _
+		Public Property NomeBeneficiario() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeBeneficiario)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeBeneficiario, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroINSS")> _
+		Public Property NumeroINSS() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NumeroINSS)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NumeroINSS, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroProcesso")> _
+		Public Property NumeroProcesso() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroProcesso)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumeroProcesso, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroProcessoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroProcesso) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroProcesso)
+				If Not value Then
+					SetColumnValue(Columns.NumeroProcesso, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroProcesso, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Vencimento")> _
+		Public Property Fk_Vencimento() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Vencimento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_VencimentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Vencimento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Vencimento, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RegistoManual")> _
+		Public Property RegistoManual() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RegistoManual)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.RegistoManual, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RegistoManualHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RegistoManual) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RegistoManual)
+				If Not value Then
+					SetColumnValue(Columns.RegistoManual, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RegistoManual, False)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -804,19 +804,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataEventoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroDiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FicheiroINSSValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorRemuneracaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeBeneficiarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorComisaoBonusColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -834,85 +834,85 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDescontoEntidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroDiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CategoriaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaEntidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroProcessoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoEntidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroINSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataEventoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorRemuneracaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FicheiroINSSValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorComisaoBonusColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeBeneficiarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CategoriaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroINSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroProcessoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaEntidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDescontoFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
@@ -924,25 +924,25 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_FicheiroINSS As String = "FK_FicheiroINSS"
-			Public Shared DataEvento As String = "DataEvento"
-			Public Shared Pk_FicheiroINSSValor As String = "PK_FicheiroINSSValor"
-			Public Shared NomeBeneficiario As String = "NomeBeneficiario"
-			Public Shared ValorSubFerias As String = "ValorSubFerias"
-			Public Shared TipoEvento As String = "TipoEvento"
-			Public Shared ValorDescontoEntidade As String = "ValorDescontoEntidade"
 			Public Shared NumeroDias As String = "NumeroDias"
-			Public Shared Observacoes As String = "Observacoes"
-			Public Shared Fk_Vencimento As String = "FK_Vencimento"
-			Public Shared Fk_Pessoal As String = "FK_Pessoal"
-			Public Shared NumeroProcesso As String = "NumeroProcesso"
-			Public Shared NumeroINSS As String = "NumeroINSS"
 			Public Shared ValorRemuneracao As String = "ValorRemuneracao"
 			Public Shared ValorComisaoBonus As String = "ValorComisaoBonus"
-			Public Shared RegistoManual As String = "RegistoManual"
+			Public Shared ValorSubFerias As String = "ValorSubFerias"
+			Public Shared TipoEvento As String = "TipoEvento"
+			Public Shared Observacoes As String = "Observacoes"
 			Public Shared Categoria As String = "Categoria"
 			Public Shared TaxaFuncionario As String = "TaxaFuncionario"
 			Public Shared TaxaEntidade As String = "TaxaEntidade"
 			Public Shared ValorDescontoFuncionario As String = "ValorDescontoFuncionario"
+			Public Shared ValorDescontoEntidade As String = "ValorDescontoEntidade"
+			Public Shared DataEvento As String = "DataEvento"
+			Public Shared Pk_FicheiroINSSValor As String = "PK_FicheiroINSSValor"
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared NomeBeneficiario As String = "NomeBeneficiario"
+			Public Shared NumeroINSS As String = "NumeroINSS"
+			Public Shared NumeroProcesso As String = "NumeroProcesso"
+			Public Shared Fk_Vencimento As String = "FK_Vencimento"
+			Public Shared RegistoManual As String = "RegistoManual"
 		End Structure
 #End Region
 	End Class

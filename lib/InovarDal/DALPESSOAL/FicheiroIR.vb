@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarMes.IsReadOnly = False
 				schema.Columns.Add(colvarMes)
 
+				Dim colvarPk_FicheiroIRS As New TableSchema.TableColumn(schema)
+				colvarPk_FicheiroIRS.ColumnName = "PK_FicheiroIRS"
+				colvarPk_FicheiroIRS.DataType = DbType.Int32
+				colvarPk_FicheiroIRS.MaxLength = 0
+				colvarPk_FicheiroIRS.AutoIncrement = True
+				colvarPk_FicheiroIRS.IsNullable = False
+				colvarPk_FicheiroIRS.IsPrimaryKey = True
+				colvarPk_FicheiroIRS.IsForeignKey = False
+				colvarPk_FicheiroIRS.IsReadOnly = False
+				schema.Columns.Add(colvarPk_FicheiroIRS)
+
 				Dim colvarAno As New TableSchema.TableColumn(schema)
 				colvarAno.ColumnName = "Ano"
 				colvarAno.DataType = DbType.Int32
@@ -108,16 +119,16 @@ Namespace DALPESSOAL
 				colvarCodigoServico.IsReadOnly = False
 				schema.Columns.Add(colvarCodigoServico)
 
-				Dim colvarPk_FicheiroIR As New TableSchema.TableColumn(schema)
-				colvarPk_FicheiroIR.ColumnName = "PK_FicheiroIR"
-				colvarPk_FicheiroIR.DataType = DbType.Int32
-				colvarPk_FicheiroIR.MaxLength = 0
-				colvarPk_FicheiroIR.AutoIncrement = True
-				colvarPk_FicheiroIR.IsNullable = False
-				colvarPk_FicheiroIR.IsPrimaryKey = True
-				colvarPk_FicheiroIR.IsForeignKey = False
-				colvarPk_FicheiroIR.IsReadOnly = False
-				schema.Columns.Add(colvarPk_FicheiroIR)
+				Dim colvarNif As New TableSchema.TableColumn(schema)
+				colvarNif.ColumnName = "Nif"
+				colvarNif.DataType = DbType.String
+				colvarNif.MaxLength = 0
+				colvarNif.AutoIncrement = False
+				colvarNif.IsNullable = True
+				colvarNif.IsPrimaryKey = False
+				colvarNif.IsForeignKey = False
+				colvarNif.IsReadOnly = False
+				schema.Columns.Add(colvarNif)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("FicheiroIRS", schema)
@@ -158,6 +169,16 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Mes, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_FicheiroIRS")> _
+		Public Property Pk_FicheiroIRS() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroIRS)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_FicheiroIRS, value)
 			End Set
 		End Property
 
@@ -231,13 +252,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_FicheiroIR")> _
-		Public Property Pk_FicheiroIR() As Integer
+		<XmlAttribute("Nif")> _
+		Public Property Nif() As String
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroIR)
+				Return GetColumnValue(Of String)(Columns.Nif)
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_FicheiroIR, value)
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nif, value)
 			End Set
 		End Property
 #End Region
@@ -249,27 +270,33 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FicheiroIRSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodigoServicoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FicheiroIRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoServicoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NifColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
 			End Get
 		End Property
 
@@ -279,10 +306,11 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Mes As String = "Mes"
+			Public Shared Pk_FicheiroIRS As String = "PK_FicheiroIRS"
 			Public Shared Ano As String = "Ano"
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared CodigoServico As String = "CodigoServico"
-			Public Shared Pk_FicheiroIR As String = "PK_FicheiroIR"
+			Public Shared Nif As String = "Nif"
 		End Structure
 #End Region
 	End Class

@@ -75,16 +75,16 @@ Namespace DALPESSOAL
 				colvarFk_FicheiroIRS.IsReadOnly = False
 				schema.Columns.Add(colvarFk_FicheiroIRS)
 
-				Dim colvarNomeBeneficiario As New TableSchema.TableColumn(schema)
-				colvarNomeBeneficiario.ColumnName = "NomeBeneficiario"
-				colvarNomeBeneficiario.DataType = DbType.String
-				colvarNomeBeneficiario.MaxLength = 0
-				colvarNomeBeneficiario.AutoIncrement = False
-				colvarNomeBeneficiario.IsNullable = True
-				colvarNomeBeneficiario.IsPrimaryKey = False
-				colvarNomeBeneficiario.IsForeignKey = False
-				colvarNomeBeneficiario.IsReadOnly = False
-				schema.Columns.Add(colvarNomeBeneficiario)
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
 
 				Dim colvarTipoRendimento As New TableSchema.TableColumn(schema)
 				colvarTipoRendimento.ColumnName = "TipoRendimento"
@@ -97,6 +97,17 @@ Namespace DALPESSOAL
 				colvarTipoRendimento.IsReadOnly = False
 				schema.Columns.Add(colvarTipoRendimento)
 
+				Dim colvarNomeBeneficiario As New TableSchema.TableColumn(schema)
+				colvarNomeBeneficiario.ColumnName = "NomeBeneficiario"
+				colvarNomeBeneficiario.DataType = DbType.String
+				colvarNomeBeneficiario.MaxLength = 0
+				colvarNomeBeneficiario.AutoIncrement = False
+				colvarNomeBeneficiario.IsNullable = True
+				colvarNomeBeneficiario.IsPrimaryKey = False
+				colvarNomeBeneficiario.IsForeignKey = False
+				colvarNomeBeneficiario.IsReadOnly = False
+				schema.Columns.Add(colvarNomeBeneficiario)
+
 				Dim colvarValorAnosAnteriores As New TableSchema.TableColumn(schema)
 				colvarValorAnosAnteriores.ColumnName = "ValorAnosAnteriores"
 				colvarValorAnosAnteriores.DataType = DbType.Double
@@ -107,83 +118,6 @@ Namespace DALPESSOAL
 				colvarValorAnosAnteriores.IsForeignKey = False
 				colvarValorAnosAnteriores.IsReadOnly = False
 				schema.Columns.Add(colvarValorAnosAnteriores)
-
-				Dim colvarContribuicoesADSE As New TableSchema.TableColumn(schema)
-				colvarContribuicoesADSE.ColumnName = "ContribuicoesADSE"
-				colvarContribuicoesADSE.DataType = DbType.Double
-				colvarContribuicoesADSE.MaxLength = 0
-				colvarContribuicoesADSE.AutoIncrement = False
-				colvarContribuicoesADSE.IsNullable = True
-				colvarContribuicoesADSE.IsPrimaryKey = False
-				colvarContribuicoesADSE.IsForeignKey = False
-				colvarContribuicoesADSE.IsReadOnly = False
-				schema.Columns.Add(colvarContribuicoesADSE)
-
-				Dim colvarContribuicoesSS As New TableSchema.TableColumn(schema)
-				colvarContribuicoesSS.ColumnName = "ContribuicoesSS"
-				colvarContribuicoesSS.DataType = DbType.Double
-				colvarContribuicoesSS.MaxLength = 0
-				colvarContribuicoesSS.AutoIncrement = False
-				colvarContribuicoesSS.IsNullable = True
-				colvarContribuicoesSS.IsPrimaryKey = False
-				colvarContribuicoesSS.IsForeignKey = False
-				colvarContribuicoesSS.IsReadOnly = False
-				schema.Columns.Add(colvarContribuicoesSS)
-
-				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
-				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.Int32
-				colvarFk_Pessoal.MaxLength = 0
-				colvarFk_Pessoal.AutoIncrement = False
-				colvarFk_Pessoal.IsNullable = True
-				colvarFk_Pessoal.IsPrimaryKey = False
-				colvarFk_Pessoal.IsForeignKey = False
-				colvarFk_Pessoal.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Pessoal)
-
-				Dim colvarRetencaoAno As New TableSchema.TableColumn(schema)
-				colvarRetencaoAno.ColumnName = "RetencaoAno"
-				colvarRetencaoAno.DataType = DbType.Double
-				colvarRetencaoAno.MaxLength = 0
-				colvarRetencaoAno.AutoIncrement = False
-				colvarRetencaoAno.IsNullable = True
-				colvarRetencaoAno.IsPrimaryKey = False
-				colvarRetencaoAno.IsForeignKey = False
-				colvarRetencaoAno.IsReadOnly = False
-				schema.Columns.Add(colvarRetencaoAno)
-
-				Dim colvarQuotizacaoSindicatos As New TableSchema.TableColumn(schema)
-				colvarQuotizacaoSindicatos.ColumnName = "QuotizacaoSindicatos"
-				colvarQuotizacaoSindicatos.DataType = DbType.Double
-				colvarQuotizacaoSindicatos.MaxLength = 0
-				colvarQuotizacaoSindicatos.AutoIncrement = False
-				colvarQuotizacaoSindicatos.IsNullable = True
-				colvarQuotizacaoSindicatos.IsPrimaryKey = False
-				colvarQuotizacaoSindicatos.IsForeignKey = False
-				colvarQuotizacaoSindicatos.IsReadOnly = False
-				schema.Columns.Add(colvarQuotizacaoSindicatos)
-
-				Dim colvarContribuicoesCGA As New TableSchema.TableColumn(schema)
-				colvarContribuicoesCGA.ColumnName = "ContribuicoesCGA"
-				colvarContribuicoesCGA.DataType = DbType.Double
-				colvarContribuicoesCGA.MaxLength = 0
-				colvarContribuicoesCGA.AutoIncrement = False
-				colvarContribuicoesCGA.IsNullable = True
-				colvarContribuicoesCGA.IsPrimaryKey = False
-				colvarContribuicoesCGA.IsForeignKey = False
-				colvarContribuicoesCGA.IsReadOnly = False
-				schema.Columns.Add(colvarContribuicoesCGA)
-
-				Dim colvarNif As New TableSchema.TableColumn(schema)
-				colvarNif.ColumnName = "Nif"
-				colvarNif.DataType = DbType.String
-				colvarNif.MaxLength = 0
-				colvarNif.AutoIncrement = False
-				colvarNif.IsNullable = True
-				colvarNif.IsPrimaryKey = False
-				colvarNif.IsForeignKey = False
-				colvarNif.IsReadOnly = False
-				schema.Columns.Add(colvarNif)
 
 				Dim colvarRendimentosAno As New TableSchema.TableColumn(schema)
 				colvarRendimentosAno.ColumnName = "RendimentosAno"
@@ -196,16 +130,60 @@ Namespace DALPESSOAL
 				colvarRendimentosAno.IsReadOnly = False
 				schema.Columns.Add(colvarRendimentosAno)
 
-				Dim colvarTributavelIRSSupl As New TableSchema.TableColumn(schema)
-				colvarTributavelIRSSupl.ColumnName = "TributavelIRSSupl"
-				colvarTributavelIRSSupl.DataType = DbType.Double
-				colvarTributavelIRSSupl.MaxLength = 0
-				colvarTributavelIRSSupl.AutoIncrement = False
-				colvarTributavelIRSSupl.IsNullable = True
-				colvarTributavelIRSSupl.IsPrimaryKey = False
-				colvarTributavelIRSSupl.IsForeignKey = False
-				colvarTributavelIRSSupl.IsReadOnly = False
-				schema.Columns.Add(colvarTributavelIRSSupl)
+				Dim colvarQuotizacaoSindicatos As New TableSchema.TableColumn(schema)
+				colvarQuotizacaoSindicatos.ColumnName = "QuotizacaoSindicatos"
+				colvarQuotizacaoSindicatos.DataType = DbType.Double
+				colvarQuotizacaoSindicatos.MaxLength = 0
+				colvarQuotizacaoSindicatos.AutoIncrement = False
+				colvarQuotizacaoSindicatos.IsNullable = True
+				colvarQuotizacaoSindicatos.IsPrimaryKey = False
+				colvarQuotizacaoSindicatos.IsForeignKey = False
+				colvarQuotizacaoSindicatos.IsReadOnly = False
+				schema.Columns.Add(colvarQuotizacaoSindicatos)
+
+				Dim colvarContribuicoesADSE As New TableSchema.TableColumn(schema)
+				colvarContribuicoesADSE.ColumnName = "ContribuicoesADSE"
+				colvarContribuicoesADSE.DataType = DbType.Double
+				colvarContribuicoesADSE.MaxLength = 0
+				colvarContribuicoesADSE.AutoIncrement = False
+				colvarContribuicoesADSE.IsNullable = True
+				colvarContribuicoesADSE.IsPrimaryKey = False
+				colvarContribuicoesADSE.IsForeignKey = False
+				colvarContribuicoesADSE.IsReadOnly = False
+				schema.Columns.Add(colvarContribuicoesADSE)
+
+				Dim colvarContribuicoesCGA As New TableSchema.TableColumn(schema)
+				colvarContribuicoesCGA.ColumnName = "ContribuicoesCGA"
+				colvarContribuicoesCGA.DataType = DbType.Double
+				colvarContribuicoesCGA.MaxLength = 0
+				colvarContribuicoesCGA.AutoIncrement = False
+				colvarContribuicoesCGA.IsNullable = True
+				colvarContribuicoesCGA.IsPrimaryKey = False
+				colvarContribuicoesCGA.IsForeignKey = False
+				colvarContribuicoesCGA.IsReadOnly = False
+				schema.Columns.Add(colvarContribuicoesCGA)
+
+				Dim colvarContribuicoesSS As New TableSchema.TableColumn(schema)
+				colvarContribuicoesSS.ColumnName = "ContribuicoesSS"
+				colvarContribuicoesSS.DataType = DbType.Double
+				colvarContribuicoesSS.MaxLength = 0
+				colvarContribuicoesSS.AutoIncrement = False
+				colvarContribuicoesSS.IsNullable = True
+				colvarContribuicoesSS.IsPrimaryKey = False
+				colvarContribuicoesSS.IsForeignKey = False
+				colvarContribuicoesSS.IsReadOnly = False
+				schema.Columns.Add(colvarContribuicoesSS)
+
+				Dim colvarRetencaoAno As New TableSchema.TableColumn(schema)
+				colvarRetencaoAno.ColumnName = "RetencaoAno"
+				colvarRetencaoAno.DataType = DbType.Double
+				colvarRetencaoAno.MaxLength = 0
+				colvarRetencaoAno.AutoIncrement = False
+				colvarRetencaoAno.IsNullable = True
+				colvarRetencaoAno.IsPrimaryKey = False
+				colvarRetencaoAno.IsForeignKey = False
+				colvarRetencaoAno.IsReadOnly = False
+				schema.Columns.Add(colvarRetencaoAno)
 
 				Dim colvarDescontoIRSSupl As New TableSchema.TableColumn(schema)
 				colvarDescontoIRSSupl.ColumnName = "DescontoIRSSupl"
@@ -217,6 +195,28 @@ Namespace DALPESSOAL
 				colvarDescontoIRSSupl.IsForeignKey = False
 				colvarDescontoIRSSupl.IsReadOnly = False
 				schema.Columns.Add(colvarDescontoIRSSupl)
+
+				Dim colvarNif As New TableSchema.TableColumn(schema)
+				colvarNif.ColumnName = "Nif"
+				colvarNif.DataType = DbType.String
+				colvarNif.MaxLength = 0
+				colvarNif.AutoIncrement = False
+				colvarNif.IsNullable = True
+				colvarNif.IsPrimaryKey = False
+				colvarNif.IsForeignKey = False
+				colvarNif.IsReadOnly = False
+				schema.Columns.Add(colvarNif)
+
+				Dim colvarTributavelIRSSupl As New TableSchema.TableColumn(schema)
+				colvarTributavelIRSSupl.ColumnName = "TributavelIRSSupl"
+				colvarTributavelIRSSupl.DataType = DbType.Double
+				colvarTributavelIRSSupl.MaxLength = 0
+				colvarTributavelIRSSupl.AutoIncrement = False
+				colvarTributavelIRSSupl.IsNullable = True
+				colvarTributavelIRSSupl.IsPrimaryKey = False
+				colvarTributavelIRSSupl.IsForeignKey = False
+				colvarTributavelIRSSupl.IsReadOnly = False
+				schema.Columns.Add(colvarTributavelIRSSupl)
 
 				Dim colvarContribuicoesFacultativas As New TableSchema.TableColumn(schema)
 				colvarContribuicoesFacultativas.ColumnName = "ContribuicoesFacultativas"
@@ -282,13 +282,33 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("NomeBeneficiario")> _
-		Public Property NomeBeneficiario() As String
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.NomeBeneficiario)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NomeBeneficiario, value)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
 			End Set
 		End Property
 
@@ -322,6 +342,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("NomeBeneficiario")> _
+		Public Property NomeBeneficiario() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeBeneficiario)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeBeneficiario, value)
+			End Set
+		End Property
+
 		<XmlAttribute("ValorAnosAnteriores")> _
 		Public Property ValorAnosAnteriores() As Double
 			Get
@@ -352,10 +382,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("ContribuicoesADSE")> _
-		Public Property ContribuicoesADSE() As Double
+		<XmlAttribute("RendimentosAno")> _
+		Public Property RendimentosAno() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesADSE)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RendimentosAno)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -363,111 +393,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.ContribuicoesADSE, value)
+				SetColumnValue(Columns.RendimentosAno, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property ContribuicoesADSEHasValue() As Boolean
+		Public Property RendimentosAnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesADSE) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.RendimentosAno) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesADSE)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RendimentosAno)
 				If Not value Then
-					SetColumnValue(Columns.ContribuicoesADSE, Nothing)
+					SetColumnValue(Columns.RendimentosAno, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ContribuicoesADSE, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ContribuicoesSS")> _
-		Public Property ContribuicoesSS() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesSS)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.ContribuicoesSS, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ContribuicoesSSHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesSS) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesSS)
-				If Not value Then
-					SetColumnValue(Columns.ContribuicoesSS, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ContribuicoesSS, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Pessoal")> _
-		Public Property Fk_Pessoal() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Pessoal, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_PessoalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Pessoal, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Pessoal, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("RetencaoAno")> _
-		Public Property RetencaoAno() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RetencaoAno)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.RetencaoAno, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property RetencaoAnoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.RetencaoAno) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RetencaoAno)
-				If Not value Then
-					SetColumnValue(Columns.RetencaoAno, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RetencaoAno, 0)
+					SetColumnValue(Columns.RendimentosAno, 0)
 				End If
 			End Set
 		End Property
@@ -502,6 +442,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("ContribuicoesADSE")> _
+		Public Property ContribuicoesADSE() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesADSE)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ContribuicoesADSE, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ContribuicoesADSEHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesADSE) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesADSE)
+				If Not value Then
+					SetColumnValue(Columns.ContribuicoesADSE, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ContribuicoesADSE, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("ContribuicoesCGA")> _
 		Public Property ContribuicoesCGA() As Double
 			Get
@@ -532,20 +502,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Nif")> _
-		Public Property Nif() As String
+		<XmlAttribute("ContribuicoesSS")> _
+		Public Property ContribuicoesSS() As Double
 			Get
-				Return GetColumnValue(Of String)(Columns.Nif)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Nif, value)
-			End Set
-		End Property
-
-		<XmlAttribute("RendimentosAno")> _
-		Public Property RendimentosAno() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RendimentosAno)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesSS)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -553,29 +513,29 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.RendimentosAno, value)
+				SetColumnValue(Columns.ContribuicoesSS, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property RendimentosAnoHasValue() As Boolean
+		Public Property ContribuicoesSSHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.RendimentosAno) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesSS) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RendimentosAno)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ContribuicoesSS)
 				If Not value Then
-					SetColumnValue(Columns.RendimentosAno, Nothing)
+					SetColumnValue(Columns.ContribuicoesSS, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RendimentosAno, 0)
+					SetColumnValue(Columns.ContribuicoesSS, 0)
 				End If
 			End Set
 		End Property
 
-		<XmlAttribute("TributavelIRSSupl")> _
-		Public Property TributavelIRSSupl() As Double
+		<XmlAttribute("RetencaoAno")> _
+		Public Property RetencaoAno() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelIRSSupl)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RetencaoAno)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -583,21 +543,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.TributavelIRSSupl, value)
+				SetColumnValue(Columns.RetencaoAno, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property TributavelIRSSuplHasValue() As Boolean
+		Public Property RetencaoAnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TributavelIRSSupl) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.RetencaoAno) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelIRSSupl)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RetencaoAno)
 				If Not value Then
-					SetColumnValue(Columns.TributavelIRSSupl, Nothing)
+					SetColumnValue(Columns.RetencaoAno, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TributavelIRSSupl, 0)
+					SetColumnValue(Columns.RetencaoAno, 0)
 				End If
 			End Set
 		End Property
@@ -628,6 +588,46 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.DescontoIRSSupl, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DescontoIRSSupl, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Nif")> _
+		Public Property Nif() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nif)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nif, value)
+			End Set
+		End Property
+
+		<XmlAttribute("TributavelIRSSupl")> _
+		Public Property TributavelIRSSupl() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelIRSSupl)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.TributavelIRSSupl, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TributavelIRSSuplHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TributavelIRSSupl) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelIRSSupl)
+				If Not value Then
+					SetColumnValue(Columns.TributavelIRSSupl, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TributavelIRSSupl, 0)
 				End If
 			End Set
 		End Property
@@ -680,7 +680,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeBeneficiarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -692,67 +692,67 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorAnosAnterioresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeBeneficiarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ContribuicoesADSEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorAnosAnterioresColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ContribuicoesSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RendimentosAnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property QuotizacaoSindicatosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RetencaoAnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ContribuicoesADSEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property QuotizacaoSindicatosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ContribuicoesCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ContribuicoesCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ContribuicoesSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NifColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RetencaoAnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RendimentosAnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoIRSSuplColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TributavelIRSSuplColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NifColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoIRSSuplColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TributavelIRSSuplColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
@@ -776,19 +776,19 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_FicheiroIRS As String = "FK_FicheiroIRS"
-			Public Shared NomeBeneficiario As String = "NomeBeneficiario"
-			Public Shared TipoRendimento As String = "TipoRendimento"
-			Public Shared ValorAnosAnteriores As String = "ValorAnosAnteriores"
-			Public Shared ContribuicoesADSE As String = "ContribuicoesADSE"
-			Public Shared ContribuicoesSS As String = "ContribuicoesSS"
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
-			Public Shared RetencaoAno As String = "RetencaoAno"
-			Public Shared QuotizacaoSindicatos As String = "QuotizacaoSindicatos"
-			Public Shared ContribuicoesCGA As String = "ContribuicoesCGA"
-			Public Shared Nif As String = "Nif"
+			Public Shared TipoRendimento As String = "TipoRendimento"
+			Public Shared NomeBeneficiario As String = "NomeBeneficiario"
+			Public Shared ValorAnosAnteriores As String = "ValorAnosAnteriores"
 			Public Shared RendimentosAno As String = "RendimentosAno"
-			Public Shared TributavelIRSSupl As String = "TributavelIRSSupl"
+			Public Shared QuotizacaoSindicatos As String = "QuotizacaoSindicatos"
+			Public Shared ContribuicoesADSE As String = "ContribuicoesADSE"
+			Public Shared ContribuicoesCGA As String = "ContribuicoesCGA"
+			Public Shared ContribuicoesSS As String = "ContribuicoesSS"
+			Public Shared RetencaoAno As String = "RetencaoAno"
 			Public Shared DescontoIRSSupl As String = "DescontoIRSSupl"
+			Public Shared Nif As String = "Nif"
+			Public Shared TributavelIRSSupl As String = "TributavelIRSSupl"
 			Public Shared ContribuicoesFacultativas As String = "ContribuicoesFacultativas"
 			Public Shared Pk_FicheiroIRSValore As String = "PK_FicheiroIRSValore"
 		End Structure

@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarPk_FicheiroSS As New TableSchema.TableColumn(schema)
+				colvarPk_FicheiroSS.ColumnName = "PK_FicheiroSS"
+				colvarPk_FicheiroSS.DataType = DbType.Int32
+				colvarPk_FicheiroSS.MaxLength = 0
+				colvarPk_FicheiroSS.AutoIncrement = True
+				colvarPk_FicheiroSS.IsNullable = False
+				colvarPk_FicheiroSS.IsPrimaryKey = True
+				colvarPk_FicheiroSS.IsForeignKey = False
+				colvarPk_FicheiroSS.IsReadOnly = False
+				schema.Columns.Add(colvarPk_FicheiroSS)
+
 				Dim colvarAno As New TableSchema.TableColumn(schema)
 				colvarAno.ColumnName = "Ano"
 				colvarAno.DataType = DbType.Int32
@@ -75,16 +86,16 @@ Namespace DALPESSOAL
 				colvarAno.IsReadOnly = False
 				schema.Columns.Add(colvarAno)
 
-				Dim colvarPk_FicheiroSS As New TableSchema.TableColumn(schema)
-				colvarPk_FicheiroSS.ColumnName = "PK_FicheiroSS"
-				colvarPk_FicheiroSS.DataType = DbType.Int32
-				colvarPk_FicheiroSS.MaxLength = 0
-				colvarPk_FicheiroSS.AutoIncrement = True
-				colvarPk_FicheiroSS.IsNullable = False
-				colvarPk_FicheiroSS.IsPrimaryKey = True
-				colvarPk_FicheiroSS.IsForeignKey = False
-				colvarPk_FicheiroSS.IsReadOnly = False
-				schema.Columns.Add(colvarPk_FicheiroSS)
+				Dim colvarMes As New TableSchema.TableColumn(schema)
+				colvarMes.ColumnName = "Mes"
+				colvarMes.DataType = DbType.Int32
+				colvarMes.MaxLength = 0
+				colvarMes.AutoIncrement = False
+				colvarMes.IsNullable = True
+				colvarMes.IsPrimaryKey = False
+				colvarMes.IsForeignKey = False
+				colvarMes.IsReadOnly = False
+				schema.Columns.Add(colvarMes)
 
 				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
 				colvarFk_Escola.ColumnName = "FK_Escola"
@@ -108,6 +119,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Pk_FicheiroSS")> _
+		Public Property Pk_FicheiroSS() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroSS)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_FicheiroSS, value)
+			End Set
+		End Property
 
 		<XmlAttribute("Ano")> _
 		Public Property Ano() As Integer
@@ -139,13 +160,33 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_FicheiroSS")> _
-		Public Property Pk_FicheiroSS() As Integer
+		<XmlAttribute("Mes")> _
+		Public Property Mes() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_FicheiroSS)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Mes)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_FicheiroSS, value)
+				SetColumnValue(Columns.Mes, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MesHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Mes) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Mes)
+				If Not value Then
+					SetColumnValue(Columns.Mes, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Mes, 0)
+				End If
 			End Set
 		End Property
 
@@ -181,21 +222,27 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FicheiroSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FicheiroSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
 			End Get
 		End Property
 
@@ -204,8 +251,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Ano As String = "Ano"
 			Public Shared Pk_FicheiroSS As String = "PK_FicheiroSS"
+			Public Shared Ano As String = "Ano"
+			Public Shared Mes As String = "Mes"
 			Public Shared Fk_Escola As String = "FK_Escola"
 		End Structure
 #End Region

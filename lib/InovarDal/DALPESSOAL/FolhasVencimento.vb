@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarMes As New TableSchema.TableColumn(schema)
+				colvarMes.ColumnName = "Mes"
+				colvarMes.DataType = DbType.Int32
+				colvarMes.MaxLength = 0
+				colvarMes.AutoIncrement = False
+				colvarMes.IsNullable = True
+				colvarMes.IsPrimaryKey = False
+				colvarMes.IsForeignKey = False
+				colvarMes.IsReadOnly = False
+				schema.Columns.Add(colvarMes)
+
 				Dim colvarAno As New TableSchema.TableColumn(schema)
 				colvarAno.ColumnName = "Ano"
 				colvarAno.DataType = DbType.Int32
@@ -75,16 +86,16 @@ Namespace DALPESSOAL
 				colvarAno.IsReadOnly = False
 				schema.Columns.Add(colvarAno)
 
-				Dim colvarMes As New TableSchema.TableColumn(schema)
-				colvarMes.ColumnName = "Mes"
-				colvarMes.DataType = DbType.Int32
-				colvarMes.MaxLength = 0
-				colvarMes.AutoIncrement = False
-				colvarMes.IsNullable = True
-				colvarMes.IsPrimaryKey = False
-				colvarMes.IsForeignKey = False
-				colvarMes.IsReadOnly = False
-				schema.Columns.Add(colvarMes)
+				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
+				colvarFk_Escola.ColumnName = "FK_Escola"
+				colvarFk_Escola.DataType = DbType.Int32
+				colvarFk_Escola.MaxLength = 0
+				colvarFk_Escola.AutoIncrement = False
+				colvarFk_Escola.IsNullable = True
+				colvarFk_Escola.IsPrimaryKey = False
+				colvarFk_Escola.IsForeignKey = False
+				colvarFk_Escola.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Escola)
 
 				Dim colvarPk_FolhasVencimentos As New TableSchema.TableColumn(schema)
 				colvarPk_FolhasVencimentos.ColumnName = "PK_FolhasVencimentos"
@@ -108,17 +119,6 @@ Namespace DALPESSOAL
 				colvarFonteFinanciamento.IsReadOnly = False
 				schema.Columns.Add(colvarFonteFinanciamento)
 
-				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
-				colvarFk_Escola.ColumnName = "FK_Escola"
-				colvarFk_Escola.DataType = DbType.Int32
-				colvarFk_Escola.MaxLength = 0
-				colvarFk_Escola.AutoIncrement = False
-				colvarFk_Escola.IsNullable = True
-				colvarFk_Escola.IsPrimaryKey = False
-				colvarFk_Escola.IsForeignKey = False
-				colvarFk_Escola.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Escola)
-
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("FolhasVencimentos", schema)
 			End If
@@ -130,36 +130,6 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
-
-		<XmlAttribute("Ano")> _
-		Public Property Ano() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Ano, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property AnoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ano) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
-				If Not value Then
-					SetColumnValue(Columns.Ano, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ano, 0)
-				End If
-			End Set
-		End Property
 
 		<XmlAttribute("Mes")> _
 		Public Property Mes() As Integer
@@ -191,23 +161,33 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_FolhasVencimentos")> _
-		Public Property Pk_FolhasVencimentos() As Integer
+		<XmlAttribute("Ano")> _
+		Public Property Ano() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_FolhasVencimentos)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_FolhasVencimentos, value)
+				SetColumnValue(Columns.Ano, value)
 			End Set
 		End Property
 
-		<XmlAttribute("FonteFinanciamento")> _
-		Public Property FonteFinanciamento() As String
+		<XmlIgnore()> _
+		Public Property AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.FonteFinanciamento)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ano) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.FonteFinanciamento, value)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				If Not value Then
+					SetColumnValue(Columns.Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Ano, 0)
+				End If
 			End Set
 		End Property
 
@@ -240,34 +220,54 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Pk_FolhasVencimentos")> _
+		Public Property Pk_FolhasVencimentos() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_FolhasVencimentos)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_FolhasVencimentos, value)
+			End Set
+		End Property
+
+		<XmlAttribute("FonteFinanciamento")> _
+		Public Property FonteFinanciamento() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.FonteFinanciamento)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.FonteFinanciamento, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FolhasVencimentosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FonteFinanciamentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FolhasVencimentosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FonteFinanciamentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -278,11 +278,11 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Ano As String = "Ano"
 			Public Shared Mes As String = "Mes"
+			Public Shared Ano As String = "Ano"
+			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared Pk_FolhasVencimentos As String = "PK_FolhasVencimentos"
 			Public Shared FonteFinanciamento As String = "FonteFinanciamento"
-			Public Shared Fk_Escola As String = "FK_Escola"
 		End Structure
 #End Region
 	End Class

@@ -75,16 +75,16 @@ Namespace DALPESSOAL
 				colvarPk_FolhasVencimentosDescricao.IsReadOnly = False
 				schema.Columns.Add(colvarPk_FolhasVencimentosDescricao)
 
-				Dim colvarEntidadePatronalSS As New TableSchema.TableColumn(schema)
-				colvarEntidadePatronalSS.ColumnName = "EntidadePatronalSS"
-				colvarEntidadePatronalSS.DataType = DbType.String
-				colvarEntidadePatronalSS.MaxLength = 0
-				colvarEntidadePatronalSS.AutoIncrement = False
-				colvarEntidadePatronalSS.IsNullable = True
-				colvarEntidadePatronalSS.IsPrimaryKey = False
-				colvarEntidadePatronalSS.IsForeignKey = False
-				colvarEntidadePatronalSS.IsReadOnly = False
-				schema.Columns.Add(colvarEntidadePatronalSS)
+				Dim colvarFk_FolhaVencimentos As New TableSchema.TableColumn(schema)
+				colvarFk_FolhaVencimentos.ColumnName = "FK_FolhaVencimentos"
+				colvarFk_FolhaVencimentos.DataType = DbType.Int32
+				colvarFk_FolhaVencimentos.MaxLength = 0
+				colvarFk_FolhaVencimentos.AutoIncrement = False
+				colvarFk_FolhaVencimentos.IsNullable = True
+				colvarFk_FolhaVencimentos.IsPrimaryKey = False
+				colvarFk_FolhaVencimentos.IsForeignKey = False
+				colvarFk_FolhaVencimentos.IsReadOnly = False
+				schema.Columns.Add(colvarFk_FolhaVencimentos)
 
 				Dim colvarValorFolha As New TableSchema.TableColumn(schema)
 				colvarValorFolha.ColumnName = "ValorFolha"
@@ -97,6 +97,17 @@ Namespace DALPESSOAL
 				colvarValorFolha.IsReadOnly = False
 				schema.Columns.Add(colvarValorFolha)
 
+				Dim colvarEntidadePatronalSS As New TableSchema.TableColumn(schema)
+				colvarEntidadePatronalSS.ColumnName = "EntidadePatronalSS"
+				colvarEntidadePatronalSS.DataType = DbType.String
+				colvarEntidadePatronalSS.MaxLength = 0
+				colvarEntidadePatronalSS.AutoIncrement = False
+				colvarEntidadePatronalSS.IsNullable = True
+				colvarEntidadePatronalSS.IsPrimaryKey = False
+				colvarEntidadePatronalSS.IsForeignKey = False
+				colvarEntidadePatronalSS.IsReadOnly = False
+				schema.Columns.Add(colvarEntidadePatronalSS)
+
 				Dim colvarNumeroFolha As New TableSchema.TableColumn(schema)
 				colvarNumeroFolha.ColumnName = "NumeroFolha"
 				colvarNumeroFolha.DataType = DbType.Double
@@ -107,17 +118,6 @@ Namespace DALPESSOAL
 				colvarNumeroFolha.IsForeignKey = False
 				colvarNumeroFolha.IsReadOnly = False
 				schema.Columns.Add(colvarNumeroFolha)
-
-				Dim colvarFk_FolhaVencimentos As New TableSchema.TableColumn(schema)
-				colvarFk_FolhaVencimentos.ColumnName = "FK_FolhaVencimentos"
-				colvarFk_FolhaVencimentos.DataType = DbType.Int32
-				colvarFk_FolhaVencimentos.MaxLength = 0
-				colvarFk_FolhaVencimentos.AutoIncrement = False
-				colvarFk_FolhaVencimentos.IsNullable = True
-				colvarFk_FolhaVencimentos.IsPrimaryKey = False
-				colvarFk_FolhaVencimentos.IsForeignKey = False
-				colvarFk_FolhaVencimentos.IsReadOnly = False
-				schema.Columns.Add(colvarFk_FolhaVencimentos)
 
 				Dim colvarDataPagamento As New TableSchema.TableColumn(schema)
 				colvarDataPagamento.ColumnName = "DataPagamento"
@@ -174,6 +174,17 @@ Namespace DALPESSOAL
 				colvarCreatedBy.IsReadOnly = False
 				schema.Columns.Add(colvarCreatedBy)
 
+				Dim colvarModifiedBy As New TableSchema.TableColumn(schema)
+				colvarModifiedBy.ColumnName = "ModifiedBy"
+				colvarModifiedBy.DataType = DbType.String
+				colvarModifiedBy.MaxLength = 0
+				colvarModifiedBy.AutoIncrement = False
+				colvarModifiedBy.IsNullable = True
+				colvarModifiedBy.IsPrimaryKey = False
+				colvarModifiedBy.IsForeignKey = False
+				colvarModifiedBy.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedBy)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("FolhasVencimentosDescricao", schema)
 			End If
@@ -196,13 +207,33 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("EntidadePatronalSS")> _
-		Public Property EntidadePatronalSS() As String
+		<XmlAttribute("Fk_FolhaVencimentos")> _
+		Public Property Fk_FolhaVencimentos() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.EntidadePatronalSS)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FolhaVencimentos)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.EntidadePatronalSS, value)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_FolhaVencimentos, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_FolhaVencimentosHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FolhaVencimentos) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FolhaVencimentos)
+				If Not value Then
+					SetColumnValue(Columns.Fk_FolhaVencimentos, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_FolhaVencimentos, 0)
+				End If
 			End Set
 		End Property
 
@@ -236,6 +267,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("EntidadePatronalSS")> _
+		Public Property EntidadePatronalSS() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EntidadePatronalSS)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EntidadePatronalSS, value)
+			End Set
+		End Property
+
 		<XmlAttribute("NumeroFolha")> _
 		Public Property NumeroFolha() As Double
 			Get
@@ -262,36 +303,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.NumeroFolha, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.NumeroFolha, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_FolhaVencimentos")> _
-		Public Property Fk_FolhaVencimentos() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FolhaVencimentos)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_FolhaVencimentos, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_FolhaVencimentosHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FolhaVencimentos) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FolhaVencimentos)
-				If Not value Then
-					SetColumnValue(Columns.Fk_FolhaVencimentos, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_FolhaVencimentos, 0)
 				End If
 			End Set
 		End Property
@@ -365,6 +376,16 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.CreatedBy, value)
 			End Set
 		End Property
+
+		<XmlAttribute("ModifiedBy")> _
+		Public Property ModifiedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ModifiedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ModifiedBy, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -374,7 +395,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EntidadePatronalSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_FolhaVencimentosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -386,13 +407,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroFolhaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EntidadePatronalSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_FolhaVencimentosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroFolhaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -428,21 +449,28 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property ModifiedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_FolhasVencimentosDescricao As String = "PK_FolhasVencimentosDescricao"
-			Public Shared EntidadePatronalSS As String = "EntidadePatronalSS"
-			Public Shared ValorFolha As String = "ValorFolha"
-			Public Shared NumeroFolha As String = "NumeroFolha"
 			Public Shared Fk_FolhaVencimentos As String = "FK_FolhaVencimentos"
+			Public Shared ValorFolha As String = "ValorFolha"
+			Public Shared EntidadePatronalSS As String = "EntidadePatronalSS"
+			Public Shared NumeroFolha As String = "NumeroFolha"
 			Public Shared DataPagamento As String = "DataPagamento"
 			Public Shared Descricao As String = "Descricao"
 			Public Shared EntidadePatronalADSE As String = "EntidadePatronalADSE"
 			Public Shared EntidadePatronalCGA As String = "EntidadePatronalCGA"
 			Public Shared CreatedBy As String = "CreatedBy"
+			Public Shared ModifiedBy As String = "ModifiedBy"
 		End Structure
 #End Region
 	End Class

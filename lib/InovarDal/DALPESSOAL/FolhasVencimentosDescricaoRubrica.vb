@@ -75,17 +75,6 @@ Namespace DALPESSOAL
 				colvarFk_FolhaVencimentosDescricao.IsReadOnly = False
 				schema.Columns.Add(colvarFk_FolhaVencimentosDescricao)
 
-				Dim colvarPk_FolhasVencimentosDescricaoRubricas As New TableSchema.TableColumn(schema)
-				colvarPk_FolhasVencimentosDescricaoRubricas.ColumnName = "PK_FolhasVencimentosDescricaoRubricas"
-				colvarPk_FolhasVencimentosDescricaoRubricas.DataType = DbType.Int32
-				colvarPk_FolhasVencimentosDescricaoRubricas.MaxLength = 0
-				colvarPk_FolhasVencimentosDescricaoRubricas.AutoIncrement = True
-				colvarPk_FolhasVencimentosDescricaoRubricas.IsNullable = False
-				colvarPk_FolhasVencimentosDescricaoRubricas.IsPrimaryKey = True
-				colvarPk_FolhasVencimentosDescricaoRubricas.IsForeignKey = False
-				colvarPk_FolhasVencimentosDescricaoRubricas.IsReadOnly = False
-				schema.Columns.Add(colvarPk_FolhasVencimentosDescricaoRubricas)
-
 				Dim colvarFk_Rubrica As New TableSchema.TableColumn(schema)
 				colvarFk_Rubrica.ColumnName = "FK_Rubrica"
 				colvarFk_Rubrica.DataType = DbType.Int32
@@ -96,6 +85,17 @@ Namespace DALPESSOAL
 				colvarFk_Rubrica.IsForeignKey = False
 				colvarFk_Rubrica.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Rubrica)
+
+				Dim colvarPk_FolhasVencimentosDescricaoRubricas As New TableSchema.TableColumn(schema)
+				colvarPk_FolhasVencimentosDescricaoRubricas.ColumnName = "PK_FolhasVencimentosDescricaoRubricas"
+				colvarPk_FolhasVencimentosDescricaoRubricas.DataType = DbType.Int32
+				colvarPk_FolhasVencimentosDescricaoRubricas.MaxLength = 0
+				colvarPk_FolhasVencimentosDescricaoRubricas.AutoIncrement = True
+				colvarPk_FolhasVencimentosDescricaoRubricas.IsNullable = False
+				colvarPk_FolhasVencimentosDescricaoRubricas.IsPrimaryKey = True
+				colvarPk_FolhasVencimentosDescricaoRubricas.IsForeignKey = False
+				colvarPk_FolhasVencimentosDescricaoRubricas.IsReadOnly = False
+				schema.Columns.Add(colvarPk_FolhasVencimentosDescricaoRubricas)
 
 				Dim colvarActiv190Valor As New TableSchema.TableColumn(schema)
 				colvarActiv190Valor.ColumnName = "Activ190Valor"
@@ -238,16 +238,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_FolhasVencimentosDescricaoRubricas")> _
-		Public Property Pk_FolhasVencimentosDescricaoRubricas() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_FolhasVencimentosDescricaoRubricas)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_FolhasVencimentosDescricaoRubricas, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Fk_Rubrica")> _
 		Public Property Fk_Rubrica() As Integer
 			Get
@@ -275,6 +265,16 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_Rubrica, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_FolhasVencimentosDescricaoRubricas")> _
+		Public Property Pk_FolhasVencimentosDescricaoRubricas() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_FolhasVencimentosDescricaoRubricas)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_FolhasVencimentosDescricaoRubricas, value)
 			End Set
 		End Property
 
@@ -536,13 +536,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FolhasVencimentosDescricaoRubricasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_RubricaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_RubricaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_FolhasVencimentosDescricaoRubricasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -608,8 +608,8 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_FolhaVencimentosDescricao As String = "FK_FolhaVencimentosDescricao"
-			Public Shared Pk_FolhasVencimentosDescricaoRubricas As String = "PK_FolhasVencimentosDescricaoRubricas"
 			Public Shared Fk_Rubrica As String = "FK_Rubrica"
+			Public Shared Pk_FolhasVencimentosDescricaoRubricas As String = "PK_FolhasVencimentosDescricaoRubricas"
 			Public Shared Activ190Valor As String = "Activ190Valor"
 			Public Shared Activ191Valor As String = "Activ191Valor"
 			Public Shared Activ192Valor As String = "Activ192Valor"

@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarIDCategoria As New TableSchema.TableColumn(schema)
-				colvarIDCategoria.ColumnName = "IDCategoria"
-				colvarIDCategoria.DataType = DbType.Int32
-				colvarIDCategoria.MaxLength = 0
-				colvarIDCategoria.AutoIncrement = False
-				colvarIDCategoria.IsNullable = True
-				colvarIDCategoria.IsPrimaryKey = False
-				colvarIDCategoria.IsForeignKey = False
-				colvarIDCategoria.IsReadOnly = False
-				schema.Columns.Add(colvarIDCategoria)
-
 				Dim colvarPk_GrupoEscalao As New TableSchema.TableColumn(schema)
 				colvarPk_GrupoEscalao.ColumnName = "PK_GrupoEscalao"
 				colvarPk_GrupoEscalao.DataType = DbType.Int32
@@ -85,6 +74,17 @@ Namespace DALPESSOAL
 				colvarPk_GrupoEscalao.IsForeignKey = False
 				colvarPk_GrupoEscalao.IsReadOnly = False
 				schema.Columns.Add(colvarPk_GrupoEscalao)
+
+				Dim colvarIDCategoria As New TableSchema.TableColumn(schema)
+				colvarIDCategoria.ColumnName = "IDCategoria"
+				colvarIDCategoria.DataType = DbType.Int32
+				colvarIDCategoria.MaxLength = 0
+				colvarIDCategoria.AutoIncrement = False
+				colvarIDCategoria.IsNullable = True
+				colvarIDCategoria.IsPrimaryKey = False
+				colvarIDCategoria.IsForeignKey = False
+				colvarIDCategoria.IsReadOnly = False
+				schema.Columns.Add(colvarIDCategoria)
 
 				Dim colvarPessoal As New TableSchema.TableColumn(schema)
 				colvarPessoal.ColumnName = "Pessoal"
@@ -108,6 +108,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Pk_GrupoEscalao")> _
+		Public Property Pk_GrupoEscalao() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_GrupoEscalao)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_GrupoEscalao, value)
+			End Set
+		End Property
 
 		<XmlAttribute("IDCategoria")> _
 		Public Property IDCategoria() As Integer
@@ -139,16 +149,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_GrupoEscalao")> _
-		Public Property Pk_GrupoEscalao() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_GrupoEscalao)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_GrupoEscalao, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Pessoal")> _
 		Public Property Pessoal() As String
 			Get
@@ -161,13 +161,13 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property IDCategoriaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_GrupoEscalaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_GrupoEscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDCategoriaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -184,8 +184,8 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared IDCategoria As String = "IDCategoria"
 			Public Shared Pk_GrupoEscalao As String = "PK_GrupoEscalao"
+			Public Shared IDCategoria As String = "IDCategoria"
 			Public Shared Pessoal As String = "Pessoal"
 		End Structure
 #End Region

@@ -86,17 +86,6 @@ Namespace DALPESSOAL
 				colvarAnoCivil.IsReadOnly = False
 				schema.Columns.Add(colvarAnoCivil)
 
-				Dim colvarPk_GuiaVencimento As New TableSchema.TableColumn(schema)
-				colvarPk_GuiaVencimento.ColumnName = "PK_GuiaVencimento"
-				colvarPk_GuiaVencimento.DataType = DbType.Int32
-				colvarPk_GuiaVencimento.MaxLength = 0
-				colvarPk_GuiaVencimento.AutoIncrement = True
-				colvarPk_GuiaVencimento.IsNullable = False
-				colvarPk_GuiaVencimento.IsPrimaryKey = True
-				colvarPk_GuiaVencimento.IsForeignKey = False
-				colvarPk_GuiaVencimento.IsReadOnly = False
-				schema.Columns.Add(colvarPk_GuiaVencimento)
-
 				Dim colvarFonteFinanciamento As New TableSchema.TableColumn(schema)
 				colvarFonteFinanciamento.ColumnName = "FonteFinanciamento"
 				colvarFonteFinanciamento.DataType = DbType.Int32
@@ -108,16 +97,16 @@ Namespace DALPESSOAL
 				colvarFonteFinanciamento.IsReadOnly = False
 				schema.Columns.Add(colvarFonteFinanciamento)
 
-				Dim colvarNumeroGuia As New TableSchema.TableColumn(schema)
-				colvarNumeroGuia.ColumnName = "NumeroGuia"
-				colvarNumeroGuia.DataType = DbType.Double
-				colvarNumeroGuia.MaxLength = 0
-				colvarNumeroGuia.AutoIncrement = False
-				colvarNumeroGuia.IsNullable = True
-				colvarNumeroGuia.IsPrimaryKey = False
-				colvarNumeroGuia.IsForeignKey = False
-				colvarNumeroGuia.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroGuia)
+				Dim colvarPk_GuiaVencimento As New TableSchema.TableColumn(schema)
+				colvarPk_GuiaVencimento.ColumnName = "PK_GuiaVencimento"
+				colvarPk_GuiaVencimento.DataType = DbType.Int32
+				colvarPk_GuiaVencimento.MaxLength = 0
+				colvarPk_GuiaVencimento.AutoIncrement = True
+				colvarPk_GuiaVencimento.IsNullable = False
+				colvarPk_GuiaVencimento.IsPrimaryKey = True
+				colvarPk_GuiaVencimento.IsForeignKey = False
+				colvarPk_GuiaVencimento.IsReadOnly = False
+				schema.Columns.Add(colvarPk_GuiaVencimento)
 
 				Dim colvarDataPagamento As New TableSchema.TableColumn(schema)
 				colvarDataPagamento.ColumnName = "DataPagamento"
@@ -130,27 +119,16 @@ Namespace DALPESSOAL
 				colvarDataPagamento.IsReadOnly = False
 				schema.Columns.Add(colvarDataPagamento)
 
-				Dim colvarMesAdicional As New TableSchema.TableColumn(schema)
-				colvarMesAdicional.ColumnName = "MesAdicional"
-				colvarMesAdicional.DataType = DbType.Int32
-				colvarMesAdicional.MaxLength = 0
-				colvarMesAdicional.AutoIncrement = False
-				colvarMesAdicional.IsNullable = True
-				colvarMesAdicional.IsPrimaryKey = False
-				colvarMesAdicional.IsForeignKey = False
-				colvarMesAdicional.IsReadOnly = False
-				schema.Columns.Add(colvarMesAdicional)
-
-				Dim colvarValor As New TableSchema.TableColumn(schema)
-				colvarValor.ColumnName = "Valor"
-				colvarValor.DataType = DbType.Double
-				colvarValor.MaxLength = 0
-				colvarValor.AutoIncrement = False
-				colvarValor.IsNullable = True
-				colvarValor.IsPrimaryKey = False
-				colvarValor.IsForeignKey = False
-				colvarValor.IsReadOnly = False
-				schema.Columns.Add(colvarValor)
+				Dim colvarNumeroGuia As New TableSchema.TableColumn(schema)
+				colvarNumeroGuia.ColumnName = "NumeroGuia"
+				colvarNumeroGuia.DataType = DbType.Double
+				colvarNumeroGuia.MaxLength = 0
+				colvarNumeroGuia.AutoIncrement = False
+				colvarNumeroGuia.IsNullable = True
+				colvarNumeroGuia.IsPrimaryKey = False
+				colvarNumeroGuia.IsForeignKey = False
+				colvarNumeroGuia.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroGuia)
 
 				Dim colvarFk_Desconto As New TableSchema.TableColumn(schema)
 				colvarFk_Desconto.ColumnName = "FK_Desconto"
@@ -162,6 +140,39 @@ Namespace DALPESSOAL
 				colvarFk_Desconto.IsForeignKey = False
 				colvarFk_Desconto.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Desconto)
+
+				Dim colvarMesAdicional As New TableSchema.TableColumn(schema)
+				colvarMesAdicional.ColumnName = "MesAdicional"
+				colvarMesAdicional.DataType = DbType.Int32
+				colvarMesAdicional.MaxLength = 0
+				colvarMesAdicional.AutoIncrement = False
+				colvarMesAdicional.IsNullable = True
+				colvarMesAdicional.IsPrimaryKey = False
+				colvarMesAdicional.IsForeignKey = False
+				colvarMesAdicional.IsReadOnly = False
+				schema.Columns.Add(colvarMesAdicional)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarValor As New TableSchema.TableColumn(schema)
+				colvarValor.ColumnName = "Valor"
+				colvarValor.DataType = DbType.Double
+				colvarValor.MaxLength = 0
+				colvarValor.AutoIncrement = False
+				colvarValor.IsNullable = True
+				colvarValor.IsPrimaryKey = False
+				colvarValor.IsForeignKey = False
+				colvarValor.IsReadOnly = False
+				schema.Columns.Add(colvarValor)
 
 				Dim colvarFF111Valor As New TableSchema.TableColumn(schema)
 				colvarFF111Valor.ColumnName = "FF111Valor"
@@ -195,28 +206,6 @@ Namespace DALPESSOAL
 				colvarFF123Valor.IsForeignKey = False
 				colvarFF123Valor.IsReadOnly = False
 				schema.Columns.Add(colvarFF123Valor)
-
-				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
-				colvarCreatedOn.ColumnName = "CreatedOn"
-				colvarCreatedOn.DataType = DbType.DateTime
-				colvarCreatedOn.MaxLength = 0
-				colvarCreatedOn.AutoIncrement = False
-				colvarCreatedOn.IsNullable = True
-				colvarCreatedOn.IsPrimaryKey = False
-				colvarCreatedOn.IsForeignKey = False
-				colvarCreatedOn.IsReadOnly = False
-				schema.Columns.Add(colvarCreatedOn)
-
-				Dim colvarFF153Valor As New TableSchema.TableColumn(schema)
-				colvarFF153Valor.ColumnName = "FF153Valor"
-				colvarFF153Valor.DataType = DbType.Double
-				colvarFF153Valor.MaxLength = 0
-				colvarFF153Valor.AutoIncrement = False
-				colvarFF153Valor.IsNullable = True
-				colvarFF153Valor.IsPrimaryKey = False
-				colvarFF153Valor.IsForeignKey = False
-				colvarFF153Valor.IsReadOnly = False
-				schema.Columns.Add(colvarFF153Valor)
 
 				Dim colvarFF111Valor_D As New TableSchema.TableColumn(schema)
 				colvarFF111Valor_D.ColumnName = "FF111Valor_D"
@@ -284,6 +273,17 @@ Namespace DALPESSOAL
 				colvarFF123Valor_Nd.IsReadOnly = False
 				schema.Columns.Add(colvarFF123Valor_Nd)
 
+				Dim colvarFF153Valor As New TableSchema.TableColumn(schema)
+				colvarFF153Valor.ColumnName = "FF153Valor"
+				colvarFF153Valor.DataType = DbType.Double
+				colvarFF153Valor.MaxLength = 0
+				colvarFF153Valor.AutoIncrement = False
+				colvarFF153Valor.IsNullable = True
+				colvarFF153Valor.IsPrimaryKey = False
+				colvarFF153Valor.IsForeignKey = False
+				colvarFF153Valor.IsReadOnly = False
+				schema.Columns.Add(colvarFF153Valor)
+
 				Dim colvarTipoRendimentoIRS As New TableSchema.TableColumn(schema)
 				colvarTipoRendimentoIRS.ColumnName = "TipoRendimentoIRS"
 				colvarTipoRendimentoIRS.DataType = DbType.String
@@ -317,28 +317,6 @@ Namespace DALPESSOAL
 				colvarFF153Valor_Nd.IsReadOnly = False
 				schema.Columns.Add(colvarFF153Valor_Nd)
 
-				Dim colvarRegistoManual As New TableSchema.TableColumn(schema)
-				colvarRegistoManual.ColumnName = "RegistoManual"
-				colvarRegistoManual.DataType = DbType.Boolean
-				colvarRegistoManual.MaxLength = 0
-				colvarRegistoManual.AutoIncrement = False
-				colvarRegistoManual.IsNullable = True
-				colvarRegistoManual.IsPrimaryKey = False
-				colvarRegistoManual.IsForeignKey = False
-				colvarRegistoManual.IsReadOnly = False
-				schema.Columns.Add(colvarRegistoManual)
-
-				Dim colvarGuiaExportadaIGEFENoMes As New TableSchema.TableColumn(schema)
-				colvarGuiaExportadaIGEFENoMes.ColumnName = "GuiaExportadaIGEFENoMes"
-				colvarGuiaExportadaIGEFENoMes.DataType = DbType.Int32
-				colvarGuiaExportadaIGEFENoMes.MaxLength = 0
-				colvarGuiaExportadaIGEFENoMes.AutoIncrement = False
-				colvarGuiaExportadaIGEFENoMes.IsNullable = True
-				colvarGuiaExportadaIGEFENoMes.IsPrimaryKey = False
-				colvarGuiaExportadaIGEFENoMes.IsForeignKey = False
-				colvarGuiaExportadaIGEFENoMes.IsReadOnly = False
-				schema.Columns.Add(colvarGuiaExportadaIGEFENoMes)
-
 				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
 				colvarFk_Escola.ColumnName = "FK_Escola"
 				colvarFk_Escola.DataType = DbType.Int32
@@ -360,6 +338,28 @@ Namespace DALPESSOAL
 				colvarDescricao.IsForeignKey = False
 				colvarDescricao.IsReadOnly = False
 				schema.Columns.Add(colvarDescricao)
+
+				Dim colvarRegistoManual As New TableSchema.TableColumn(schema)
+				colvarRegistoManual.ColumnName = "RegistoManual"
+				colvarRegistoManual.DataType = DbType.Boolean
+				colvarRegistoManual.MaxLength = 0
+				colvarRegistoManual.AutoIncrement = False
+				colvarRegistoManual.IsNullable = True
+				colvarRegistoManual.IsPrimaryKey = False
+				colvarRegistoManual.IsForeignKey = False
+				colvarRegistoManual.IsReadOnly = False
+				schema.Columns.Add(colvarRegistoManual)
+
+				Dim colvarGuiaExportadaIGEFENoMes As New TableSchema.TableColumn(schema)
+				colvarGuiaExportadaIGEFENoMes.ColumnName = "GuiaExportadaIGEFENoMes"
+				colvarGuiaExportadaIGEFENoMes.DataType = DbType.Int32
+				colvarGuiaExportadaIGEFENoMes.MaxLength = 0
+				colvarGuiaExportadaIGEFENoMes.AutoIncrement = False
+				colvarGuiaExportadaIGEFENoMes.IsNullable = True
+				colvarGuiaExportadaIGEFENoMes.IsPrimaryKey = False
+				colvarGuiaExportadaIGEFENoMes.IsForeignKey = False
+				colvarGuiaExportadaIGEFENoMes.IsReadOnly = False
+				schema.Columns.Add(colvarGuiaExportadaIGEFENoMes)
 
 				Dim colvarFk_Pessoal_Desconto As New TableSchema.TableColumn(schema)
 				colvarFk_Pessoal_Desconto.ColumnName = "FK_Pessoal_Desconto"
@@ -466,16 +466,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_GuiaVencimento")> _
-		Public Property Pk_GuiaVencimento() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_GuiaVencimento)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_GuiaVencimento, value)
-			End Set
-		End Property
-
 		<XmlAttribute("FonteFinanciamento")> _
 		Public Property FonteFinanciamento() As Integer
 			Get
@@ -502,6 +492,46 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.FonteFinanciamento, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.FonteFinanciamento, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_GuiaVencimento")> _
+		Public Property Pk_GuiaVencimento() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_GuiaVencimento)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_GuiaVencimento, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataPagamento")> _
+		Public Property DataPagamento() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPagamento)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataPagamento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataPagamentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPagamento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPagamento)
+				If Not value Then
+					SetColumnValue(Columns.DataPagamento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataPagamento, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -536,32 +566,32 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DataPagamento")> _
-		Public Property DataPagamento() As DateTime
+		<XmlAttribute("Fk_Desconto")> _
+		Public Property Fk_Desconto() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPagamento)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Desconto)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataPagamento, value)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Desconto, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property DataPagamentoHasValue() As Boolean
+		Public Property Fk_DescontoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPagamento) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Desconto) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataPagamento)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Desconto)
 				If Not value Then
-					SetColumnValue(Columns.DataPagamento, Nothing)
+					SetColumnValue(Columns.Fk_Desconto, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataPagamento, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.Fk_Desconto, 0)
 				End If
 			End Set
 		End Property
@@ -596,6 +626,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Valor")> _
 		Public Property Valor() As Double
 			Get
@@ -622,36 +682,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Valor, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Valor, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Desconto")> _
-		Public Property Fk_Desconto() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Desconto)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Desconto, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_DescontoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Desconto) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Desconto)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Desconto, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Desconto, 0)
 				End If
 			End Set
 		End Property
@@ -742,66 +772,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.FF123Valor, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.FF123Valor, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("CreatedOn")> _
-		Public Property CreatedOn() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.CreatedOn, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CreatedOnHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
-				If Not value Then
-					SetColumnValue(Columns.CreatedOn, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("FF153Valor")> _
-		Public Property FF153Valor() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FF153Valor)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.FF153Valor, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property FF153ValorHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.FF153Valor) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FF153Valor)
-				If Not value Then
-					SetColumnValue(Columns.FF153Valor, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.FF153Valor, 0)
 				End If
 			End Set
 		End Property
@@ -986,6 +956,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("FF153Valor")> _
+		Public Property FF153Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FF153Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.FF153Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FF153ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.FF153Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FF153Valor)
+				If Not value Then
+					SetColumnValue(Columns.FF153Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FF153Valor, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("TipoRendimentoIRS")> _
 		Public Property TipoRendimentoIRS() As String
 			Get
@@ -1056,6 +1056,46 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Fk_Escola")> _
+		Public Property Fk_Escola() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Escola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_EscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Escola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Escola, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Descricao")> _
+		Public Property Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Descricao, value)
+			End Set
+		End Property
+
 		<XmlAttribute("RegistoManual")> _
 		Public Property RegistoManual() As Boolean
 			Get
@@ -1113,46 +1153,6 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.GuiaExportadaIGEFENoMes, 0)
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Escola")> _
-		Public Property Fk_Escola() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Escola, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_EscolaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Escola, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Escola, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Descricao")> _
-		Public Property Descricao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Descricao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Descricao, value)
 			End Set
 		End Property
 
@@ -1240,109 +1240,109 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_GuiaVencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FonteFinanciamentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FonteFinanciamentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_GuiaVencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroGuiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataPagamentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataPagamentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroGuiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesAdicionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_DescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesAdicionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_DescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF111ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF242ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF111ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF123ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF242ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF123ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF153ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF111Valor_DColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF111Valor_DColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF111Valor_NdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF111Valor_NdColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF242Valor_DColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF242Valor_DColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF242Valor_NdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF242Valor_NdColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF123Valor_DColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF123Valor_DColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF123Valor_NdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FF123Valor_NdColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FF153ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
@@ -1366,25 +1366,25 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property GuiaExportadaIGEFENoMesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(24)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(25)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GuiaExportadaIGEFENoMesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
@@ -1415,31 +1415,31 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared DataGuia As String = "DataGuia"
 			Public Shared AnoCivil As String = "AnoCivil"
-			Public Shared Pk_GuiaVencimento As String = "PK_GuiaVencimento"
 			Public Shared FonteFinanciamento As String = "FonteFinanciamento"
-			Public Shared NumeroGuia As String = "NumeroGuia"
+			Public Shared Pk_GuiaVencimento As String = "PK_GuiaVencimento"
 			Public Shared DataPagamento As String = "DataPagamento"
-			Public Shared MesAdicional As String = "MesAdicional"
-			Public Shared Valor As String = "Valor"
+			Public Shared NumeroGuia As String = "NumeroGuia"
 			Public Shared Fk_Desconto As String = "FK_Desconto"
+			Public Shared MesAdicional As String = "MesAdicional"
+			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared Valor As String = "Valor"
 			Public Shared FF111Valor As String = "FF111Valor"
 			Public Shared FF242Valor As String = "FF242Valor"
 			Public Shared FF123Valor As String = "FF123Valor"
-			Public Shared CreatedOn As String = "CreatedOn"
-			Public Shared FF153Valor As String = "FF153Valor"
 			Public Shared FF111Valor_D As String = "FF111Valor_D"
 			Public Shared FF111Valor_Nd As String = "FF111Valor_Nd"
 			Public Shared FF242Valor_D As String = "FF242Valor_D"
 			Public Shared FF242Valor_Nd As String = "FF242Valor_Nd"
 			Public Shared FF123Valor_D As String = "FF123Valor_D"
 			Public Shared FF123Valor_Nd As String = "FF123Valor_Nd"
+			Public Shared FF153Valor As String = "FF153Valor"
 			Public Shared TipoRendimentoIRS As String = "TipoRendimentoIRS"
 			Public Shared FF153Valor_D As String = "FF153Valor_D"
 			Public Shared FF153Valor_Nd As String = "FF153Valor_Nd"
-			Public Shared RegistoManual As String = "RegistoManual"
-			Public Shared GuiaExportadaIGEFENoMes As String = "GuiaExportadaIGEFENoMes"
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared Descricao As String = "Descricao"
+			Public Shared RegistoManual As String = "RegistoManual"
+			Public Shared GuiaExportadaIGEFENoMes As String = "GuiaExportadaIGEFENoMes"
 			Public Shared Fk_Pessoal_Desconto As String = "FK_Pessoal_Desconto"
 			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared DeletedBy As String = "DeletedBy"

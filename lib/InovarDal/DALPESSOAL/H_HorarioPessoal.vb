@@ -86,17 +86,6 @@ Namespace DALPESSOAL
 				colvarDia.IsReadOnly = False
 				schema.Columns.Add(colvarDia)
 
-				Dim colvarHoraTermo As New TableSchema.TableColumn(schema)
-				colvarHoraTermo.ColumnName = "HoraTermo"
-				colvarHoraTermo.DataType = DbType.String
-				colvarHoraTermo.MaxLength = 0
-				colvarHoraTermo.AutoIncrement = False
-				colvarHoraTermo.IsNullable = True
-				colvarHoraTermo.IsPrimaryKey = False
-				colvarHoraTermo.IsForeignKey = False
-				colvarHoraTermo.IsReadOnly = False
-				schema.Columns.Add(colvarHoraTermo)
-
 				Dim colvarHoraInicio As New TableSchema.TableColumn(schema)
 				colvarHoraInicio.ColumnName = "HoraInicio"
 				colvarHoraInicio.DataType = DbType.String
@@ -107,6 +96,17 @@ Namespace DALPESSOAL
 				colvarHoraInicio.IsForeignKey = False
 				colvarHoraInicio.IsReadOnly = False
 				schema.Columns.Add(colvarHoraInicio)
+
+				Dim colvarHoraTermo As New TableSchema.TableColumn(schema)
+				colvarHoraTermo.ColumnName = "HoraTermo"
+				colvarHoraTermo.DataType = DbType.String
+				colvarHoraTermo.MaxLength = 0
+				colvarHoraTermo.AutoIncrement = False
+				colvarHoraTermo.IsNullable = True
+				colvarHoraTermo.IsPrimaryKey = False
+				colvarHoraTermo.IsForeignKey = False
+				colvarHoraTermo.IsReadOnly = False
+				schema.Columns.Add(colvarHoraTermo)
 
 				Dim colvarPk_HorarioPessoal As New TableSchema.TableColumn(schema)
 				colvarPk_HorarioPessoal.ColumnName = "PK_HorarioPessoal"
@@ -119,17 +119,6 @@ Namespace DALPESSOAL
 				colvarPk_HorarioPessoal.IsReadOnly = False
 				schema.Columns.Add(colvarPk_HorarioPessoal)
 
-				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
-				colvarDeletedOn.ColumnName = "DeletedOn"
-				colvarDeletedOn.DataType = DbType.DateTime
-				colvarDeletedOn.MaxLength = 0
-				colvarDeletedOn.AutoIncrement = False
-				colvarDeletedOn.IsNullable = True
-				colvarDeletedOn.IsPrimaryKey = False
-				colvarDeletedOn.IsForeignKey = False
-				colvarDeletedOn.IsReadOnly = False
-				schema.Columns.Add(colvarDeletedOn)
-
 				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
 				colvarObservacoes.ColumnName = "Observacoes"
 				colvarObservacoes.DataType = DbType.String
@@ -140,6 +129,17 @@ Namespace DALPESSOAL
 				colvarObservacoes.IsForeignKey = False
 				colvarObservacoes.IsReadOnly = False
 				schema.Columns.Add(colvarObservacoes)
+
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("H_HorarioPessoal", schema)
@@ -213,16 +213,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("HoraTermo")> _
-		Public Property HoraTermo() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.HoraTermo)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.HoraTermo, value)
-			End Set
-		End Property
-
 		<XmlAttribute("HoraInicio")> _
 		Public Property HoraInicio() As String
 			Get
@@ -233,6 +223,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("HoraTermo")> _
+		Public Property HoraTermo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.HoraTermo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.HoraTermo, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_HorarioPessoal")> _
 		Public Property Pk_HorarioPessoal() As Integer
 			Get
@@ -240,6 +240,16 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_HorarioPessoal, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacoes, value)
 			End Set
 		End Property
 
@@ -272,16 +282,6 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("Observacoes")> _
-		Public Property Observacoes() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Observacoes)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Observacoes, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -297,13 +297,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HoraTermoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HoraInicioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HoraInicioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HoraTermoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -315,13 +315,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
@@ -334,11 +334,11 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Dia As String = "Dia"
-			Public Shared HoraTermo As String = "HoraTermo"
 			Public Shared HoraInicio As String = "HoraInicio"
+			Public Shared HoraTermo As String = "HoraTermo"
 			Public Shared Pk_HorarioPessoal As String = "PK_HorarioPessoal"
-			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared Observacoes As String = "Observacoes"
+			Public Shared DeletedOn As String = "DeletedOn"
 		End Structure
 #End Region
 	End Class

@@ -75,16 +75,16 @@ Namespace DALPESSOAL
 				colvarFk_FaltaFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarFk_FaltaFuncionario)
 
-				Dim colvarGrupoComunicacao As New TableSchema.TableColumn(schema)
-				colvarGrupoComunicacao.ColumnName = "GrupoComunicacao"
-				colvarGrupoComunicacao.DataType = DbType.Double
-				colvarGrupoComunicacao.MaxLength = 0
-				colvarGrupoComunicacao.AutoIncrement = False
-				colvarGrupoComunicacao.IsNullable = True
-				colvarGrupoComunicacao.IsPrimaryKey = False
-				colvarGrupoComunicacao.IsForeignKey = False
-				colvarGrupoComunicacao.IsReadOnly = False
-				schema.Columns.Add(colvarGrupoComunicacao)
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
 
 				Dim colvarPk_JustificacaoFalta As New TableSchema.TableColumn(schema)
 				colvarPk_JustificacaoFalta.ColumnName = "PK_JustificacaoFalta"
@@ -97,16 +97,16 @@ Namespace DALPESSOAL
 				colvarPk_JustificacaoFalta.IsReadOnly = False
 				schema.Columns.Add(colvarPk_JustificacaoFalta)
 
-				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
-				colvarDeletedOn.ColumnName = "DeletedOn"
-				colvarDeletedOn.DataType = DbType.DateTime
-				colvarDeletedOn.MaxLength = 0
-				colvarDeletedOn.AutoIncrement = False
-				colvarDeletedOn.IsNullable = True
-				colvarDeletedOn.IsPrimaryKey = False
-				colvarDeletedOn.IsForeignKey = False
-				colvarDeletedOn.IsReadOnly = False
-				schema.Columns.Add(colvarDeletedOn)
+				Dim colvarGrupoComunicacao As New TableSchema.TableColumn(schema)
+				colvarGrupoComunicacao.ColumnName = "GrupoComunicacao"
+				colvarGrupoComunicacao.DataType = DbType.Double
+				colvarGrupoComunicacao.MaxLength = 0
+				colvarGrupoComunicacao.AutoIncrement = False
+				colvarGrupoComunicacao.IsNullable = True
+				colvarGrupoComunicacao.IsPrimaryKey = False
+				colvarGrupoComunicacao.IsForeignKey = False
+				colvarGrupoComunicacao.IsReadOnly = False
+				schema.Columns.Add(colvarGrupoComunicacao)
 
 				Dim colvarFk_ExpMunicJustifPosterior As New TableSchema.TableColumn(schema)
 				colvarFk_ExpMunicJustifPosterior.ColumnName = "FK_ExpMunicJustifPosterior"
@@ -194,46 +194,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("GrupoComunicacao")> _
-		Public Property GrupoComunicacao() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.GrupoComunicacao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.GrupoComunicacao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property GrupoComunicacaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.GrupoComunicacao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.GrupoComunicacao)
-				If Not value Then
-					SetColumnValue(Columns.GrupoComunicacao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.GrupoComunicacao, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Pk_JustificacaoFalta")> _
-		Public Property Pk_JustificacaoFalta() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_JustificacaoFalta)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_JustificacaoFalta, value)
-			End Set
-		End Property
-
 		<XmlAttribute("DeletedOn")> _
 		Public Property DeletedOn() As DateTime
 			Get
@@ -260,6 +220,46 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.DeletedOn, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_JustificacaoFalta")> _
+		Public Property Pk_JustificacaoFalta() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_JustificacaoFalta)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_JustificacaoFalta, value)
+			End Set
+		End Property
+
+		<XmlAttribute("GrupoComunicacao")> _
+		Public Property GrupoComunicacao() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.GrupoComunicacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.GrupoComunicacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property GrupoComunicacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.GrupoComunicacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.GrupoComunicacao)
+				If Not value Then
+					SetColumnValue(Columns.GrupoComunicacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.GrupoComunicacao, 0)
 				End If
 			End Set
 		End Property
@@ -352,7 +352,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property GrupoComunicacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -364,7 +364,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrupoComunicacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -400,9 +400,9 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_FaltaFuncionario As String = "FK_FaltaFuncionario"
-			Public Shared GrupoComunicacao As String = "GrupoComunicacao"
-			Public Shared Pk_JustificacaoFalta As String = "PK_JustificacaoFalta"
 			Public Shared DeletedOn As String = "DeletedOn"
+			Public Shared Pk_JustificacaoFalta As String = "PK_JustificacaoFalta"
+			Public Shared GrupoComunicacao As String = "GrupoComunicacao"
 			Public Shared Fk_ExpMunicJustifPosterior As String = "FK_ExpMunicJustifPosterior"
 			Public Shared Justificacao As String = "Justificacao"
 			Public Shared JustificacaoAceite As String = "JustificacaoAceite"

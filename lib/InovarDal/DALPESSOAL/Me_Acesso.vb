@@ -64,16 +64,16 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarVinculoContinente As New TableSchema.TableColumn(schema)
-				colvarVinculoContinente.ColumnName = "VinculoContinente"
-				colvarVinculoContinente.DataType = DbType.String
-				colvarVinculoContinente.MaxLength = 0
-				colvarVinculoContinente.AutoIncrement = False
-				colvarVinculoContinente.IsNullable = True
-				colvarVinculoContinente.IsPrimaryKey = False
-				colvarVinculoContinente.IsForeignKey = False
-				colvarVinculoContinente.IsReadOnly = False
-				schema.Columns.Add(colvarVinculoContinente)
+				Dim colvarPk_MEAcessos As New TableSchema.TableColumn(schema)
+				colvarPk_MEAcessos.ColumnName = "PK_MEAcessos"
+				colvarPk_MEAcessos.DataType = DbType.Int32
+				colvarPk_MEAcessos.MaxLength = 0
+				colvarPk_MEAcessos.AutoIncrement = True
+				colvarPk_MEAcessos.IsNullable = False
+				colvarPk_MEAcessos.IsPrimaryKey = True
+				colvarPk_MEAcessos.IsForeignKey = False
+				colvarPk_MEAcessos.IsReadOnly = False
+				schema.Columns.Add(colvarPk_MEAcessos)
 
 				Dim colvarCodVinc As New TableSchema.TableColumn(schema)
 				colvarCodVinc.ColumnName = "CodVinc"
@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarCodVinc.IsReadOnly = False
 				schema.Columns.Add(colvarCodVinc)
 
+				Dim colvarVinculoContinente As New TableSchema.TableColumn(schema)
+				colvarVinculoContinente.ColumnName = "VinculoContinente"
+				colvarVinculoContinente.DataType = DbType.String
+				colvarVinculoContinente.MaxLength = 0
+				colvarVinculoContinente.AutoIncrement = False
+				colvarVinculoContinente.IsNullable = True
+				colvarVinculoContinente.IsPrimaryKey = False
+				colvarVinculoContinente.IsForeignKey = False
+				colvarVinculoContinente.IsReadOnly = False
+				schema.Columns.Add(colvarVinculoContinente)
+
 				Dim colvarAbreviatura As New TableSchema.TableColumn(schema)
 				colvarAbreviatura.ColumnName = "Abreviatura"
 				colvarAbreviatura.DataType = DbType.String
@@ -97,16 +108,16 @@ Namespace DALPESSOAL
 				colvarAbreviatura.IsReadOnly = False
 				schema.Columns.Add(colvarAbreviatura)
 
-				Dim colvarPk_MEAcessos As New TableSchema.TableColumn(schema)
-				colvarPk_MEAcessos.ColumnName = "PK_MEAcessos"
-				colvarPk_MEAcessos.DataType = DbType.Int32
-				colvarPk_MEAcessos.MaxLength = 0
-				colvarPk_MEAcessos.AutoIncrement = True
-				colvarPk_MEAcessos.IsNullable = False
-				colvarPk_MEAcessos.IsPrimaryKey = True
-				colvarPk_MEAcessos.IsForeignKey = False
-				colvarPk_MEAcessos.IsReadOnly = False
-				schema.Columns.Add(colvarPk_MEAcessos)
+				Dim colvarCodigoMISI As New TableSchema.TableColumn(schema)
+				colvarCodigoMISI.ColumnName = "CodigoMISI"
+				colvarCodigoMISI.DataType = DbType.String
+				colvarCodigoMISI.MaxLength = 0
+				colvarCodigoMISI.AutoIncrement = False
+				colvarCodigoMISI.IsNullable = True
+				colvarCodigoMISI.IsPrimaryKey = False
+				colvarCodigoMISI.IsForeignKey = False
+				colvarCodigoMISI.IsReadOnly = False
+				schema.Columns.Add(colvarCodigoMISI)
 
 				Dim colvarVinculoIlhas As New TableSchema.TableColumn(schema)
 				colvarVinculoIlhas.ColumnName = "VinculoIlhas"
@@ -118,6 +129,17 @@ Namespace DALPESSOAL
 				colvarVinculoIlhas.IsForeignKey = False
 				colvarVinculoIlhas.IsReadOnly = False
 				schema.Columns.Add(colvarVinculoIlhas)
+
+				Dim colvarPk_MeAcesso As New TableSchema.TableColumn(schema)
+				colvarPk_MeAcesso.ColumnName = "PK_MeAcesso"
+				colvarPk_MeAcesso.DataType = DbType.Int32
+				colvarPk_MeAcesso.MaxLength = 0
+				colvarPk_MeAcesso.AutoIncrement = False
+				colvarPk_MeAcesso.IsNullable = True
+				colvarPk_MeAcesso.IsPrimaryKey = False
+				colvarPk_MeAcesso.IsForeignKey = False
+				colvarPk_MeAcesso.IsReadOnly = False
+				schema.Columns.Add(colvarPk_MeAcesso)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("ME_Acessos", schema)
@@ -131,13 +153,13 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
-		<XmlAttribute("VinculoContinente")> _
-		Public Property VinculoContinente() As String
+		<XmlAttribute("Pk_MEAcessos")> _
+		Public Property Pk_MEAcessos() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.VinculoContinente)
+				Return GetColumnValue(Of Integer)(Columns.Pk_MEAcessos)
 			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.VinculoContinente, value)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_MEAcessos, value)
 			End Set
 		End Property
 
@@ -171,6 +193,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("VinculoContinente")> _
+		Public Property VinculoContinente() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.VinculoContinente)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.VinculoContinente, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Abreviatura")> _
 		Public Property Abreviatura() As String
 			Get
@@ -181,13 +213,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_MEAcessos")> _
-		Public Property Pk_MEAcessos() As Integer
+		<XmlAttribute("CodigoMISI")> _
+		Public Property CodigoMISI() As String
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_MEAcessos)
+				Return GetColumnValue(Of String)(Columns.CodigoMISI)
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_MEAcessos, value)
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodigoMISI, value)
 			End Set
 		End Property
 
@@ -200,10 +232,40 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.VinculoIlhas, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Pk_MeAcesso")> _
+		Public Property Pk_MeAcesso() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_MeAcesso)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_MeAcesso, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Pk_MeAcessoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_MeAcesso) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Pk_MeAcesso)
+				If Not value Then
+					SetColumnValue(Columns.Pk_MeAcesso, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Pk_MeAcesso, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property VinculoContinenteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_MEAcessosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -215,21 +277,33 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AbreviaturaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VinculoContinenteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_MEAcessosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AbreviaturaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VinculoIlhasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoMISIColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property VinculoIlhasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_MeAcessoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -238,11 +312,13 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared VinculoContinente As String = "VinculoContinente"
-			Public Shared CodVinc As String = "CodVinc"
-			Public Shared Abreviatura As String = "Abreviatura"
 			Public Shared Pk_MEAcessos As String = "PK_MEAcessos"
+			Public Shared CodVinc As String = "CodVinc"
+			Public Shared VinculoContinente As String = "VinculoContinente"
+			Public Shared Abreviatura As String = "Abreviatura"
+			Public Shared CodigoMISI As String = "CodigoMISI"
 			Public Shared VinculoIlhas As String = "VinculoIlhas"
+			Public Shared Pk_MeAcesso As String = "PK_MeAcesso"
 		End Structure
 #End Region
 	End Class

@@ -88,7 +88,7 @@ Namespace DALPESSOAL
 
 				Dim colvarCod_Agrupamento As New TableSchema.TableColumn(schema)
 				colvarCod_Agrupamento.ColumnName = "Cod_Agrupamento"
-				colvarCod_Agrupamento.DataType = DbType.String
+				colvarCod_Agrupamento.DataType = DbType.Int32
 				colvarCod_Agrupamento.MaxLength = 0
 				colvarCod_Agrupamento.AutoIncrement = False
 				colvarCod_Agrupamento.IsNullable = True
@@ -130,12 +130,32 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("Cod_Agrupamento")> _
-		Public Property Cod_Agrupamento() As String
+		Public Property Cod_Agrupamento() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Cod_Agrupamento)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Cod_Agrupamento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Cod_Agrupamento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Cod_AgrupamentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Cod_Agrupamento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Cod_Agrupamento)
+				If Not value Then
+					SetColumnValue(Columns.Cod_Agrupamento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Cod_Agrupamento, 0)
+				End If
 			End Set
 		End Property
 #End Region

@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarPk_CargoSituacaoPD.IsReadOnly = False
 				schema.Columns.Add(colvarPk_CargoSituacaoPD)
 
+				Dim colvarCodCargo As New TableSchema.TableColumn(schema)
+				colvarCodCargo.ColumnName = "CodCargo"
+				colvarCodCargo.DataType = DbType.Int32
+				colvarCodCargo.MaxLength = 0
+				colvarCodCargo.AutoIncrement = False
+				colvarCodCargo.IsNullable = True
+				colvarCodCargo.IsPrimaryKey = False
+				colvarCodCargo.IsForeignKey = False
+				colvarCodCargo.IsReadOnly = False
+				schema.Columns.Add(colvarCodCargo)
+
 				Dim colvarDesignacaoEscola As New TableSchema.TableColumn(schema)
 				colvarDesignacaoEscola.ColumnName = "DesignacaoEscola"
 				colvarDesignacaoEscola.DataType = DbType.String
@@ -86,16 +97,16 @@ Namespace DALPESSOAL
 				colvarDesignacaoEscola.IsReadOnly = False
 				schema.Columns.Add(colvarDesignacaoEscola)
 
-				Dim colvarCodCargo As New TableSchema.TableColumn(schema)
-				colvarCodCargo.ColumnName = "CodCargo"
-				colvarCodCargo.DataType = DbType.Int32
-				colvarCodCargo.MaxLength = 0
-				colvarCodCargo.AutoIncrement = False
-				colvarCodCargo.IsNullable = True
-				colvarCodCargo.IsPrimaryKey = False
-				colvarCodCargo.IsForeignKey = False
-				colvarCodCargo.IsReadOnly = False
-				schema.Columns.Add(colvarCodCargo)
+				Dim colvarCargo_Situacao As New TableSchema.TableColumn(schema)
+				colvarCargo_Situacao.ColumnName = "Cargo_Situacao"
+				colvarCargo_Situacao.DataType = DbType.String
+				colvarCargo_Situacao.MaxLength = 0
+				colvarCargo_Situacao.AutoIncrement = False
+				colvarCargo_Situacao.IsNullable = True
+				colvarCargo_Situacao.IsPrimaryKey = False
+				colvarCargo_Situacao.IsForeignKey = False
+				colvarCargo_Situacao.IsReadOnly = False
+				schema.Columns.Add(colvarCargo_Situacao)
 
 				Dim colvarRegistoManual As New TableSchema.TableColumn(schema)
 				colvarRegistoManual.ColumnName = "RegistoManual"
@@ -118,17 +129,6 @@ Namespace DALPESSOAL
 				colvarDeletedON.IsForeignKey = False
 				colvarDeletedON.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedON)
-
-				Dim colvarCargo_Situacao As New TableSchema.TableColumn(schema)
-				colvarCargo_Situacao.ColumnName = "Cargo_Situacao"
-				colvarCargo_Situacao.DataType = DbType.String
-				colvarCargo_Situacao.MaxLength = 0
-				colvarCargo_Situacao.AutoIncrement = False
-				colvarCargo_Situacao.IsNullable = True
-				colvarCargo_Situacao.IsPrimaryKey = False
-				colvarCargo_Situacao.IsForeignKey = False
-				colvarCargo_Situacao.IsReadOnly = False
-				schema.Columns.Add(colvarCargo_Situacao)
 
 				Dim colvarECargo As New TableSchema.TableColumn(schema)
 				colvarECargo.ColumnName = "ECargo"
@@ -174,16 +174,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DesignacaoEscola")> _
-		Public Property DesignacaoEscola() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.DesignacaoEscola)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.DesignacaoEscola, value)
-			End Set
-		End Property
-
 		<XmlAttribute("CodCargo")> _
 		Public Property CodCargo() As Integer
 			Get
@@ -211,6 +201,26 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.CodCargo, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DesignacaoEscola")> _
+		Public Property DesignacaoEscola() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.DesignacaoEscola)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.DesignacaoEscola, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Cargo_Situacao")> _
+		Public Property Cargo_Situacao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Cargo_Situacao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Cargo_Situacao, value)
 			End Set
 		End Property
 
@@ -274,16 +284,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Cargo_Situacao")> _
-		Public Property Cargo_Situacao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Cargo_Situacao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Cargo_Situacao, value)
-			End Set
-		End Property
-
 		<XmlAttribute("ECargo")> _
 		Public Property ECargo() As String
 			Get
@@ -312,31 +312,31 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DesignacaoEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodCargoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodCargoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DesignacaoEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Cargo_SituacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedONColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Cargo_SituacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedONColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
@@ -360,11 +360,11 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_CargoSituacaoPD As String = "PK_CargoSituacaoPD"
-			Public Shared DesignacaoEscola As String = "DesignacaoEscola"
 			Public Shared CodCargo As String = "CodCargo"
+			Public Shared DesignacaoEscola As String = "DesignacaoEscola"
+			Public Shared Cargo_Situacao As String = "Cargo_Situacao"
 			Public Shared RegistoManual As String = "RegistoManual"
 			Public Shared DeletedON As String = "DeletedON"
-			Public Shared Cargo_Situacao As String = "Cargo_Situacao"
 			Public Shared ECargo As String = "ECargo"
 			Public Shared DeletedBY As String = "DeletedBY"
 		End Structure

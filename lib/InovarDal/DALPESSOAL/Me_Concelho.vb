@@ -66,7 +66,7 @@ Namespace DALPESSOAL
 
 				Dim colvarConcelho As New TableSchema.TableColumn(schema)
 				colvarConcelho.ColumnName = "Concelho"
-				colvarConcelho.DataType = DbType.Int32
+				colvarConcelho.DataType = DbType.String
 				colvarConcelho.MaxLength = 0
 				colvarConcelho.AutoIncrement = False
 				colvarConcelho.IsNullable = True
@@ -86,16 +86,16 @@ Namespace DALPESSOAL
 				colvarCodConc.IsReadOnly = False
 				schema.Columns.Add(colvarCodConc)
 
-				Dim colvarPk_Concelho As New TableSchema.TableColumn(schema)
-				colvarPk_Concelho.ColumnName = "PK_Concelho"
-				colvarPk_Concelho.DataType = DbType.Int32
-				colvarPk_Concelho.MaxLength = 0
-				colvarPk_Concelho.AutoIncrement = True
-				colvarPk_Concelho.IsNullable = False
-				colvarPk_Concelho.IsPrimaryKey = True
-				colvarPk_Concelho.IsForeignKey = False
-				colvarPk_Concelho.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Concelho)
+				Dim colvarPk_MEConcelho As New TableSchema.TableColumn(schema)
+				colvarPk_MEConcelho.ColumnName = "PK_MEConcelho"
+				colvarPk_MEConcelho.DataType = DbType.Int32
+				colvarPk_MEConcelho.MaxLength = 0
+				colvarPk_MEConcelho.AutoIncrement = True
+				colvarPk_MEConcelho.IsNullable = False
+				colvarPk_MEConcelho.IsPrimaryKey = True
+				colvarPk_MEConcelho.IsForeignKey = False
+				colvarPk_MEConcelho.IsReadOnly = False
+				schema.Columns.Add(colvarPk_MEConcelho)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("ME_Concelhos", schema)
@@ -110,32 +110,12 @@ Namespace DALPESSOAL
 #Region "Props"
 
 		<XmlAttribute("Concelho")> _
-		Public Property Concelho() As Integer
+		Public Property Concelho() As String
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Concelho)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Concelho, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ConcelhoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho)
-				If Not value Then
-					SetColumnValue(Columns.Concelho, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Concelho, 0)
-				End If
 			End Set
 		End Property
 
@@ -149,13 +129,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_Concelho")> _
-		Public Property Pk_Concelho() As Integer
+		<XmlAttribute("Pk_MEConcelho")> _
+		Public Property Pk_MEConcelho() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Concelho)
+				Return GetColumnValue(Of Integer)(Columns.Pk_MEConcelho)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Concelho, value)
+				SetColumnValue(Columns.Pk_MEConcelho, value)
 			End Set
 		End Property
 #End Region
@@ -173,7 +153,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_ConcelhoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_MEConcelhoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -186,7 +166,7 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Concelho As String = "Concelho"
 			Public Shared CodConc As String = "CodConc"
-			Public Shared Pk_Concelho As String = "PK_Concelho"
+			Public Shared Pk_MEConcelho As String = "PK_MEConcelho"
 		End Structure
 #End Region
 	End Class

@@ -66,7 +66,7 @@ Namespace DALPESSOAL
 
 				Dim colvarDistrito As New TableSchema.TableColumn(schema)
 				colvarDistrito.ColumnName = "Distrito"
-				colvarDistrito.DataType = DbType.Int32
+				colvarDistrito.DataType = DbType.String
 				colvarDistrito.MaxLength = 0
 				colvarDistrito.AutoIncrement = False
 				colvarDistrito.IsNullable = True
@@ -75,16 +75,27 @@ Namespace DALPESSOAL
 				colvarDistrito.IsReadOnly = False
 				schema.Columns.Add(colvarDistrito)
 
-				Dim colvarPk_Distrito As New TableSchema.TableColumn(schema)
-				colvarPk_Distrito.ColumnName = "PK_Distrito"
-				colvarPk_Distrito.DataType = DbType.Int32
-				colvarPk_Distrito.MaxLength = 0
-				colvarPk_Distrito.AutoIncrement = True
-				colvarPk_Distrito.IsNullable = False
-				colvarPk_Distrito.IsPrimaryKey = True
-				colvarPk_Distrito.IsForeignKey = False
-				colvarPk_Distrito.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Distrito)
+				Dim colvarCodDist As New TableSchema.TableColumn(schema)
+				colvarCodDist.ColumnName = "CodDist"
+				colvarCodDist.DataType = DbType.String
+				colvarCodDist.MaxLength = 0
+				colvarCodDist.AutoIncrement = False
+				colvarCodDist.IsNullable = True
+				colvarCodDist.IsPrimaryKey = False
+				colvarCodDist.IsForeignKey = False
+				colvarCodDist.IsReadOnly = False
+				schema.Columns.Add(colvarCodDist)
+
+				Dim colvarPk_MEDistrito As New TableSchema.TableColumn(schema)
+				colvarPk_MEDistrito.ColumnName = "PK_MEDistrito"
+				colvarPk_MEDistrito.DataType = DbType.Int32
+				colvarPk_MEDistrito.MaxLength = 0
+				colvarPk_MEDistrito.AutoIncrement = True
+				colvarPk_MEDistrito.IsNullable = False
+				colvarPk_MEDistrito.IsPrimaryKey = True
+				colvarPk_MEDistrito.IsForeignKey = False
+				colvarPk_MEDistrito.IsReadOnly = False
+				schema.Columns.Add(colvarPk_MEDistrito)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("ME_Distritos", schema)
@@ -99,42 +110,32 @@ Namespace DALPESSOAL
 #Region "Props"
 
 		<XmlAttribute("Distrito")> _
-		Public Property Distrito() As Integer
+		Public Property Distrito() As String
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Distrito)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Distrito)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Distrito, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property DistritoHasValue() As Boolean
+		<XmlAttribute("CodDist")> _
+		Public Property CodDist() As String
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Distrito) IsNot Nothing
+				Return GetColumnValue(Of String)(Columns.CodDist)
 			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Distrito)
-				If Not value Then
-					SetColumnValue(Columns.Distrito, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Distrito, 0)
-				End If
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodDist, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_Distrito")> _
-		Public Property Pk_Distrito() As Integer
+		<XmlAttribute("Pk_MEDistrito")> _
+		Public Property Pk_MEDistrito() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Distrito)
+				Return GetColumnValue(Of Integer)(Columns.Pk_MEDistrito)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Distrito, value)
+				SetColumnValue(Columns.Pk_MEDistrito, value)
 			End Set
 		End Property
 #End Region
@@ -146,9 +147,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_DistritoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodDistColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_MEDistritoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -158,7 +165,8 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Distrito As String = "Distrito"
-			Public Shared Pk_Distrito As String = "PK_Distrito"
+			Public Shared CodDist As String = "CodDist"
+			Public Shared Pk_MEDistrito As String = "PK_MEDistrito"
 		End Structure
 #End Region
 	End Class

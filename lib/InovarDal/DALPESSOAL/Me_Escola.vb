@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarCod_Escola As New TableSchema.TableColumn(schema)
-				colvarCod_Escola.ColumnName = "Cod_Escola"
-				colvarCod_Escola.DataType = DbType.String
-				colvarCod_Escola.MaxLength = 0
-				colvarCod_Escola.AutoIncrement = False
-				colvarCod_Escola.IsNullable = True
-				colvarCod_Escola.IsPrimaryKey = False
-				colvarCod_Escola.IsForeignKey = False
-				colvarCod_Escola.IsReadOnly = False
-				schema.Columns.Add(colvarCod_Escola)
-
 				Dim colvarNome As New TableSchema.TableColumn(schema)
 				colvarNome.ColumnName = "Nome"
 				colvarNome.DataType = DbType.String
@@ -97,6 +86,17 @@ Namespace DALPESSOAL
 				colvarPk_MEEscola.IsReadOnly = False
 				schema.Columns.Add(colvarPk_MEEscola)
 
+				Dim colvarCod_Escola As New TableSchema.TableColumn(schema)
+				colvarCod_Escola.ColumnName = "Cod_Escola"
+				colvarCod_Escola.DataType = DbType.String
+				colvarCod_Escola.MaxLength = 0
+				colvarCod_Escola.AutoIncrement = False
+				colvarCod_Escola.IsNullable = True
+				colvarCod_Escola.IsPrimaryKey = False
+				colvarCod_Escola.IsForeignKey = False
+				colvarCod_Escola.IsReadOnly = False
+				schema.Columns.Add(colvarCod_Escola)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("ME_Escolas", schema)
 			End If
@@ -108,16 +108,6 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
-
-		<XmlAttribute("Cod_Escola")> _
-		Public Property Cod_Escola() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Cod_Escola)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Cod_Escola, value)
-			End Set
-		End Property
 
 		<XmlAttribute("Nome")> _
 		Public Property Nome() As String
@@ -138,22 +128,32 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.Pk_MEEscola, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Cod_Escola")> _
+		Public Property Cod_Escola() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Cod_Escola)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Cod_Escola, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Cod_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_MEEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_MEEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Cod_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -164,9 +164,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Cod_Escola As String = "Cod_Escola"
 			Public Shared Nome As String = "Nome"
 			Public Shared Pk_MEEscola As String = "PK_MEEscola"
+			Public Shared Cod_Escola As String = "Cod_Escola"
 		End Structure
 #End Region
 	End Class

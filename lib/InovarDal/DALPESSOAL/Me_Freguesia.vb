@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFreguesia As New TableSchema.TableColumn(schema)
+				colvarFreguesia.ColumnName = "Freguesia"
+				colvarFreguesia.DataType = DbType.String
+				colvarFreguesia.MaxLength = 0
+				colvarFreguesia.AutoIncrement = False
+				colvarFreguesia.IsNullable = True
+				colvarFreguesia.IsPrimaryKey = False
+				colvarFreguesia.IsForeignKey = False
+				colvarFreguesia.IsReadOnly = False
+				schema.Columns.Add(colvarFreguesia)
+
 				Dim colvarCodFreg As New TableSchema.TableColumn(schema)
 				colvarCodFreg.ColumnName = "CodFreg"
 				colvarCodFreg.DataType = DbType.String
@@ -75,16 +86,16 @@ Namespace DALPESSOAL
 				colvarCodFreg.IsReadOnly = False
 				schema.Columns.Add(colvarCodFreg)
 
-				Dim colvarPk_Freguesia As New TableSchema.TableColumn(schema)
-				colvarPk_Freguesia.ColumnName = "PK_Freguesia"
-				colvarPk_Freguesia.DataType = DbType.Int32
-				colvarPk_Freguesia.MaxLength = 0
-				colvarPk_Freguesia.AutoIncrement = True
-				colvarPk_Freguesia.IsNullable = False
-				colvarPk_Freguesia.IsPrimaryKey = True
-				colvarPk_Freguesia.IsForeignKey = False
-				colvarPk_Freguesia.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Freguesia)
+				Dim colvarPk_MEFreguesia As New TableSchema.TableColumn(schema)
+				colvarPk_MEFreguesia.ColumnName = "PK_MEFreguesia"
+				colvarPk_MEFreguesia.DataType = DbType.Int32
+				colvarPk_MEFreguesia.MaxLength = 0
+				colvarPk_MEFreguesia.AutoIncrement = True
+				colvarPk_MEFreguesia.IsNullable = False
+				colvarPk_MEFreguesia.IsPrimaryKey = True
+				colvarPk_MEFreguesia.IsForeignKey = False
+				colvarPk_MEFreguesia.IsReadOnly = False
+				schema.Columns.Add(colvarPk_MEFreguesia)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("ME_Freguesias", schema)
@@ -98,6 +109,16 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
+		<XmlAttribute("Freguesia")> _
+		Public Property Freguesia() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Freguesia)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Freguesia, value)
+			End Set
+		End Property
+
 		<XmlAttribute("CodFreg")> _
 		Public Property CodFreg() As String
 			Get
@@ -108,27 +129,33 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_Freguesia")> _
-		Public Property Pk_Freguesia() As Integer
+		<XmlAttribute("Pk_MEFreguesia")> _
+		Public Property Pk_MEFreguesia() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Freguesia)
+				Return GetColumnValue(Of Integer)(Columns.Pk_MEFreguesia)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Freguesia, value)
+				SetColumnValue(Columns.Pk_MEFreguesia, value)
 			End Set
 		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property CodFregColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FreguesiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FreguesiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodFregColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_MEFreguesiaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -137,8 +164,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Freguesia As String = "Freguesia"
 			Public Shared CodFreg As String = "CodFreg"
-			Public Shared Pk_Freguesia As String = "PK_Freguesia"
+			Public Shared Pk_MEFreguesia As String = "PK_MEFreguesia"
 		End Structure
 #End Region
 	End Class

@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarSigla.IsReadOnly = False
 				schema.Columns.Add(colvarSigla)
 
+				Dim colvarGrupoDanca As New TableSchema.TableColumn(schema)
+				colvarGrupoDanca.ColumnName = "GrupoDanca"
+				colvarGrupoDanca.DataType = DbType.Int32
+				colvarGrupoDanca.MaxLength = 0
+				colvarGrupoDanca.AutoIncrement = False
+				colvarGrupoDanca.IsNullable = True
+				colvarGrupoDanca.IsPrimaryKey = False
+				colvarGrupoDanca.IsForeignKey = False
+				colvarGrupoDanca.IsReadOnly = False
+				schema.Columns.Add(colvarGrupoDanca)
+
 				Dim colvarPk_GrupoDocenciaDanca As New TableSchema.TableColumn(schema)
 				colvarPk_GrupoDocenciaDanca.ColumnName = "PK_GrupoDocenciaDanca"
 				colvarPk_GrupoDocenciaDanca.DataType = DbType.Int32
@@ -129,6 +140,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("GrupoDanca")> _
+		Public Property GrupoDanca() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoDanca)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.GrupoDanca, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property GrupoDancaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoDanca) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoDanca)
+				If Not value Then
+					SetColumnValue(Columns.GrupoDanca, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.GrupoDanca, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_GrupoDocenciaDanca")> _
 		Public Property Pk_GrupoDocenciaDanca() As Integer
 			Get
@@ -153,9 +194,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_GrupoDocenciaDancaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrupoDancaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_GrupoDocenciaDancaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
 			End Get
 		End Property
 
@@ -166,6 +213,7 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared CodGrupo As String = "CodGrupo"
 			Public Shared Sigla As String = "Sigla"
+			Public Shared GrupoDanca As String = "GrupoDanca"
 			Public Shared Pk_GrupoDocenciaDanca As String = "PK_GrupoDocenciaDanca"
 		End Structure
 #End Region

@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarSigla.IsReadOnly = False
 				schema.Columns.Add(colvarSigla)
 
+				Dim colvarGrupoMusica As New TableSchema.TableColumn(schema)
+				colvarGrupoMusica.ColumnName = "GrupoMusica"
+				colvarGrupoMusica.DataType = DbType.Int32
+				colvarGrupoMusica.MaxLength = 0
+				colvarGrupoMusica.AutoIncrement = False
+				colvarGrupoMusica.IsNullable = True
+				colvarGrupoMusica.IsPrimaryKey = False
+				colvarGrupoMusica.IsForeignKey = False
+				colvarGrupoMusica.IsReadOnly = False
+				schema.Columns.Add(colvarGrupoMusica)
+
 				Dim colvarPk_GrupoDocenciaMusica As New TableSchema.TableColumn(schema)
 				colvarPk_GrupoDocenciaMusica.ColumnName = "PK_GrupoDocenciaMusica"
 				colvarPk_GrupoDocenciaMusica.DataType = DbType.Int32
@@ -129,6 +140,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("GrupoMusica")> _
+		Public Property GrupoMusica() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoMusica)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.GrupoMusica, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property GrupoMusicaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoMusica) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoMusica)
+				If Not value Then
+					SetColumnValue(Columns.GrupoMusica, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.GrupoMusica, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_GrupoDocenciaMusica")> _
 		Public Property Pk_GrupoDocenciaMusica() As Integer
 			Get
@@ -153,9 +194,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_GrupoDocenciaMusicaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrupoMusicaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_GrupoDocenciaMusicaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
 			End Get
 		End Property
 
@@ -166,6 +213,7 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared CodGrupo As String = "CodGrupo"
 			Public Shared Sigla As String = "Sigla"
+			Public Shared GrupoMusica As String = "GrupoMusica"
 			Public Shared Pk_GrupoDocenciaMusica As String = "PK_GrupoDocenciaMusica"
 		End Structure
 #End Region

@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarGrupoDocencia As New TableSchema.TableColumn(schema)
-				colvarGrupoDocencia.ColumnName = "GrupoDocencia"
-				colvarGrupoDocencia.DataType = DbType.Int32
-				colvarGrupoDocencia.MaxLength = 0
-				colvarGrupoDocencia.AutoIncrement = False
-				colvarGrupoDocencia.IsNullable = True
-				colvarGrupoDocencia.IsPrimaryKey = False
-				colvarGrupoDocencia.IsForeignKey = False
-				colvarGrupoDocencia.IsReadOnly = False
-				schema.Columns.Add(colvarGrupoDocencia)
-
 				Dim colvarCodGrup As New TableSchema.TableColumn(schema)
 				colvarCodGrup.ColumnName = "CodGrup"
 				colvarCodGrup.DataType = DbType.String
@@ -85,6 +74,17 @@ Namespace DALPESSOAL
 				colvarCodGrup.IsForeignKey = False
 				colvarCodGrup.IsReadOnly = False
 				schema.Columns.Add(colvarCodGrup)
+
+				Dim colvarGrupoDocencia As New TableSchema.TableColumn(schema)
+				colvarGrupoDocencia.ColumnName = "GrupoDocencia"
+				colvarGrupoDocencia.DataType = DbType.Int32
+				colvarGrupoDocencia.MaxLength = 0
+				colvarGrupoDocencia.AutoIncrement = False
+				colvarGrupoDocencia.IsNullable = True
+				colvarGrupoDocencia.IsPrimaryKey = False
+				colvarGrupoDocencia.IsForeignKey = False
+				colvarGrupoDocencia.IsReadOnly = False
+				schema.Columns.Add(colvarGrupoDocencia)
 
 				Dim colvarPk_GrupoDocencium As New TableSchema.TableColumn(schema)
 				colvarPk_GrupoDocencium.ColumnName = "PK_GrupoDocencium"
@@ -108,6 +108,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("CodGrup")> _
+		Public Property CodGrup() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodGrup)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodGrup, value)
+			End Set
+		End Property
 
 		<XmlAttribute("GrupoDocencia")> _
 		Public Property GrupoDocencia() As Integer
@@ -139,16 +149,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("CodGrup")> _
-		Public Property CodGrup() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CodGrup)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CodGrup, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_GrupoDocencium")> _
 		Public Property Pk_GrupoDocencium() As Integer
 			Get
@@ -161,13 +161,13 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property GrupoDocenciaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodGrupColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodGrupColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrupoDocenciaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -184,8 +184,8 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared GrupoDocencia As String = "GrupoDocencia"
 			Public Shared CodGrup As String = "CodGrup"
+			Public Shared GrupoDocencia As String = "GrupoDocencia"
 			Public Shared Pk_GrupoDocencium As String = "PK_GrupoDocencium"
 		End Structure
 #End Region

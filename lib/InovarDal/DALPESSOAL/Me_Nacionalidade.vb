@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarNacionalidade As New TableSchema.TableColumn(schema)
-				colvarNacionalidade.ColumnName = "Nacionalidade"
-				colvarNacionalidade.DataType = DbType.Int32
-				colvarNacionalidade.MaxLength = 0
-				colvarNacionalidade.AutoIncrement = False
-				colvarNacionalidade.IsNullable = True
-				colvarNacionalidade.IsPrimaryKey = False
-				colvarNacionalidade.IsForeignKey = False
-				colvarNacionalidade.IsReadOnly = False
-				schema.Columns.Add(colvarNacionalidade)
-
 				Dim colvarPk_Nacionalidade As New TableSchema.TableColumn(schema)
 				colvarPk_Nacionalidade.ColumnName = "PK_Nacionalidade"
 				colvarPk_Nacionalidade.DataType = DbType.Int32
@@ -85,6 +74,17 @@ Namespace DALPESSOAL
 				colvarPk_Nacionalidade.IsForeignKey = False
 				colvarPk_Nacionalidade.IsReadOnly = False
 				schema.Columns.Add(colvarPk_Nacionalidade)
+
+				Dim colvarNacionalidade As New TableSchema.TableColumn(schema)
+				colvarNacionalidade.ColumnName = "Nacionalidade"
+				colvarNacionalidade.DataType = DbType.Int32
+				colvarNacionalidade.MaxLength = 0
+				colvarNacionalidade.AutoIncrement = False
+				colvarNacionalidade.IsNullable = True
+				colvarNacionalidade.IsPrimaryKey = False
+				colvarNacionalidade.IsForeignKey = False
+				colvarNacionalidade.IsReadOnly = False
+				schema.Columns.Add(colvarNacionalidade)
 
 				Dim colvarSigla As New TableSchema.TableColumn(schema)
 				colvarSigla.ColumnName = "Sigla"
@@ -108,6 +108,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Pk_Nacionalidade")> _
+		Public Property Pk_Nacionalidade() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_Nacionalidade)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_Nacionalidade, value)
+			End Set
+		End Property
 
 		<XmlAttribute("Nacionalidade")> _
 		Public Property Nacionalidade() As Integer
@@ -139,16 +149,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_Nacionalidade")> _
-		Public Property Pk_Nacionalidade() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Nacionalidade)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Nacionalidade, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Sigla")> _
 		Public Property Sigla() As String
 			Get
@@ -161,13 +161,13 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property NacionalidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_NacionalidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_NacionalidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NacionalidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -184,8 +184,8 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Nacionalidade As String = "Nacionalidade"
 			Public Shared Pk_Nacionalidade As String = "PK_Nacionalidade"
+			Public Shared Nacionalidade As String = "Nacionalidade"
 			Public Shared Sigla As String = "Sigla"
 		End Structure
 #End Region

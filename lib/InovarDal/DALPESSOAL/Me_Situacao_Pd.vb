@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarPk_SituacaoPD.IsReadOnly = False
 				schema.Columns.Add(colvarPk_SituacaoPD)
 
+				Dim colvarCodSitD As New TableSchema.TableColumn(schema)
+				colvarCodSitD.ColumnName = "CodSitD"
+				colvarCodSitD.DataType = DbType.String
+				colvarCodSitD.MaxLength = 0
+				colvarCodSitD.AutoIncrement = False
+				colvarCodSitD.IsNullable = True
+				colvarCodSitD.IsPrimaryKey = False
+				colvarCodSitD.IsForeignKey = False
+				colvarCodSitD.IsReadOnly = False
+				schema.Columns.Add(colvarCodSitD)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("ME_Situacao_PD", schema)
 			End If
@@ -117,6 +128,16 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.Pk_SituacaoPD, value)
 			End Set
 		End Property
+
+		<XmlAttribute("CodSitD")> _
+		Public Property CodSitD() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodSitD)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodSitD, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -132,6 +153,12 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property CodSitDColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -139,6 +166,7 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Situacao As String = "Situacao"
 			Public Shared Pk_SituacaoPD As String = "PK_SituacaoPD"
+			Public Shared CodSitD As String = "CodSitD"
 		End Structure
 #End Region
 	End Class

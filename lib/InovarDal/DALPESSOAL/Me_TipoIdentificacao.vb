@@ -75,16 +75,27 @@ Namespace DALPESSOAL
 				colvarCod.IsReadOnly = False
 				schema.Columns.Add(colvarCod)
 
-				Dim colvarPk_TipoIdentificacao As New TableSchema.TableColumn(schema)
-				colvarPk_TipoIdentificacao.ColumnName = "PK_TipoIdentificacao"
-				colvarPk_TipoIdentificacao.DataType = DbType.Int32
-				colvarPk_TipoIdentificacao.MaxLength = 0
-				colvarPk_TipoIdentificacao.AutoIncrement = True
-				colvarPk_TipoIdentificacao.IsNullable = False
-				colvarPk_TipoIdentificacao.IsPrimaryKey = True
-				colvarPk_TipoIdentificacao.IsForeignKey = False
-				colvarPk_TipoIdentificacao.IsReadOnly = False
-				schema.Columns.Add(colvarPk_TipoIdentificacao)
+				Dim colvarPk_Me_TipoIdentificacao As New TableSchema.TableColumn(schema)
+				colvarPk_Me_TipoIdentificacao.ColumnName = "PK_Me_TipoIdentificacao"
+				colvarPk_Me_TipoIdentificacao.DataType = DbType.Int32
+				colvarPk_Me_TipoIdentificacao.MaxLength = 0
+				colvarPk_Me_TipoIdentificacao.AutoIncrement = True
+				colvarPk_Me_TipoIdentificacao.IsNullable = False
+				colvarPk_Me_TipoIdentificacao.IsPrimaryKey = True
+				colvarPk_Me_TipoIdentificacao.IsForeignKey = False
+				colvarPk_Me_TipoIdentificacao.IsReadOnly = False
+				schema.Columns.Add(colvarPk_Me_TipoIdentificacao)
+
+				Dim colvarDescricao As New TableSchema.TableColumn(schema)
+				colvarDescricao.ColumnName = "Descricao"
+				colvarDescricao.DataType = DbType.String
+				colvarDescricao.MaxLength = 0
+				colvarDescricao.AutoIncrement = False
+				colvarDescricao.IsNullable = True
+				colvarDescricao.IsPrimaryKey = False
+				colvarDescricao.IsForeignKey = False
+				colvarDescricao.IsReadOnly = False
+				schema.Columns.Add(colvarDescricao)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("ME_TipoIdentificacao", schema)
@@ -108,13 +119,23 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_TipoIdentificacao")> _
-		Public Property Pk_TipoIdentificacao() As Integer
+		<XmlAttribute("Pk_Me_TipoIdentificacao")> _
+		Public Property Pk_Me_TipoIdentificacao() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_TipoIdentificacao)
+				Return GetColumnValue(Of Integer)(Columns.Pk_Me_TipoIdentificacao)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_TipoIdentificacao, value)
+				SetColumnValue(Columns.Pk_Me_TipoIdentificacao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Descricao")> _
+		Public Property Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Descricao, value)
 			End Set
 		End Property
 #End Region
@@ -126,9 +147,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_TipoIdentificacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_Me_TipoIdentificacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -138,7 +165,8 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Cod As String = "Cod"
-			Public Shared Pk_TipoIdentificacao As String = "PK_TipoIdentificacao"
+			Public Shared Pk_Me_TipoIdentificacao As String = "PK_Me_TipoIdentificacao"
+			Public Shared Descricao As String = "Descricao"
 		End Structure
 #End Region
 	End Class

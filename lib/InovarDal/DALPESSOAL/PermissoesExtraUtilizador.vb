@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarDeletedOn.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedOn)
 
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
 				Dim colvarFk_Utilizador As New TableSchema.TableColumn(schema)
 				colvarFk_Utilizador.ColumnName = "FK_Utilizador"
 				colvarFk_Utilizador.DataType = DbType.Int32
@@ -140,17 +151,6 @@ Namespace DALPESSOAL
 				colvarDeletedBy.IsForeignKey = False
 				colvarDeletedBy.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedBy)
-
-				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
-				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.Int32
-				colvarFk_Pessoal.MaxLength = 0
-				colvarFk_Pessoal.AutoIncrement = False
-				colvarFk_Pessoal.IsNullable = True
-				colvarFk_Pessoal.IsPrimaryKey = False
-				colvarFk_Pessoal.IsForeignKey = False
-				colvarFk_Pessoal.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Pessoal)
 
 				Dim colvarPodeValidarPedidoFaltas As New TableSchema.TableColumn(schema)
 				colvarPodeValidarPedidoFaltas.ColumnName = "PodeValidarPedidoFaltas"
@@ -312,6 +312,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Fk_Utilizador")> _
 		Public Property Fk_Utilizador() As Integer
 			Get
@@ -439,36 +469,6 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.DeletedBy, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Pessoal")> _
-		Public Property Fk_Pessoal() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Pessoal, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_PessoalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Pessoal, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Pessoal, 0)
-				End If
 			End Set
 		End Property
 
@@ -706,37 +706,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_UtilizadorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VeListaCompletaFuncionariosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_UtilizadorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PodeVerAvaliacaoDesempenhoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VeListaCompletaFuncionariosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PodeVerFaltasProgramaExternoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PodeVerAvaliacaoDesempenhoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PodeVerFaltasProgramaExternoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
@@ -797,12 +797,12 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared PodeApagarFaltaComVencimento As String = "PodeApagarFaltaComVencimento"
 			Public Shared DeletedOn As String = "DeletedOn"
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Fk_Utilizador As String = "FK_Utilizador"
 			Public Shared VeListaCompletaFuncionarios As String = "VeListaCompletaFuncionarios"
 			Public Shared PodeVerAvaliacaoDesempenho As String = "PodeVerAvaliacaoDesempenho"
 			Public Shared PodeVerFaltasProgramaExterno As String = "PodeVerFaltasProgramaExterno"
 			Public Shared DeletedBy As String = "DeletedBy"
-			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared PodeValidarPedidoFaltas As String = "PodeValidarPedidoFaltas"
 			Public Shared PodeValidarPedidoFerias As String = "PodeValidarPedidoFerias"
 			Public Shared PodeValidarJustifFaltas As String = "PodeValidarJustifFaltas"

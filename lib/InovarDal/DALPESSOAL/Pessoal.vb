@@ -119,17 +119,6 @@ Namespace DALPESSOAL
 				colvarDeleted.IsReadOnly = False
 				schema.Columns.Add(colvarDeleted)
 
-				Dim colvarCf As New TableSchema.TableColumn(schema)
-				colvarCf.ColumnName = "CF"
-				colvarCf.DataType = DbType.Double
-				colvarCf.MaxLength = 0
-				colvarCf.AutoIncrement = False
-				colvarCf.IsNullable = True
-				colvarCf.IsPrimaryKey = False
-				colvarCf.IsForeignKey = False
-				colvarCf.IsReadOnly = False
-				schema.Columns.Add(colvarCf)
-
 				Dim colvarActivo As New TableSchema.TableColumn(schema)
 				colvarActivo.ColumnName = "Activo"
 				colvarActivo.DataType = DbType.Boolean
@@ -140,6 +129,17 @@ Namespace DALPESSOAL
 				colvarActivo.IsForeignKey = False
 				colvarActivo.IsReadOnly = False
 				schema.Columns.Add(colvarActivo)
+
+				Dim colvarCf As New TableSchema.TableColumn(schema)
+				colvarCf.ColumnName = "CF"
+				colvarCf.DataType = DbType.Double
+				colvarCf.MaxLength = 0
+				colvarCf.AutoIncrement = False
+				colvarCf.IsNullable = True
+				colvarCf.IsPrimaryKey = False
+				colvarCf.IsForeignKey = False
+				colvarCf.IsReadOnly = False
+				schema.Columns.Add(colvarCf)
 
 				Dim colvarEmailInstitucional As New TableSchema.TableColumn(schema)
 				colvarEmailInstitucional.ColumnName = "EmailInstitucional"
@@ -163,16 +163,16 @@ Namespace DALPESSOAL
 				colvarEmail.IsReadOnly = False
 				schema.Columns.Add(colvarEmail)
 
-				Dim colvarFk_TabelaUtilizadores As New TableSchema.TableColumn(schema)
-				colvarFk_TabelaUtilizadores.ColumnName = "FK_TabelaUtilizadores"
-				colvarFk_TabelaUtilizadores.DataType = DbType.Int32
-				colvarFk_TabelaUtilizadores.MaxLength = 0
-				colvarFk_TabelaUtilizadores.AutoIncrement = False
-				colvarFk_TabelaUtilizadores.IsNullable = True
-				colvarFk_TabelaUtilizadores.IsPrimaryKey = False
-				colvarFk_TabelaUtilizadores.IsForeignKey = False
-				colvarFk_TabelaUtilizadores.IsReadOnly = False
-				schema.Columns.Add(colvarFk_TabelaUtilizadores)
+				Dim colvarId_Categoria As New TableSchema.TableColumn(schema)
+				colvarId_Categoria.ColumnName = "ID_Categoria"
+				colvarId_Categoria.DataType = DbType.Int32
+				colvarId_Categoria.MaxLength = 0
+				colvarId_Categoria.AutoIncrement = False
+				colvarId_Categoria.IsNullable = True
+				colvarId_Categoria.IsPrimaryKey = False
+				colvarId_Categoria.IsForeignKey = False
+				colvarId_Categoria.IsReadOnly = False
+				schema.Columns.Add(colvarId_Categoria)
 
 				Dim colvarDataCessacaoFuncao As New TableSchema.TableColumn(schema)
 				colvarDataCessacaoFuncao.ColumnName = "DataCessacaoFuncao"
@@ -185,6 +185,17 @@ Namespace DALPESSOAL
 				colvarDataCessacaoFuncao.IsReadOnly = False
 				schema.Columns.Add(colvarDataCessacaoFuncao)
 
+				Dim colvarFk_TabelaUtilizadores As New TableSchema.TableColumn(schema)
+				colvarFk_TabelaUtilizadores.ColumnName = "FK_TabelaUtilizadores"
+				colvarFk_TabelaUtilizadores.DataType = DbType.Int32
+				colvarFk_TabelaUtilizadores.MaxLength = 0
+				colvarFk_TabelaUtilizadores.AutoIncrement = False
+				colvarFk_TabelaUtilizadores.IsNullable = True
+				colvarFk_TabelaUtilizadores.IsPrimaryKey = False
+				colvarFk_TabelaUtilizadores.IsForeignKey = False
+				colvarFk_TabelaUtilizadores.IsReadOnly = False
+				schema.Columns.Add(colvarFk_TabelaUtilizadores)
+
 				Dim colvarGr As New TableSchema.TableColumn(schema)
 				colvarGr.ColumnName = "GR"
 				colvarGr.DataType = DbType.String
@@ -196,28 +207,6 @@ Namespace DALPESSOAL
 				colvarGr.IsReadOnly = False
 				schema.Columns.Add(colvarGr)
 
-				Dim colvarId_Categoria As New TableSchema.TableColumn(schema)
-				colvarId_Categoria.ColumnName = "ID_Categoria"
-				colvarId_Categoria.DataType = DbType.Int32
-				colvarId_Categoria.MaxLength = 0
-				colvarId_Categoria.AutoIncrement = False
-				colvarId_Categoria.IsNullable = True
-				colvarId_Categoria.IsPrimaryKey = False
-				colvarId_Categoria.IsForeignKey = False
-				colvarId_Categoria.IsReadOnly = False
-				schema.Columns.Add(colvarId_Categoria)
-
-				Dim colvarTaxairs As New TableSchema.TableColumn(schema)
-				colvarTaxairs.ColumnName = "TAXAIRS"
-				colvarTaxairs.DataType = DbType.Double
-				colvarTaxairs.MaxLength = 0
-				colvarTaxairs.AutoIncrement = False
-				colvarTaxairs.IsNullable = True
-				colvarTaxairs.IsPrimaryKey = False
-				colvarTaxairs.IsForeignKey = False
-				colvarTaxairs.IsReadOnly = False
-				schema.Columns.Add(colvarTaxairs)
-
 				Dim colvarEscola As New TableSchema.TableColumn(schema)
 				colvarEscola.ColumnName = "Escola"
 				colvarEscola.DataType = DbType.Int32
@@ -228,6 +217,17 @@ Namespace DALPESSOAL
 				colvarEscola.IsForeignKey = False
 				colvarEscola.IsReadOnly = False
 				schema.Columns.Add(colvarEscola)
+
+				Dim colvarAbonadoNestaEscola As New TableSchema.TableColumn(schema)
+				colvarAbonadoNestaEscola.ColumnName = "AbonadoNestaEscola"
+				colvarAbonadoNestaEscola.DataType = DbType.Boolean
+				colvarAbonadoNestaEscola.MaxLength = 0
+				colvarAbonadoNestaEscola.AutoIncrement = False
+				colvarAbonadoNestaEscola.IsNullable = True
+				colvarAbonadoNestaEscola.IsPrimaryKey = False
+				colvarAbonadoNestaEscola.IsForeignKey = False
+				colvarAbonadoNestaEscola.IsReadOnly = False
+				schema.Columns.Add(colvarAbonadoNestaEscola)
 
 				Dim colvarVinculo As New TableSchema.TableColumn(schema)
 				colvarVinculo.ColumnName = "Vinculo"
@@ -251,104 +251,16 @@ Namespace DALPESSOAL
 				colvarNumeroIdentificacao.IsReadOnly = False
 				schema.Columns.Add(colvarNumeroIdentificacao)
 
-				Dim colvarAbonadoNestaEscola As New TableSchema.TableColumn(schema)
-				colvarAbonadoNestaEscola.ColumnName = "AbonadoNestaEscola"
-				colvarAbonadoNestaEscola.DataType = DbType.Boolean
-				colvarAbonadoNestaEscola.MaxLength = 0
-				colvarAbonadoNestaEscola.AutoIncrement = False
-				colvarAbonadoNestaEscola.IsNullable = True
-				colvarAbonadoNestaEscola.IsPrimaryKey = False
-				colvarAbonadoNestaEscola.IsForeignKey = False
-				colvarAbonadoNestaEscola.IsReadOnly = False
-				schema.Columns.Add(colvarAbonadoNestaEscola)
-
-				Dim colvarNib As New TableSchema.TableColumn(schema)
-				colvarNib.ColumnName = "NIB"
-				colvarNib.DataType = DbType.String
-				colvarNib.MaxLength = 0
-				colvarNib.AutoIncrement = False
-				colvarNib.IsNullable = True
-				colvarNib.IsPrimaryKey = False
-				colvarNib.IsForeignKey = False
-				colvarNib.IsReadOnly = False
-				schema.Columns.Add(colvarNib)
-
-				Dim colvarData_Val As New TableSchema.TableColumn(schema)
-				colvarData_Val.ColumnName = "DATA_VAL"
-				colvarData_Val.DataType = DbType.DateTime
-				colvarData_Val.MaxLength = 0
-				colvarData_Val.AutoIncrement = False
-				colvarData_Val.IsNullable = True
-				colvarData_Val.IsPrimaryKey = False
-				colvarData_Val.IsForeignKey = False
-				colvarData_Val.IsReadOnly = False
-				schema.Columns.Add(colvarData_Val)
-
-				Dim colvarFk_TipoIdentificacao As New TableSchema.TableColumn(schema)
-				colvarFk_TipoIdentificacao.ColumnName = "FK_TipoIdentificacao"
-				colvarFk_TipoIdentificacao.DataType = DbType.Int32
-				colvarFk_TipoIdentificacao.MaxLength = 0
-				colvarFk_TipoIdentificacao.AutoIncrement = False
-				colvarFk_TipoIdentificacao.IsNullable = True
-				colvarFk_TipoIdentificacao.IsPrimaryKey = False
-				colvarFk_TipoIdentificacao.IsForeignKey = False
-				colvarFk_TipoIdentificacao.IsReadOnly = False
-				schema.Columns.Add(colvarFk_TipoIdentificacao)
-
-				Dim colvarNumfil As New TableSchema.TableColumn(schema)
-				colvarNumfil.ColumnName = "NUMFIL"
-				colvarNumfil.DataType = DbType.Double
-				colvarNumfil.MaxLength = 0
-				colvarNumfil.AutoIncrement = False
-				colvarNumfil.IsNullable = True
-				colvarNumfil.IsPrimaryKey = False
-				colvarNumfil.IsForeignKey = False
-				colvarNumfil.IsReadOnly = False
-				schema.Columns.Add(colvarNumfil)
-
-				Dim colvarNfildef As New TableSchema.TableColumn(schema)
-				colvarNfildef.ColumnName = "NFILDEF"
-				colvarNfildef.DataType = DbType.Double
-				colvarNfildef.MaxLength = 0
-				colvarNfildef.AutoIncrement = False
-				colvarNfildef.IsNullable = True
-				colvarNfildef.IsPrimaryKey = False
-				colvarNfildef.IsForeignKey = False
-				colvarNfildef.IsReadOnly = False
-				schema.Columns.Add(colvarNfildef)
-
-				Dim colvarSwift_Bic As New TableSchema.TableColumn(schema)
-				colvarSwift_Bic.ColumnName = "Swift_Bic"
-				colvarSwift_Bic.DataType = DbType.String
-				colvarSwift_Bic.MaxLength = 0
-				colvarSwift_Bic.AutoIncrement = False
-				colvarSwift_Bic.IsNullable = True
-				colvarSwift_Bic.IsPrimaryKey = False
-				colvarSwift_Bic.IsForeignKey = False
-				colvarSwift_Bic.IsReadOnly = False
-				schema.Columns.Add(colvarSwift_Bic)
-
-				Dim colvarSwift_Bic_MultiMoeda As New TableSchema.TableColumn(schema)
-				colvarSwift_Bic_MultiMoeda.ColumnName = "Swift_Bic_MultiMoeda"
-				colvarSwift_Bic_MultiMoeda.DataType = DbType.String
-				colvarSwift_Bic_MultiMoeda.MaxLength = 0
-				colvarSwift_Bic_MultiMoeda.AutoIncrement = False
-				colvarSwift_Bic_MultiMoeda.IsNullable = True
-				colvarSwift_Bic_MultiMoeda.IsPrimaryKey = False
-				colvarSwift_Bic_MultiMoeda.IsForeignKey = False
-				colvarSwift_Bic_MultiMoeda.IsReadOnly = False
-				schema.Columns.Add(colvarSwift_Bic_MultiMoeda)
-
-				Dim colvarTelemovelInstitucional As New TableSchema.TableColumn(schema)
-				colvarTelemovelInstitucional.ColumnName = "TelemovelInstitucional"
-				colvarTelemovelInstitucional.DataType = DbType.String
-				colvarTelemovelInstitucional.MaxLength = 0
-				colvarTelemovelInstitucional.AutoIncrement = False
-				colvarTelemovelInstitucional.IsNullable = True
-				colvarTelemovelInstitucional.IsPrimaryKey = False
-				colvarTelemovelInstitucional.IsForeignKey = False
-				colvarTelemovelInstitucional.IsReadOnly = False
-				schema.Columns.Add(colvarTelemovelInstitucional)
+				Dim colvarTaxairs As New TableSchema.TableColumn(schema)
+				colvarTaxairs.ColumnName = "TAXAIRS"
+				colvarTaxairs.DataType = DbType.Double
+				colvarTaxairs.MaxLength = 0
+				colvarTaxairs.AutoIncrement = False
+				colvarTaxairs.IsNullable = True
+				colvarTaxairs.IsPrimaryKey = False
+				colvarTaxairs.IsForeignKey = False
+				colvarTaxairs.IsReadOnly = False
+				schema.Columns.Add(colvarTaxairs)
 
 				Dim colvarId_CodPostal As New TableSchema.TableColumn(schema)
 				colvarId_CodPostal.ColumnName = "ID_CodPostal"
@@ -361,82 +273,49 @@ Namespace DALPESSOAL
 				colvarId_CodPostal.IsReadOnly = False
 				schema.Columns.Add(colvarId_CodPostal)
 
-				Dim colvarNumtit As New TableSchema.TableColumn(schema)
-				colvarNumtit.ColumnName = "NUMTIT"
-				colvarNumtit.DataType = DbType.Double
-				colvarNumtit.MaxLength = 0
-				colvarNumtit.AutoIncrement = False
-				colvarNumtit.IsNullable = True
-				colvarNumtit.IsPrimaryKey = False
-				colvarNumtit.IsForeignKey = False
-				colvarNumtit.IsReadOnly = False
-				schema.Columns.Add(colvarNumtit)
+				Dim colvarData_Nas As New TableSchema.TableColumn(schema)
+				colvarData_Nas.ColumnName = "DATA_NAS"
+				colvarData_Nas.DataType = DbType.DateTime
+				colvarData_Nas.MaxLength = 0
+				colvarData_Nas.AutoIncrement = False
+				colvarData_Nas.IsNullable = True
+				colvarData_Nas.IsPrimaryKey = False
+				colvarData_Nas.IsForeignKey = False
+				colvarData_Nas.IsReadOnly = False
+				schema.Columns.Add(colvarData_Nas)
 
-				Dim colvarId_FuncResponsavel As New TableSchema.TableColumn(schema)
-				colvarId_FuncResponsavel.ColumnName = "ID_FuncResponsavel"
-				colvarId_FuncResponsavel.DataType = DbType.Int32
-				colvarId_FuncResponsavel.MaxLength = 0
-				colvarId_FuncResponsavel.AutoIncrement = False
-				colvarId_FuncResponsavel.IsNullable = True
-				colvarId_FuncResponsavel.IsPrimaryKey = False
-				colvarId_FuncResponsavel.IsForeignKey = False
-				colvarId_FuncResponsavel.IsReadOnly = False
-				schema.Columns.Add(colvarId_FuncResponsavel)
+				Dim colvarData_Val As New TableSchema.TableColumn(schema)
+				colvarData_Val.ColumnName = "DATA_VAL"
+				colvarData_Val.DataType = DbType.DateTime
+				colvarData_Val.MaxLength = 0
+				colvarData_Val.AutoIncrement = False
+				colvarData_Val.IsNullable = True
+				colvarData_Val.IsPrimaryKey = False
+				colvarData_Val.IsForeignKey = False
+				colvarData_Val.IsReadOnly = False
+				schema.Columns.Add(colvarData_Val)
 
-				Dim colvarEntidadePatronalSS As New TableSchema.TableColumn(schema)
-				colvarEntidadePatronalSS.ColumnName = "EntidadePatronalSS"
-				colvarEntidadePatronalSS.DataType = DbType.Double
-				colvarEntidadePatronalSS.MaxLength = 0
-				colvarEntidadePatronalSS.AutoIncrement = False
-				colvarEntidadePatronalSS.IsNullable = True
-				colvarEntidadePatronalSS.IsPrimaryKey = False
-				colvarEntidadePatronalSS.IsForeignKey = False
-				colvarEntidadePatronalSS.IsReadOnly = False
-				schema.Columns.Add(colvarEntidadePatronalSS)
+				Dim colvarNib As New TableSchema.TableColumn(schema)
+				colvarNib.ColumnName = "NIB"
+				colvarNib.DataType = DbType.String
+				colvarNib.MaxLength = 0
+				colvarNib.AutoIncrement = False
+				colvarNib.IsNullable = True
+				colvarNib.IsPrimaryKey = False
+				colvarNib.IsForeignKey = False
+				colvarNib.IsReadOnly = False
+				schema.Columns.Add(colvarNib)
 
-				Dim colvarEntidadePatronalCGA As New TableSchema.TableColumn(schema)
-				colvarEntidadePatronalCGA.ColumnName = "EntidadePatronalCGA"
-				colvarEntidadePatronalCGA.DataType = DbType.Double
-				colvarEntidadePatronalCGA.MaxLength = 0
-				colvarEntidadePatronalCGA.AutoIncrement = False
-				colvarEntidadePatronalCGA.IsNullable = True
-				colvarEntidadePatronalCGA.IsPrimaryKey = False
-				colvarEntidadePatronalCGA.IsForeignKey = False
-				colvarEntidadePatronalCGA.IsReadOnly = False
-				schema.Columns.Add(colvarEntidadePatronalCGA)
-
-				Dim colvarNacionalidade As New TableSchema.TableColumn(schema)
-				colvarNacionalidade.ColumnName = "Nacionalidade"
-				colvarNacionalidade.DataType = DbType.Int32
-				colvarNacionalidade.MaxLength = 0
-				colvarNacionalidade.AutoIncrement = False
-				colvarNacionalidade.IsNullable = True
-				colvarNacionalidade.IsPrimaryKey = False
-				colvarNacionalidade.IsForeignKey = False
-				colvarNacionalidade.IsReadOnly = False
-				schema.Columns.Add(colvarNacionalidade)
-
-				Dim colvarMorada As New TableSchema.TableColumn(schema)
-				colvarMorada.ColumnName = "MORADA"
-				colvarMorada.DataType = DbType.String
-				colvarMorada.MaxLength = 0
-				colvarMorada.AutoIncrement = False
-				colvarMorada.IsNullable = True
-				colvarMorada.IsPrimaryKey = False
-				colvarMorada.IsForeignKey = False
-				colvarMorada.IsReadOnly = False
-				schema.Columns.Add(colvarMorada)
-
-				Dim colvarDataEntradaEscola As New TableSchema.TableColumn(schema)
-				colvarDataEntradaEscola.ColumnName = "DataEntradaEscola"
-				colvarDataEntradaEscola.DataType = DbType.DateTime
-				colvarDataEntradaEscola.MaxLength = 0
-				colvarDataEntradaEscola.AutoIncrement = False
-				colvarDataEntradaEscola.IsNullable = True
-				colvarDataEntradaEscola.IsPrimaryKey = False
-				colvarDataEntradaEscola.IsForeignKey = False
-				colvarDataEntradaEscola.IsReadOnly = False
-				schema.Columns.Add(colvarDataEntradaEscola)
+				Dim colvarId_EstadoCivil As New TableSchema.TableColumn(schema)
+				colvarId_EstadoCivil.ColumnName = "ID_EstadoCivil"
+				colvarId_EstadoCivil.DataType = DbType.Int32
+				colvarId_EstadoCivil.MaxLength = 0
+				colvarId_EstadoCivil.AutoIncrement = False
+				colvarId_EstadoCivil.IsNullable = True
+				colvarId_EstadoCivil.IsPrimaryKey = False
+				colvarId_EstadoCivil.IsForeignKey = False
+				colvarId_EstadoCivil.IsReadOnly = False
+				schema.Columns.Add(colvarId_EstadoCivil)
 
 				Dim colvarIban As New TableSchema.TableColumn(schema)
 				colvarIban.ColumnName = "Iban"
@@ -449,6 +328,83 @@ Namespace DALPESSOAL
 				colvarIban.IsReadOnly = False
 				schema.Columns.Add(colvarIban)
 
+				Dim colvarNumfil As New TableSchema.TableColumn(schema)
+				colvarNumfil.ColumnName = "NUMFIL"
+				colvarNumfil.DataType = DbType.Double
+				colvarNumfil.MaxLength = 0
+				colvarNumfil.AutoIncrement = False
+				colvarNumfil.IsNullable = True
+				colvarNumfil.IsPrimaryKey = False
+				colvarNumfil.IsForeignKey = False
+				colvarNumfil.IsReadOnly = False
+				schema.Columns.Add(colvarNumfil)
+
+				Dim colvarNumtit As New TableSchema.TableColumn(schema)
+				colvarNumtit.ColumnName = "NUMTIT"
+				colvarNumtit.DataType = DbType.Double
+				colvarNumtit.MaxLength = 0
+				colvarNumtit.AutoIncrement = False
+				colvarNumtit.IsNullable = True
+				colvarNumtit.IsPrimaryKey = False
+				colvarNumtit.IsForeignKey = False
+				colvarNumtit.IsReadOnly = False
+				schema.Columns.Add(colvarNumtit)
+
+				Dim colvarNfildef As New TableSchema.TableColumn(schema)
+				colvarNfildef.ColumnName = "NFILDEF"
+				colvarNfildef.DataType = DbType.Double
+				colvarNfildef.MaxLength = 0
+				colvarNfildef.AutoIncrement = False
+				colvarNfildef.IsNullable = True
+				colvarNfildef.IsPrimaryKey = False
+				colvarNfildef.IsForeignKey = False
+				colvarNfildef.IsReadOnly = False
+				schema.Columns.Add(colvarNfildef)
+
+				Dim colvarEntidadePatronalSS As New TableSchema.TableColumn(schema)
+				colvarEntidadePatronalSS.ColumnName = "EntidadePatronalSS"
+				colvarEntidadePatronalSS.DataType = DbType.Double
+				colvarEntidadePatronalSS.MaxLength = 0
+				colvarEntidadePatronalSS.AutoIncrement = False
+				colvarEntidadePatronalSS.IsNullable = True
+				colvarEntidadePatronalSS.IsPrimaryKey = False
+				colvarEntidadePatronalSS.IsForeignKey = False
+				colvarEntidadePatronalSS.IsReadOnly = False
+				schema.Columns.Add(colvarEntidadePatronalSS)
+
+				Dim colvarMorada As New TableSchema.TableColumn(schema)
+				colvarMorada.ColumnName = "MORADA"
+				colvarMorada.DataType = DbType.String
+				colvarMorada.MaxLength = 0
+				colvarMorada.AutoIncrement = False
+				colvarMorada.IsNullable = True
+				colvarMorada.IsPrimaryKey = False
+				colvarMorada.IsForeignKey = False
+				colvarMorada.IsReadOnly = False
+				schema.Columns.Add(colvarMorada)
+
+				Dim colvarFk_TipoIdentificacao As New TableSchema.TableColumn(schema)
+				colvarFk_TipoIdentificacao.ColumnName = "FK_TipoIdentificacao"
+				colvarFk_TipoIdentificacao.DataType = DbType.Int32
+				colvarFk_TipoIdentificacao.MaxLength = 0
+				colvarFk_TipoIdentificacao.AutoIncrement = False
+				colvarFk_TipoIdentificacao.IsNullable = True
+				colvarFk_TipoIdentificacao.IsPrimaryKey = False
+				colvarFk_TipoIdentificacao.IsForeignKey = False
+				colvarFk_TipoIdentificacao.IsReadOnly = False
+				schema.Columns.Add(colvarFk_TipoIdentificacao)
+
+				Dim colvarSwift_Bic As New TableSchema.TableColumn(schema)
+				colvarSwift_Bic.ColumnName = "Swift_Bic"
+				colvarSwift_Bic.DataType = DbType.String
+				colvarSwift_Bic.MaxLength = 0
+				colvarSwift_Bic.AutoIncrement = False
+				colvarSwift_Bic.IsNullable = True
+				colvarSwift_Bic.IsPrimaryKey = False
+				colvarSwift_Bic.IsForeignKey = False
+				colvarSwift_Bic.IsReadOnly = False
+				schema.Columns.Add(colvarSwift_Bic)
+
 				Dim colvarIban_MultiMoeda As New TableSchema.TableColumn(schema)
 				colvarIban_MultiMoeda.ColumnName = "Iban_MultiMoeda"
 				colvarIban_MultiMoeda.DataType = DbType.String
@@ -460,6 +416,83 @@ Namespace DALPESSOAL
 				colvarIban_MultiMoeda.IsReadOnly = False
 				schema.Columns.Add(colvarIban_MultiMoeda)
 
+				Dim colvarSwift_Bic_MultiMoeda As New TableSchema.TableColumn(schema)
+				colvarSwift_Bic_MultiMoeda.ColumnName = "Swift_Bic_MultiMoeda"
+				colvarSwift_Bic_MultiMoeda.DataType = DbType.String
+				colvarSwift_Bic_MultiMoeda.MaxLength = 0
+				colvarSwift_Bic_MultiMoeda.AutoIncrement = False
+				colvarSwift_Bic_MultiMoeda.IsNullable = True
+				colvarSwift_Bic_MultiMoeda.IsPrimaryKey = False
+				colvarSwift_Bic_MultiMoeda.IsForeignKey = False
+				colvarSwift_Bic_MultiMoeda.IsReadOnly = False
+				schema.Columns.Add(colvarSwift_Bic_MultiMoeda)
+
+				Dim colvarNacionalidade As New TableSchema.TableColumn(schema)
+				colvarNacionalidade.ColumnName = "Nacionalidade"
+				colvarNacionalidade.DataType = DbType.Int32
+				colvarNacionalidade.MaxLength = 0
+				colvarNacionalidade.AutoIncrement = False
+				colvarNacionalidade.IsNullable = True
+				colvarNacionalidade.IsPrimaryKey = False
+				colvarNacionalidade.IsForeignKey = False
+				colvarNacionalidade.IsReadOnly = False
+				schema.Columns.Add(colvarNacionalidade)
+
+				Dim colvarTelef As New TableSchema.TableColumn(schema)
+				colvarTelef.ColumnName = "TELEF"
+				colvarTelef.DataType = DbType.String
+				colvarTelef.MaxLength = 0
+				colvarTelef.AutoIncrement = False
+				colvarTelef.IsNullable = True
+				colvarTelef.IsPrimaryKey = False
+				colvarTelef.IsForeignKey = False
+				colvarTelef.IsReadOnly = False
+				schema.Columns.Add(colvarTelef)
+
+				Dim colvarTelemovelInstitucional As New TableSchema.TableColumn(schema)
+				colvarTelemovelInstitucional.ColumnName = "TelemovelInstitucional"
+				colvarTelemovelInstitucional.DataType = DbType.String
+				colvarTelemovelInstitucional.MaxLength = 0
+				colvarTelemovelInstitucional.AutoIncrement = False
+				colvarTelemovelInstitucional.IsNullable = True
+				colvarTelemovelInstitucional.IsPrimaryKey = False
+				colvarTelemovelInstitucional.IsForeignKey = False
+				colvarTelemovelInstitucional.IsReadOnly = False
+				schema.Columns.Add(colvarTelemovelInstitucional)
+
+				Dim colvarId_FuncResponsavel As New TableSchema.TableColumn(schema)
+				colvarId_FuncResponsavel.ColumnName = "ID_FuncResponsavel"
+				colvarId_FuncResponsavel.DataType = DbType.Int32
+				colvarId_FuncResponsavel.MaxLength = 0
+				colvarId_FuncResponsavel.AutoIncrement = False
+				colvarId_FuncResponsavel.IsNullable = True
+				colvarId_FuncResponsavel.IsPrimaryKey = False
+				colvarId_FuncResponsavel.IsForeignKey = False
+				colvarId_FuncResponsavel.IsReadOnly = False
+				schema.Columns.Add(colvarId_FuncResponsavel)
+
+				Dim colvarEntidadePatronalCGA As New TableSchema.TableColumn(schema)
+				colvarEntidadePatronalCGA.ColumnName = "EntidadePatronalCGA"
+				colvarEntidadePatronalCGA.DataType = DbType.Double
+				colvarEntidadePatronalCGA.MaxLength = 0
+				colvarEntidadePatronalCGA.AutoIncrement = False
+				colvarEntidadePatronalCGA.IsNullable = True
+				colvarEntidadePatronalCGA.IsPrimaryKey = False
+				colvarEntidadePatronalCGA.IsForeignKey = False
+				colvarEntidadePatronalCGA.IsReadOnly = False
+				schema.Columns.Add(colvarEntidadePatronalCGA)
+
+				Dim colvarDataEntradaEscola As New TableSchema.TableColumn(schema)
+				colvarDataEntradaEscola.ColumnName = "DataEntradaEscola"
+				colvarDataEntradaEscola.DataType = DbType.DateTime
+				colvarDataEntradaEscola.MaxLength = 0
+				colvarDataEntradaEscola.AutoIncrement = False
+				colvarDataEntradaEscola.IsNullable = True
+				colvarDataEntradaEscola.IsPrimaryKey = False
+				colvarDataEntradaEscola.IsForeignKey = False
+				colvarDataEntradaEscola.IsReadOnly = False
+				schema.Columns.Add(colvarDataEntradaEscola)
+
 				Dim colvarFk_FuncionarioResponsavelVenc As New TableSchema.TableColumn(schema)
 				colvarFk_FuncionarioResponsavelVenc.ColumnName = "FK_FuncionarioResponsavelVenc"
 				colvarFk_FuncionarioResponsavelVenc.DataType = DbType.Int32
@@ -470,61 +503,6 @@ Namespace DALPESSOAL
 				colvarFk_FuncionarioResponsavelVenc.IsForeignKey = False
 				colvarFk_FuncionarioResponsavelVenc.IsReadOnly = False
 				schema.Columns.Add(colvarFk_FuncionarioResponsavelVenc)
-
-				Dim colvarData_Nas As New TableSchema.TableColumn(schema)
-				colvarData_Nas.ColumnName = "DATA_NAS"
-				colvarData_Nas.DataType = DbType.DateTime
-				colvarData_Nas.MaxLength = 0
-				colvarData_Nas.AutoIncrement = False
-				colvarData_Nas.IsNullable = True
-				colvarData_Nas.IsPrimaryKey = False
-				colvarData_Nas.IsForeignKey = False
-				colvarData_Nas.IsReadOnly = False
-				schema.Columns.Add(colvarData_Nas)
-
-				Dim colvarIndice As New TableSchema.TableColumn(schema)
-				colvarIndice.ColumnName = "INDICE"
-				colvarIndice.DataType = DbType.Double
-				colvarIndice.MaxLength = 0
-				colvarIndice.AutoIncrement = False
-				colvarIndice.IsNullable = True
-				colvarIndice.IsPrimaryKey = False
-				colvarIndice.IsForeignKey = False
-				colvarIndice.IsReadOnly = False
-				schema.Columns.Add(colvarIndice)
-
-				Dim colvarExportarParaIGEFE As New TableSchema.TableColumn(schema)
-				colvarExportarParaIGEFE.ColumnName = "ExportarParaIGEFE"
-				colvarExportarParaIGEFE.DataType = DbType.Boolean
-				colvarExportarParaIGEFE.MaxLength = 0
-				colvarExportarParaIGEFE.AutoIncrement = False
-				colvarExportarParaIGEFE.IsNullable = True
-				colvarExportarParaIGEFE.IsPrimaryKey = False
-				colvarExportarParaIGEFE.IsForeignKey = False
-				colvarExportarParaIGEFE.IsReadOnly = False
-				schema.Columns.Add(colvarExportarParaIGEFE)
-
-				Dim colvarExportarParaMunicipio As New TableSchema.TableColumn(schema)
-				colvarExportarParaMunicipio.ColumnName = "ExportarParaMunicipio"
-				colvarExportarParaMunicipio.DataType = DbType.Boolean
-				colvarExportarParaMunicipio.MaxLength = 0
-				colvarExportarParaMunicipio.AutoIncrement = False
-				colvarExportarParaMunicipio.IsNullable = True
-				colvarExportarParaMunicipio.IsPrimaryKey = False
-				colvarExportarParaMunicipio.IsForeignKey = False
-				colvarExportarParaMunicipio.IsReadOnly = False
-				schema.Columns.Add(colvarExportarParaMunicipio)
-
-				Dim colvarNumeroBeneficiarioSistSaude As New TableSchema.TableColumn(schema)
-				colvarNumeroBeneficiarioSistSaude.ColumnName = "NumeroBeneficiarioSistSaude"
-				colvarNumeroBeneficiarioSistSaude.DataType = DbType.String
-				colvarNumeroBeneficiarioSistSaude.MaxLength = 0
-				colvarNumeroBeneficiarioSistSaude.AutoIncrement = False
-				colvarNumeroBeneficiarioSistSaude.IsNullable = True
-				colvarNumeroBeneficiarioSistSaude.IsPrimaryKey = False
-				colvarNumeroBeneficiarioSistSaude.IsForeignKey = False
-				colvarNumeroBeneficiarioSistSaude.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroBeneficiarioSistSaude)
 
 				Dim colvarSituacao As New TableSchema.TableColumn(schema)
 				colvarSituacao.ColumnName = "Situacao"
@@ -559,16 +537,16 @@ Namespace DALPESSOAL
 				colvarDatainic.IsReadOnly = False
 				schema.Columns.Add(colvarDatainic)
 
-				Dim colvarMyBrivozaID As New TableSchema.TableColumn(schema)
-				colvarMyBrivozaID.ColumnName = "MyBrivozaID"
-				colvarMyBrivozaID.DataType = DbType.String
-				colvarMyBrivozaID.MaxLength = 0
-				colvarMyBrivozaID.AutoIncrement = False
-				colvarMyBrivozaID.IsNullable = True
-				colvarMyBrivozaID.IsPrimaryKey = False
-				colvarMyBrivozaID.IsForeignKey = False
-				colvarMyBrivozaID.IsReadOnly = False
-				schema.Columns.Add(colvarMyBrivozaID)
+				Dim colvarIndice As New TableSchema.TableColumn(schema)
+				colvarIndice.ColumnName = "INDICE"
+				colvarIndice.DataType = DbType.Double
+				colvarIndice.MaxLength = 0
+				colvarIndice.AutoIncrement = False
+				colvarIndice.IsNullable = True
+				colvarIndice.IsPrimaryKey = False
+				colvarIndice.IsForeignKey = False
+				colvarIndice.IsReadOnly = False
+				schema.Columns.Add(colvarIndice)
 
 				Dim colvarSexo As New TableSchema.TableColumn(schema)
 				colvarSexo.ColumnName = "Sexo"
@@ -581,49 +559,71 @@ Namespace DALPESSOAL
 				colvarSexo.IsReadOnly = False
 				schema.Columns.Add(colvarSexo)
 
-				Dim colvarData_Emi As New TableSchema.TableColumn(schema)
-				colvarData_Emi.ColumnName = "DATA_EMI"
-				colvarData_Emi.DataType = DbType.DateTime
-				colvarData_Emi.MaxLength = 0
-				colvarData_Emi.AutoIncrement = False
-				colvarData_Emi.IsNullable = True
-				colvarData_Emi.IsPrimaryKey = False
-				colvarData_Emi.IsForeignKey = False
-				colvarData_Emi.IsReadOnly = False
-				schema.Columns.Add(colvarData_Emi)
+				Dim colvarExportarParaIGEFE As New TableSchema.TableColumn(schema)
+				colvarExportarParaIGEFE.ColumnName = "ExportarParaIGEFE"
+				colvarExportarParaIGEFE.DataType = DbType.Boolean
+				colvarExportarParaIGEFE.MaxLength = 0
+				colvarExportarParaIGEFE.AutoIncrement = False
+				colvarExportarParaIGEFE.IsNullable = True
+				colvarExportarParaIGEFE.IsPrimaryKey = False
+				colvarExportarParaIGEFE.IsForeignKey = False
+				colvarExportarParaIGEFE.IsReadOnly = False
+				schema.Columns.Add(colvarExportarParaIGEFE)
 
-				Dim colvarCodMEGrupoDocenciaMusica As New TableSchema.TableColumn(schema)
-				colvarCodMEGrupoDocenciaMusica.ColumnName = "CodMEGrupoDocenciaMusica"
-				colvarCodMEGrupoDocenciaMusica.DataType = DbType.String
-				colvarCodMEGrupoDocenciaMusica.MaxLength = 0
-				colvarCodMEGrupoDocenciaMusica.AutoIncrement = False
-				colvarCodMEGrupoDocenciaMusica.IsNullable = True
-				colvarCodMEGrupoDocenciaMusica.IsPrimaryKey = False
-				colvarCodMEGrupoDocenciaMusica.IsForeignKey = False
-				colvarCodMEGrupoDocenciaMusica.IsReadOnly = False
-				schema.Columns.Add(colvarCodMEGrupoDocenciaMusica)
+				Dim colvarExportarParaMunicipio As New TableSchema.TableColumn(schema)
+				colvarExportarParaMunicipio.ColumnName = "ExportarParaMunicipio"
+				colvarExportarParaMunicipio.DataType = DbType.Boolean
+				colvarExportarParaMunicipio.MaxLength = 0
+				colvarExportarParaMunicipio.AutoIncrement = False
+				colvarExportarParaMunicipio.IsNullable = True
+				colvarExportarParaMunicipio.IsPrimaryKey = False
+				colvarExportarParaMunicipio.IsForeignKey = False
+				colvarExportarParaMunicipio.IsReadOnly = False
+				schema.Columns.Add(colvarExportarParaMunicipio)
 
-				Dim colvarNumeroFuncionarioMunicipio As New TableSchema.TableColumn(schema)
-				colvarNumeroFuncionarioMunicipio.ColumnName = "NumeroFuncionarioMunicipio"
-				colvarNumeroFuncionarioMunicipio.DataType = DbType.String
-				colvarNumeroFuncionarioMunicipio.MaxLength = 0
-				colvarNumeroFuncionarioMunicipio.AutoIncrement = False
-				colvarNumeroFuncionarioMunicipio.IsNullable = True
-				colvarNumeroFuncionarioMunicipio.IsPrimaryKey = False
-				colvarNumeroFuncionarioMunicipio.IsForeignKey = False
-				colvarNumeroFuncionarioMunicipio.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroFuncionarioMunicipio)
+				Dim colvarCodProvimentoME As New TableSchema.TableColumn(schema)
+				colvarCodProvimentoME.ColumnName = "CodProvimentoME"
+				colvarCodProvimentoME.DataType = DbType.String
+				colvarCodProvimentoME.MaxLength = 0
+				colvarCodProvimentoME.AutoIncrement = False
+				colvarCodProvimentoME.IsNullable = True
+				colvarCodProvimentoME.IsPrimaryKey = False
+				colvarCodProvimentoME.IsForeignKey = False
+				colvarCodProvimentoME.IsReadOnly = False
+				schema.Columns.Add(colvarCodProvimentoME)
 
-				Dim colvarEscolaExerceAgrupamento As New TableSchema.TableColumn(schema)
-				colvarEscolaExerceAgrupamento.ColumnName = "EscolaExerceAgrupamento"
-				colvarEscolaExerceAgrupamento.DataType = DbType.Boolean
-				colvarEscolaExerceAgrupamento.MaxLength = 0
-				colvarEscolaExerceAgrupamento.AutoIncrement = False
-				colvarEscolaExerceAgrupamento.IsNullable = True
-				colvarEscolaExerceAgrupamento.IsPrimaryKey = False
-				colvarEscolaExerceAgrupamento.IsForeignKey = False
-				colvarEscolaExerceAgrupamento.IsReadOnly = False
-				schema.Columns.Add(colvarEscolaExerceAgrupamento)
+				Dim colvarNumeroBeneficiarioSistSaude As New TableSchema.TableColumn(schema)
+				colvarNumeroBeneficiarioSistSaude.ColumnName = "NumeroBeneficiarioSistSaude"
+				colvarNumeroBeneficiarioSistSaude.DataType = DbType.String
+				colvarNumeroBeneficiarioSistSaude.MaxLength = 0
+				colvarNumeroBeneficiarioSistSaude.AutoIncrement = False
+				colvarNumeroBeneficiarioSistSaude.IsNullable = True
+				colvarNumeroBeneficiarioSistSaude.IsPrimaryKey = False
+				colvarNumeroBeneficiarioSistSaude.IsForeignKey = False
+				colvarNumeroBeneficiarioSistSaude.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroBeneficiarioSistSaude)
+
+				Dim colvarTelemovel As New TableSchema.TableColumn(schema)
+				colvarTelemovel.ColumnName = "Telemovel"
+				colvarTelemovel.DataType = DbType.String
+				colvarTelemovel.MaxLength = 0
+				colvarTelemovel.AutoIncrement = False
+				colvarTelemovel.IsNullable = True
+				colvarTelemovel.IsPrimaryKey = False
+				colvarTelemovel.IsForeignKey = False
+				colvarTelemovel.IsReadOnly = False
+				schema.Columns.Add(colvarTelemovel)
+
+				Dim colvarTs_NumDias1P As New TableSchema.TableColumn(schema)
+				colvarTs_NumDias1P.ColumnName = "Ts_NumDias1P"
+				colvarTs_NumDias1P.DataType = DbType.Double
+				colvarTs_NumDias1P.MaxLength = 0
+				colvarTs_NumDias1P.AutoIncrement = False
+				colvarTs_NumDias1P.IsNullable = True
+				colvarTs_NumDias1P.IsPrimaryKey = False
+				colvarTs_NumDias1P.IsForeignKey = False
+				colvarTs_NumDias1P.IsReadOnly = False
+				schema.Columns.Add(colvarTs_NumDias1P)
 
 				Dim colvarTs_NumDias2P As New TableSchema.TableColumn(schema)
 				colvarTs_NumDias2P.ColumnName = "Ts_NumDias2P"
@@ -636,16 +636,126 @@ Namespace DALPESSOAL
 				colvarTs_NumDias2P.IsReadOnly = False
 				schema.Columns.Add(colvarTs_NumDias2P)
 
-				Dim colvarTs_NumDias1P As New TableSchema.TableColumn(schema)
-				colvarTs_NumDias1P.ColumnName = "Ts_NumDias1P"
-				colvarTs_NumDias1P.DataType = DbType.Double
-				colvarTs_NumDias1P.MaxLength = 0
-				colvarTs_NumDias1P.AutoIncrement = False
-				colvarTs_NumDias1P.IsNullable = True
-				colvarTs_NumDias1P.IsPrimaryKey = False
-				colvarTs_NumDias1P.IsForeignKey = False
-				colvarTs_NumDias1P.IsReadOnly = False
-				schema.Columns.Add(colvarTs_NumDias1P)
+				Dim colvarTs_NumDiasTrans As New TableSchema.TableColumn(schema)
+				colvarTs_NumDiasTrans.ColumnName = "Ts_NumDiasTrans"
+				colvarTs_NumDiasTrans.DataType = DbType.Double
+				colvarTs_NumDiasTrans.MaxLength = 0
+				colvarTs_NumDiasTrans.AutoIncrement = False
+				colvarTs_NumDiasTrans.IsNullable = True
+				colvarTs_NumDiasTrans.IsPrimaryKey = False
+				colvarTs_NumDiasTrans.IsForeignKey = False
+				colvarTs_NumDiasTrans.IsReadOnly = False
+				schema.Columns.Add(colvarTs_NumDiasTrans)
+
+				Dim colvarNumeroSSDescontaCGA As New TableSchema.TableColumn(schema)
+				colvarNumeroSSDescontaCGA.ColumnName = "NumeroSSDescontaCGA"
+				colvarNumeroSSDescontaCGA.DataType = DbType.String
+				colvarNumeroSSDescontaCGA.MaxLength = 0
+				colvarNumeroSSDescontaCGA.AutoIncrement = False
+				colvarNumeroSSDescontaCGA.IsNullable = True
+				colvarNumeroSSDescontaCGA.IsPrimaryKey = False
+				colvarNumeroSSDescontaCGA.IsForeignKey = False
+				colvarNumeroSSDescontaCGA.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroSSDescontaCGA)
+
+				Dim colvarMyBrivozaID As New TableSchema.TableColumn(schema)
+				colvarMyBrivozaID.ColumnName = "MyBrivozaID"
+				colvarMyBrivozaID.DataType = DbType.String
+				colvarMyBrivozaID.MaxLength = 0
+				colvarMyBrivozaID.AutoIncrement = False
+				colvarMyBrivozaID.IsNullable = True
+				colvarMyBrivozaID.IsPrimaryKey = False
+				colvarMyBrivozaID.IsForeignKey = False
+				colvarMyBrivozaID.IsReadOnly = False
+				schema.Columns.Add(colvarMyBrivozaID)
+
+				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
+				colvarModifiedOn.ColumnName = "ModifiedOn"
+				colvarModifiedOn.DataType = DbType.DateTime
+				colvarModifiedOn.MaxLength = 0
+				colvarModifiedOn.AutoIncrement = False
+				colvarModifiedOn.IsNullable = True
+				colvarModifiedOn.IsPrimaryKey = False
+				colvarModifiedOn.IsForeignKey = False
+				colvarModifiedOn.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedOn)
+
+				Dim colvarData_Emi As New TableSchema.TableColumn(schema)
+				colvarData_Emi.ColumnName = "DATA_EMI"
+				colvarData_Emi.DataType = DbType.DateTime
+				colvarData_Emi.MaxLength = 0
+				colvarData_Emi.AutoIncrement = False
+				colvarData_Emi.IsNullable = True
+				colvarData_Emi.IsPrimaryKey = False
+				colvarData_Emi.IsForeignKey = False
+				colvarData_Emi.IsReadOnly = False
+				schema.Columns.Add(colvarData_Emi)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarCodMEGrupoDocenciaMusica As New TableSchema.TableColumn(schema)
+				colvarCodMEGrupoDocenciaMusica.ColumnName = "CodMEGrupoDocenciaMusica"
+				colvarCodMEGrupoDocenciaMusica.DataType = DbType.String
+				colvarCodMEGrupoDocenciaMusica.MaxLength = 0
+				colvarCodMEGrupoDocenciaMusica.AutoIncrement = False
+				colvarCodMEGrupoDocenciaMusica.IsNullable = True
+				colvarCodMEGrupoDocenciaMusica.IsPrimaryKey = False
+				colvarCodMEGrupoDocenciaMusica.IsForeignKey = False
+				colvarCodMEGrupoDocenciaMusica.IsReadOnly = False
+				schema.Columns.Add(colvarCodMEGrupoDocenciaMusica)
+
+				Dim colvarCodMEGrupoDocenciaDanca As New TableSchema.TableColumn(schema)
+				colvarCodMEGrupoDocenciaDanca.ColumnName = "CodMEGrupoDocenciaDanca"
+				colvarCodMEGrupoDocenciaDanca.DataType = DbType.String
+				colvarCodMEGrupoDocenciaDanca.MaxLength = 0
+				colvarCodMEGrupoDocenciaDanca.AutoIncrement = False
+				colvarCodMEGrupoDocenciaDanca.IsNullable = True
+				colvarCodMEGrupoDocenciaDanca.IsPrimaryKey = False
+				colvarCodMEGrupoDocenciaDanca.IsForeignKey = False
+				colvarCodMEGrupoDocenciaDanca.IsReadOnly = False
+				schema.Columns.Add(colvarCodMEGrupoDocenciaDanca)
+
+				Dim colvarNumeroFuncionarioMunicipio As New TableSchema.TableColumn(schema)
+				colvarNumeroFuncionarioMunicipio.ColumnName = "NumeroFuncionarioMunicipio"
+				colvarNumeroFuncionarioMunicipio.DataType = DbType.String
+				colvarNumeroFuncionarioMunicipio.MaxLength = 0
+				colvarNumeroFuncionarioMunicipio.AutoIncrement = False
+				colvarNumeroFuncionarioMunicipio.IsNullable = True
+				colvarNumeroFuncionarioMunicipio.IsPrimaryKey = False
+				colvarNumeroFuncionarioMunicipio.IsForeignKey = False
+				colvarNumeroFuncionarioMunicipio.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroFuncionarioMunicipio)
+
+				Dim colvarNif_MultiMoeda As New TableSchema.TableColumn(schema)
+				colvarNif_MultiMoeda.ColumnName = "Nif_MultiMoeda"
+				colvarNif_MultiMoeda.DataType = DbType.String
+				colvarNif_MultiMoeda.MaxLength = 0
+				colvarNif_MultiMoeda.AutoIncrement = False
+				colvarNif_MultiMoeda.IsNullable = True
+				colvarNif_MultiMoeda.IsPrimaryKey = False
+				colvarNif_MultiMoeda.IsForeignKey = False
+				colvarNif_MultiMoeda.IsReadOnly = False
+				schema.Columns.Add(colvarNif_MultiMoeda)
+
+				Dim colvarEscolaExerceAgrupamento As New TableSchema.TableColumn(schema)
+				colvarEscolaExerceAgrupamento.ColumnName = "EscolaExerceAgrupamento"
+				colvarEscolaExerceAgrupamento.DataType = DbType.Boolean
+				colvarEscolaExerceAgrupamento.MaxLength = 0
+				colvarEscolaExerceAgrupamento.AutoIncrement = False
+				colvarEscolaExerceAgrupamento.IsNullable = True
+				colvarEscolaExerceAgrupamento.IsPrimaryKey = False
+				colvarEscolaExerceAgrupamento.IsForeignKey = False
+				colvarEscolaExerceAgrupamento.IsReadOnly = False
+				schema.Columns.Add(colvarEscolaExerceAgrupamento)
 
 				Dim colvarTs_DiasRemanConcReposicao As New TableSchema.TableColumn(schema)
 				colvarTs_DiasRemanConcReposicao.ColumnName = "Ts_DiasRemanConcReposicao"
@@ -669,16 +779,16 @@ Namespace DALPESSOAL
 				colvarTs_DiasNaoUtilDescong.IsReadOnly = False
 				schema.Columns.Add(colvarTs_DiasNaoUtilDescong)
 
-				Dim colvarTs_NumDiasTrans As New TableSchema.TableColumn(schema)
-				colvarTs_NumDiasTrans.ColumnName = "Ts_NumDiasTrans"
-				colvarTs_NumDiasTrans.DataType = DbType.Double
-				colvarTs_NumDiasTrans.MaxLength = 0
-				colvarTs_NumDiasTrans.AutoIncrement = False
-				colvarTs_NumDiasTrans.IsNullable = True
-				colvarTs_NumDiasTrans.IsPrimaryKey = False
-				colvarTs_NumDiasTrans.IsForeignKey = False
-				colvarTs_NumDiasTrans.IsReadOnly = False
-				schema.Columns.Add(colvarTs_NumDiasTrans)
+				Dim colvarTs_DiasEmListaProg57Esc As New TableSchema.TableColumn(schema)
+				colvarTs_DiasEmListaProg57Esc.ColumnName = "Ts_DiasEmListaProg57Esc"
+				colvarTs_DiasEmListaProg57Esc.DataType = DbType.Double
+				colvarTs_DiasEmListaProg57Esc.MaxLength = 0
+				colvarTs_DiasEmListaProg57Esc.AutoIncrement = False
+				colvarTs_DiasEmListaProg57Esc.IsNullable = True
+				colvarTs_DiasEmListaProg57Esc.IsPrimaryKey = False
+				colvarTs_DiasEmListaProg57Esc.IsForeignKey = False
+				colvarTs_DiasEmListaProg57Esc.IsReadOnly = False
+				schema.Columns.Add(colvarTs_DiasEmListaProg57Esc)
 
 				Dim colvarDataIngressoCarreira As New TableSchema.TableColumn(schema)
 				colvarDataIngressoCarreira.ColumnName = "DataIngressoCarreira"
@@ -702,28 +812,6 @@ Namespace DALPESSOAL
 				colvarDescontaSS.IsReadOnly = False
 				schema.Columns.Add(colvarDescontaSS)
 
-				Dim colvarTelef As New TableSchema.TableColumn(schema)
-				colvarTelef.ColumnName = "TELEF"
-				colvarTelef.DataType = DbType.String
-				colvarTelef.MaxLength = 0
-				colvarTelef.AutoIncrement = False
-				colvarTelef.IsNullable = True
-				colvarTelef.IsPrimaryKey = False
-				colvarTelef.IsForeignKey = False
-				colvarTelef.IsReadOnly = False
-				schema.Columns.Add(colvarTelef)
-
-				Dim colvarCodMEGrupoDocenciaDanca As New TableSchema.TableColumn(schema)
-				colvarCodMEGrupoDocenciaDanca.ColumnName = "CodMEGrupoDocenciaDanca"
-				colvarCodMEGrupoDocenciaDanca.DataType = DbType.String
-				colvarCodMEGrupoDocenciaDanca.MaxLength = 0
-				colvarCodMEGrupoDocenciaDanca.AutoIncrement = False
-				colvarCodMEGrupoDocenciaDanca.IsNullable = True
-				colvarCodMEGrupoDocenciaDanca.IsPrimaryKey = False
-				colvarCodMEGrupoDocenciaDanca.IsForeignKey = False
-				colvarCodMEGrupoDocenciaDanca.IsReadOnly = False
-				schema.Columns.Add(colvarCodMEGrupoDocenciaDanca)
-
 				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
 				colvarCreatedBy.ColumnName = "CreatedBy"
 				colvarCreatedBy.DataType = DbType.String
@@ -735,60 +823,27 @@ Namespace DALPESSOAL
 				colvarCreatedBy.IsReadOnly = False
 				schema.Columns.Add(colvarCreatedBy)
 
-				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
-				colvarCreatedOn.ColumnName = "CreatedOn"
-				colvarCreatedOn.DataType = DbType.DateTime
-				colvarCreatedOn.MaxLength = 0
-				colvarCreatedOn.AutoIncrement = False
-				colvarCreatedOn.IsNullable = True
-				colvarCreatedOn.IsPrimaryKey = False
-				colvarCreatedOn.IsForeignKey = False
-				colvarCreatedOn.IsReadOnly = False
-				schema.Columns.Add(colvarCreatedOn)
+				Dim colvarModifiedBy As New TableSchema.TableColumn(schema)
+				colvarModifiedBy.ColumnName = "ModifiedBy"
+				colvarModifiedBy.DataType = DbType.String
+				colvarModifiedBy.MaxLength = 0
+				colvarModifiedBy.AutoIncrement = False
+				colvarModifiedBy.IsNullable = True
+				colvarModifiedBy.IsPrimaryKey = False
+				colvarModifiedBy.IsForeignKey = False
+				colvarModifiedBy.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedBy)
 
-				Dim colvarNumeroSSDescontaCGA As New TableSchema.TableColumn(schema)
-				colvarNumeroSSDescontaCGA.ColumnName = "NumeroSSDescontaCGA"
-				colvarNumeroSSDescontaCGA.DataType = DbType.String
-				colvarNumeroSSDescontaCGA.MaxLength = 0
-				colvarNumeroSSDescontaCGA.AutoIncrement = False
-				colvarNumeroSSDescontaCGA.IsNullable = True
-				colvarNumeroSSDescontaCGA.IsPrimaryKey = False
-				colvarNumeroSSDescontaCGA.IsForeignKey = False
-				colvarNumeroSSDescontaCGA.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroSSDescontaCGA)
-
-				Dim colvarId_EstadoCivil As New TableSchema.TableColumn(schema)
-				colvarId_EstadoCivil.ColumnName = "ID_EstadoCivil"
-				colvarId_EstadoCivil.DataType = DbType.Int32
-				colvarId_EstadoCivil.MaxLength = 0
-				colvarId_EstadoCivil.AutoIncrement = False
-				colvarId_EstadoCivil.IsNullable = True
-				colvarId_EstadoCivil.IsPrimaryKey = False
-				colvarId_EstadoCivil.IsForeignKey = False
-				colvarId_EstadoCivil.IsReadOnly = False
-				schema.Columns.Add(colvarId_EstadoCivil)
-
-				Dim colvarNif_MultiMoeda As New TableSchema.TableColumn(schema)
-				colvarNif_MultiMoeda.ColumnName = "Nif_MultiMoeda"
-				colvarNif_MultiMoeda.DataType = DbType.String
-				colvarNif_MultiMoeda.MaxLength = 0
-				colvarNif_MultiMoeda.AutoIncrement = False
-				colvarNif_MultiMoeda.IsNullable = True
-				colvarNif_MultiMoeda.IsPrimaryKey = False
-				colvarNif_MultiMoeda.IsForeignKey = False
-				colvarNif_MultiMoeda.IsReadOnly = False
-				schema.Columns.Add(colvarNif_MultiMoeda)
-
-				Dim colvarTelemovel As New TableSchema.TableColumn(schema)
-				colvarTelemovel.ColumnName = "Telemovel"
-				colvarTelemovel.DataType = DbType.String
-				colvarTelemovel.MaxLength = 0
-				colvarTelemovel.AutoIncrement = False
-				colvarTelemovel.IsNullable = True
-				colvarTelemovel.IsPrimaryKey = False
-				colvarTelemovel.IsForeignKey = False
-				colvarTelemovel.IsReadOnly = False
-				schema.Columns.Add(colvarTelemovel)
+				Dim colvarFk_MotivoCessacaoFuncao As New TableSchema.TableColumn(schema)
+				colvarFk_MotivoCessacaoFuncao.ColumnName = "FK_MotivoCessacaoFuncao"
+				colvarFk_MotivoCessacaoFuncao.DataType = DbType.Int32
+				colvarFk_MotivoCessacaoFuncao.MaxLength = 0
+				colvarFk_MotivoCessacaoFuncao.AutoIncrement = False
+				colvarFk_MotivoCessacaoFuncao.IsNullable = True
+				colvarFk_MotivoCessacaoFuncao.IsPrimaryKey = False
+				colvarFk_MotivoCessacaoFuncao.IsForeignKey = False
+				colvarFk_MotivoCessacaoFuncao.IsReadOnly = False
+				schema.Columns.Add(colvarFk_MotivoCessacaoFuncao)
 
 				Dim colvarInicioContrato As New TableSchema.TableColumn(schema)
 				colvarInicioContrato.ColumnName = "InicioContrato"
@@ -823,6 +878,17 @@ Namespace DALPESSOAL
 				colvarSubstituicaoTemporaria.IsReadOnly = False
 				schema.Columns.Add(colvarSubstituicaoTemporaria)
 
+				Dim colvarAcumulacao As New TableSchema.TableColumn(schema)
+				colvarAcumulacao.ColumnName = "Acumulacao"
+				colvarAcumulacao.DataType = DbType.String
+				colvarAcumulacao.MaxLength = 0
+				colvarAcumulacao.AutoIncrement = False
+				colvarAcumulacao.IsNullable = True
+				colvarAcumulacao.IsPrimaryKey = False
+				colvarAcumulacao.IsForeignKey = False
+				colvarAcumulacao.IsReadOnly = False
+				schema.Columns.Add(colvarAcumulacao)
+
 				Dim colvarApoioPre As New TableSchema.TableColumn(schema)
 				colvarApoioPre.ColumnName = "ApoioPre"
 				colvarApoioPre.DataType = DbType.Int32
@@ -833,6 +899,17 @@ Namespace DALPESSOAL
 				colvarApoioPre.IsForeignKey = False
 				colvarApoioPre.IsReadOnly = False
 				schema.Columns.Add(colvarApoioPre)
+
+				Dim colvarApoio1Ciclo As New TableSchema.TableColumn(schema)
+				colvarApoio1Ciclo.ColumnName = "Apoio1Ciclo"
+				colvarApoio1Ciclo.DataType = DbType.Int32
+				colvarApoio1Ciclo.MaxLength = 0
+				colvarApoio1Ciclo.AutoIncrement = False
+				colvarApoio1Ciclo.IsNullable = True
+				colvarApoio1Ciclo.IsPrimaryKey = False
+				colvarApoio1Ciclo.IsForeignKey = False
+				colvarApoio1Ciclo.IsReadOnly = False
+				schema.Columns.Add(colvarApoio1Ciclo)
 
 				Dim colvarApoio2Ciclo As New TableSchema.TableColumn(schema)
 				colvarApoio2Ciclo.ColumnName = "Apoio2Ciclo"
@@ -845,6 +922,17 @@ Namespace DALPESSOAL
 				colvarApoio2Ciclo.IsReadOnly = False
 				schema.Columns.Add(colvarApoio2Ciclo)
 
+				Dim colvarApoio3Ciclo As New TableSchema.TableColumn(schema)
+				colvarApoio3Ciclo.ColumnName = "Apoio3Ciclo"
+				colvarApoio3Ciclo.DataType = DbType.Int32
+				colvarApoio3Ciclo.MaxLength = 0
+				colvarApoio3Ciclo.AutoIncrement = False
+				colvarApoio3Ciclo.IsNullable = True
+				colvarApoio3Ciclo.IsPrimaryKey = False
+				colvarApoio3Ciclo.IsForeignKey = False
+				colvarApoio3Ciclo.IsReadOnly = False
+				schema.Columns.Add(colvarApoio3Ciclo)
+
 				Dim colvarApoioSec As New TableSchema.TableColumn(schema)
 				colvarApoioSec.ColumnName = "ApoioSec"
 				colvarApoioSec.DataType = DbType.Int32
@@ -855,6 +943,17 @@ Namespace DALPESSOAL
 				colvarApoioSec.IsForeignKey = False
 				colvarApoioSec.IsReadOnly = False
 				schema.Columns.Add(colvarApoioSec)
+
+				Dim colvarCLPre As New TableSchema.TableColumn(schema)
+				colvarCLPre.ColumnName = "CLPre"
+				colvarCLPre.DataType = DbType.Int32
+				colvarCLPre.MaxLength = 0
+				colvarCLPre.AutoIncrement = False
+				colvarCLPre.IsNullable = True
+				colvarCLPre.IsPrimaryKey = False
+				colvarCLPre.IsForeignKey = False
+				colvarCLPre.IsReadOnly = False
+				schema.Columns.Add(colvarCLPre)
 
 				Dim colvarCL1Ciclo As New TableSchema.TableColumn(schema)
 				colvarCL1Ciclo.ColumnName = "CL1Ciclo"
@@ -867,6 +966,17 @@ Namespace DALPESSOAL
 				colvarCL1Ciclo.IsReadOnly = False
 				schema.Columns.Add(colvarCL1Ciclo)
 
+				Dim colvarCL2Ciclo As New TableSchema.TableColumn(schema)
+				colvarCL2Ciclo.ColumnName = "CL2Ciclo"
+				colvarCL2Ciclo.DataType = DbType.Int32
+				colvarCL2Ciclo.MaxLength = 0
+				colvarCL2Ciclo.AutoIncrement = False
+				colvarCL2Ciclo.IsNullable = True
+				colvarCL2Ciclo.IsPrimaryKey = False
+				colvarCL2Ciclo.IsForeignKey = False
+				colvarCL2Ciclo.IsReadOnly = False
+				schema.Columns.Add(colvarCL2Ciclo)
+
 				Dim colvarCL3Ciclo As New TableSchema.TableColumn(schema)
 				colvarCL3Ciclo.ColumnName = "CL3Ciclo"
 				colvarCL3Ciclo.DataType = DbType.Int32
@@ -877,6 +987,17 @@ Namespace DALPESSOAL
 				colvarCL3Ciclo.IsForeignKey = False
 				colvarCL3Ciclo.IsReadOnly = False
 				schema.Columns.Add(colvarCL3Ciclo)
+
+				Dim colvarCLSec As New TableSchema.TableColumn(schema)
+				colvarCLSec.ColumnName = "CLSec"
+				colvarCLSec.DataType = DbType.Int32
+				colvarCLSec.MaxLength = 0
+				colvarCLSec.AutoIncrement = False
+				colvarCLSec.IsNullable = True
+				colvarCLSec.IsPrimaryKey = False
+				colvarCLSec.IsForeignKey = False
+				colvarCLSec.IsReadOnly = False
+				schema.Columns.Add(colvarCLSec)
 
 				Dim colvarHorasNLectivas As New TableSchema.TableColumn(schema)
 				colvarHorasNLectivas.ColumnName = "HorasNLectivas"
@@ -889,9 +1010,20 @@ Namespace DALPESSOAL
 				colvarHorasNLectivas.IsReadOnly = False
 				schema.Columns.Add(colvarHorasNLectivas)
 
+				Dim colvarHorarioDoCiclo As New TableSchema.TableColumn(schema)
+				colvarHorarioDoCiclo.ColumnName = "HorarioDoCiclo"
+				colvarHorarioDoCiclo.DataType = DbType.Int32
+				colvarHorarioDoCiclo.MaxLength = 0
+				colvarHorarioDoCiclo.AutoIncrement = False
+				colvarHorarioDoCiclo.IsNullable = True
+				colvarHorarioDoCiclo.IsPrimaryKey = False
+				colvarHorarioDoCiclo.IsForeignKey = False
+				colvarHorarioDoCiclo.IsReadOnly = False
+				schema.Columns.Add(colvarHorarioDoCiclo)
+
 				Dim colvarHorasAEC As New TableSchema.TableColumn(schema)
 				colvarHorasAEC.ColumnName = "HorasAEC"
-				colvarHorasAEC.DataType = DbType.Double
+				colvarHorasAEC.DataType = DbType.Int32
 				colvarHorasAEC.MaxLength = 0
 				colvarHorasAEC.AutoIncrement = False
 				colvarHorasAEC.IsNullable = True
@@ -902,7 +1034,7 @@ Namespace DALPESSOAL
 
 				Dim colvarHorasCoadjuvacao As New TableSchema.TableColumn(schema)
 				colvarHorasCoadjuvacao.ColumnName = "HorasCoadjuvacao"
-				colvarHorasCoadjuvacao.DataType = DbType.Double
+				colvarHorasCoadjuvacao.DataType = DbType.Int32
 				colvarHorasCoadjuvacao.MaxLength = 0
 				colvarHorasCoadjuvacao.AutoIncrement = False
 				colvarHorasCoadjuvacao.IsNullable = True
@@ -911,9 +1043,20 @@ Namespace DALPESSOAL
 				colvarHorasCoadjuvacao.IsReadOnly = False
 				schema.Columns.Add(colvarHorasCoadjuvacao)
 
+				Dim colvarHorasCEF As New TableSchema.TableColumn(schema)
+				colvarHorasCEF.ColumnName = "HorasCEF"
+				colvarHorasCEF.DataType = DbType.Int32
+				colvarHorasCEF.MaxLength = 0
+				colvarHorasCEF.AutoIncrement = False
+				colvarHorasCEF.IsNullable = True
+				colvarHorasCEF.IsPrimaryKey = False
+				colvarHorasCEF.IsForeignKey = False
+				colvarHorasCEF.IsReadOnly = False
+				schema.Columns.Add(colvarHorasCEF)
+
 				Dim colvarHorasEFA As New TableSchema.TableColumn(schema)
 				colvarHorasEFA.ColumnName = "HorasEFA"
-				colvarHorasEFA.DataType = DbType.Double
+				colvarHorasEFA.DataType = DbType.Int32
 				colvarHorasEFA.MaxLength = 0
 				colvarHorasEFA.AutoIncrement = False
 				colvarHorasEFA.IsNullable = True
@@ -922,9 +1065,20 @@ Namespace DALPESSOAL
 				colvarHorasEFA.IsReadOnly = False
 				schema.Columns.Add(colvarHorasEFA)
 
+				Dim colvarHorasProfissional As New TableSchema.TableColumn(schema)
+				colvarHorasProfissional.ColumnName = "HorasProfissional"
+				colvarHorasProfissional.DataType = DbType.Int32
+				colvarHorasProfissional.MaxLength = 0
+				colvarHorasProfissional.AutoIncrement = False
+				colvarHorasProfissional.IsNullable = True
+				colvarHorasProfissional.IsPrimaryKey = False
+				colvarHorasProfissional.IsForeignKey = False
+				colvarHorasProfissional.IsReadOnly = False
+				schema.Columns.Add(colvarHorasProfissional)
+
 				Dim colvarHorasVocacional As New TableSchema.TableColumn(schema)
 				colvarHorasVocacional.ColumnName = "HorasVocacional"
-				colvarHorasVocacional.DataType = DbType.Double
+				colvarHorasVocacional.DataType = DbType.Int32
 				colvarHorasVocacional.MaxLength = 0
 				colvarHorasVocacional.AutoIncrement = False
 				colvarHorasVocacional.IsNullable = True
@@ -933,9 +1087,20 @@ Namespace DALPESSOAL
 				colvarHorasVocacional.IsReadOnly = False
 				schema.Columns.Add(colvarHorasVocacional)
 
+				Dim colvarHorasCQEP As New TableSchema.TableColumn(schema)
+				colvarHorasCQEP.ColumnName = "HorasCQEP"
+				colvarHorasCQEP.DataType = DbType.Int32
+				colvarHorasCQEP.MaxLength = 0
+				colvarHorasCQEP.AutoIncrement = False
+				colvarHorasCQEP.IsNullable = True
+				colvarHorasCQEP.IsPrimaryKey = False
+				colvarHorasCQEP.IsForeignKey = False
+				colvarHorasCQEP.IsReadOnly = False
+				schema.Columns.Add(colvarHorasCQEP)
+
 				Dim colvarHorasPIEF As New TableSchema.TableColumn(schema)
 				colvarHorasPIEF.ColumnName = "HorasPIEF"
-				colvarHorasPIEF.DataType = DbType.Double
+				colvarHorasPIEF.DataType = DbType.Int32
 				colvarHorasPIEF.MaxLength = 0
 				colvarHorasPIEF.AutoIncrement = False
 				colvarHorasPIEF.IsNullable = True
@@ -943,6 +1108,17 @@ Namespace DALPESSOAL
 				colvarHorasPIEF.IsForeignKey = False
 				colvarHorasPIEF.IsReadOnly = False
 				schema.Columns.Add(colvarHorasPIEF)
+
+				Dim colvarFk_QZPNovo As New TableSchema.TableColumn(schema)
+				colvarFk_QZPNovo.ColumnName = "FK_QZPNovo"
+				colvarFk_QZPNovo.DataType = DbType.Int32
+				colvarFk_QZPNovo.MaxLength = 0
+				colvarFk_QZPNovo.AutoIncrement = False
+				colvarFk_QZPNovo.IsNullable = True
+				colvarFk_QZPNovo.IsPrimaryKey = False
+				colvarFk_QZPNovo.IsForeignKey = False
+				colvarFk_QZPNovo.IsReadOnly = False
+				schema.Columns.Add(colvarFk_QZPNovo)
 
 				Dim colvarDistrito As New TableSchema.TableColumn(schema)
 				colvarDistrito.ColumnName = "Distrito"
@@ -977,17 +1153,6 @@ Namespace DALPESSOAL
 				colvarFreguesia.IsReadOnly = False
 				schema.Columns.Add(colvarFreguesia)
 
-				Dim colvarCodProvimentoME As New TableSchema.TableColumn(schema)
-				colvarCodProvimentoME.ColumnName = "CodProvimentoME"
-				colvarCodProvimentoME.DataType = DbType.String
-				colvarCodProvimentoME.MaxLength = 0
-				colvarCodProvimentoME.AutoIncrement = False
-				colvarCodProvimentoME.IsNullable = True
-				colvarCodProvimentoME.IsPrimaryKey = False
-				colvarCodProvimentoME.IsForeignKey = False
-				colvarCodProvimentoME.IsReadOnly = False
-				schema.Columns.Add(colvarCodProvimentoME)
-
 				Dim colvarDescricaoSituacao As New TableSchema.TableColumn(schema)
 				colvarDescricaoSituacao.ColumnName = "DescricaoSituacao"
 				colvarDescricaoSituacao.DataType = DbType.String
@@ -999,6 +1164,17 @@ Namespace DALPESSOAL
 				colvarDescricaoSituacao.IsReadOnly = False
 				schema.Columns.Add(colvarDescricaoSituacao)
 
+				Dim colvarEscalaoReposicDefinitiva As New TableSchema.TableColumn(schema)
+				colvarEscalaoReposicDefinitiva.ColumnName = "EscalaoReposicDefinitiva"
+				colvarEscalaoReposicDefinitiva.DataType = DbType.String
+				colvarEscalaoReposicDefinitiva.MaxLength = 0
+				colvarEscalaoReposicDefinitiva.AutoIncrement = False
+				colvarEscalaoReposicDefinitiva.IsNullable = True
+				colvarEscalaoReposicDefinitiva.IsPrimaryKey = False
+				colvarEscalaoReposicDefinitiva.IsForeignKey = False
+				colvarEscalaoReposicDefinitiva.IsReadOnly = False
+				schema.Columns.Add(colvarEscalaoReposicDefinitiva)
+
 				Dim colvarDecdef As New TableSchema.TableColumn(schema)
 				colvarDecdef.ColumnName = "DECDEF"
 				colvarDecdef.DataType = DbType.String
@@ -1009,61 +1185,6 @@ Namespace DALPESSOAL
 				colvarDecdef.IsForeignKey = False
 				colvarDecdef.IsReadOnly = False
 				schema.Columns.Add(colvarDecdef)
-
-				Dim colvarDescricaoCessacaoFuncoes As New TableSchema.TableColumn(schema)
-				colvarDescricaoCessacaoFuncoes.ColumnName = "DescricaoCessacaoFuncoes"
-				colvarDescricaoCessacaoFuncoes.DataType = DbType.String
-				colvarDescricaoCessacaoFuncoes.MaxLength = 0
-				colvarDescricaoCessacaoFuncoes.AutoIncrement = False
-				colvarDescricaoCessacaoFuncoes.IsNullable = True
-				colvarDescricaoCessacaoFuncoes.IsPrimaryKey = False
-				colvarDescricaoCessacaoFuncoes.IsForeignKey = False
-				colvarDescricaoCessacaoFuncoes.IsReadOnly = False
-				schema.Columns.Add(colvarDescricaoCessacaoFuncoes)
-
-				Dim colvarDataRemuneracaoTransitoria As New TableSchema.TableColumn(schema)
-				colvarDataRemuneracaoTransitoria.ColumnName = "DataRemuneracaoTransitoria"
-				colvarDataRemuneracaoTransitoria.DataType = DbType.DateTime
-				colvarDataRemuneracaoTransitoria.MaxLength = 0
-				colvarDataRemuneracaoTransitoria.AutoIncrement = False
-				colvarDataRemuneracaoTransitoria.IsNullable = True
-				colvarDataRemuneracaoTransitoria.IsPrimaryKey = False
-				colvarDataRemuneracaoTransitoria.IsForeignKey = False
-				colvarDataRemuneracaoTransitoria.IsReadOnly = False
-				schema.Columns.Add(colvarDataRemuneracaoTransitoria)
-
-				Dim colvarTipoRendimentoIRS As New TableSchema.TableColumn(schema)
-				colvarTipoRendimentoIRS.ColumnName = "TipoRendimentoIRS"
-				colvarTipoRendimentoIRS.DataType = DbType.String
-				colvarTipoRendimentoIRS.MaxLength = 0
-				colvarTipoRendimentoIRS.AutoIncrement = False
-				colvarTipoRendimentoIRS.IsNullable = True
-				colvarTipoRendimentoIRS.IsPrimaryKey = False
-				colvarTipoRendimentoIRS.IsForeignKey = False
-				colvarTipoRendimentoIRS.IsReadOnly = False
-				schema.Columns.Add(colvarTipoRendimentoIRS)
-
-				Dim colvarConjugueDeficiente As New TableSchema.TableColumn(schema)
-				colvarConjugueDeficiente.ColumnName = "ConjugueDeficiente"
-				colvarConjugueDeficiente.DataType = DbType.String
-				colvarConjugueDeficiente.MaxLength = 0
-				colvarConjugueDeficiente.AutoIncrement = False
-				colvarConjugueDeficiente.IsNullable = True
-				colvarConjugueDeficiente.IsPrimaryKey = False
-				colvarConjugueDeficiente.IsForeignKey = False
-				colvarConjugueDeficiente.IsReadOnly = False
-				schema.Columns.Add(colvarConjugueDeficiente)
-
-				Dim colvarTipoVencimentoMultimoeda As New TableSchema.TableColumn(schema)
-				colvarTipoVencimentoMultimoeda.ColumnName = "TipoVencimentoMultimoeda"
-				colvarTipoVencimentoMultimoeda.DataType = DbType.String
-				colvarTipoVencimentoMultimoeda.MaxLength = 0
-				colvarTipoVencimentoMultimoeda.AutoIncrement = False
-				colvarTipoVencimentoMultimoeda.IsNullable = True
-				colvarTipoVencimentoMultimoeda.IsPrimaryKey = False
-				colvarTipoVencimentoMultimoeda.IsForeignKey = False
-				colvarTipoVencimentoMultimoeda.IsReadOnly = False
-				schema.Columns.Add(colvarTipoVencimentoMultimoeda)
 
 				Dim colvarFiliacao1 As New TableSchema.TableColumn(schema)
 				colvarFiliacao1.ColumnName = "Filiacao1"
@@ -1087,6 +1208,39 @@ Namespace DALPESSOAL
 				colvarFiliacao2.IsReadOnly = False
 				schema.Columns.Add(colvarFiliacao2)
 
+				Dim colvarDescricaoCessacaoFuncoes As New TableSchema.TableColumn(schema)
+				colvarDescricaoCessacaoFuncoes.ColumnName = "DescricaoCessacaoFuncoes"
+				colvarDescricaoCessacaoFuncoes.DataType = DbType.String
+				colvarDescricaoCessacaoFuncoes.MaxLength = 0
+				colvarDescricaoCessacaoFuncoes.AutoIncrement = False
+				colvarDescricaoCessacaoFuncoes.IsNullable = True
+				colvarDescricaoCessacaoFuncoes.IsPrimaryKey = False
+				colvarDescricaoCessacaoFuncoes.IsForeignKey = False
+				colvarDescricaoCessacaoFuncoes.IsReadOnly = False
+				schema.Columns.Add(colvarDescricaoCessacaoFuncoes)
+
+				Dim colvarTipoRendimentoIRS As New TableSchema.TableColumn(schema)
+				colvarTipoRendimentoIRS.ColumnName = "TipoRendimentoIRS"
+				colvarTipoRendimentoIRS.DataType = DbType.String
+				colvarTipoRendimentoIRS.MaxLength = 0
+				colvarTipoRendimentoIRS.AutoIncrement = False
+				colvarTipoRendimentoIRS.IsNullable = True
+				colvarTipoRendimentoIRS.IsPrimaryKey = False
+				colvarTipoRendimentoIRS.IsForeignKey = False
+				colvarTipoRendimentoIRS.IsReadOnly = False
+				schema.Columns.Add(colvarTipoRendimentoIRS)
+
+				Dim colvarConjugueDeficiente As New TableSchema.TableColumn(schema)
+				colvarConjugueDeficiente.ColumnName = "ConjugueDeficiente"
+				colvarConjugueDeficiente.DataType = DbType.String
+				colvarConjugueDeficiente.MaxLength = 0
+				colvarConjugueDeficiente.AutoIncrement = False
+				colvarConjugueDeficiente.IsNullable = True
+				colvarConjugueDeficiente.IsPrimaryKey = False
+				colvarConjugueDeficiente.IsForeignKey = False
+				colvarConjugueDeficiente.IsReadOnly = False
+				schema.Columns.Add(colvarConjugueDeficiente)
+
 				Dim colvarRegCrim_Descricao As New TableSchema.TableColumn(schema)
 				colvarRegCrim_Descricao.ColumnName = "RegCrim_Descricao"
 				colvarRegCrim_Descricao.DataType = DbType.String
@@ -1098,16 +1252,27 @@ Namespace DALPESSOAL
 				colvarRegCrim_Descricao.IsReadOnly = False
 				schema.Columns.Add(colvarRegCrim_Descricao)
 
-				Dim colvarEscalaoReposicDefinitiva As New TableSchema.TableColumn(schema)
-				colvarEscalaoReposicDefinitiva.ColumnName = "EscalaoReposicDefinitiva"
-				colvarEscalaoReposicDefinitiva.DataType = DbType.String
-				colvarEscalaoReposicDefinitiva.MaxLength = 0
-				colvarEscalaoReposicDefinitiva.AutoIncrement = False
-				colvarEscalaoReposicDefinitiva.IsNullable = True
-				colvarEscalaoReposicDefinitiva.IsPrimaryKey = False
-				colvarEscalaoReposicDefinitiva.IsForeignKey = False
-				colvarEscalaoReposicDefinitiva.IsReadOnly = False
-				schema.Columns.Add(colvarEscalaoReposicDefinitiva)
+				Dim colvarEstagio_Instituicao As New TableSchema.TableColumn(schema)
+				colvarEstagio_Instituicao.ColumnName = "Estagio_Instituicao"
+				colvarEstagio_Instituicao.DataType = DbType.String
+				colvarEstagio_Instituicao.MaxLength = 0
+				colvarEstagio_Instituicao.AutoIncrement = False
+				colvarEstagio_Instituicao.IsNullable = True
+				colvarEstagio_Instituicao.IsPrimaryKey = False
+				colvarEstagio_Instituicao.IsForeignKey = False
+				colvarEstagio_Instituicao.IsReadOnly = False
+				schema.Columns.Add(colvarEstagio_Instituicao)
+
+				Dim colvarDataRemuneracaoTransitoria As New TableSchema.TableColumn(schema)
+				colvarDataRemuneracaoTransitoria.ColumnName = "DataRemuneracaoTransitoria"
+				colvarDataRemuneracaoTransitoria.DataType = DbType.DateTime
+				colvarDataRemuneracaoTransitoria.MaxLength = 0
+				colvarDataRemuneracaoTransitoria.AutoIncrement = False
+				colvarDataRemuneracaoTransitoria.IsNullable = True
+				colvarDataRemuneracaoTransitoria.IsPrimaryKey = False
+				colvarDataRemuneracaoTransitoria.IsForeignKey = False
+				colvarDataRemuneracaoTransitoria.IsReadOnly = False
+				schema.Columns.Add(colvarDataRemuneracaoTransitoria)
 
 				Dim colvarDatasai As New TableSchema.TableColumn(schema)
 				colvarDatasai.ColumnName = "DATASAI"
@@ -1164,6 +1329,17 @@ Namespace DALPESSOAL
 				colvarExoneracao.IsReadOnly = False
 				schema.Columns.Add(colvarExoneracao)
 
+				Dim colvarRemuneracaoTransitoria As New TableSchema.TableColumn(schema)
+				colvarRemuneracaoTransitoria.ColumnName = "RemuneracaoTransitoria"
+				colvarRemuneracaoTransitoria.DataType = DbType.Double
+				colvarRemuneracaoTransitoria.MaxLength = 0
+				colvarRemuneracaoTransitoria.AutoIncrement = False
+				colvarRemuneracaoTransitoria.IsNullable = True
+				colvarRemuneracaoTransitoria.IsPrimaryKey = False
+				colvarRemuneracaoTransitoria.IsForeignKey = False
+				colvarRemuneracaoTransitoria.IsReadOnly = False
+				schema.Columns.Add(colvarRemuneracaoTransitoria)
+
 				Dim colvarNumeroMecanografico As New TableSchema.TableColumn(schema)
 				colvarNumeroMecanografico.ColumnName = "NumeroMecanografico"
 				colvarNumeroMecanografico.DataType = DbType.String
@@ -1175,60 +1351,16 @@ Namespace DALPESSOAL
 				colvarNumeroMecanografico.IsReadOnly = False
 				schema.Columns.Add(colvarNumeroMecanografico)
 
-				Dim colvarEstagio_Instituicao As New TableSchema.TableColumn(schema)
-				colvarEstagio_Instituicao.ColumnName = "Estagio_Instituicao"
-				colvarEstagio_Instituicao.DataType = DbType.String
-				colvarEstagio_Instituicao.MaxLength = 0
-				colvarEstagio_Instituicao.AutoIncrement = False
-				colvarEstagio_Instituicao.IsNullable = True
-				colvarEstagio_Instituicao.IsPrimaryKey = False
-				colvarEstagio_Instituicao.IsForeignKey = False
-				colvarEstagio_Instituicao.IsReadOnly = False
-				schema.Columns.Add(colvarEstagio_Instituicao)
-
-				Dim colvarFk_MotivoCessacaoFuncao As New TableSchema.TableColumn(schema)
-				colvarFk_MotivoCessacaoFuncao.ColumnName = "FK_MotivoCessacaoFuncao"
-				colvarFk_MotivoCessacaoFuncao.DataType = DbType.Int32
-				colvarFk_MotivoCessacaoFuncao.MaxLength = 0
-				colvarFk_MotivoCessacaoFuncao.AutoIncrement = False
-				colvarFk_MotivoCessacaoFuncao.IsNullable = True
-				colvarFk_MotivoCessacaoFuncao.IsPrimaryKey = False
-				colvarFk_MotivoCessacaoFuncao.IsForeignKey = False
-				colvarFk_MotivoCessacaoFuncao.IsReadOnly = False
-				schema.Columns.Add(colvarFk_MotivoCessacaoFuncao)
-
-				Dim colvarValidadeTipoIdentNaoAplica As New TableSchema.TableColumn(schema)
-				colvarValidadeTipoIdentNaoAplica.ColumnName = "ValidadeTipoIdentNaoAplica"
-				colvarValidadeTipoIdentNaoAplica.DataType = DbType.Boolean
-				colvarValidadeTipoIdentNaoAplica.MaxLength = 0
-				colvarValidadeTipoIdentNaoAplica.AutoIncrement = False
-				colvarValidadeTipoIdentNaoAplica.IsNullable = True
-				colvarValidadeTipoIdentNaoAplica.IsPrimaryKey = False
-				colvarValidadeTipoIdentNaoAplica.IsForeignKey = False
-				colvarValidadeTipoIdentNaoAplica.IsReadOnly = False
-				schema.Columns.Add(colvarValidadeTipoIdentNaoAplica)
-
-				Dim colvarEscalao As New TableSchema.TableColumn(schema)
-				colvarEscalao.ColumnName = "ESCALAO"
-				colvarEscalao.DataType = DbType.String
-				colvarEscalao.MaxLength = 0
-				colvarEscalao.AutoIncrement = False
-				colvarEscalao.IsNullable = True
-				colvarEscalao.IsPrimaryKey = False
-				colvarEscalao.IsForeignKey = False
-				colvarEscalao.IsReadOnly = False
-				schema.Columns.Add(colvarEscalao)
-
-				Dim colvarGrauIncapacidade As New TableSchema.TableColumn(schema)
-				colvarGrauIncapacidade.ColumnName = "GrauIncapacidade"
-				colvarGrauIncapacidade.DataType = DbType.Int32
-				colvarGrauIncapacidade.MaxLength = 0
-				colvarGrauIncapacidade.AutoIncrement = False
-				colvarGrauIncapacidade.IsNullable = True
-				colvarGrauIncapacidade.IsPrimaryKey = False
-				colvarGrauIncapacidade.IsForeignKey = False
-				colvarGrauIncapacidade.IsReadOnly = False
-				schema.Columns.Add(colvarGrauIncapacidade)
+				Dim colvarTipoVencimentoMultimoeda As New TableSchema.TableColumn(schema)
+				colvarTipoVencimentoMultimoeda.ColumnName = "TipoVencimentoMultimoeda"
+				colvarTipoVencimentoMultimoeda.DataType = DbType.String
+				colvarTipoVencimentoMultimoeda.MaxLength = 0
+				colvarTipoVencimentoMultimoeda.AutoIncrement = False
+				colvarTipoVencimentoMultimoeda.IsNullable = True
+				colvarTipoVencimentoMultimoeda.IsPrimaryKey = False
+				colvarTipoVencimentoMultimoeda.IsForeignKey = False
+				colvarTipoVencimentoMultimoeda.IsReadOnly = False
+				schema.Columns.Add(colvarTipoVencimentoMultimoeda)
 
 				Dim colvarIsentoIRS As New TableSchema.TableColumn(schema)
 				colvarIsentoIRS.ColumnName = "IsentoIRS"
@@ -1274,27 +1406,104 @@ Namespace DALPESSOAL
 				colvarAposentacaoDR.IsReadOnly = False
 				schema.Columns.Add(colvarAposentacaoDR)
 
-				Dim colvarRemuneracaoTransitoria As New TableSchema.TableColumn(schema)
-				colvarRemuneracaoTransitoria.ColumnName = "RemuneracaoTransitoria"
-				colvarRemuneracaoTransitoria.DataType = DbType.Double
-				colvarRemuneracaoTransitoria.MaxLength = 0
-				colvarRemuneracaoTransitoria.AutoIncrement = False
-				colvarRemuneracaoTransitoria.IsNullable = True
-				colvarRemuneracaoTransitoria.IsPrimaryKey = False
-				colvarRemuneracaoTransitoria.IsForeignKey = False
-				colvarRemuneracaoTransitoria.IsReadOnly = False
-				schema.Columns.Add(colvarRemuneracaoTransitoria)
+				Dim colvarDataParaProximaProgressao As New TableSchema.TableColumn(schema)
+				colvarDataParaProximaProgressao.ColumnName = "DataParaProximaProgressao"
+				colvarDataParaProximaProgressao.DataType = DbType.DateTime
+				colvarDataParaProximaProgressao.MaxLength = 0
+				colvarDataParaProximaProgressao.AutoIncrement = False
+				colvarDataParaProximaProgressao.IsNullable = True
+				colvarDataParaProximaProgressao.IsPrimaryKey = False
+				colvarDataParaProximaProgressao.IsForeignKey = False
+				colvarDataParaProximaProgressao.IsReadOnly = False
+				schema.Columns.Add(colvarDataParaProximaProgressao)
 
-				Dim colvarAcumulacao As New TableSchema.TableColumn(schema)
-				colvarAcumulacao.ColumnName = "Acumulacao"
-				colvarAcumulacao.DataType = DbType.String
-				colvarAcumulacao.MaxLength = 0
-				colvarAcumulacao.AutoIncrement = False
-				colvarAcumulacao.IsNullable = True
-				colvarAcumulacao.IsPrimaryKey = False
-				colvarAcumulacao.IsForeignKey = False
-				colvarAcumulacao.IsReadOnly = False
-				schema.Columns.Add(colvarAcumulacao)
+				Dim colvarIdMotivoAlteracaoEntidadeOrigem As New TableSchema.TableColumn(schema)
+				colvarIdMotivoAlteracaoEntidadeOrigem.ColumnName = "IdMotivoAlteracaoEntidadeOrigem"
+				colvarIdMotivoAlteracaoEntidadeOrigem.DataType = DbType.Int32
+				colvarIdMotivoAlteracaoEntidadeOrigem.MaxLength = 0
+				colvarIdMotivoAlteracaoEntidadeOrigem.AutoIncrement = False
+				colvarIdMotivoAlteracaoEntidadeOrigem.IsNullable = True
+				colvarIdMotivoAlteracaoEntidadeOrigem.IsPrimaryKey = False
+				colvarIdMotivoAlteracaoEntidadeOrigem.IsForeignKey = False
+				colvarIdMotivoAlteracaoEntidadeOrigem.IsReadOnly = False
+				schema.Columns.Add(colvarIdMotivoAlteracaoEntidadeOrigem)
+
+				Dim colvarIdMotivoEntradaEntidadeExercicioFuncoes As New TableSchema.TableColumn(schema)
+				colvarIdMotivoEntradaEntidadeExercicioFuncoes.ColumnName = "IdMotivoEntradaEntidadeExercicioFuncoes"
+				colvarIdMotivoEntradaEntidadeExercicioFuncoes.DataType = DbType.Int32
+				colvarIdMotivoEntradaEntidadeExercicioFuncoes.MaxLength = 0
+				colvarIdMotivoEntradaEntidadeExercicioFuncoes.AutoIncrement = False
+				colvarIdMotivoEntradaEntidadeExercicioFuncoes.IsNullable = True
+				colvarIdMotivoEntradaEntidadeExercicioFuncoes.IsPrimaryKey = False
+				colvarIdMotivoEntradaEntidadeExercicioFuncoes.IsForeignKey = False
+				colvarIdMotivoEntradaEntidadeExercicioFuncoes.IsReadOnly = False
+				schema.Columns.Add(colvarIdMotivoEntradaEntidadeExercicioFuncoes)
+
+				Dim colvarIdTipoMudancaSituacao As New TableSchema.TableColumn(schema)
+				colvarIdTipoMudancaSituacao.ColumnName = "IdTipoMudancaSituacao"
+				colvarIdTipoMudancaSituacao.DataType = DbType.Int32
+				colvarIdTipoMudancaSituacao.MaxLength = 0
+				colvarIdTipoMudancaSituacao.AutoIncrement = False
+				colvarIdTipoMudancaSituacao.IsNullable = True
+				colvarIdTipoMudancaSituacao.IsPrimaryKey = False
+				colvarIdTipoMudancaSituacao.IsForeignKey = False
+				colvarIdTipoMudancaSituacao.IsReadOnly = False
+				schema.Columns.Add(colvarIdTipoMudancaSituacao)
+
+				Dim colvarValidadeTipoIdentNaoAplica As New TableSchema.TableColumn(schema)
+				colvarValidadeTipoIdentNaoAplica.ColumnName = "ValidadeTipoIdentNaoAplica"
+				colvarValidadeTipoIdentNaoAplica.DataType = DbType.Boolean
+				colvarValidadeTipoIdentNaoAplica.MaxLength = 0
+				colvarValidadeTipoIdentNaoAplica.AutoIncrement = False
+				colvarValidadeTipoIdentNaoAplica.IsNullable = True
+				colvarValidadeTipoIdentNaoAplica.IsPrimaryKey = False
+				colvarValidadeTipoIdentNaoAplica.IsForeignKey = False
+				colvarValidadeTipoIdentNaoAplica.IsReadOnly = False
+				schema.Columns.Add(colvarValidadeTipoIdentNaoAplica)
+
+				Dim colvarEscalao As New TableSchema.TableColumn(schema)
+				colvarEscalao.ColumnName = "ESCALAO"
+				colvarEscalao.DataType = DbType.String
+				colvarEscalao.MaxLength = 0
+				colvarEscalao.AutoIncrement = False
+				colvarEscalao.IsNullable = True
+				colvarEscalao.IsPrimaryKey = False
+				colvarEscalao.IsForeignKey = False
+				colvarEscalao.IsReadOnly = False
+				schema.Columns.Add(colvarEscalao)
+
+				Dim colvarProvimento As New TableSchema.TableColumn(schema)
+				colvarProvimento.ColumnName = "Provimento"
+				colvarProvimento.DataType = DbType.Int32
+				colvarProvimento.MaxLength = 0
+				colvarProvimento.AutoIncrement = False
+				colvarProvimento.IsNullable = True
+				colvarProvimento.IsPrimaryKey = False
+				colvarProvimento.IsForeignKey = False
+				colvarProvimento.IsReadOnly = False
+				schema.Columns.Add(colvarProvimento)
+
+				Dim colvarRemunTransitoriaIndice As New TableSchema.TableColumn(schema)
+				colvarRemunTransitoriaIndice.ColumnName = "RemunTransitoriaIndice"
+				colvarRemunTransitoriaIndice.DataType = DbType.Int32
+				colvarRemunTransitoriaIndice.MaxLength = 0
+				colvarRemunTransitoriaIndice.AutoIncrement = False
+				colvarRemunTransitoriaIndice.IsNullable = True
+				colvarRemunTransitoriaIndice.IsPrimaryKey = False
+				colvarRemunTransitoriaIndice.IsForeignKey = False
+				colvarRemunTransitoriaIndice.IsReadOnly = False
+				schema.Columns.Add(colvarRemunTransitoriaIndice)
+
+				Dim colvarRemunTransitoriaIntervalo As New TableSchema.TableColumn(schema)
+				colvarRemunTransitoriaIntervalo.ColumnName = "RemunTransitoriaIntervalo"
+				colvarRemunTransitoriaIntervalo.DataType = DbType.Int32
+				colvarRemunTransitoriaIntervalo.MaxLength = 0
+				colvarRemunTransitoriaIntervalo.AutoIncrement = False
+				colvarRemunTransitoriaIntervalo.IsNullable = True
+				colvarRemunTransitoriaIntervalo.IsPrimaryKey = False
+				colvarRemunTransitoriaIntervalo.IsForeignKey = False
+				colvarRemunTransitoriaIntervalo.IsReadOnly = False
+				schema.Columns.Add(colvarRemunTransitoriaIntervalo)
 
 				Dim colvarVinculoEntidadeME As New TableSchema.TableColumn(schema)
 				colvarVinculoEntidadeME.ColumnName = "VinculoEntidadeME"
@@ -1318,50 +1527,6 @@ Namespace DALPESSOAL
 				colvarCentroCustos_Poc.IsReadOnly = False
 				schema.Columns.Add(colvarCentroCustos_Poc)
 
-				Dim colvarFk_QZPNovo As New TableSchema.TableColumn(schema)
-				colvarFk_QZPNovo.ColumnName = "FK_QZPNovo"
-				colvarFk_QZPNovo.DataType = DbType.Int32
-				colvarFk_QZPNovo.MaxLength = 0
-				colvarFk_QZPNovo.AutoIncrement = False
-				colvarFk_QZPNovo.IsNullable = True
-				colvarFk_QZPNovo.IsPrimaryKey = False
-				colvarFk_QZPNovo.IsForeignKey = False
-				colvarFk_QZPNovo.IsReadOnly = False
-				schema.Columns.Add(colvarFk_QZPNovo)
-
-				Dim colvarDataParaProximaProgressao As New TableSchema.TableColumn(schema)
-				colvarDataParaProximaProgressao.ColumnName = "DataParaProximaProgressao"
-				colvarDataParaProximaProgressao.DataType = DbType.DateTime
-				colvarDataParaProximaProgressao.MaxLength = 0
-				colvarDataParaProximaProgressao.AutoIncrement = False
-				colvarDataParaProximaProgressao.IsNullable = True
-				colvarDataParaProximaProgressao.IsPrimaryKey = False
-				colvarDataParaProximaProgressao.IsForeignKey = False
-				colvarDataParaProximaProgressao.IsReadOnly = False
-				schema.Columns.Add(colvarDataParaProximaProgressao)
-
-				Dim colvarRegCrim_Emissao As New TableSchema.TableColumn(schema)
-				colvarRegCrim_Emissao.ColumnName = "RegCrim_Emissao"
-				colvarRegCrim_Emissao.DataType = DbType.DateTime
-				colvarRegCrim_Emissao.MaxLength = 0
-				colvarRegCrim_Emissao.AutoIncrement = False
-				colvarRegCrim_Emissao.IsNullable = True
-				colvarRegCrim_Emissao.IsPrimaryKey = False
-				colvarRegCrim_Emissao.IsForeignKey = False
-				colvarRegCrim_Emissao.IsReadOnly = False
-				schema.Columns.Add(colvarRegCrim_Emissao)
-
-				Dim colvarRegCrim_Validade As New TableSchema.TableColumn(schema)
-				colvarRegCrim_Validade.ColumnName = "RegCrim_Validade"
-				colvarRegCrim_Validade.DataType = DbType.DateTime
-				colvarRegCrim_Validade.MaxLength = 0
-				colvarRegCrim_Validade.AutoIncrement = False
-				colvarRegCrim_Validade.IsNullable = True
-				colvarRegCrim_Validade.IsPrimaryKey = False
-				colvarRegCrim_Validade.IsForeignKey = False
-				colvarRegCrim_Validade.IsReadOnly = False
-				schema.Columns.Add(colvarRegCrim_Validade)
-
 				Dim colvarDataReposicDefinitiva As New TableSchema.TableColumn(schema)
 				colvarDataReposicDefinitiva.ColumnName = "DataReposicDefinitiva"
 				colvarDataReposicDefinitiva.DataType = DbType.DateTime
@@ -1384,16 +1549,16 @@ Namespace DALPESSOAL
 				colvarObservacoesDoHorario.IsReadOnly = False
 				schema.Columns.Add(colvarObservacoesDoHorario)
 
-				Dim colvarIdMotivoAlteracaoEntidadeOrigem As New TableSchema.TableColumn(schema)
-				colvarIdMotivoAlteracaoEntidadeOrigem.ColumnName = "IdMotivoAlteracaoEntidadeOrigem"
-				colvarIdMotivoAlteracaoEntidadeOrigem.DataType = DbType.Int32
-				colvarIdMotivoAlteracaoEntidadeOrigem.MaxLength = 0
-				colvarIdMotivoAlteracaoEntidadeOrigem.AutoIncrement = False
-				colvarIdMotivoAlteracaoEntidadeOrigem.IsNullable = True
-				colvarIdMotivoAlteracaoEntidadeOrigem.IsPrimaryKey = False
-				colvarIdMotivoAlteracaoEntidadeOrigem.IsForeignKey = False
-				colvarIdMotivoAlteracaoEntidadeOrigem.IsReadOnly = False
-				schema.Columns.Add(colvarIdMotivoAlteracaoEntidadeOrigem)
+				Dim colvarTabelaOrigemIRS As New TableSchema.TableColumn(schema)
+				colvarTabelaOrigemIRS.ColumnName = "TabelaOrigemIRS"
+				colvarTabelaOrigemIRS.DataType = DbType.Int32
+				colvarTabelaOrigemIRS.MaxLength = 0
+				colvarTabelaOrigemIRS.AutoIncrement = False
+				colvarTabelaOrigemIRS.IsNullable = True
+				colvarTabelaOrigemIRS.IsPrimaryKey = False
+				colvarTabelaOrigemIRS.IsForeignKey = False
+				colvarTabelaOrigemIRS.IsReadOnly = False
+				schema.Columns.Add(colvarTabelaOrigemIRS)
 
 				Dim colvarNumArquivo As New TableSchema.TableColumn(schema)
 				colvarNumArquivo.ColumnName = "NumArquivo"
@@ -1406,6 +1571,28 @@ Namespace DALPESSOAL
 				colvarNumArquivo.IsReadOnly = False
 				schema.Columns.Add(colvarNumArquivo)
 
+				Dim colvarDataConcProf As New TableSchema.TableColumn(schema)
+				colvarDataConcProf.ColumnName = "DataConcProf"
+				colvarDataConcProf.DataType = DbType.DateTime
+				colvarDataConcProf.MaxLength = 0
+				colvarDataConcProf.AutoIncrement = False
+				colvarDataConcProf.IsNullable = True
+				colvarDataConcProf.IsPrimaryKey = False
+				colvarDataConcProf.IsForeignKey = False
+				colvarDataConcProf.IsReadOnly = False
+				schema.Columns.Add(colvarDataConcProf)
+
+				Dim colvarGrauIncapacidade As New TableSchema.TableColumn(schema)
+				colvarGrauIncapacidade.ColumnName = "GrauIncapacidade"
+				colvarGrauIncapacidade.DataType = DbType.Int32
+				colvarGrauIncapacidade.MaxLength = 0
+				colvarGrauIncapacidade.AutoIncrement = False
+				colvarGrauIncapacidade.IsNullable = True
+				colvarGrauIncapacidade.IsPrimaryKey = False
+				colvarGrauIncapacidade.IsForeignKey = False
+				colvarGrauIncapacidade.IsReadOnly = False
+				schema.Columns.Add(colvarGrauIncapacidade)
+
 				Dim colvarObs As New TableSchema.TableColumn(schema)
 				colvarObs.ColumnName = "OBS"
 				colvarObs.DataType = DbType.String
@@ -1416,50 +1603,6 @@ Namespace DALPESSOAL
 				colvarObs.IsForeignKey = False
 				colvarObs.IsReadOnly = False
 				schema.Columns.Add(colvarObs)
-
-				Dim colvarProvimento As New TableSchema.TableColumn(schema)
-				colvarProvimento.ColumnName = "Provimento"
-				colvarProvimento.DataType = DbType.Int32
-				colvarProvimento.MaxLength = 0
-				colvarProvimento.AutoIncrement = False
-				colvarProvimento.IsNullable = True
-				colvarProvimento.IsPrimaryKey = False
-				colvarProvimento.IsForeignKey = False
-				colvarProvimento.IsReadOnly = False
-				schema.Columns.Add(colvarProvimento)
-
-				Dim colvarCLPre As New TableSchema.TableColumn(schema)
-				colvarCLPre.ColumnName = "CLPre"
-				colvarCLPre.DataType = DbType.Int32
-				colvarCLPre.MaxLength = 0
-				colvarCLPre.AutoIncrement = False
-				colvarCLPre.IsNullable = True
-				colvarCLPre.IsPrimaryKey = False
-				colvarCLPre.IsForeignKey = False
-				colvarCLPre.IsReadOnly = False
-				schema.Columns.Add(colvarCLPre)
-
-				Dim colvarRemunTransitoriaIndice As New TableSchema.TableColumn(schema)
-				colvarRemunTransitoriaIndice.ColumnName = "RemunTransitoriaIndice"
-				colvarRemunTransitoriaIndice.DataType = DbType.Int32
-				colvarRemunTransitoriaIndice.MaxLength = 0
-				colvarRemunTransitoriaIndice.AutoIncrement = False
-				colvarRemunTransitoriaIndice.IsNullable = True
-				colvarRemunTransitoriaIndice.IsPrimaryKey = False
-				colvarRemunTransitoriaIndice.IsForeignKey = False
-				colvarRemunTransitoriaIndice.IsReadOnly = False
-				schema.Columns.Add(colvarRemunTransitoriaIndice)
-
-				Dim colvarRemunTransitoriaIntervalo As New TableSchema.TableColumn(schema)
-				colvarRemunTransitoriaIntervalo.ColumnName = "RemunTransitoriaIntervalo"
-				colvarRemunTransitoriaIntervalo.DataType = DbType.Int32
-				colvarRemunTransitoriaIntervalo.MaxLength = 0
-				colvarRemunTransitoriaIntervalo.AutoIncrement = False
-				colvarRemunTransitoriaIntervalo.IsNullable = True
-				colvarRemunTransitoriaIntervalo.IsPrimaryKey = False
-				colvarRemunTransitoriaIntervalo.IsForeignKey = False
-				colvarRemunTransitoriaIntervalo.IsReadOnly = False
-				schema.Columns.Add(colvarRemunTransitoriaIntervalo)
 
 				Dim colvarIRSArt12A As New TableSchema.TableColumn(schema)
 				colvarIRSArt12A.ColumnName = "IRSArt12A"
@@ -1516,6 +1659,17 @@ Namespace DALPESSOAL
 				colvarIRSAdicionalParcAbater.IsReadOnly = False
 				schema.Columns.Add(colvarIRSAdicionalParcAbater)
 
+				Dim colvarDocenteContrAposAposent As New TableSchema.TableColumn(schema)
+				colvarDocenteContrAposAposent.ColumnName = "DocenteContrAposAposent"
+				colvarDocenteContrAposAposent.DataType = DbType.Boolean
+				colvarDocenteContrAposAposent.MaxLength = 0
+				colvarDocenteContrAposAposent.AutoIncrement = False
+				colvarDocenteContrAposAposent.IsNullable = True
+				colvarDocenteContrAposAposent.IsPrimaryKey = False
+				colvarDocenteContrAposAposent.IsForeignKey = False
+				colvarDocenteContrAposAposent.IsReadOnly = False
+				schema.Columns.Add(colvarDocenteContrAposAposent)
+
 				Dim colvarVencimentoBaseParaVencExtra As New TableSchema.TableColumn(schema)
 				colvarVencimentoBaseParaVencExtra.ColumnName = "VencimentoBaseParaVencExtra"
 				colvarVencimentoBaseParaVencExtra.DataType = DbType.Double
@@ -1527,16 +1681,104 @@ Namespace DALPESSOAL
 				colvarVencimentoBaseParaVencExtra.IsReadOnly = False
 				schema.Columns.Add(colvarVencimentoBaseParaVencExtra)
 
-				Dim colvarDocenteContrAposAposent As New TableSchema.TableColumn(schema)
-				colvarDocenteContrAposAposent.ColumnName = "DocenteContrAposAposent"
-				colvarDocenteContrAposAposent.DataType = DbType.Boolean
-				colvarDocenteContrAposAposent.MaxLength = 0
-				colvarDocenteContrAposAposent.AutoIncrement = False
-				colvarDocenteContrAposAposent.IsNullable = True
-				colvarDocenteContrAposAposent.IsPrimaryKey = False
-				colvarDocenteContrAposAposent.IsForeignKey = False
-				colvarDocenteContrAposAposent.IsReadOnly = False
-				schema.Columns.Add(colvarDocenteContrAposAposent)
+				Dim colvarRegCrim_Emissao As New TableSchema.TableColumn(schema)
+				colvarRegCrim_Emissao.ColumnName = "RegCrim_Emissao"
+				colvarRegCrim_Emissao.DataType = DbType.DateTime
+				colvarRegCrim_Emissao.MaxLength = 0
+				colvarRegCrim_Emissao.AutoIncrement = False
+				colvarRegCrim_Emissao.IsNullable = True
+				colvarRegCrim_Emissao.IsPrimaryKey = False
+				colvarRegCrim_Emissao.IsForeignKey = False
+				colvarRegCrim_Emissao.IsReadOnly = False
+				schema.Columns.Add(colvarRegCrim_Emissao)
+
+				Dim colvarRegCrim_Validade As New TableSchema.TableColumn(schema)
+				colvarRegCrim_Validade.ColumnName = "RegCrim_Validade"
+				colvarRegCrim_Validade.DataType = DbType.DateTime
+				colvarRegCrim_Validade.MaxLength = 0
+				colvarRegCrim_Validade.AutoIncrement = False
+				colvarRegCrim_Validade.IsNullable = True
+				colvarRegCrim_Validade.IsPrimaryKey = False
+				colvarRegCrim_Validade.IsForeignKey = False
+				colvarRegCrim_Validade.IsReadOnly = False
+				schema.Columns.Add(colvarRegCrim_Validade)
+
+				Dim colvarTs_NumDiasArt74 As New TableSchema.TableColumn(schema)
+				colvarTs_NumDiasArt74.ColumnName = "Ts_NumDiasArt74"
+				colvarTs_NumDiasArt74.DataType = DbType.Double
+				colvarTs_NumDiasArt74.MaxLength = 0
+				colvarTs_NumDiasArt74.AutoIncrement = False
+				colvarTs_NumDiasArt74.IsNullable = True
+				colvarTs_NumDiasArt74.IsPrimaryKey = False
+				colvarTs_NumDiasArt74.IsForeignKey = False
+				colvarTs_NumDiasArt74.IsReadOnly = False
+				schema.Columns.Add(colvarTs_NumDiasArt74)
+
+				Dim colvarId_Arquivo As New TableSchema.TableColumn(schema)
+				colvarId_Arquivo.ColumnName = "ID_Arquivo"
+				colvarId_Arquivo.DataType = DbType.Int32
+				colvarId_Arquivo.MaxLength = 0
+				colvarId_Arquivo.AutoIncrement = False
+				colvarId_Arquivo.IsNullable = True
+				colvarId_Arquivo.IsPrimaryKey = False
+				colvarId_Arquivo.IsForeignKey = False
+				colvarId_Arquivo.IsReadOnly = False
+				schema.Columns.Add(colvarId_Arquivo)
+
+				Dim colvarProfessorTitular As New TableSchema.TableColumn(schema)
+				colvarProfessorTitular.ColumnName = "ProfessorTitular"
+				colvarProfessorTitular.DataType = DbType.Boolean
+				colvarProfessorTitular.MaxLength = 0
+				colvarProfessorTitular.AutoIncrement = False
+				colvarProfessorTitular.IsNullable = True
+				colvarProfessorTitular.IsPrimaryKey = False
+				colvarProfessorTitular.IsForeignKey = False
+				colvarProfessorTitular.IsReadOnly = False
+				schema.Columns.Add(colvarProfessorTitular)
+
+				Dim colvarNumeroAnosPermEscalao As New TableSchema.TableColumn(schema)
+				colvarNumeroAnosPermEscalao.ColumnName = "NumeroAnosPermEscalao"
+				colvarNumeroAnosPermEscalao.DataType = DbType.Int32
+				colvarNumeroAnosPermEscalao.MaxLength = 0
+				colvarNumeroAnosPermEscalao.AutoIncrement = False
+				colvarNumeroAnosPermEscalao.IsNullable = True
+				colvarNumeroAnosPermEscalao.IsPrimaryKey = False
+				colvarNumeroAnosPermEscalao.IsForeignKey = False
+				colvarNumeroAnosPermEscalao.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroAnosPermEscalao)
+
+				Dim colvarRecebeDuodecimosSFN As New TableSchema.TableColumn(schema)
+				colvarRecebeDuodecimosSFN.ColumnName = "RecebeDuodecimosSFN"
+				colvarRecebeDuodecimosSFN.DataType = DbType.Boolean
+				colvarRecebeDuodecimosSFN.MaxLength = 0
+				colvarRecebeDuodecimosSFN.AutoIncrement = False
+				colvarRecebeDuodecimosSFN.IsNullable = True
+				colvarRecebeDuodecimosSFN.IsPrimaryKey = False
+				colvarRecebeDuodecimosSFN.IsForeignKey = False
+				colvarRecebeDuodecimosSFN.IsReadOnly = False
+				schema.Columns.Add(colvarRecebeDuodecimosSFN)
+
+				Dim colvarRecebeSubFeriasMultimoeda As New TableSchema.TableColumn(schema)
+				colvarRecebeSubFeriasMultimoeda.ColumnName = "RecebeSubFeriasMultimoeda"
+				colvarRecebeSubFeriasMultimoeda.DataType = DbType.Boolean
+				colvarRecebeSubFeriasMultimoeda.MaxLength = 0
+				colvarRecebeSubFeriasMultimoeda.AutoIncrement = False
+				colvarRecebeSubFeriasMultimoeda.IsNullable = True
+				colvarRecebeSubFeriasMultimoeda.IsPrimaryKey = False
+				colvarRecebeSubFeriasMultimoeda.IsForeignKey = False
+				colvarRecebeSubFeriasMultimoeda.IsReadOnly = False
+				schema.Columns.Add(colvarRecebeSubFeriasMultimoeda)
+
+				Dim colvarRecebeSubNatalMultimoeda As New TableSchema.TableColumn(schema)
+				colvarRecebeSubNatalMultimoeda.ColumnName = "RecebeSubNatalMultimoeda"
+				colvarRecebeSubNatalMultimoeda.DataType = DbType.Boolean
+				colvarRecebeSubNatalMultimoeda.MaxLength = 0
+				colvarRecebeSubNatalMultimoeda.AutoIncrement = False
+				colvarRecebeSubNatalMultimoeda.IsNullable = True
+				colvarRecebeSubNatalMultimoeda.IsPrimaryKey = False
+				colvarRecebeSubNatalMultimoeda.IsForeignKey = False
+				colvarRecebeSubNatalMultimoeda.IsReadOnly = False
+				schema.Columns.Add(colvarRecebeSubNatalMultimoeda)
 
 				Dim colvarTs_Prog1T_Indice As New TableSchema.TableColumn(schema)
 				colvarTs_Prog1T_Indice.ColumnName = "Ts_Prog1T_Indice"
@@ -1582,39 +1824,6 @@ Namespace DALPESSOAL
 				colvarTs_Prog4T_Indice.IsReadOnly = False
 				schema.Columns.Add(colvarTs_Prog4T_Indice)
 
-				Dim colvarDataConcProf As New TableSchema.TableColumn(schema)
-				colvarDataConcProf.ColumnName = "DataConcProf"
-				colvarDataConcProf.DataType = DbType.DateTime
-				colvarDataConcProf.MaxLength = 0
-				colvarDataConcProf.AutoIncrement = False
-				colvarDataConcProf.IsNullable = True
-				colvarDataConcProf.IsPrimaryKey = False
-				colvarDataConcProf.IsForeignKey = False
-				colvarDataConcProf.IsReadOnly = False
-				schema.Columns.Add(colvarDataConcProf)
-
-				Dim colvarId_Arquivo As New TableSchema.TableColumn(schema)
-				colvarId_Arquivo.ColumnName = "ID_Arquivo"
-				colvarId_Arquivo.DataType = DbType.Int32
-				colvarId_Arquivo.MaxLength = 0
-				colvarId_Arquivo.AutoIncrement = False
-				colvarId_Arquivo.IsNullable = True
-				colvarId_Arquivo.IsPrimaryKey = False
-				colvarId_Arquivo.IsForeignKey = False
-				colvarId_Arquivo.IsReadOnly = False
-				schema.Columns.Add(colvarId_Arquivo)
-
-				Dim colvarProfessorTitular As New TableSchema.TableColumn(schema)
-				colvarProfessorTitular.ColumnName = "ProfessorTitular"
-				colvarProfessorTitular.DataType = DbType.Boolean
-				colvarProfessorTitular.MaxLength = 0
-				colvarProfessorTitular.AutoIncrement = False
-				colvarProfessorTitular.IsNullable = True
-				colvarProfessorTitular.IsPrimaryKey = False
-				colvarProfessorTitular.IsForeignKey = False
-				colvarProfessorTitular.IsReadOnly = False
-				schema.Columns.Add(colvarProfessorTitular)
-
 				Dim colvarHorasLectivas As New TableSchema.TableColumn(schema)
 				colvarHorasLectivas.ColumnName = "HorasLectivas"
 				colvarHorasLectivas.DataType = DbType.Int32
@@ -1636,182 +1845,6 @@ Namespace DALPESSOAL
 				colvarSegundoVinculo.IsForeignKey = False
 				colvarSegundoVinculo.IsReadOnly = False
 				schema.Columns.Add(colvarSegundoVinculo)
-
-				Dim colvarCL2Ciclo As New TableSchema.TableColumn(schema)
-				colvarCL2Ciclo.ColumnName = "CL2Ciclo"
-				colvarCL2Ciclo.DataType = DbType.Int32
-				colvarCL2Ciclo.MaxLength = 0
-				colvarCL2Ciclo.AutoIncrement = False
-				colvarCL2Ciclo.IsNullable = True
-				colvarCL2Ciclo.IsPrimaryKey = False
-				colvarCL2Ciclo.IsForeignKey = False
-				colvarCL2Ciclo.IsReadOnly = False
-				schema.Columns.Add(colvarCL2Ciclo)
-
-				Dim colvarCLSec As New TableSchema.TableColumn(schema)
-				colvarCLSec.ColumnName = "CLSec"
-				colvarCLSec.DataType = DbType.Int32
-				colvarCLSec.MaxLength = 0
-				colvarCLSec.AutoIncrement = False
-				colvarCLSec.IsNullable = True
-				colvarCLSec.IsPrimaryKey = False
-				colvarCLSec.IsForeignKey = False
-				colvarCLSec.IsReadOnly = False
-				schema.Columns.Add(colvarCLSec)
-
-				Dim colvarApoio1Ciclo As New TableSchema.TableColumn(schema)
-				colvarApoio1Ciclo.ColumnName = "Apoio1Ciclo"
-				colvarApoio1Ciclo.DataType = DbType.Int32
-				colvarApoio1Ciclo.MaxLength = 0
-				colvarApoio1Ciclo.AutoIncrement = False
-				colvarApoio1Ciclo.IsNullable = True
-				colvarApoio1Ciclo.IsPrimaryKey = False
-				colvarApoio1Ciclo.IsForeignKey = False
-				colvarApoio1Ciclo.IsReadOnly = False
-				schema.Columns.Add(colvarApoio1Ciclo)
-
-				Dim colvarApoio3Ciclo As New TableSchema.TableColumn(schema)
-				colvarApoio3Ciclo.ColumnName = "Apoio3Ciclo"
-				colvarApoio3Ciclo.DataType = DbType.Int32
-				colvarApoio3Ciclo.MaxLength = 0
-				colvarApoio3Ciclo.AutoIncrement = False
-				colvarApoio3Ciclo.IsNullable = True
-				colvarApoio3Ciclo.IsPrimaryKey = False
-				colvarApoio3Ciclo.IsForeignKey = False
-				colvarApoio3Ciclo.IsReadOnly = False
-				schema.Columns.Add(colvarApoio3Ciclo)
-
-				Dim colvarHorarioDoCiclo As New TableSchema.TableColumn(schema)
-				colvarHorarioDoCiclo.ColumnName = "HorarioDoCiclo"
-				colvarHorarioDoCiclo.DataType = DbType.String
-				colvarHorarioDoCiclo.MaxLength = 0
-				colvarHorarioDoCiclo.AutoIncrement = False
-				colvarHorarioDoCiclo.IsNullable = True
-				colvarHorarioDoCiclo.IsPrimaryKey = False
-				colvarHorarioDoCiclo.IsForeignKey = False
-				colvarHorarioDoCiclo.IsReadOnly = False
-				schema.Columns.Add(colvarHorarioDoCiclo)
-
-				Dim colvarHorasCEF As New TableSchema.TableColumn(schema)
-				colvarHorasCEF.ColumnName = "HorasCEF"
-				colvarHorasCEF.DataType = DbType.Double
-				colvarHorasCEF.MaxLength = 0
-				colvarHorasCEF.AutoIncrement = False
-				colvarHorasCEF.IsNullable = True
-				colvarHorasCEF.IsPrimaryKey = False
-				colvarHorasCEF.IsForeignKey = False
-				colvarHorasCEF.IsReadOnly = False
-				schema.Columns.Add(colvarHorasCEF)
-
-				Dim colvarHorasProfissional As New TableSchema.TableColumn(schema)
-				colvarHorasProfissional.ColumnName = "HorasProfissional"
-				colvarHorasProfissional.DataType = DbType.Double
-				colvarHorasProfissional.MaxLength = 0
-				colvarHorasProfissional.AutoIncrement = False
-				colvarHorasProfissional.IsNullable = True
-				colvarHorasProfissional.IsPrimaryKey = False
-				colvarHorasProfissional.IsForeignKey = False
-				colvarHorasProfissional.IsReadOnly = False
-				schema.Columns.Add(colvarHorasProfissional)
-
-				Dim colvarHorasCQEP As New TableSchema.TableColumn(schema)
-				colvarHorasCQEP.ColumnName = "HorasCQEP"
-				colvarHorasCQEP.DataType = DbType.Double
-				colvarHorasCQEP.MaxLength = 0
-				colvarHorasCQEP.AutoIncrement = False
-				colvarHorasCQEP.IsNullable = True
-				colvarHorasCQEP.IsPrimaryKey = False
-				colvarHorasCQEP.IsForeignKey = False
-				colvarHorasCQEP.IsReadOnly = False
-				schema.Columns.Add(colvarHorasCQEP)
-
-				Dim colvarNumeroAnosPermEscalao As New TableSchema.TableColumn(schema)
-				colvarNumeroAnosPermEscalao.ColumnName = "NumeroAnosPermEscalao"
-				colvarNumeroAnosPermEscalao.DataType = DbType.String
-				colvarNumeroAnosPermEscalao.MaxLength = 0
-				colvarNumeroAnosPermEscalao.AutoIncrement = False
-				colvarNumeroAnosPermEscalao.IsNullable = True
-				colvarNumeroAnosPermEscalao.IsPrimaryKey = False
-				colvarNumeroAnosPermEscalao.IsForeignKey = False
-				colvarNumeroAnosPermEscalao.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroAnosPermEscalao)
-
-				Dim colvarRecebeDuodecimosSFN As New TableSchema.TableColumn(schema)
-				colvarRecebeDuodecimosSFN.ColumnName = "RecebeDuodecimosSFN"
-				colvarRecebeDuodecimosSFN.DataType = DbType.Boolean
-				colvarRecebeDuodecimosSFN.MaxLength = 0
-				colvarRecebeDuodecimosSFN.AutoIncrement = False
-				colvarRecebeDuodecimosSFN.IsNullable = True
-				colvarRecebeDuodecimosSFN.IsPrimaryKey = False
-				colvarRecebeDuodecimosSFN.IsForeignKey = False
-				colvarRecebeDuodecimosSFN.IsReadOnly = False
-				schema.Columns.Add(colvarRecebeDuodecimosSFN)
-
-				Dim colvarRecebeSubFeriasMultimoeda As New TableSchema.TableColumn(schema)
-				colvarRecebeSubFeriasMultimoeda.ColumnName = "RecebeSubFeriasMultimoeda"
-				colvarRecebeSubFeriasMultimoeda.DataType = DbType.Boolean
-				colvarRecebeSubFeriasMultimoeda.MaxLength = 0
-				colvarRecebeSubFeriasMultimoeda.AutoIncrement = False
-				colvarRecebeSubFeriasMultimoeda.IsNullable = True
-				colvarRecebeSubFeriasMultimoeda.IsPrimaryKey = False
-				colvarRecebeSubFeriasMultimoeda.IsForeignKey = False
-				colvarRecebeSubFeriasMultimoeda.IsReadOnly = False
-				schema.Columns.Add(colvarRecebeSubFeriasMultimoeda)
-
-				Dim colvarRecebeSubNatalMultimoeda As New TableSchema.TableColumn(schema)
-				colvarRecebeSubNatalMultimoeda.ColumnName = "RecebeSubNatalMultimoeda"
-				colvarRecebeSubNatalMultimoeda.DataType = DbType.Boolean
-				colvarRecebeSubNatalMultimoeda.MaxLength = 0
-				colvarRecebeSubNatalMultimoeda.AutoIncrement = False
-				colvarRecebeSubNatalMultimoeda.IsNullable = True
-				colvarRecebeSubNatalMultimoeda.IsPrimaryKey = False
-				colvarRecebeSubNatalMultimoeda.IsForeignKey = False
-				colvarRecebeSubNatalMultimoeda.IsReadOnly = False
-				schema.Columns.Add(colvarRecebeSubNatalMultimoeda)
-
-				Dim colvarIdMotivoEntradaEntidadeExercicioFuncoes As New TableSchema.TableColumn(schema)
-				colvarIdMotivoEntradaEntidadeExercicioFuncoes.ColumnName = "IdMotivoEntradaEntidadeExercicioFuncoes"
-				colvarIdMotivoEntradaEntidadeExercicioFuncoes.DataType = DbType.Int32
-				colvarIdMotivoEntradaEntidadeExercicioFuncoes.MaxLength = 0
-				colvarIdMotivoEntradaEntidadeExercicioFuncoes.AutoIncrement = False
-				colvarIdMotivoEntradaEntidadeExercicioFuncoes.IsNullable = True
-				colvarIdMotivoEntradaEntidadeExercicioFuncoes.IsPrimaryKey = False
-				colvarIdMotivoEntradaEntidadeExercicioFuncoes.IsForeignKey = False
-				colvarIdMotivoEntradaEntidadeExercicioFuncoes.IsReadOnly = False
-				schema.Columns.Add(colvarIdMotivoEntradaEntidadeExercicioFuncoes)
-
-				Dim colvarIdTipoMudancaSituacao As New TableSchema.TableColumn(schema)
-				colvarIdTipoMudancaSituacao.ColumnName = "IdTipoMudancaSituacao"
-				colvarIdTipoMudancaSituacao.DataType = DbType.Int32
-				colvarIdTipoMudancaSituacao.MaxLength = 0
-				colvarIdTipoMudancaSituacao.AutoIncrement = False
-				colvarIdTipoMudancaSituacao.IsNullable = True
-				colvarIdTipoMudancaSituacao.IsPrimaryKey = False
-				colvarIdTipoMudancaSituacao.IsForeignKey = False
-				colvarIdTipoMudancaSituacao.IsReadOnly = False
-				schema.Columns.Add(colvarIdTipoMudancaSituacao)
-
-				Dim colvarTabelaOrigemIRS As New TableSchema.TableColumn(schema)
-				colvarTabelaOrigemIRS.ColumnName = "TabelaOrigemIRS"
-				colvarTabelaOrigemIRS.DataType = DbType.Double
-				colvarTabelaOrigemIRS.MaxLength = 0
-				colvarTabelaOrigemIRS.AutoIncrement = False
-				colvarTabelaOrigemIRS.IsNullable = True
-				colvarTabelaOrigemIRS.IsPrimaryKey = False
-				colvarTabelaOrigemIRS.IsForeignKey = False
-				colvarTabelaOrigemIRS.IsReadOnly = False
-				schema.Columns.Add(colvarTabelaOrigemIRS)
-
-				Dim colvarTs_NumDiasArt74 As New TableSchema.TableColumn(schema)
-				colvarTs_NumDiasArt74.ColumnName = "Ts_NumDiasArt74"
-				colvarTs_NumDiasArt74.DataType = DbType.Double
-				colvarTs_NumDiasArt74.MaxLength = 0
-				colvarTs_NumDiasArt74.AutoIncrement = False
-				colvarTs_NumDiasArt74.IsNullable = True
-				colvarTs_NumDiasArt74.IsPrimaryKey = False
-				colvarTs_NumDiasArt74.IsForeignKey = False
-				colvarTs_NumDiasArt74.IsReadOnly = False
-				schema.Columns.Add(colvarTs_NumDiasArt74)
 
 				Dim colvarTs_CalculoCongelamento1P As New TableSchema.TableColumn(schema)
 				colvarTs_CalculoCongelamento1P.ColumnName = "Ts_CalculoCongelamento1P"
@@ -1867,17 +1900,6 @@ Namespace DALPESSOAL
 				colvarTs_CumpreModuloArt37ECD.IsForeignKey = False
 				colvarTs_CumpreModuloArt37ECD.IsReadOnly = False
 				schema.Columns.Add(colvarTs_CumpreModuloArt37ECD)
-
-				Dim colvarTs_DiasEmListaProg57Esc As New TableSchema.TableColumn(schema)
-				colvarTs_DiasEmListaProg57Esc.ColumnName = "Ts_DiasEmListaProg57Esc"
-				colvarTs_DiasEmListaProg57Esc.DataType = DbType.Double
-				colvarTs_DiasEmListaProg57Esc.MaxLength = 0
-				colvarTs_DiasEmListaProg57Esc.AutoIncrement = False
-				colvarTs_DiasEmListaProg57Esc.IsNullable = True
-				colvarTs_DiasEmListaProg57Esc.IsPrimaryKey = False
-				colvarTs_DiasEmListaProg57Esc.IsForeignKey = False
-				colvarTs_DiasEmListaProg57Esc.IsReadOnly = False
-				schema.Columns.Add(colvarTs_DiasEmListaProg57Esc)
 
 				Dim colvarTs_DataB18002577F As New TableSchema.TableColumn(schema)
 				colvarTs_DataB18002577F.ColumnName = "Ts_DataB18002577F"
@@ -2080,36 +2102,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Cf")> _
-		Public Property Cf() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Cf)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Cf, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CfHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Cf) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Cf)
-				If Not value Then
-					SetColumnValue(Columns.Cf, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Cf, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Activo")> _
 		Public Property Activo() As Boolean
 			Get
@@ -2140,6 +2132,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Cf")> _
+		Public Property Cf() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Cf)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Cf, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CfHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Cf) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Cf)
+				If Not value Then
+					SetColumnValue(Columns.Cf, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Cf, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("EmailInstitucional")> _
 		Public Property EmailInstitucional() As String
 			Get
@@ -2160,10 +2182,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_TabelaUtilizadores")> _
-		Public Property Fk_TabelaUtilizadores() As Integer
+		<XmlAttribute("Id_Categoria")> _
+		Public Property Id_Categoria() As Integer
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TabelaUtilizadores)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Categoria)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -2171,21 +2193,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_TabelaUtilizadores, value)
+				SetColumnValue(Columns.Id_Categoria, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Fk_TabelaUtilizadoresHasValue() As Boolean
+		Public Property Id_CategoriaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TabelaUtilizadores) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Categoria) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TabelaUtilizadores)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Categoria)
 				If Not value Then
-					SetColumnValue(Columns.Fk_TabelaUtilizadores, Nothing)
+					SetColumnValue(Columns.Id_Categoria, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_TabelaUtilizadores, 0)
+					SetColumnValue(Columns.Id_Categoria, 0)
 				End If
 			End Set
 		End Property
@@ -2220,20 +2242,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Gr")> _
-		Public Property Gr() As String
+		<XmlAttribute("Fk_TabelaUtilizadores")> _
+		Public Property Fk_TabelaUtilizadores() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Gr)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Gr, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Id_Categoria")> _
-		Public Property Id_Categoria() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Categoria)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TabelaUtilizadores)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -2241,52 +2253,32 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Id_Categoria, value)
+				SetColumnValue(Columns.Fk_TabelaUtilizadores, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Id_CategoriaHasValue() As Boolean
+		Public Property Fk_TabelaUtilizadoresHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Categoria) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TabelaUtilizadores) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Categoria)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TabelaUtilizadores)
 				If Not value Then
-					SetColumnValue(Columns.Id_Categoria, Nothing)
+					SetColumnValue(Columns.Fk_TabelaUtilizadores, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Id_Categoria, 0)
+					SetColumnValue(Columns.Fk_TabelaUtilizadores, 0)
 				End If
 			End Set
 		End Property
 
-		<XmlAttribute("Taxairs")> _
-		Public Property Taxairs() As Double
+		<XmlAttribute("Gr")> _
+		Public Property Gr() As String
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Taxairs)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Gr)
 			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Taxairs, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TaxairsHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Taxairs) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Taxairs)
-				If Not value Then
-					SetColumnValue(Columns.Taxairs, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Taxairs, 0)
-				End If
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Gr, value)
 			End Set
 		End Property
 
@@ -2316,6 +2308,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Escola, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Escola, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AbonadoNestaEscola")> _
+		Public Property AbonadoNestaEscola() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AbonadoNestaEscola)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.AbonadoNestaEscola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AbonadoNestaEscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AbonadoNestaEscola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AbonadoNestaEscola)
+				If Not value Then
+					SetColumnValue(Columns.AbonadoNestaEscola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AbonadoNestaEscola, False)
 				End If
 			End Set
 		End Property
@@ -2360,110 +2382,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("AbonadoNestaEscola")> _
-		Public Property AbonadoNestaEscola() As Boolean
+		<XmlAttribute("Taxairs")> _
+		Public Property Taxairs() As Double
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AbonadoNestaEscola)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.AbonadoNestaEscola, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property AbonadoNestaEscolaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AbonadoNestaEscola) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AbonadoNestaEscola)
-				If Not value Then
-					SetColumnValue(Columns.AbonadoNestaEscola, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.AbonadoNestaEscola, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Nib")> _
-		Public Property Nib() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Nib)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Nib, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Data_Val")> _
-		Public Property Data_Val() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Val)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.Data_Val, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Data_ValHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Val) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Val)
-				If Not value Then
-					SetColumnValue(Columns.Data_Val, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Data_Val, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_TipoIdentificacao")> _
-		Public Property Fk_TipoIdentificacao() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipoIdentificacao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_TipoIdentificacao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_TipoIdentificacaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipoIdentificacao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipoIdentificacao)
-				If Not value Then
-					SetColumnValue(Columns.Fk_TipoIdentificacao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_TipoIdentificacao, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Numfil")> _
-		Public Property Numfil() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Numfil)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Taxairs)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -2471,82 +2393,22 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.Numfil, value)
+				SetColumnValue(Columns.Taxairs, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property NumfilHasValue() As Boolean
+		Public Property TaxairsHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Numfil) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Taxairs) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Numfil)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Taxairs)
 				If Not value Then
-					SetColumnValue(Columns.Numfil, Nothing)
+					SetColumnValue(Columns.Taxairs, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Numfil, 0)
+					SetColumnValue(Columns.Taxairs, 0)
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Nfildef")> _
-		Public Property Nfildef() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Nfildef)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Nfildef, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NfildefHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Nfildef) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Nfildef)
-				If Not value Then
-					SetColumnValue(Columns.Nfildef, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Nfildef, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Swift_Bic")> _
-		Public Property Swift_Bic() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Swift_Bic)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Swift_Bic, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Swift_Bic_MultiMoeda")> _
-		Public Property Swift_Bic_MultiMoeda() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Swift_Bic_MultiMoeda)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Swift_Bic_MultiMoeda, value)
-			End Set
-		End Property
-
-		<XmlAttribute("TelemovelInstitucional")> _
-		Public Property TelemovelInstitucional() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.TelemovelInstitucional)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.TelemovelInstitucional, value)
 			End Set
 		End Property
 
@@ -2576,246 +2438,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Id_CodPostal, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Id_CodPostal, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Numtit")> _
-		Public Property Numtit() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Numtit)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Numtit, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NumtitHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Numtit) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Numtit)
-				If Not value Then
-					SetColumnValue(Columns.Numtit, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Numtit, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Id_FuncResponsavel")> _
-		Public Property Id_FuncResponsavel() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_FuncResponsavel)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Id_FuncResponsavel, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Id_FuncResponsavelHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_FuncResponsavel) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_FuncResponsavel)
-				If Not value Then
-					SetColumnValue(Columns.Id_FuncResponsavel, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Id_FuncResponsavel, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("EntidadePatronalSS")> _
-		Public Property EntidadePatronalSS() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalSS)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.EntidadePatronalSS, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property EntidadePatronalSSHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalSS) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalSS)
-				If Not value Then
-					SetColumnValue(Columns.EntidadePatronalSS, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EntidadePatronalSS, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("EntidadePatronalCGA")> _
-		Public Property EntidadePatronalCGA() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalCGA)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.EntidadePatronalCGA, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property EntidadePatronalCGAHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalCGA) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalCGA)
-				If Not value Then
-					SetColumnValue(Columns.EntidadePatronalCGA, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EntidadePatronalCGA, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Nacionalidade")> _
-		Public Property Nacionalidade() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Nacionalidade, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NacionalidadeHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade)
-				If Not value Then
-					SetColumnValue(Columns.Nacionalidade, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Nacionalidade, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Morada")> _
-		Public Property Morada() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Morada)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Morada, value)
-			End Set
-		End Property
-
-		<XmlAttribute("DataEntradaEscola")> _
-		Public Property DataEntradaEscola() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEntradaEscola)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataEntradaEscola, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataEntradaEscolaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEntradaEscola) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEntradaEscola)
-				If Not value Then
-					SetColumnValue(Columns.DataEntradaEscola, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataEntradaEscola, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Iban")> _
-		Public Property Iban() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Iban)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Iban, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Iban_MultiMoeda")> _
-		Public Property Iban_MultiMoeda() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Iban_MultiMoeda)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Iban_MultiMoeda, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_FuncionarioResponsavelVenc")> _
-		Public Property Fk_FuncionarioResponsavelVenc() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FuncionarioResponsavelVenc)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_FuncionarioResponsavelVenc, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_FuncionarioResponsavelVencHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FuncionarioResponsavelVenc) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FuncionarioResponsavelVenc)
-				If Not value Then
-					SetColumnValue(Columns.Fk_FuncionarioResponsavelVenc, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_FuncionarioResponsavelVenc, 0)
 				End If
 			End Set
 		End Property
@@ -2850,10 +2472,90 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Indice")> _
-		Public Property Indice() As Double
+		<XmlAttribute("Data_Val")> _
+		Public Property Data_Val() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Indice)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Val)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.Data_Val, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Data_ValHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Val) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Val)
+				If Not value Then
+					SetColumnValue(Columns.Data_Val, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Data_Val, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Nib")> _
+		Public Property Nib() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nib)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nib, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Id_EstadoCivil")> _
+		Public Property Id_EstadoCivil() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_EstadoCivil)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id_EstadoCivil, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Id_EstadoCivilHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_EstadoCivil) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_EstadoCivil)
+				If Not value Then
+					SetColumnValue(Columns.Id_EstadoCivil, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Id_EstadoCivil, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Iban")> _
+		Public Property Iban() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Iban)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Iban, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Numfil")> _
+		Public Property Numfil() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Numfil)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -2861,92 +2563,352 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.Indice, value)
+				SetColumnValue(Columns.Numfil, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property IndiceHasValue() As Boolean
+		Public Property NumfilHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Indice) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Numfil) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Indice)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Numfil)
 				If Not value Then
-					SetColumnValue(Columns.Indice, Nothing)
+					SetColumnValue(Columns.Numfil, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Indice, 0)
+					SetColumnValue(Columns.Numfil, 0)
 				End If
 			End Set
 		End Property
 
-		<XmlAttribute("ExportarParaIGEFE")> _
-		Public Property ExportarParaIGEFE() As Boolean
+		<XmlAttribute("Numtit")> _
+		Public Property Numtit() As Double
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaIGEFE)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Numtit)
 				If columnValue Is Nothing Then
-					Return False
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.ExportarParaIGEFE, value)
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Numtit, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property ExportarParaIGEFEHasValue() As Boolean
+		Public Property NumtitHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaIGEFE) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Numtit) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaIGEFE)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Numtit)
 				If Not value Then
-					SetColumnValue(Columns.ExportarParaIGEFE, Nothing)
+					SetColumnValue(Columns.Numtit, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ExportarParaIGEFE, False)
+					SetColumnValue(Columns.Numtit, 0)
 				End If
 			End Set
 		End Property
 
-		<XmlAttribute("ExportarParaMunicipio")> _
-		Public Property ExportarParaMunicipio() As Boolean
+		<XmlAttribute("Nfildef")> _
+		Public Property Nfildef() As Double
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaMunicipio)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Nfildef)
 				If columnValue Is Nothing Then
-					Return False
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.ExportarParaMunicipio, value)
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Nfildef, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property ExportarParaMunicipioHasValue() As Boolean
+		Public Property NfildefHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaMunicipio) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Nfildef) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaMunicipio)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Nfildef)
 				If Not value Then
-					SetColumnValue(Columns.ExportarParaMunicipio, Nothing)
+					SetColumnValue(Columns.Nfildef, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ExportarParaMunicipio, False)
+					SetColumnValue(Columns.Nfildef, 0)
 				End If
 			End Set
 		End Property
 
-		<XmlAttribute("NumeroBeneficiarioSistSaude")> _
-		Public Property NumeroBeneficiarioSistSaude() As String
+		<XmlAttribute("EntidadePatronalSS")> _
+		Public Property EntidadePatronalSS() As Double
 			Get
-				Return GetColumnValue(Of String)(Columns.NumeroBeneficiarioSistSaude)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalSS)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.EntidadePatronalSS, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EntidadePatronalSSHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalSS) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalSS)
+				If Not value Then
+					SetColumnValue(Columns.EntidadePatronalSS, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EntidadePatronalSS, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Morada")> _
+		Public Property Morada() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Morada)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.NumeroBeneficiarioSistSaude, value)
+				SetColumnValue(Columns.Morada, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_TipoIdentificacao")> _
+		Public Property Fk_TipoIdentificacao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipoIdentificacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_TipoIdentificacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_TipoIdentificacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipoIdentificacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipoIdentificacao)
+				If Not value Then
+					SetColumnValue(Columns.Fk_TipoIdentificacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_TipoIdentificacao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Swift_Bic")> _
+		Public Property Swift_Bic() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Swift_Bic)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Swift_Bic, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Iban_MultiMoeda")> _
+		Public Property Iban_MultiMoeda() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Iban_MultiMoeda)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Iban_MultiMoeda, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Swift_Bic_MultiMoeda")> _
+		Public Property Swift_Bic_MultiMoeda() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Swift_Bic_MultiMoeda)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Swift_Bic_MultiMoeda, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Nacionalidade")> _
+		Public Property Nacionalidade() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Nacionalidade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NacionalidadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade)
+				If Not value Then
+					SetColumnValue(Columns.Nacionalidade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nacionalidade, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Telef")> _
+		Public Property Telef() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Telef)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Telef, value)
+			End Set
+		End Property
+
+		<XmlAttribute("TelemovelInstitucional")> _
+		Public Property TelemovelInstitucional() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.TelemovelInstitucional)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.TelemovelInstitucional, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Id_FuncResponsavel")> _
+		Public Property Id_FuncResponsavel() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_FuncResponsavel)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id_FuncResponsavel, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Id_FuncResponsavelHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_FuncResponsavel) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_FuncResponsavel)
+				If Not value Then
+					SetColumnValue(Columns.Id_FuncResponsavel, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Id_FuncResponsavel, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("EntidadePatronalCGA")> _
+		Public Property EntidadePatronalCGA() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalCGA)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.EntidadePatronalCGA, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EntidadePatronalCGAHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalCGA) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.EntidadePatronalCGA)
+				If Not value Then
+					SetColumnValue(Columns.EntidadePatronalCGA, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EntidadePatronalCGA, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataEntradaEscola")> _
+		Public Property DataEntradaEscola() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEntradaEscola)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataEntradaEscola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataEntradaEscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEntradaEscola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEntradaEscola)
+				If Not value Then
+					SetColumnValue(Columns.DataEntradaEscola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataEntradaEscola, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_FuncionarioResponsavelVenc")> _
+		Public Property Fk_FuncionarioResponsavelVenc() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FuncionarioResponsavelVenc)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_FuncionarioResponsavelVenc, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_FuncionarioResponsavelVencHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FuncionarioResponsavelVenc) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FuncionarioResponsavelVenc)
+				If Not value Then
+					SetColumnValue(Columns.Fk_FuncionarioResponsavelVenc, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_FuncionarioResponsavelVenc, 0)
+				End If
 			End Set
 		End Property
 
@@ -3040,13 +3002,33 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("MyBrivozaID")> _
-		Public Property MyBrivozaID() As String
+		<XmlAttribute("Indice")> _
+		Public Property Indice() As Double
 			Get
-				Return GetColumnValue(Of String)(Columns.MyBrivozaID)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Indice)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.MyBrivozaID, value)
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Indice, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IndiceHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Indice) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Indice)
+				If Not value Then
+					SetColumnValue(Columns.Indice, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Indice, 0)
+				End If
 			End Set
 		End Property
 
@@ -3060,60 +3042,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Data_Emi")> _
-		Public Property Data_Emi() As DateTime
+		<XmlAttribute("ExportarParaIGEFE")> _
+		Public Property ExportarParaIGEFE() As Boolean
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Emi)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.Data_Emi, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Data_EmiHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Emi) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Emi)
-				If Not value Then
-					SetColumnValue(Columns.Data_Emi, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Data_Emi, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("CodMEGrupoDocenciaMusica")> _
-		Public Property CodMEGrupoDocenciaMusica() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CodMEGrupoDocenciaMusica)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CodMEGrupoDocenciaMusica, value)
-			End Set
-		End Property
-
-		<XmlAttribute("NumeroFuncionarioMunicipio")> _
-		Public Property NumeroFuncionarioMunicipio() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NumeroFuncionarioMunicipio)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NumeroFuncionarioMunicipio, value)
-			End Set
-		End Property
-
-		<XmlAttribute("EscolaExerceAgrupamento")> _
-		Public Property EscolaExerceAgrupamento() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EscolaExerceAgrupamento)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaIGEFE)
 				If columnValue Is Nothing Then
 					Return False
 				Else
@@ -3121,21 +3053,111 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.EscolaExerceAgrupamento, value)
+				SetColumnValue(Columns.ExportarParaIGEFE, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property EscolaExerceAgrupamentoHasValue() As Boolean
+		Public Property ExportarParaIGEFEHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.EscolaExerceAgrupamento) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaIGEFE) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EscolaExerceAgrupamento)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaIGEFE)
 				If Not value Then
-					SetColumnValue(Columns.EscolaExerceAgrupamento, Nothing)
+					SetColumnValue(Columns.ExportarParaIGEFE, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EscolaExerceAgrupamento, False)
+					SetColumnValue(Columns.ExportarParaIGEFE, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ExportarParaMunicipio")> _
+		Public Property ExportarParaMunicipio() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaMunicipio)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.ExportarParaMunicipio, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ExportarParaMunicipioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaMunicipio) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ExportarParaMunicipio)
+				If Not value Then
+					SetColumnValue(Columns.ExportarParaMunicipio, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ExportarParaMunicipio, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CodProvimentoME")> _
+		Public Property CodProvimentoME() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodProvimentoME)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodProvimentoME, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroBeneficiarioSistSaude")> _
+		Public Property NumeroBeneficiarioSistSaude() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NumeroBeneficiarioSistSaude)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NumeroBeneficiarioSistSaude, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Telemovel")> _
+		Public Property Telemovel() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Telemovel)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Telemovel, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Ts_NumDias1P")> _
+		Public Property Ts_NumDias1P() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDias1P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Ts_NumDias1P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Ts_NumDias1PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDias1P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDias1P)
+				If Not value Then
+					SetColumnValue(Columns.Ts_NumDias1P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Ts_NumDias1P, 0)
 				End If
 			End Set
 		End Property
@@ -3170,10 +3192,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Ts_NumDias1P")> _
-		Public Property Ts_NumDias1P() As Double
+		<XmlAttribute("Ts_NumDiasTrans")> _
+		Public Property Ts_NumDiasTrans() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDias1P)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasTrans)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -3181,21 +3203,201 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.Ts_NumDias1P, value)
+				SetColumnValue(Columns.Ts_NumDiasTrans, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Ts_NumDias1PHasValue() As Boolean
+		Public Property Ts_NumDiasTransHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDias1P) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasTrans) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDias1P)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasTrans)
 				If Not value Then
-					SetColumnValue(Columns.Ts_NumDias1P, Nothing)
+					SetColumnValue(Columns.Ts_NumDiasTrans, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ts_NumDias1P, 0)
+					SetColumnValue(Columns.Ts_NumDiasTrans, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroSSDescontaCGA")> _
+		Public Property NumeroSSDescontaCGA() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NumeroSSDescontaCGA)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NumeroSSDescontaCGA, value)
+			End Set
+		End Property
+
+		<XmlAttribute("MyBrivozaID")> _
+		Public Property MyBrivozaID() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.MyBrivozaID)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.MyBrivozaID, value)
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedOn")> _
+		Public Property ModifiedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.ModifiedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ModifiedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If Not value Then
+					SetColumnValue(Columns.ModifiedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ModifiedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Data_Emi")> _
+		Public Property Data_Emi() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Emi)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.Data_Emi, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Data_EmiHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Emi) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Emi)
+				If Not value Then
+					SetColumnValue(Columns.Data_Emi, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Data_Emi, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CodMEGrupoDocenciaMusica")> _
+		Public Property CodMEGrupoDocenciaMusica() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodMEGrupoDocenciaMusica)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodMEGrupoDocenciaMusica, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CodMEGrupoDocenciaDanca")> _
+		Public Property CodMEGrupoDocenciaDanca() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodMEGrupoDocenciaDanca)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodMEGrupoDocenciaDanca, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroFuncionarioMunicipio")> _
+		Public Property NumeroFuncionarioMunicipio() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NumeroFuncionarioMunicipio)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NumeroFuncionarioMunicipio, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Nif_MultiMoeda")> _
+		Public Property Nif_MultiMoeda() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nif_MultiMoeda)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nif_MultiMoeda, value)
+			End Set
+		End Property
+
+		<XmlAttribute("EscolaExerceAgrupamento")> _
+		Public Property EscolaExerceAgrupamento() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EscolaExerceAgrupamento)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.EscolaExerceAgrupamento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EscolaExerceAgrupamentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.EscolaExerceAgrupamento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EscolaExerceAgrupamento)
+				If Not value Then
+					SetColumnValue(Columns.EscolaExerceAgrupamento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EscolaExerceAgrupamento, False)
 				End If
 			End Set
 		End Property
@@ -3260,10 +3462,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Ts_NumDiasTrans")> _
-		Public Property Ts_NumDiasTrans() As Double
+		<XmlAttribute("Ts_DiasEmListaProg57Esc")> _
+		Public Property Ts_DiasEmListaProg57Esc() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasTrans)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_DiasEmListaProg57Esc)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -3271,21 +3473,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.Ts_NumDiasTrans, value)
+				SetColumnValue(Columns.Ts_DiasEmListaProg57Esc, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Ts_NumDiasTransHasValue() As Boolean
+		Public Property Ts_DiasEmListaProg57EscHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasTrans) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_DiasEmListaProg57Esc) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasTrans)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_DiasEmListaProg57Esc)
 				If Not value Then
-					SetColumnValue(Columns.Ts_NumDiasTrans, Nothing)
+					SetColumnValue(Columns.Ts_DiasEmListaProg57Esc, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ts_NumDiasTrans, 0)
+					SetColumnValue(Columns.Ts_DiasEmListaProg57Esc, 0)
 				End If
 			End Set
 		End Property
@@ -3350,26 +3552,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Telef")> _
-		Public Property Telef() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Telef)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Telef, value)
-			End Set
-		End Property
-
-		<XmlAttribute("CodMEGrupoDocenciaDanca")> _
-		Public Property CodMEGrupoDocenciaDanca() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CodMEGrupoDocenciaDanca)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CodMEGrupoDocenciaDanca, value)
-			End Set
-		End Property
-
 		<XmlAttribute("CreatedBy")> _
 		Public Property CreatedBy() As String
 			Get
@@ -3380,50 +3562,20 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("CreatedOn")> _
-		Public Property CreatedOn() As DateTime
+		<XmlAttribute("ModifiedBy")> _
+		Public Property ModifiedBy() As String
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.CreatedOn, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CreatedOnHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
-				If Not value Then
-					SetColumnValue(Columns.CreatedOn, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("NumeroSSDescontaCGA")> _
-		Public Property NumeroSSDescontaCGA() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NumeroSSDescontaCGA)
+				Return GetColumnValue(Of String)(Columns.ModifiedBy)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.NumeroSSDescontaCGA, value)
+				SetColumnValue(Columns.ModifiedBy, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Id_EstadoCivil")> _
-		Public Property Id_EstadoCivil() As Integer
+		<XmlAttribute("Fk_MotivoCessacaoFuncao")> _
+		Public Property Fk_MotivoCessacaoFuncao() As Integer
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_EstadoCivil)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_MotivoCessacaoFuncao)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -3431,42 +3583,22 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Id_EstadoCivil, value)
+				SetColumnValue(Columns.Fk_MotivoCessacaoFuncao, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Id_EstadoCivilHasValue() As Boolean
+		Public Property Fk_MotivoCessacaoFuncaoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_EstadoCivil) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_MotivoCessacaoFuncao) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_EstadoCivil)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_MotivoCessacaoFuncao)
 				If Not value Then
-					SetColumnValue(Columns.Id_EstadoCivil, Nothing)
+					SetColumnValue(Columns.Fk_MotivoCessacaoFuncao, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Id_EstadoCivil, 0)
+					SetColumnValue(Columns.Fk_MotivoCessacaoFuncao, 0)
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Nif_MultiMoeda")> _
-		Public Property Nif_MultiMoeda() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Nif_MultiMoeda)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Nif_MultiMoeda, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Telemovel")> _
-		Public Property Telemovel() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Telemovel)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Telemovel, value)
 			End Set
 		End Property
 
@@ -3560,6 +3692,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Acumulacao")> _
+		Public Property Acumulacao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Acumulacao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Acumulacao, value)
+			End Set
+		End Property
+
 		<XmlAttribute("ApoioPre")> _
 		Public Property ApoioPre() As Integer
 			Get
@@ -3586,6 +3728,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.ApoioPre, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.ApoioPre, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Apoio1Ciclo")> _
+		Public Property Apoio1Ciclo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio1Ciclo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Apoio1Ciclo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Apoio1CicloHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio1Ciclo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio1Ciclo)
+				If Not value Then
+					SetColumnValue(Columns.Apoio1Ciclo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Apoio1Ciclo, 0)
 				End If
 			End Set
 		End Property
@@ -3620,6 +3792,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Apoio3Ciclo")> _
+		Public Property Apoio3Ciclo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio3Ciclo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Apoio3Ciclo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Apoio3CicloHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio3Ciclo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio3Ciclo)
+				If Not value Then
+					SetColumnValue(Columns.Apoio3Ciclo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Apoio3Ciclo, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("ApoioSec")> _
 		Public Property ApoioSec() As Integer
 			Get
@@ -3646,6 +3848,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.ApoioSec, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.ApoioSec, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CLPre")> _
+		Public Property CLPre() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CLPre)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.CLPre, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CLPreHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CLPre) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CLPre)
+				If Not value Then
+					SetColumnValue(Columns.CLPre, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CLPre, 0)
 				End If
 			End Set
 		End Property
@@ -3680,6 +3912,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("CL2Ciclo")> _
+		Public Property CL2Ciclo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CL2Ciclo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.CL2Ciclo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CL2CicloHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CL2Ciclo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CL2Ciclo)
+				If Not value Then
+					SetColumnValue(Columns.CL2Ciclo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CL2Ciclo, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("CL3Ciclo")> _
 		Public Property CL3Ciclo() As Integer
 			Get
@@ -3706,6 +3968,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.CL3Ciclo, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.CL3Ciclo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CLSec")> _
+		Public Property CLSec() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CLSec)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.CLSec, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CLSecHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CLSec) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CLSec)
+				If Not value Then
+					SetColumnValue(Columns.CLSec, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CLSec, 0)
 				End If
 			End Set
 		End Property
@@ -3740,17 +4032,47 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("HorasAEC")> _
-		Public Property HorasAEC() As Double
+		<XmlAttribute("HorarioDoCiclo")> _
+		Public Property HorarioDoCiclo() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasAEC)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorarioDoCiclo)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.HorarioDoCiclo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property HorarioDoCicloHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorarioDoCiclo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorarioDoCiclo)
+				If Not value Then
+					SetColumnValue(Columns.HorarioDoCiclo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.HorarioDoCiclo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("HorasAEC")> _
+		Public Property HorasAEC() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasAEC)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.HorasAEC, value)
 			End Set
 		End Property
@@ -3758,10 +4080,10 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property HorasAECHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorasAEC) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorasAEC) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasAEC)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasAEC)
 				If Not value Then
 					SetColumnValue(Columns.HorasAEC, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -3771,16 +4093,16 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("HorasCoadjuvacao")> _
-		Public Property HorasCoadjuvacao() As Double
+		Public Property HorasCoadjuvacao() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasCoadjuvacao)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCoadjuvacao)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.HorasCoadjuvacao, value)
 			End Set
 		End Property
@@ -3788,10 +4110,10 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property HorasCoadjuvacaoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorasCoadjuvacao) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCoadjuvacao) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasCoadjuvacao)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCoadjuvacao)
 				If Not value Then
 					SetColumnValue(Columns.HorasCoadjuvacao, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -3800,17 +4122,47 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("HorasEFA")> _
-		Public Property HorasEFA() As Double
+		<XmlAttribute("HorasCEF")> _
+		Public Property HorasCEF() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasEFA)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCEF)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.HorasCEF, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property HorasCEFHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCEF) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCEF)
+				If Not value Then
+					SetColumnValue(Columns.HorasCEF, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.HorasCEF, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("HorasEFA")> _
+		Public Property HorasEFA() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasEFA)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.HorasEFA, value)
 			End Set
 		End Property
@@ -3818,10 +4170,10 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property HorasEFAHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorasEFA) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorasEFA) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasEFA)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasEFA)
 				If Not value Then
 					SetColumnValue(Columns.HorasEFA, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -3830,17 +4182,47 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("HorasVocacional")> _
-		Public Property HorasVocacional() As Double
+		<XmlAttribute("HorasProfissional")> _
+		Public Property HorasProfissional() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasVocacional)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasProfissional)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.HorasProfissional, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property HorasProfissionalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorasProfissional) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasProfissional)
+				If Not value Then
+					SetColumnValue(Columns.HorasProfissional, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.HorasProfissional, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("HorasVocacional")> _
+		Public Property HorasVocacional() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasVocacional)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.HorasVocacional, value)
 			End Set
 		End Property
@@ -3848,10 +4230,10 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property HorasVocacionalHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorasVocacional) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorasVocacional) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasVocacional)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasVocacional)
 				If Not value Then
 					SetColumnValue(Columns.HorasVocacional, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -3860,17 +4242,47 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("HorasPIEF")> _
-		Public Property HorasPIEF() As Double
+		<XmlAttribute("HorasCQEP")> _
+		Public Property HorasCQEP() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasPIEF)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCQEP)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.HorasCQEP, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property HorasCQEPHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCQEP) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasCQEP)
+				If Not value Then
+					SetColumnValue(Columns.HorasCQEP, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.HorasCQEP, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("HorasPIEF")> _
+		Public Property HorasPIEF() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasPIEF)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.HorasPIEF, value)
 			End Set
 		End Property
@@ -3878,14 +4290,44 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property HorasPIEFHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorasPIEF) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.HorasPIEF) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasPIEF)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.HorasPIEF)
 				If Not value Then
 					SetColumnValue(Columns.HorasPIEF, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.HorasPIEF, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_QZPNovo")> _
+		Public Property Fk_QZPNovo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_QZPNovo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_QZPNovo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_QZPNovoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_QZPNovo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_QZPNovo)
+				If Not value Then
+					SetColumnValue(Columns.Fk_QZPNovo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_QZPNovo, 0)
 				End If
 			End Set
 		End Property
@@ -3980,16 +4422,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("CodProvimentoME")> _
-		Public Property CodProvimentoME() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CodProvimentoME)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CodProvimentoME, value)
-			End Set
-		End Property
-
 		<XmlAttribute("DescricaoSituacao")> _
 		Public Property DescricaoSituacao() As String
 			Get
@@ -3997,6 +4429,16 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.DescricaoSituacao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("EscalaoReposicDefinitiva")> _
+		Public Property EscalaoReposicDefinitiva() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EscalaoReposicDefinitiva)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EscalaoReposicDefinitiva, value)
 			End Set
 		End Property
 
@@ -4010,6 +4452,26 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Filiacao1")> _
+		Public Property Filiacao1() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Filiacao1)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Filiacao1, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Filiacao2")> _
+		Public Property Filiacao2() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Filiacao2)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Filiacao2, value)
+			End Set
+		End Property
+
 		<XmlAttribute("DescricaoCessacaoFuncoes")> _
 		Public Property DescricaoCessacaoFuncoes() As String
 			Get
@@ -4017,6 +4479,46 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.DescricaoCessacaoFuncoes, value)
+			End Set
+		End Property
+
+		<XmlAttribute("TipoRendimentoIRS")> _
+		Public Property TipoRendimentoIRS() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.TipoRendimentoIRS)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.TipoRendimentoIRS, value)
+			End Set
+		End Property
+
+		<XmlAttribute("ConjugueDeficiente")> _
+		Public Property ConjugueDeficiente() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ConjugueDeficiente)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ConjugueDeficiente, value)
+			End Set
+		End Property
+
+		<XmlAttribute("RegCrim_Descricao")> _
+		Public Property RegCrim_Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.RegCrim_Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.RegCrim_Descricao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Estagio_Instituicao")> _
+		Public Property Estagio_Instituicao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Estagio_Instituicao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Estagio_Instituicao, value)
 			End Set
 		End Property
 
@@ -4047,76 +4549,6 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DataRemuneracaoTransitoria, New DateTime(1900, 1, 1))
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("TipoRendimentoIRS")> _
-		Public Property TipoRendimentoIRS() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.TipoRendimentoIRS)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.TipoRendimentoIRS, value)
-			End Set
-		End Property
-
-		<XmlAttribute("ConjugueDeficiente")> _
-		Public Property ConjugueDeficiente() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.ConjugueDeficiente)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.ConjugueDeficiente, value)
-			End Set
-		End Property
-
-		<XmlAttribute("TipoVencimentoMultimoeda")> _
-		Public Property TipoVencimentoMultimoeda() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.TipoVencimentoMultimoeda)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.TipoVencimentoMultimoeda, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Filiacao1")> _
-		Public Property Filiacao1() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Filiacao1)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Filiacao1, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Filiacao2")> _
-		Public Property Filiacao2() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Filiacao2)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Filiacao2, value)
-			End Set
-		End Property
-
-		<XmlAttribute("RegCrim_Descricao")> _
-		Public Property RegCrim_Descricao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.RegCrim_Descricao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.RegCrim_Descricao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("EscalaoReposicDefinitiva")> _
-		Public Property EscalaoReposicDefinitiva() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.EscalaoReposicDefinitiva)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.EscalaoReposicDefinitiva, value)
 			End Set
 		End Property
 
@@ -4270,6 +4702,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("RemuneracaoTransitoria")> _
+		Public Property RemuneracaoTransitoria() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RemuneracaoTransitoria)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.RemuneracaoTransitoria, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RemuneracaoTransitoriaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.RemuneracaoTransitoria) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RemuneracaoTransitoria)
+				If Not value Then
+					SetColumnValue(Columns.RemuneracaoTransitoria, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RemuneracaoTransitoria, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("NumeroMecanografico")> _
 		Public Property NumeroMecanografico() As String
 			Get
@@ -4280,113 +4742,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Estagio_Instituicao")> _
-		Public Property Estagio_Instituicao() As String
+		<XmlAttribute("TipoVencimentoMultimoeda")> _
+		Public Property TipoVencimentoMultimoeda() As String
 			Get
-				Return GetColumnValue(Of String)(Columns.Estagio_Instituicao)
+				Return GetColumnValue(Of String)(Columns.TipoVencimentoMultimoeda)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.Estagio_Instituicao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_MotivoCessacaoFuncao")> _
-		Public Property Fk_MotivoCessacaoFuncao() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_MotivoCessacaoFuncao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_MotivoCessacaoFuncao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_MotivoCessacaoFuncaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_MotivoCessacaoFuncao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_MotivoCessacaoFuncao)
-				If Not value Then
-					SetColumnValue(Columns.Fk_MotivoCessacaoFuncao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_MotivoCessacaoFuncao, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ValidadeTipoIdentNaoAplica")> _
-		Public Property ValidadeTipoIdentNaoAplica() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ValidadeTipoIdentNaoAplica)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.ValidadeTipoIdentNaoAplica, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValidadeTipoIdentNaoAplicaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ValidadeTipoIdentNaoAplica) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ValidadeTipoIdentNaoAplica)
-				If Not value Then
-					SetColumnValue(Columns.ValidadeTipoIdentNaoAplica, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValidadeTipoIdentNaoAplica, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Escalao")> _
-		Public Property Escalao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Escalao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Escalao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("GrauIncapacidade")> _
-		Public Property GrauIncapacidade() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrauIncapacidade)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.GrauIncapacidade, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property GrauIncapacidadeHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.GrauIncapacidade) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrauIncapacidade)
-				If Not value Then
-					SetColumnValue(Columns.GrauIncapacidade, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.GrauIncapacidade, 0)
-				End If
+				SetColumnValue(Columns.TipoVencimentoMultimoeda, value)
 			End Set
 		End Property
 
@@ -4450,96 +4812,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("RemuneracaoTransitoria")> _
-		Public Property RemuneracaoTransitoria() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RemuneracaoTransitoria)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.RemuneracaoTransitoria, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property RemuneracaoTransitoriaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.RemuneracaoTransitoria) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.RemuneracaoTransitoria)
-				If Not value Then
-					SetColumnValue(Columns.RemuneracaoTransitoria, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RemuneracaoTransitoria, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Acumulacao")> _
-		Public Property Acumulacao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Acumulacao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Acumulacao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("VinculoEntidadeME")> _
-		Public Property VinculoEntidadeME() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.VinculoEntidadeME)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.VinculoEntidadeME, value)
-			End Set
-		End Property
-
-		<XmlAttribute("CentroCustos_Poc")> _
-		Public Property CentroCustos_Poc() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CentroCustos_Poc)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CentroCustos_Poc, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_QZPNovo")> _
-		Public Property Fk_QZPNovo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_QZPNovo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_QZPNovo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_QZPNovoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_QZPNovo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_QZPNovo)
-				If Not value Then
-					SetColumnValue(Columns.Fk_QZPNovo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_QZPNovo, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("DataParaProximaProgressao")> _
 		Public Property DataParaProximaProgressao() As DateTime
 			Get
@@ -4567,106 +4839,6 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DataParaProximaProgressao, New DateTime(1900, 1, 1))
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("RegCrim_Emissao")> _
-		Public Property RegCrim_Emissao() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Emissao)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.RegCrim_Emissao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property RegCrim_EmissaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Emissao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Emissao)
-				If Not value Then
-					SetColumnValue(Columns.RegCrim_Emissao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RegCrim_Emissao, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("RegCrim_Validade")> _
-		Public Property RegCrim_Validade() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Validade)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.RegCrim_Validade, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property RegCrim_ValidadeHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Validade) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Validade)
-				If Not value Then
-					SetColumnValue(Columns.RegCrim_Validade, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RegCrim_Validade, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("DataReposicDefinitiva")> _
-		Public Property DataReposicDefinitiva() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataReposicDefinitiva)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataReposicDefinitiva, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataReposicDefinitivaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataReposicDefinitiva) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataReposicDefinitiva)
-				If Not value Then
-					SetColumnValue(Columns.DataReposicDefinitiva, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataReposicDefinitiva, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ObservacoesDoHorario")> _
-		Public Property ObservacoesDoHorario() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.ObservacoesDoHorario)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.ObservacoesDoHorario, value)
 			End Set
 		End Property
 
@@ -4700,23 +4872,103 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("NumArquivo")> _
-		Public Property NumArquivo() As String
+		<XmlAttribute("IdMotivoEntradaEntidadeExercicioFuncoes")> _
+		Public Property IdMotivoEntradaEntidadeExercicioFuncoes() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.NumArquivo)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdMotivoEntradaEntidadeExercicioFuncoes)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NumArquivo, value)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IdMotivoEntradaEntidadeExercicioFuncoes, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Obs")> _
-		Public Property Obs() As String
+		<XmlIgnore()> _
+		Public Property IdMotivoEntradaEntidadeExercicioFuncoesHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Obs)
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IdMotivoEntradaEntidadeExercicioFuncoes) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdMotivoEntradaEntidadeExercicioFuncoes)
+				If Not value Then
+					SetColumnValue(Columns.IdMotivoEntradaEntidadeExercicioFuncoes, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IdMotivoEntradaEntidadeExercicioFuncoes, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("IdTipoMudancaSituacao")> _
+		Public Property IdTipoMudancaSituacao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoMudancaSituacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IdTipoMudancaSituacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IdTipoMudancaSituacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoMudancaSituacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoMudancaSituacao)
+				If Not value Then
+					SetColumnValue(Columns.IdTipoMudancaSituacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IdTipoMudancaSituacao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ValidadeTipoIdentNaoAplica")> _
+		Public Property ValidadeTipoIdentNaoAplica() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ValidadeTipoIdentNaoAplica)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.ValidadeTipoIdentNaoAplica, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValidadeTipoIdentNaoAplicaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ValidadeTipoIdentNaoAplica) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ValidadeTipoIdentNaoAplica)
+				If Not value Then
+					SetColumnValue(Columns.ValidadeTipoIdentNaoAplica, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValidadeTipoIdentNaoAplica, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Escalao")> _
+		Public Property Escalao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Escalao)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.Obs, value)
+				SetColumnValue(Columns.Escalao, value)
 			End Set
 		End Property
 
@@ -4746,36 +4998,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Provimento, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Provimento, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("CLPre")> _
-		Public Property CLPre() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CLPre)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.CLPre, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CLPreHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CLPre) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CLPre)
-				If Not value Then
-					SetColumnValue(Columns.CLPre, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.CLPre, 0)
 				End If
 			End Set
 		End Property
@@ -4837,6 +5059,176 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.RemunTransitoriaIntervalo, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("VinculoEntidadeME")> _
+		Public Property VinculoEntidadeME() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.VinculoEntidadeME)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.VinculoEntidadeME, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CentroCustos_Poc")> _
+		Public Property CentroCustos_Poc() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CentroCustos_Poc)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CentroCustos_Poc, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataReposicDefinitiva")> _
+		Public Property DataReposicDefinitiva() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataReposicDefinitiva)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataReposicDefinitiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataReposicDefinitivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataReposicDefinitiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataReposicDefinitiva)
+				If Not value Then
+					SetColumnValue(Columns.DataReposicDefinitiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataReposicDefinitiva, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ObservacoesDoHorario")> _
+		Public Property ObservacoesDoHorario() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ObservacoesDoHorario)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ObservacoesDoHorario, value)
+			End Set
+		End Property
+
+		<XmlAttribute("TabelaOrigemIRS")> _
+		Public Property TabelaOrigemIRS() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TabelaOrigemIRS)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.TabelaOrigemIRS, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TabelaOrigemIRSHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TabelaOrigemIRS) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TabelaOrigemIRS)
+				If Not value Then
+					SetColumnValue(Columns.TabelaOrigemIRS, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TabelaOrigemIRS, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumArquivo")> _
+		Public Property NumArquivo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NumArquivo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NumArquivo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataConcProf")> _
+		Public Property DataConcProf() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcProf)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataConcProf, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataConcProfHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcProf) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcProf)
+				If Not value Then
+					SetColumnValue(Columns.DataConcProf, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataConcProf, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("GrauIncapacidade")> _
+		Public Property GrauIncapacidade() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrauIncapacidade)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.GrauIncapacidade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property GrauIncapacidadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.GrauIncapacidade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrauIncapacidade)
+				If Not value Then
+					SetColumnValue(Columns.GrauIncapacidade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.GrauIncapacidade, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Obs")> _
+		Public Property Obs() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Obs)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Obs, value)
 			End Set
 		End Property
 
@@ -4990,6 +5382,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("DocenteContrAposAposent")> _
+		Public Property DocenteContrAposAposent() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.DocenteContrAposAposent)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.DocenteContrAposAposent, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DocenteContrAposAposentHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.DocenteContrAposAposent) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.DocenteContrAposAposent)
+				If Not value Then
+					SetColumnValue(Columns.DocenteContrAposAposent, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DocenteContrAposAposent, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("VencimentoBaseParaVencExtra")> _
 		Public Property VencimentoBaseParaVencExtra() As Double
 			Get
@@ -5020,10 +5442,130 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DocenteContrAposAposent")> _
-		Public Property DocenteContrAposAposent() As Boolean
+		<XmlAttribute("RegCrim_Emissao")> _
+		Public Property RegCrim_Emissao() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.DocenteContrAposAposent)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Emissao)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.RegCrim_Emissao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RegCrim_EmissaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Emissao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Emissao)
+				If Not value Then
+					SetColumnValue(Columns.RegCrim_Emissao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RegCrim_Emissao, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RegCrim_Validade")> _
+		Public Property RegCrim_Validade() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Validade)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.RegCrim_Validade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RegCrim_ValidadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Validade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RegCrim_Validade)
+				If Not value Then
+					SetColumnValue(Columns.RegCrim_Validade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RegCrim_Validade, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Ts_NumDiasArt74")> _
+		Public Property Ts_NumDiasArt74() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasArt74)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Ts_NumDiasArt74, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Ts_NumDiasArt74HasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasArt74) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasArt74)
+				If Not value Then
+					SetColumnValue(Columns.Ts_NumDiasArt74, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Ts_NumDiasArt74, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Id_Arquivo")> _
+		Public Property Id_Arquivo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Arquivo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id_Arquivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Id_ArquivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Arquivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Arquivo)
+				If Not value Then
+					SetColumnValue(Columns.Id_Arquivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Id_Arquivo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ProfessorTitular")> _
+		Public Property ProfessorTitular() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorTitular)
 				If columnValue Is Nothing Then
 					Return False
 				Else
@@ -5031,21 +5573,141 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.DocenteContrAposAposent, value)
+				SetColumnValue(Columns.ProfessorTitular, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property DocenteContrAposAposentHasValue() As Boolean
+		Public Property ProfessorTitularHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.DocenteContrAposAposent) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorTitular) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.DocenteContrAposAposent)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorTitular)
 				If Not value Then
-					SetColumnValue(Columns.DocenteContrAposAposent, Nothing)
+					SetColumnValue(Columns.ProfessorTitular, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DocenteContrAposAposent, False)
+					SetColumnValue(Columns.ProfessorTitular, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroAnosPermEscalao")> _
+		Public Property NumeroAnosPermEscalao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroAnosPermEscalao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumeroAnosPermEscalao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroAnosPermEscalaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroAnosPermEscalao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroAnosPermEscalao)
+				If Not value Then
+					SetColumnValue(Columns.NumeroAnosPermEscalao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroAnosPermEscalao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RecebeDuodecimosSFN")> _
+		Public Property RecebeDuodecimosSFN() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeDuodecimosSFN)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.RecebeDuodecimosSFN, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RecebeDuodecimosSFNHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeDuodecimosSFN) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeDuodecimosSFN)
+				If Not value Then
+					SetColumnValue(Columns.RecebeDuodecimosSFN, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RecebeDuodecimosSFN, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RecebeSubFeriasMultimoeda")> _
+		Public Property RecebeSubFeriasMultimoeda() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubFeriasMultimoeda)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.RecebeSubFeriasMultimoeda, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RecebeSubFeriasMultimoedaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubFeriasMultimoeda) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubFeriasMultimoeda)
+				If Not value Then
+					SetColumnValue(Columns.RecebeSubFeriasMultimoeda, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RecebeSubFeriasMultimoeda, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RecebeSubNatalMultimoeda")> _
+		Public Property RecebeSubNatalMultimoeda() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubNatalMultimoeda)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.RecebeSubNatalMultimoeda, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RecebeSubNatalMultimoedaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubNatalMultimoeda) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubNatalMultimoeda)
+				If Not value Then
+					SetColumnValue(Columns.RecebeSubNatalMultimoeda, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.RecebeSubNatalMultimoeda, False)
 				End If
 			End Set
 		End Property
@@ -5170,96 +5832,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DataConcProf")> _
-		Public Property DataConcProf() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcProf)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataConcProf, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataConcProfHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcProf) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcProf)
-				If Not value Then
-					SetColumnValue(Columns.DataConcProf, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataConcProf, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Id_Arquivo")> _
-		Public Property Id_Arquivo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Arquivo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Id_Arquivo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Id_ArquivoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Arquivo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Id_Arquivo)
-				If Not value Then
-					SetColumnValue(Columns.Id_Arquivo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Id_Arquivo, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ProfessorTitular")> _
-		Public Property ProfessorTitular() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorTitular)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.ProfessorTitular, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ProfessorTitularHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorTitular) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorTitular)
-				If Not value Then
-					SetColumnValue(Columns.ProfessorTitular, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ProfessorTitular, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("HorasLectivas")> _
 		Public Property HorasLectivas() As Integer
 			Get
@@ -5316,446 +5888,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.SegundoVinculo, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.SegundoVinculo, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("CL2Ciclo")> _
-		Public Property CL2Ciclo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CL2Ciclo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.CL2Ciclo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CL2CicloHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CL2Ciclo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CL2Ciclo)
-				If Not value Then
-					SetColumnValue(Columns.CL2Ciclo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.CL2Ciclo, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("CLSec")> _
-		Public Property CLSec() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CLSec)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.CLSec, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CLSecHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CLSec) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CLSec)
-				If Not value Then
-					SetColumnValue(Columns.CLSec, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.CLSec, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Apoio1Ciclo")> _
-		Public Property Apoio1Ciclo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio1Ciclo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Apoio1Ciclo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Apoio1CicloHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio1Ciclo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio1Ciclo)
-				If Not value Then
-					SetColumnValue(Columns.Apoio1Ciclo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Apoio1Ciclo, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Apoio3Ciclo")> _
-		Public Property Apoio3Ciclo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio3Ciclo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Apoio3Ciclo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Apoio3CicloHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio3Ciclo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Apoio3Ciclo)
-				If Not value Then
-					SetColumnValue(Columns.Apoio3Ciclo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Apoio3Ciclo, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("HorarioDoCiclo")> _
-		Public Property HorarioDoCiclo() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.HorarioDoCiclo)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.HorarioDoCiclo, value)
-			End Set
-		End Property
-
-		<XmlAttribute("HorasCEF")> _
-		Public Property HorasCEF() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasCEF)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.HorasCEF, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property HorasCEFHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorasCEF) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasCEF)
-				If Not value Then
-					SetColumnValue(Columns.HorasCEF, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.HorasCEF, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("HorasProfissional")> _
-		Public Property HorasProfissional() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasProfissional)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.HorasProfissional, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property HorasProfissionalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorasProfissional) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasProfissional)
-				If Not value Then
-					SetColumnValue(Columns.HorasProfissional, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.HorasProfissional, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("HorasCQEP")> _
-		Public Property HorasCQEP() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasCQEP)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.HorasCQEP, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property HorasCQEPHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorasCQEP) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorasCQEP)
-				If Not value Then
-					SetColumnValue(Columns.HorasCQEP, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.HorasCQEP, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("NumeroAnosPermEscalao")> _
-		Public Property NumeroAnosPermEscalao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NumeroAnosPermEscalao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NumeroAnosPermEscalao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("RecebeDuodecimosSFN")> _
-		Public Property RecebeDuodecimosSFN() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeDuodecimosSFN)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.RecebeDuodecimosSFN, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property RecebeDuodecimosSFNHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeDuodecimosSFN) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeDuodecimosSFN)
-				If Not value Then
-					SetColumnValue(Columns.RecebeDuodecimosSFN, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RecebeDuodecimosSFN, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("RecebeSubFeriasMultimoeda")> _
-		Public Property RecebeSubFeriasMultimoeda() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubFeriasMultimoeda)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.RecebeSubFeriasMultimoeda, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property RecebeSubFeriasMultimoedaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubFeriasMultimoeda) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubFeriasMultimoeda)
-				If Not value Then
-					SetColumnValue(Columns.RecebeSubFeriasMultimoeda, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RecebeSubFeriasMultimoeda, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("RecebeSubNatalMultimoeda")> _
-		Public Property RecebeSubNatalMultimoeda() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubNatalMultimoeda)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.RecebeSubNatalMultimoeda, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property RecebeSubNatalMultimoedaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubNatalMultimoeda) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.RecebeSubNatalMultimoeda)
-				If Not value Then
-					SetColumnValue(Columns.RecebeSubNatalMultimoeda, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RecebeSubNatalMultimoeda, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("IdMotivoEntradaEntidadeExercicioFuncoes")> _
-		Public Property IdMotivoEntradaEntidadeExercicioFuncoes() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdMotivoEntradaEntidadeExercicioFuncoes)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.IdMotivoEntradaEntidadeExercicioFuncoes, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property IdMotivoEntradaEntidadeExercicioFuncoesHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IdMotivoEntradaEntidadeExercicioFuncoes) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdMotivoEntradaEntidadeExercicioFuncoes)
-				If Not value Then
-					SetColumnValue(Columns.IdMotivoEntradaEntidadeExercicioFuncoes, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.IdMotivoEntradaEntidadeExercicioFuncoes, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("IdTipoMudancaSituacao")> _
-		Public Property IdTipoMudancaSituacao() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoMudancaSituacao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.IdTipoMudancaSituacao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property IdTipoMudancaSituacaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoMudancaSituacao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoMudancaSituacao)
-				If Not value Then
-					SetColumnValue(Columns.IdTipoMudancaSituacao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.IdTipoMudancaSituacao, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("TabelaOrigemIRS")> _
-		Public Property TabelaOrigemIRS() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TabelaOrigemIRS)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.TabelaOrigemIRS, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TabelaOrigemIRSHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TabelaOrigemIRS) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TabelaOrigemIRS)
-				If Not value Then
-					SetColumnValue(Columns.TabelaOrigemIRS, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TabelaOrigemIRS, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Ts_NumDiasArt74")> _
-		Public Property Ts_NumDiasArt74() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasArt74)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Ts_NumDiasArt74, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Ts_NumDiasArt74HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasArt74) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_NumDiasArt74)
-				If Not value Then
-					SetColumnValue(Columns.Ts_NumDiasArt74, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ts_NumDiasArt74, 0)
 				End If
 			End Set
 		End Property
@@ -5906,36 +6038,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Ts_CumpreModuloArt37ECD, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Ts_CumpreModuloArt37ECD, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Ts_DiasEmListaProg57Esc")> _
-		Public Property Ts_DiasEmListaProg57Esc() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_DiasEmListaProg57Esc)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Ts_DiasEmListaProg57Esc, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Ts_DiasEmListaProg57EscHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_DiasEmListaProg57Esc) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_DiasEmListaProg57Esc)
-				If Not value Then
-					SetColumnValue(Columns.Ts_DiasEmListaProg57Esc, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ts_DiasEmListaProg57Esc, 0)
 				End If
 			End Set
 		End Property
@@ -6242,13 +6344,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CfColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ActivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ActivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CfColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
@@ -6266,7 +6368,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_TabelaUtilizadoresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Id_CategoriaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
@@ -6278,25 +6380,25 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property GrColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_TabelaUtilizadoresColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Id_CategoriaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxairsColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AbonadoNestaEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
@@ -6314,205 +6416,205 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AbonadoNestaEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxairsColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NibColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Id_CodPostalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Data_ValColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Data_NasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_TipoIdentificacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Data_ValColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumfilColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NibColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NfildefColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Id_EstadoCivilColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Swift_BicColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IbanColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Swift_Bic_MultiMoedaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumfilColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(24)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TelemovelInstitucionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumtitColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(25)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Id_CodPostalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NfildefColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumtitColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EntidadePatronalSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Id_FuncResponsavelColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MoradaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EntidadePatronalSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_TipoIdentificacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EntidadePatronalCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Swift_BicColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NacionalidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Iban_MultiMoedaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(31)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MoradaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Swift_Bic_MultiMoedaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(32)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataEntradaEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NacionalidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(33)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IbanColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TelefColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(34)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Iban_MultiMoedaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TelemovelInstitucionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(35)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_FuncionarioResponsavelVencColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Id_FuncResponsavelColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(36)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Data_NasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EntidadePatronalCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(37)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IndiceColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataEntradaEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(38)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExportarParaIGEFEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_FuncionarioResponsavelVencColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(39)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExportarParaMunicipioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SituacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(40)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroBeneficiarioSistSaudeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExportaDadosSIGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(41)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SituacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DatainicColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(42)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExportaDadosSIGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IndiceColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(43)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DatainicColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(44)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MyBrivozaIDColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExportarParaIGEFEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(45)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExportarParaMunicipioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(46)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Data_EmiColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodProvimentoMEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(47)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodMEGrupoDocenciaMusicaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroBeneficiarioSistSaudeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(48)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroFuncionarioMunicipioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(49)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscolaExerceAgrupamentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_NumDias1PColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(50)
 			End Get
@@ -6524,43 +6626,43 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_NumDias1PColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_NumDiasTransColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(52)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_DiasRemanConcReposicaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroSSDescontaCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(53)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_DiasNaoUtilDescongColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MyBrivozaIDColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(54)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_NumDiasTransColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(55)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataIngressoCarreiraColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Data_EmiColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(56)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontaSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(57)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TelefColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodMEGrupoDocenciaMusicaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(58)
 			End Get
@@ -6572,687 +6674,699 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroFuncionarioMunicipioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(60)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Nif_MultiMoedaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(61)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroSSDescontaCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscolaExerceAgrupamentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(62)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Id_EstadoCivilColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_DiasRemanConcReposicaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(63)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Nif_MultiMoedaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_DiasNaoUtilDescongColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(64)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_DiasEmListaProg57EscColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(65)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property InicioContratoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataIngressoCarreiraColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(66)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TermoContratoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontaSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(67)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SubstituicaoTemporariaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(68)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ApoioPreColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ModifiedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(69)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Apoio2CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_MotivoCessacaoFuncaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(70)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ApoioSecColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property InicioContratoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(71)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CL1CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TermoContratoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(72)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CL3CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SubstituicaoTemporariaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(73)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasNLectivasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AcumulacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(74)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasAECColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ApoioPreColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(75)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasCoadjuvacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Apoio1CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(76)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasEFAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Apoio2CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(77)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasVocacionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Apoio3CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(78)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasPIEFColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ApoioSecColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(79)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DistritoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CLPreColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(80)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ConcelhoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CL1CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(81)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FreguesiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CL2CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(82)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodProvimentoMEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CL3CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(83)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoSituacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CLSecColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(84)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DecdefColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasNLectivasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(85)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoCessacaoFuncoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorarioDoCicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(86)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataRemuneracaoTransitoriaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasAECColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(87)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoRendimentoIRSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasCoadjuvacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(88)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ConjugueDeficienteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasCEFColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(89)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoVencimentoMultimoedaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasEFAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(90)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Filiacao1Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasProfissionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(91)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Filiacao2Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasVocacionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(92)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RegCrim_DescricaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasCQEPColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(93)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscalaoReposicDefinitivaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasPIEFColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(94)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DatasaiColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_QZPNovoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(95)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FalecimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DistritoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(96)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LimiteIdadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ConcelhoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(97)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AposentacaoDataColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FreguesiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(98)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExoneracaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoSituacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(99)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroMecanograficoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscalaoReposicDefinitivaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(100)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Estagio_InstituicaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DecdefColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(101)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_MotivoCessacaoFuncaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Filiacao1Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(102)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValidadeTipoIdentNaoAplicaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Filiacao2Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(103)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoCessacaoFuncoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(104)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property GrauIncapacidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoRendimentoIRSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(105)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IsentoIRSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ConjugueDeficienteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(106)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ProcessoTransferidoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RegCrim_DescricaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(107)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExoneracaoDRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Estagio_InstituicaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(108)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AposentacaoDRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataRemuneracaoTransitoriaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(109)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RemuneracaoTransitoriaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DatasaiColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(110)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AcumulacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FalecimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(111)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VinculoEntidadeMEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LimiteIdadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(112)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CentroCustos_PocColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AposentacaoDataColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(113)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_QZPNovoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExoneracaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(114)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataParaProximaProgressaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RemuneracaoTransitoriaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(115)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RegCrim_EmissaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroMecanograficoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(116)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RegCrim_ValidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoVencimentoMultimoedaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(117)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataReposicDefinitivaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IsentoIRSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(118)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesDoHorarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ProcessoTransferidoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(119)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IdMotivoAlteracaoEntidadeOrigemColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExoneracaoDRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(120)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumArquivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AposentacaoDRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(121)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObsColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataParaProximaProgressaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(122)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ProvimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdMotivoAlteracaoEntidadeOrigemColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(123)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CLPreColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdMotivoEntradaEntidadeExercicioFuncoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(124)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RemunTransitoriaIndiceColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdTipoMudancaSituacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(125)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RemunTransitoriaIntervaloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValidadeTipoIdentNaoAplicaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(126)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IRSArt12AColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(127)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ReduzTaxaCreditoHabitColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ProvimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(128)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IRSJovemColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RemunTransitoriaIndiceColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(129)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IRSJovemReducaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RemunTransitoriaIntervaloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(130)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IRSAdicionalParcAbaterColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VinculoEntidadeMEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(131)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VencimentoBaseParaVencExtraColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CentroCustos_PocColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(132)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DocenteContrAposAposentColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataReposicDefinitivaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(133)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog1T_IndiceColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesDoHorarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(134)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog2T_IndiceColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TabelaOrigemIRSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(135)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog3T_IndiceColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumArquivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(136)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog4T_IndiceColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataConcProfColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(137)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataConcProfColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrauIncapacidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(138)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Id_ArquivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObsColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(139)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ProfessorTitularColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IRSArt12AColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(140)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasLectivasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ReduzTaxaCreditoHabitColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(141)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SegundoVinculoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IRSJovemColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(142)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CL2CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IRSJovemReducaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(143)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CLSecColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IRSAdicionalParcAbaterColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(144)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Apoio1CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DocenteContrAposAposentColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(145)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Apoio3CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VencimentoBaseParaVencExtraColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(146)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorarioDoCicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RegCrim_EmissaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(147)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasCEFColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RegCrim_ValidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(148)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasProfissionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_NumDiasArt74Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(149)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasCQEPColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Id_ArquivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(150)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroAnosPermEscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ProfessorTitularColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(151)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RecebeDuodecimosSFNColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroAnosPermEscalaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(152)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RecebeSubFeriasMultimoedaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RecebeDuodecimosSFNColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(153)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RecebeSubNatalMultimoedaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RecebeSubFeriasMultimoedaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(154)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IdMotivoEntradaEntidadeExercicioFuncoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RecebeSubNatalMultimoedaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(155)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IdTipoMudancaSituacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog1T_IndiceColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(156)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TabelaOrigemIRSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog2T_IndiceColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(157)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_NumDiasArt74Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog3T_IndiceColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(158)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_CalculoCongelamento1PColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog4T_IndiceColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(159)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_CalculoCongelamento2PColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasLectivasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(160)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_BeneficiaDL74Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SegundoVinculoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(161)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_FormacaoB18002577FColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_CalculoCongelamento1PColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(162)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_CumpreModuloArt37ECDColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_CalculoCongelamento2PColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(163)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_DiasEmListaProg57EscColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_BeneficiaDL74Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(164)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_DataB18002577FColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_FormacaoB18002577FColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(165)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog1T_DataColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_CumpreModuloArt37ECDColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(166)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog1T_DiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_DataB18002577FColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(167)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog2T_DataColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog1T_DataColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(168)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog2T_DiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog1T_DiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(169)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog3T_DataColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog2T_DataColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(170)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog3T_DiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog2T_DiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(171)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog4T_DataColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog3T_DataColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(172)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Ts_Prog4T_DiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Ts_Prog3T_DiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(173)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Ts_Prog4T_DataColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(174)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Ts_Prog4T_DiasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(175)
 			End Get
 		End Property
 
@@ -7266,166 +7380,168 @@ Namespace DALPESSOAL
 			Public Shared Docente As String = "DOCENTE"
 			Public Shared Numproc As String = "NUMPROC"
 			Public Shared Deleted As String = "Deleted"
-			Public Shared Cf As String = "CF"
 			Public Shared Activo As String = "Activo"
+			Public Shared Cf As String = "CF"
 			Public Shared EmailInstitucional As String = "EmailInstitucional"
 			Public Shared Email As String = "EMAIL"
-			Public Shared Fk_TabelaUtilizadores As String = "FK_TabelaUtilizadores"
-			Public Shared DataCessacaoFuncao As String = "DataCessacaoFuncao"
-			Public Shared Gr As String = "GR"
 			Public Shared Id_Categoria As String = "ID_Categoria"
-			Public Shared Taxairs As String = "TAXAIRS"
+			Public Shared DataCessacaoFuncao As String = "DataCessacaoFuncao"
+			Public Shared Fk_TabelaUtilizadores As String = "FK_TabelaUtilizadores"
+			Public Shared Gr As String = "GR"
 			Public Shared Escola As String = "Escola"
+			Public Shared AbonadoNestaEscola As String = "AbonadoNestaEscola"
 			Public Shared Vinculo As String = "Vinculo"
 			Public Shared NumeroIdentificacao As String = "NumeroIdentificacao"
-			Public Shared AbonadoNestaEscola As String = "AbonadoNestaEscola"
-			Public Shared Nib As String = "NIB"
-			Public Shared Data_Val As String = "DATA_VAL"
-			Public Shared Fk_TipoIdentificacao As String = "FK_TipoIdentificacao"
-			Public Shared Numfil As String = "NUMFIL"
-			Public Shared Nfildef As String = "NFILDEF"
-			Public Shared Swift_Bic As String = "Swift_Bic"
-			Public Shared Swift_Bic_MultiMoeda As String = "Swift_Bic_MultiMoeda"
-			Public Shared TelemovelInstitucional As String = "TelemovelInstitucional"
+			Public Shared Taxairs As String = "TAXAIRS"
 			Public Shared Id_CodPostal As String = "ID_CodPostal"
-			Public Shared Numtit As String = "NUMTIT"
-			Public Shared Id_FuncResponsavel As String = "ID_FuncResponsavel"
-			Public Shared EntidadePatronalSS As String = "EntidadePatronalSS"
-			Public Shared EntidadePatronalCGA As String = "EntidadePatronalCGA"
-			Public Shared Nacionalidade As String = "Nacionalidade"
-			Public Shared Morada As String = "MORADA"
-			Public Shared DataEntradaEscola As String = "DataEntradaEscola"
-			Public Shared Iban As String = "Iban"
-			Public Shared Iban_MultiMoeda As String = "Iban_MultiMoeda"
-			Public Shared Fk_FuncionarioResponsavelVenc As String = "FK_FuncionarioResponsavelVenc"
 			Public Shared Data_Nas As String = "DATA_NAS"
-			Public Shared Indice As String = "INDICE"
-			Public Shared ExportarParaIGEFE As String = "ExportarParaIGEFE"
-			Public Shared ExportarParaMunicipio As String = "ExportarParaMunicipio"
-			Public Shared NumeroBeneficiarioSistSaude As String = "NumeroBeneficiarioSistSaude"
+			Public Shared Data_Val As String = "DATA_VAL"
+			Public Shared Nib As String = "NIB"
+			Public Shared Id_EstadoCivil As String = "ID_EstadoCivil"
+			Public Shared Iban As String = "Iban"
+			Public Shared Numfil As String = "NUMFIL"
+			Public Shared Numtit As String = "NUMTIT"
+			Public Shared Nfildef As String = "NFILDEF"
+			Public Shared EntidadePatronalSS As String = "EntidadePatronalSS"
+			Public Shared Morada As String = "MORADA"
+			Public Shared Fk_TipoIdentificacao As String = "FK_TipoIdentificacao"
+			Public Shared Swift_Bic As String = "Swift_Bic"
+			Public Shared Iban_MultiMoeda As String = "Iban_MultiMoeda"
+			Public Shared Swift_Bic_MultiMoeda As String = "Swift_Bic_MultiMoeda"
+			Public Shared Nacionalidade As String = "Nacionalidade"
+			Public Shared Telef As String = "TELEF"
+			Public Shared TelemovelInstitucional As String = "TelemovelInstitucional"
+			Public Shared Id_FuncResponsavel As String = "ID_FuncResponsavel"
+			Public Shared EntidadePatronalCGA As String = "EntidadePatronalCGA"
+			Public Shared DataEntradaEscola As String = "DataEntradaEscola"
+			Public Shared Fk_FuncionarioResponsavelVenc As String = "FK_FuncionarioResponsavelVenc"
 			Public Shared Situacao As String = "Situacao"
 			Public Shared ExportaDadosSIGA As String = "ExportaDadosSIGA"
 			Public Shared Datainic As String = "DATAINIC"
-			Public Shared MyBrivozaID As String = "MyBrivozaID"
+			Public Shared Indice As String = "INDICE"
 			Public Shared Sexo As String = "Sexo"
-			Public Shared Data_Emi As String = "DATA_EMI"
-			Public Shared CodMEGrupoDocenciaMusica As String = "CodMEGrupoDocenciaMusica"
-			Public Shared NumeroFuncionarioMunicipio As String = "NumeroFuncionarioMunicipio"
-			Public Shared EscolaExerceAgrupamento As String = "EscolaExerceAgrupamento"
-			Public Shared Ts_NumDias2P As String = "Ts_NumDias2P"
+			Public Shared ExportarParaIGEFE As String = "ExportarParaIGEFE"
+			Public Shared ExportarParaMunicipio As String = "ExportarParaMunicipio"
+			Public Shared CodProvimentoME As String = "CodProvimentoME"
+			Public Shared NumeroBeneficiarioSistSaude As String = "NumeroBeneficiarioSistSaude"
+			Public Shared Telemovel As String = "Telemovel"
 			Public Shared Ts_NumDias1P As String = "Ts_NumDias1P"
+			Public Shared Ts_NumDias2P As String = "Ts_NumDias2P"
+			Public Shared Ts_NumDiasTrans As String = "Ts_NumDiasTrans"
+			Public Shared NumeroSSDescontaCGA As String = "NumeroSSDescontaCGA"
+			Public Shared MyBrivozaID As String = "MyBrivozaID"
+			Public Shared ModifiedOn As String = "ModifiedOn"
+			Public Shared Data_Emi As String = "DATA_EMI"
+			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared CodMEGrupoDocenciaMusica As String = "CodMEGrupoDocenciaMusica"
+			Public Shared CodMEGrupoDocenciaDanca As String = "CodMEGrupoDocenciaDanca"
+			Public Shared NumeroFuncionarioMunicipio As String = "NumeroFuncionarioMunicipio"
+			Public Shared Nif_MultiMoeda As String = "Nif_MultiMoeda"
+			Public Shared EscolaExerceAgrupamento As String = "EscolaExerceAgrupamento"
 			Public Shared Ts_DiasRemanConcReposicao As String = "Ts_DiasRemanConcReposicao"
 			Public Shared Ts_DiasNaoUtilDescong As String = "Ts_DiasNaoUtilDescong"
-			Public Shared Ts_NumDiasTrans As String = "Ts_NumDiasTrans"
+			Public Shared Ts_DiasEmListaProg57Esc As String = "Ts_DiasEmListaProg57Esc"
 			Public Shared DataIngressoCarreira As String = "DataIngressoCarreira"
 			Public Shared DescontaSS As String = "DescontaSS"
-			Public Shared Telef As String = "TELEF"
-			Public Shared CodMEGrupoDocenciaDanca As String = "CodMEGrupoDocenciaDanca"
 			Public Shared CreatedBy As String = "CreatedBy"
-			Public Shared CreatedOn As String = "CreatedOn"
-			Public Shared NumeroSSDescontaCGA As String = "NumeroSSDescontaCGA"
-			Public Shared Id_EstadoCivil As String = "ID_EstadoCivil"
-			Public Shared Nif_MultiMoeda As String = "Nif_MultiMoeda"
-			Public Shared Telemovel As String = "Telemovel"
+			Public Shared ModifiedBy As String = "ModifiedBy"
+			Public Shared Fk_MotivoCessacaoFuncao As String = "FK_MotivoCessacaoFuncao"
 			Public Shared InicioContrato As String = "InicioContrato"
 			Public Shared TermoContrato As String = "TermoContrato"
 			Public Shared SubstituicaoTemporaria As String = "SubstituicaoTemporaria"
+			Public Shared Acumulacao As String = "Acumulacao"
 			Public Shared ApoioPre As String = "ApoioPre"
+			Public Shared Apoio1Ciclo As String = "Apoio1Ciclo"
 			Public Shared Apoio2Ciclo As String = "Apoio2Ciclo"
+			Public Shared Apoio3Ciclo As String = "Apoio3Ciclo"
 			Public Shared ApoioSec As String = "ApoioSec"
+			Public Shared CLPre As String = "CLPre"
 			Public Shared CL1Ciclo As String = "CL1Ciclo"
+			Public Shared CL2Ciclo As String = "CL2Ciclo"
 			Public Shared CL3Ciclo As String = "CL3Ciclo"
+			Public Shared CLSec As String = "CLSec"
 			Public Shared HorasNLectivas As String = "HorasNLectivas"
+			Public Shared HorarioDoCiclo As String = "HorarioDoCiclo"
 			Public Shared HorasAEC As String = "HorasAEC"
 			Public Shared HorasCoadjuvacao As String = "HorasCoadjuvacao"
+			Public Shared HorasCEF As String = "HorasCEF"
 			Public Shared HorasEFA As String = "HorasEFA"
+			Public Shared HorasProfissional As String = "HorasProfissional"
 			Public Shared HorasVocacional As String = "HorasVocacional"
+			Public Shared HorasCQEP As String = "HorasCQEP"
 			Public Shared HorasPIEF As String = "HorasPIEF"
+			Public Shared Fk_QZPNovo As String = "FK_QZPNovo"
 			Public Shared Distrito As String = "Distrito"
 			Public Shared Concelho As String = "Concelho"
 			Public Shared Freguesia As String = "Freguesia"
-			Public Shared CodProvimentoME As String = "CodProvimentoME"
 			Public Shared DescricaoSituacao As String = "DescricaoSituacao"
+			Public Shared EscalaoReposicDefinitiva As String = "EscalaoReposicDefinitiva"
 			Public Shared Decdef As String = "DECDEF"
-			Public Shared DescricaoCessacaoFuncoes As String = "DescricaoCessacaoFuncoes"
-			Public Shared DataRemuneracaoTransitoria As String = "DataRemuneracaoTransitoria"
-			Public Shared TipoRendimentoIRS As String = "TipoRendimentoIRS"
-			Public Shared ConjugueDeficiente As String = "ConjugueDeficiente"
-			Public Shared TipoVencimentoMultimoeda As String = "TipoVencimentoMultimoeda"
 			Public Shared Filiacao1 As String = "Filiacao1"
 			Public Shared Filiacao2 As String = "Filiacao2"
+			Public Shared DescricaoCessacaoFuncoes As String = "DescricaoCessacaoFuncoes"
+			Public Shared TipoRendimentoIRS As String = "TipoRendimentoIRS"
+			Public Shared ConjugueDeficiente As String = "ConjugueDeficiente"
 			Public Shared RegCrim_Descricao As String = "RegCrim_Descricao"
-			Public Shared EscalaoReposicDefinitiva As String = "EscalaoReposicDefinitiva"
+			Public Shared Estagio_Instituicao As String = "Estagio_Instituicao"
+			Public Shared DataRemuneracaoTransitoria As String = "DataRemuneracaoTransitoria"
 			Public Shared Datasai As String = "DATASAI"
 			Public Shared Falecimento As String = "Falecimento"
 			Public Shared LimiteIdade As String = "LimiteIdade"
 			Public Shared AposentacaoData As String = "AposentacaoData"
 			Public Shared Exoneracao As String = "Exoneracao"
+			Public Shared RemuneracaoTransitoria As String = "RemuneracaoTransitoria"
 			Public Shared NumeroMecanografico As String = "NumeroMecanografico"
-			Public Shared Estagio_Instituicao As String = "Estagio_Instituicao"
-			Public Shared Fk_MotivoCessacaoFuncao As String = "FK_MotivoCessacaoFuncao"
-			Public Shared ValidadeTipoIdentNaoAplica As String = "ValidadeTipoIdentNaoAplica"
-			Public Shared Escalao As String = "ESCALAO"
-			Public Shared GrauIncapacidade As String = "GrauIncapacidade"
+			Public Shared TipoVencimentoMultimoeda As String = "TipoVencimentoMultimoeda"
 			Public Shared IsentoIRS As String = "IsentoIRS"
 			Public Shared ProcessoTransferido As String = "ProcessoTransferido"
 			Public Shared ExoneracaoDR As String = "ExoneracaoDR"
 			Public Shared AposentacaoDR As String = "AposentacaoDR"
-			Public Shared RemuneracaoTransitoria As String = "RemuneracaoTransitoria"
-			Public Shared Acumulacao As String = "Acumulacao"
-			Public Shared VinculoEntidadeME As String = "VinculoEntidadeME"
-			Public Shared CentroCustos_Poc As String = "CentroCustos_Poc"
-			Public Shared Fk_QZPNovo As String = "FK_QZPNovo"
 			Public Shared DataParaProximaProgressao As String = "DataParaProximaProgressao"
-			Public Shared RegCrim_Emissao As String = "RegCrim_Emissao"
-			Public Shared RegCrim_Validade As String = "RegCrim_Validade"
-			Public Shared DataReposicDefinitiva As String = "DataReposicDefinitiva"
-			Public Shared ObservacoesDoHorario As String = "ObservacoesDoHorario"
 			Public Shared IdMotivoAlteracaoEntidadeOrigem As String = "IdMotivoAlteracaoEntidadeOrigem"
-			Public Shared NumArquivo As String = "NumArquivo"
-			Public Shared Obs As String = "OBS"
+			Public Shared IdMotivoEntradaEntidadeExercicioFuncoes As String = "IdMotivoEntradaEntidadeExercicioFuncoes"
+			Public Shared IdTipoMudancaSituacao As String = "IdTipoMudancaSituacao"
+			Public Shared ValidadeTipoIdentNaoAplica As String = "ValidadeTipoIdentNaoAplica"
+			Public Shared Escalao As String = "ESCALAO"
 			Public Shared Provimento As String = "Provimento"
-			Public Shared CLPre As String = "CLPre"
 			Public Shared RemunTransitoriaIndice As String = "RemunTransitoriaIndice"
 			Public Shared RemunTransitoriaIntervalo As String = "RemunTransitoriaIntervalo"
+			Public Shared VinculoEntidadeME As String = "VinculoEntidadeME"
+			Public Shared CentroCustos_Poc As String = "CentroCustos_Poc"
+			Public Shared DataReposicDefinitiva As String = "DataReposicDefinitiva"
+			Public Shared ObservacoesDoHorario As String = "ObservacoesDoHorario"
+			Public Shared TabelaOrigemIRS As String = "TabelaOrigemIRS"
+			Public Shared NumArquivo As String = "NumArquivo"
+			Public Shared DataConcProf As String = "DataConcProf"
+			Public Shared GrauIncapacidade As String = "GrauIncapacidade"
+			Public Shared Obs As String = "OBS"
 			Public Shared IRSArt12A As String = "IRSArt12A"
 			Public Shared ReduzTaxaCreditoHabit As String = "ReduzTaxaCreditoHabit"
 			Public Shared IRSJovem As String = "IRSJovem"
 			Public Shared IRSJovemReducao As String = "IRSJovemReducao"
 			Public Shared IRSAdicionalParcAbater As String = "IRSAdicionalParcAbater"
-			Public Shared VencimentoBaseParaVencExtra As String = "VencimentoBaseParaVencExtra"
 			Public Shared DocenteContrAposAposent As String = "DocenteContrAposAposent"
-			Public Shared Ts_Prog1T_Indice As String = "Ts_Prog1T_Indice"
-			Public Shared Ts_Prog2T_Indice As String = "Ts_Prog2T_Indice"
-			Public Shared Ts_Prog3T_Indice As String = "Ts_Prog3T_Indice"
-			Public Shared Ts_Prog4T_Indice As String = "Ts_Prog4T_Indice"
-			Public Shared DataConcProf As String = "DataConcProf"
+			Public Shared VencimentoBaseParaVencExtra As String = "VencimentoBaseParaVencExtra"
+			Public Shared RegCrim_Emissao As String = "RegCrim_Emissao"
+			Public Shared RegCrim_Validade As String = "RegCrim_Validade"
+			Public Shared Ts_NumDiasArt74 As String = "Ts_NumDiasArt74"
 			Public Shared Id_Arquivo As String = "ID_Arquivo"
 			Public Shared ProfessorTitular As String = "ProfessorTitular"
-			Public Shared HorasLectivas As String = "HorasLectivas"
-			Public Shared SegundoVinculo As String = "SegundoVinculo"
-			Public Shared CL2Ciclo As String = "CL2Ciclo"
-			Public Shared CLSec As String = "CLSec"
-			Public Shared Apoio1Ciclo As String = "Apoio1Ciclo"
-			Public Shared Apoio3Ciclo As String = "Apoio3Ciclo"
-			Public Shared HorarioDoCiclo As String = "HorarioDoCiclo"
-			Public Shared HorasCEF As String = "HorasCEF"
-			Public Shared HorasProfissional As String = "HorasProfissional"
-			Public Shared HorasCQEP As String = "HorasCQEP"
 			Public Shared NumeroAnosPermEscalao As String = "NumeroAnosPermEscalao"
 			Public Shared RecebeDuodecimosSFN As String = "RecebeDuodecimosSFN"
 			Public Shared RecebeSubFeriasMultimoeda As String = "RecebeSubFeriasMultimoeda"
 			Public Shared RecebeSubNatalMultimoeda As String = "RecebeSubNatalMultimoeda"
-			Public Shared IdMotivoEntradaEntidadeExercicioFuncoes As String = "IdMotivoEntradaEntidadeExercicioFuncoes"
-			Public Shared IdTipoMudancaSituacao As String = "IdTipoMudancaSituacao"
-			Public Shared TabelaOrigemIRS As String = "TabelaOrigemIRS"
-			Public Shared Ts_NumDiasArt74 As String = "Ts_NumDiasArt74"
+			Public Shared Ts_Prog1T_Indice As String = "Ts_Prog1T_Indice"
+			Public Shared Ts_Prog2T_Indice As String = "Ts_Prog2T_Indice"
+			Public Shared Ts_Prog3T_Indice As String = "Ts_Prog3T_Indice"
+			Public Shared Ts_Prog4T_Indice As String = "Ts_Prog4T_Indice"
+			Public Shared HorasLectivas As String = "HorasLectivas"
+			Public Shared SegundoVinculo As String = "SegundoVinculo"
 			Public Shared Ts_CalculoCongelamento1P As String = "Ts_CalculoCongelamento1P"
 			Public Shared Ts_CalculoCongelamento2P As String = "Ts_CalculoCongelamento2P"
 			Public Shared Ts_BeneficiaDL74 As String = "Ts_BeneficiaDL74"
 			Public Shared Ts_FormacaoB18002577F As String = "Ts_FormacaoB18002577F"
 			Public Shared Ts_CumpreModuloArt37ECD As String = "Ts_CumpreModuloArt37ECD"
-			Public Shared Ts_DiasEmListaProg57Esc As String = "Ts_DiasEmListaProg57Esc"
 			Public Shared Ts_DataB18002577F As String = "Ts_DataB18002577F"
 			Public Shared Ts_Prog1T_Data As String = "Ts_Prog1T_Data"
 			Public Shared Ts_Prog1T_Dias As String = "Ts_Prog1T_Dias"

@@ -97,6 +97,17 @@ Namespace DALPESSOAL
 				colvarDeletedOn.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedOn)
 
+				Dim colvarPk_PessoalAulasObservada As New TableSchema.TableColumn(schema)
+				colvarPk_PessoalAulasObservada.ColumnName = "PK_PessoalAulasObservada"
+				colvarPk_PessoalAulasObservada.DataType = DbType.Int32
+				colvarPk_PessoalAulasObservada.MaxLength = 0
+				colvarPk_PessoalAulasObservada.AutoIncrement = True
+				colvarPk_PessoalAulasObservada.IsNullable = False
+				colvarPk_PessoalAulasObservada.IsPrimaryKey = True
+				colvarPk_PessoalAulasObservada.IsForeignKey = False
+				colvarPk_PessoalAulasObservada.IsReadOnly = False
+				schema.Columns.Add(colvarPk_PessoalAulasObservada)
+
 				Dim colvarDispensadoObservacao As New TableSchema.TableColumn(schema)
 				colvarDispensadoObservacao.ColumnName = "DispensadoObservacao"
 				colvarDispensadoObservacao.DataType = DbType.Boolean
@@ -108,16 +119,16 @@ Namespace DALPESSOAL
 				colvarDispensadoObservacao.IsReadOnly = False
 				schema.Columns.Add(colvarDispensadoObservacao)
 
-				Dim colvarPk_PessoalAulasObservada As New TableSchema.TableColumn(schema)
-				colvarPk_PessoalAulasObservada.ColumnName = "PK_PessoalAulasObservada"
-				colvarPk_PessoalAulasObservada.DataType = DbType.Int32
-				colvarPk_PessoalAulasObservada.MaxLength = 0
-				colvarPk_PessoalAulasObservada.AutoIncrement = True
-				colvarPk_PessoalAulasObservada.IsNullable = False
-				colvarPk_PessoalAulasObservada.IsPrimaryKey = True
-				colvarPk_PessoalAulasObservada.IsForeignKey = False
-				colvarPk_PessoalAulasObservada.IsReadOnly = False
-				schema.Columns.Add(colvarPk_PessoalAulasObservada)
+				Dim colvarDataDaDispensa As New TableSchema.TableColumn(schema)
+				colvarDataDaDispensa.ColumnName = "DataDaDispensa"
+				colvarDataDaDispensa.DataType = DbType.DateTime
+				colvarDataDaDispensa.MaxLength = 0
+				colvarDataDaDispensa.AutoIncrement = False
+				colvarDataDaDispensa.IsNullable = True
+				colvarDataDaDispensa.IsPrimaryKey = False
+				colvarDataDaDispensa.IsForeignKey = False
+				colvarDataDaDispensa.IsReadOnly = False
+				schema.Columns.Add(colvarDataDaDispensa)
 
 				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
 				colvarDeletedBy.ColumnName = "DeletedBy"
@@ -130,6 +141,17 @@ Namespace DALPESSOAL
 				colvarDeletedBy.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedBy)
 
+				Dim colvarEscalaoObservacao As New TableSchema.TableColumn(schema)
+				colvarEscalaoObservacao.ColumnName = "EscalaoObservacao"
+				colvarEscalaoObservacao.DataType = DbType.Int32
+				colvarEscalaoObservacao.MaxLength = 0
+				colvarEscalaoObservacao.AutoIncrement = False
+				colvarEscalaoObservacao.IsNullable = True
+				colvarEscalaoObservacao.IsPrimaryKey = False
+				colvarEscalaoObservacao.IsForeignKey = False
+				colvarEscalaoObservacao.IsReadOnly = False
+				schema.Columns.Add(colvarEscalaoObservacao)
+
 				Dim colvarMobilizaEscalaoObservacao As New TableSchema.TableColumn(schema)
 				colvarMobilizaEscalaoObservacao.ColumnName = "MobilizaEscalaoObservacao"
 				colvarMobilizaEscalaoObservacao.DataType = DbType.Int32
@@ -140,17 +162,6 @@ Namespace DALPESSOAL
 				colvarMobilizaEscalaoObservacao.IsForeignKey = False
 				colvarMobilizaEscalaoObservacao.IsReadOnly = False
 				schema.Columns.Add(colvarMobilizaEscalaoObservacao)
-
-				Dim colvarDataDaDispensa As New TableSchema.TableColumn(schema)
-				colvarDataDaDispensa.ColumnName = "DataDaDispensa"
-				colvarDataDaDispensa.DataType = DbType.DateTime
-				colvarDataDaDispensa.MaxLength = 0
-				colvarDataDaDispensa.AutoIncrement = False
-				colvarDataDaDispensa.IsNullable = True
-				colvarDataDaDispensa.IsPrimaryKey = False
-				colvarDataDaDispensa.IsForeignKey = False
-				colvarDataDaDispensa.IsReadOnly = False
-				schema.Columns.Add(colvarDataDaDispensa)
 
 				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
 				colvarCreatedBy.ColumnName = "CreatedBy"
@@ -173,17 +184,6 @@ Namespace DALPESSOAL
 				colvarCreatedOn.IsForeignKey = False
 				colvarCreatedOn.IsReadOnly = False
 				schema.Columns.Add(colvarCreatedOn)
-
-				Dim colvarEscalaoObservacao As New TableSchema.TableColumn(schema)
-				colvarEscalaoObservacao.ColumnName = "EscalaoObservacao"
-				colvarEscalaoObservacao.DataType = DbType.Int32
-				colvarEscalaoObservacao.MaxLength = 0
-				colvarEscalaoObservacao.AutoIncrement = False
-				colvarEscalaoObservacao.IsNullable = True
-				colvarEscalaoObservacao.IsPrimaryKey = False
-				colvarEscalaoObservacao.IsForeignKey = False
-				colvarEscalaoObservacao.IsReadOnly = False
-				schema.Columns.Add(colvarEscalaoObservacao)
 
 				Dim colvarOutrasObservacoes As New TableSchema.TableColumn(schema)
 				colvarOutrasObservacoes.ColumnName = "OutrasObservacoes"
@@ -298,6 +298,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Pk_PessoalAulasObservada")> _
+		Public Property Pk_PessoalAulasObservada() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_PessoalAulasObservada)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_PessoalAulasObservada, value)
+			End Set
+		End Property
+
 		<XmlAttribute("DispensadoObservacao")> _
 		Public Property DispensadoObservacao() As Boolean
 			Get
@@ -328,13 +338,33 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_PessoalAulasObservada")> _
-		Public Property Pk_PessoalAulasObservada() As Integer
+		<XmlAttribute("DataDaDispensa")> _
+		Public Property DataDaDispensa() As DateTime
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_PessoalAulasObservada)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDaDispensa)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_PessoalAulasObservada, value)
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataDaDispensa, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataDaDispensaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDaDispensa) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDaDispensa)
+				If Not value Then
+					SetColumnValue(Columns.DataDaDispensa, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataDaDispensa, New DateTime(1900, 1, 1))
+				End If
 			End Set
 		End Property
 
@@ -345,6 +375,36 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.DeletedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("EscalaoObservacao")> _
+		Public Property EscalaoObservacao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoObservacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.EscalaoObservacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EscalaoObservacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoObservacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoObservacao)
+				If Not value Then
+					SetColumnValue(Columns.EscalaoObservacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EscalaoObservacao, 0)
+				End If
 			End Set
 		End Property
 
@@ -374,36 +434,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.MobilizaEscalaoObservacao, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.MobilizaEscalaoObservacao, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("DataDaDispensa")> _
-		Public Property DataDaDispensa() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDaDispensa)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataDaDispensa, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataDaDispensaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDaDispensa) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDaDispensa)
-				If Not value Then
-					SetColumnValue(Columns.DataDaDispensa, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataDaDispensa, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -448,36 +478,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("EscalaoObservacao")> _
-		Public Property EscalaoObservacao() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoObservacao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.EscalaoObservacao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property EscalaoObservacaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoObservacao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoObservacao)
-				If Not value Then
-					SetColumnValue(Columns.EscalaoObservacao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EscalaoObservacao, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("OutrasObservacoes")> _
 		Public Property OutrasObservacoes() As String
 			Get
@@ -508,49 +508,49 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DispensadoObservacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_PessoalAulasObservadaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_PessoalAulasObservadaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DispensadoObservacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataDaDispensaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MobilizaEscalaoObservacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataDaDispensaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscalaoObservacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MobilizaEscalaoObservacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscalaoObservacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
@@ -570,14 +570,14 @@ Namespace DALPESSOAL
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared DataObservacao As String = "DataObservacao"
 			Public Shared DeletedOn As String = "DeletedOn"
-			Public Shared DispensadoObservacao As String = "DispensadoObservacao"
 			Public Shared Pk_PessoalAulasObservada As String = "PK_PessoalAulasObservada"
-			Public Shared DeletedBy As String = "DeletedBy"
-			Public Shared MobilizaEscalaoObservacao As String = "MobilizaEscalaoObservacao"
+			Public Shared DispensadoObservacao As String = "DispensadoObservacao"
 			Public Shared DataDaDispensa As String = "DataDaDispensa"
+			Public Shared DeletedBy As String = "DeletedBy"
+			Public Shared EscalaoObservacao As String = "EscalaoObservacao"
+			Public Shared MobilizaEscalaoObservacao As String = "MobilizaEscalaoObservacao"
 			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared CreatedOn As String = "CreatedOn"
-			Public Shared EscalaoObservacao As String = "EscalaoObservacao"
 			Public Shared OutrasObservacoes As String = "OutrasObservacoes"
 		End Structure
 #End Region

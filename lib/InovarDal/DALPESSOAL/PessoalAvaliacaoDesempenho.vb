@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Pessoal.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Pessoal)
 
+				Dim colvarAnoLetivo As New TableSchema.TableColumn(schema)
+				colvarAnoLetivo.ColumnName = "AnoLetivo"
+				colvarAnoLetivo.DataType = DbType.Int32
+				colvarAnoLetivo.MaxLength = 0
+				colvarAnoLetivo.AutoIncrement = False
+				colvarAnoLetivo.IsNullable = True
+				colvarAnoLetivo.IsPrimaryKey = False
+				colvarAnoLetivo.IsForeignKey = False
+				colvarAnoLetivo.IsReadOnly = False
+				schema.Columns.Add(colvarAnoLetivo)
+
 				Dim colvarDataAvaliacao As New TableSchema.TableColumn(schema)
 				colvarDataAvaliacao.ColumnName = "DataAvaliacao"
 				colvarDataAvaliacao.DataType = DbType.DateTime
@@ -97,17 +108,6 @@ Namespace DALPESSOAL
 				colvarPk_PessoalAvalDesempenho.IsReadOnly = False
 				schema.Columns.Add(colvarPk_PessoalAvalDesempenho)
 
-				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
-				colvarDeletedOn.ColumnName = "DeletedOn"
-				colvarDeletedOn.DataType = DbType.DateTime
-				colvarDeletedOn.MaxLength = 0
-				colvarDeletedOn.AutoIncrement = False
-				colvarDeletedOn.IsNullable = True
-				colvarDeletedOn.IsPrimaryKey = False
-				colvarDeletedOn.IsForeignKey = False
-				colvarDeletedOn.IsReadOnly = False
-				schema.Columns.Add(colvarDeletedOn)
-
 				Dim colvarEscalaoAtual As New TableSchema.TableColumn(schema)
 				colvarEscalaoAtual.ColumnName = "EscalaoAtual"
 				colvarEscalaoAtual.DataType = DbType.Int32
@@ -119,6 +119,17 @@ Namespace DALPESSOAL
 				colvarEscalaoAtual.IsReadOnly = False
 				schema.Columns.Add(colvarEscalaoAtual)
 
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
+
 				Dim colvarAvaliacaoQuantitativa As New TableSchema.TableColumn(schema)
 				colvarAvaliacaoQuantitativa.ColumnName = "AvaliacaoQuantitativa"
 				colvarAvaliacaoQuantitativa.DataType = DbType.Double
@@ -129,17 +140,6 @@ Namespace DALPESSOAL
 				colvarAvaliacaoQuantitativa.IsForeignKey = False
 				colvarAvaliacaoQuantitativa.IsReadOnly = False
 				schema.Columns.Add(colvarAvaliacaoQuantitativa)
-
-				Dim colvarAnoLetivo As New TableSchema.TableColumn(schema)
-				colvarAnoLetivo.ColumnName = "AnoLetivo"
-				colvarAnoLetivo.DataType = DbType.Int32
-				colvarAnoLetivo.MaxLength = 0
-				colvarAnoLetivo.AutoIncrement = False
-				colvarAnoLetivo.IsNullable = True
-				colvarAnoLetivo.IsPrimaryKey = False
-				colvarAnoLetivo.IsForeignKey = False
-				colvarAnoLetivo.IsReadOnly = False
-				schema.Columns.Add(colvarAnoLetivo)
 
 				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
 				colvarDeletedBy.ColumnName = "DeletedBy"
@@ -238,6 +238,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("AnoLetivo")> _
+		Public Property AnoLetivo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLetivo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.AnoLetivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoLetivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLetivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLetivo)
+				If Not value Then
+					SetColumnValue(Columns.AnoLetivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AnoLetivo, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("DataAvaliacao")> _
 		Public Property DataAvaliacao() As DateTime
 			Get
@@ -278,36 +308,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DeletedOn")> _
-		Public Property DeletedOn() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DeletedOn, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DeletedOnHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
-				If Not value Then
-					SetColumnValue(Columns.DeletedOn, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("EscalaoAtual")> _
 		Public Property EscalaoAtual() As Integer
 			Get
@@ -338,6 +338,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("DeletedOn")> _
+		Public Property DeletedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DeletedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DeletedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If Not value Then
+					SetColumnValue(Columns.DeletedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("AvaliacaoQuantitativa")> _
 		Public Property AvaliacaoQuantitativa() As Double
 			Get
@@ -364,36 +394,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.AvaliacaoQuantitativa, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.AvaliacaoQuantitativa, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("AnoLetivo")> _
-		Public Property AnoLetivo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLetivo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.AnoLetivo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property AnoLetivoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLetivo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLetivo)
-				If Not value Then
-					SetColumnValue(Columns.AnoLetivo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.AnoLetivo, 0)
 				End If
 			End Set
 		End Property
@@ -496,19 +496,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataAvaliacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoLetivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_PessoalAvalDesempenhoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataAvaliacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_PessoalAvalDesempenhoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -520,13 +520,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AvaliacaoQuantitativaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoLetivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AvaliacaoQuantitativaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
@@ -568,12 +568,12 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared AnoLetivo As String = "AnoLetivo"
 			Public Shared DataAvaliacao As String = "DataAvaliacao"
 			Public Shared Pk_PessoalAvalDesempenho As String = "PK_PessoalAvalDesempenho"
-			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared EscalaoAtual As String = "EscalaoAtual"
+			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared AvaliacaoQuantitativa As String = "AvaliacaoQuantitativa"
-			Public Shared AnoLetivo As String = "AnoLetivo"
 			Public Shared DeletedBy As String = "DeletedBy"
 			Public Shared CodAvaliacao As String = "CodAvaliacao"
 			Public Shared CreatedBy As String = "CreatedBy"

@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFk_Cargo As New TableSchema.TableColumn(schema)
+				colvarFk_Cargo.ColumnName = "FK_Cargo"
+				colvarFk_Cargo.DataType = DbType.Int32
+				colvarFk_Cargo.MaxLength = 0
+				colvarFk_Cargo.AutoIncrement = False
+				colvarFk_Cargo.IsNullable = True
+				colvarFk_Cargo.IsPrimaryKey = False
+				colvarFk_Cargo.IsForeignKey = False
+				colvarFk_Cargo.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Cargo)
+
 				Dim colvarAnoLectivo As New TableSchema.TableColumn(schema)
 				colvarAnoLectivo.ColumnName = "AnoLectivo"
 				colvarAnoLectivo.DataType = DbType.Int32
@@ -86,28 +97,6 @@ Namespace DALPESSOAL
 				colvarFk_Pessoal.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Pessoal)
 
-				Dim colvarFk_Cargo As New TableSchema.TableColumn(schema)
-				colvarFk_Cargo.ColumnName = "FK_Cargo"
-				colvarFk_Cargo.DataType = DbType.Int32
-				colvarFk_Cargo.MaxLength = 0
-				colvarFk_Cargo.AutoIncrement = False
-				colvarFk_Cargo.IsNullable = True
-				colvarFk_Cargo.IsPrimaryKey = False
-				colvarFk_Cargo.IsForeignKey = False
-				colvarFk_Cargo.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Cargo)
-
-				Dim colvarDataTermo As New TableSchema.TableColumn(schema)
-				colvarDataTermo.ColumnName = "DataTermo"
-				colvarDataTermo.DataType = DbType.DateTime
-				colvarDataTermo.MaxLength = 0
-				colvarDataTermo.AutoIncrement = False
-				colvarDataTermo.IsNullable = True
-				colvarDataTermo.IsPrimaryKey = False
-				colvarDataTermo.IsForeignKey = False
-				colvarDataTermo.IsReadOnly = False
-				schema.Columns.Add(colvarDataTermo)
-
 				Dim colvarDataInicio As New TableSchema.TableColumn(schema)
 				colvarDataInicio.ColumnName = "DataInicio"
 				colvarDataInicio.DataType = DbType.DateTime
@@ -119,16 +108,16 @@ Namespace DALPESSOAL
 				colvarDataInicio.IsReadOnly = False
 				schema.Columns.Add(colvarDataInicio)
 
-				Dim colvarPk_PessoalCargo As New TableSchema.TableColumn(schema)
-				colvarPk_PessoalCargo.ColumnName = "PK_PessoalCargo"
-				colvarPk_PessoalCargo.DataType = DbType.Int32
-				colvarPk_PessoalCargo.MaxLength = 0
-				colvarPk_PessoalCargo.AutoIncrement = True
-				colvarPk_PessoalCargo.IsNullable = False
-				colvarPk_PessoalCargo.IsPrimaryKey = True
-				colvarPk_PessoalCargo.IsForeignKey = False
-				colvarPk_PessoalCargo.IsReadOnly = False
-				schema.Columns.Add(colvarPk_PessoalCargo)
+				Dim colvarDataTermo As New TableSchema.TableColumn(schema)
+				colvarDataTermo.ColumnName = "DataTermo"
+				colvarDataTermo.DataType = DbType.DateTime
+				colvarDataTermo.MaxLength = 0
+				colvarDataTermo.AutoIncrement = False
+				colvarDataTermo.IsNullable = True
+				colvarDataTermo.IsPrimaryKey = False
+				colvarDataTermo.IsForeignKey = False
+				colvarDataTermo.IsReadOnly = False
+				schema.Columns.Add(colvarDataTermo)
 
 				Dim colvarHorasCargo As New TableSchema.TableColumn(schema)
 				colvarHorasCargo.ColumnName = "HorasCargo"
@@ -152,6 +141,28 @@ Namespace DALPESSOAL
 				colvarReducaoCL.IsReadOnly = False
 				schema.Columns.Add(colvarReducaoCL)
 
+				Dim colvarPk_PessoalCargo As New TableSchema.TableColumn(schema)
+				colvarPk_PessoalCargo.ColumnName = "PK_PessoalCargo"
+				colvarPk_PessoalCargo.DataType = DbType.Int32
+				colvarPk_PessoalCargo.MaxLength = 0
+				colvarPk_PessoalCargo.AutoIncrement = True
+				colvarPk_PessoalCargo.IsNullable = False
+				colvarPk_PessoalCargo.IsPrimaryKey = True
+				colvarPk_PessoalCargo.IsForeignKey = False
+				colvarPk_PessoalCargo.IsReadOnly = False
+				schema.Columns.Add(colvarPk_PessoalCargo)
+
+				Dim colvarAnoCivil As New TableSchema.TableColumn(schema)
+				colvarAnoCivil.ColumnName = "AnoCivil"
+				colvarAnoCivil.DataType = DbType.Int32
+				colvarAnoCivil.MaxLength = 0
+				colvarAnoCivil.AutoIncrement = False
+				colvarAnoCivil.IsNullable = True
+				colvarAnoCivil.IsPrimaryKey = False
+				colvarAnoCivil.IsForeignKey = False
+				colvarAnoCivil.IsReadOnly = False
+				schema.Columns.Add(colvarAnoCivil)
+
 				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
 				colvarCreatedBy.ColumnName = "CreatedBy"
 				colvarCreatedBy.DataType = DbType.String
@@ -174,17 +185,6 @@ Namespace DALPESSOAL
 				colvarCreatedOn.IsReadOnly = False
 				schema.Columns.Add(colvarCreatedOn)
 
-				Dim colvarAnoCivil As New TableSchema.TableColumn(schema)
-				colvarAnoCivil.ColumnName = "AnoCivil"
-				colvarAnoCivil.DataType = DbType.Int32
-				colvarAnoCivil.MaxLength = 0
-				colvarAnoCivil.AutoIncrement = False
-				colvarAnoCivil.IsNullable = True
-				colvarAnoCivil.IsPrimaryKey = False
-				colvarAnoCivil.IsForeignKey = False
-				colvarAnoCivil.IsReadOnly = False
-				schema.Columns.Add(colvarAnoCivil)
-
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("PessoalCargos", schema)
 			End If
@@ -196,6 +196,36 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Fk_Cargo")> _
+		Public Property Fk_Cargo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Cargo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Cargo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_CargoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Cargo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Cargo)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Cargo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Cargo, 0)
+				End If
+			End Set
+		End Property
 
 		<XmlAttribute("AnoLectivo")> _
 		Public Property AnoLectivo() As Integer
@@ -257,32 +287,32 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_Cargo")> _
-		Public Property Fk_Cargo() As Integer
+		<XmlAttribute("DataInicio")> _
+		Public Property DataInicio() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Cargo)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataInicio)
 				If columnValue Is Nothing Then
-					Return 0
+					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Cargo, value)
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataInicio, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Fk_CargoHasValue() As Boolean
+		Public Property DataInicioHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Cargo) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataInicio) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Cargo)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataInicio)
 				If Not value Then
-					SetColumnValue(Columns.Fk_Cargo, Nothing)
+					SetColumnValue(Columns.DataInicio, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Cargo, 0)
+					SetColumnValue(Columns.DataInicio, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -314,46 +344,6 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DataTermo, New DateTime(1900, 1, 1))
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("DataInicio")> _
-		Public Property DataInicio() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataInicio)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataInicio, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataInicioHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataInicio) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataInicio)
-				If Not value Then
-					SetColumnValue(Columns.DataInicio, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataInicio, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Pk_PessoalCargo")> _
-		Public Property Pk_PessoalCargo() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_PessoalCargo)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_PessoalCargo, value)
 			End Set
 		End Property
 
@@ -417,6 +407,46 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Pk_PessoalCargo")> _
+		Public Property Pk_PessoalCargo() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_PessoalCargo)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_PessoalCargo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("AnoCivil")> _
+		Public Property AnoCivil() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoCivil)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.AnoCivil, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoCivilHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AnoCivil) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoCivil)
+				If Not value Then
+					SetColumnValue(Columns.AnoCivil, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AnoCivil, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("CreatedBy")> _
 		Public Property CreatedBy() As String
 			Get
@@ -456,100 +486,70 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("AnoCivil")> _
-		Public Property AnoCivil() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoCivil)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.AnoCivil, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property AnoCivilHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AnoCivil) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoCivil)
-				If Not value Then
-					SetColumnValue(Columns.AnoCivil, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.AnoCivil, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property AnoLectivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_CargoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoLectivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_CargoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataTermoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataInicioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataInicioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataTermoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_PessoalCargoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasCargoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasCargoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ReducaoCLColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ReducaoCLColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_PessoalCargoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoCivilColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoCivilColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
@@ -560,17 +560,17 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Fk_Cargo As String = "FK_Cargo"
 			Public Shared AnoLectivo As String = "AnoLectivo"
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
-			Public Shared Fk_Cargo As String = "FK_Cargo"
-			Public Shared DataTermo As String = "DataTermo"
 			Public Shared DataInicio As String = "DataInicio"
-			Public Shared Pk_PessoalCargo As String = "PK_PessoalCargo"
+			Public Shared DataTermo As String = "DataTermo"
 			Public Shared HorasCargo As String = "HorasCargo"
 			Public Shared ReducaoCL As String = "ReducaoCL"
+			Public Shared Pk_PessoalCargo As String = "PK_PessoalCargo"
+			Public Shared AnoCivil As String = "AnoCivil"
 			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared CreatedOn As String = "CreatedOn"
-			Public Shared AnoCivil As String = "AnoCivil"
 		End Structure
 #End Region
 	End Class

@@ -97,17 +97,6 @@ Namespace DALPESSOAL
 				colvarDataNascimento.IsReadOnly = False
 				schema.Columns.Add(colvarDataNascimento)
 
-				Dim colvarDeficiente As New TableSchema.TableColumn(schema)
-				colvarDeficiente.ColumnName = "Deficiente"
-				colvarDeficiente.DataType = DbType.Boolean
-				colvarDeficiente.MaxLength = 0
-				colvarDeficiente.AutoIncrement = False
-				colvarDeficiente.IsNullable = True
-				colvarDeficiente.IsPrimaryKey = False
-				colvarDeficiente.IsForeignKey = False
-				colvarDeficiente.IsReadOnly = False
-				schema.Columns.Add(colvarDeficiente)
-
 				Dim colvarAbonoFamilia As New TableSchema.TableColumn(schema)
 				colvarAbonoFamilia.ColumnName = "AbonoFamilia"
 				colvarAbonoFamilia.DataType = DbType.Boolean
@@ -118,6 +107,17 @@ Namespace DALPESSOAL
 				colvarAbonoFamilia.IsForeignKey = False
 				colvarAbonoFamilia.IsReadOnly = False
 				schema.Columns.Add(colvarAbonoFamilia)
+
+				Dim colvarDeficiente As New TableSchema.TableColumn(schema)
+				colvarDeficiente.ColumnName = "Deficiente"
+				colvarDeficiente.DataType = DbType.Boolean
+				colvarDeficiente.MaxLength = 0
+				colvarDeficiente.AutoIncrement = False
+				colvarDeficiente.IsNullable = True
+				colvarDeficiente.IsPrimaryKey = False
+				colvarDeficiente.IsForeignKey = False
+				colvarDeficiente.IsReadOnly = False
+				schema.Columns.Add(colvarDeficiente)
 
 				Dim colvarPk_PessoalDescendentes As New TableSchema.TableColumn(schema)
 				colvarPk_PessoalDescendentes.ColumnName = "PK_PessoalDescendentes"
@@ -245,36 +245,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Deficiente")> _
-		Public Property Deficiente() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Deficiente)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.Deficiente, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DeficienteHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Deficiente) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Deficiente)
-				If Not value Then
-					SetColumnValue(Columns.Deficiente, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Deficiente, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("AbonoFamilia")> _
 		Public Property AbonoFamilia() As Boolean
 			Get
@@ -301,6 +271,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.AbonoFamilia, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.AbonoFamilia, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Deficiente")> _
+		Public Property Deficiente() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Deficiente)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Deficiente, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DeficienteHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Deficiente) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Deficiente)
+				If Not value Then
+					SetColumnValue(Columns.Deficiente, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Deficiente, False)
 				End If
 			End Set
 		End Property
@@ -385,13 +385,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeficienteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AbonoFamiliaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AbonoFamiliaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeficienteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -429,8 +429,8 @@ Namespace DALPESSOAL
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared NomeDescendente As String = "NomeDescendente"
 			Public Shared DataNascimento As String = "DataNascimento"
-			Public Shared Deficiente As String = "Deficiente"
 			Public Shared AbonoFamilia As String = "AbonoFamilia"
+			Public Shared Deficiente As String = "Deficiente"
 			Public Shared Pk_PessoalDescendentes As String = "PK_PessoalDescendentes"
 			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared CreatedOn As String = "CreatedOn"

@@ -196,6 +196,50 @@ Namespace DALPESSOAL
 				colvarObsDesconto.IsReadOnly = False
 				schema.Columns.Add(colvarObsDesconto)
 
+				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
+				colvarCreatedBy.ColumnName = "CreatedBy"
+				colvarCreatedBy.DataType = DbType.String
+				colvarCreatedBy.MaxLength = 0
+				colvarCreatedBy.AutoIncrement = False
+				colvarCreatedBy.IsNullable = True
+				colvarCreatedBy.IsPrimaryKey = False
+				colvarCreatedBy.IsForeignKey = False
+				colvarCreatedBy.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedBy)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarModifiedBy As New TableSchema.TableColumn(schema)
+				colvarModifiedBy.ColumnName = "ModifiedBy"
+				colvarModifiedBy.DataType = DbType.String
+				colvarModifiedBy.MaxLength = 0
+				colvarModifiedBy.AutoIncrement = False
+				colvarModifiedBy.IsNullable = True
+				colvarModifiedBy.IsPrimaryKey = False
+				colvarModifiedBy.IsForeignKey = False
+				colvarModifiedBy.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedBy)
+
+				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
+				colvarModifiedOn.ColumnName = "ModifiedOn"
+				colvarModifiedOn.DataType = DbType.DateTime
+				colvarModifiedOn.MaxLength = 0
+				colvarModifiedOn.AutoIncrement = False
+				colvarModifiedOn.IsNullable = True
+				colvarModifiedOn.IsPrimaryKey = False
+				colvarModifiedOn.IsForeignKey = False
+				colvarModifiedOn.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedOn)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("PessoalDescontos", schema)
 			End If
@@ -487,6 +531,86 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.ObsDesconto, value)
 			End Set
 		End Property
+
+		<XmlAttribute("CreatedBy")> _
+		Public Property CreatedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CreatedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CreatedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedBy")> _
+		Public Property ModifiedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ModifiedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ModifiedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedOn")> _
+		Public Property ModifiedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.ModifiedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ModifiedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If Not value Then
+					SetColumnValue(Columns.ModifiedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ModifiedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -562,6 +686,30 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(12)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(13)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(14)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(15)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -579,6 +727,10 @@ Namespace DALPESSOAL
 			Public Shared ValorDesconto_MultiMoeda As String = "ValorDesconto_MultiMoeda"
 			Public Shared Recebe_MultiMoeda As String = "Recebe_MultiMoeda"
 			Public Shared ObsDesconto As String = "ObsDesconto"
+			Public Shared CreatedBy As String = "CreatedBy"
+			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared ModifiedBy As String = "ModifiedBy"
+			Public Shared ModifiedOn As String = "ModifiedOn"
 		End Structure
 #End Region
 	End Class

@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarIDFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarIDFuncionario)
 
+				Dim colvarIDEscalao As New TableSchema.TableColumn(schema)
+				colvarIDEscalao.ColumnName = "IDEscalao"
+				colvarIDEscalao.DataType = DbType.Int32
+				colvarIDEscalao.MaxLength = 0
+				colvarIDEscalao.AutoIncrement = False
+				colvarIDEscalao.IsNullable = True
+				colvarIDEscalao.IsPrimaryKey = False
+				colvarIDEscalao.IsForeignKey = False
+				colvarIDEscalao.IsReadOnly = False
+				schema.Columns.Add(colvarIDEscalao)
+
 				Dim colvarDataAlteracao As New TableSchema.TableColumn(schema)
 				colvarDataAlteracao.ColumnName = "DataAlteracao"
 				colvarDataAlteracao.DataType = DbType.DateTime
@@ -107,17 +118,6 @@ Namespace DALPESSOAL
 				colvarDataPrevista.IsForeignKey = False
 				colvarDataPrevista.IsReadOnly = False
 				schema.Columns.Add(colvarDataPrevista)
-
-				Dim colvarIDEscalao As New TableSchema.TableColumn(schema)
-				colvarIDEscalao.ColumnName = "IDEscalao"
-				colvarIDEscalao.DataType = DbType.Int32
-				colvarIDEscalao.MaxLength = 0
-				colvarIDEscalao.AutoIncrement = False
-				colvarIDEscalao.IsNullable = True
-				colvarIDEscalao.IsPrimaryKey = False
-				colvarIDEscalao.IsForeignKey = False
-				colvarIDEscalao.IsReadOnly = False
-				schema.Columns.Add(colvarIDEscalao)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("PessoalEscaloes", schema)
@@ -157,6 +157,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.IDFuncionario, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.IDFuncionario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("IDEscalao")> _
+		Public Property IDEscalao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDEscalao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IDEscalao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IDEscalaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDEscalao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDEscalao)
+				If Not value Then
+					SetColumnValue(Columns.IDEscalao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IDEscalao, 0)
 				End If
 			End Set
 		End Property
@@ -230,36 +260,6 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("IDEscalao")> _
-		Public Property IDEscalao() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDEscalao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.IDEscalao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property IDEscalaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDEscalao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDEscalao)
-				If Not value Then
-					SetColumnValue(Columns.IDEscalao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.IDEscalao, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -269,25 +269,25 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataAlteracaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDEscalaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_PessoalEscaloesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataAlteracaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataPrevistaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_PessoalEscaloesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IDEscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataPrevistaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -299,10 +299,10 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared IDFuncionario As String = "IDFuncionario"
+			Public Shared IDEscalao As String = "IDEscalao"
 			Public Shared DataAlteracao As String = "DataAlteracao"
 			Public Shared Pk_PessoalEscaloes As String = "PK_PessoalEscaloes"
 			Public Shared DataPrevista As String = "DataPrevista"
-			Public Shared IDEscalao As String = "IDEscalao"
 		End Structure
 #End Region
 	End Class

@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarTipoEstagio.IsReadOnly = False
 				schema.Columns.Add(colvarTipoEstagio)
 
+				Dim colvarDesignacao As New TableSchema.TableColumn(schema)
+				colvarDesignacao.ColumnName = "Designacao"
+				colvarDesignacao.DataType = DbType.String
+				colvarDesignacao.MaxLength = 0
+				colvarDesignacao.AutoIncrement = False
+				colvarDesignacao.IsNullable = True
+				colvarDesignacao.IsPrimaryKey = False
+				colvarDesignacao.IsForeignKey = False
+				colvarDesignacao.IsReadOnly = False
+				schema.Columns.Add(colvarDesignacao)
+
 				Dim colvarDataConclusao As New TableSchema.TableColumn(schema)
 				colvarDataConclusao.ColumnName = "DataConclusao"
 				colvarDataConclusao.DataType = DbType.DateTime
@@ -107,17 +118,6 @@ Namespace DALPESSOAL
 				colvarDataDR.IsForeignKey = False
 				colvarDataDR.IsReadOnly = False
 				schema.Columns.Add(colvarDataDR)
-
-				Dim colvarDesignacao As New TableSchema.TableColumn(schema)
-				colvarDesignacao.ColumnName = "Designacao"
-				colvarDesignacao.DataType = DbType.String
-				colvarDesignacao.MaxLength = 0
-				colvarDesignacao.AutoIncrement = False
-				colvarDesignacao.IsNullable = True
-				colvarDesignacao.IsPrimaryKey = False
-				colvarDesignacao.IsForeignKey = False
-				colvarDesignacao.IsReadOnly = False
-				schema.Columns.Add(colvarDesignacao)
 
 				Dim colvarClassificacao As New TableSchema.TableColumn(schema)
 				colvarClassificacao.ColumnName = "Classificacao"
@@ -224,6 +224,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Designacao")> _
+		Public Property Designacao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Designacao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Designacao, value)
+			End Set
+		End Property
+
 		<XmlAttribute("DataConclusao")> _
 		Public Property DataConclusao() As DateTime
 			Get
@@ -284,16 +294,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Designacao")> _
-		Public Property Designacao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Designacao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Designacao, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Classificacao")> _
 		Public Property Classificacao() As String
 			Get
@@ -338,19 +338,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataConclusaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DesignacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataDRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataConclusaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DesignacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataDRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -381,9 +381,9 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared TipoEstagio As String = "TipoEstagio"
+			Public Shared Designacao As String = "Designacao"
 			Public Shared DataConclusao As String = "DataConclusao"
 			Public Shared DataDR As String = "DataDR"
-			Public Shared Designacao As String = "Designacao"
 			Public Shared Classificacao As String = "Classificacao"
 			Public Shared Entidade As String = "Entidade"
 			Public Shared Pk_PessoalEstagio As String = "PK_PessoalEstagio"

@@ -97,6 +97,17 @@ Namespace DALPESSOAL
 				colvarDataConclusao.IsReadOnly = False
 				schema.Columns.Add(colvarDataConclusao)
 
+				Dim colvarCurso As New TableSchema.TableColumn(schema)
+				colvarCurso.ColumnName = "Curso"
+				colvarCurso.DataType = DbType.Int32
+				colvarCurso.MaxLength = 0
+				colvarCurso.AutoIncrement = False
+				colvarCurso.IsNullable = True
+				colvarCurso.IsPrimaryKey = False
+				colvarCurso.IsForeignKey = False
+				colvarCurso.IsReadOnly = False
+				schema.Columns.Add(colvarCurso)
+
 				Dim colvarPk_PessoalHabilitacoes As New TableSchema.TableColumn(schema)
 				colvarPk_PessoalHabilitacoes.ColumnName = "PK_PessoalHabilitacoes"
 				colvarPk_PessoalHabilitacoes.DataType = DbType.Int32
@@ -118,17 +129,6 @@ Namespace DALPESSOAL
 				colvarInstituicao.IsForeignKey = False
 				colvarInstituicao.IsReadOnly = False
 				schema.Columns.Add(colvarInstituicao)
-
-				Dim colvarCurso As New TableSchema.TableColumn(schema)
-				colvarCurso.ColumnName = "Curso"
-				colvarCurso.DataType = DbType.Int32
-				colvarCurso.MaxLength = 0
-				colvarCurso.AutoIncrement = False
-				colvarCurso.IsNullable = True
-				colvarCurso.IsPrimaryKey = False
-				colvarCurso.IsForeignKey = False
-				colvarCurso.IsReadOnly = False
-				schema.Columns.Add(colvarCurso)
 
 				Dim colvarTipoEnsino As New TableSchema.TableColumn(schema)
 				colvarTipoEnsino.ColumnName = "TipoEnsino"
@@ -331,6 +331,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Curso")> _
+		Public Property Curso() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Curso)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Curso, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CursoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Curso) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Curso)
+				If Not value Then
+					SetColumnValue(Columns.Curso, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Curso, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_PessoalHabilitacoes")> _
 		Public Property Pk_PessoalHabilitacoes() As Integer
 			Get
@@ -367,36 +397,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Instituicao, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Instituicao, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Curso")> _
-		Public Property Curso() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Curso)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Curso, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CursoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Curso) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Curso)
-				If Not value Then
-					SetColumnValue(Columns.Curso, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Curso, 0)
 				End If
 			End Set
 		End Property
@@ -611,19 +611,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_PessoalHabilitacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CursoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property InstituicaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_PessoalHabilitacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CursoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property InstituicaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
@@ -691,9 +691,9 @@ Namespace DALPESSOAL
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Habilitacao As String = "Habilitacao"
 			Public Shared DataConclusao As String = "DataConclusao"
+			Public Shared Curso As String = "Curso"
 			Public Shared Pk_PessoalHabilitacoes As String = "PK_PessoalHabilitacoes"
 			Public Shared Instituicao As String = "Instituicao"
-			Public Shared Curso As String = "Curso"
 			Public Shared TipoEnsino As String = "TipoEnsino"
 			Public Shared InstituicaoOutra As String = "InstituicaoOutra"
 			Public Shared CursoOutro As String = "CursoOutro"

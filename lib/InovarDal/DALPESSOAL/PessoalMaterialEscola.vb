@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Pessoal.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Pessoal)
 
+				Dim colvarTipoRegisto As New TableSchema.TableColumn(schema)
+				colvarTipoRegisto.ColumnName = "TipoRegisto"
+				colvarTipoRegisto.DataType = DbType.Int32
+				colvarTipoRegisto.MaxLength = 0
+				colvarTipoRegisto.AutoIncrement = False
+				colvarTipoRegisto.IsNullable = True
+				colvarTipoRegisto.IsPrimaryKey = False
+				colvarTipoRegisto.IsForeignKey = False
+				colvarTipoRegisto.IsReadOnly = False
+				schema.Columns.Add(colvarTipoRegisto)
+
 				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
 				colvarDeletedOn.ColumnName = "DeletedOn"
 				colvarDeletedOn.DataType = DbType.DateTime
@@ -119,28 +130,6 @@ Namespace DALPESSOAL
 				colvarDiaDevolveuMaterial.IsReadOnly = False
 				schema.Columns.Add(colvarDiaDevolveuMaterial)
 
-				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
-				colvarDeletedBy.ColumnName = "DeletedBy"
-				colvarDeletedBy.DataType = DbType.String
-				colvarDeletedBy.MaxLength = 0
-				colvarDeletedBy.AutoIncrement = False
-				colvarDeletedBy.IsNullable = True
-				colvarDeletedBy.IsPrimaryKey = False
-				colvarDeletedBy.IsForeignKey = False
-				colvarDeletedBy.IsReadOnly = False
-				schema.Columns.Add(colvarDeletedBy)
-
-				Dim colvarTipoRegisto As New TableSchema.TableColumn(schema)
-				colvarTipoRegisto.ColumnName = "TipoRegisto"
-				colvarTipoRegisto.DataType = DbType.Int32
-				colvarTipoRegisto.MaxLength = 0
-				colvarTipoRegisto.AutoIncrement = False
-				colvarTipoRegisto.IsNullable = True
-				colvarTipoRegisto.IsPrimaryKey = False
-				colvarTipoRegisto.IsForeignKey = False
-				colvarTipoRegisto.IsReadOnly = False
-				schema.Columns.Add(colvarTipoRegisto)
-
 				Dim colvarBeneficiaMaterial As New TableSchema.TableColumn(schema)
 				colvarBeneficiaMaterial.ColumnName = "BeneficiaMaterial"
 				colvarBeneficiaMaterial.DataType = DbType.Boolean
@@ -151,6 +140,17 @@ Namespace DALPESSOAL
 				colvarBeneficiaMaterial.IsForeignKey = False
 				colvarBeneficiaMaterial.IsReadOnly = False
 				schema.Columns.Add(colvarBeneficiaMaterial)
+
+				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
+				colvarDeletedBy.ColumnName = "DeletedBy"
+				colvarDeletedBy.DataType = DbType.String
+				colvarDeletedBy.MaxLength = 0
+				colvarDeletedBy.AutoIncrement = False
+				colvarDeletedBy.IsNullable = True
+				colvarDeletedBy.IsPrimaryKey = False
+				colvarDeletedBy.IsForeignKey = False
+				colvarDeletedBy.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedBy)
 
 				Dim colvarPk_PessoalMaterialEscola As New TableSchema.TableColumn(schema)
 				colvarPk_PessoalMaterialEscola.ColumnName = "PK_PessoalMaterialEscola"
@@ -201,6 +201,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_Pessoal, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TipoRegisto")> _
+		Public Property TipoRegisto() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoRegisto)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.TipoRegisto, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TipoRegistoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoRegisto) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoRegisto)
+				If Not value Then
+					SetColumnValue(Columns.TipoRegisto, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TipoRegisto, 0)
 				End If
 			End Set
 		End Property
@@ -305,46 +335,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DeletedBy")> _
-		Public Property DeletedBy() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.DeletedBy)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.DeletedBy, value)
-			End Set
-		End Property
-
-		<XmlAttribute("TipoRegisto")> _
-		Public Property TipoRegisto() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoRegisto)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.TipoRegisto, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TipoRegistoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoRegisto) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoRegisto)
-				If Not value Then
-					SetColumnValue(Columns.TipoRegisto, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TipoRegisto, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("BeneficiaMaterial")> _
 		Public Property BeneficiaMaterial() As Boolean
 			Get
@@ -375,6 +365,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("DeletedBy")> _
+		Public Property DeletedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.DeletedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.DeletedBy, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_PessoalMaterialEscola")> _
 		Public Property Pk_PessoalMaterialEscola() As Integer
 			Get
@@ -393,43 +393,43 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoRegistoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoLetivoCivilColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiaRecebeuMaterialColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoLetivoCivilColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiaDevolveuMaterialColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiaRecebeuMaterialColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiaDevolveuMaterialColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoRegistoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property BeneficiaMaterialColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property BeneficiaMaterialColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
@@ -447,13 +447,13 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared TipoRegisto As String = "TipoRegisto"
 			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared AnoLetivoCivil As String = "AnoLetivoCivil"
 			Public Shared DiaRecebeuMaterial As String = "DiaRecebeuMaterial"
 			Public Shared DiaDevolveuMaterial As String = "DiaDevolveuMaterial"
-			Public Shared DeletedBy As String = "DeletedBy"
-			Public Shared TipoRegisto As String = "TipoRegisto"
 			Public Shared BeneficiaMaterial As String = "BeneficiaMaterial"
+			Public Shared DeletedBy As String = "DeletedBy"
 			Public Shared Pk_PessoalMaterialEscola As String = "PK_PessoalMaterialEscola"
 		End Structure
 #End Region

@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarAnoDescricao.IsReadOnly = False
 				schema.Columns.Add(colvarAnoDescricao)
 
+				Dim colvarAno As New TableSchema.TableColumn(schema)
+				colvarAno.ColumnName = "Ano"
+				colvarAno.DataType = DbType.Int32
+				colvarAno.MaxLength = 0
+				colvarAno.AutoIncrement = False
+				colvarAno.IsNullable = True
+				colvarAno.IsPrimaryKey = False
+				colvarAno.IsForeignKey = False
+				colvarAno.IsReadOnly = False
+				schema.Columns.Add(colvarAno)
+
 				Dim colvarEscola As New TableSchema.TableColumn(schema)
 				colvarEscola.ColumnName = "Escola"
 				colvarEscola.DataType = DbType.String
@@ -96,6 +107,17 @@ Namespace DALPESSOAL
 				colvarEscola.IsForeignKey = False
 				colvarEscola.IsReadOnly = False
 				schema.Columns.Add(colvarEscola)
+
+				Dim colvarDataFim As New TableSchema.TableColumn(schema)
+				colvarDataFim.ColumnName = "DataFim"
+				colvarDataFim.DataType = DbType.DateTime
+				colvarDataFim.MaxLength = 0
+				colvarDataFim.AutoIncrement = False
+				colvarDataFim.IsNullable = True
+				colvarDataFim.IsPrimaryKey = False
+				colvarDataFim.IsForeignKey = False
+				colvarDataFim.IsReadOnly = False
+				schema.Columns.Add(colvarDataFim)
 
 				Dim colvarDataInicio As New TableSchema.TableColumn(schema)
 				colvarDataInicio.ColumnName = "DataInicio"
@@ -119,28 +141,6 @@ Namespace DALPESSOAL
 				colvarPk_PessoalTempoServico.IsReadOnly = False
 				schema.Columns.Add(colvarPk_PessoalTempoServico)
 
-				Dim colvarAno As New TableSchema.TableColumn(schema)
-				colvarAno.ColumnName = "Ano"
-				colvarAno.DataType = DbType.Int32
-				colvarAno.MaxLength = 0
-				colvarAno.AutoIncrement = False
-				colvarAno.IsNullable = True
-				colvarAno.IsPrimaryKey = False
-				colvarAno.IsForeignKey = False
-				colvarAno.IsReadOnly = False
-				schema.Columns.Add(colvarAno)
-
-				Dim colvarDataFim As New TableSchema.TableColumn(schema)
-				colvarDataFim.ColumnName = "DataFim"
-				colvarDataFim.DataType = DbType.DateTime
-				colvarDataFim.MaxLength = 0
-				colvarDataFim.AutoIncrement = False
-				colvarDataFim.IsNullable = True
-				colvarDataFim.IsPrimaryKey = False
-				colvarDataFim.IsForeignKey = False
-				colvarDataFim.IsReadOnly = False
-				schema.Columns.Add(colvarDataFim)
-
 				Dim colvarHorarioFonteFinanc111 As New TableSchema.TableColumn(schema)
 				colvarHorarioFonteFinanc111.ColumnName = "HorarioFonteFinanc111"
 				colvarHorarioFonteFinanc111.DataType = DbType.Double
@@ -151,6 +151,17 @@ Namespace DALPESSOAL
 				colvarHorarioFonteFinanc111.IsForeignKey = False
 				colvarHorarioFonteFinanc111.IsReadOnly = False
 				schema.Columns.Add(colvarHorarioFonteFinanc111)
+
+				Dim colvarHorarioFonteFinanc123 As New TableSchema.TableColumn(schema)
+				colvarHorarioFonteFinanc123.ColumnName = "HorarioFonteFinanc123"
+				colvarHorarioFonteFinanc123.DataType = DbType.Double
+				colvarHorarioFonteFinanc123.MaxLength = 0
+				colvarHorarioFonteFinanc123.AutoIncrement = False
+				colvarHorarioFonteFinanc123.IsNullable = True
+				colvarHorarioFonteFinanc123.IsPrimaryKey = False
+				colvarHorarioFonteFinanc123.IsForeignKey = False
+				colvarHorarioFonteFinanc123.IsReadOnly = False
+				schema.Columns.Add(colvarHorarioFonteFinanc123)
 
 				Dim colvarHorarioFonteFinanc242 As New TableSchema.TableColumn(schema)
 				colvarHorarioFonteFinanc242.ColumnName = "HorarioFonteFinanc242"
@@ -174,16 +185,16 @@ Namespace DALPESSOAL
 				colvarFeriasConcedidas.IsReadOnly = False
 				schema.Columns.Add(colvarFeriasConcedidas)
 
-				Dim colvarHorarioFonteFinanc123 As New TableSchema.TableColumn(schema)
-				colvarHorarioFonteFinanc123.ColumnName = "HorarioFonteFinanc123"
-				colvarHorarioFonteFinanc123.DataType = DbType.Double
-				colvarHorarioFonteFinanc123.MaxLength = 0
-				colvarHorarioFonteFinanc123.AutoIncrement = False
-				colvarHorarioFonteFinanc123.IsNullable = True
-				colvarHorarioFonteFinanc123.IsPrimaryKey = False
-				colvarHorarioFonteFinanc123.IsForeignKey = False
-				colvarHorarioFonteFinanc123.IsReadOnly = False
-				schema.Columns.Add(colvarHorarioFonteFinanc123)
+				Dim colvarFk_Vinculo As New TableSchema.TableColumn(schema)
+				colvarFk_Vinculo.ColumnName = "FK_Vinculo"
+				colvarFk_Vinculo.DataType = DbType.Int32
+				colvarFk_Vinculo.MaxLength = 0
+				colvarFk_Vinculo.AutoIncrement = False
+				colvarFk_Vinculo.IsNullable = True
+				colvarFk_Vinculo.IsPrimaryKey = False
+				colvarFk_Vinculo.IsForeignKey = False
+				colvarFk_Vinculo.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Vinculo)
 
 				Dim colvarAntiguidade As New TableSchema.TableColumn(schema)
 				colvarAntiguidade.ColumnName = "Antiguidade"
@@ -198,7 +209,7 @@ Namespace DALPESSOAL
 
 				Dim colvarFeriasAcumuladas As New TableSchema.TableColumn(schema)
 				colvarFeriasAcumuladas.ColumnName = "FeriasAcumuladas"
-				colvarFeriasAcumuladas.DataType = DbType.Double
+				colvarFeriasAcumuladas.DataType = DbType.Int32
 				colvarFeriasAcumuladas.MaxLength = 0
 				colvarFeriasAcumuladas.AutoIncrement = False
 				colvarFeriasAcumuladas.IsNullable = True
@@ -217,17 +228,6 @@ Namespace DALPESSOAL
 				colvarFeriasGozadas.IsForeignKey = False
 				colvarFeriasGozadas.IsReadOnly = False
 				schema.Columns.Add(colvarFeriasGozadas)
-
-				Dim colvarFk_Vinculo As New TableSchema.TableColumn(schema)
-				colvarFk_Vinculo.ColumnName = "FK_Vinculo"
-				colvarFk_Vinculo.DataType = DbType.Int32
-				colvarFk_Vinculo.MaxLength = 0
-				colvarFk_Vinculo.AutoIncrement = False
-				colvarFk_Vinculo.IsNullable = True
-				colvarFk_Vinculo.IsPrimaryKey = False
-				colvarFk_Vinculo.IsForeignKey = False
-				colvarFk_Vinculo.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Vinculo)
 
 				Dim colvarFeriasFaltas As New TableSchema.TableColumn(schema)
 				colvarFeriasFaltas.ColumnName = "FeriasFaltas"
@@ -262,17 +262,6 @@ Namespace DALPESSOAL
 				colvarHorarioCompleto.IsReadOnly = False
 				schema.Columns.Add(colvarHorarioCompleto)
 
-				Dim colvarFaltasInjustifDescFerias As New TableSchema.TableColumn(schema)
-				colvarFaltasInjustifDescFerias.ColumnName = "FaltasInjustifDescFerias"
-				colvarFaltasInjustifDescFerias.DataType = DbType.Double
-				colvarFaltasInjustifDescFerias.MaxLength = 0
-				colvarFaltasInjustifDescFerias.AutoIncrement = False
-				colvarFaltasInjustifDescFerias.IsNullable = True
-				colvarFaltasInjustifDescFerias.IsPrimaryKey = False
-				colvarFaltasInjustifDescFerias.IsForeignKey = False
-				colvarFaltasInjustifDescFerias.IsReadOnly = False
-				schema.Columns.Add(colvarFaltasInjustifDescFerias)
-
 				Dim colvarFk_Grupo As New TableSchema.TableColumn(schema)
 				colvarFk_Grupo.ColumnName = "FK_Grupo"
 				colvarFk_Grupo.DataType = DbType.Int32
@@ -294,6 +283,17 @@ Namespace DALPESSOAL
 				colvarFk_Avaliacao.IsForeignKey = False
 				colvarFk_Avaliacao.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Avaliacao)
+
+				Dim colvarFaltasInjustifDescFerias As New TableSchema.TableColumn(schema)
+				colvarFaltasInjustifDescFerias.ColumnName = "FaltasInjustifDescFerias"
+				colvarFaltasInjustifDescFerias.DataType = DbType.Double
+				colvarFaltasInjustifDescFerias.MaxLength = 0
+				colvarFaltasInjustifDescFerias.AutoIncrement = False
+				colvarFaltasInjustifDescFerias.IsNullable = True
+				colvarFaltasInjustifDescFerias.IsPrimaryKey = False
+				colvarFaltasInjustifDescFerias.IsForeignKey = False
+				colvarFaltasInjustifDescFerias.IsReadOnly = False
+				schema.Columns.Add(colvarFaltasInjustifDescFerias)
 
 				Dim colvarConcursoAntes As New TableSchema.TableColumn(schema)
 				colvarConcursoAntes.ColumnName = "ConcursoAntes"
@@ -350,17 +350,6 @@ Namespace DALPESSOAL
 				colvarFk_CategoriaProfissionalRB.IsReadOnly = False
 				schema.Columns.Add(colvarFk_CategoriaProfissionalRB)
 
-				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
-				colvarObservacoes.ColumnName = "Observacoes"
-				colvarObservacoes.DataType = DbType.String
-				colvarObservacoes.MaxLength = 0
-				colvarObservacoes.AutoIncrement = False
-				colvarObservacoes.IsNullable = True
-				colvarObservacoes.IsPrimaryKey = False
-				colvarObservacoes.IsForeignKey = False
-				colvarObservacoes.IsReadOnly = False
-				schema.Columns.Add(colvarObservacoes)
-
 				Dim colvarTempoDecorrido As New TableSchema.TableColumn(schema)
 				colvarTempoDecorrido.ColumnName = "TempoDecorrido"
 				colvarTempoDecorrido.DataType = DbType.Double
@@ -394,17 +383,6 @@ Namespace DALPESSOAL
 				colvarEstaEscola.IsReadOnly = False
 				schema.Columns.Add(colvarEstaEscola)
 
-				Dim colvarDataDR As New TableSchema.TableColumn(schema)
-				colvarDataDR.ColumnName = "DataDR"
-				colvarDataDR.DataType = DbType.DateTime
-				colvarDataDR.MaxLength = 0
-				colvarDataDR.AutoIncrement = False
-				colvarDataDR.IsNullable = True
-				colvarDataDR.IsPrimaryKey = False
-				colvarDataDR.IsForeignKey = False
-				colvarDataDR.IsReadOnly = False
-				schema.Columns.Add(colvarDataDR)
-
 				Dim colvarNovoPostoDeTrabalho As New TableSchema.TableColumn(schema)
 				colvarNovoPostoDeTrabalho.ColumnName = "NovoPostoDeTrabalho"
 				colvarNovoPostoDeTrabalho.DataType = DbType.Boolean
@@ -427,6 +405,28 @@ Namespace DALPESSOAL
 				colvarMeiaJornada.IsReadOnly = False
 				schema.Columns.Add(colvarMeiaJornada)
 
+				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
+				colvarObservacoes.ColumnName = "Observacoes"
+				colvarObservacoes.DataType = DbType.String
+				colvarObservacoes.MaxLength = 0
+				colvarObservacoes.AutoIncrement = False
+				colvarObservacoes.IsNullable = True
+				colvarObservacoes.IsPrimaryKey = False
+				colvarObservacoes.IsForeignKey = False
+				colvarObservacoes.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoes)
+
+				Dim colvarDataDR As New TableSchema.TableColumn(schema)
+				colvarDataDR.ColumnName = "DataDR"
+				colvarDataDR.DataType = DbType.DateTime
+				colvarDataDR.MaxLength = 0
+				colvarDataDR.AutoIncrement = False
+				colvarDataDR.IsNullable = True
+				colvarDataDR.IsPrimaryKey = False
+				colvarDataDR.IsForeignKey = False
+				colvarDataDR.IsReadOnly = False
+				schema.Columns.Add(colvarDataDR)
+
 				Dim colvarDocenteAEC As New TableSchema.TableColumn(schema)
 				colvarDocenteAEC.ColumnName = "DocenteAEC"
 				colvarDocenteAEC.DataType = DbType.Boolean
@@ -437,6 +437,50 @@ Namespace DALPESSOAL
 				colvarDocenteAEC.IsForeignKey = False
 				colvarDocenteAEC.IsReadOnly = False
 				schema.Columns.Add(colvarDocenteAEC)
+
+				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
+				colvarCreatedBy.ColumnName = "CreatedBy"
+				colvarCreatedBy.DataType = DbType.String
+				colvarCreatedBy.MaxLength = 0
+				colvarCreatedBy.AutoIncrement = False
+				colvarCreatedBy.IsNullable = True
+				colvarCreatedBy.IsPrimaryKey = False
+				colvarCreatedBy.IsForeignKey = False
+				colvarCreatedBy.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedBy)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarModifiedBy As New TableSchema.TableColumn(schema)
+				colvarModifiedBy.ColumnName = "ModifiedBy"
+				colvarModifiedBy.DataType = DbType.String
+				colvarModifiedBy.MaxLength = 0
+				colvarModifiedBy.AutoIncrement = False
+				colvarModifiedBy.IsNullable = True
+				colvarModifiedBy.IsPrimaryKey = False
+				colvarModifiedBy.IsForeignKey = False
+				colvarModifiedBy.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedBy)
+
+				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
+				colvarModifiedOn.ColumnName = "ModifiedOn"
+				colvarModifiedOn.DataType = DbType.DateTime
+				colvarModifiedOn.MaxLength = 0
+				colvarModifiedOn.AutoIncrement = False
+				colvarModifiedOn.IsNullable = True
+				colvarModifiedOn.IsPrimaryKey = False
+				colvarModifiedOn.IsForeignKey = False
+				colvarModifiedOn.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedOn)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("PessoalTempoServico", schema)
@@ -490,6 +534,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Ano")> _
+		Public Property Ano() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Ano, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ano) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				If Not value Then
+					SetColumnValue(Columns.Ano, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Ano, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Escola")> _
 		Public Property Escola() As String
 			Get
@@ -497,6 +571,36 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Escola, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataFim")> _
+		Public Property DataFim() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFim)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataFim, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataFimHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFim) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFim)
+				If Not value Then
+					SetColumnValue(Columns.DataFim, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataFim, New DateTime(1900, 1, 1))
+				End If
 			End Set
 		End Property
 
@@ -540,66 +644,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Ano")> _
-		Public Property Ano() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Ano, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property AnoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ano) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
-				If Not value Then
-					SetColumnValue(Columns.Ano, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ano, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("DataFim")> _
-		Public Property DataFim() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFim)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataFim, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataFimHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFim) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataFim)
-				If Not value Then
-					SetColumnValue(Columns.DataFim, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataFim, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("HorarioFonteFinanc111")> _
 		Public Property HorarioFonteFinanc111() As Double
 			Get
@@ -626,6 +670,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.HorarioFonteFinanc111, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.HorarioFonteFinanc111, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("HorarioFonteFinanc123")> _
+		Public Property HorarioFonteFinanc123() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorarioFonteFinanc123)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.HorarioFonteFinanc123, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property HorarioFonteFinanc123HasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorarioFonteFinanc123) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorarioFonteFinanc123)
+				If Not value Then
+					SetColumnValue(Columns.HorarioFonteFinanc123, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.HorarioFonteFinanc123, 0)
 				End If
 			End Set
 		End Property
@@ -690,32 +764,32 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("HorarioFonteFinanc123")> _
-		Public Property HorarioFonteFinanc123() As Double
+		<XmlAttribute("Fk_Vinculo")> _
+		Public Property Fk_Vinculo() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorarioFonteFinanc123)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vinculo)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.HorarioFonteFinanc123, value)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Vinculo, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property HorarioFonteFinanc123HasValue() As Boolean
+		Public Property Fk_VinculoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorarioFonteFinanc123) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vinculo) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorarioFonteFinanc123)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vinculo)
 				If Not value Then
-					SetColumnValue(Columns.HorarioFonteFinanc123, Nothing)
+					SetColumnValue(Columns.Fk_Vinculo, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.HorarioFonteFinanc123, 0)
+					SetColumnValue(Columns.Fk_Vinculo, 0)
 				End If
 			End Set
 		End Property
@@ -751,16 +825,16 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("FeriasAcumuladas")> _
-		Public Property FeriasAcumuladas() As Double
+		Public Property FeriasAcumuladas() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FeriasAcumuladas)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FeriasAcumuladas)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.FeriasAcumuladas, value)
 			End Set
 		End Property
@@ -768,10 +842,10 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property FeriasAcumuladasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.FeriasAcumuladas) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FeriasAcumuladas) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FeriasAcumuladas)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FeriasAcumuladas)
 				If Not value Then
 					SetColumnValue(Columns.FeriasAcumuladas, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -806,36 +880,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.FeriasGozadas, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.FeriasGozadas, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Vinculo")> _
-		Public Property Fk_Vinculo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vinculo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Vinculo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_VinculoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vinculo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vinculo)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Vinculo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Vinculo, 0)
 				End If
 			End Set
 		End Property
@@ -910,36 +954,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("FaltasInjustifDescFerias")> _
-		Public Property FaltasInjustifDescFerias() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FaltasInjustifDescFerias)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.FaltasInjustifDescFerias, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property FaltasInjustifDescFeriasHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.FaltasInjustifDescFerias) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FaltasInjustifDescFerias)
-				If Not value Then
-					SetColumnValue(Columns.FaltasInjustifDescFerias, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.FaltasInjustifDescFerias, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Fk_Grupo")> _
 		Public Property Fk_Grupo() As Integer
 			Get
@@ -996,6 +1010,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_Avaliacao, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_Avaliacao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("FaltasInjustifDescFerias")> _
+		Public Property FaltasInjustifDescFerias() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FaltasInjustifDescFerias)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.FaltasInjustifDescFerias, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FaltasInjustifDescFeriasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.FaltasInjustifDescFerias) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.FaltasInjustifDescFerias)
+				If Not value Then
+					SetColumnValue(Columns.FaltasInjustifDescFerias, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FaltasInjustifDescFerias, 0)
 				End If
 			End Set
 		End Property
@@ -1150,16 +1194,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Observacoes")> _
-		Public Property Observacoes() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Observacoes)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Observacoes, value)
-			End Set
-		End Property
-
 		<XmlAttribute("TempoDecorrido")> _
 		Public Property TempoDecorrido() As Double
 			Get
@@ -1250,36 +1284,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DataDR")> _
-		Public Property DataDR() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDR)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataDR, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataDRHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDR) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDR)
-				If Not value Then
-					SetColumnValue(Columns.DataDR, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataDR, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("NovoPostoDeTrabalho")> _
 		Public Property NovoPostoDeTrabalho() As Boolean
 			Get
@@ -1340,6 +1344,46 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacoes, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataDR")> _
+		Public Property DataDR() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDR)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataDR, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataDRHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDR) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDR)
+				If Not value Then
+					SetColumnValue(Columns.DataDR, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataDR, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("DocenteAEC")> _
 		Public Property DocenteAEC() As Boolean
 			Get
@@ -1369,6 +1413,86 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("CreatedBy")> _
+		Public Property CreatedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CreatedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CreatedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedBy")> _
+		Public Property ModifiedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ModifiedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ModifiedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedOn")> _
+		Public Property ModifiedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.ModifiedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ModifiedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If Not value Then
+					SetColumnValue(Columns.ModifiedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ModifiedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -1384,31 +1508,31 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataInicioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_PessoalTempoServicoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataFimColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataInicioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataFimColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_PessoalTempoServicoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
@@ -1420,43 +1544,43 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorarioFonteFinanc242Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorarioFonteFinanc123Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FeriasConcedidasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorarioFonteFinanc242Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorarioFonteFinanc123Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FeriasConcedidasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AntiguidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VinculoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FeriasAcumuladasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AntiguidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FeriasGozadasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FeriasAcumuladasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VinculoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FeriasGozadasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
@@ -1480,19 +1604,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FaltasInjustifDescFeriasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_GrupoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_GrupoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_AvaliacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_AvaliacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FaltasInjustifDescFeriasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
@@ -1528,43 +1652,43 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TempoDecorridoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TempoDecorridoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TempoDescontarColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TempoDescontarColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EstaEscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EstaEscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NovoPostoDeTrabalhoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataDRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MeiaJornadaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NovoPostoDeTrabalhoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(31)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MeiaJornadaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataDRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(32)
 			End Get
@@ -1576,6 +1700,30 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(34)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(35)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(36)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(37)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -1583,38 +1731,42 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared AnoDescricao As String = "AnoDescricao"
+			Public Shared Ano As String = "Ano"
 			Public Shared Escola As String = "Escola"
+			Public Shared DataFim As String = "DataFim"
 			Public Shared DataInicio As String = "DataInicio"
 			Public Shared Pk_PessoalTempoServico As String = "PK_PessoalTempoServico"
-			Public Shared Ano As String = "Ano"
-			Public Shared DataFim As String = "DataFim"
 			Public Shared HorarioFonteFinanc111 As String = "HorarioFonteFinanc111"
+			Public Shared HorarioFonteFinanc123 As String = "HorarioFonteFinanc123"
 			Public Shared HorarioFonteFinanc242 As String = "HorarioFonteFinanc242"
 			Public Shared FeriasConcedidas As String = "FeriasConcedidas"
-			Public Shared HorarioFonteFinanc123 As String = "HorarioFonteFinanc123"
+			Public Shared Fk_Vinculo As String = "FK_Vinculo"
 			Public Shared Antiguidade As String = "Antiguidade"
 			Public Shared FeriasAcumuladas As String = "FeriasAcumuladas"
 			Public Shared FeriasGozadas As String = "FeriasGozadas"
-			Public Shared Fk_Vinculo As String = "FK_Vinculo"
 			Public Shared FeriasFaltas As String = "FeriasFaltas"
 			Public Shared CodigoEscolaME As String = "CodigoEscolaME"
 			Public Shared HorarioCompleto As String = "HorarioCompleto"
-			Public Shared FaltasInjustifDescFerias As String = "FaltasInjustifDescFerias"
 			Public Shared Fk_Grupo As String = "FK_Grupo"
 			Public Shared Fk_Avaliacao As String = "FK_Avaliacao"
+			Public Shared FaltasInjustifDescFerias As String = "FaltasInjustifDescFerias"
 			Public Shared ConcursoAntes As String = "ConcursoAntes"
 			Public Shared ConcursoDepois As String = "ConcursoDepois"
 			Public Shared Progressao As String = "Progressao"
 			Public Shared Aposentacao As String = "Aposentacao"
 			Public Shared Fk_CategoriaProfissionalRB As String = "FK_CategoriaProfissionalRB"
-			Public Shared Observacoes As String = "Observacoes"
 			Public Shared TempoDecorrido As String = "TempoDecorrido"
 			Public Shared TempoDescontar As String = "TempoDescontar"
 			Public Shared EstaEscola As String = "EstaEscola"
-			Public Shared DataDR As String = "DataDR"
 			Public Shared NovoPostoDeTrabalho As String = "NovoPostoDeTrabalho"
 			Public Shared MeiaJornada As String = "MeiaJornada"
+			Public Shared Observacoes As String = "Observacoes"
+			Public Shared DataDR As String = "DataDR"
 			Public Shared DocenteAEC As String = "DocenteAEC"
+			Public Shared CreatedBy As String = "CreatedBy"
+			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared ModifiedBy As String = "ModifiedBy"
+			Public Shared ModifiedOn As String = "ModifiedOn"
 		End Structure
 #End Region
 	End Class

@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarFk_PessoalTempoServico As New TableSchema.TableColumn(schema)
-				colvarFk_PessoalTempoServico.ColumnName = "FK_PessoalTempoServico"
-				colvarFk_PessoalTempoServico.DataType = DbType.Int32
-				colvarFk_PessoalTempoServico.MaxLength = 0
-				colvarFk_PessoalTempoServico.AutoIncrement = False
-				colvarFk_PessoalTempoServico.IsNullable = True
-				colvarFk_PessoalTempoServico.IsPrimaryKey = False
-				colvarFk_PessoalTempoServico.IsForeignKey = False
-				colvarFk_PessoalTempoServico.IsReadOnly = False
-				schema.Columns.Add(colvarFk_PessoalTempoServico)
-
 				Dim colvarFk_Falta As New TableSchema.TableColumn(schema)
 				colvarFk_Falta.ColumnName = "FK_Falta"
 				colvarFk_Falta.DataType = DbType.Int32
@@ -86,16 +75,16 @@ Namespace DALPESSOAL
 				colvarFk_Falta.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Falta)
 
-				Dim colvarDescontarDias As New TableSchema.TableColumn(schema)
-				colvarDescontarDias.ColumnName = "DescontarDias"
-				colvarDescontarDias.DataType = DbType.Int32
-				colvarDescontarDias.MaxLength = 0
-				colvarDescontarDias.AutoIncrement = False
-				colvarDescontarDias.IsNullable = True
-				colvarDescontarDias.IsPrimaryKey = False
-				colvarDescontarDias.IsForeignKey = False
-				colvarDescontarDias.IsReadOnly = False
-				schema.Columns.Add(colvarDescontarDias)
+				Dim colvarFk_PessoalTempoServico As New TableSchema.TableColumn(schema)
+				colvarFk_PessoalTempoServico.ColumnName = "FK_PessoalTempoServico"
+				colvarFk_PessoalTempoServico.DataType = DbType.Int32
+				colvarFk_PessoalTempoServico.MaxLength = 0
+				colvarFk_PessoalTempoServico.AutoIncrement = False
+				colvarFk_PessoalTempoServico.IsNullable = True
+				colvarFk_PessoalTempoServico.IsPrimaryKey = False
+				colvarFk_PessoalTempoServico.IsForeignKey = False
+				colvarFk_PessoalTempoServico.IsReadOnly = False
+				schema.Columns.Add(colvarFk_PessoalTempoServico)
 
 				Dim colvarDias As New TableSchema.TableColumn(schema)
 				colvarDias.ColumnName = "Dias"
@@ -119,6 +108,17 @@ Namespace DALPESSOAL
 				colvarTempos.IsReadOnly = False
 				schema.Columns.Add(colvarTempos)
 
+				Dim colvarDescontarDias As New TableSchema.TableColumn(schema)
+				colvarDescontarDias.ColumnName = "DescontarDias"
+				colvarDescontarDias.DataType = DbType.Int32
+				colvarDescontarDias.MaxLength = 0
+				colvarDescontarDias.AutoIncrement = False
+				colvarDescontarDias.IsNullable = True
+				colvarDescontarDias.IsPrimaryKey = False
+				colvarDescontarDias.IsForeignKey = False
+				colvarDescontarDias.IsReadOnly = False
+				schema.Columns.Add(colvarDescontarDias)
+
 				Dim colvarPk_PessoalTempoServicoFaltas As New TableSchema.TableColumn(schema)
 				colvarPk_PessoalTempoServicoFaltas.ColumnName = "PK_PessoalTempoServicoFaltas"
 				colvarPk_PessoalTempoServicoFaltas.DataType = DbType.Int32
@@ -141,6 +141,50 @@ Namespace DALPESSOAL
 				colvarDescontarTempos.IsReadOnly = False
 				schema.Columns.Add(colvarDescontarTempos)
 
+				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
+				colvarCreatedBy.ColumnName = "CreatedBy"
+				colvarCreatedBy.DataType = DbType.String
+				colvarCreatedBy.MaxLength = 0
+				colvarCreatedBy.AutoIncrement = False
+				colvarCreatedBy.IsNullable = True
+				colvarCreatedBy.IsPrimaryKey = False
+				colvarCreatedBy.IsForeignKey = False
+				colvarCreatedBy.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedBy)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarModifiedBy As New TableSchema.TableColumn(schema)
+				colvarModifiedBy.ColumnName = "ModifiedBy"
+				colvarModifiedBy.DataType = DbType.String
+				colvarModifiedBy.MaxLength = 0
+				colvarModifiedBy.AutoIncrement = False
+				colvarModifiedBy.IsNullable = True
+				colvarModifiedBy.IsPrimaryKey = False
+				colvarModifiedBy.IsForeignKey = False
+				colvarModifiedBy.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedBy)
+
+				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
+				colvarModifiedOn.ColumnName = "ModifiedOn"
+				colvarModifiedOn.DataType = DbType.DateTime
+				colvarModifiedOn.MaxLength = 0
+				colvarModifiedOn.AutoIncrement = False
+				colvarModifiedOn.IsNullable = True
+				colvarModifiedOn.IsPrimaryKey = False
+				colvarModifiedOn.IsForeignKey = False
+				colvarModifiedOn.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedOn)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("PessoalTempoServicoFaltas", schema)
 			End If
@@ -152,36 +196,6 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
-
-		<XmlAttribute("Fk_PessoalTempoServico")> _
-		Public Property Fk_PessoalTempoServico() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTempoServico)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_PessoalTempoServico, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_PessoalTempoServicoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTempoServico) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTempoServico)
-				If Not value Then
-					SetColumnValue(Columns.Fk_PessoalTempoServico, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_PessoalTempoServico, 0)
-				End If
-			End Set
-		End Property
 
 		<XmlAttribute("Fk_Falta")> _
 		Public Property Fk_Falta() As Integer
@@ -213,10 +227,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DescontarDias")> _
-		Public Property DescontarDias() As Integer
+		<XmlAttribute("Fk_PessoalTempoServico")> _
+		Public Property Fk_PessoalTempoServico() As Integer
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DescontarDias)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTempoServico)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -224,21 +238,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.DescontarDias, value)
+				SetColumnValue(Columns.Fk_PessoalTempoServico, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property DescontarDiasHasValue() As Boolean
+		Public Property Fk_PessoalTempoServicoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DescontarDias) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTempoServico) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DescontarDias)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PessoalTempoServico)
 				If Not value Then
-					SetColumnValue(Columns.DescontarDias, Nothing)
+					SetColumnValue(Columns.Fk_PessoalTempoServico, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DescontarDias, 0)
+					SetColumnValue(Columns.Fk_PessoalTempoServico, 0)
 				End If
 			End Set
 		End Property
@@ -303,6 +317,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("DescontarDias")> _
+		Public Property DescontarDias() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DescontarDias)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.DescontarDias, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DescontarDiasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DescontarDias) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DescontarDias)
+				If Not value Then
+					SetColumnValue(Columns.DescontarDias, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DescontarDias, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_PessoalTempoServicoFaltas")> _
 		Public Property Pk_PessoalTempoServicoFaltas() As Integer
 			Get
@@ -342,34 +386,114 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("CreatedBy")> _
+		Public Property CreatedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CreatedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CreatedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedBy")> _
+		Public Property ModifiedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ModifiedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ModifiedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedOn")> _
+		Public Property ModifiedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.ModifiedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ModifiedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If Not value Then
+					SetColumnValue(Columns.ModifiedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ModifiedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Fk_PessoalTempoServicoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_FaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_FaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalTempoServicoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontarDiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemposColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemposColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontarDiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -387,18 +511,46 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Fk_PessoalTempoServico As String = "FK_PessoalTempoServico"
 			Public Shared Fk_Falta As String = "FK_Falta"
-			Public Shared DescontarDias As String = "DescontarDias"
+			Public Shared Fk_PessoalTempoServico As String = "FK_PessoalTempoServico"
 			Public Shared Dias As String = "Dias"
 			Public Shared Tempos As String = "Tempos"
+			Public Shared DescontarDias As String = "DescontarDias"
 			Public Shared Pk_PessoalTempoServicoFaltas As String = "PK_PessoalTempoServicoFaltas"
 			Public Shared DescontarTempos As String = "DescontarTempos"
+			Public Shared CreatedBy As String = "CreatedBy"
+			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared ModifiedBy As String = "ModifiedBy"
+			Public Shared ModifiedOn As String = "ModifiedOn"
 		End Structure
 #End Region
 	End Class

@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarPk_PlanoAplicacaoVerbas As New TableSchema.TableColumn(schema)
+				colvarPk_PlanoAplicacaoVerbas.ColumnName = "PK_PlanoAplicacaoVerbas"
+				colvarPk_PlanoAplicacaoVerbas.DataType = DbType.Int32
+				colvarPk_PlanoAplicacaoVerbas.MaxLength = 0
+				colvarPk_PlanoAplicacaoVerbas.AutoIncrement = True
+				colvarPk_PlanoAplicacaoVerbas.IsNullable = False
+				colvarPk_PlanoAplicacaoVerbas.IsPrimaryKey = True
+				colvarPk_PlanoAplicacaoVerbas.IsForeignKey = False
+				colvarPk_PlanoAplicacaoVerbas.IsReadOnly = False
+				schema.Columns.Add(colvarPk_PlanoAplicacaoVerbas)
+
 				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
 				colvarFk_Escola.ColumnName = "FK_Escola"
 				colvarFk_Escola.DataType = DbType.Int32
@@ -108,17 +119,6 @@ Namespace DALPESSOAL
 				colvarFonteFinanciamento.IsReadOnly = False
 				schema.Columns.Add(colvarFonteFinanciamento)
 
-				Dim colvarPk_PlanoAplicacaoVerba As New TableSchema.TableColumn(schema)
-				colvarPk_PlanoAplicacaoVerba.ColumnName = "PK_PlanoAplicacaoVerba"
-				colvarPk_PlanoAplicacaoVerba.DataType = DbType.Int32
-				colvarPk_PlanoAplicacaoVerba.MaxLength = 0
-				colvarPk_PlanoAplicacaoVerba.AutoIncrement = True
-				colvarPk_PlanoAplicacaoVerba.IsNullable = False
-				colvarPk_PlanoAplicacaoVerba.IsPrimaryKey = True
-				colvarPk_PlanoAplicacaoVerba.IsForeignKey = False
-				colvarPk_PlanoAplicacaoVerba.IsReadOnly = False
-				schema.Columns.Add(colvarPk_PlanoAplicacaoVerba)
-
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("PlanoAplicacaoVerbas", schema)
 			End If
@@ -130,6 +130,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Pk_PlanoAplicacaoVerbas")> _
+		Public Property Pk_PlanoAplicacaoVerbas() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_PlanoAplicacaoVerbas)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_PlanoAplicacaoVerbas, value)
+			End Set
+		End Property
 
 		<XmlAttribute("Fk_Escola")> _
 		Public Property Fk_Escola() As Integer
@@ -230,44 +240,34 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.FonteFinanciamento, value)
 			End Set
 		End Property
-
-		<XmlAttribute("Pk_PlanoAplicacaoVerba")> _
-		Public Property Pk_PlanoAplicacaoVerba() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_PlanoAplicacaoVerba)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_PlanoAplicacaoVerba, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_PlanoAplicacaoVerbasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FonteFinanciamentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_PlanoAplicacaoVerbaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FonteFinanciamentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -278,11 +278,11 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Pk_PlanoAplicacaoVerbas As String = "PK_PlanoAplicacaoVerbas"
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared Ano As String = "Ano"
 			Public Shared Mes As String = "Mes"
 			Public Shared FonteFinanciamento As String = "FonteFinanciamento"
-			Public Shared Pk_PlanoAplicacaoVerba As String = "PK_PlanoAplicacaoVerba"
 		End Structure
 #End Region
 	End Class

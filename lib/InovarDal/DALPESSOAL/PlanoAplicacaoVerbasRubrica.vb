@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Rubrica.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Rubrica)
 
+				Dim colvarDescricao As New TableSchema.TableColumn(schema)
+				colvarDescricao.ColumnName = "Descricao"
+				colvarDescricao.DataType = DbType.String
+				colvarDescricao.MaxLength = 0
+				colvarDescricao.AutoIncrement = False
+				colvarDescricao.IsNullable = True
+				colvarDescricao.IsPrimaryKey = False
+				colvarDescricao.IsForeignKey = False
+				colvarDescricao.IsReadOnly = False
+				schema.Columns.Add(colvarDescricao)
+
 				Dim colvarRequisitadoAcumulado As New TableSchema.TableColumn(schema)
 				colvarRequisitadoAcumulado.ColumnName = "RequisitadoAcumulado"
 				colvarRequisitadoAcumulado.DataType = DbType.Double
@@ -85,6 +96,17 @@ Namespace DALPESSOAL
 				colvarRequisitadoAcumulado.IsForeignKey = False
 				colvarRequisitadoAcumulado.IsReadOnly = False
 				schema.Columns.Add(colvarRequisitadoAcumulado)
+
+				Dim colvarDispendidoAcumulado As New TableSchema.TableColumn(schema)
+				colvarDispendidoAcumulado.ColumnName = "DispendidoAcumulado"
+				colvarDispendidoAcumulado.DataType = DbType.Double
+				colvarDispendidoAcumulado.MaxLength = 0
+				colvarDispendidoAcumulado.AutoIncrement = False
+				colvarDispendidoAcumulado.IsNullable = True
+				colvarDispendidoAcumulado.IsPrimaryKey = False
+				colvarDispendidoAcumulado.IsForeignKey = False
+				colvarDispendidoAcumulado.IsReadOnly = False
+				schema.Columns.Add(colvarDispendidoAcumulado)
 
 				Dim colvarEncargosMes As New TableSchema.TableColumn(schema)
 				colvarEncargosMes.ColumnName = "EncargosMes"
@@ -107,17 +129,6 @@ Namespace DALPESSOAL
 				colvarFk_PlanoAplicacaoVerbas.IsForeignKey = False
 				colvarFk_PlanoAplicacaoVerbas.IsReadOnly = False
 				schema.Columns.Add(colvarFk_PlanoAplicacaoVerbas)
-
-				Dim colvarDescricao As New TableSchema.TableColumn(schema)
-				colvarDescricao.ColumnName = "Descricao"
-				colvarDescricao.DataType = DbType.String
-				colvarDescricao.MaxLength = 0
-				colvarDescricao.AutoIncrement = False
-				colvarDescricao.IsNullable = True
-				colvarDescricao.IsPrimaryKey = False
-				colvarDescricao.IsForeignKey = False
-				colvarDescricao.IsReadOnly = False
-				schema.Columns.Add(colvarDescricao)
 
 				Dim colvarPk_PlanoAplicacaoVerbasRubrica As New TableSchema.TableColumn(schema)
 				colvarPk_PlanoAplicacaoVerbasRubrica.ColumnName = "PK_PlanoAplicacaoVerbasRubrica"
@@ -172,6 +183,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Descricao")> _
+		Public Property Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Descricao, value)
+			End Set
+		End Property
+
 		<XmlAttribute("RequisitadoAcumulado")> _
 		Public Property RequisitadoAcumulado() As Double
 			Get
@@ -198,6 +219,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.RequisitadoAcumulado, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.RequisitadoAcumulado, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DispendidoAcumulado")> _
+		Public Property DispendidoAcumulado() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DispendidoAcumulado)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.DispendidoAcumulado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DispendidoAcumuladoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.DispendidoAcumulado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DispendidoAcumulado)
+				If Not value Then
+					SetColumnValue(Columns.DispendidoAcumulado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DispendidoAcumulado, 0)
 				End If
 			End Set
 		End Property
@@ -262,16 +313,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Descricao")> _
-		Public Property Descricao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Descricao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Descricao, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_PlanoAplicacaoVerbasRubrica")> _
 		Public Property Pk_PlanoAplicacaoVerbasRubrica() As Integer
 			Get
@@ -290,33 +331,39 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RequisitadoAcumuladoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EncargosMesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RequisitadoAcumuladoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PlanoAplicacaoVerbasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DispendidoAcumuladoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EncargosMesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_PlanoAplicacaoVerbasRubricaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PlanoAplicacaoVerbasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_PlanoAplicacaoVerbasRubricaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -326,10 +373,11 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_Rubrica As String = "FK_Rubrica"
+			Public Shared Descricao As String = "Descricao"
 			Public Shared RequisitadoAcumulado As String = "RequisitadoAcumulado"
+			Public Shared DispendidoAcumulado As String = "DispendidoAcumulado"
 			Public Shared EncargosMes As String = "EncargosMes"
 			Public Shared Fk_PlanoAplicacaoVerbas As String = "FK_PlanoAplicacaoVerbas"
-			Public Shared Descricao As String = "Descricao"
 			Public Shared Pk_PlanoAplicacaoVerbasRubrica As String = "PK_PlanoAplicacaoVerbasRubrica"
 		End Structure
 #End Region

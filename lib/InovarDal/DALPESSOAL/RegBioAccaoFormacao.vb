@@ -64,6 +64,28 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarAno As New TableSchema.TableColumn(schema)
+				colvarAno.ColumnName = "Ano"
+				colvarAno.DataType = DbType.Int32
+				colvarAno.MaxLength = 0
+				colvarAno.AutoIncrement = False
+				colvarAno.IsNullable = True
+				colvarAno.IsPrimaryKey = False
+				colvarAno.IsForeignKey = False
+				colvarAno.IsReadOnly = False
+				schema.Columns.Add(colvarAno)
+
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
 				Dim colvarFormacao As New TableSchema.TableColumn(schema)
 				colvarFormacao.ColumnName = "Formacao"
 				colvarFormacao.DataType = DbType.String
@@ -86,17 +108,6 @@ Namespace DALPESSOAL
 				colvarPk_RegBioAccaoFormacao.IsReadOnly = False
 				schema.Columns.Add(colvarPk_RegBioAccaoFormacao)
 
-				Dim colvarInstituicaoFormacao As New TableSchema.TableColumn(schema)
-				colvarInstituicaoFormacao.ColumnName = "InstituicaoFormacao"
-				colvarInstituicaoFormacao.DataType = DbType.String
-				colvarInstituicaoFormacao.MaxLength = 0
-				colvarInstituicaoFormacao.AutoIncrement = False
-				colvarInstituicaoFormacao.IsNullable = True
-				colvarInstituicaoFormacao.IsPrimaryKey = False
-				colvarInstituicaoFormacao.IsForeignKey = False
-				colvarInstituicaoFormacao.IsReadOnly = False
-				schema.Columns.Add(colvarInstituicaoFormacao)
-
 				Dim colvarInicioFormacao As New TableSchema.TableColumn(schema)
 				colvarInicioFormacao.ColumnName = "InicioFormacao"
 				colvarInicioFormacao.DataType = DbType.DateTime
@@ -108,27 +119,27 @@ Namespace DALPESSOAL
 				colvarInicioFormacao.IsReadOnly = False
 				schema.Columns.Add(colvarInicioFormacao)
 
-				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
-				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.Int32
-				colvarFk_Pessoal.MaxLength = 0
-				colvarFk_Pessoal.AutoIncrement = False
-				colvarFk_Pessoal.IsNullable = True
-				colvarFk_Pessoal.IsPrimaryKey = False
-				colvarFk_Pessoal.IsForeignKey = False
-				colvarFk_Pessoal.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Pessoal)
+				Dim colvarInstituicaoFormacao As New TableSchema.TableColumn(schema)
+				colvarInstituicaoFormacao.ColumnName = "InstituicaoFormacao"
+				colvarInstituicaoFormacao.DataType = DbType.String
+				colvarInstituicaoFormacao.MaxLength = 0
+				colvarInstituicaoFormacao.AutoIncrement = False
+				colvarInstituicaoFormacao.IsNullable = True
+				colvarInstituicaoFormacao.IsPrimaryKey = False
+				colvarInstituicaoFormacao.IsForeignKey = False
+				colvarInstituicaoFormacao.IsReadOnly = False
+				schema.Columns.Add(colvarInstituicaoFormacao)
 
-				Dim colvarAno As New TableSchema.TableColumn(schema)
-				colvarAno.ColumnName = "Ano"
-				colvarAno.DataType = DbType.Int32
-				colvarAno.MaxLength = 0
-				colvarAno.AutoIncrement = False
-				colvarAno.IsNullable = True
-				colvarAno.IsPrimaryKey = False
-				colvarAno.IsForeignKey = False
-				colvarAno.IsReadOnly = False
-				schema.Columns.Add(colvarAno)
+				Dim colvarTermoFormacao As New TableSchema.TableColumn(schema)
+				colvarTermoFormacao.ColumnName = "TermoFormacao"
+				colvarTermoFormacao.DataType = DbType.DateTime
+				colvarTermoFormacao.MaxLength = 0
+				colvarTermoFormacao.AutoIncrement = False
+				colvarTermoFormacao.IsNullable = True
+				colvarTermoFormacao.IsPrimaryKey = False
+				colvarTermoFormacao.IsForeignKey = False
+				colvarTermoFormacao.IsReadOnly = False
+				schema.Columns.Add(colvarTermoFormacao)
 
 				Dim colvarHoras As New TableSchema.TableColumn(schema)
 				colvarHoras.ColumnName = "Horas"
@@ -173,17 +184,6 @@ Namespace DALPESSOAL
 				colvarObservacoes.IsForeignKey = False
 				colvarObservacoes.IsReadOnly = False
 				schema.Columns.Add(colvarObservacoes)
-
-				Dim colvarTermoFormacao As New TableSchema.TableColumn(schema)
-				colvarTermoFormacao.ColumnName = "TermoFormacao"
-				colvarTermoFormacao.DataType = DbType.String
-				colvarTermoFormacao.MaxLength = 0
-				colvarTermoFormacao.AutoIncrement = False
-				colvarTermoFormacao.IsNullable = True
-				colvarTermoFormacao.IsPrimaryKey = False
-				colvarTermoFormacao.IsForeignKey = False
-				colvarTermoFormacao.IsReadOnly = False
-				schema.Columns.Add(colvarTermoFormacao)
 
 				Dim colvarClassificacao As New TableSchema.TableColumn(schema)
 				colvarClassificacao.ColumnName = "Classificacao"
@@ -241,62 +241,32 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
-		<XmlAttribute("Formacao")> _
-		Public Property Formacao() As String
+		<XmlAttribute("Ano")> _
+		Public Property Ano() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Formacao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Formacao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Pk_RegBioAccaoFormacao")> _
-		Public Property Pk_RegBioAccaoFormacao() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_RegBioAccaoFormacao)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_RegBioAccaoFormacao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("InstituicaoFormacao")> _
-		Public Property InstituicaoFormacao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.InstituicaoFormacao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.InstituicaoFormacao, value)
-			End Set
-		End Property
-
-		<XmlAttribute("InicioFormacao")> _
-		Public Property InicioFormacao() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.InicioFormacao)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.InicioFormacao, value)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Ano, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property InicioFormacaoHasValue() As Boolean
+		Public Property AnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.InicioFormacao) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ano) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.InicioFormacao)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
 				If Not value Then
-					SetColumnValue(Columns.InicioFormacao, Nothing)
+					SetColumnValue(Columns.Ano, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.InicioFormacao, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.Ano, 0)
 				End If
 			End Set
 		End Property
@@ -331,32 +301,92 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Ano")> _
-		Public Property Ano() As Integer
+		<XmlAttribute("Formacao")> _
+		Public Property Formacao() As String
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				Return GetColumnValue(Of String)(Columns.Formacao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Formacao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_RegBioAccaoFormacao")> _
+		Public Property Pk_RegBioAccaoFormacao() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_RegBioAccaoFormacao)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_RegBioAccaoFormacao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("InicioFormacao")> _
+		Public Property InicioFormacao() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.InicioFormacao)
 				If columnValue Is Nothing Then
-					Return 0
+					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Ano, value)
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.InicioFormacao, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property AnoHasValue() As Boolean
+		Public Property InicioFormacaoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ano) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.InicioFormacao) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ano)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.InicioFormacao)
 				If Not value Then
-					SetColumnValue(Columns.Ano, Nothing)
+					SetColumnValue(Columns.InicioFormacao, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ano, 0)
+					SetColumnValue(Columns.InicioFormacao, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("InstituicaoFormacao")> _
+		Public Property InstituicaoFormacao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.InstituicaoFormacao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.InstituicaoFormacao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("TermoFormacao")> _
+		Public Property TermoFormacao() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.TermoFormacao)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.TermoFormacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TermoFormacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.TermoFormacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.TermoFormacao)
+				If Not value Then
+					SetColumnValue(Columns.TermoFormacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TermoFormacao, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -458,16 +488,6 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Observacoes, value)
-			End Set
-		End Property
-
-		<XmlAttribute("TermoFormacao")> _
-		Public Property TermoFormacao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.TermoFormacao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.TermoFormacao, value)
 			End Set
 		End Property
 
@@ -573,67 +593,67 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property FormacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_RegBioAccaoFormacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property InstituicaoFormacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FormacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property InicioFormacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_RegBioAccaoFormacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property InicioFormacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property InstituicaoFormacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TermoFormacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasPorUtilizarColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreditosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasPorUtilizarColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreditosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TermoFormacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
@@ -668,17 +688,17 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Ano As String = "Ano"
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Formacao As String = "Formacao"
 			Public Shared Pk_RegBioAccaoFormacao As String = "PK_RegBioAccaoFormacao"
-			Public Shared InstituicaoFormacao As String = "InstituicaoFormacao"
 			Public Shared InicioFormacao As String = "InicioFormacao"
-			Public Shared Fk_Pessoal As String = "FK_Pessoal"
-			Public Shared Ano As String = "Ano"
+			Public Shared InstituicaoFormacao As String = "InstituicaoFormacao"
+			Public Shared TermoFormacao As String = "TermoFormacao"
 			Public Shared Horas As String = "Horas"
 			Public Shared HorasPorUtilizar As String = "HorasPorUtilizar"
 			Public Shared Creditos As String = "Creditos"
 			Public Shared Observacoes As String = "Observacoes"
-			Public Shared TermoFormacao As String = "TermoFormacao"
 			Public Shared Classificacao As String = "Classificacao"
 			Public Shared CumpreArtigo_8 As String = "CumpreArtigo_8"
 			Public Shared CumpreArtigo_9 As String = "CumpreArtigo_9"

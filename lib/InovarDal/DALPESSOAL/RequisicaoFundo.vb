@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarPk_RequisicaoFundos As New TableSchema.TableColumn(schema)
+				colvarPk_RequisicaoFundos.ColumnName = "PK_RequisicaoFundos"
+				colvarPk_RequisicaoFundos.DataType = DbType.Int32
+				colvarPk_RequisicaoFundos.MaxLength = 0
+				colvarPk_RequisicaoFundos.AutoIncrement = True
+				colvarPk_RequisicaoFundos.IsNullable = False
+				colvarPk_RequisicaoFundos.IsPrimaryKey = True
+				colvarPk_RequisicaoFundos.IsForeignKey = False
+				colvarPk_RequisicaoFundos.IsReadOnly = False
+				schema.Columns.Add(colvarPk_RequisicaoFundos)
+
 				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
 				colvarFk_Escola.ColumnName = "FK_Escola"
 				colvarFk_Escola.DataType = DbType.Int32
@@ -108,16 +119,27 @@ Namespace DALPESSOAL
 				colvarFonteFinanciamento.IsReadOnly = False
 				schema.Columns.Add(colvarFonteFinanciamento)
 
-				Dim colvarPk_RequisicaoFundo As New TableSchema.TableColumn(schema)
-				colvarPk_RequisicaoFundo.ColumnName = "PK_RequisicaoFundo"
-				colvarPk_RequisicaoFundo.DataType = DbType.Int32
-				colvarPk_RequisicaoFundo.MaxLength = 0
-				colvarPk_RequisicaoFundo.AutoIncrement = True
-				colvarPk_RequisicaoFundo.IsNullable = False
-				colvarPk_RequisicaoFundo.IsPrimaryKey = True
-				colvarPk_RequisicaoFundo.IsForeignKey = False
-				colvarPk_RequisicaoFundo.IsReadOnly = False
-				schema.Columns.Add(colvarPk_RequisicaoFundo)
+				Dim colvarNumeroRequisicao As New TableSchema.TableColumn(schema)
+				colvarNumeroRequisicao.ColumnName = "NumeroRequisicao"
+				colvarNumeroRequisicao.DataType = DbType.Int32
+				colvarNumeroRequisicao.MaxLength = 0
+				colvarNumeroRequisicao.AutoIncrement = False
+				colvarNumeroRequisicao.IsNullable = True
+				colvarNumeroRequisicao.IsPrimaryKey = False
+				colvarNumeroRequisicao.IsForeignKey = False
+				colvarNumeroRequisicao.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroRequisicao)
+
+				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
+				colvarObservacoes.ColumnName = "Observacoes"
+				colvarObservacoes.DataType = DbType.String
+				colvarObservacoes.MaxLength = 0
+				colvarObservacoes.AutoIncrement = False
+				colvarObservacoes.IsNullable = True
+				colvarObservacoes.IsPrimaryKey = False
+				colvarObservacoes.IsForeignKey = False
+				colvarObservacoes.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoes)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("RequisicaoFundos", schema)
@@ -130,6 +152,16 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Pk_RequisicaoFundos")> _
+		Public Property Pk_RequisicaoFundos() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_RequisicaoFundos)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_RequisicaoFundos, value)
+			End Set
+		End Property
 
 		<XmlAttribute("Fk_Escola")> _
 		Public Property Fk_Escola() As Integer
@@ -231,45 +263,87 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_RequisicaoFundo")> _
-		Public Property Pk_RequisicaoFundo() As Integer
+		<XmlAttribute("NumeroRequisicao")> _
+		Public Property NumeroRequisicao() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_RequisicaoFundo)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroRequisicao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_RequisicaoFundo, value)
+				SetColumnValue(Columns.NumeroRequisicao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroRequisicaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroRequisicao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroRequisicao)
+				If Not value Then
+					SetColumnValue(Columns.NumeroRequisicao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroRequisicao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacoes, value)
 			End Set
 		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_RequisicaoFundosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FonteFinanciamentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_RequisicaoFundoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FonteFinanciamentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumeroRequisicaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -278,11 +352,13 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Pk_RequisicaoFundos As String = "PK_RequisicaoFundos"
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared Ano As String = "Ano"
 			Public Shared Mes As String = "Mes"
 			Public Shared FonteFinanciamento As String = "FonteFinanciamento"
-			Public Shared Pk_RequisicaoFundo As String = "PK_RequisicaoFundo"
+			Public Shared NumeroRequisicao As String = "NumeroRequisicao"
+			Public Shared Observacoes As String = "Observacoes"
 		End Structure
 #End Region
 	End Class

@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Rubrica.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Rubrica)
 
+				Dim colvarDescricao As New TableSchema.TableColumn(schema)
+				colvarDescricao.ColumnName = "Descricao"
+				colvarDescricao.DataType = DbType.String
+				colvarDescricao.MaxLength = 0
+				colvarDescricao.AutoIncrement = False
+				colvarDescricao.IsNullable = True
+				colvarDescricao.IsPrimaryKey = False
+				colvarDescricao.IsForeignKey = False
+				colvarDescricao.IsReadOnly = False
+				schema.Columns.Add(colvarDescricao)
+
 				Dim colvarActiv190Valor As New TableSchema.TableColumn(schema)
 				colvarActiv190Valor.ColumnName = "Activ190Valor"
 				colvarActiv190Valor.DataType = DbType.Double
@@ -85,6 +96,28 @@ Namespace DALPESSOAL
 				colvarActiv190Valor.IsForeignKey = False
 				colvarActiv190Valor.IsReadOnly = False
 				schema.Columns.Add(colvarActiv190Valor)
+
+				Dim colvarActiv191Valor As New TableSchema.TableColumn(schema)
+				colvarActiv191Valor.ColumnName = "Activ191Valor"
+				colvarActiv191Valor.DataType = DbType.Double
+				colvarActiv191Valor.MaxLength = 0
+				colvarActiv191Valor.AutoIncrement = False
+				colvarActiv191Valor.IsNullable = True
+				colvarActiv191Valor.IsPrimaryKey = False
+				colvarActiv191Valor.IsForeignKey = False
+				colvarActiv191Valor.IsReadOnly = False
+				schema.Columns.Add(colvarActiv191Valor)
+
+				Dim colvarActiv192Valor As New TableSchema.TableColumn(schema)
+				colvarActiv192Valor.ColumnName = "Activ192Valor"
+				colvarActiv192Valor.DataType = DbType.Double
+				colvarActiv192Valor.MaxLength = 0
+				colvarActiv192Valor.AutoIncrement = False
+				colvarActiv192Valor.IsNullable = True
+				colvarActiv192Valor.IsPrimaryKey = False
+				colvarActiv192Valor.IsForeignKey = False
+				colvarActiv192Valor.IsReadOnly = False
+				schema.Columns.Add(colvarActiv192Valor)
 
 				Dim colvarActiv197Valor As New TableSchema.TableColumn(schema)
 				colvarActiv197Valor.ColumnName = "Activ197Valor"
@@ -97,6 +130,17 @@ Namespace DALPESSOAL
 				colvarActiv197Valor.IsReadOnly = False
 				schema.Columns.Add(colvarActiv197Valor)
 
+				Dim colvarActiv198Valor As New TableSchema.TableColumn(schema)
+				colvarActiv198Valor.ColumnName = "Activ198Valor"
+				colvarActiv198Valor.DataType = DbType.Double
+				colvarActiv198Valor.MaxLength = 0
+				colvarActiv198Valor.AutoIncrement = False
+				colvarActiv198Valor.IsNullable = True
+				colvarActiv198Valor.IsPrimaryKey = False
+				colvarActiv198Valor.IsForeignKey = False
+				colvarActiv198Valor.IsReadOnly = False
+				schema.Columns.Add(colvarActiv198Valor)
+
 				Dim colvarActiv199Valor As New TableSchema.TableColumn(schema)
 				colvarActiv199Valor.ColumnName = "Activ199Valor"
 				colvarActiv199Valor.DataType = DbType.Double
@@ -108,6 +152,28 @@ Namespace DALPESSOAL
 				colvarActiv199Valor.IsReadOnly = False
 				schema.Columns.Add(colvarActiv199Valor)
 
+				Dim colvarActiv957Valor As New TableSchema.TableColumn(schema)
+				colvarActiv957Valor.ColumnName = "Activ957Valor"
+				colvarActiv957Valor.DataType = DbType.Double
+				colvarActiv957Valor.MaxLength = 0
+				colvarActiv957Valor.AutoIncrement = False
+				colvarActiv957Valor.IsNullable = True
+				colvarActiv957Valor.IsPrimaryKey = False
+				colvarActiv957Valor.IsForeignKey = False
+				colvarActiv957Valor.IsReadOnly = False
+				schema.Columns.Add(colvarActiv957Valor)
+
+				Dim colvarActiv519Valor As New TableSchema.TableColumn(schema)
+				colvarActiv519Valor.ColumnName = "Activ519Valor"
+				colvarActiv519Valor.DataType = DbType.Double
+				colvarActiv519Valor.MaxLength = 0
+				colvarActiv519Valor.AutoIncrement = False
+				colvarActiv519Valor.IsNullable = True
+				colvarActiv519Valor.IsPrimaryKey = False
+				colvarActiv519Valor.IsForeignKey = False
+				colvarActiv519Valor.IsReadOnly = False
+				schema.Columns.Add(colvarActiv519Valor)
+
 				Dim colvarFk_RequisicaoFundos As New TableSchema.TableColumn(schema)
 				colvarFk_RequisicaoFundos.ColumnName = "FK_RequisicaoFundos"
 				colvarFk_RequisicaoFundos.DataType = DbType.Int32
@@ -118,17 +184,6 @@ Namespace DALPESSOAL
 				colvarFk_RequisicaoFundos.IsForeignKey = False
 				colvarFk_RequisicaoFundos.IsReadOnly = False
 				schema.Columns.Add(colvarFk_RequisicaoFundos)
-
-				Dim colvarDescricao As New TableSchema.TableColumn(schema)
-				colvarDescricao.ColumnName = "Descricao"
-				colvarDescricao.DataType = DbType.String
-				colvarDescricao.MaxLength = 0
-				colvarDescricao.AutoIncrement = False
-				colvarDescricao.IsNullable = True
-				colvarDescricao.IsPrimaryKey = False
-				colvarDescricao.IsForeignKey = False
-				colvarDescricao.IsReadOnly = False
-				schema.Columns.Add(colvarDescricao)
 
 				Dim colvarPk_RequisicaoFundosRubrica As New TableSchema.TableColumn(schema)
 				colvarPk_RequisicaoFundosRubrica.ColumnName = "PK_RequisicaoFundosRubrica"
@@ -183,6 +238,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Descricao")> _
+		Public Property Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Descricao, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Activ190Valor")> _
 		Public Property Activ190Valor() As Double
 			Get
@@ -209,6 +274,66 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Activ190Valor, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Activ190Valor, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Activ191Valor")> _
+		Public Property Activ191Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ191Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Activ191Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Activ191ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Activ191Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ191Valor)
+				If Not value Then
+					SetColumnValue(Columns.Activ191Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Activ191Valor, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Activ192Valor")> _
+		Public Property Activ192Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ192Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Activ192Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Activ192ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Activ192Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ192Valor)
+				If Not value Then
+					SetColumnValue(Columns.Activ192Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Activ192Valor, 0)
 				End If
 			End Set
 		End Property
@@ -243,6 +368,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Activ198Valor")> _
+		Public Property Activ198Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ198Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Activ198Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Activ198ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Activ198Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ198Valor)
+				If Not value Then
+					SetColumnValue(Columns.Activ198Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Activ198Valor, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Activ199Valor")> _
 		Public Property Activ199Valor() As Double
 			Get
@@ -269,6 +424,66 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Activ199Valor, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Activ199Valor, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Activ957Valor")> _
+		Public Property Activ957Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ957Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Activ957Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Activ957ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Activ957Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ957Valor)
+				If Not value Then
+					SetColumnValue(Columns.Activ957Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Activ957Valor, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Activ519Valor")> _
+		Public Property Activ519Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ519Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Activ519Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Activ519ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Activ519Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Activ519Valor)
+				If Not value Then
+					SetColumnValue(Columns.Activ519Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Activ519Valor, 0)
 				End If
 			End Set
 		End Property
@@ -303,16 +518,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Descricao")> _
-		Public Property Descricao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Descricao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Descricao, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_RequisicaoFundosRubrica")> _
 		Public Property Pk_RequisicaoFundosRubrica() As Integer
 			Get
@@ -331,39 +536,69 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Activ190ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Activ197ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Activ190ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Activ199ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Activ191ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_RequisicaoFundosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Activ192ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Activ197ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_RequisicaoFundosRubricaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Activ198ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Activ199ValorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Activ957ValorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Activ519ValorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_RequisicaoFundosColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_RequisicaoFundosRubricaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(11)
 			End Get
 		End Property
 
@@ -373,11 +608,16 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_Rubrica As String = "FK_Rubrica"
-			Public Shared Activ190Valor As String = "Activ190Valor"
-			Public Shared Activ197Valor As String = "Activ197Valor"
-			Public Shared Activ199Valor As String = "Activ199Valor"
-			Public Shared Fk_RequisicaoFundos As String = "FK_RequisicaoFundos"
 			Public Shared Descricao As String = "Descricao"
+			Public Shared Activ190Valor As String = "Activ190Valor"
+			Public Shared Activ191Valor As String = "Activ191Valor"
+			Public Shared Activ192Valor As String = "Activ192Valor"
+			Public Shared Activ197Valor As String = "Activ197Valor"
+			Public Shared Activ198Valor As String = "Activ198Valor"
+			Public Shared Activ199Valor As String = "Activ199Valor"
+			Public Shared Activ957Valor As String = "Activ957Valor"
+			Public Shared Activ519Valor As String = "Activ519Valor"
+			Public Shared Fk_RequisicaoFundos As String = "FK_RequisicaoFundos"
 			Public Shared Pk_RequisicaoFundosRubrica As String = "PK_RequisicaoFundosRubrica"
 		End Structure
 #End Region

@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarAplicaTaxaReducao As New TableSchema.TableColumn(schema)
-				colvarAplicaTaxaReducao.ColumnName = "AplicaTaxaReducao"
-				colvarAplicaTaxaReducao.DataType = DbType.Boolean
-				colvarAplicaTaxaReducao.MaxLength = 0
-				colvarAplicaTaxaReducao.AutoIncrement = False
-				colvarAplicaTaxaReducao.IsNullable = True
-				colvarAplicaTaxaReducao.IsPrimaryKey = False
-				colvarAplicaTaxaReducao.IsForeignKey = False
-				colvarAplicaTaxaReducao.IsReadOnly = False
-				schema.Columns.Add(colvarAplicaTaxaReducao)
-
 				Dim colvarFk_Rubrica As New TableSchema.TableColumn(schema)
 				colvarFk_Rubrica.ColumnName = "FK_Rubrica"
 				colvarFk_Rubrica.DataType = DbType.Int32
@@ -86,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Rubrica.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Rubrica)
 
+				Dim colvarAplicaTaxaReducao As New TableSchema.TableColumn(schema)
+				colvarAplicaTaxaReducao.ColumnName = "AplicaTaxaReducao"
+				colvarAplicaTaxaReducao.DataType = DbType.Boolean
+				colvarAplicaTaxaReducao.MaxLength = 0
+				colvarAplicaTaxaReducao.AutoIncrement = False
+				colvarAplicaTaxaReducao.IsNullable = True
+				colvarAplicaTaxaReducao.IsPrimaryKey = False
+				colvarAplicaTaxaReducao.IsForeignKey = False
+				colvarAplicaTaxaReducao.IsReadOnly = False
+				schema.Columns.Add(colvarAplicaTaxaReducao)
+
 				Dim colvarIrs As New TableSchema.TableColumn(schema)
 				colvarIrs.ColumnName = "Irs"
 				colvarIrs.DataType = DbType.Boolean
@@ -96,6 +96,17 @@ Namespace DALPESSOAL
 				colvarIrs.IsForeignKey = False
 				colvarIrs.IsReadOnly = False
 				schema.Columns.Add(colvarIrs)
+
+				Dim colvarSegSocial As New TableSchema.TableColumn(schema)
+				colvarSegSocial.ColumnName = "SegSocial"
+				colvarSegSocial.DataType = DbType.Boolean
+				colvarSegSocial.MaxLength = 0
+				colvarSegSocial.AutoIncrement = False
+				colvarSegSocial.IsNullable = True
+				colvarSegSocial.IsPrimaryKey = False
+				colvarSegSocial.IsForeignKey = False
+				colvarSegSocial.IsReadOnly = False
+				schema.Columns.Add(colvarSegSocial)
 
 				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
 				colvarFk_Escola.ColumnName = "FK_Escola"
@@ -119,6 +130,17 @@ Namespace DALPESSOAL
 				colvarPk_RubricaDescontaDesconto.IsReadOnly = False
 				schema.Columns.Add(colvarPk_RubricaDescontaDesconto)
 
+				Dim colvarCga As New TableSchema.TableColumn(schema)
+				colvarCga.ColumnName = "Cga"
+				colvarCga.DataType = DbType.Boolean
+				colvarCga.MaxLength = 0
+				colvarCga.AutoIncrement = False
+				colvarCga.IsNullable = True
+				colvarCga.IsPrimaryKey = False
+				colvarCga.IsForeignKey = False
+				colvarCga.IsReadOnly = False
+				schema.Columns.Add(colvarCga)
+
 				Dim colvarAdse As New TableSchema.TableColumn(schema)
 				colvarAdse.ColumnName = "Adse"
 				colvarAdse.DataType = DbType.Boolean
@@ -141,39 +163,6 @@ Namespace DALPESSOAL
 				colvarINSS.IsReadOnly = False
 				schema.Columns.Add(colvarINSS)
 
-				Dim colvarIRT As New TableSchema.TableColumn(schema)
-				colvarIRT.ColumnName = "IRT"
-				colvarIRT.DataType = DbType.Boolean
-				colvarIRT.MaxLength = 0
-				colvarIRT.AutoIncrement = False
-				colvarIRT.IsNullable = True
-				colvarIRT.IsPrimaryKey = False
-				colvarIRT.IsForeignKey = False
-				colvarIRT.IsReadOnly = False
-				schema.Columns.Add(colvarIRT)
-
-				Dim colvarCga As New TableSchema.TableColumn(schema)
-				colvarCga.ColumnName = "Cga"
-				colvarCga.DataType = DbType.Boolean
-				colvarCga.MaxLength = 0
-				colvarCga.AutoIncrement = False
-				colvarCga.IsNullable = True
-				colvarCga.IsPrimaryKey = False
-				colvarCga.IsForeignKey = False
-				colvarCga.IsReadOnly = False
-				schema.Columns.Add(colvarCga)
-
-				Dim colvarSegSocial As New TableSchema.TableColumn(schema)
-				colvarSegSocial.ColumnName = "SegSocial"
-				colvarSegSocial.DataType = DbType.Boolean
-				colvarSegSocial.MaxLength = 0
-				colvarSegSocial.AutoIncrement = False
-				colvarSegSocial.IsNullable = True
-				colvarSegSocial.IsPrimaryKey = False
-				colvarSegSocial.IsForeignKey = False
-				colvarSegSocial.IsReadOnly = False
-				schema.Columns.Add(colvarSegSocial)
-
 				Dim colvarINSSValorAcimaDe As New TableSchema.TableColumn(schema)
 				colvarINSSValorAcimaDe.ColumnName = "INSSValorAcimaDe"
 				colvarINSSValorAcimaDe.DataType = DbType.Double
@@ -184,6 +173,17 @@ Namespace DALPESSOAL
 				colvarINSSValorAcimaDe.IsForeignKey = False
 				colvarINSSValorAcimaDe.IsReadOnly = False
 				schema.Columns.Add(colvarINSSValorAcimaDe)
+
+				Dim colvarIRT As New TableSchema.TableColumn(schema)
+				colvarIRT.ColumnName = "IRT"
+				colvarIRT.DataType = DbType.Boolean
+				colvarIRT.MaxLength = 0
+				colvarIRT.AutoIncrement = False
+				colvarIRT.IsNullable = True
+				colvarIRT.IsPrimaryKey = False
+				colvarIRT.IsForeignKey = False
+				colvarIRT.IsReadOnly = False
+				schema.Columns.Add(colvarIRT)
 
 				Dim colvarIRTValorAcimaDe As New TableSchema.TableColumn(schema)
 				colvarIRTValorAcimaDe.ColumnName = "IRTValorAcimaDe"
@@ -196,6 +196,17 @@ Namespace DALPESSOAL
 				colvarIRTValorAcimaDe.IsReadOnly = False
 				schema.Columns.Add(colvarIRTValorAcimaDe)
 
+				Dim colvarAplicaTaxaReducao_Default As New TableSchema.TableColumn(schema)
+				colvarAplicaTaxaReducao_Default.ColumnName = "AplicaTaxaReducao_Default"
+				colvarAplicaTaxaReducao_Default.DataType = DbType.Double
+				colvarAplicaTaxaReducao_Default.MaxLength = 0
+				colvarAplicaTaxaReducao_Default.AutoIncrement = False
+				colvarAplicaTaxaReducao_Default.IsNullable = True
+				colvarAplicaTaxaReducao_Default.IsPrimaryKey = False
+				colvarAplicaTaxaReducao_Default.IsForeignKey = False
+				colvarAplicaTaxaReducao_Default.IsReadOnly = False
+				schema.Columns.Add(colvarAplicaTaxaReducao_Default)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("RubricasDescontaDescontos", schema)
 			End If
@@ -207,36 +218,6 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
-
-		<XmlAttribute("AplicaTaxaReducao")> _
-		Public Property AplicaTaxaReducao() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AplicaTaxaReducao)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.AplicaTaxaReducao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property AplicaTaxaReducaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AplicaTaxaReducao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AplicaTaxaReducao)
-				If Not value Then
-					SetColumnValue(Columns.AplicaTaxaReducao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.AplicaTaxaReducao, False)
-				End If
-			End Set
-		End Property
 
 		<XmlAttribute("Fk_Rubrica")> _
 		Public Property Fk_Rubrica() As Integer
@@ -268,6 +249,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("AplicaTaxaReducao")> _
+		Public Property AplicaTaxaReducao() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AplicaTaxaReducao)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.AplicaTaxaReducao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AplicaTaxaReducaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AplicaTaxaReducao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AplicaTaxaReducao)
+				If Not value Then
+					SetColumnValue(Columns.AplicaTaxaReducao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AplicaTaxaReducao, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Irs")> _
 		Public Property Irs() As Boolean
 			Get
@@ -294,6 +305,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Irs, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Irs, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SegSocial")> _
+		Public Property SegSocial() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SegSocial)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.SegSocial, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property SegSocialHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SegSocial) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SegSocial)
+				If Not value Then
+					SetColumnValue(Columns.SegSocial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SegSocial, False)
 				End If
 			End Set
 		End Property
@@ -335,6 +376,36 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_RubricaDescontaDesconto, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Cga")> _
+		Public Property Cga() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Cga)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Cga, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CgaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Cga) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Cga)
+				If Not value Then
+					SetColumnValue(Columns.Cga, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Cga, False)
+				End If
 			End Set
 		End Property
 
@@ -398,96 +469,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("IRT")> _
-		Public Property IRT() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.IRT)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.IRT, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property IRTHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.IRT) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.IRT)
-				If Not value Then
-					SetColumnValue(Columns.IRT, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.IRT, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Cga")> _
-		Public Property Cga() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Cga)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.Cga, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CgaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Cga) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Cga)
-				If Not value Then
-					SetColumnValue(Columns.Cga, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Cga, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("SegSocial")> _
-		Public Property SegSocial() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SegSocial)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.SegSocial, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property SegSocialHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SegSocial) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SegSocial)
-				If Not value Then
-					SetColumnValue(Columns.SegSocial, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.SegSocial, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("INSSValorAcimaDe")> _
 		Public Property INSSValorAcimaDe() As Double
 			Get
@@ -514,6 +495,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.INSSValorAcimaDe, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.INSSValorAcimaDe, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("IRT")> _
+		Public Property IRT() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.IRT)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.IRT, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IRTHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.IRT) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.IRT)
+				If Not value Then
+					SetColumnValue(Columns.IRT, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IRT, False)
 				End If
 			End Set
 		End Property
@@ -547,16 +558,46 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("AplicaTaxaReducao_Default")> _
+		Public Property AplicaTaxaReducao_Default() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AplicaTaxaReducao_Default)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.AplicaTaxaReducao_Default, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AplicaTaxaReducao_DefaultHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.AplicaTaxaReducao_Default) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AplicaTaxaReducao_Default)
+				If Not value Then
+					SetColumnValue(Columns.AplicaTaxaReducao_Default, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AplicaTaxaReducao_Default, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property AplicaTaxaReducaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_RubricaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_RubricaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AplicaTaxaReducaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -568,49 +609,49 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SegSocialColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_RubricaDescontaDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AdseColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_RubricaDescontaDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property INSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CgaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IRTColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AdseColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CgaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property INSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SegSocialColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property INSSValorAcimaDeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property INSSValorAcimaDeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IRTColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
@@ -622,23 +663,30 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property AplicaTaxaReducao_DefaultColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(12)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared AplicaTaxaReducao As String = "AplicaTaxaReducao"
 			Public Shared Fk_Rubrica As String = "FK_Rubrica"
+			Public Shared AplicaTaxaReducao As String = "AplicaTaxaReducao"
 			Public Shared Irs As String = "Irs"
+			Public Shared SegSocial As String = "SegSocial"
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared Pk_RubricaDescontaDesconto As String = "PK_RubricaDescontaDesconto"
+			Public Shared Cga As String = "Cga"
 			Public Shared Adse As String = "Adse"
 			Public Shared INSS As String = "INSS"
-			Public Shared IRT As String = "IRT"
-			Public Shared Cga As String = "Cga"
-			Public Shared SegSocial As String = "SegSocial"
 			Public Shared INSSValorAcimaDe As String = "INSSValorAcimaDe"
+			Public Shared IRT As String = "IRT"
 			Public Shared IRTValorAcimaDe As String = "IRTValorAcimaDe"
+			Public Shared AplicaTaxaReducao_Default As String = "AplicaTaxaReducao_Default"
 		End Structure
 #End Region
 	End Class

@@ -97,6 +97,17 @@ Namespace DALPESSOAL
 				colvarPk_TabFeriado.IsReadOnly = False
 				schema.Columns.Add(colvarPk_TabFeriado)
 
+				Dim colvarFeriadoFixo As New TableSchema.TableColumn(schema)
+				colvarFeriadoFixo.ColumnName = "FeriadoFixo"
+				colvarFeriadoFixo.DataType = DbType.Boolean
+				colvarFeriadoFixo.MaxLength = 0
+				colvarFeriadoFixo.AutoIncrement = False
+				colvarFeriadoFixo.IsNullable = True
+				colvarFeriadoFixo.IsPrimaryKey = False
+				colvarFeriadoFixo.IsForeignKey = False
+				colvarFeriadoFixo.IsReadOnly = False
+				schema.Columns.Add(colvarFeriadoFixo)
+
 				Dim colvarDataFeriado As New TableSchema.TableColumn(schema)
 				colvarDataFeriado.ColumnName = "DataFeriado"
 				colvarDataFeriado.DataType = DbType.DateTime
@@ -151,17 +162,6 @@ Namespace DALPESSOAL
 				colvarFeriadoNacional.IsForeignKey = False
 				colvarFeriadoNacional.IsReadOnly = False
 				schema.Columns.Add(colvarFeriadoNacional)
-
-				Dim colvarFeriadoFixo As New TableSchema.TableColumn(schema)
-				colvarFeriadoFixo.ColumnName = "FeriadoFixo"
-				colvarFeriadoFixo.DataType = DbType.Boolean
-				colvarFeriadoFixo.MaxLength = 0
-				colvarFeriadoFixo.AutoIncrement = False
-				colvarFeriadoFixo.IsNullable = True
-				colvarFeriadoFixo.IsPrimaryKey = False
-				colvarFeriadoFixo.IsForeignKey = False
-				colvarFeriadoFixo.IsReadOnly = False
-				schema.Columns.Add(colvarFeriadoFixo)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("TabFeriados", schema)
@@ -242,6 +242,36 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_TabFeriado, value)
+			End Set
+		End Property
+
+		<XmlAttribute("FeriadoFixo")> _
+		Public Property FeriadoFixo() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FeriadoFixo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.FeriadoFixo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FeriadoFixoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.FeriadoFixo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FeriadoFixo)
+				If Not value Then
+					SetColumnValue(Columns.FeriadoFixo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FeriadoFixo, False)
+				End If
 			End Set
 		End Property
 
@@ -374,36 +404,6 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("FeriadoFixo")> _
-		Public Property FeriadoFixo() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FeriadoFixo)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.FeriadoFixo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property FeriadoFixoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.FeriadoFixo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.FeriadoFixo)
-				If Not value Then
-					SetColumnValue(Columns.FeriadoFixo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.FeriadoFixo, False)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -425,37 +425,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataFeriadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FeriadoFixoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataFeriadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnulaSabColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnulaDomColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnulaSabColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FeriadoNacionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnulaDomColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FeriadoFixoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FeriadoNacionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
@@ -469,12 +469,12 @@ Namespace DALPESSOAL
 			Public Shared AnoCivil As String = "AnoCivil"
 			Public Shared FeriadoMunicipal As String = "FeriadoMunicipal"
 			Public Shared Pk_TabFeriado As String = "PK_TabFeriado"
+			Public Shared FeriadoFixo As String = "FeriadoFixo"
 			Public Shared DataFeriado As String = "DataFeriado"
 			Public Shared Descricao As String = "Descricao"
 			Public Shared AnulaSab As String = "AnulaSab"
 			Public Shared AnulaDom As String = "AnulaDom"
 			Public Shared FeriadoNacional As String = "FeriadoNacional"
-			Public Shared FeriadoFixo As String = "FeriadoFixo"
 		End Structure
 #End Region
 	End Class

@@ -75,17 +75,6 @@ Namespace DALPESSOAL
 				colvarAnoCivil.IsReadOnly = False
 				schema.Columns.Add(colvarAnoCivil)
 
-				Dim colvarPk_TabelaBonificacaoDeficiencia As New TableSchema.TableColumn(schema)
-				colvarPk_TabelaBonificacaoDeficiencia.ColumnName = "PK_TabelaBonificacaoDeficiencia"
-				colvarPk_TabelaBonificacaoDeficiencia.DataType = DbType.Int32
-				colvarPk_TabelaBonificacaoDeficiencia.MaxLength = 0
-				colvarPk_TabelaBonificacaoDeficiencia.AutoIncrement = True
-				colvarPk_TabelaBonificacaoDeficiencia.IsNullable = False
-				colvarPk_TabelaBonificacaoDeficiencia.IsPrimaryKey = True
-				colvarPk_TabelaBonificacaoDeficiencia.IsForeignKey = False
-				colvarPk_TabelaBonificacaoDeficiencia.IsReadOnly = False
-				schema.Columns.Add(colvarPk_TabelaBonificacaoDeficiencia)
-
 				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
 				colvarFk_Escola.ColumnName = "FK_Escola"
 				colvarFk_Escola.DataType = DbType.Int32
@@ -96,6 +85,17 @@ Namespace DALPESSOAL
 				colvarFk_Escola.IsForeignKey = False
 				colvarFk_Escola.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Escola)
+
+				Dim colvarPk_TabelaBonificacaoDeficiencia As New TableSchema.TableColumn(schema)
+				colvarPk_TabelaBonificacaoDeficiencia.ColumnName = "PK_TabelaBonificacaoDeficiencia"
+				colvarPk_TabelaBonificacaoDeficiencia.DataType = DbType.Int32
+				colvarPk_TabelaBonificacaoDeficiencia.MaxLength = 0
+				colvarPk_TabelaBonificacaoDeficiencia.AutoIncrement = True
+				colvarPk_TabelaBonificacaoDeficiencia.IsNullable = False
+				colvarPk_TabelaBonificacaoDeficiencia.IsPrimaryKey = True
+				colvarPk_TabelaBonificacaoDeficiencia.IsForeignKey = False
+				colvarPk_TabelaBonificacaoDeficiencia.IsReadOnly = False
+				schema.Columns.Add(colvarPk_TabelaBonificacaoDeficiencia)
 
 				Dim colvarLimiteInferior As New TableSchema.TableColumn(schema)
 				colvarLimiteInferior.ColumnName = "LimiteInferior"
@@ -183,16 +183,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_TabelaBonificacaoDeficiencia")> _
-		Public Property Pk_TabelaBonificacaoDeficiencia() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_TabelaBonificacaoDeficiencia)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_TabelaBonificacaoDeficiencia, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Fk_Escola")> _
 		Public Property Fk_Escola() As Integer
 			Get
@@ -220,6 +210,16 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_Escola, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Pk_TabelaBonificacaoDeficiencia")> _
+		Public Property Pk_TabelaBonificacaoDeficiencia() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_TabelaBonificacaoDeficiencia)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_TabelaBonificacaoDeficiencia, value)
 			End Set
 		End Property
 
@@ -331,13 +331,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_TabelaBonificacaoDeficienciaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_TabelaBonificacaoDeficienciaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -373,8 +373,8 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared AnoCivil As String = "AnoCivil"
-			Public Shared Pk_TabelaBonificacaoDeficiencia As String = "PK_TabelaBonificacaoDeficiencia"
 			Public Shared Fk_Escola As String = "FK_Escola"
+			Public Shared Pk_TabelaBonificacaoDeficiencia As String = "PK_TabelaBonificacaoDeficiencia"
 			Public Shared LimiteInferior As String = "LimiteInferior"
 			Public Shared LimiteSuperior As String = "LimiteSuperior"
 			Public Shared Descricao As String = "Descricao"

@@ -86,17 +86,6 @@ Namespace DALPESSOAL
 				colvarPk_TabelaDadosGeraisVencimento.IsReadOnly = False
 				schema.Columns.Add(colvarPk_TabelaDadosGeraisVencimento)
 
-				Dim colvarSubsidioRefeicao As New TableSchema.TableColumn(schema)
-				colvarSubsidioRefeicao.ColumnName = "SubsidioRefeicao"
-				colvarSubsidioRefeicao.DataType = DbType.Double
-				colvarSubsidioRefeicao.MaxLength = 0
-				colvarSubsidioRefeicao.AutoIncrement = False
-				colvarSubsidioRefeicao.IsNullable = True
-				colvarSubsidioRefeicao.IsPrimaryKey = False
-				colvarSubsidioRefeicao.IsForeignKey = False
-				colvarSubsidioRefeicao.IsReadOnly = False
-				schema.Columns.Add(colvarSubsidioRefeicao)
-
 				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
 				colvarFk_Escola.ColumnName = "FK_Escola"
 				colvarFk_Escola.DataType = DbType.Int32
@@ -107,6 +96,17 @@ Namespace DALPESSOAL
 				colvarFk_Escola.IsForeignKey = False
 				colvarFk_Escola.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Escola)
+
+				Dim colvarSubsidioRefeicao As New TableSchema.TableColumn(schema)
+				colvarSubsidioRefeicao.ColumnName = "SubsidioRefeicao"
+				colvarSubsidioRefeicao.DataType = DbType.Double
+				colvarSubsidioRefeicao.MaxLength = 0
+				colvarSubsidioRefeicao.AutoIncrement = False
+				colvarSubsidioRefeicao.IsNullable = True
+				colvarSubsidioRefeicao.IsPrimaryKey = False
+				colvarSubsidioRefeicao.IsForeignKey = False
+				colvarSubsidioRefeicao.IsReadOnly = False
+				schema.Columns.Add(colvarSubsidioRefeicao)
 
 				Dim colvarIndice100Docentes As New TableSchema.TableColumn(schema)
 				colvarIndice100Docentes.ColumnName = "Indice100Docentes"
@@ -325,36 +325,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("SubsidioRefeicao")> _
-		Public Property SubsidioRefeicao() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.SubsidioRefeicao)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.SubsidioRefeicao, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property SubsidioRefeicaoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.SubsidioRefeicao) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.SubsidioRefeicao)
-				If Not value Then
-					SetColumnValue(Columns.SubsidioRefeicao, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.SubsidioRefeicao, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Fk_Escola")> _
 		Public Property Fk_Escola() As Integer
 			Get
@@ -381,6 +351,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_Escola, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_Escola, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SubsidioRefeicao")> _
+		Public Property SubsidioRefeicao() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.SubsidioRefeicao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.SubsidioRefeicao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property SubsidioRefeicaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.SubsidioRefeicao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.SubsidioRefeicao)
+				If Not value Then
+					SetColumnValue(Columns.SubsidioRefeicao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SubsidioRefeicao, 0)
 				End If
 			End Set
 		End Property
@@ -849,13 +849,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SubsidioRefeicaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SubsidioRefeicaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -958,8 +958,8 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared AnoCivil As String = "AnoCivil"
 			Public Shared Pk_TabelaDadosGeraisVencimento As String = "PK_TabelaDadosGeraisVencimento"
-			Public Shared SubsidioRefeicao As String = "SubsidioRefeicao"
 			Public Shared Fk_Escola As String = "FK_Escola"
+			Public Shared SubsidioRefeicao As String = "SubsidioRefeicao"
 			Public Shared Indice100Docentes As String = "Indice100Docentes"
 			Public Shared Indice100NDocentes As String = "Indice100NDocentes"
 			Public Shared Indice100HorasExtras As String = "Indice100HorasExtras"

@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarAnoCivil.IsReadOnly = False
 				schema.Columns.Add(colvarAnoCivil)
 
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
+
 				Dim colvarPk_Irt As New TableSchema.TableColumn(schema)
 				colvarPk_Irt.ColumnName = "PK_Irt"
 				colvarPk_Irt.DataType = DbType.Int32
@@ -97,39 +108,6 @@ Namespace DALPESSOAL
 				colvarTaxa.IsReadOnly = False
 				schema.Columns.Add(colvarTaxa)
 
-				Dim colvarLimiteDe As New TableSchema.TableColumn(schema)
-				colvarLimiteDe.ColumnName = "LimiteDe"
-				colvarLimiteDe.DataType = DbType.Double
-				colvarLimiteDe.MaxLength = 0
-				colvarLimiteDe.AutoIncrement = False
-				colvarLimiteDe.IsNullable = True
-				colvarLimiteDe.IsPrimaryKey = False
-				colvarLimiteDe.IsForeignKey = False
-				colvarLimiteDe.IsReadOnly = False
-				schema.Columns.Add(colvarLimiteDe)
-
-				Dim colvarTipoParcela As New TableSchema.TableColumn(schema)
-				colvarTipoParcela.ColumnName = "TipoParcela"
-				colvarTipoParcela.DataType = DbType.String
-				colvarTipoParcela.MaxLength = 0
-				colvarTipoParcela.AutoIncrement = False
-				colvarTipoParcela.IsNullable = True
-				colvarTipoParcela.IsPrimaryKey = False
-				colvarTipoParcela.IsForeignKey = False
-				colvarTipoParcela.IsReadOnly = False
-				schema.Columns.Add(colvarTipoParcela)
-
-				Dim colvarValorExcesso As New TableSchema.TableColumn(schema)
-				colvarValorExcesso.ColumnName = "ValorExcesso"
-				colvarValorExcesso.DataType = DbType.Double
-				colvarValorExcesso.MaxLength = 0
-				colvarValorExcesso.AutoIncrement = False
-				colvarValorExcesso.IsNullable = True
-				colvarValorExcesso.IsPrimaryKey = False
-				colvarValorExcesso.IsForeignKey = False
-				colvarValorExcesso.IsReadOnly = False
-				schema.Columns.Add(colvarValorExcesso)
-
 				Dim colvarEscalao As New TableSchema.TableColumn(schema)
 				colvarEscalao.ColumnName = "Escalao"
 				colvarEscalao.DataType = DbType.String
@@ -141,6 +119,17 @@ Namespace DALPESSOAL
 				colvarEscalao.IsReadOnly = False
 				schema.Columns.Add(colvarEscalao)
 
+				Dim colvarLimiteDe As New TableSchema.TableColumn(schema)
+				colvarLimiteDe.ColumnName = "LimiteDe"
+				colvarLimiteDe.DataType = DbType.Double
+				colvarLimiteDe.MaxLength = 0
+				colvarLimiteDe.AutoIncrement = False
+				colvarLimiteDe.IsNullable = True
+				colvarLimiteDe.IsPrimaryKey = False
+				colvarLimiteDe.IsForeignKey = False
+				colvarLimiteDe.IsReadOnly = False
+				schema.Columns.Add(colvarLimiteDe)
+
 				Dim colvarLimiteAte As New TableSchema.TableColumn(schema)
 				colvarLimiteAte.ColumnName = "LimiteAte"
 				colvarLimiteAte.DataType = DbType.Double
@@ -151,6 +140,17 @@ Namespace DALPESSOAL
 				colvarLimiteAte.IsForeignKey = False
 				colvarLimiteAte.IsReadOnly = False
 				schema.Columns.Add(colvarLimiteAte)
+
+				Dim colvarTipoParcela As New TableSchema.TableColumn(schema)
+				colvarTipoParcela.ColumnName = "TipoParcela"
+				colvarTipoParcela.DataType = DbType.String
+				colvarTipoParcela.MaxLength = 0
+				colvarTipoParcela.AutoIncrement = False
+				colvarTipoParcela.IsNullable = True
+				colvarTipoParcela.IsPrimaryKey = False
+				colvarTipoParcela.IsForeignKey = False
+				colvarTipoParcela.IsReadOnly = False
+				schema.Columns.Add(colvarTipoParcela)
 
 				Dim colvarValorParcela As New TableSchema.TableColumn(schema)
 				colvarValorParcela.ColumnName = "ValorParcela"
@@ -173,6 +173,17 @@ Namespace DALPESSOAL
 				colvarTipoExcesso.IsForeignKey = False
 				colvarTipoExcesso.IsReadOnly = False
 				schema.Columns.Add(colvarTipoExcesso)
+
+				Dim colvarValorExcesso As New TableSchema.TableColumn(schema)
+				colvarValorExcesso.ColumnName = "ValorExcesso"
+				colvarValorExcesso.DataType = DbType.Double
+				colvarValorExcesso.MaxLength = 0
+				colvarValorExcesso.AutoIncrement = False
+				colvarValorExcesso.IsNullable = True
+				colvarValorExcesso.IsPrimaryKey = False
+				colvarValorExcesso.IsForeignKey = False
+				colvarValorExcesso.IsReadOnly = False
+				schema.Columns.Add(colvarValorExcesso)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("TabelaIRT", schema)
@@ -212,6 +223,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.AnoCivil, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.AnoCivil, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DeletedOn")> _
+		Public Property DeletedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DeletedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DeletedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
+				If Not value Then
+					SetColumnValue(Columns.DeletedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -256,6 +297,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Escalao")> _
+		Public Property Escalao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Escalao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Escalao, value)
+			End Set
+		End Property
+
 		<XmlAttribute("LimiteDe")> _
 		Public Property LimiteDe() As Double
 			Get
@@ -286,56 +337,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("TipoParcela")> _
-		Public Property TipoParcela() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.TipoParcela)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.TipoParcela, value)
-			End Set
-		End Property
-
-		<XmlAttribute("ValorExcesso")> _
-		Public Property ValorExcesso() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorExcesso)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorExcesso, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorExcessoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorExcesso) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorExcesso)
-				If Not value Then
-					SetColumnValue(Columns.ValorExcesso, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorExcesso, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Escalao")> _
-		Public Property Escalao() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Escalao)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Escalao, value)
-			End Set
-		End Property
-
 		<XmlAttribute("LimiteAte")> _
 		Public Property LimiteAte() As Double
 			Get
@@ -363,6 +364,16 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.LimiteAte, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TipoParcela")> _
+		Public Property TipoParcela() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.TipoParcela)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.TipoParcela, value)
 			End Set
 		End Property
 
@@ -405,6 +416,36 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.TipoExcesso, value)
 			End Set
 		End Property
+
+		<XmlAttribute("ValorExcesso")> _
+		Public Property ValorExcesso() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorExcesso)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorExcesso, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorExcessoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorExcesso) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorExcesso)
+				If Not value Then
+					SetColumnValue(Columns.ValorExcesso, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorExcesso, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -414,43 +455,43 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_IrtColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_IrtColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LimiteDeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoParcelaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorExcessoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LimiteDeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LimiteAteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LimiteAteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoParcelaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
@@ -468,21 +509,28 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property ValorExcessoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared AnoCivil As String = "AnoCivil"
+			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared Pk_Irt As String = "PK_Irt"
 			Public Shared Taxa As String = "Taxa"
-			Public Shared LimiteDe As String = "LimiteDe"
-			Public Shared TipoParcela As String = "TipoParcela"
-			Public Shared ValorExcesso As String = "ValorExcesso"
 			Public Shared Escalao As String = "Escalao"
+			Public Shared LimiteDe As String = "LimiteDe"
 			Public Shared LimiteAte As String = "LimiteAte"
+			Public Shared TipoParcela As String = "TipoParcela"
 			Public Shared ValorParcela As String = "ValorParcela"
 			Public Shared TipoExcesso As String = "TipoExcesso"
+			Public Shared ValorExcesso As String = "ValorExcesso"
 		End Structure
 #End Region
 	End Class

@@ -108,17 +108,6 @@ Namespace DALPESSOAL
 				colvarRetroactivo.IsReadOnly = False
 				schema.Columns.Add(colvarRetroactivo)
 
-				Dim colvarCodigoInterno As New TableSchema.TableColumn(schema)
-				colvarCodigoInterno.ColumnName = "CodigoInterno"
-				colvarCodigoInterno.DataType = DbType.String
-				colvarCodigoInterno.MaxLength = 0
-				colvarCodigoInterno.AutoIncrement = False
-				colvarCodigoInterno.IsNullable = True
-				colvarCodigoInterno.IsPrimaryKey = False
-				colvarCodigoInterno.IsForeignKey = False
-				colvarCodigoInterno.IsReadOnly = False
-				schema.Columns.Add(colvarCodigoInterno)
-
 				Dim colvarClassificacaoEconomica As New TableSchema.TableColumn(schema)
 				colvarClassificacaoEconomica.ColumnName = "ClassificacaoEconomica"
 				colvarClassificacaoEconomica.DataType = DbType.String
@@ -130,16 +119,16 @@ Namespace DALPESSOAL
 				colvarClassificacaoEconomica.IsReadOnly = False
 				schema.Columns.Add(colvarClassificacaoEconomica)
 
-				Dim colvarDocente As New TableSchema.TableColumn(schema)
-				colvarDocente.ColumnName = "Docente"
-				colvarDocente.DataType = DbType.Boolean
-				colvarDocente.MaxLength = 0
-				colvarDocente.AutoIncrement = False
-				colvarDocente.IsNullable = True
-				colvarDocente.IsPrimaryKey = False
-				colvarDocente.IsForeignKey = False
-				colvarDocente.IsReadOnly = False
-				schema.Columns.Add(colvarDocente)
+				Dim colvarCodigoInterno As New TableSchema.TableColumn(schema)
+				colvarCodigoInterno.ColumnName = "CodigoInterno"
+				colvarCodigoInterno.DataType = DbType.String
+				colvarCodigoInterno.MaxLength = 0
+				colvarCodigoInterno.AutoIncrement = False
+				colvarCodigoInterno.IsNullable = True
+				colvarCodigoInterno.IsPrimaryKey = False
+				colvarCodigoInterno.IsForeignKey = False
+				colvarCodigoInterno.IsReadOnly = False
+				schema.Columns.Add(colvarCodigoInterno)
 
 				Dim colvarAbreviatura As New TableSchema.TableColumn(schema)
 				colvarAbreviatura.ColumnName = "Abreviatura"
@@ -152,6 +141,17 @@ Namespace DALPESSOAL
 				colvarAbreviatura.IsReadOnly = False
 				schema.Columns.Add(colvarAbreviatura)
 
+				Dim colvarDocente As New TableSchema.TableColumn(schema)
+				colvarDocente.ColumnName = "Docente"
+				colvarDocente.DataType = DbType.Boolean
+				colvarDocente.MaxLength = 0
+				colvarDocente.AutoIncrement = False
+				colvarDocente.IsNullable = True
+				colvarDocente.IsPrimaryKey = False
+				colvarDocente.IsForeignKey = False
+				colvarDocente.IsReadOnly = False
+				schema.Columns.Add(colvarDocente)
+
 				Dim colvarEntidade As New TableSchema.TableColumn(schema)
 				colvarEntidade.ColumnName = "Entidade"
 				colvarEntidade.DataType = DbType.String
@@ -162,17 +162,6 @@ Namespace DALPESSOAL
 				colvarEntidade.IsForeignKey = False
 				colvarEntidade.IsReadOnly = False
 				schema.Columns.Add(colvarEntidade)
-
-				Dim colvarDesignacaoAlternativa As New TableSchema.TableColumn(schema)
-				colvarDesignacaoAlternativa.ColumnName = "DesignacaoAlternativa"
-				colvarDesignacaoAlternativa.DataType = DbType.String
-				colvarDesignacaoAlternativa.MaxLength = 0
-				colvarDesignacaoAlternativa.AutoIncrement = False
-				colvarDesignacaoAlternativa.IsNullable = True
-				colvarDesignacaoAlternativa.IsPrimaryKey = False
-				colvarDesignacaoAlternativa.IsForeignKey = False
-				colvarDesignacaoAlternativa.IsReadOnly = False
-				schema.Columns.Add(colvarDesignacaoAlternativa)
 
 				Dim colvarClassificacao_Poc As New TableSchema.TableColumn(schema)
 				colvarClassificacao_Poc.ColumnName = "Classificacao_Poc"
@@ -195,6 +184,17 @@ Namespace DALPESSOAL
 				colvarClassifEconomicaAlternativa.IsForeignKey = False
 				colvarClassifEconomicaAlternativa.IsReadOnly = False
 				schema.Columns.Add(colvarClassifEconomicaAlternativa)
+
+				Dim colvarDesignacaoAlternativa As New TableSchema.TableColumn(schema)
+				colvarDesignacaoAlternativa.ColumnName = "DesignacaoAlternativa"
+				colvarDesignacaoAlternativa.DataType = DbType.String
+				colvarDesignacaoAlternativa.MaxLength = 0
+				colvarDesignacaoAlternativa.AutoIncrement = False
+				colvarDesignacaoAlternativa.IsNullable = True
+				colvarDesignacaoAlternativa.IsPrimaryKey = False
+				colvarDesignacaoAlternativa.IsForeignKey = False
+				colvarDesignacaoAlternativa.IsReadOnly = False
+				schema.Columns.Add(colvarDesignacaoAlternativa)
 
 				Dim colvarClassifEconomica_OrgaosSociais As New TableSchema.TableColumn(schema)
 				colvarClassifEconomica_OrgaosSociais.ColumnName = "ClassifEconomica_OrgaosSociais"
@@ -310,6 +310,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("ClassificacaoEconomica")> _
+		Public Property ClassificacaoEconomica() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ClassificacaoEconomica)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ClassificacaoEconomica, value)
+			End Set
+		End Property
+
 		<XmlAttribute("CodigoInterno")> _
 		Public Property CodigoInterno() As String
 			Get
@@ -320,13 +330,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("ClassificacaoEconomica")> _
-		Public Property ClassificacaoEconomica() As String
+		<XmlAttribute("Abreviatura")> _
+		Public Property Abreviatura() As String
 			Get
-				Return GetColumnValue(Of String)(Columns.ClassificacaoEconomica)
+				Return GetColumnValue(Of String)(Columns.Abreviatura)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.ClassificacaoEconomica, value)
+				SetColumnValue(Columns.Abreviatura, value)
 			End Set
 		End Property
 
@@ -360,16 +370,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Abreviatura")> _
-		Public Property Abreviatura() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Abreviatura)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Abreviatura, value)
-			End Set
-		End Property
-
 		<XmlAttribute("Entidade")> _
 		Public Property Entidade() As String
 			Get
@@ -377,16 +377,6 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Entidade, value)
-			End Set
-		End Property
-
-		<XmlAttribute("DesignacaoAlternativa")> _
-		Public Property DesignacaoAlternativa() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.DesignacaoAlternativa)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.DesignacaoAlternativa, value)
 			End Set
 		End Property
 
@@ -407,6 +397,16 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.ClassifEconomicaAlternativa, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DesignacaoAlternativa")> _
+		Public Property DesignacaoAlternativa() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.DesignacaoAlternativa)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.DesignacaoAlternativa, value)
 			End Set
 		End Property
 
@@ -456,25 +456,25 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodigoInternoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ClassificacaoEconomicaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ClassificacaoEconomicaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoInternoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DocenteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AbreviaturaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AbreviaturaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DocenteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
@@ -486,19 +486,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DesignacaoAlternativaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Classificacao_PocColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Classificacao_PocColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ClassifEconomicaAlternativaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ClassifEconomicaAlternativaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DesignacaoAlternativaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
@@ -525,14 +525,14 @@ Namespace DALPESSOAL
 			Public Shared TipoAbono As String = "TipoAbono"
 			Public Shared Designacao As String = "Designacao"
 			Public Shared Retroactivo As String = "Retroactivo"
-			Public Shared CodigoInterno As String = "CodigoInterno"
 			Public Shared ClassificacaoEconomica As String = "ClassificacaoEconomica"
-			Public Shared Docente As String = "Docente"
+			Public Shared CodigoInterno As String = "CodigoInterno"
 			Public Shared Abreviatura As String = "Abreviatura"
+			Public Shared Docente As String = "Docente"
 			Public Shared Entidade As String = "Entidade"
-			Public Shared DesignacaoAlternativa As String = "DesignacaoAlternativa"
 			Public Shared Classificacao_Poc As String = "Classificacao_Poc"
 			Public Shared ClassifEconomicaAlternativa As String = "ClassifEconomicaAlternativa"
+			Public Shared DesignacaoAlternativa As String = "DesignacaoAlternativa"
 			Public Shared ClassifEconomica_OrgaosSociais As String = "ClassifEconomica_OrgaosSociais"
 			Public Shared Classificacao_Poc_OrgaosSociais As String = "Classificacao_Poc_OrgaosSociais"
 		End Structure

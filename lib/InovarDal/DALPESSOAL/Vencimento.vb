@@ -86,17 +86,6 @@ Namespace DALPESSOAL
 				colvarFk_Pessoal.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Pessoal)
 
-				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
-				colvarFk_Escola.ColumnName = "FK_Escola"
-				colvarFk_Escola.DataType = DbType.Int32
-				colvarFk_Escola.MaxLength = 0
-				colvarFk_Escola.AutoIncrement = False
-				colvarFk_Escola.IsNullable = True
-				colvarFk_Escola.IsPrimaryKey = False
-				colvarFk_Escola.IsForeignKey = False
-				colvarFk_Escola.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Escola)
-
 				Dim colvarMes As New TableSchema.TableColumn(schema)
 				colvarMes.ColumnName = "Mes"
 				colvarMes.DataType = DbType.Int32
@@ -118,6 +107,17 @@ Namespace DALPESSOAL
 				colvarAno.IsForeignKey = False
 				colvarAno.IsReadOnly = False
 				schema.Columns.Add(colvarAno)
+
+				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
+				colvarFk_Escola.ColumnName = "FK_Escola"
+				colvarFk_Escola.DataType = DbType.Int32
+				colvarFk_Escola.MaxLength = 0
+				colvarFk_Escola.AutoIncrement = False
+				colvarFk_Escola.IsNullable = True
+				colvarFk_Escola.IsPrimaryKey = False
+				colvarFk_Escola.IsForeignKey = False
+				colvarFk_Escola.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Escola)
 
 				Dim colvarFonteFinanciamento As New TableSchema.TableColumn(schema)
 				colvarFonteFinanciamento.ColumnName = "FonteFinanciamento"
@@ -141,6 +141,17 @@ Namespace DALPESSOAL
 				colvarNome.IsReadOnly = False
 				schema.Columns.Add(colvarNome)
 
+				Dim colvarActividade As New TableSchema.TableColumn(schema)
+				colvarActividade.ColumnName = "Actividade"
+				colvarActividade.DataType = DbType.Int32
+				colvarActividade.MaxLength = 0
+				colvarActividade.AutoIncrement = False
+				colvarActividade.IsNullable = True
+				colvarActividade.IsPrimaryKey = False
+				colvarActividade.IsForeignKey = False
+				colvarActividade.IsReadOnly = False
+				schema.Columns.Add(colvarActividade)
+
 				Dim colvarIndice As New TableSchema.TableColumn(schema)
 				colvarIndice.ColumnName = "Indice"
 				colvarIndice.DataType = DbType.Double
@@ -151,6 +162,17 @@ Namespace DALPESSOAL
 				colvarIndice.IsForeignKey = False
 				colvarIndice.IsReadOnly = False
 				schema.Columns.Add(colvarIndice)
+
+				Dim colvarVencimentoBase As New TableSchema.TableColumn(schema)
+				colvarVencimentoBase.ColumnName = "VencimentoBase"
+				colvarVencimentoBase.DataType = DbType.Double
+				colvarVencimentoBase.MaxLength = 0
+				colvarVencimentoBase.AutoIncrement = False
+				colvarVencimentoBase.IsNullable = True
+				colvarVencimentoBase.IsPrimaryKey = False
+				colvarVencimentoBase.IsForeignKey = False
+				colvarVencimentoBase.IsReadOnly = False
+				schema.Columns.Add(colvarVencimentoBase)
 
 				Dim colvarTotalReceber As New TableSchema.TableColumn(schema)
 				colvarTotalReceber.ColumnName = "TotalReceber"
@@ -174,28 +196,6 @@ Namespace DALPESSOAL
 				colvarFk_Vinculo.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Vinculo)
 
-				Dim colvarActividade As New TableSchema.TableColumn(schema)
-				colvarActividade.ColumnName = "Actividade"
-				colvarActividade.DataType = DbType.Int32
-				colvarActividade.MaxLength = 0
-				colvarActividade.AutoIncrement = False
-				colvarActividade.IsNullable = True
-				colvarActividade.IsPrimaryKey = False
-				colvarActividade.IsForeignKey = False
-				colvarActividade.IsReadOnly = False
-				schema.Columns.Add(colvarActividade)
-
-				Dim colvarVencimentoBase As New TableSchema.TableColumn(schema)
-				colvarVencimentoBase.ColumnName = "VencimentoBase"
-				colvarVencimentoBase.DataType = DbType.Double
-				colvarVencimentoBase.MaxLength = 0
-				colvarVencimentoBase.AutoIncrement = False
-				colvarVencimentoBase.IsNullable = True
-				colvarVencimentoBase.IsPrimaryKey = False
-				colvarVencimentoBase.IsForeignKey = False
-				colvarVencimentoBase.IsReadOnly = False
-				schema.Columns.Add(colvarVencimentoBase)
-
 				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
 				colvarObservacoes.ColumnName = "Observacoes"
 				colvarObservacoes.DataType = DbType.String
@@ -206,17 +206,6 @@ Namespace DALPESSOAL
 				colvarObservacoes.IsForeignKey = False
 				colvarObservacoes.IsReadOnly = False
 				schema.Columns.Add(colvarObservacoes)
-
-				Dim colvarCategoriaProfissionalVenc As New TableSchema.TableColumn(schema)
-				colvarCategoriaProfissionalVenc.ColumnName = "CategoriaProfissionalVenc"
-				colvarCategoriaProfissionalVenc.DataType = DbType.String
-				colvarCategoriaProfissionalVenc.MaxLength = 0
-				colvarCategoriaProfissionalVenc.AutoIncrement = False
-				colvarCategoriaProfissionalVenc.IsNullable = True
-				colvarCategoriaProfissionalVenc.IsPrimaryKey = False
-				colvarCategoriaProfissionalVenc.IsForeignKey = False
-				colvarCategoriaProfissionalVenc.IsReadOnly = False
-				schema.Columns.Add(colvarCategoriaProfissionalVenc)
 
 				Dim colvarTotalAbonos As New TableSchema.TableColumn(schema)
 				colvarTotalAbonos.ColumnName = "TotalAbonos"
@@ -229,16 +218,16 @@ Namespace DALPESSOAL
 				colvarTotalAbonos.IsReadOnly = False
 				schema.Columns.Add(colvarTotalAbonos)
 
-				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
-				colvarModifiedOn.ColumnName = "ModifiedOn"
-				colvarModifiedOn.DataType = DbType.DateTime
-				colvarModifiedOn.MaxLength = 0
-				colvarModifiedOn.AutoIncrement = False
-				colvarModifiedOn.IsNullable = True
-				colvarModifiedOn.IsPrimaryKey = False
-				colvarModifiedOn.IsForeignKey = False
-				colvarModifiedOn.IsReadOnly = False
-				schema.Columns.Add(colvarModifiedOn)
+				Dim colvarCategoriaProfissionalVenc As New TableSchema.TableColumn(schema)
+				colvarCategoriaProfissionalVenc.ColumnName = "CategoriaProfissionalVenc"
+				colvarCategoriaProfissionalVenc.DataType = DbType.String
+				colvarCategoriaProfissionalVenc.MaxLength = 0
+				colvarCategoriaProfissionalVenc.AutoIncrement = False
+				colvarCategoriaProfissionalVenc.IsNullable = True
+				colvarCategoriaProfissionalVenc.IsPrimaryKey = False
+				colvarCategoriaProfissionalVenc.IsForeignKey = False
+				colvarCategoriaProfissionalVenc.IsReadOnly = False
+				schema.Columns.Add(colvarCategoriaProfissionalVenc)
 
 				Dim colvarVencimentoHorario As New TableSchema.TableColumn(schema)
 				colvarVencimentoHorario.ColumnName = "VencimentoHorario"
@@ -251,16 +240,38 @@ Namespace DALPESSOAL
 				colvarVencimentoHorario.IsReadOnly = False
 				schema.Columns.Add(colvarVencimentoHorario)
 
-				Dim colvarTaxaIRSVencimento As New TableSchema.TableColumn(schema)
-				colvarTaxaIRSVencimento.ColumnName = "TaxaIRSVencimento"
-				colvarTaxaIRSVencimento.DataType = DbType.Double
-				colvarTaxaIRSVencimento.MaxLength = 0
-				colvarTaxaIRSVencimento.AutoIncrement = False
-				colvarTaxaIRSVencimento.IsNullable = True
-				colvarTaxaIRSVencimento.IsPrimaryKey = False
-				colvarTaxaIRSVencimento.IsForeignKey = False
-				colvarTaxaIRSVencimento.IsReadOnly = False
-				schema.Columns.Add(colvarTaxaIRSVencimento)
+				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
+				colvarModifiedOn.ColumnName = "ModifiedOn"
+				colvarModifiedOn.DataType = DbType.DateTime
+				colvarModifiedOn.MaxLength = 0
+				colvarModifiedOn.AutoIncrement = False
+				colvarModifiedOn.IsNullable = True
+				colvarModifiedOn.IsPrimaryKey = False
+				colvarModifiedOn.IsForeignKey = False
+				colvarModifiedOn.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedOn)
+
+				Dim colvarHorarioSemanal As New TableSchema.TableColumn(schema)
+				colvarHorarioSemanal.ColumnName = "HorarioSemanal"
+				colvarHorarioSemanal.DataType = DbType.Double
+				colvarHorarioSemanal.MaxLength = 0
+				colvarHorarioSemanal.AutoIncrement = False
+				colvarHorarioSemanal.IsNullable = True
+				colvarHorarioSemanal.IsPrimaryKey = False
+				colvarHorarioSemanal.IsForeignKey = False
+				colvarHorarioSemanal.IsReadOnly = False
+				schema.Columns.Add(colvarHorarioSemanal)
+
+				Dim colvarTotalDescontos As New TableSchema.TableColumn(schema)
+				colvarTotalDescontos.ColumnName = "TotalDescontos"
+				colvarTotalDescontos.DataType = DbType.Double
+				colvarTotalDescontos.MaxLength = 0
+				colvarTotalDescontos.AutoIncrement = False
+				colvarTotalDescontos.IsNullable = True
+				colvarTotalDescontos.IsPrimaryKey = False
+				colvarTotalDescontos.IsForeignKey = False
+				colvarTotalDescontos.IsReadOnly = False
+				schema.Columns.Add(colvarTotalDescontos)
 
 				Dim colvarTaxaEntidadeSS As New TableSchema.TableColumn(schema)
 				colvarTaxaEntidadeSS.ColumnName = "TaxaEntidadeSS"
@@ -273,6 +284,17 @@ Namespace DALPESSOAL
 				colvarTaxaEntidadeSS.IsReadOnly = False
 				schema.Columns.Add(colvarTaxaEntidadeSS)
 
+				Dim colvarTaxaIRSVencimento As New TableSchema.TableColumn(schema)
+				colvarTaxaIRSVencimento.ColumnName = "TaxaIRSVencimento"
+				colvarTaxaIRSVencimento.DataType = DbType.Double
+				colvarTaxaIRSVencimento.MaxLength = 0
+				colvarTaxaIRSVencimento.AutoIncrement = False
+				colvarTaxaIRSVencimento.IsNullable = True
+				colvarTaxaIRSVencimento.IsPrimaryKey = False
+				colvarTaxaIRSVencimento.IsForeignKey = False
+				colvarTaxaIRSVencimento.IsReadOnly = False
+				schema.Columns.Add(colvarTaxaIRSVencimento)
+
 				Dim colvarSitFiscal_EstadoCivil As New TableSchema.TableColumn(schema)
 				colvarSitFiscal_EstadoCivil.ColumnName = "SitFiscal_EstadoCivil"
 				colvarSitFiscal_EstadoCivil.DataType = DbType.String
@@ -283,17 +305,6 @@ Namespace DALPESSOAL
 				colvarSitFiscal_EstadoCivil.IsForeignKey = False
 				colvarSitFiscal_EstadoCivil.IsReadOnly = False
 				schema.Columns.Add(colvarSitFiscal_EstadoCivil)
-
-				Dim colvarHorarioSemanal As New TableSchema.TableColumn(schema)
-				colvarHorarioSemanal.ColumnName = "HorarioSemanal"
-				colvarHorarioSemanal.DataType = DbType.Double
-				colvarHorarioSemanal.MaxLength = 0
-				colvarHorarioSemanal.AutoIncrement = False
-				colvarHorarioSemanal.IsNullable = True
-				colvarHorarioSemanal.IsPrimaryKey = False
-				colvarHorarioSemanal.IsForeignKey = False
-				colvarHorarioSemanal.IsReadOnly = False
-				schema.Columns.Add(colvarHorarioSemanal)
 
 				Dim colvarSitFiscal_Titulares As New TableSchema.TableColumn(schema)
 				colvarSitFiscal_Titulares.ColumnName = "SitFiscal_Titulares"
@@ -316,17 +327,6 @@ Namespace DALPESSOAL
 				colvarSitFiscal_Dependentes.IsForeignKey = False
 				colvarSitFiscal_Dependentes.IsReadOnly = False
 				schema.Columns.Add(colvarSitFiscal_Dependentes)
-
-				Dim colvarTotalDescontos As New TableSchema.TableColumn(schema)
-				colvarTotalDescontos.ColumnName = "TotalDescontos"
-				colvarTotalDescontos.DataType = DbType.Double
-				colvarTotalDescontos.MaxLength = 0
-				colvarTotalDescontos.AutoIncrement = False
-				colvarTotalDescontos.IsNullable = True
-				colvarTotalDescontos.IsPrimaryKey = False
-				colvarTotalDescontos.IsForeignKey = False
-				colvarTotalDescontos.IsReadOnly = False
-				schema.Columns.Add(colvarTotalDescontos)
 
 				Dim colvarHorarioCompleto As New TableSchema.TableColumn(schema)
 				colvarHorarioCompleto.ColumnName = "HorarioCompleto"
@@ -361,6 +361,28 @@ Namespace DALPESSOAL
 				colvarTipoProcessamento.IsReadOnly = False
 				schema.Columns.Add(colvarTipoProcessamento)
 
+				Dim colvarTaxaReducaoSalarial As New TableSchema.TableColumn(schema)
+				colvarTaxaReducaoSalarial.ColumnName = "TaxaReducaoSalarial"
+				colvarTaxaReducaoSalarial.DataType = DbType.Double
+				colvarTaxaReducaoSalarial.MaxLength = 0
+				colvarTaxaReducaoSalarial.AutoIncrement = False
+				colvarTaxaReducaoSalarial.IsNullable = True
+				colvarTaxaReducaoSalarial.IsPrimaryKey = False
+				colvarTaxaReducaoSalarial.IsForeignKey = False
+				colvarTaxaReducaoSalarial.IsReadOnly = False
+				schema.Columns.Add(colvarTaxaReducaoSalarial)
+
+				Dim colvarTipoProcessamentoAngola As New TableSchema.TableColumn(schema)
+				colvarTipoProcessamentoAngola.ColumnName = "TipoProcessamentoAngola"
+				colvarTipoProcessamentoAngola.DataType = DbType.String
+				colvarTipoProcessamentoAngola.MaxLength = 0
+				colvarTipoProcessamentoAngola.AutoIncrement = False
+				colvarTipoProcessamentoAngola.IsNullable = True
+				colvarTipoProcessamentoAngola.IsPrimaryKey = False
+				colvarTipoProcessamentoAngola.IsForeignKey = False
+				colvarTipoProcessamentoAngola.IsReadOnly = False
+				schema.Columns.Add(colvarTipoProcessamentoAngola)
+
 				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
 				colvarCreatedOn.ColumnName = "CreatedOn"
 				colvarCreatedOn.DataType = DbType.DateTime
@@ -382,17 +404,6 @@ Namespace DALPESSOAL
 				colvarTaxaIRSParaRetroactivo.IsForeignKey = False
 				colvarTaxaIRSParaRetroactivo.IsReadOnly = False
 				schema.Columns.Add(colvarTaxaIRSParaRetroactivo)
-
-				Dim colvarTaxaReducaoSalarial As New TableSchema.TableColumn(schema)
-				colvarTaxaReducaoSalarial.ColumnName = "TaxaReducaoSalarial"
-				colvarTaxaReducaoSalarial.DataType = DbType.Double
-				colvarTaxaReducaoSalarial.MaxLength = 0
-				colvarTaxaReducaoSalarial.AutoIncrement = False
-				colvarTaxaReducaoSalarial.IsNullable = True
-				colvarTaxaReducaoSalarial.IsPrimaryKey = False
-				colvarTaxaReducaoSalarial.IsForeignKey = False
-				colvarTaxaReducaoSalarial.IsReadOnly = False
-				schema.Columns.Add(colvarTaxaReducaoSalarial)
 
 				Dim colvarProcessoDocente As New TableSchema.TableColumn(schema)
 				colvarProcessoDocente.ColumnName = "ProcessoDocente"
@@ -460,16 +471,16 @@ Namespace DALPESSOAL
 				colvarGravouSemRecalcularDesc.IsReadOnly = False
 				schema.Columns.Add(colvarGravouSemRecalcularDesc)
 
-				Dim colvarTipoProcessamentoAngola As New TableSchema.TableColumn(schema)
-				colvarTipoProcessamentoAngola.ColumnName = "TipoProcessamentoAngola"
-				colvarTipoProcessamentoAngola.DataType = DbType.String
-				colvarTipoProcessamentoAngola.MaxLength = 0
-				colvarTipoProcessamentoAngola.AutoIncrement = False
-				colvarTipoProcessamentoAngola.IsNullable = True
-				colvarTipoProcessamentoAngola.IsPrimaryKey = False
-				colvarTipoProcessamentoAngola.IsForeignKey = False
-				colvarTipoProcessamentoAngola.IsReadOnly = False
-				schema.Columns.Add(colvarTipoProcessamentoAngola)
+				Dim colvarValorAbonosParaRetroactivo As New TableSchema.TableColumn(schema)
+				colvarValorAbonosParaRetroactivo.ColumnName = "ValorAbonosParaRetroactivo"
+				colvarValorAbonosParaRetroactivo.DataType = DbType.Double
+				colvarValorAbonosParaRetroactivo.MaxLength = 0
+				colvarValorAbonosParaRetroactivo.AutoIncrement = False
+				colvarValorAbonosParaRetroactivo.IsNullable = True
+				colvarValorAbonosParaRetroactivo.IsPrimaryKey = False
+				colvarValorAbonosParaRetroactivo.IsForeignKey = False
+				colvarValorAbonosParaRetroactivo.IsReadOnly = False
+				schema.Columns.Add(colvarValorAbonosParaRetroactivo)
 
 				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
 				colvarCreatedBy.ColumnName = "CreatedBy"
@@ -534,36 +545,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_Escola")> _
-		Public Property Fk_Escola() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Escola, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_EscolaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Escola, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Escola, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Mes")> _
 		Public Property Mes() As Integer
 			Get
@@ -624,6 +605,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Fk_Escola")> _
+		Public Property Fk_Escola() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Escola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_EscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Escola)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Escola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Escola, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("FonteFinanciamento")> _
 		Public Property FonteFinanciamento() As Integer
 			Get
@@ -664,6 +675,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Actividade")> _
+		Public Property Actividade() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Actividade)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Actividade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ActividadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Actividade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Actividade)
+				If Not value Then
+					SetColumnValue(Columns.Actividade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Actividade, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Indice")> _
 		Public Property Indice() As Double
 			Get
@@ -690,6 +731,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Indice, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Indice, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("VencimentoBase")> _
+		Public Property VencimentoBase() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoBase)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.VencimentoBase, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property VencimentoBaseHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoBase) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoBase)
+				If Not value Then
+					SetColumnValue(Columns.VencimentoBase, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.VencimentoBase, 0)
 				End If
 			End Set
 		End Property
@@ -754,66 +825,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Actividade")> _
-		Public Property Actividade() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Actividade)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Actividade, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ActividadeHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Actividade) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Actividade)
-				If Not value Then
-					SetColumnValue(Columns.Actividade, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Actividade, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("VencimentoBase")> _
-		Public Property VencimentoBase() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoBase)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.VencimentoBase, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property VencimentoBaseHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoBase) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoBase)
-				If Not value Then
-					SetColumnValue(Columns.VencimentoBase, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.VencimentoBase, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Observacoes")> _
 		Public Property Observacoes() As String
 			Get
@@ -821,16 +832,6 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Observacoes, value)
-			End Set
-		End Property
-
-		<XmlAttribute("CategoriaProfissionalVenc")> _
-		Public Property CategoriaProfissionalVenc() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CategoriaProfissionalVenc)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CategoriaProfissionalVenc, value)
 			End Set
 		End Property
 
@@ -860,6 +861,46 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.TotalAbonos, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.TotalAbonos, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CategoriaProfissionalVenc")> _
+		Public Property CategoriaProfissionalVenc() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CategoriaProfissionalVenc)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CategoriaProfissionalVenc, value)
+			End Set
+		End Property
+
+		<XmlAttribute("VencimentoHorario")> _
+		Public Property VencimentoHorario() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.VencimentoHorario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property VencimentoHorarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorario)
+				If Not value Then
+					SetColumnValue(Columns.VencimentoHorario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.VencimentoHorario, 0)
 				End If
 			End Set
 		End Property
@@ -894,10 +935,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("VencimentoHorario")> _
-		Public Property VencimentoHorario() As Double
+		<XmlAttribute("HorarioSemanal")> _
+		Public Property HorarioSemanal() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorario)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorarioSemanal)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -905,29 +946,29 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.VencimentoHorario, value)
+				SetColumnValue(Columns.HorarioSemanal, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property VencimentoHorarioHasValue() As Boolean
+		Public Property HorarioSemanalHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorario) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorarioSemanal) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorario)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorarioSemanal)
 				If Not value Then
-					SetColumnValue(Columns.VencimentoHorario, Nothing)
+					SetColumnValue(Columns.HorarioSemanal, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.VencimentoHorario, 0)
+					SetColumnValue(Columns.HorarioSemanal, 0)
 				End If
 			End Set
 		End Property
 
-		<XmlAttribute("TaxaIRSVencimento")> _
-		Public Property TaxaIRSVencimento() As Double
+		<XmlAttribute("TotalDescontos")> _
+		Public Property TotalDescontos() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaIRSVencimento)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TotalDescontos)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -935,21 +976,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.TaxaIRSVencimento, value)
+				SetColumnValue(Columns.TotalDescontos, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property TaxaIRSVencimentoHasValue() As Boolean
+		Public Property TotalDescontosHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaIRSVencimento) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TotalDescontos) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaIRSVencimento)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TotalDescontos)
 				If Not value Then
-					SetColumnValue(Columns.TaxaIRSVencimento, Nothing)
+					SetColumnValue(Columns.TotalDescontos, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TaxaIRSVencimento, 0)
+					SetColumnValue(Columns.TotalDescontos, 0)
 				End If
 			End Set
 		End Property
@@ -984,20 +1025,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("SitFiscal_EstadoCivil")> _
-		Public Property SitFiscal_EstadoCivil() As String
+		<XmlAttribute("TaxaIRSVencimento")> _
+		Public Property TaxaIRSVencimento() As Double
 			Get
-				Return GetColumnValue(Of String)(Columns.SitFiscal_EstadoCivil)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.SitFiscal_EstadoCivil, value)
-			End Set
-		End Property
-
-		<XmlAttribute("HorarioSemanal")> _
-		Public Property HorarioSemanal() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorarioSemanal)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaIRSVencimento)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -1005,22 +1036,32 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.HorarioSemanal, value)
+				SetColumnValue(Columns.TaxaIRSVencimento, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property HorarioSemanalHasValue() As Boolean
+		Public Property TaxaIRSVencimentoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.HorarioSemanal) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaIRSVencimento) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.HorarioSemanal)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaIRSVencimento)
 				If Not value Then
-					SetColumnValue(Columns.HorarioSemanal, Nothing)
+					SetColumnValue(Columns.TaxaIRSVencimento, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.HorarioSemanal, 0)
+					SetColumnValue(Columns.TaxaIRSVencimento, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("SitFiscal_EstadoCivil")> _
+		Public Property SitFiscal_EstadoCivil() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.SitFiscal_EstadoCivil)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.SitFiscal_EstadoCivil, value)
 			End Set
 		End Property
 
@@ -1080,36 +1121,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.SitFiscal_Dependentes, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.SitFiscal_Dependentes, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("TotalDescontos")> _
-		Public Property TotalDescontos() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TotalDescontos)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.TotalDescontos, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TotalDescontosHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TotalDescontos) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TotalDescontos)
-				If Not value Then
-					SetColumnValue(Columns.TotalDescontos, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TotalDescontos, 0)
 				End If
 			End Set
 		End Property
@@ -1184,6 +1195,46 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("TaxaReducaoSalarial")> _
+		Public Property TaxaReducaoSalarial() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaReducaoSalarial)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.TaxaReducaoSalarial, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TaxaReducaoSalarialHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaReducaoSalarial) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaReducaoSalarial)
+				If Not value Then
+					SetColumnValue(Columns.TaxaReducaoSalarial, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TaxaReducaoSalarial, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TipoProcessamentoAngola")> _
+		Public Property TipoProcessamentoAngola() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.TipoProcessamentoAngola)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.TipoProcessamentoAngola, value)
+			End Set
+		End Property
+
 		<XmlAttribute("CreatedOn")> _
 		Public Property CreatedOn() As DateTime
 			Get
@@ -1240,36 +1291,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.TaxaIRSParaRetroactivo, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.TaxaIRSParaRetroactivo, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("TaxaReducaoSalarial")> _
-		Public Property TaxaReducaoSalarial() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaReducaoSalarial)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.TaxaReducaoSalarial, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TaxaReducaoSalarialHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaReducaoSalarial) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaReducaoSalarial)
-				If Not value Then
-					SetColumnValue(Columns.TaxaReducaoSalarial, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TaxaReducaoSalarial, 0)
 				End If
 			End Set
 		End Property
@@ -1434,13 +1455,33 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("TipoProcessamentoAngola")> _
-		Public Property TipoProcessamentoAngola() As String
+		<XmlAttribute("ValorAbonosParaRetroactivo")> _
+		Public Property ValorAbonosParaRetroactivo() As Double
 			Get
-				Return GetColumnValue(Of String)(Columns.TipoProcessamentoAngola)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorAbonosParaRetroactivo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.TipoProcessamentoAngola, value)
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorAbonosParaRetroactivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorAbonosParaRetroactivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorAbonosParaRetroactivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorAbonosParaRetroactivo)
+				If Not value Then
+					SetColumnValue(Columns.ValorAbonosParaRetroactivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorAbonosParaRetroactivo, 0)
+				End If
 			End Set
 		End Property
 
@@ -1468,19 +1509,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -1498,31 +1539,31 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IndiceColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ActividadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TotalReceberColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IndiceColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VinculoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VencimentoBaseColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ActividadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TotalReceberColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VencimentoBaseColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VinculoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
@@ -1534,67 +1575,67 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CategoriaProfissionalVencColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TotalAbonosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TotalAbonosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CategoriaProfissionalVencColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VencimentoHorarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VencimentoHorarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaIRSVencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorarioSemanalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaEntidadeSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TotalDescontosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SitFiscal_EstadoCivilColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaEntidadeSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorarioSemanalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaIRSVencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SitFiscal_TitularesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SitFiscal_EstadoCivilColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SitFiscal_DependentesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SitFiscal_TitularesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TotalDescontosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SitFiscal_DependentesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
@@ -1618,69 +1659,75 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaReducaoSalarialColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaIRSParaRetroactivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoProcessamentoAngolaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaReducaoSalarialColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ProcessoDocenteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaIRSParaRetroactivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VinculoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ProcessoDocenteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(31)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaEntidadeCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VinculoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(32)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoReducaoTaxaIRSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaEntidadeCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(33)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoReducaoTaxaIRSValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoReducaoTaxaIRSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(34)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property GravouSemRecalcularDescColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoReducaoTaxaIRSValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(35)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoProcessamentoAngolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GravouSemRecalcularDescColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(36)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorAbonosParaRetroactivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(37)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(38)
 			End Get
 		End Property
 
@@ -1691,41 +1738,42 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Pk_Vencimento As String = "PK_Vencimento"
 			Public Shared Fk_Pessoal As String = "FK_Pessoal"
-			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared Mes As String = "Mes"
 			Public Shared Ano As String = "Ano"
+			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared FonteFinanciamento As String = "FonteFinanciamento"
 			Public Shared Nome As String = "Nome"
+			Public Shared Actividade As String = "Actividade"
 			Public Shared Indice As String = "Indice"
+			Public Shared VencimentoBase As String = "VencimentoBase"
 			Public Shared TotalReceber As String = "TotalReceber"
 			Public Shared Fk_Vinculo As String = "FK_Vinculo"
-			Public Shared Actividade As String = "Actividade"
-			Public Shared VencimentoBase As String = "VencimentoBase"
 			Public Shared Observacoes As String = "Observacoes"
-			Public Shared CategoriaProfissionalVenc As String = "CategoriaProfissionalVenc"
 			Public Shared TotalAbonos As String = "TotalAbonos"
-			Public Shared ModifiedOn As String = "ModifiedOn"
+			Public Shared CategoriaProfissionalVenc As String = "CategoriaProfissionalVenc"
 			Public Shared VencimentoHorario As String = "VencimentoHorario"
-			Public Shared TaxaIRSVencimento As String = "TaxaIRSVencimento"
-			Public Shared TaxaEntidadeSS As String = "TaxaEntidadeSS"
-			Public Shared SitFiscal_EstadoCivil As String = "SitFiscal_EstadoCivil"
+			Public Shared ModifiedOn As String = "ModifiedOn"
 			Public Shared HorarioSemanal As String = "HorarioSemanal"
+			Public Shared TotalDescontos As String = "TotalDescontos"
+			Public Shared TaxaEntidadeSS As String = "TaxaEntidadeSS"
+			Public Shared TaxaIRSVencimento As String = "TaxaIRSVencimento"
+			Public Shared SitFiscal_EstadoCivil As String = "SitFiscal_EstadoCivil"
 			Public Shared SitFiscal_Titulares As String = "SitFiscal_Titulares"
 			Public Shared SitFiscal_Dependentes As String = "SitFiscal_Dependentes"
-			Public Shared TotalDescontos As String = "TotalDescontos"
 			Public Shared HorarioCompleto As String = "HorarioCompleto"
 			Public Shared TaxaEfetivaMensalIRS As String = "TaxaEfetivaMensalIRS"
 			Public Shared TipoProcessamento As String = "TipoProcessamento"
+			Public Shared TaxaReducaoSalarial As String = "TaxaReducaoSalarial"
+			Public Shared TipoProcessamentoAngola As String = "TipoProcessamentoAngola"
 			Public Shared CreatedOn As String = "CreatedOn"
 			Public Shared TaxaIRSParaRetroactivo As String = "TaxaIRSParaRetroactivo"
-			Public Shared TaxaReducaoSalarial As String = "TaxaReducaoSalarial"
 			Public Shared ProcessoDocente As String = "ProcessoDocente"
 			Public Shared Vinculo As String = "Vinculo"
 			Public Shared TaxaEntidadeCGA As String = "TaxaEntidadeCGA"
 			Public Shared TipoReducaoTaxaIRS As String = "TipoReducaoTaxaIRS"
 			Public Shared TipoReducaoTaxaIRSValor As String = "TipoReducaoTaxaIRSValor"
 			Public Shared GravouSemRecalcularDesc As String = "GravouSemRecalcularDesc"
-			Public Shared TipoProcessamentoAngola As String = "TipoProcessamentoAngola"
+			Public Shared ValorAbonosParaRetroactivo As String = "ValorAbonosParaRetroactivo"
 			Public Shared CreatedBy As String = "CreatedBy"
 		End Structure
 #End Region

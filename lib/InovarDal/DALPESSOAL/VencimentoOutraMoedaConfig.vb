@@ -97,6 +97,17 @@ Namespace DALPESSOAL
 				colvarAno.IsReadOnly = False
 				schema.Columns.Add(colvarAno)
 
+				Dim colvarMes As New TableSchema.TableColumn(schema)
+				colvarMes.ColumnName = "Mes"
+				colvarMes.DataType = DbType.Int32
+				colvarMes.MaxLength = 0
+				colvarMes.AutoIncrement = False
+				colvarMes.IsNullable = True
+				colvarMes.IsPrimaryKey = False
+				colvarMes.IsForeignKey = False
+				colvarMes.IsReadOnly = False
+				schema.Columns.Add(colvarMes)
+
 				Dim colvarFk_Escola As New TableSchema.TableColumn(schema)
 				colvarFk_Escola.ColumnName = "FK_Escola"
 				colvarFk_Escola.DataType = DbType.Int32
@@ -190,6 +201,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Mes")> _
+		Public Property Mes() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Mes)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Mes, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MesHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Mes) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Mes)
+				If Not value Then
+					SetColumnValue(Columns.Mes, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Mes, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Fk_Escola")> _
 		Public Property Fk_Escola() As Integer
 			Get
@@ -240,9 +281,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_EscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
 			End Get
 		End Property
 
@@ -254,6 +301,7 @@ Namespace DALPESSOAL
 			Public Shared TaxaCambio As String = "TaxaCambio"
 			Public Shared Pk_VencimentoOutraMoedaConfig As String = "PK_VencimentoOutraMoedaConfig"
 			Public Shared Ano As String = "Ano"
+			Public Shared Mes As String = "Mes"
 			Public Shared Fk_Escola As String = "FK_Escola"
 		End Structure
 #End Region

@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
 				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
 				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
 				colvarFk_Vencimento.DataType = DbType.Int32
@@ -97,16 +108,27 @@ Namespace DALPESSOAL
 				colvarValorFinalOutraMoeda.IsReadOnly = False
 				schema.Columns.Add(colvarValorFinalOutraMoeda)
 
-				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
-				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.Int32
-				colvarFk_Pessoal.MaxLength = 0
-				colvarFk_Pessoal.AutoIncrement = False
-				colvarFk_Pessoal.IsNullable = True
-				colvarFk_Pessoal.IsPrimaryKey = False
-				colvarFk_Pessoal.IsForeignKey = False
-				colvarFk_Pessoal.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Pessoal)
+				Dim colvarValorSFNMT As New TableSchema.TableColumn(schema)
+				colvarValorSFNMT.ColumnName = "ValorSFNMT"
+				colvarValorSFNMT.DataType = DbType.Double
+				colvarValorSFNMT.MaxLength = 0
+				colvarValorSFNMT.AutoIncrement = False
+				colvarValorSFNMT.IsNullable = True
+				colvarValorSFNMT.IsPrimaryKey = False
+				colvarValorSFNMT.IsForeignKey = False
+				colvarValorSFNMT.IsReadOnly = False
+				schema.Columns.Add(colvarValorSFNMT)
+
+				Dim colvarFk_VencimentoOutraMoedaConfig As New TableSchema.TableColumn(schema)
+				colvarFk_VencimentoOutraMoedaConfig.ColumnName = "FK_VencimentoOutraMoedaConfig"
+				colvarFk_VencimentoOutraMoedaConfig.DataType = DbType.Int32
+				colvarFk_VencimentoOutraMoedaConfig.MaxLength = 0
+				colvarFk_VencimentoOutraMoedaConfig.AutoIncrement = False
+				colvarFk_VencimentoOutraMoedaConfig.IsNullable = True
+				colvarFk_VencimentoOutraMoedaConfig.IsPrimaryKey = False
+				colvarFk_VencimentoOutraMoedaConfig.IsForeignKey = False
+				colvarFk_VencimentoOutraMoedaConfig.IsReadOnly = False
+				schema.Columns.Add(colvarFk_VencimentoOutraMoedaConfig)
 
 				Dim colvarPk_VencimentoOutraMoedaValor As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentoOutraMoedaValor.ColumnName = "PK_VencimentoOutraMoedaValor"
@@ -130,6 +152,36 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
+			End Set
+		End Property
 
 		<XmlAttribute("Fk_Vencimento")> _
 		Public Property Fk_Vencimento() As Integer
@@ -221,10 +273,40 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_Pessoal")> _
-		Public Property Fk_Pessoal() As Integer
+		<XmlAttribute("ValorSFNMT")> _
+		Public Property ValorSFNMT() As Double
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorSFNMT)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorSFNMT, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorSFNMTHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorSFNMT) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorSFNMT)
+				If Not value Then
+					SetColumnValue(Columns.ValorSFNMT, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorSFNMT, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_VencimentoOutraMoedaConfig")> _
+		Public Property Fk_VencimentoOutraMoedaConfig() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoOutraMoedaConfig)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -232,21 +314,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Pessoal, value)
+				SetColumnValue(Columns.Fk_VencimentoOutraMoedaConfig, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Fk_PessoalHasValue() As Boolean
+		Public Property Fk_VencimentoOutraMoedaConfigHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoOutraMoedaConfig) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoOutraMoedaConfig)
 				If Not value Then
-					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+					SetColumnValue(Columns.Fk_VencimentoOutraMoedaConfig, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Pessoal, 0)
+					SetColumnValue(Columns.Fk_VencimentoOutraMoedaConfig, 0)
 				End If
 			End Set
 		End Property
@@ -263,33 +345,45 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorFinalEuroColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorFinalOutraMoedaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorFinalEuroColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorFinalOutraMoedaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentoOutraMoedaValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorSFNMTColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_VencimentoOutraMoedaConfigColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentoOutraMoedaValorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -298,10 +392,12 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared ValorFinalEuro As String = "ValorFinalEuro"
 			Public Shared ValorFinalOutraMoeda As String = "ValorFinalOutraMoeda"
-			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared ValorSFNMT As String = "ValorSFNMT"
+			Public Shared Fk_VencimentoOutraMoedaConfig As String = "FK_VencimentoOutraMoedaConfig"
 			Public Shared Pk_VencimentoOutraMoedaValor As String = "PK_VencimentoOutraMoedaValor"
 		End Structure
 #End Region

@@ -108,6 +108,28 @@ Namespace DALPESSOAL
 				colvarVencimento.IsReadOnly = False
 				schema.Columns.Add(colvarVencimento)
 
+				Dim colvarTosybeNiaactivoVenc As New TableSchema.TableColumn(schema)
+				colvarTosybeNiaactivoVenc.ColumnName = "TosybeNiaactivoVenc"
+				colvarTosybeNiaactivoVenc.DataType = DbType.Double
+				colvarTosybeNiaactivoVenc.MaxLength = 0
+				colvarTosybeNiaactivoVenc.AutoIncrement = False
+				colvarTosybeNiaactivoVenc.IsNullable = True
+				colvarTosybeNiaactivoVenc.IsPrimaryKey = False
+				colvarTosybeNiaactivoVenc.IsForeignKey = False
+				colvarTosybeNiaactivoVenc.IsReadOnly = False
+				schema.Columns.Add(colvarTosybeNiaactivoVenc)
+
+				Dim colvarAlteracoesObrigatorias As New TableSchema.TableColumn(schema)
+				colvarAlteracoesObrigatorias.ColumnName = "AlteracoesObrigatorias"
+				colvarAlteracoesObrigatorias.DataType = DbType.Double
+				colvarAlteracoesObrigatorias.MaxLength = 0
+				colvarAlteracoesObrigatorias.AutoIncrement = False
+				colvarAlteracoesObrigatorias.IsNullable = True
+				colvarAlteracoesObrigatorias.IsPrimaryKey = False
+				colvarAlteracoesObrigatorias.IsForeignKey = False
+				colvarAlteracoesObrigatorias.IsReadOnly = False
+				schema.Columns.Add(colvarAlteracoesObrigatorias)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("VencimentosBase", schema)
 			End If
@@ -219,6 +241,66 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("TosybeNiaactivoVenc")> _
+		Public Property TosybeNiaactivoVenc() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TosybeNiaactivoVenc)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.TosybeNiaactivoVenc, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TosybeNiaactivoVencHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TosybeNiaactivoVenc) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TosybeNiaactivoVenc)
+				If Not value Then
+					SetColumnValue(Columns.TosybeNiaactivoVenc, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TosybeNiaactivoVenc, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AlteracoesObrigatorias")> _
+		Public Property AlteracoesObrigatorias() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AlteracoesObrigatorias)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.AlteracoesObrigatorias, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AlteracoesObrigatoriasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.AlteracoesObrigatorias) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AlteracoesObrigatorias)
+				If Not value Then
+					SetColumnValue(Columns.AlteracoesObrigatorias, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AlteracoesObrigatorias, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -246,6 +328,18 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property TosybeNiaactivoVencColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AlteracoesObrigatoriasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -255,6 +349,8 @@ Namespace DALPESSOAL
 			Public Shared Pk_VencimentoBase As String = "PK_VencimentoBase"
 			Public Shared ValorProcessar As String = "ValorProcessar"
 			Public Shared Vencimento As String = "Vencimento"
+			Public Shared TosybeNiaactivoVenc As String = "TosybeNiaactivoVenc"
+			Public Shared AlteracoesObrigatorias As String = "AlteracoesObrigatorias"
 		End Structure
 #End Region
 	End Class

@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFk_FaltaFuncionario As New TableSchema.TableColumn(schema)
+				colvarFk_FaltaFuncionario.ColumnName = "FK_FaltaFuncionario"
+				colvarFk_FaltaFuncionario.DataType = DbType.Int32
+				colvarFk_FaltaFuncionario.MaxLength = 0
+				colvarFk_FaltaFuncionario.AutoIncrement = False
+				colvarFk_FaltaFuncionario.IsNullable = True
+				colvarFk_FaltaFuncionario.IsPrimaryKey = False
+				colvarFk_FaltaFuncionario.IsForeignKey = False
+				colvarFk_FaltaFuncionario.IsReadOnly = False
+				schema.Columns.Add(colvarFk_FaltaFuncionario)
+
 				Dim colvarPk_VencimentoBaseFaltaGreve As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentoBaseFaltaGreve.ColumnName = "PK_VencimentoBaseFaltaGreve"
 				colvarPk_VencimentoBaseFaltaGreve.DataType = DbType.Int32
@@ -85,17 +96,6 @@ Namespace DALPESSOAL
 				colvarFk_Vencimento.IsForeignKey = False
 				colvarFk_Vencimento.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Vencimento)
-
-				Dim colvarFk_FaltaFuncionario As New TableSchema.TableColumn(schema)
-				colvarFk_FaltaFuncionario.ColumnName = "FK_FaltaFuncionario"
-				colvarFk_FaltaFuncionario.DataType = DbType.Int32
-				colvarFk_FaltaFuncionario.MaxLength = 0
-				colvarFk_FaltaFuncionario.AutoIncrement = False
-				colvarFk_FaltaFuncionario.IsNullable = True
-				colvarFk_FaltaFuncionario.IsPrimaryKey = False
-				colvarFk_FaltaFuncionario.IsForeignKey = False
-				colvarFk_FaltaFuncionario.IsReadOnly = False
-				schema.Columns.Add(colvarFk_FaltaFuncionario)
 
 				Dim colvarTemposHoras As New TableSchema.TableColumn(schema)
 				colvarTemposHoras.ColumnName = "TemposHoras"
@@ -119,6 +119,36 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Fk_FaltaFuncionario")> _
+		Public Property Fk_FaltaFuncionario() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_FaltaFuncionario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_FaltaFuncionarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario)
+				If Not value Then
+					SetColumnValue(Columns.Fk_FaltaFuncionario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_FaltaFuncionario, 0)
+				End If
+			End Set
+		End Property
 
 		<XmlAttribute("Pk_VencimentoBaseFaltaGreve")> _
 		Public Property Pk_VencimentoBaseFaltaGreve() As Integer
@@ -160,36 +190,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_FaltaFuncionario")> _
-		Public Property Fk_FaltaFuncionario() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_FaltaFuncionario, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_FaltaFuncionarioHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario)
-				If Not value Then
-					SetColumnValue(Columns.Fk_FaltaFuncionario, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_FaltaFuncionario, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("TemposHoras")> _
 		Public Property TemposHoras() As Double
 			Get
@@ -222,19 +222,19 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_VencimentoBaseFaltaGreveColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_FaltaFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_VencimentoBaseFaltaGreveColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_FaltaFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -251,9 +251,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Fk_FaltaFuncionario As String = "FK_FaltaFuncionario"
 			Public Shared Pk_VencimentoBaseFaltaGreve As String = "PK_VencimentoBaseFaltaGreve"
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
-			Public Shared Fk_FaltaFuncionario As String = "FK_FaltaFuncionario"
 			Public Shared TemposHoras As String = "TemposHoras"
 		End Structure
 #End Region

@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarAnosAnteriores As New TableSchema.TableColumn(schema)
+				colvarAnosAnteriores.ColumnName = "AnosAnteriores"
+				colvarAnosAnteriores.DataType = DbType.Boolean
+				colvarAnosAnteriores.MaxLength = 0
+				colvarAnosAnteriores.AutoIncrement = False
+				colvarAnosAnteriores.IsNullable = True
+				colvarAnosAnteriores.IsPrimaryKey = False
+				colvarAnosAnteriores.IsForeignKey = False
+				colvarAnosAnteriores.IsReadOnly = False
+				schema.Columns.Add(colvarAnosAnteriores)
+
 				Dim colvarFk_VencimentoBase As New TableSchema.TableColumn(schema)
 				colvarFk_VencimentoBase.ColumnName = "FK_VencimentoBase"
 				colvarFk_VencimentoBase.DataType = DbType.Int32
@@ -75,16 +86,16 @@ Namespace DALPESSOAL
 				colvarFk_VencimentoBase.IsReadOnly = False
 				schema.Columns.Add(colvarFk_VencimentoBase)
 
-				Dim colvarAnosAnteriores As New TableSchema.TableColumn(schema)
-				colvarAnosAnteriores.ColumnName = "AnosAnteriores"
-				colvarAnosAnteriores.DataType = DbType.Boolean
-				colvarAnosAnteriores.MaxLength = 0
-				colvarAnosAnteriores.AutoIncrement = False
-				colvarAnosAnteriores.IsNullable = True
-				colvarAnosAnteriores.IsPrimaryKey = False
-				colvarAnosAnteriores.IsForeignKey = False
-				colvarAnosAnteriores.IsReadOnly = False
-				schema.Columns.Add(colvarAnosAnteriores)
+				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
+				colvarDeletedOn.ColumnName = "DeletedOn"
+				colvarDeletedOn.DataType = DbType.DateTime
+				colvarDeletedOn.MaxLength = 0
+				colvarDeletedOn.AutoIncrement = False
+				colvarDeletedOn.IsNullable = True
+				colvarDeletedOn.IsPrimaryKey = False
+				colvarDeletedOn.IsForeignKey = False
+				colvarDeletedOn.IsReadOnly = False
+				schema.Columns.Add(colvarDeletedOn)
 
 				Dim colvarMesDoRetroativo As New TableSchema.TableColumn(schema)
 				colvarMesDoRetroativo.ColumnName = "MesDoRetroativo"
@@ -185,6 +196,17 @@ Namespace DALPESSOAL
 				colvarSubFerias.IsReadOnly = False
 				schema.Columns.Add(colvarSubFerias)
 
+				Dim colvarSubNatal As New TableSchema.TableColumn(schema)
+				colvarSubNatal.ColumnName = "SubNatal"
+				colvarSubNatal.DataType = DbType.Boolean
+				colvarSubNatal.MaxLength = 0
+				colvarSubNatal.AutoIncrement = False
+				colvarSubNatal.IsNullable = True
+				colvarSubNatal.IsPrimaryKey = False
+				colvarSubNatal.IsForeignKey = False
+				colvarSubNatal.IsReadOnly = False
+				schema.Columns.Add(colvarSubNatal)
+
 				Dim colvarRegistoManual As New TableSchema.TableColumn(schema)
 				colvarRegistoManual.ColumnName = "RegistoManual"
 				colvarRegistoManual.DataType = DbType.Boolean
@@ -218,6 +240,17 @@ Namespace DALPESSOAL
 				colvarNumDiasGreve.IsReadOnly = False
 				schema.Columns.Add(colvarNumDiasGreve)
 
+				Dim colvarNumTemposHorasGreve As New TableSchema.TableColumn(schema)
+				colvarNumTemposHorasGreve.ColumnName = "NumTemposHorasGreve"
+				colvarNumTemposHorasGreve.DataType = DbType.Double
+				colvarNumTemposHorasGreve.MaxLength = 0
+				colvarNumTemposHorasGreve.AutoIncrement = False
+				colvarNumTemposHorasGreve.IsNullable = True
+				colvarNumTemposHorasGreve.IsPrimaryKey = False
+				colvarNumTemposHorasGreve.IsForeignKey = False
+				colvarNumTemposHorasGreve.IsReadOnly = False
+				schema.Columns.Add(colvarNumTemposHorasGreve)
+
 				Dim colvarMudouSSCGA As New TableSchema.TableColumn(schema)
 				colvarMudouSSCGA.ColumnName = "MudouSSCGA"
 				colvarMudouSSCGA.DataType = DbType.Boolean
@@ -240,28 +273,6 @@ Namespace DALPESSOAL
 				colvarHorarioIncompleto.IsReadOnly = False
 				schema.Columns.Add(colvarHorarioIncompleto)
 
-				Dim colvarSubNatal As New TableSchema.TableColumn(schema)
-				colvarSubNatal.ColumnName = "SubNatal"
-				colvarSubNatal.DataType = DbType.Boolean
-				colvarSubNatal.MaxLength = 0
-				colvarSubNatal.AutoIncrement = False
-				colvarSubNatal.IsNullable = True
-				colvarSubNatal.IsPrimaryKey = False
-				colvarSubNatal.IsForeignKey = False
-				colvarSubNatal.IsReadOnly = False
-				schema.Columns.Add(colvarSubNatal)
-
-				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
-				colvarDeletedOn.ColumnName = "DeletedOn"
-				colvarDeletedOn.DataType = DbType.DateTime
-				colvarDeletedOn.MaxLength = 0
-				colvarDeletedOn.AutoIncrement = False
-				colvarDeletedOn.IsNullable = True
-				colvarDeletedOn.IsPrimaryKey = False
-				colvarDeletedOn.IsForeignKey = False
-				colvarDeletedOn.IsReadOnly = False
-				schema.Columns.Add(colvarDeletedOn)
-
 				Dim colvarDeletedBy As New TableSchema.TableColumn(schema)
 				colvarDeletedBy.ColumnName = "DeletedBy"
 				colvarDeletedBy.DataType = DbType.String
@@ -272,17 +283,6 @@ Namespace DALPESSOAL
 				colvarDeletedBy.IsForeignKey = False
 				colvarDeletedBy.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedBy)
-
-				Dim colvarNumTemposHorasGreve As New TableSchema.TableColumn(schema)
-				colvarNumTemposHorasGreve.ColumnName = "NumTemposHorasGreve"
-				colvarNumTemposHorasGreve.DataType = DbType.Double
-				colvarNumTemposHorasGreve.MaxLength = 0
-				colvarNumTemposHorasGreve.AutoIncrement = False
-				colvarNumTemposHorasGreve.IsNullable = True
-				colvarNumTemposHorasGreve.IsPrimaryKey = False
-				colvarNumTemposHorasGreve.IsForeignKey = False
-				colvarNumTemposHorasGreve.IsReadOnly = False
-				schema.Columns.Add(colvarNumTemposHorasGreve)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("VencimentosBaseRetroAltPosRemun", schema)
@@ -295,6 +295,36 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("AnosAnteriores")> _
+		Public Property AnosAnteriores() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AnosAnteriores)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.AnosAnteriores, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnosAnterioresHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AnosAnteriores) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AnosAnteriores)
+				If Not value Then
+					SetColumnValue(Columns.AnosAnteriores, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AnosAnteriores, False)
+				End If
+			End Set
+		End Property
 
 		<XmlAttribute("Fk_VencimentoBase")> _
 		Public Property Fk_VencimentoBase() As Integer
@@ -326,32 +356,32 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("AnosAnteriores")> _
-		Public Property AnosAnteriores() As Boolean
+		<XmlAttribute("DeletedOn")> _
+		Public Property DeletedOn() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AnosAnteriores)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
 				If columnValue Is Nothing Then
-					Return False
+					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.AnosAnteriores, value)
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DeletedOn, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property AnosAnterioresHasValue() As Boolean
+		Public Property DeletedOnHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AnosAnteriores) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AnosAnteriores)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
 				If Not value Then
-					SetColumnValue(Columns.AnosAnteriores, Nothing)
+					SetColumnValue(Columns.DeletedOn, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.AnosAnteriores, False)
+					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -606,6 +636,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("SubNatal")> _
+		Public Property SubNatal() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SubNatal)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.SubNatal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property SubNatalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SubNatal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SubNatal)
+				If Not value Then
+					SetColumnValue(Columns.SubNatal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SubNatal, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("RegistoManual")> _
 		Public Property RegistoManual() As Boolean
 			Get
@@ -696,6 +756,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("NumTemposHorasGreve")> _
+		Public Property NumTemposHorasGreve() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.NumTemposHorasGreve)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.NumTemposHorasGreve, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumTemposHorasGreveHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.NumTemposHorasGreve) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.NumTemposHorasGreve)
+				If Not value Then
+					SetColumnValue(Columns.NumTemposHorasGreve, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumTemposHorasGreve, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("MudouSSCGA")> _
 		Public Property MudouSSCGA() As Boolean
 			Get
@@ -736,66 +826,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("SubNatal")> _
-		Public Property SubNatal() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SubNatal)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.SubNatal, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property SubNatalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SubNatal) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SubNatal)
-				If Not value Then
-					SetColumnValue(Columns.SubNatal, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.SubNatal, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("DeletedOn")> _
-		Public Property DeletedOn() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DeletedOn, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DeletedOnHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DeletedOn)
-				If Not value Then
-					SetColumnValue(Columns.DeletedOn, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("DeletedBy")> _
 		Public Property DeletedBy() As String
 			Get
@@ -805,154 +835,124 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.DeletedBy, value)
 			End Set
 		End Property
-
-		<XmlAttribute("NumTemposHorasGreve")> _
-		Public Property NumTemposHorasGreve() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.NumTemposHorasGreve)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.NumTemposHorasGreve, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NumTemposHorasGreveHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.NumTemposHorasGreve) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.NumTemposHorasGreve)
-				If Not value Then
-					SetColumnValue(Columns.NumTemposHorasGreve, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.NumTemposHorasGreve, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Fk_VencimentoBaseColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnosAnterioresColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnosAnterioresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoBaseColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesDoRetroativoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentoBaseRetroAlPosRemunColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesDoRetroativoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoDoRetroativoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_VencimentoBaseRetroAlPosRemunColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IndiceMesRetroativoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoDoRetroativoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VencRecebidoMesRetroativoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IndiceMesRetroativoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VencimentoBaseAtualColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VencRecebidoMesRetroativoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroDiasVencColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VencimentoBaseAtualColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorRetroativoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroDiasVencColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SubFeriasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorRetroativoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SubFeriasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AlteracaoManualColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SubNatalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumDiasGreveColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RegistoManualColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MudouSSCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AlteracaoManualColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorarioIncompletoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumDiasGreveColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SubNatalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumTemposHorasGreveColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MudouSSCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorarioIncompletoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumTemposHorasGreveColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
@@ -963,8 +963,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Fk_VencimentoBase As String = "FK_VencimentoBase"
 			Public Shared AnosAnteriores As String = "AnosAnteriores"
+			Public Shared Fk_VencimentoBase As String = "FK_VencimentoBase"
+			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared MesDoRetroativo As String = "MesDoRetroativo"
 			Public Shared Pk_VencimentoBaseRetroAlPosRemun As String = "PK_VencimentoBaseRetroAlPosRemun"
 			Public Shared AnoDoRetroativo As String = "AnoDoRetroativo"
@@ -974,15 +975,14 @@ Namespace DALPESSOAL
 			Public Shared NumeroDiasVenc As String = "NumeroDiasVenc"
 			Public Shared ValorRetroativo As String = "ValorRetroativo"
 			Public Shared SubFerias As String = "SubFerias"
+			Public Shared SubNatal As String = "SubNatal"
 			Public Shared RegistoManual As String = "RegistoManual"
 			Public Shared AlteracaoManual As String = "AlteracaoManual"
 			Public Shared NumDiasGreve As String = "NumDiasGreve"
+			Public Shared NumTemposHorasGreve As String = "NumTemposHorasGreve"
 			Public Shared MudouSSCGA As String = "MudouSSCGA"
 			Public Shared HorarioIncompleto As String = "HorarioIncompleto"
-			Public Shared SubNatal As String = "SubNatal"
-			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared DeletedBy As String = "DeletedBy"
-			Public Shared NumTemposHorasGreve As String = "NumTemposHorasGreve"
 		End Structure
 #End Region
 	End Class

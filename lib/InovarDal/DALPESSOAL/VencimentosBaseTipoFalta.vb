@@ -64,6 +64,28 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFk_VencimentoBase As New TableSchema.TableColumn(schema)
+				colvarFk_VencimentoBase.ColumnName = "FK_VencimentoBase"
+				colvarFk_VencimentoBase.DataType = DbType.Int32
+				colvarFk_VencimentoBase.MaxLength = 0
+				colvarFk_VencimentoBase.AutoIncrement = False
+				colvarFk_VencimentoBase.IsNullable = True
+				colvarFk_VencimentoBase.IsPrimaryKey = False
+				colvarFk_VencimentoBase.IsForeignKey = False
+				colvarFk_VencimentoBase.IsReadOnly = False
+				schema.Columns.Add(colvarFk_VencimentoBase)
+
+				Dim colvarDias As New TableSchema.TableColumn(schema)
+				colvarDias.ColumnName = "Dias"
+				colvarDias.DataType = DbType.Double
+				colvarDias.MaxLength = 0
+				colvarDias.AutoIncrement = False
+				colvarDias.IsNullable = True
+				colvarDias.IsPrimaryKey = False
+				colvarDias.IsForeignKey = False
+				colvarDias.IsReadOnly = False
+				schema.Columns.Add(colvarDias)
+
 				Dim colvarTempos As New TableSchema.TableColumn(schema)
 				colvarTempos.ColumnName = "Tempos"
 				colvarTempos.DataType = DbType.Int32
@@ -74,6 +96,17 @@ Namespace DALPESSOAL
 				colvarTempos.IsForeignKey = False
 				colvarTempos.IsReadOnly = False
 				schema.Columns.Add(colvarTempos)
+
+				Dim colvarValor As New TableSchema.TableColumn(schema)
+				colvarValor.ColumnName = "Valor"
+				colvarValor.DataType = DbType.Double
+				colvarValor.MaxLength = 0
+				colvarValor.AutoIncrement = False
+				colvarValor.IsNullable = True
+				colvarValor.IsPrimaryKey = False
+				colvarValor.IsForeignKey = False
+				colvarValor.IsReadOnly = False
+				schema.Columns.Add(colvarValor)
 
 				Dim colvarValorAlteracoes As New TableSchema.TableColumn(schema)
 				colvarValorAlteracoes.ColumnName = "ValorAlteracoes"
@@ -97,28 +130,6 @@ Namespace DALPESSOAL
 				colvarTipo.IsReadOnly = False
 				schema.Columns.Add(colvarTipo)
 
-				Dim colvarValor As New TableSchema.TableColumn(schema)
-				colvarValor.ColumnName = "Valor"
-				colvarValor.DataType = DbType.Double
-				colvarValor.MaxLength = 0
-				colvarValor.AutoIncrement = False
-				colvarValor.IsNullable = True
-				colvarValor.IsPrimaryKey = False
-				colvarValor.IsForeignKey = False
-				colvarValor.IsReadOnly = False
-				schema.Columns.Add(colvarValor)
-
-				Dim colvarFk_VencimentoBase As New TableSchema.TableColumn(schema)
-				colvarFk_VencimentoBase.ColumnName = "FK_VencimentoBase"
-				colvarFk_VencimentoBase.DataType = DbType.Int32
-				colvarFk_VencimentoBase.MaxLength = 0
-				colvarFk_VencimentoBase.AutoIncrement = False
-				colvarFk_VencimentoBase.IsNullable = True
-				colvarFk_VencimentoBase.IsPrimaryKey = False
-				colvarFk_VencimentoBase.IsForeignKey = False
-				colvarFk_VencimentoBase.IsReadOnly = False
-				schema.Columns.Add(colvarFk_VencimentoBase)
-
 				Dim colvarPk_VencimentosBaseTipoFalta As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentosBaseTipoFalta.ColumnName = "PK_VencimentosBaseTipoFalta"
 				colvarPk_VencimentosBaseTipoFalta.DataType = DbType.Int32
@@ -141,6 +152,66 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Fk_VencimentoBase")> _
+		Public Property Fk_VencimentoBase() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoBase)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_VencimentoBase, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_VencimentoBaseHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoBase) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoBase)
+				If Not value Then
+					SetColumnValue(Columns.Fk_VencimentoBase, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_VencimentoBase, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Dias")> _
+		Public Property Dias() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Dias, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DiasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Dias) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
+				If Not value Then
+					SetColumnValue(Columns.Dias, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Dias, 0)
+				End If
+			End Set
+		End Property
 
 		<XmlAttribute("Tempos")> _
 		Public Property Tempos() As Integer
@@ -168,6 +239,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Tempos, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Tempos, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Valor")> _
+		Public Property Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
+				If Not value Then
+					SetColumnValue(Columns.Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor, 0)
 				End If
 			End Set
 		End Property
@@ -232,66 +333,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Valor")> _
-		Public Property Valor() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Valor, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
-				If Not value Then
-					SetColumnValue(Columns.Valor, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Valor, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_VencimentoBase")> _
-		Public Property Fk_VencimentoBase() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoBase)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_VencimentoBase, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_VencimentoBaseHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoBase) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_VencimentoBase)
-				If Not value Then
-					SetColumnValue(Columns.Fk_VencimentoBase, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_VencimentoBase, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_VencimentosBaseTipoFalta")> _
 		Public Property Pk_VencimentosBaseTipoFalta() As Integer
 			Get
@@ -304,19 +345,19 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property TemposColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoBaseColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorAlteracoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemposColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -328,15 +369,21 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VencimentoBaseColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorAlteracoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentosBaseTipoFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentosBaseTipoFaltaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -345,11 +392,12 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Fk_VencimentoBase As String = "FK_VencimentoBase"
+			Public Shared Dias As String = "Dias"
 			Public Shared Tempos As String = "Tempos"
+			Public Shared Valor As String = "Valor"
 			Public Shared ValorAlteracoes As String = "ValorAlteracoes"
 			Public Shared Tipo As String = "Tipo"
-			Public Shared Valor As String = "Valor"
-			Public Shared Fk_VencimentoBase As String = "FK_VencimentoBase"
 			Public Shared Pk_VencimentosBaseTipoFalta As String = "PK_VencimentosBaseTipoFalta"
 		End Structure
 #End Region

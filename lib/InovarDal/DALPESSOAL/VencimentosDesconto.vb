@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarValor As New TableSchema.TableColumn(schema)
-				colvarValor.ColumnName = "Valor"
-				colvarValor.DataType = DbType.Double
-				colvarValor.MaxLength = 0
-				colvarValor.AutoIncrement = False
-				colvarValor.IsNullable = True
-				colvarValor.IsPrimaryKey = False
-				colvarValor.IsForeignKey = False
-				colvarValor.IsReadOnly = False
-				schema.Columns.Add(colvarValor)
-
 				Dim colvarFk_Desconto As New TableSchema.TableColumn(schema)
 				colvarFk_Desconto.ColumnName = "FK_Desconto"
 				colvarFk_Desconto.DataType = DbType.Int32
@@ -86,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_Desconto.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Desconto)
 
+				Dim colvarValor As New TableSchema.TableColumn(schema)
+				colvarValor.ColumnName = "Valor"
+				colvarValor.DataType = DbType.Double
+				colvarValor.MaxLength = 0
+				colvarValor.AutoIncrement = False
+				colvarValor.IsNullable = True
+				colvarValor.IsPrimaryKey = False
+				colvarValor.IsForeignKey = False
+				colvarValor.IsReadOnly = False
+				schema.Columns.Add(colvarValor)
+
 				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
 				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
 				colvarFk_Vencimento.DataType = DbType.Int32
@@ -96,6 +96,17 @@ Namespace DALPESSOAL
 				colvarFk_Vencimento.IsForeignKey = False
 				colvarFk_Vencimento.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Vencimento)
+
+				Dim colvarIncidenciaVB_Pt As New TableSchema.TableColumn(schema)
+				colvarIncidenciaVB_Pt.ColumnName = "IncidenciaVB_Pt"
+				colvarIncidenciaVB_Pt.DataType = DbType.Double
+				colvarIncidenciaVB_Pt.MaxLength = 0
+				colvarIncidenciaVB_Pt.AutoIncrement = False
+				colvarIncidenciaVB_Pt.IsNullable = True
+				colvarIncidenciaVB_Pt.IsPrimaryKey = False
+				colvarIncidenciaVB_Pt.IsForeignKey = False
+				colvarIncidenciaVB_Pt.IsReadOnly = False
+				schema.Columns.Add(colvarIncidenciaVB_Pt)
 
 				Dim colvarDescontoEntidadeVB_Pt As New TableSchema.TableColumn(schema)
 				colvarDescontoEntidadeVB_Pt.ColumnName = "DescontoEntidadeVB_Pt"
@@ -119,6 +130,17 @@ Namespace DALPESSOAL
 				colvarPk_VencimentoDesconto.IsReadOnly = False
 				schema.Columns.Add(colvarPk_VencimentoDesconto)
 
+				Dim colvarDescontoVB_Pt As New TableSchema.TableColumn(schema)
+				colvarDescontoVB_Pt.ColumnName = "DescontoVB_Pt"
+				colvarDescontoVB_Pt.DataType = DbType.Double
+				colvarDescontoVB_Pt.MaxLength = 0
+				colvarDescontoVB_Pt.AutoIncrement = False
+				colvarDescontoVB_Pt.IsNullable = True
+				colvarDescontoVB_Pt.IsPrimaryKey = False
+				colvarDescontoVB_Pt.IsForeignKey = False
+				colvarDescontoVB_Pt.IsReadOnly = False
+				schema.Columns.Add(colvarDescontoVB_Pt)
+
 				Dim colvarFk_PessoalDesconto As New TableSchema.TableColumn(schema)
 				colvarFk_PessoalDesconto.ColumnName = "FK_PessoalDesconto"
 				colvarFk_PessoalDesconto.DataType = DbType.Int32
@@ -140,28 +162,6 @@ Namespace DALPESSOAL
 				colvarTaxa_Pt.IsForeignKey = False
 				colvarTaxa_Pt.IsReadOnly = False
 				schema.Columns.Add(colvarTaxa_Pt)
-
-				Dim colvarIncidenciaVB_Pt As New TableSchema.TableColumn(schema)
-				colvarIncidenciaVB_Pt.ColumnName = "IncidenciaVB_Pt"
-				colvarIncidenciaVB_Pt.DataType = DbType.Double
-				colvarIncidenciaVB_Pt.MaxLength = 0
-				colvarIncidenciaVB_Pt.AutoIncrement = False
-				colvarIncidenciaVB_Pt.IsNullable = True
-				colvarIncidenciaVB_Pt.IsPrimaryKey = False
-				colvarIncidenciaVB_Pt.IsForeignKey = False
-				colvarIncidenciaVB_Pt.IsReadOnly = False
-				schema.Columns.Add(colvarIncidenciaVB_Pt)
-
-				Dim colvarDescontoVB_Pt As New TableSchema.TableColumn(schema)
-				colvarDescontoVB_Pt.ColumnName = "DescontoVB_Pt"
-				colvarDescontoVB_Pt.DataType = DbType.Double
-				colvarDescontoVB_Pt.MaxLength = 0
-				colvarDescontoVB_Pt.AutoIncrement = False
-				colvarDescontoVB_Pt.IsNullable = True
-				colvarDescontoVB_Pt.IsPrimaryKey = False
-				colvarDescontoVB_Pt.IsForeignKey = False
-				colvarDescontoVB_Pt.IsReadOnly = False
-				schema.Columns.Add(colvarDescontoVB_Pt)
 
 				Dim colvarObsVencDesconto As New TableSchema.TableColumn(schema)
 				colvarObsVencDesconto.ColumnName = "ObsVencDesconto"
@@ -219,36 +219,6 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
-		<XmlAttribute("Valor")> _
-		Public Property Valor() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Valor, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
-				If Not value Then
-					SetColumnValue(Columns.Valor, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Valor, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Fk_Desconto")> _
 		Public Property Fk_Desconto() As Integer
 			Get
@@ -279,6 +249,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Valor")> _
+		Public Property Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
+				If Not value Then
+					SetColumnValue(Columns.Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Fk_Vencimento")> _
 		Public Property Fk_Vencimento() As Integer
 			Get
@@ -305,6 +305,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_Vencimento, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_Vencimento, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("IncidenciaVB_Pt")> _
+		Public Property IncidenciaVB_Pt() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.IncidenciaVB_Pt)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.IncidenciaVB_Pt, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IncidenciaVB_PtHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.IncidenciaVB_Pt) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.IncidenciaVB_Pt)
+				If Not value Then
+					SetColumnValue(Columns.IncidenciaVB_Pt, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IncidenciaVB_Pt, 0)
 				End If
 			End Set
 		End Property
@@ -346,6 +376,36 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_VencimentoDesconto, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DescontoVB_Pt")> _
+		Public Property DescontoVB_Pt() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoVB_Pt)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.DescontoVB_Pt, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DescontoVB_PtHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.DescontoVB_Pt) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoVB_Pt)
+				If Not value Then
+					SetColumnValue(Columns.DescontoVB_Pt, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DescontoVB_Pt, 0)
+				End If
 			End Set
 		End Property
 
@@ -405,66 +465,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Taxa_Pt, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Taxa_Pt, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("IncidenciaVB_Pt")> _
-		Public Property IncidenciaVB_Pt() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.IncidenciaVB_Pt)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.IncidenciaVB_Pt, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property IncidenciaVB_PtHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.IncidenciaVB_Pt) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.IncidenciaVB_Pt)
-				If Not value Then
-					SetColumnValue(Columns.IncidenciaVB_Pt, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.IncidenciaVB_Pt, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("DescontoVB_Pt")> _
-		Public Property DescontoVB_Pt() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoVB_Pt)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.DescontoVB_Pt, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DescontoVB_PtHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DescontoVB_Pt) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoVB_Pt)
-				If Not value Then
-					SetColumnValue(Columns.DescontoVB_Pt, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DescontoVB_Pt, 0)
 				End If
 			End Set
 		End Property
@@ -571,13 +571,13 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_DescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_DescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -589,37 +589,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoEntidadeVB_PtColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IncidenciaVB_PtColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentoDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoEntidadeVB_PtColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_VencimentoDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Taxa_PtColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoVB_PtColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IncidenciaVB_PtColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoVB_PtColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Taxa_PtColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
@@ -654,15 +654,15 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Valor As String = "Valor"
 			Public Shared Fk_Desconto As String = "FK_Desconto"
+			Public Shared Valor As String = "Valor"
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
+			Public Shared IncidenciaVB_Pt As String = "IncidenciaVB_Pt"
 			Public Shared DescontoEntidadeVB_Pt As String = "DescontoEntidadeVB_Pt"
 			Public Shared Pk_VencimentoDesconto As String = "PK_VencimentoDesconto"
+			Public Shared DescontoVB_Pt As String = "DescontoVB_Pt"
 			Public Shared Fk_PessoalDesconto As String = "FK_PessoalDesconto"
 			Public Shared Taxa_Pt As String = "Taxa_Pt"
-			Public Shared IncidenciaVB_Pt As String = "IncidenciaVB_Pt"
-			Public Shared DescontoVB_Pt As String = "DescontoVB_Pt"
 			Public Shared ObsVencDesconto As String = "ObsVencDesconto"
 			Public Shared ValorDesc_MultiMoeda As String = "ValorDesc_MultiMoeda"
 			Public Shared ValorIncidenciaDoDesconto As String = "ValorIncidenciaDoDesconto"

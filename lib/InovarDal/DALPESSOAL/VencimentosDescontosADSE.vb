@@ -97,39 +97,6 @@ Namespace DALPESSOAL
 				colvarRemuneracao.IsReadOnly = False
 				schema.Columns.Add(colvarRemuneracao)
 
-				Dim colvarTipoMovimento As New TableSchema.TableColumn(schema)
-				colvarTipoMovimento.ColumnName = "TipoMovimento"
-				colvarTipoMovimento.DataType = DbType.Int32
-				colvarTipoMovimento.MaxLength = 0
-				colvarTipoMovimento.AutoIncrement = False
-				colvarTipoMovimento.IsNullable = True
-				colvarTipoMovimento.IsPrimaryKey = False
-				colvarTipoMovimento.IsForeignKey = False
-				colvarTipoMovimento.IsReadOnly = False
-				schema.Columns.Add(colvarTipoMovimento)
-
-				Dim colvarMesDesconto As New TableSchema.TableColumn(schema)
-				colvarMesDesconto.ColumnName = "MesDesconto"
-				colvarMesDesconto.DataType = DbType.Int32
-				colvarMesDesconto.MaxLength = 0
-				colvarMesDesconto.AutoIncrement = False
-				colvarMesDesconto.IsNullable = True
-				colvarMesDesconto.IsPrimaryKey = False
-				colvarMesDesconto.IsForeignKey = False
-				colvarMesDesconto.IsReadOnly = False
-				schema.Columns.Add(colvarMesDesconto)
-
-				Dim colvarValorEntidade As New TableSchema.TableColumn(schema)
-				colvarValorEntidade.ColumnName = "ValorEntidade"
-				colvarValorEntidade.DataType = DbType.Double
-				colvarValorEntidade.MaxLength = 0
-				colvarValorEntidade.AutoIncrement = False
-				colvarValorEntidade.IsNullable = True
-				colvarValorEntidade.IsPrimaryKey = False
-				colvarValorEntidade.IsForeignKey = False
-				colvarValorEntidade.IsReadOnly = False
-				schema.Columns.Add(colvarValorEntidade)
-
 				Dim colvarValorDesconto As New TableSchema.TableColumn(schema)
 				colvarValorDesconto.ColumnName = "ValorDesconto"
 				colvarValorDesconto.DataType = DbType.Double
@@ -151,6 +118,50 @@ Namespace DALPESSOAL
 				colvarRemuneracaoEntidade.IsForeignKey = False
 				colvarRemuneracaoEntidade.IsReadOnly = False
 				schema.Columns.Add(colvarRemuneracaoEntidade)
+
+				Dim colvarMesDesconto As New TableSchema.TableColumn(schema)
+				colvarMesDesconto.ColumnName = "MesDesconto"
+				colvarMesDesconto.DataType = DbType.Int32
+				colvarMesDesconto.MaxLength = 0
+				colvarMesDesconto.AutoIncrement = False
+				colvarMesDesconto.IsNullable = True
+				colvarMesDesconto.IsPrimaryKey = False
+				colvarMesDesconto.IsForeignKey = False
+				colvarMesDesconto.IsReadOnly = False
+				schema.Columns.Add(colvarMesDesconto)
+
+				Dim colvarTipoMovimento As New TableSchema.TableColumn(schema)
+				colvarTipoMovimento.ColumnName = "TipoMovimento"
+				colvarTipoMovimento.DataType = DbType.Int32
+				colvarTipoMovimento.MaxLength = 0
+				colvarTipoMovimento.AutoIncrement = False
+				colvarTipoMovimento.IsNullable = True
+				colvarTipoMovimento.IsPrimaryKey = False
+				colvarTipoMovimento.IsForeignKey = False
+				colvarTipoMovimento.IsReadOnly = False
+				schema.Columns.Add(colvarTipoMovimento)
+
+				Dim colvarValorEntidade As New TableSchema.TableColumn(schema)
+				colvarValorEntidade.ColumnName = "ValorEntidade"
+				colvarValorEntidade.DataType = DbType.Double
+				colvarValorEntidade.MaxLength = 0
+				colvarValorEntidade.AutoIncrement = False
+				colvarValorEntidade.IsNullable = True
+				colvarValorEntidade.IsPrimaryKey = False
+				colvarValorEntidade.IsForeignKey = False
+				colvarValorEntidade.IsReadOnly = False
+				schema.Columns.Add(colvarValorEntidade)
+
+				Dim colvarADSEFacultativa As New TableSchema.TableColumn(schema)
+				colvarADSEFacultativa.ColumnName = "ADSEFacultativa"
+				colvarADSEFacultativa.DataType = DbType.Boolean
+				colvarADSEFacultativa.MaxLength = 0
+				colvarADSEFacultativa.AutoIncrement = False
+				colvarADSEFacultativa.IsNullable = True
+				colvarADSEFacultativa.IsPrimaryKey = False
+				colvarADSEFacultativa.IsForeignKey = False
+				colvarADSEFacultativa.IsReadOnly = False
+				schema.Columns.Add(colvarADSEFacultativa)
 
 				Dim colvarPk_VencimentosDescontosADSE As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentosDescontosADSE.ColumnName = "PK_VencimentosDescontosADSE"
@@ -265,96 +276,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("TipoMovimento")> _
-		Public Property TipoMovimento() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoMovimento)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.TipoMovimento, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TipoMovimentoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoMovimento) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoMovimento)
-				If Not value Then
-					SetColumnValue(Columns.TipoMovimento, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TipoMovimento, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("MesDesconto")> _
-		Public Property MesDesconto() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MesDesconto)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.MesDesconto, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property MesDescontoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.MesDesconto) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MesDesconto)
-				If Not value Then
-					SetColumnValue(Columns.MesDesconto, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.MesDesconto, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ValorEntidade")> _
-		Public Property ValorEntidade() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorEntidade)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorEntidade, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorEntidadeHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorEntidade) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorEntidade)
-				If Not value Then
-					SetColumnValue(Columns.ValorEntidade, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorEntidade, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("ValorDesconto")> _
 		Public Property ValorDesconto() As Double
 			Get
@@ -415,6 +336,126 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("MesDesconto")> _
+		Public Property MesDesconto() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MesDesconto)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.MesDesconto, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MesDescontoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.MesDesconto) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.MesDesconto)
+				If Not value Then
+					SetColumnValue(Columns.MesDesconto, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MesDesconto, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TipoMovimento")> _
+		Public Property TipoMovimento() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoMovimento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.TipoMovimento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TipoMovimentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoMovimento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoMovimento)
+				If Not value Then
+					SetColumnValue(Columns.TipoMovimento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TipoMovimento, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ValorEntidade")> _
+		Public Property ValorEntidade() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorEntidade)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorEntidade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorEntidadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorEntidade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorEntidade)
+				If Not value Then
+					SetColumnValue(Columns.ValorEntidade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorEntidade, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ADSEFacultativa")> _
+		Public Property ADSEFacultativa() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ADSEFacultativa)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.ADSEFacultativa, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ADSEFacultativaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ADSEFacultativa) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ADSEFacultativa)
+				If Not value Then
+					SetColumnValue(Columns.ADSEFacultativa, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ADSEFacultativa, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_VencimentosDescontosADSE")> _
 		Public Property Pk_VencimentosDescontosADSE() As Integer
 			Get
@@ -445,39 +486,45 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoMovimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MesDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RemuneracaoEntidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorEntidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoMovimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RemuneracaoEntidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorEntidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentosDescontosADSEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ADSEFacultativaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentosDescontosADSEColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
 			End Get
 		End Property
 
@@ -489,11 +536,12 @@ Namespace DALPESSOAL
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared AnoDesconto As String = "AnoDesconto"
 			Public Shared Remuneracao As String = "Remuneracao"
-			Public Shared TipoMovimento As String = "TipoMovimento"
-			Public Shared MesDesconto As String = "MesDesconto"
-			Public Shared ValorEntidade As String = "ValorEntidade"
 			Public Shared ValorDesconto As String = "ValorDesconto"
 			Public Shared RemuneracaoEntidade As String = "RemuneracaoEntidade"
+			Public Shared MesDesconto As String = "MesDesconto"
+			Public Shared TipoMovimento As String = "TipoMovimento"
+			Public Shared ValorEntidade As String = "ValorEntidade"
+			Public Shared ADSEFacultativa As String = "ADSEFacultativa"
 			Public Shared Pk_VencimentosDescontosADSE As String = "PK_VencimentosDescontosADSE"
 		End Structure
 #End Region

@@ -64,9 +64,20 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
+				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
+				colvarFk_Vencimento.DataType = DbType.Int32
+				colvarFk_Vencimento.MaxLength = 0
+				colvarFk_Vencimento.AutoIncrement = False
+				colvarFk_Vencimento.IsNullable = True
+				colvarFk_Vencimento.IsPrimaryKey = False
+				colvarFk_Vencimento.IsForeignKey = False
+				colvarFk_Vencimento.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Vencimento)
+
 				Dim colvarDataEfeito As New TableSchema.TableColumn(schema)
 				colvarDataEfeito.ColumnName = "DataEfeito"
-				colvarDataEfeito.DataType = DbType.Double
+				colvarDataEfeito.DataType = DbType.DateTime
 				colvarDataEfeito.MaxLength = 0
 				colvarDataEfeito.AutoIncrement = False
 				colvarDataEfeito.IsNullable = True
@@ -85,17 +96,6 @@ Namespace DALPESSOAL
 				colvarFk_CodigoSituacaoCGA.IsForeignKey = False
 				colvarFk_CodigoSituacaoCGA.IsReadOnly = False
 				schema.Columns.Add(colvarFk_CodigoSituacaoCGA)
-
-				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
-				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
-				colvarFk_Vencimento.DataType = DbType.Int32
-				colvarFk_Vencimento.MaxLength = 0
-				colvarFk_Vencimento.AutoIncrement = False
-				colvarFk_Vencimento.IsNullable = True
-				colvarFk_Vencimento.IsPrimaryKey = False
-				colvarFk_Vencimento.IsForeignKey = False
-				colvarFk_Vencimento.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Vencimento)
 
 				Dim colvarCodigoMovimento As New TableSchema.TableColumn(schema)
 				colvarCodigoMovimento.ColumnName = "CodigoMovimento"
@@ -152,6 +152,17 @@ Namespace DALPESSOAL
 				colvarNumeroDias.IsReadOnly = False
 				schema.Columns.Add(colvarNumeroDias)
 
+				Dim colvarCodigoRegisto As New TableSchema.TableColumn(schema)
+				colvarCodigoRegisto.ColumnName = "CodigoRegisto"
+				colvarCodigoRegisto.DataType = DbType.String
+				colvarCodigoRegisto.MaxLength = 0
+				colvarCodigoRegisto.AutoIncrement = False
+				colvarCodigoRegisto.IsNullable = True
+				colvarCodigoRegisto.IsPrimaryKey = False
+				colvarCodigoRegisto.IsForeignKey = False
+				colvarCodigoRegisto.IsReadOnly = False
+				schema.Columns.Add(colvarCodigoRegisto)
+
 				Dim colvarPk_VencimentoDescontoCGA As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentoDescontoCGA.ColumnName = "PK_VencimentoDescontoCGA"
 				colvarPk_VencimentoDescontoCGA.DataType = DbType.Int32
@@ -173,17 +184,6 @@ Namespace DALPESSOAL
 				colvarCategoriaProfissional.IsForeignKey = False
 				colvarCategoriaProfissional.IsReadOnly = False
 				schema.Columns.Add(colvarCategoriaProfissional)
-
-				Dim colvarCodigoRegisto As New TableSchema.TableColumn(schema)
-				colvarCodigoRegisto.ColumnName = "CodigoRegisto"
-				colvarCodigoRegisto.DataType = DbType.String
-				colvarCodigoRegisto.MaxLength = 0
-				colvarCodigoRegisto.AutoIncrement = False
-				colvarCodigoRegisto.IsNullable = True
-				colvarCodigoRegisto.IsPrimaryKey = False
-				colvarCodigoRegisto.IsForeignKey = False
-				colvarCodigoRegisto.IsReadOnly = False
-				schema.Columns.Add(colvarCodigoRegisto)
 
 				Dim colvarHorarioCompleto As New TableSchema.TableColumn(schema)
 				colvarHorarioCompleto.ColumnName = "HorarioCompleto"
@@ -263,17 +263,47 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
-		<XmlAttribute("DataEfeito")> _
-		Public Property DataEfeito() As Double
+		<XmlAttribute("Fk_Vencimento")> _
+		Public Property Fk_Vencimento() As Integer
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DataEfeito)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Vencimento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_VencimentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Vencimento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Vencimento, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataEfeito")> _
+		Public Property DataEfeito() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEfeito)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.DataEfeito, value)
 			End Set
 		End Property
@@ -281,14 +311,14 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property DataEfeitoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DataEfeito) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEfeito) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DataEfeito)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataEfeito)
 				If Not value Then
 					SetColumnValue(Columns.DataEfeito, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataEfeito, 0)
+					SetColumnValue(Columns.DataEfeito, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -319,36 +349,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_CodigoSituacaoCGA, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_CodigoSituacaoCGA, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Vencimento")> _
-		Public Property Fk_Vencimento() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Vencimento, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_VencimentoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Vencimento, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Vencimento, 0)
 				End If
 			End Set
 		End Property
@@ -483,6 +483,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("CodigoRegisto")> _
+		Public Property CodigoRegisto() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodigoRegisto)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodigoRegisto, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_VencimentoDescontoCGA")> _
 		Public Property Pk_VencimentoDescontoCGA() As Integer
 			Get
@@ -500,16 +510,6 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.CategoriaProfissional, value)
-			End Set
-		End Property
-
-		<XmlAttribute("CodigoRegisto")> _
-		Public Property CodigoRegisto() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.CodigoRegisto)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.CodigoRegisto, value)
 			End Set
 		End Property
 
@@ -635,19 +635,19 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property DataEfeitoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_CodigoSituacaoCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataEfeitoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_CodigoSituacaoCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -683,19 +683,19 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentoDescontoCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoRegistoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CategoriaProfissionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_VencimentoDescontoCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodigoRegistoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CategoriaProfissionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
@@ -742,17 +742,17 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared DataEfeito As String = "DataEfeito"
 			Public Shared Fk_CodigoSituacaoCGA As String = "FK_CodigoSituacaoCGA"
-			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared CodigoMovimento As String = "CodigoMovimento"
 			Public Shared Remuneracao As String = "Remuneracao"
 			Public Shared EntidadePatronal As String = "EntidadePatronal"
 			Public Shared Desconto As String = "Desconto"
 			Public Shared NumeroDias As String = "NumeroDias"
+			Public Shared CodigoRegisto As String = "CodigoRegisto"
 			Public Shared Pk_VencimentoDescontoCGA As String = "PK_VencimentoDescontoCGA"
 			Public Shared CategoriaProfissional As String = "CategoriaProfissional"
-			Public Shared CodigoRegisto As String = "CodigoRegisto"
 			Public Shared HorarioCompleto As String = "HorarioCompleto"
 			Public Shared HorarioParcial As String = "HorarioParcial"
 			Public Shared NivelVencimento As String = "NivelVencimento"

@@ -75,17 +75,6 @@ Namespace DALPESSOAL
 				colvarFk_Vencimento.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Vencimento)
 
-				Dim colvarDescontoAnosAnteriores As New TableSchema.TableColumn(schema)
-				colvarDescontoAnosAnteriores.ColumnName = "DescontoAnosAnteriores"
-				colvarDescontoAnosAnteriores.DataType = DbType.Double
-				colvarDescontoAnosAnteriores.MaxLength = 0
-				colvarDescontoAnosAnteriores.AutoIncrement = False
-				colvarDescontoAnosAnteriores.IsNullable = True
-				colvarDescontoAnosAnteriores.IsPrimaryKey = False
-				colvarDescontoAnosAnteriores.IsForeignKey = False
-				colvarDescontoAnosAnteriores.IsReadOnly = False
-				schema.Columns.Add(colvarDescontoAnosAnteriores)
-
 				Dim colvarDescontoPensoes As New TableSchema.TableColumn(schema)
 				colvarDescontoPensoes.ColumnName = "DescontoPensoes"
 				colvarDescontoPensoes.DataType = DbType.Double
@@ -97,16 +86,16 @@ Namespace DALPESSOAL
 				colvarDescontoPensoes.IsReadOnly = False
 				schema.Columns.Add(colvarDescontoPensoes)
 
-				Dim colvarDescontoPensoesAA As New TableSchema.TableColumn(schema)
-				colvarDescontoPensoesAA.ColumnName = "DescontoPensoesAA"
-				colvarDescontoPensoesAA.DataType = DbType.Double
-				colvarDescontoPensoesAA.MaxLength = 0
-				colvarDescontoPensoesAA.AutoIncrement = False
-				colvarDescontoPensoesAA.IsNullable = True
-				colvarDescontoPensoesAA.IsPrimaryKey = False
-				colvarDescontoPensoesAA.IsForeignKey = False
-				colvarDescontoPensoesAA.IsReadOnly = False
-				schema.Columns.Add(colvarDescontoPensoesAA)
+				Dim colvarDescontoAnosAnteriores As New TableSchema.TableColumn(schema)
+				colvarDescontoAnosAnteriores.ColumnName = "DescontoAnosAnteriores"
+				colvarDescontoAnosAnteriores.DataType = DbType.Double
+				colvarDescontoAnosAnteriores.MaxLength = 0
+				colvarDescontoAnosAnteriores.AutoIncrement = False
+				colvarDescontoAnosAnteriores.IsNullable = True
+				colvarDescontoAnosAnteriores.IsPrimaryKey = False
+				colvarDescontoAnosAnteriores.IsForeignKey = False
+				colvarDescontoAnosAnteriores.IsReadOnly = False
+				schema.Columns.Add(colvarDescontoAnosAnteriores)
 
 				Dim colvarDescontoSubFerias As New TableSchema.TableColumn(schema)
 				colvarDescontoSubFerias.ColumnName = "DescontoSubFerias"
@@ -119,17 +108,6 @@ Namespace DALPESSOAL
 				colvarDescontoSubFerias.IsReadOnly = False
 				schema.Columns.Add(colvarDescontoSubFerias)
 
-				Dim colvarDescontoCorrenteAno As New TableSchema.TableColumn(schema)
-				colvarDescontoCorrenteAno.ColumnName = "DescontoCorrenteAno"
-				colvarDescontoCorrenteAno.DataType = DbType.Int32
-				colvarDescontoCorrenteAno.MaxLength = 0
-				colvarDescontoCorrenteAno.AutoIncrement = False
-				colvarDescontoCorrenteAno.IsNullable = True
-				colvarDescontoCorrenteAno.IsPrimaryKey = False
-				colvarDescontoCorrenteAno.IsForeignKey = False
-				colvarDescontoCorrenteAno.IsReadOnly = False
-				schema.Columns.Add(colvarDescontoCorrenteAno)
-
 				Dim colvarDescontoSubNatal As New TableSchema.TableColumn(schema)
 				colvarDescontoSubNatal.ColumnName = "DescontoSubNatal"
 				colvarDescontoSubNatal.DataType = DbType.Double
@@ -141,6 +119,28 @@ Namespace DALPESSOAL
 				colvarDescontoSubNatal.IsReadOnly = False
 				schema.Columns.Add(colvarDescontoSubNatal)
 
+				Dim colvarDescontoCorrenteAno As New TableSchema.TableColumn(schema)
+				colvarDescontoCorrenteAno.ColumnName = "DescontoCorrenteAno"
+				colvarDescontoCorrenteAno.DataType = DbType.Int32
+				colvarDescontoCorrenteAno.MaxLength = 0
+				colvarDescontoCorrenteAno.AutoIncrement = False
+				colvarDescontoCorrenteAno.IsNullable = True
+				colvarDescontoCorrenteAno.IsPrimaryKey = False
+				colvarDescontoCorrenteAno.IsForeignKey = False
+				colvarDescontoCorrenteAno.IsReadOnly = False
+				schema.Columns.Add(colvarDescontoCorrenteAno)
+
+				Dim colvarDescontoPensoesAA As New TableSchema.TableColumn(schema)
+				colvarDescontoPensoesAA.ColumnName = "DescontoPensoesAA"
+				colvarDescontoPensoesAA.DataType = DbType.Double
+				colvarDescontoPensoesAA.MaxLength = 0
+				colvarDescontoPensoesAA.AutoIncrement = False
+				colvarDescontoPensoesAA.IsNullable = True
+				colvarDescontoPensoesAA.IsPrimaryKey = False
+				colvarDescontoPensoesAA.IsForeignKey = False
+				colvarDescontoPensoesAA.IsReadOnly = False
+				schema.Columns.Add(colvarDescontoPensoesAA)
+
 				Dim colvarValorTributavelPensoes As New TableSchema.TableColumn(schema)
 				colvarValorTributavelPensoes.ColumnName = "ValorTributavelPensoes"
 				colvarValorTributavelPensoes.DataType = DbType.Double
@@ -151,17 +151,6 @@ Namespace DALPESSOAL
 				colvarValorTributavelPensoes.IsForeignKey = False
 				colvarValorTributavelPensoes.IsReadOnly = False
 				schema.Columns.Add(colvarValorTributavelPensoes)
-
-				Dim colvarTaxaAplicadaCorrenteAno As New TableSchema.TableColumn(schema)
-				colvarTaxaAplicadaCorrenteAno.ColumnName = "TaxaAplicadaCorrenteAno"
-				colvarTaxaAplicadaCorrenteAno.DataType = DbType.Double
-				colvarTaxaAplicadaCorrenteAno.MaxLength = 0
-				colvarTaxaAplicadaCorrenteAno.AutoIncrement = False
-				colvarTaxaAplicadaCorrenteAno.IsNullable = True
-				colvarTaxaAplicadaCorrenteAno.IsPrimaryKey = False
-				colvarTaxaAplicadaCorrenteAno.IsForeignKey = False
-				colvarTaxaAplicadaCorrenteAno.IsReadOnly = False
-				schema.Columns.Add(colvarTaxaAplicadaCorrenteAno)
 
 				Dim colvarValorTributavelCorrenteAno As New TableSchema.TableColumn(schema)
 				colvarValorTributavelCorrenteAno.ColumnName = "ValorTributavelCorrenteAno"
@@ -196,27 +185,16 @@ Namespace DALPESSOAL
 				colvarAcertoRetroativos.IsReadOnly = False
 				schema.Columns.Add(colvarAcertoRetroativos)
 
-				Dim colvarDescontoTrabSuplementar As New TableSchema.TableColumn(schema)
-				colvarDescontoTrabSuplementar.ColumnName = "DescontoTrabSuplementar"
-				colvarDescontoTrabSuplementar.DataType = DbType.Double
-				colvarDescontoTrabSuplementar.MaxLength = 0
-				colvarDescontoTrabSuplementar.AutoIncrement = False
-				colvarDescontoTrabSuplementar.IsNullable = True
-				colvarDescontoTrabSuplementar.IsPrimaryKey = False
-				colvarDescontoTrabSuplementar.IsForeignKey = False
-				colvarDescontoTrabSuplementar.IsReadOnly = False
-				schema.Columns.Add(colvarDescontoTrabSuplementar)
-
-				Dim colvarTributavelSubNatal As New TableSchema.TableColumn(schema)
-				colvarTributavelSubNatal.ColumnName = "TributavelSubNatal"
-				colvarTributavelSubNatal.DataType = DbType.Double
-				colvarTributavelSubNatal.MaxLength = 0
-				colvarTributavelSubNatal.AutoIncrement = False
-				colvarTributavelSubNatal.IsNullable = True
-				colvarTributavelSubNatal.IsPrimaryKey = False
-				colvarTributavelSubNatal.IsForeignKey = False
-				colvarTributavelSubNatal.IsReadOnly = False
-				schema.Columns.Add(colvarTributavelSubNatal)
+				Dim colvarTaxaAplicadaCorrenteAno As New TableSchema.TableColumn(schema)
+				colvarTaxaAplicadaCorrenteAno.ColumnName = "TaxaAplicadaCorrenteAno"
+				colvarTaxaAplicadaCorrenteAno.DataType = DbType.Double
+				colvarTaxaAplicadaCorrenteAno.MaxLength = 0
+				colvarTaxaAplicadaCorrenteAno.AutoIncrement = False
+				colvarTaxaAplicadaCorrenteAno.IsNullable = True
+				colvarTaxaAplicadaCorrenteAno.IsPrimaryKey = False
+				colvarTaxaAplicadaCorrenteAno.IsForeignKey = False
+				colvarTaxaAplicadaCorrenteAno.IsReadOnly = False
+				schema.Columns.Add(colvarTaxaAplicadaCorrenteAno)
 
 				Dim colvarTributavelSubFerias As New TableSchema.TableColumn(schema)
 				colvarTributavelSubFerias.ColumnName = "TributavelSubFerias"
@@ -229,16 +207,27 @@ Namespace DALPESSOAL
 				colvarTributavelSubFerias.IsReadOnly = False
 				schema.Columns.Add(colvarTributavelSubFerias)
 
-				Dim colvarValorTributavelAnosAnteriores As New TableSchema.TableColumn(schema)
-				colvarValorTributavelAnosAnteriores.ColumnName = "ValorTributavelAnosAnteriores"
-				colvarValorTributavelAnosAnteriores.DataType = DbType.Double
-				colvarValorTributavelAnosAnteriores.MaxLength = 0
-				colvarValorTributavelAnosAnteriores.AutoIncrement = False
-				colvarValorTributavelAnosAnteriores.IsNullable = True
-				colvarValorTributavelAnosAnteriores.IsPrimaryKey = False
-				colvarValorTributavelAnosAnteriores.IsForeignKey = False
-				colvarValorTributavelAnosAnteriores.IsReadOnly = False
-				schema.Columns.Add(colvarValorTributavelAnosAnteriores)
+				Dim colvarTributavelSubNatal As New TableSchema.TableColumn(schema)
+				colvarTributavelSubNatal.ColumnName = "TributavelSubNatal"
+				colvarTributavelSubNatal.DataType = DbType.Double
+				colvarTributavelSubNatal.MaxLength = 0
+				colvarTributavelSubNatal.AutoIncrement = False
+				colvarTributavelSubNatal.IsNullable = True
+				colvarTributavelSubNatal.IsPrimaryKey = False
+				colvarTributavelSubNatal.IsForeignKey = False
+				colvarTributavelSubNatal.IsReadOnly = False
+				schema.Columns.Add(colvarTributavelSubNatal)
+
+				Dim colvarDescontoTrabSuplementar As New TableSchema.TableColumn(schema)
+				colvarDescontoTrabSuplementar.ColumnName = "DescontoTrabSuplementar"
+				colvarDescontoTrabSuplementar.DataType = DbType.Double
+				colvarDescontoTrabSuplementar.MaxLength = 0
+				colvarDescontoTrabSuplementar.AutoIncrement = False
+				colvarDescontoTrabSuplementar.IsNullable = True
+				colvarDescontoTrabSuplementar.IsPrimaryKey = False
+				colvarDescontoTrabSuplementar.IsForeignKey = False
+				colvarDescontoTrabSuplementar.IsReadOnly = False
+				schema.Columns.Add(colvarDescontoTrabSuplementar)
 
 				Dim colvarDescontoTrabSuplementarAA As New TableSchema.TableColumn(schema)
 				colvarDescontoTrabSuplementarAA.ColumnName = "DescontoTrabSuplementarAA"
@@ -284,17 +273,6 @@ Namespace DALPESSOAL
 				colvarDescontoNatalAA.IsReadOnly = False
 				schema.Columns.Add(colvarDescontoNatalAA)
 
-				Dim colvarTributavelTrabSuplementar As New TableSchema.TableColumn(schema)
-				colvarTributavelTrabSuplementar.ColumnName = "TributavelTrabSuplementar"
-				colvarTributavelTrabSuplementar.DataType = DbType.Double
-				colvarTributavelTrabSuplementar.MaxLength = 0
-				colvarTributavelTrabSuplementar.AutoIncrement = False
-				colvarTributavelTrabSuplementar.IsNullable = True
-				colvarTributavelTrabSuplementar.IsPrimaryKey = False
-				colvarTributavelTrabSuplementar.IsForeignKey = False
-				colvarTributavelTrabSuplementar.IsReadOnly = False
-				schema.Columns.Add(colvarTributavelTrabSuplementar)
-
 				Dim colvarTributavelRescicao As New TableSchema.TableColumn(schema)
 				colvarTributavelRescicao.ColumnName = "TributavelRescicao"
 				colvarTributavelRescicao.DataType = DbType.Double
@@ -306,16 +284,16 @@ Namespace DALPESSOAL
 				colvarTributavelRescicao.IsReadOnly = False
 				schema.Columns.Add(colvarTributavelRescicao)
 
-				Dim colvarAcertoRetroativosPensoes As New TableSchema.TableColumn(schema)
-				colvarAcertoRetroativosPensoes.ColumnName = "AcertoRetroativosPensoes"
-				colvarAcertoRetroativosPensoes.DataType = DbType.Double
-				colvarAcertoRetroativosPensoes.MaxLength = 0
-				colvarAcertoRetroativosPensoes.AutoIncrement = False
-				colvarAcertoRetroativosPensoes.IsNullable = True
-				colvarAcertoRetroativosPensoes.IsPrimaryKey = False
-				colvarAcertoRetroativosPensoes.IsForeignKey = False
-				colvarAcertoRetroativosPensoes.IsReadOnly = False
-				schema.Columns.Add(colvarAcertoRetroativosPensoes)
+				Dim colvarValorTributavelAnosAnteriores As New TableSchema.TableColumn(schema)
+				colvarValorTributavelAnosAnteriores.ColumnName = "ValorTributavelAnosAnteriores"
+				colvarValorTributavelAnosAnteriores.DataType = DbType.Double
+				colvarValorTributavelAnosAnteriores.MaxLength = 0
+				colvarValorTributavelAnosAnteriores.AutoIncrement = False
+				colvarValorTributavelAnosAnteriores.IsNullable = True
+				colvarValorTributavelAnosAnteriores.IsPrimaryKey = False
+				colvarValorTributavelAnosAnteriores.IsForeignKey = False
+				colvarValorTributavelAnosAnteriores.IsReadOnly = False
+				schema.Columns.Add(colvarValorTributavelAnosAnteriores)
 
 				Dim colvarDescontoRescisaoAA As New TableSchema.TableColumn(schema)
 				colvarDescontoRescisaoAA.ColumnName = "DescontoRescisaoAA"
@@ -327,6 +305,28 @@ Namespace DALPESSOAL
 				colvarDescontoRescisaoAA.IsForeignKey = False
 				colvarDescontoRescisaoAA.IsReadOnly = False
 				schema.Columns.Add(colvarDescontoRescisaoAA)
+
+				Dim colvarTributavelTrabSuplementar As New TableSchema.TableColumn(schema)
+				colvarTributavelTrabSuplementar.ColumnName = "TributavelTrabSuplementar"
+				colvarTributavelTrabSuplementar.DataType = DbType.Double
+				colvarTributavelTrabSuplementar.MaxLength = 0
+				colvarTributavelTrabSuplementar.AutoIncrement = False
+				colvarTributavelTrabSuplementar.IsNullable = True
+				colvarTributavelTrabSuplementar.IsPrimaryKey = False
+				colvarTributavelTrabSuplementar.IsForeignKey = False
+				colvarTributavelTrabSuplementar.IsReadOnly = False
+				schema.Columns.Add(colvarTributavelTrabSuplementar)
+
+				Dim colvarAcertoRetroativosPensoes As New TableSchema.TableColumn(schema)
+				colvarAcertoRetroativosPensoes.ColumnName = "AcertoRetroativosPensoes"
+				colvarAcertoRetroativosPensoes.DataType = DbType.Double
+				colvarAcertoRetroativosPensoes.MaxLength = 0
+				colvarAcertoRetroativosPensoes.AutoIncrement = False
+				colvarAcertoRetroativosPensoes.IsNullable = True
+				colvarAcertoRetroativosPensoes.IsPrimaryKey = False
+				colvarAcertoRetroativosPensoes.IsForeignKey = False
+				colvarAcertoRetroativosPensoes.IsReadOnly = False
+				schema.Columns.Add(colvarAcertoRetroativosPensoes)
 
 				Dim colvarDescontoA68AA As New TableSchema.TableColumn(schema)
 				colvarDescontoA68AA.ColumnName = "DescontoA68AA"
@@ -350,6 +350,17 @@ Namespace DALPESSOAL
 				colvarFTaxaTributavel.IsReadOnly = False
 				schema.Columns.Add(colvarFTaxaTributavel)
 
+				Dim colvarFTaxaFerias As New TableSchema.TableColumn(schema)
+				colvarFTaxaFerias.ColumnName = "FTaxaFerias"
+				colvarFTaxaFerias.DataType = DbType.String
+				colvarFTaxaFerias.MaxLength = 0
+				colvarFTaxaFerias.AutoIncrement = False
+				colvarFTaxaFerias.IsNullable = True
+				colvarFTaxaFerias.IsPrimaryKey = False
+				colvarFTaxaFerias.IsForeignKey = False
+				colvarFTaxaFerias.IsReadOnly = False
+				schema.Columns.Add(colvarFTaxaFerias)
+
 				Dim colvarFTaxaNatal As New TableSchema.TableColumn(schema)
 				colvarFTaxaNatal.ColumnName = "FTaxaNatal"
 				colvarFTaxaNatal.DataType = DbType.String
@@ -360,6 +371,17 @@ Namespace DALPESSOAL
 				colvarFTaxaNatal.IsForeignKey = False
 				colvarFTaxaNatal.IsReadOnly = False
 				schema.Columns.Add(colvarFTaxaNatal)
+
+				Dim colvarFTaxaPensoes As New TableSchema.TableColumn(schema)
+				colvarFTaxaPensoes.ColumnName = "FTaxaPensoes"
+				colvarFTaxaPensoes.DataType = DbType.String
+				colvarFTaxaPensoes.MaxLength = 0
+				colvarFTaxaPensoes.AutoIncrement = False
+				colvarFTaxaPensoes.IsNullable = True
+				colvarFTaxaPensoes.IsPrimaryKey = False
+				colvarFTaxaPensoes.IsForeignKey = False
+				colvarFTaxaPensoes.IsReadOnly = False
+				schema.Columns.Add(colvarFTaxaPensoes)
 
 				Dim colvarFTaxaRescisao As New TableSchema.TableColumn(schema)
 				colvarFTaxaRescisao.ColumnName = "FTaxaRescisao"
@@ -372,6 +394,17 @@ Namespace DALPESSOAL
 				colvarFTaxaRescisao.IsReadOnly = False
 				schema.Columns.Add(colvarFTaxaRescisao)
 
+				Dim colvarFTaxaTrabSupl As New TableSchema.TableColumn(schema)
+				colvarFTaxaTrabSupl.ColumnName = "FTaxaTrabSupl"
+				colvarFTaxaTrabSupl.DataType = DbType.String
+				colvarFTaxaTrabSupl.MaxLength = 0
+				colvarFTaxaTrabSupl.AutoIncrement = False
+				colvarFTaxaTrabSupl.IsNullable = True
+				colvarFTaxaTrabSupl.IsPrimaryKey = False
+				colvarFTaxaTrabSupl.IsForeignKey = False
+				colvarFTaxaTrabSupl.IsReadOnly = False
+				schema.Columns.Add(colvarFTaxaTrabSupl)
+
 				Dim colvarFTaxaA68 As New TableSchema.TableColumn(schema)
 				colvarFTaxaA68.ColumnName = "FTaxaA68"
 				colvarFTaxaA68.DataType = DbType.String
@@ -382,6 +415,17 @@ Namespace DALPESSOAL
 				colvarFTaxaA68.IsForeignKey = False
 				colvarFTaxaA68.IsReadOnly = False
 				schema.Columns.Add(colvarFTaxaA68)
+
+				Dim colvarFTaxaTributavelAA As New TableSchema.TableColumn(schema)
+				colvarFTaxaTributavelAA.ColumnName = "FTaxaTributavelAA"
+				colvarFTaxaTributavelAA.DataType = DbType.String
+				colvarFTaxaTributavelAA.MaxLength = 0
+				colvarFTaxaTributavelAA.AutoIncrement = False
+				colvarFTaxaTributavelAA.IsNullable = True
+				colvarFTaxaTributavelAA.IsPrimaryKey = False
+				colvarFTaxaTributavelAA.IsForeignKey = False
+				colvarFTaxaTributavelAA.IsReadOnly = False
+				schema.Columns.Add(colvarFTaxaTributavelAA)
 
 				Dim colvarFTaxaTrabSuplAA As New TableSchema.TableColumn(schema)
 				colvarFTaxaTrabSuplAA.ColumnName = "FTaxaTrabSuplAA"
@@ -559,50 +603,6 @@ Namespace DALPESSOAL
 				colvarCategoriaA68Taxa.IsReadOnly = False
 				schema.Columns.Add(colvarCategoriaA68Taxa)
 
-				Dim colvarFTaxaFerias As New TableSchema.TableColumn(schema)
-				colvarFTaxaFerias.ColumnName = "FTaxaFerias"
-				colvarFTaxaFerias.DataType = DbType.String
-				colvarFTaxaFerias.MaxLength = 0
-				colvarFTaxaFerias.AutoIncrement = False
-				colvarFTaxaFerias.IsNullable = True
-				colvarFTaxaFerias.IsPrimaryKey = False
-				colvarFTaxaFerias.IsForeignKey = False
-				colvarFTaxaFerias.IsReadOnly = False
-				schema.Columns.Add(colvarFTaxaFerias)
-
-				Dim colvarFTaxaPensoes As New TableSchema.TableColumn(schema)
-				colvarFTaxaPensoes.ColumnName = "FTaxaPensoes"
-				colvarFTaxaPensoes.DataType = DbType.String
-				colvarFTaxaPensoes.MaxLength = 0
-				colvarFTaxaPensoes.AutoIncrement = False
-				colvarFTaxaPensoes.IsNullable = True
-				colvarFTaxaPensoes.IsPrimaryKey = False
-				colvarFTaxaPensoes.IsForeignKey = False
-				colvarFTaxaPensoes.IsReadOnly = False
-				schema.Columns.Add(colvarFTaxaPensoes)
-
-				Dim colvarFTaxaTrabSupl As New TableSchema.TableColumn(schema)
-				colvarFTaxaTrabSupl.ColumnName = "FTaxaTrabSupl"
-				colvarFTaxaTrabSupl.DataType = DbType.String
-				colvarFTaxaTrabSupl.MaxLength = 0
-				colvarFTaxaTrabSupl.AutoIncrement = False
-				colvarFTaxaTrabSupl.IsNullable = True
-				colvarFTaxaTrabSupl.IsPrimaryKey = False
-				colvarFTaxaTrabSupl.IsForeignKey = False
-				colvarFTaxaTrabSupl.IsReadOnly = False
-				schema.Columns.Add(colvarFTaxaTrabSupl)
-
-				Dim colvarFTaxaTributavelAA As New TableSchema.TableColumn(schema)
-				colvarFTaxaTributavelAA.ColumnName = "FTaxaTributavelAA"
-				colvarFTaxaTributavelAA.DataType = DbType.String
-				colvarFTaxaTributavelAA.MaxLength = 0
-				colvarFTaxaTributavelAA.AutoIncrement = False
-				colvarFTaxaTributavelAA.IsNullable = True
-				colvarFTaxaTributavelAA.IsPrimaryKey = False
-				colvarFTaxaTributavelAA.IsForeignKey = False
-				colvarFTaxaTributavelAA.IsReadOnly = False
-				schema.Columns.Add(colvarFTaxaTributavelAA)
-
 				Dim colvarTributavelFeriasAA As New TableSchema.TableColumn(schema)
 				colvarTributavelFeriasAA.ColumnName = "TributavelFeriasAA"
 				colvarTributavelFeriasAA.DataType = DbType.Double
@@ -746,6 +746,17 @@ Namespace DALPESSOAL
 				colvarPk_VencimentoDescontoIRS.IsReadOnly = False
 				schema.Columns.Add(colvarPk_VencimentoDescontoIRS)
 
+				Dim colvarTaxaAplicadaAnosAnteriores As New TableSchema.TableColumn(schema)
+				colvarTaxaAplicadaAnosAnteriores.ColumnName = "TaxaAplicadaAnosAnteriores"
+				colvarTaxaAplicadaAnosAnteriores.DataType = DbType.Double
+				colvarTaxaAplicadaAnosAnteriores.MaxLength = 0
+				colvarTaxaAplicadaAnosAnteriores.AutoIncrement = False
+				colvarTaxaAplicadaAnosAnteriores.IsNullable = True
+				colvarTaxaAplicadaAnosAnteriores.IsPrimaryKey = False
+				colvarTaxaAplicadaAnosAnteriores.IsForeignKey = False
+				colvarTaxaAplicadaAnosAnteriores.IsReadOnly = False
+				schema.Columns.Add(colvarTaxaAplicadaAnosAnteriores)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("VencimentosDescontosIRS", schema)
 			End If
@@ -788,36 +799,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DescontoAnosAnteriores")> _
-		Public Property DescontoAnosAnteriores() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoAnosAnteriores)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.DescontoAnosAnteriores, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DescontoAnosAnterioresHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DescontoAnosAnteriores) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoAnosAnteriores)
-				If Not value Then
-					SetColumnValue(Columns.DescontoAnosAnteriores, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DescontoAnosAnteriores, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("DescontoPensoes")> _
 		Public Property DescontoPensoes() As Double
 			Get
@@ -848,10 +829,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DescontoPensoesAA")> _
-		Public Property DescontoPensoesAA() As Double
+		<XmlAttribute("DescontoAnosAnteriores")> _
+		Public Property DescontoAnosAnteriores() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoPensoesAA)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoAnosAnteriores)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -859,21 +840,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.DescontoPensoesAA, value)
+				SetColumnValue(Columns.DescontoAnosAnteriores, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property DescontoPensoesAAHasValue() As Boolean
+		Public Property DescontoAnosAnterioresHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DescontoPensoesAA) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.DescontoAnosAnteriores) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoPensoesAA)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoAnosAnteriores)
 				If Not value Then
-					SetColumnValue(Columns.DescontoPensoesAA, Nothing)
+					SetColumnValue(Columns.DescontoAnosAnteriores, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DescontoPensoesAA, 0)
+					SetColumnValue(Columns.DescontoAnosAnteriores, 0)
 				End If
 			End Set
 		End Property
@@ -908,36 +889,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DescontoCorrenteAno")> _
-		Public Property DescontoCorrenteAno() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DescontoCorrenteAno)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.DescontoCorrenteAno, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DescontoCorrenteAnoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DescontoCorrenteAno) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DescontoCorrenteAno)
-				If Not value Then
-					SetColumnValue(Columns.DescontoCorrenteAno, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DescontoCorrenteAno, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("DescontoSubNatal")> _
 		Public Property DescontoSubNatal() As Double
 			Get
@@ -968,6 +919,66 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("DescontoCorrenteAno")> _
+		Public Property DescontoCorrenteAno() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DescontoCorrenteAno)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.DescontoCorrenteAno, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DescontoCorrenteAnoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DescontoCorrenteAno) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DescontoCorrenteAno)
+				If Not value Then
+					SetColumnValue(Columns.DescontoCorrenteAno, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DescontoCorrenteAno, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DescontoPensoesAA")> _
+		Public Property DescontoPensoesAA() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoPensoesAA)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.DescontoPensoesAA, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DescontoPensoesAAHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.DescontoPensoesAA) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoPensoesAA)
+				If Not value Then
+					SetColumnValue(Columns.DescontoPensoesAA, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DescontoPensoesAA, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("ValorTributavelPensoes")> _
 		Public Property ValorTributavelPensoes() As Double
 			Get
@@ -994,36 +1005,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.ValorTributavelPensoes, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.ValorTributavelPensoes, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("TaxaAplicadaCorrenteAno")> _
-		Public Property TaxaAplicadaCorrenteAno() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaCorrenteAno)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.TaxaAplicadaCorrenteAno, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TaxaAplicadaCorrenteAnoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaCorrenteAno) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaCorrenteAno)
-				If Not value Then
-					SetColumnValue(Columns.TaxaAplicadaCorrenteAno, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TaxaAplicadaCorrenteAno, 0)
 				End If
 			End Set
 		End Property
@@ -1118,10 +1099,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DescontoTrabSuplementar")> _
-		Public Property DescontoTrabSuplementar() As Double
+		<XmlAttribute("TaxaAplicadaCorrenteAno")> _
+		Public Property TaxaAplicadaCorrenteAno() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoTrabSuplementar)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaCorrenteAno)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -1129,51 +1110,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.DescontoTrabSuplementar, value)
+				SetColumnValue(Columns.TaxaAplicadaCorrenteAno, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property DescontoTrabSuplementarHasValue() As Boolean
+		Public Property TaxaAplicadaCorrenteAnoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DescontoTrabSuplementar) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaCorrenteAno) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoTrabSuplementar)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaCorrenteAno)
 				If Not value Then
-					SetColumnValue(Columns.DescontoTrabSuplementar, Nothing)
+					SetColumnValue(Columns.TaxaAplicadaCorrenteAno, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DescontoTrabSuplementar, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("TributavelSubNatal")> _
-		Public Property TributavelSubNatal() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelSubNatal)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.TributavelSubNatal, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TributavelSubNatalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TributavelSubNatal) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelSubNatal)
-				If Not value Then
-					SetColumnValue(Columns.TributavelSubNatal, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TributavelSubNatal, 0)
+					SetColumnValue(Columns.TaxaAplicadaCorrenteAno, 0)
 				End If
 			End Set
 		End Property
@@ -1208,10 +1159,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("ValorTributavelAnosAnteriores")> _
-		Public Property ValorTributavelAnosAnteriores() As Double
+		<XmlAttribute("TributavelSubNatal")> _
+		Public Property TributavelSubNatal() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelSubNatal)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -1219,21 +1170,51 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorTributavelAnosAnteriores, value)
+				SetColumnValue(Columns.TributavelSubNatal, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property ValorTributavelAnosAnterioresHasValue() As Boolean
+		Public Property TributavelSubNatalHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TributavelSubNatal) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelSubNatal)
 				If Not value Then
-					SetColumnValue(Columns.ValorTributavelAnosAnteriores, Nothing)
+					SetColumnValue(Columns.TributavelSubNatal, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorTributavelAnosAnteriores, 0)
+					SetColumnValue(Columns.TributavelSubNatal, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DescontoTrabSuplementar")> _
+		Public Property DescontoTrabSuplementar() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoTrabSuplementar)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.DescontoTrabSuplementar, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DescontoTrabSuplementarHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.DescontoTrabSuplementar) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DescontoTrabSuplementar)
+				If Not value Then
+					SetColumnValue(Columns.DescontoTrabSuplementar, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DescontoTrabSuplementar, 0)
 				End If
 			End Set
 		End Property
@@ -1358,36 +1339,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("TributavelTrabSuplementar")> _
-		Public Property TributavelTrabSuplementar() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelTrabSuplementar)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.TributavelTrabSuplementar, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TributavelTrabSuplementarHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.TributavelTrabSuplementar) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelTrabSuplementar)
-				If Not value Then
-					SetColumnValue(Columns.TributavelTrabSuplementar, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TributavelTrabSuplementar, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("TributavelRescicao")> _
 		Public Property TributavelRescicao() As Double
 			Get
@@ -1418,10 +1369,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("AcertoRetroativosPensoes")> _
-		Public Property AcertoRetroativosPensoes() As Double
+		<XmlAttribute("ValorTributavelAnosAnteriores")> _
+		Public Property ValorTributavelAnosAnteriores() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AcertoRetroativosPensoes)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -1429,21 +1380,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.AcertoRetroativosPensoes, value)
+				SetColumnValue(Columns.ValorTributavelAnosAnteriores, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property AcertoRetroativosPensoesHasValue() As Boolean
+		Public Property ValorTributavelAnosAnterioresHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.AcertoRetroativosPensoes) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AcertoRetroativosPensoes)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores)
 				If Not value Then
-					SetColumnValue(Columns.AcertoRetroativosPensoes, Nothing)
+					SetColumnValue(Columns.ValorTributavelAnosAnteriores, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.AcertoRetroativosPensoes, 0)
+					SetColumnValue(Columns.ValorTributavelAnosAnteriores, 0)
 				End If
 			End Set
 		End Property
@@ -1474,6 +1425,66 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.DescontoRescisaoAA, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DescontoRescisaoAA, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TributavelTrabSuplementar")> _
+		Public Property TributavelTrabSuplementar() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelTrabSuplementar)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.TributavelTrabSuplementar, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TributavelTrabSuplementarHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TributavelTrabSuplementar) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TributavelTrabSuplementar)
+				If Not value Then
+					SetColumnValue(Columns.TributavelTrabSuplementar, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TributavelTrabSuplementar, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AcertoRetroativosPensoes")> _
+		Public Property AcertoRetroativosPensoes() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AcertoRetroativosPensoes)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.AcertoRetroativosPensoes, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AcertoRetroativosPensoesHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.AcertoRetroativosPensoes) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.AcertoRetroativosPensoes)
+				If Not value Then
+					SetColumnValue(Columns.AcertoRetroativosPensoes, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AcertoRetroativosPensoes, 0)
 				End If
 			End Set
 		End Property
@@ -1518,6 +1529,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("FTaxaFerias")> _
+		Public Property FTaxaFerias() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.FTaxaFerias)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.FTaxaFerias, value)
+			End Set
+		End Property
+
 		<XmlAttribute("FTaxaNatal")> _
 		Public Property FTaxaNatal() As String
 			Get
@@ -1525,6 +1546,16 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.FTaxaNatal, value)
+			End Set
+		End Property
+
+		<XmlAttribute("FTaxaPensoes")> _
+		Public Property FTaxaPensoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.FTaxaPensoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.FTaxaPensoes, value)
 			End Set
 		End Property
 
@@ -1538,6 +1569,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("FTaxaTrabSupl")> _
+		Public Property FTaxaTrabSupl() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.FTaxaTrabSupl)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.FTaxaTrabSupl, value)
+			End Set
+		End Property
+
 		<XmlAttribute("FTaxaA68")> _
 		Public Property FTaxaA68() As String
 			Get
@@ -1545,6 +1586,16 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.FTaxaA68, value)
+			End Set
+		End Property
+
+		<XmlAttribute("FTaxaTributavelAA")> _
+		Public Property FTaxaTributavelAA() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.FTaxaTributavelAA)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.FTaxaTributavelAA, value)
 			End Set
 		End Property
 
@@ -1905,46 +1956,6 @@ Namespace DALPESSOAL
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.CategoriaA68Taxa, 0)
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("FTaxaFerias")> _
-		Public Property FTaxaFerias() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.FTaxaFerias)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.FTaxaFerias, value)
-			End Set
-		End Property
-
-		<XmlAttribute("FTaxaPensoes")> _
-		Public Property FTaxaPensoes() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.FTaxaPensoes)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.FTaxaPensoes, value)
-			End Set
-		End Property
-
-		<XmlAttribute("FTaxaTrabSupl")> _
-		Public Property FTaxaTrabSupl() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.FTaxaTrabSupl)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.FTaxaTrabSupl, value)
-			End Set
-		End Property
-
-		<XmlAttribute("FTaxaTributavelAA")> _
-		Public Property FTaxaTributavelAA() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.FTaxaTributavelAA)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.FTaxaTributavelAA, value)
 			End Set
 		End Property
 
@@ -2317,6 +2328,36 @@ Namespace DALPESSOAL
 				SetColumnValue(Columns.Pk_VencimentoDescontoIRS, value)
 			End Set
 		End Property
+
+		<XmlAttribute("TaxaAplicadaAnosAnteriores")> _
+		Public Property TaxaAplicadaAnosAnteriores() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaAnosAnteriores)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.TaxaAplicadaAnosAnteriores, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TaxaAplicadaAnosAnterioresHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaAnosAnteriores) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaAnosAnteriores)
+				If Not value Then
+					SetColumnValue(Columns.TaxaAplicadaAnosAnteriores, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TaxaAplicadaAnosAnteriores, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -2326,25 +2367,25 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoAnosAnterioresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoPensoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoPensoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoAnosAnterioresColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoPensoesAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoSubFeriasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoSubFeriasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoSubNatalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -2356,7 +2397,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoSubNatalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoPensoesAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
@@ -2368,31 +2409,31 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaAplicadaCorrenteAnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorTributavelCorrenteAnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorTributavelCorrenteAnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TotalRescicaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TotalRescicaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AcertoRetroativosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AcertoRetroativosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaAplicadaCorrenteAnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoTrabSuplementarColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TributavelSubFeriasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
@@ -2404,61 +2445,61 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TributavelSubFeriasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoTrabSuplementarColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorTributavelAnosAnterioresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoTrabSuplementarAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoTrabSuplementarAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CategoriaA68DescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CategoriaA68DescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoFeriasAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoFeriasAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoNatalAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoNatalAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TributavelRescicaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TributavelTrabSuplementarColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorTributavelAnosAnterioresColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TributavelRescicaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescontoRescisaoAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AcertoRetroativosPensoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TributavelTrabSuplementarColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescontoRescisaoAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AcertoRetroativosPensoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
@@ -2476,139 +2517,139 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaNatalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaFeriasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaRescisaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaNatalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaA68Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaPensoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaTrabSuplAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaRescisaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaFeriasAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaTrabSuplColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaNatalAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaA68Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(31)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaPensoesAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaTributavelAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(32)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaRescisaoAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaTrabSuplAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(33)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaA68AAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaFeriasAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(34)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaAplicadaPensoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaNatalAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(35)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxalRescicaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaPensoesAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(36)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaAplicadaSubFeriasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaRescisaoAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(37)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaAplicadaSubNatalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FTaxaA68AAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(38)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaTrabSuplementarColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaAplicadaPensoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(39)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TributavelTrabSuplementarAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxalRescicaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(40)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaTrabSuplementarAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaAplicadaSubFeriasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(41)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CategoriaA23Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaAplicadaSubNatalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(42)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CategoriaA68TributavelColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaTrabSuplementarColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(43)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CategoriaA68TaxaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TributavelTrabSuplementarAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(44)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaFeriasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaTrabSuplementarAAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(45)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaPensoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CategoriaA23Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(46)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaTrabSuplColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CategoriaA68TributavelColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(47)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FTaxaTributavelAAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CategoriaA68TaxaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(48)
 			End Get
@@ -2692,40 +2733,50 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property TaxaAplicadaAnosAnterioresColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(62)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
-			Public Shared DescontoAnosAnteriores As String = "DescontoAnosAnteriores"
 			Public Shared DescontoPensoes As String = "DescontoPensoes"
-			Public Shared DescontoPensoesAA As String = "DescontoPensoesAA"
+			Public Shared DescontoAnosAnteriores As String = "DescontoAnosAnteriores"
 			Public Shared DescontoSubFerias As String = "DescontoSubFerias"
-			Public Shared DescontoCorrenteAno As String = "DescontoCorrenteAno"
 			Public Shared DescontoSubNatal As String = "DescontoSubNatal"
+			Public Shared DescontoCorrenteAno As String = "DescontoCorrenteAno"
+			Public Shared DescontoPensoesAA As String = "DescontoPensoesAA"
 			Public Shared ValorTributavelPensoes As String = "ValorTributavelPensoes"
-			Public Shared TaxaAplicadaCorrenteAno As String = "TaxaAplicadaCorrenteAno"
 			Public Shared ValorTributavelCorrenteAno As String = "ValorTributavelCorrenteAno"
 			Public Shared TotalRescicao As String = "TotalRescicao"
 			Public Shared AcertoRetroativos As String = "AcertoRetroativos"
-			Public Shared DescontoTrabSuplementar As String = "DescontoTrabSuplementar"
-			Public Shared TributavelSubNatal As String = "TributavelSubNatal"
+			Public Shared TaxaAplicadaCorrenteAno As String = "TaxaAplicadaCorrenteAno"
 			Public Shared TributavelSubFerias As String = "TributavelSubFerias"
-			Public Shared ValorTributavelAnosAnteriores As String = "ValorTributavelAnosAnteriores"
+			Public Shared TributavelSubNatal As String = "TributavelSubNatal"
+			Public Shared DescontoTrabSuplementar As String = "DescontoTrabSuplementar"
 			Public Shared DescontoTrabSuplementarAA As String = "DescontoTrabSuplementarAA"
 			Public Shared CategoriaA68Desconto As String = "CategoriaA68Desconto"
 			Public Shared DescontoFeriasAA As String = "DescontoFeriasAA"
 			Public Shared DescontoNatalAA As String = "DescontoNatalAA"
-			Public Shared TributavelTrabSuplementar As String = "TributavelTrabSuplementar"
 			Public Shared TributavelRescicao As String = "TributavelRescicao"
-			Public Shared AcertoRetroativosPensoes As String = "AcertoRetroativosPensoes"
+			Public Shared ValorTributavelAnosAnteriores As String = "ValorTributavelAnosAnteriores"
 			Public Shared DescontoRescisaoAA As String = "DescontoRescisaoAA"
+			Public Shared TributavelTrabSuplementar As String = "TributavelTrabSuplementar"
+			Public Shared AcertoRetroativosPensoes As String = "AcertoRetroativosPensoes"
 			Public Shared DescontoA68AA As String = "DescontoA68AA"
 			Public Shared FTaxaTributavel As String = "FTaxaTributavel"
+			Public Shared FTaxaFerias As String = "FTaxaFerias"
 			Public Shared FTaxaNatal As String = "FTaxaNatal"
+			Public Shared FTaxaPensoes As String = "FTaxaPensoes"
 			Public Shared FTaxaRescisao As String = "FTaxaRescisao"
+			Public Shared FTaxaTrabSupl As String = "FTaxaTrabSupl"
 			Public Shared FTaxaA68 As String = "FTaxaA68"
+			Public Shared FTaxaTributavelAA As String = "FTaxaTributavelAA"
 			Public Shared FTaxaTrabSuplAA As String = "FTaxaTrabSuplAA"
 			Public Shared FTaxaFeriasAA As String = "FTaxaFeriasAA"
 			Public Shared FTaxaNatalAA As String = "FTaxaNatalAA"
@@ -2742,10 +2793,6 @@ Namespace DALPESSOAL
 			Public Shared CategoriaA23 As String = "CategoriaA23"
 			Public Shared CategoriaA68Tributavel As String = "CategoriaA68Tributavel"
 			Public Shared CategoriaA68Taxa As String = "CategoriaA68Taxa"
-			Public Shared FTaxaFerias As String = "FTaxaFerias"
-			Public Shared FTaxaPensoes As String = "FTaxaPensoes"
-			Public Shared FTaxaTrabSupl As String = "FTaxaTrabSupl"
-			Public Shared FTaxaTributavelAA As String = "FTaxaTributavelAA"
 			Public Shared TributavelFeriasAA As String = "TributavelFeriasAA"
 			Public Shared TaxaAplicadaFeriasAA As String = "TaxaAplicadaFeriasAA"
 			Public Shared TributavelNatalAA As String = "TributavelNatalAA"
@@ -2759,6 +2806,7 @@ Namespace DALPESSOAL
 			Public Shared TributavelA23AA As String = "TributavelA23AA"
 			Public Shared TributavelCalculoIRSRetroativos As String = "TributavelCalculoIRSRetroativos"
 			Public Shared Pk_VencimentoDescontoIRS As String = "PK_VencimentoDescontoIRS"
+			Public Shared TaxaAplicadaAnosAnteriores As String = "TaxaAplicadaAnosAnteriores"
 		End Structure
 #End Region
 	End Class

@@ -86,17 +86,6 @@ Namespace DALPESSOAL
 				colvarValorDescontoFerias.IsReadOnly = False
 				schema.Columns.Add(colvarValorDescontoFerias)
 
-				Dim colvarValorDesconto As New TableSchema.TableColumn(schema)
-				colvarValorDesconto.ColumnName = "ValorDesconto"
-				colvarValorDesconto.DataType = DbType.Double
-				colvarValorDesconto.MaxLength = 0
-				colvarValorDesconto.AutoIncrement = False
-				colvarValorDesconto.IsNullable = True
-				colvarValorDesconto.IsPrimaryKey = False
-				colvarValorDesconto.IsForeignKey = False
-				colvarValorDesconto.IsReadOnly = False
-				schema.Columns.Add(colvarValorDesconto)
-
 				Dim colvarValorDescontoNatal As New TableSchema.TableColumn(schema)
 				colvarValorDescontoNatal.ColumnName = "ValorDescontoNatal"
 				colvarValorDescontoNatal.DataType = DbType.Double
@@ -108,16 +97,16 @@ Namespace DALPESSOAL
 				colvarValorDescontoNatal.IsReadOnly = False
 				schema.Columns.Add(colvarValorDescontoNatal)
 
-				Dim colvarValorDescontoPensoes As New TableSchema.TableColumn(schema)
-				colvarValorDescontoPensoes.ColumnName = "ValorDescontoPensoes"
-				colvarValorDescontoPensoes.DataType = DbType.Double
-				colvarValorDescontoPensoes.MaxLength = 0
-				colvarValorDescontoPensoes.AutoIncrement = False
-				colvarValorDescontoPensoes.IsNullable = True
-				colvarValorDescontoPensoes.IsPrimaryKey = False
-				colvarValorDescontoPensoes.IsForeignKey = False
-				colvarValorDescontoPensoes.IsReadOnly = False
-				schema.Columns.Add(colvarValorDescontoPensoes)
+				Dim colvarValorDesconto As New TableSchema.TableColumn(schema)
+				colvarValorDesconto.ColumnName = "ValorDesconto"
+				colvarValorDesconto.DataType = DbType.Double
+				colvarValorDesconto.MaxLength = 0
+				colvarValorDesconto.AutoIncrement = False
+				colvarValorDesconto.IsNullable = True
+				colvarValorDesconto.IsPrimaryKey = False
+				colvarValorDesconto.IsForeignKey = False
+				colvarValorDesconto.IsReadOnly = False
+				schema.Columns.Add(colvarValorDesconto)
 
 				Dim colvarValorDescontoAnosAnteriores As New TableSchema.TableColumn(schema)
 				colvarValorDescontoAnosAnteriores.ColumnName = "ValorDescontoAnosAnteriores"
@@ -130,27 +119,16 @@ Namespace DALPESSOAL
 				colvarValorDescontoAnosAnteriores.IsReadOnly = False
 				schema.Columns.Add(colvarValorDescontoAnosAnteriores)
 
-				Dim colvarValorTributavel As New TableSchema.TableColumn(schema)
-				colvarValorTributavel.ColumnName = "ValorTributavel"
-				colvarValorTributavel.DataType = DbType.Double
-				colvarValorTributavel.MaxLength = 0
-				colvarValorTributavel.AutoIncrement = False
-				colvarValorTributavel.IsNullable = True
-				colvarValorTributavel.IsPrimaryKey = False
-				colvarValorTributavel.IsForeignKey = False
-				colvarValorTributavel.IsReadOnly = False
-				schema.Columns.Add(colvarValorTributavel)
-
-				Dim colvarValorTributavelNatal As New TableSchema.TableColumn(schema)
-				colvarValorTributavelNatal.ColumnName = "ValorTributavelNatal"
-				colvarValorTributavelNatal.DataType = DbType.Double
-				colvarValorTributavelNatal.MaxLength = 0
-				colvarValorTributavelNatal.AutoIncrement = False
-				colvarValorTributavelNatal.IsNullable = True
-				colvarValorTributavelNatal.IsPrimaryKey = False
-				colvarValorTributavelNatal.IsForeignKey = False
-				colvarValorTributavelNatal.IsReadOnly = False
-				schema.Columns.Add(colvarValorTributavelNatal)
+				Dim colvarValorDescontoPensoes As New TableSchema.TableColumn(schema)
+				colvarValorDescontoPensoes.ColumnName = "ValorDescontoPensoes"
+				colvarValorDescontoPensoes.DataType = DbType.Double
+				colvarValorDescontoPensoes.MaxLength = 0
+				colvarValorDescontoPensoes.AutoIncrement = False
+				colvarValorDescontoPensoes.IsNullable = True
+				colvarValorDescontoPensoes.IsPrimaryKey = False
+				colvarValorDescontoPensoes.IsForeignKey = False
+				colvarValorDescontoPensoes.IsReadOnly = False
+				schema.Columns.Add(colvarValorDescontoPensoes)
 
 				Dim colvarAcertoRetroativos As New TableSchema.TableColumn(schema)
 				colvarAcertoRetroativos.ColumnName = "AcertoRetroativos"
@@ -163,16 +141,38 @@ Namespace DALPESSOAL
 				colvarAcertoRetroativos.IsReadOnly = False
 				schema.Columns.Add(colvarAcertoRetroativos)
 
-				Dim colvarValorTributavelAnosAnteriores As New TableSchema.TableColumn(schema)
-				colvarValorTributavelAnosAnteriores.ColumnName = "ValorTributavelAnosAnteriores"
-				colvarValorTributavelAnosAnteriores.DataType = DbType.Double
-				colvarValorTributavelAnosAnteriores.MaxLength = 0
-				colvarValorTributavelAnosAnteriores.AutoIncrement = False
-				colvarValorTributavelAnosAnteriores.IsNullable = True
-				colvarValorTributavelAnosAnteriores.IsPrimaryKey = False
-				colvarValorTributavelAnosAnteriores.IsForeignKey = False
-				colvarValorTributavelAnosAnteriores.IsReadOnly = False
-				schema.Columns.Add(colvarValorTributavelAnosAnteriores)
+				Dim colvarValorTributavel As New TableSchema.TableColumn(schema)
+				colvarValorTributavel.ColumnName = "ValorTributavel"
+				colvarValorTributavel.DataType = DbType.Double
+				colvarValorTributavel.MaxLength = 0
+				colvarValorTributavel.AutoIncrement = False
+				colvarValorTributavel.IsNullable = True
+				colvarValorTributavel.IsPrimaryKey = False
+				colvarValorTributavel.IsForeignKey = False
+				colvarValorTributavel.IsReadOnly = False
+				schema.Columns.Add(colvarValorTributavel)
+
+				Dim colvarValorTributavelFerias As New TableSchema.TableColumn(schema)
+				colvarValorTributavelFerias.ColumnName = "ValorTributavelFerias"
+				colvarValorTributavelFerias.DataType = DbType.Double
+				colvarValorTributavelFerias.MaxLength = 0
+				colvarValorTributavelFerias.AutoIncrement = False
+				colvarValorTributavelFerias.IsNullable = True
+				colvarValorTributavelFerias.IsPrimaryKey = False
+				colvarValorTributavelFerias.IsForeignKey = False
+				colvarValorTributavelFerias.IsReadOnly = False
+				schema.Columns.Add(colvarValorTributavelFerias)
+
+				Dim colvarValorTributavelNatal As New TableSchema.TableColumn(schema)
+				colvarValorTributavelNatal.ColumnName = "ValorTributavelNatal"
+				colvarValorTributavelNatal.DataType = DbType.Double
+				colvarValorTributavelNatal.MaxLength = 0
+				colvarValorTributavelNatal.AutoIncrement = False
+				colvarValorTributavelNatal.IsNullable = True
+				colvarValorTributavelNatal.IsPrimaryKey = False
+				colvarValorTributavelNatal.IsForeignKey = False
+				colvarValorTributavelNatal.IsReadOnly = False
+				schema.Columns.Add(colvarValorTributavelNatal)
 
 				Dim colvarAcertoRetroativosFerias As New TableSchema.TableColumn(schema)
 				colvarAcertoRetroativosFerias.ColumnName = "AcertoRetroativosFerias"
@@ -196,6 +196,17 @@ Namespace DALPESSOAL
 				colvarAcertoRetroativosNatal.IsReadOnly = False
 				schema.Columns.Add(colvarAcertoRetroativosNatal)
 
+				Dim colvarValorTributavelAnosAnteriores As New TableSchema.TableColumn(schema)
+				colvarValorTributavelAnosAnteriores.ColumnName = "ValorTributavelAnosAnteriores"
+				colvarValorTributavelAnosAnteriores.DataType = DbType.Double
+				colvarValorTributavelAnosAnteriores.MaxLength = 0
+				colvarValorTributavelAnosAnteriores.AutoIncrement = False
+				colvarValorTributavelAnosAnteriores.IsNullable = True
+				colvarValorTributavelAnosAnteriores.IsPrimaryKey = False
+				colvarValorTributavelAnosAnteriores.IsForeignKey = False
+				colvarValorTributavelAnosAnteriores.IsReadOnly = False
+				schema.Columns.Add(colvarValorTributavelAnosAnteriores)
+
 				Dim colvarAcertoRetroativosPensoes As New TableSchema.TableColumn(schema)
 				colvarAcertoRetroativosPensoes.ColumnName = "AcertoRetroativosPensoes"
 				colvarAcertoRetroativosPensoes.DataType = DbType.Double
@@ -206,17 +217,6 @@ Namespace DALPESSOAL
 				colvarAcertoRetroativosPensoes.IsForeignKey = False
 				colvarAcertoRetroativosPensoes.IsReadOnly = False
 				schema.Columns.Add(colvarAcertoRetroativosPensoes)
-
-				Dim colvarValorTributavelFerias As New TableSchema.TableColumn(schema)
-				colvarValorTributavelFerias.ColumnName = "ValorTributavelFerias"
-				colvarValorTributavelFerias.DataType = DbType.Double
-				colvarValorTributavelFerias.MaxLength = 0
-				colvarValorTributavelFerias.AutoIncrement = False
-				colvarValorTributavelFerias.IsNullable = True
-				colvarValorTributavelFerias.IsPrimaryKey = False
-				colvarValorTributavelFerias.IsForeignKey = False
-				colvarValorTributavelFerias.IsReadOnly = False
-				schema.Columns.Add(colvarValorTributavelFerias)
 
 				Dim colvarValorTributavelPensoes As New TableSchema.TableColumn(schema)
 				colvarValorTributavelPensoes.ColumnName = "ValorTributavelPensoes"
@@ -251,6 +251,17 @@ Namespace DALPESSOAL
 				colvarTaxaAplicada.IsReadOnly = False
 				schema.Columns.Add(colvarTaxaAplicada)
 
+				Dim colvarTaxaAplicadaFerias As New TableSchema.TableColumn(schema)
+				colvarTaxaAplicadaFerias.ColumnName = "TaxaAplicadaFerias"
+				colvarTaxaAplicadaFerias.DataType = DbType.Double
+				colvarTaxaAplicadaFerias.MaxLength = 0
+				colvarTaxaAplicadaFerias.AutoIncrement = False
+				colvarTaxaAplicadaFerias.IsNullable = True
+				colvarTaxaAplicadaFerias.IsPrimaryKey = False
+				colvarTaxaAplicadaFerias.IsForeignKey = False
+				colvarTaxaAplicadaFerias.IsReadOnly = False
+				schema.Columns.Add(colvarTaxaAplicadaFerias)
+
 				Dim colvarTaxaAplicadaNatal As New TableSchema.TableColumn(schema)
 				colvarTaxaAplicadaNatal.ColumnName = "TaxaAplicadaNatal"
 				colvarTaxaAplicadaNatal.DataType = DbType.Double
@@ -261,6 +272,17 @@ Namespace DALPESSOAL
 				colvarTaxaAplicadaNatal.IsForeignKey = False
 				colvarTaxaAplicadaNatal.IsReadOnly = False
 				schema.Columns.Add(colvarTaxaAplicadaNatal)
+
+				Dim colvarTaxaAplicadaPensoes As New TableSchema.TableColumn(schema)
+				colvarTaxaAplicadaPensoes.ColumnName = "TaxaAplicadaPensoes"
+				colvarTaxaAplicadaPensoes.DataType = DbType.Double
+				colvarTaxaAplicadaPensoes.MaxLength = 0
+				colvarTaxaAplicadaPensoes.AutoIncrement = False
+				colvarTaxaAplicadaPensoes.IsNullable = True
+				colvarTaxaAplicadaPensoes.IsPrimaryKey = False
+				colvarTaxaAplicadaPensoes.IsForeignKey = False
+				colvarTaxaAplicadaPensoes.IsReadOnly = False
+				schema.Columns.Add(colvarTaxaAplicadaPensoes)
 
 				Dim colvarTaxaAplicadaAnosAnteriores As New TableSchema.TableColumn(schema)
 				colvarTaxaAplicadaAnosAnteriores.ColumnName = "TaxaAplicadaAnosAnteriores"
@@ -345,36 +367,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("ValorDesconto")> _
-		Public Property ValorDesconto() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorDesconto, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorDescontoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto)
-				If Not value Then
-					SetColumnValue(Columns.ValorDesconto, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorDesconto, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("ValorDescontoNatal")> _
 		Public Property ValorDescontoNatal() As Double
 			Get
@@ -405,10 +397,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("ValorDescontoPensoes")> _
-		Public Property ValorDescontoPensoes() As Double
+		<XmlAttribute("ValorDesconto")> _
+		Public Property ValorDesconto() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoPensoes)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -416,21 +408,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorDescontoPensoes, value)
+				SetColumnValue(Columns.ValorDesconto, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property ValorDescontoPensoesHasValue() As Boolean
+		Public Property ValorDescontoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoPensoes) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoPensoes)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto)
 				If Not value Then
-					SetColumnValue(Columns.ValorDescontoPensoes, Nothing)
+					SetColumnValue(Columns.ValorDesconto, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorDescontoPensoes, 0)
+					SetColumnValue(Columns.ValorDesconto, 0)
 				End If
 			End Set
 		End Property
@@ -465,10 +457,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("ValorTributavel")> _
-		Public Property ValorTributavel() As Double
+		<XmlAttribute("ValorDescontoPensoes")> _
+		Public Property ValorDescontoPensoes() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavel)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoPensoes)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -476,51 +468,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorTributavel, value)
+				SetColumnValue(Columns.ValorDescontoPensoes, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property ValorTributavelHasValue() As Boolean
+		Public Property ValorDescontoPensoesHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavel) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoPensoes) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavel)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDescontoPensoes)
 				If Not value Then
-					SetColumnValue(Columns.ValorTributavel, Nothing)
+					SetColumnValue(Columns.ValorDescontoPensoes, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorTributavel, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ValorTributavelNatal")> _
-		Public Property ValorTributavelNatal() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelNatal)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorTributavelNatal, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorTributavelNatalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelNatal) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelNatal)
-				If Not value Then
-					SetColumnValue(Columns.ValorTributavelNatal, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorTributavelNatal, 0)
+					SetColumnValue(Columns.ValorDescontoPensoes, 0)
 				End If
 			End Set
 		End Property
@@ -555,10 +517,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("ValorTributavelAnosAnteriores")> _
-		Public Property ValorTributavelAnosAnteriores() As Double
+		<XmlAttribute("ValorTributavel")> _
+		Public Property ValorTributavel() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavel)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -566,21 +528,81 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorTributavelAnosAnteriores, value)
+				SetColumnValue(Columns.ValorTributavel, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property ValorTributavelAnosAnterioresHasValue() As Boolean
+		Public Property ValorTributavelHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavel) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavel)
 				If Not value Then
-					SetColumnValue(Columns.ValorTributavelAnosAnteriores, Nothing)
+					SetColumnValue(Columns.ValorTributavel, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorTributavelAnosAnteriores, 0)
+					SetColumnValue(Columns.ValorTributavel, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ValorTributavelFerias")> _
+		Public Property ValorTributavelFerias() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelFerias)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorTributavelFerias, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorTributavelFeriasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelFerias) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelFerias)
+				If Not value Then
+					SetColumnValue(Columns.ValorTributavelFerias, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorTributavelFerias, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ValorTributavelNatal")> _
+		Public Property ValorTributavelNatal() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelNatal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorTributavelNatal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorTributavelNatalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelNatal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelNatal)
+				If Not value Then
+					SetColumnValue(Columns.ValorTributavelNatal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorTributavelNatal, 0)
 				End If
 			End Set
 		End Property
@@ -645,6 +667,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("ValorTributavelAnosAnteriores")> _
+		Public Property ValorTributavelAnosAnteriores() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorTributavelAnosAnteriores, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorTributavelAnosAnterioresHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelAnosAnteriores)
+				If Not value Then
+					SetColumnValue(Columns.ValorTributavelAnosAnteriores, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorTributavelAnosAnteriores, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("AcertoRetroativosPensoes")> _
 		Public Property AcertoRetroativosPensoes() As Double
 			Get
@@ -671,36 +723,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.AcertoRetroativosPensoes, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.AcertoRetroativosPensoes, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ValorTributavelFerias")> _
-		Public Property ValorTributavelFerias() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelFerias)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.ValorTributavelFerias, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ValorTributavelFeriasHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelFerias) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorTributavelFerias)
-				If Not value Then
-					SetColumnValue(Columns.ValorTributavelFerias, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ValorTributavelFerias, 0)
 				End If
 			End Set
 		End Property
@@ -775,6 +797,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("TaxaAplicadaFerias")> _
+		Public Property TaxaAplicadaFerias() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaFerias)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.TaxaAplicadaFerias, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TaxaAplicadaFeriasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaFerias) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaFerias)
+				If Not value Then
+					SetColumnValue(Columns.TaxaAplicadaFerias, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TaxaAplicadaFerias, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("TaxaAplicadaNatal")> _
 		Public Property TaxaAplicadaNatal() As Double
 			Get
@@ -801,6 +853,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.TaxaAplicadaNatal, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.TaxaAplicadaNatal, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TaxaAplicadaPensoes")> _
+		Public Property TaxaAplicadaPensoes() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaPensoes)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.TaxaAplicadaPensoes, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TaxaAplicadaPensoesHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaPensoes) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.TaxaAplicadaPensoes)
+				If Not value Then
+					SetColumnValue(Columns.TaxaAplicadaPensoes, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TaxaAplicadaPensoes, 0)
 				End If
 			End Set
 		End Property
@@ -849,49 +931,49 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoNatalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDescontoNatalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDescontoPensoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoAnosAnterioresColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDescontoAnosAnterioresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoPensoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorTributavelColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AcertoRetroativosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorTributavelNatalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorTributavelColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AcertoRetroativosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorTributavelFeriasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorTributavelAnosAnterioresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorTributavelNatalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
@@ -909,13 +991,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AcertoRetroativosPensoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorTributavelAnosAnterioresColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorTributavelFeriasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AcertoRetroativosPensoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
@@ -939,15 +1021,27 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaAplicadaNatalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaAplicadaFeriasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaAplicadaAnosAnterioresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaAplicadaNatalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TaxaAplicadaPensoesColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(19)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TaxaAplicadaAnosAnterioresColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(20)
 			End Get
 		End Property
 
@@ -958,22 +1052,24 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared ValorDescontoFerias As String = "ValorDescontoFerias"
-			Public Shared ValorDesconto As String = "ValorDesconto"
 			Public Shared ValorDescontoNatal As String = "ValorDescontoNatal"
-			Public Shared ValorDescontoPensoes As String = "ValorDescontoPensoes"
+			Public Shared ValorDesconto As String = "ValorDesconto"
 			Public Shared ValorDescontoAnosAnteriores As String = "ValorDescontoAnosAnteriores"
-			Public Shared ValorTributavel As String = "ValorTributavel"
-			Public Shared ValorTributavelNatal As String = "ValorTributavelNatal"
+			Public Shared ValorDescontoPensoes As String = "ValorDescontoPensoes"
 			Public Shared AcertoRetroativos As String = "AcertoRetroativos"
-			Public Shared ValorTributavelAnosAnteriores As String = "ValorTributavelAnosAnteriores"
+			Public Shared ValorTributavel As String = "ValorTributavel"
+			Public Shared ValorTributavelFerias As String = "ValorTributavelFerias"
+			Public Shared ValorTributavelNatal As String = "ValorTributavelNatal"
 			Public Shared AcertoRetroativosFerias As String = "AcertoRetroativosFerias"
 			Public Shared AcertoRetroativosNatal As String = "AcertoRetroativosNatal"
+			Public Shared ValorTributavelAnosAnteriores As String = "ValorTributavelAnosAnteriores"
 			Public Shared AcertoRetroativosPensoes As String = "AcertoRetroativosPensoes"
-			Public Shared ValorTributavelFerias As String = "ValorTributavelFerias"
 			Public Shared ValorTributavelPensoes As String = "ValorTributavelPensoes"
 			Public Shared Pk_VencimentoDescontoIRSSupl As String = "PK_VencimentoDescontoIRSSupl"
 			Public Shared TaxaAplicada As String = "TaxaAplicada"
+			Public Shared TaxaAplicadaFerias As String = "TaxaAplicadaFerias"
 			Public Shared TaxaAplicadaNatal As String = "TaxaAplicadaNatal"
+			Public Shared TaxaAplicadaPensoes As String = "TaxaAplicadaPensoes"
 			Public Shared TaxaAplicadaAnosAnteriores As String = "TaxaAplicadaAnosAnteriores"
 		End Structure
 #End Region

@@ -108,6 +108,17 @@ Namespace DALPESSOAL
 				colvarTipoRemuneracao.IsReadOnly = False
 				schema.Columns.Add(colvarTipoRemuneracao)
 
+				Dim colvarSinalDias As New TableSchema.TableColumn(schema)
+				colvarSinalDias.ColumnName = "SinalDias"
+				colvarSinalDias.DataType = DbType.Double
+				colvarSinalDias.MaxLength = 0
+				colvarSinalDias.AutoIncrement = False
+				colvarSinalDias.IsNullable = True
+				colvarSinalDias.IsPrimaryKey = False
+				colvarSinalDias.IsForeignKey = False
+				colvarSinalDias.IsReadOnly = False
+				schema.Columns.Add(colvarSinalDias)
+
 				Dim colvarValorDesconto As New TableSchema.TableColumn(schema)
 				colvarValorDesconto.ColumnName = "ValorDesconto"
 				colvarValorDesconto.DataType = DbType.Double
@@ -119,16 +130,16 @@ Namespace DALPESSOAL
 				colvarValorDesconto.IsReadOnly = False
 				schema.Columns.Add(colvarValorDesconto)
 
-				Dim colvarSinalDias As New TableSchema.TableColumn(schema)
-				colvarSinalDias.ColumnName = "SinalDias"
-				colvarSinalDias.DataType = DbType.Double
-				colvarSinalDias.MaxLength = 0
-				colvarSinalDias.AutoIncrement = False
-				colvarSinalDias.IsNullable = True
-				colvarSinalDias.IsPrimaryKey = False
-				colvarSinalDias.IsForeignKey = False
-				colvarSinalDias.IsReadOnly = False
-				schema.Columns.Add(colvarSinalDias)
+				Dim colvarNumeroDias As New TableSchema.TableColumn(schema)
+				colvarNumeroDias.ColumnName = "NumeroDias"
+				colvarNumeroDias.DataType = DbType.Double
+				colvarNumeroDias.MaxLength = 0
+				colvarNumeroDias.AutoIncrement = False
+				colvarNumeroDias.IsNullable = True
+				colvarNumeroDias.IsPrimaryKey = False
+				colvarNumeroDias.IsForeignKey = False
+				colvarNumeroDias.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroDias)
 
 				Dim colvarSinalRemun As New TableSchema.TableColumn(schema)
 				colvarSinalRemun.ColumnName = "SinalRemun"
@@ -152,16 +163,16 @@ Namespace DALPESSOAL
 				colvarTaxaAplicada.IsReadOnly = False
 				schema.Columns.Add(colvarTaxaAplicada)
 
-				Dim colvarPk_VencimentosDescontosSegSocial As New TableSchema.TableColumn(schema)
-				colvarPk_VencimentosDescontosSegSocial.ColumnName = "PK_VencimentosDescontosSegSocial"
-				colvarPk_VencimentosDescontosSegSocial.DataType = DbType.Int32
-				colvarPk_VencimentosDescontosSegSocial.MaxLength = 0
-				colvarPk_VencimentosDescontosSegSocial.AutoIncrement = True
-				colvarPk_VencimentosDescontosSegSocial.IsNullable = False
-				colvarPk_VencimentosDescontosSegSocial.IsPrimaryKey = True
-				colvarPk_VencimentosDescontosSegSocial.IsForeignKey = False
-				colvarPk_VencimentosDescontosSegSocial.IsReadOnly = False
-				schema.Columns.Add(colvarPk_VencimentosDescontosSegSocial)
+				Dim colvarPk_VencimentoDescontoSegSocial As New TableSchema.TableColumn(schema)
+				colvarPk_VencimentoDescontoSegSocial.ColumnName = "PK_VencimentoDescontoSegSocial"
+				colvarPk_VencimentoDescontoSegSocial.DataType = DbType.Int32
+				colvarPk_VencimentoDescontoSegSocial.MaxLength = 0
+				colvarPk_VencimentoDescontoSegSocial.AutoIncrement = True
+				colvarPk_VencimentoDescontoSegSocial.IsNullable = False
+				colvarPk_VencimentoDescontoSegSocial.IsPrimaryKey = True
+				colvarPk_VencimentoDescontoSegSocial.IsForeignKey = False
+				colvarPk_VencimentoDescontoSegSocial.IsReadOnly = False
+				schema.Columns.Add(colvarPk_VencimentoDescontoSegSocial)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("VencimentosDescontosSegSocial", schema)
@@ -275,6 +286,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("SinalDias")> _
+		Public Property SinalDias() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.SinalDias)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.SinalDias, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property SinalDiasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.SinalDias) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.SinalDias)
+				If Not value Then
+					SetColumnValue(Columns.SinalDias, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SinalDias, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("ValorDesconto")> _
 		Public Property ValorDesconto() As Double
 			Get
@@ -305,10 +346,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("SinalDias")> _
-		Public Property SinalDias() As Double
+		<XmlAttribute("NumeroDias")> _
+		Public Property NumeroDias() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.SinalDias)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.NumeroDias)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -316,21 +357,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.SinalDias, value)
+				SetColumnValue(Columns.NumeroDias, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property SinalDiasHasValue() As Boolean
+		Public Property NumeroDiasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.SinalDias) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.NumeroDias) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.SinalDias)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.NumeroDias)
 				If Not value Then
-					SetColumnValue(Columns.SinalDias, Nothing)
+					SetColumnValue(Columns.NumeroDias, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.SinalDias, 0)
+					SetColumnValue(Columns.NumeroDias, 0)
 				End If
 			End Set
 		End Property
@@ -375,13 +416,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_VencimentosDescontosSegSocial")> _
-		Public Property Pk_VencimentosDescontosSegSocial() As Integer
+		<XmlAttribute("Pk_VencimentoDescontoSegSocial")> _
+		Public Property Pk_VencimentoDescontoSegSocial() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_VencimentosDescontosSegSocial)
+				Return GetColumnValue(Of Integer)(Columns.Pk_VencimentoDescontoSegSocial)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_VencimentosDescontosSegSocial, value)
+				SetColumnValue(Columns.Pk_VencimentoDescontoSegSocial, value)
 			End Set
 		End Property
 #End Region
@@ -411,33 +452,39 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SinalDiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SinalDiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SinalRemunColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroDiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaAplicadaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SinalRemunColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentosDescontosSegSocialColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaAplicadaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentoDescontoSegSocialColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
 			End Get
 		End Property
 
@@ -450,11 +497,12 @@ Namespace DALPESSOAL
 			Public Shared AnoMesReferencia As String = "AnoMesReferencia"
 			Public Shared ValorAbono As String = "ValorAbono"
 			Public Shared TipoRemuneracao As String = "TipoRemuneracao"
-			Public Shared ValorDesconto As String = "ValorDesconto"
 			Public Shared SinalDias As String = "SinalDias"
+			Public Shared ValorDesconto As String = "ValorDesconto"
+			Public Shared NumeroDias As String = "NumeroDias"
 			Public Shared SinalRemun As String = "SinalRemun"
 			Public Shared TaxaAplicada As String = "TaxaAplicada"
-			Public Shared Pk_VencimentosDescontosSegSocial As String = "PK_VencimentosDescontosSegSocial"
+			Public Shared Pk_VencimentoDescontoSegSocial As String = "PK_VencimentoDescontoSegSocial"
 		End Structure
 #End Region
 	End Class

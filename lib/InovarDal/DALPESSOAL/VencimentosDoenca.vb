@@ -75,6 +75,39 @@ Namespace DALPESSOAL
 				colvarFk_Vencimento.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Vencimento)
 
+				Dim colvarDiasZeroPerc As New TableSchema.TableColumn(schema)
+				colvarDiasZeroPerc.ColumnName = "DiasZeroPerc"
+				colvarDiasZeroPerc.DataType = DbType.Double
+				colvarDiasZeroPerc.MaxLength = 0
+				colvarDiasZeroPerc.AutoIncrement = False
+				colvarDiasZeroPerc.IsNullable = True
+				colvarDiasZeroPerc.IsPrimaryKey = False
+				colvarDiasZeroPerc.IsForeignKey = False
+				colvarDiasZeroPerc.IsReadOnly = False
+				schema.Columns.Add(colvarDiasZeroPerc)
+
+				Dim colvarDiasNoventaPerc As New TableSchema.TableColumn(schema)
+				colvarDiasNoventaPerc.ColumnName = "DiasNoventaPerc"
+				colvarDiasNoventaPerc.DataType = DbType.Double
+				colvarDiasNoventaPerc.MaxLength = 0
+				colvarDiasNoventaPerc.AutoIncrement = False
+				colvarDiasNoventaPerc.IsNullable = True
+				colvarDiasNoventaPerc.IsPrimaryKey = False
+				colvarDiasNoventaPerc.IsForeignKey = False
+				colvarDiasNoventaPerc.IsReadOnly = False
+				schema.Columns.Add(colvarDiasNoventaPerc)
+
+				Dim colvarDiasCemPerc As New TableSchema.TableColumn(schema)
+				colvarDiasCemPerc.ColumnName = "DiasCemPerc"
+				colvarDiasCemPerc.DataType = DbType.Double
+				colvarDiasCemPerc.MaxLength = 0
+				colvarDiasCemPerc.AutoIncrement = False
+				colvarDiasCemPerc.IsNullable = True
+				colvarDiasCemPerc.IsPrimaryKey = False
+				colvarDiasCemPerc.IsForeignKey = False
+				colvarDiasCemPerc.IsReadOnly = False
+				schema.Columns.Add(colvarDiasCemPerc)
+
 				Dim colvarValorDiasZeroPerc As New TableSchema.TableColumn(schema)
 				colvarValorDiasZeroPerc.ColumnName = "ValorDiasZeroPerc"
 				colvarValorDiasZeroPerc.DataType = DbType.Double
@@ -107,39 +140,6 @@ Namespace DALPESSOAL
 				colvarValorFinalNoventaPerc.IsForeignKey = False
 				colvarValorFinalNoventaPerc.IsReadOnly = False
 				schema.Columns.Add(colvarValorFinalNoventaPerc)
-
-				Dim colvarDiasNoventaPerc As New TableSchema.TableColumn(schema)
-				colvarDiasNoventaPerc.ColumnName = "DiasNoventaPerc"
-				colvarDiasNoventaPerc.DataType = DbType.Double
-				colvarDiasNoventaPerc.MaxLength = 0
-				colvarDiasNoventaPerc.AutoIncrement = False
-				colvarDiasNoventaPerc.IsNullable = True
-				colvarDiasNoventaPerc.IsPrimaryKey = False
-				colvarDiasNoventaPerc.IsForeignKey = False
-				colvarDiasNoventaPerc.IsReadOnly = False
-				schema.Columns.Add(colvarDiasNoventaPerc)
-
-				Dim colvarDiasZeroPerc As New TableSchema.TableColumn(schema)
-				colvarDiasZeroPerc.ColumnName = "DiasZeroPerc"
-				colvarDiasZeroPerc.DataType = DbType.Double
-				colvarDiasZeroPerc.MaxLength = 0
-				colvarDiasZeroPerc.AutoIncrement = False
-				colvarDiasZeroPerc.IsNullable = True
-				colvarDiasZeroPerc.IsPrimaryKey = False
-				colvarDiasZeroPerc.IsForeignKey = False
-				colvarDiasZeroPerc.IsReadOnly = False
-				schema.Columns.Add(colvarDiasZeroPerc)
-
-				Dim colvarDiasCemPerc As New TableSchema.TableColumn(schema)
-				colvarDiasCemPerc.ColumnName = "DiasCemPerc"
-				colvarDiasCemPerc.DataType = DbType.Double
-				colvarDiasCemPerc.MaxLength = 0
-				colvarDiasCemPerc.AutoIncrement = False
-				colvarDiasCemPerc.IsNullable = True
-				colvarDiasCemPerc.IsPrimaryKey = False
-				colvarDiasCemPerc.IsForeignKey = False
-				colvarDiasCemPerc.IsReadOnly = False
-				schema.Columns.Add(colvarDiasCemPerc)
 
 				Dim colvarPk_VencimentosDoenca As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentosDoenca.ColumnName = "PK_VencimentosDoenca"
@@ -190,6 +190,96 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Fk_Vencimento, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_Vencimento, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DiasZeroPerc")> _
+		Public Property DiasZeroPerc() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasZeroPerc)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.DiasZeroPerc, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DiasZeroPercHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.DiasZeroPerc) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasZeroPerc)
+				If Not value Then
+					SetColumnValue(Columns.DiasZeroPerc, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DiasZeroPerc, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DiasNoventaPerc")> _
+		Public Property DiasNoventaPerc() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasNoventaPerc)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.DiasNoventaPerc, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DiasNoventaPercHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.DiasNoventaPerc) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasNoventaPerc)
+				If Not value Then
+					SetColumnValue(Columns.DiasNoventaPerc, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DiasNoventaPerc, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DiasCemPerc")> _
+		Public Property DiasCemPerc() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasCemPerc)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.DiasCemPerc, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DiasCemPercHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.DiasCemPerc) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasCemPerc)
+				If Not value Then
+					SetColumnValue(Columns.DiasCemPerc, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DiasCemPerc, 0)
 				End If
 			End Set
 		End Property
@@ -284,96 +374,6 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("DiasNoventaPerc")> _
-		Public Property DiasNoventaPerc() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasNoventaPerc)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.DiasNoventaPerc, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DiasNoventaPercHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DiasNoventaPerc) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasNoventaPerc)
-				If Not value Then
-					SetColumnValue(Columns.DiasNoventaPerc, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DiasNoventaPerc, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("DiasZeroPerc")> _
-		Public Property DiasZeroPerc() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasZeroPerc)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.DiasZeroPerc, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DiasZeroPercHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DiasZeroPerc) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasZeroPerc)
-				If Not value Then
-					SetColumnValue(Columns.DiasZeroPerc, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DiasZeroPerc, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("DiasCemPerc")> _
-		Public Property DiasCemPerc() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasCemPerc)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.DiasCemPerc, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DiasCemPercHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DiasCemPerc) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DiasCemPerc)
-				If Not value Then
-					SetColumnValue(Columns.DiasCemPerc, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DiasCemPerc, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_VencimentosDoenca")> _
 		Public Property Pk_VencimentosDoenca() As Integer
 			Get
@@ -392,37 +392,37 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDiasZeroPercColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiasZeroPercColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorDiasNoventaPercColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiasNoventaPercColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorFinalNoventaPercColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiasCemPercColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiasNoventaPercColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDiasZeroPercColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiasZeroPercColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDiasNoventaPercColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiasCemPercColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorFinalNoventaPercColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
@@ -440,12 +440,12 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
+			Public Shared DiasZeroPerc As String = "DiasZeroPerc"
+			Public Shared DiasNoventaPerc As String = "DiasNoventaPerc"
+			Public Shared DiasCemPerc As String = "DiasCemPerc"
 			Public Shared ValorDiasZeroPerc As String = "ValorDiasZeroPerc"
 			Public Shared ValorDiasNoventaPerc As String = "ValorDiasNoventaPerc"
 			Public Shared ValorFinalNoventaPerc As String = "ValorFinalNoventaPerc"
-			Public Shared DiasNoventaPerc As String = "DiasNoventaPerc"
-			Public Shared DiasZeroPerc As String = "DiasZeroPerc"
-			Public Shared DiasCemPerc As String = "DiasCemPerc"
 			Public Shared Pk_VencimentosDoenca As String = "PK_VencimentosDoenca"
 		End Structure
 #End Region

@@ -86,6 +86,17 @@ Namespace DALPESSOAL
 				colvarHoras1D.IsReadOnly = False
 				schema.Columns.Add(colvarHoras1D)
 
+				Dim colvarHoras2D As New TableSchema.TableColumn(schema)
+				colvarHoras2D.ColumnName = "Horas2D"
+				colvarHoras2D.DataType = DbType.Double
+				colvarHoras2D.MaxLength = 0
+				colvarHoras2D.AutoIncrement = False
+				colvarHoras2D.IsNullable = True
+				colvarHoras2D.IsPrimaryKey = False
+				colvarHoras2D.IsForeignKey = False
+				colvarHoras2D.IsReadOnly = False
+				schema.Columns.Add(colvarHoras2D)
+
 				Dim colvarValor1D As New TableSchema.TableColumn(schema)
 				colvarValor1D.ColumnName = "Valor1D"
 				colvarValor1D.DataType = DbType.Double
@@ -96,6 +107,17 @@ Namespace DALPESSOAL
 				colvarValor1D.IsForeignKey = False
 				colvarValor1D.IsReadOnly = False
 				schema.Columns.Add(colvarValor1D)
+
+				Dim colvarValor2D As New TableSchema.TableColumn(schema)
+				colvarValor2D.ColumnName = "Valor2D"
+				colvarValor2D.DataType = DbType.Double
+				colvarValor2D.MaxLength = 0
+				colvarValor2D.AutoIncrement = False
+				colvarValor2D.IsNullable = True
+				colvarValor2D.IsPrimaryKey = False
+				colvarValor2D.IsForeignKey = False
+				colvarValor2D.IsReadOnly = False
+				schema.Columns.Add(colvarValor2D)
 
 				Dim colvarValor1N As New TableSchema.TableColumn(schema)
 				colvarValor1N.ColumnName = "Valor1N"
@@ -108,6 +130,17 @@ Namespace DALPESSOAL
 				colvarValor1N.IsReadOnly = False
 				schema.Columns.Add(colvarValor1N)
 
+				Dim colvarValor2N As New TableSchema.TableColumn(schema)
+				colvarValor2N.ColumnName = "Valor2N"
+				colvarValor2N.DataType = DbType.Double
+				colvarValor2N.MaxLength = 0
+				colvarValor2N.AutoIncrement = False
+				colvarValor2N.IsNullable = True
+				colvarValor2N.IsPrimaryKey = False
+				colvarValor2N.IsForeignKey = False
+				colvarValor2N.IsReadOnly = False
+				schema.Columns.Add(colvarValor2N)
+
 				Dim colvarValor1D_L As New TableSchema.TableColumn(schema)
 				colvarValor1D_L.ColumnName = "Valor1D_L"
 				colvarValor1D_L.DataType = DbType.Double
@@ -118,6 +151,17 @@ Namespace DALPESSOAL
 				colvarValor1D_L.IsForeignKey = False
 				colvarValor1D_L.IsReadOnly = False
 				schema.Columns.Add(colvarValor1D_L)
+
+				Dim colvarValor2D_L As New TableSchema.TableColumn(schema)
+				colvarValor2D_L.ColumnName = "Valor2D_L"
+				colvarValor2D_L.DataType = DbType.Double
+				colvarValor2D_L.MaxLength = 0
+				colvarValor2D_L.AutoIncrement = False
+				colvarValor2D_L.IsNullable = True
+				colvarValor2D_L.IsPrimaryKey = False
+				colvarValor2D_L.IsForeignKey = False
+				colvarValor2D_L.IsReadOnly = False
+				schema.Columns.Add(colvarValor2D_L)
 
 				Dim colvarValor1N_L As New TableSchema.TableColumn(schema)
 				colvarValor1N_L.ColumnName = "Valor1N_L"
@@ -130,6 +174,17 @@ Namespace DALPESSOAL
 				colvarValor1N_L.IsReadOnly = False
 				schema.Columns.Add(colvarValor1N_L)
 
+				Dim colvarValor2N_L As New TableSchema.TableColumn(schema)
+				colvarValor2N_L.ColumnName = "Valor2N_L"
+				colvarValor2N_L.DataType = DbType.Double
+				colvarValor2N_L.MaxLength = 0
+				colvarValor2N_L.AutoIncrement = False
+				colvarValor2N_L.IsNullable = True
+				colvarValor2N_L.IsPrimaryKey = False
+				colvarValor2N_L.IsForeignKey = False
+				colvarValor2N_L.IsReadOnly = False
+				schema.Columns.Add(colvarValor2N_L)
+
 				Dim colvarValor1DR As New TableSchema.TableColumn(schema)
 				colvarValor1DR.ColumnName = "Valor1DR"
 				colvarValor1DR.DataType = DbType.Double
@@ -140,6 +195,17 @@ Namespace DALPESSOAL
 				colvarValor1DR.IsForeignKey = False
 				colvarValor1DR.IsReadOnly = False
 				schema.Columns.Add(colvarValor1DR)
+
+				Dim colvarValor2DR As New TableSchema.TableColumn(schema)
+				colvarValor2DR.ColumnName = "Valor2DR"
+				colvarValor2DR.DataType = DbType.Double
+				colvarValor2DR.MaxLength = 0
+				colvarValor2DR.AutoIncrement = False
+				colvarValor2DR.IsNullable = True
+				colvarValor2DR.IsPrimaryKey = False
+				colvarValor2DR.IsForeignKey = False
+				colvarValor2DR.IsReadOnly = False
+				schema.Columns.Add(colvarValor2DR)
 
 				Dim colvarValor1NR As New TableSchema.TableColumn(schema)
 				colvarValor1NR.ColumnName = "Valor1NR"
@@ -152,6 +218,17 @@ Namespace DALPESSOAL
 				colvarValor1NR.IsReadOnly = False
 				schema.Columns.Add(colvarValor1NR)
 
+				Dim colvarValor2NR As New TableSchema.TableColumn(schema)
+				colvarValor2NR.ColumnName = "Valor2NR"
+				colvarValor2NR.DataType = DbType.Double
+				colvarValor2NR.MaxLength = 0
+				colvarValor2NR.AutoIncrement = False
+				colvarValor2NR.IsNullable = True
+				colvarValor2NR.IsPrimaryKey = False
+				colvarValor2NR.IsForeignKey = False
+				colvarValor2NR.IsReadOnly = False
+				schema.Columns.Add(colvarValor2NR)
+
 				Dim colvarValor1D_Lr As New TableSchema.TableColumn(schema)
 				colvarValor1D_Lr.ColumnName = "Valor1D_Lr"
 				colvarValor1D_Lr.DataType = DbType.Double
@@ -162,6 +239,17 @@ Namespace DALPESSOAL
 				colvarValor1D_Lr.IsForeignKey = False
 				colvarValor1D_Lr.IsReadOnly = False
 				schema.Columns.Add(colvarValor1D_Lr)
+
+				Dim colvarValor2D_Lr As New TableSchema.TableColumn(schema)
+				colvarValor2D_Lr.ColumnName = "Valor2D_Lr"
+				colvarValor2D_Lr.DataType = DbType.Double
+				colvarValor2D_Lr.MaxLength = 0
+				colvarValor2D_Lr.AutoIncrement = False
+				colvarValor2D_Lr.IsNullable = True
+				colvarValor2D_Lr.IsPrimaryKey = False
+				colvarValor2D_Lr.IsForeignKey = False
+				colvarValor2D_Lr.IsReadOnly = False
+				schema.Columns.Add(colvarValor2D_Lr)
 
 				Dim colvarValor1N_Lr As New TableSchema.TableColumn(schema)
 				colvarValor1N_Lr.ColumnName = "Valor1N_Lr"
@@ -174,6 +262,17 @@ Namespace DALPESSOAL
 				colvarValor1N_Lr.IsReadOnly = False
 				schema.Columns.Add(colvarValor1N_Lr)
 
+				Dim colvarValor2N_Lr As New TableSchema.TableColumn(schema)
+				colvarValor2N_Lr.ColumnName = "Valor2N_Lr"
+				colvarValor2N_Lr.DataType = DbType.Double
+				colvarValor2N_Lr.MaxLength = 0
+				colvarValor2N_Lr.AutoIncrement = False
+				colvarValor2N_Lr.IsNullable = True
+				colvarValor2N_Lr.IsPrimaryKey = False
+				colvarValor2N_Lr.IsForeignKey = False
+				colvarValor2N_Lr.IsReadOnly = False
+				schema.Columns.Add(colvarValor2N_Lr)
+
 				Dim colvarCoef1D As New TableSchema.TableColumn(schema)
 				colvarCoef1D.ColumnName = "Coef1D"
 				colvarCoef1D.DataType = DbType.Double
@@ -185,16 +284,16 @@ Namespace DALPESSOAL
 				colvarCoef1D.IsReadOnly = False
 				schema.Columns.Add(colvarCoef1D)
 
-				Dim colvarHoras2D As New TableSchema.TableColumn(schema)
-				colvarHoras2D.ColumnName = "Horas2D"
-				colvarHoras2D.DataType = DbType.Double
-				colvarHoras2D.MaxLength = 0
-				colvarHoras2D.AutoIncrement = False
-				colvarHoras2D.IsNullable = True
-				colvarHoras2D.IsPrimaryKey = False
-				colvarHoras2D.IsForeignKey = False
-				colvarHoras2D.IsReadOnly = False
-				schema.Columns.Add(colvarHoras2D)
+				Dim colvarCoef2D As New TableSchema.TableColumn(schema)
+				colvarCoef2D.ColumnName = "Coef2D"
+				colvarCoef2D.DataType = DbType.Double
+				colvarCoef2D.MaxLength = 0
+				colvarCoef2D.AutoIncrement = False
+				colvarCoef2D.IsNullable = True
+				colvarCoef2D.IsPrimaryKey = False
+				colvarCoef2D.IsForeignKey = False
+				colvarCoef2D.IsReadOnly = False
+				schema.Columns.Add(colvarCoef2D)
 
 				Dim colvarHoras1N As New TableSchema.TableColumn(schema)
 				colvarHoras1N.ColumnName = "Horas1N"
@@ -361,6 +460,17 @@ Namespace DALPESSOAL
 				colvarCoef1N.IsReadOnly = False
 				schema.Columns.Add(colvarCoef1N)
 
+				Dim colvarCoef2N As New TableSchema.TableColumn(schema)
+				colvarCoef2N.ColumnName = "Coef2N"
+				colvarCoef2N.DataType = DbType.Double
+				colvarCoef2N.MaxLength = 0
+				colvarCoef2N.AutoIncrement = False
+				colvarCoef2N.IsNullable = True
+				colvarCoef2N.IsPrimaryKey = False
+				colvarCoef2N.IsForeignKey = False
+				colvarCoef2N.IsReadOnly = False
+				schema.Columns.Add(colvarCoef2N)
+
 				Dim colvarCoef1DR As New TableSchema.TableColumn(schema)
 				colvarCoef1DR.ColumnName = "Coef1DR"
 				colvarCoef1DR.DataType = DbType.Double
@@ -372,6 +482,17 @@ Namespace DALPESSOAL
 				colvarCoef1DR.IsReadOnly = False
 				schema.Columns.Add(colvarCoef1DR)
 
+				Dim colvarCoef2DR As New TableSchema.TableColumn(schema)
+				colvarCoef2DR.ColumnName = "Coef2DR"
+				colvarCoef2DR.DataType = DbType.Double
+				colvarCoef2DR.MaxLength = 0
+				colvarCoef2DR.AutoIncrement = False
+				colvarCoef2DR.IsNullable = True
+				colvarCoef2DR.IsPrimaryKey = False
+				colvarCoef2DR.IsForeignKey = False
+				colvarCoef2DR.IsReadOnly = False
+				schema.Columns.Add(colvarCoef2DR)
+
 				Dim colvarCoef1NR As New TableSchema.TableColumn(schema)
 				colvarCoef1NR.ColumnName = "Coef1NR"
 				colvarCoef1NR.DataType = DbType.Double
@@ -382,6 +503,17 @@ Namespace DALPESSOAL
 				colvarCoef1NR.IsForeignKey = False
 				colvarCoef1NR.IsReadOnly = False
 				schema.Columns.Add(colvarCoef1NR)
+
+				Dim colvarCoef2NR As New TableSchema.TableColumn(schema)
+				colvarCoef2NR.ColumnName = "Coef2NR"
+				colvarCoef2NR.DataType = DbType.Double
+				colvarCoef2NR.MaxLength = 0
+				colvarCoef2NR.AutoIncrement = False
+				colvarCoef2NR.IsNullable = True
+				colvarCoef2NR.IsPrimaryKey = False
+				colvarCoef2NR.IsForeignKey = False
+				colvarCoef2NR.IsReadOnly = False
+				schema.Columns.Add(colvarCoef2NR)
 
 				Dim colvarPk_VencimentosHorasExtraordinaria As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentosHorasExtraordinaria.ColumnName = "PK_VencimentosHorasExtraordinaria"
@@ -466,6 +598,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Horas2D")> _
+		Public Property Horas2D() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Horas2D)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Horas2D, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Horas2DHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Horas2D) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Horas2D)
+				If Not value Then
+					SetColumnValue(Columns.Horas2D, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Horas2D, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Valor1D")> _
 		Public Property Valor1D() As Double
 			Get
@@ -492,6 +654,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Valor1D, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Valor1D, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Valor2D")> _
+		Public Property Valor2D() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor2D, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Valor2DHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D)
+				If Not value Then
+					SetColumnValue(Columns.Valor2D, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor2D, 0)
 				End If
 			End Set
 		End Property
@@ -526,6 +718,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Valor2N")> _
+		Public Property Valor2N() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor2N, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Valor2NHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N)
+				If Not value Then
+					SetColumnValue(Columns.Valor2N, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor2N, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Valor1D_L")> _
 		Public Property Valor1D_L() As Double
 			Get
@@ -552,6 +774,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Valor1D_L, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Valor1D_L, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Valor2D_L")> _
+		Public Property Valor2D_L() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D_L)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor2D_L, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Valor2D_LHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D_L) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D_L)
+				If Not value Then
+					SetColumnValue(Columns.Valor2D_L, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor2D_L, 0)
 				End If
 			End Set
 		End Property
@@ -586,6 +838,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Valor2N_L")> _
+		Public Property Valor2N_L() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N_L)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor2N_L, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Valor2N_LHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N_L) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N_L)
+				If Not value Then
+					SetColumnValue(Columns.Valor2N_L, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor2N_L, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Valor1DR")> _
 		Public Property Valor1DR() As Double
 			Get
@@ -612,6 +894,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Valor1DR, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Valor1DR, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Valor2DR")> _
+		Public Property Valor2DR() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2DR)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor2DR, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Valor2DRHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor2DR) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2DR)
+				If Not value Then
+					SetColumnValue(Columns.Valor2DR, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor2DR, 0)
 				End If
 			End Set
 		End Property
@@ -646,6 +958,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Valor2NR")> _
+		Public Property Valor2NR() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2NR)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor2NR, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Valor2NRHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor2NR) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2NR)
+				If Not value Then
+					SetColumnValue(Columns.Valor2NR, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor2NR, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Valor1D_Lr")> _
 		Public Property Valor1D_Lr() As Double
 			Get
@@ -672,6 +1014,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Valor1D_Lr, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Valor1D_Lr, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Valor2D_Lr")> _
+		Public Property Valor2D_Lr() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D_Lr)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor2D_Lr, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Valor2D_LrHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D_Lr) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2D_Lr)
+				If Not value Then
+					SetColumnValue(Columns.Valor2D_Lr, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor2D_Lr, 0)
 				End If
 			End Set
 		End Property
@@ -706,6 +1078,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Valor2N_Lr")> _
+		Public Property Valor2N_Lr() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N_Lr)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor2N_Lr, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Valor2N_LrHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N_Lr) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor2N_Lr)
+				If Not value Then
+					SetColumnValue(Columns.Valor2N_Lr, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor2N_Lr, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Coef1D")> _
 		Public Property Coef1D() As Double
 			Get
@@ -736,10 +1138,10 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Horas2D")> _
-		Public Property Horas2D() As Double
+		<XmlAttribute("Coef2D")> _
+		Public Property Coef2D() As Double
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Horas2D)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Coef2D)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -747,21 +1149,21 @@ Namespace DALPESSOAL
 				End If
 			End Get
 			Set(ByVal value As Double)
-				SetColumnValue(Columns.Horas2D, value)
+				SetColumnValue(Columns.Coef2D, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property Horas2DHasValue() As Boolean
+		Public Property Coef2DHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Horas2D) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Coef2D) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Horas2D)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Coef2D)
 				If Not value Then
-					SetColumnValue(Columns.Horas2D, Nothing)
+					SetColumnValue(Columns.Coef2D, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Horas2D, 0)
+					SetColumnValue(Columns.Coef2D, 0)
 				End If
 			End Set
 		End Property
@@ -1216,6 +1618,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Coef2N")> _
+		Public Property Coef2N() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Coef2N)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Coef2N, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Coef2NHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Coef2N) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Coef2N)
+				If Not value Then
+					SetColumnValue(Columns.Coef2N, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Coef2N, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Coef1DR")> _
 		Public Property Coef1DR() As Double
 			Get
@@ -1242,6 +1674,36 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.Coef1DR, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Coef1DR, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Coef2DR")> _
+		Public Property Coef2DR() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Coef2DR)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Coef2DR, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Coef2DRHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Coef2DR) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Coef2DR)
+				If Not value Then
+					SetColumnValue(Columns.Coef2DR, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Coef2DR, 0)
 				End If
 			End Set
 		End Property
@@ -1276,6 +1738,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Coef2NR")> _
+		Public Property Coef2NR() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Coef2NR)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Coef2NR, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Coef2NRHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Coef2NR) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Coef2NR)
+				If Not value Then
+					SetColumnValue(Columns.Coef2NR, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Coef2NR, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_VencimentosHorasExtraordinaria")> _
 		Public Property Pk_VencimentosHorasExtraordinaria() As Integer
 			Get
@@ -1300,171 +1792,243 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Valor1DColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas2DColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Valor1NColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor1DColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Valor1D_LColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor2DColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Valor1N_LColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor1NColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Valor1DRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor2NColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Valor1NRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor1D_LColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Valor1D_LrColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor2D_LColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Valor1N_LrColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor1N_LColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Coef1DColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor2N_LColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas2DColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor1DRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas1NColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor2DRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas2NColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor1NRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas1D_LColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor2NRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas2D_LColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor1D_LrColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas1N_LColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor2D_LrColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas2N_LColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor1N_LrColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas1DRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Valor2N_LrColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas2DRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Coef1DColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas1NRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Coef2DColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas2NRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas1NColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas1D_LrColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas2NColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas2D_LrColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas1D_LColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas1N_LrColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas2D_LColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(24)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Horas2N_LrColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas1N_LColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(25)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Coef1NColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas2N_LColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Coef1DRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas1DRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Coef1NRColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas2DRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentosHorasExtraordinariaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Horas1NRColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Horas2NRColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(30)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Horas1D_LrColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(31)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Horas2D_LrColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(32)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Horas1N_LrColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(33)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Horas2N_LrColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(34)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Coef1NColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(35)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Coef2NColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(36)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Coef1DRColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(37)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Coef2DRColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(38)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Coef1NRColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(39)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Coef2NRColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(40)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentosHorasExtraordinariaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(41)
 			End Get
 		End Property
 
@@ -1475,16 +2039,25 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared Horas1D As String = "Horas1D"
-			Public Shared Valor1D As String = "Valor1D"
-			Public Shared Valor1N As String = "Valor1N"
-			Public Shared Valor1D_L As String = "Valor1D_L"
-			Public Shared Valor1N_L As String = "Valor1N_L"
-			Public Shared Valor1DR As String = "Valor1DR"
-			Public Shared Valor1NR As String = "Valor1NR"
-			Public Shared Valor1D_Lr As String = "Valor1D_Lr"
-			Public Shared Valor1N_Lr As String = "Valor1N_Lr"
-			Public Shared Coef1D As String = "Coef1D"
 			Public Shared Horas2D As String = "Horas2D"
+			Public Shared Valor1D As String = "Valor1D"
+			Public Shared Valor2D As String = "Valor2D"
+			Public Shared Valor1N As String = "Valor1N"
+			Public Shared Valor2N As String = "Valor2N"
+			Public Shared Valor1D_L As String = "Valor1D_L"
+			Public Shared Valor2D_L As String = "Valor2D_L"
+			Public Shared Valor1N_L As String = "Valor1N_L"
+			Public Shared Valor2N_L As String = "Valor2N_L"
+			Public Shared Valor1DR As String = "Valor1DR"
+			Public Shared Valor2DR As String = "Valor2DR"
+			Public Shared Valor1NR As String = "Valor1NR"
+			Public Shared Valor2NR As String = "Valor2NR"
+			Public Shared Valor1D_Lr As String = "Valor1D_Lr"
+			Public Shared Valor2D_Lr As String = "Valor2D_Lr"
+			Public Shared Valor1N_Lr As String = "Valor1N_Lr"
+			Public Shared Valor2N_Lr As String = "Valor2N_Lr"
+			Public Shared Coef1D As String = "Coef1D"
+			Public Shared Coef2D As String = "Coef2D"
 			Public Shared Horas1N As String = "Horas1N"
 			Public Shared Horas2N As String = "Horas2N"
 			Public Shared Horas1D_L As String = "Horas1D_L"
@@ -1500,8 +2073,11 @@ Namespace DALPESSOAL
 			Public Shared Horas1N_Lr As String = "Horas1N_Lr"
 			Public Shared Horas2N_Lr As String = "Horas2N_Lr"
 			Public Shared Coef1N As String = "Coef1N"
+			Public Shared Coef2N As String = "Coef2N"
 			Public Shared Coef1DR As String = "Coef1DR"
+			Public Shared Coef2DR As String = "Coef2DR"
 			Public Shared Coef1NR As String = "Coef1NR"
+			Public Shared Coef2NR As String = "Coef2NR"
 			Public Shared Pk_VencimentosHorasExtraordinaria As String = "PK_VencimentosHorasExtraordinaria"
 		End Structure
 #End Region

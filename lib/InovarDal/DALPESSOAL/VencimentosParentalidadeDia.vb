@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarDias As New TableSchema.TableColumn(schema)
-				colvarDias.ColumnName = "Dias"
-				colvarDias.DataType = DbType.Double
-				colvarDias.MaxLength = 0
-				colvarDias.AutoIncrement = False
-				colvarDias.IsNullable = True
-				colvarDias.IsPrimaryKey = False
-				colvarDias.IsForeignKey = False
-				colvarDias.IsReadOnly = False
-				schema.Columns.Add(colvarDias)
-
 				Dim colvarFk_VencimentoParentalidade As New TableSchema.TableColumn(schema)
 				colvarFk_VencimentoParentalidade.ColumnName = "FK_VencimentoParentalidade"
 				colvarFk_VencimentoParentalidade.DataType = DbType.Int32
@@ -85,6 +74,17 @@ Namespace DALPESSOAL
 				colvarFk_VencimentoParentalidade.IsForeignKey = False
 				colvarFk_VencimentoParentalidade.IsReadOnly = False
 				schema.Columns.Add(colvarFk_VencimentoParentalidade)
+
+				Dim colvarDias As New TableSchema.TableColumn(schema)
+				colvarDias.ColumnName = "Dias"
+				colvarDias.DataType = DbType.Double
+				colvarDias.MaxLength = 0
+				colvarDias.AutoIncrement = False
+				colvarDias.IsNullable = True
+				colvarDias.IsPrimaryKey = False
+				colvarDias.IsForeignKey = False
+				colvarDias.IsReadOnly = False
+				schema.Columns.Add(colvarDias)
 
 				Dim colvarPk_VencimentosParentalidadeDia As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentosParentalidadeDia.ColumnName = "PK_VencimentosParentalidadeDia"
@@ -108,36 +108,6 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
-
-		<XmlAttribute("Dias")> _
-		Public Property Dias() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Dias, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DiasHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Dias) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
-				If Not value Then
-					SetColumnValue(Columns.Dias, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Dias, 0)
-				End If
-			End Set
-		End Property
 
 		<XmlAttribute("Fk_VencimentoParentalidade")> _
 		Public Property Fk_VencimentoParentalidade() As Integer
@@ -169,6 +139,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Dias")> _
+		Public Property Dias() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Dias, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DiasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Dias) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
+				If Not value Then
+					SetColumnValue(Columns.Dias, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Dias, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_VencimentosParentalidadeDia")> _
 		Public Property Pk_VencimentosParentalidadeDia() As Integer
 			Get
@@ -181,13 +181,13 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property DiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoParentalidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VencimentoParentalidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -204,8 +204,8 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Dias As String = "Dias"
 			Public Shared Fk_VencimentoParentalidade As String = "FK_VencimentoParentalidade"
+			Public Shared Dias As String = "Dias"
 			Public Shared Pk_VencimentosParentalidadeDia As String = "PK_VencimentosParentalidadeDia"
 		End Structure
 #End Region

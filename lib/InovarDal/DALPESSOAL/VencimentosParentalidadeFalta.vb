@@ -64,16 +64,16 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_VencimentoParentalidadeFalta As New TableSchema.TableColumn(schema)
-				colvarPk_VencimentoParentalidadeFalta.ColumnName = "PK_VencimentoParentalidadeFalta"
-				colvarPk_VencimentoParentalidadeFalta.DataType = DbType.Int32
-				colvarPk_VencimentoParentalidadeFalta.MaxLength = 0
-				colvarPk_VencimentoParentalidadeFalta.AutoIncrement = True
-				colvarPk_VencimentoParentalidadeFalta.IsNullable = False
-				colvarPk_VencimentoParentalidadeFalta.IsPrimaryKey = True
-				colvarPk_VencimentoParentalidadeFalta.IsForeignKey = False
-				colvarPk_VencimentoParentalidadeFalta.IsReadOnly = False
-				schema.Columns.Add(colvarPk_VencimentoParentalidadeFalta)
+				Dim colvarFk_FaltaFuncionario As New TableSchema.TableColumn(schema)
+				colvarFk_FaltaFuncionario.ColumnName = "FK_FaltaFuncionario"
+				colvarFk_FaltaFuncionario.DataType = DbType.Int32
+				colvarFk_FaltaFuncionario.MaxLength = 0
+				colvarFk_FaltaFuncionario.AutoIncrement = False
+				colvarFk_FaltaFuncionario.IsNullable = True
+				colvarFk_FaltaFuncionario.IsPrimaryKey = False
+				colvarFk_FaltaFuncionario.IsForeignKey = False
+				colvarFk_FaltaFuncionario.IsReadOnly = False
+				schema.Columns.Add(colvarFk_FaltaFuncionario)
 
 				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
 				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
@@ -86,16 +86,16 @@ Namespace DALPESSOAL
 				colvarFk_Vencimento.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Vencimento)
 
-				Dim colvarFk_FaltaFuncionario As New TableSchema.TableColumn(schema)
-				colvarFk_FaltaFuncionario.ColumnName = "FK_FaltaFuncionario"
-				colvarFk_FaltaFuncionario.DataType = DbType.Int32
-				colvarFk_FaltaFuncionario.MaxLength = 0
-				colvarFk_FaltaFuncionario.AutoIncrement = False
-				colvarFk_FaltaFuncionario.IsNullable = True
-				colvarFk_FaltaFuncionario.IsPrimaryKey = False
-				colvarFk_FaltaFuncionario.IsForeignKey = False
-				colvarFk_FaltaFuncionario.IsReadOnly = False
-				schema.Columns.Add(colvarFk_FaltaFuncionario)
+				Dim colvarPk_VencimentoParentalidadeFalta As New TableSchema.TableColumn(schema)
+				colvarPk_VencimentoParentalidadeFalta.ColumnName = "PK_VencimentoParentalidadeFalta"
+				colvarPk_VencimentoParentalidadeFalta.DataType = DbType.Int32
+				colvarPk_VencimentoParentalidadeFalta.MaxLength = 0
+				colvarPk_VencimentoParentalidadeFalta.AutoIncrement = True
+				colvarPk_VencimentoParentalidadeFalta.IsNullable = False
+				colvarPk_VencimentoParentalidadeFalta.IsPrimaryKey = True
+				colvarPk_VencimentoParentalidadeFalta.IsForeignKey = False
+				colvarPk_VencimentoParentalidadeFalta.IsReadOnly = False
+				schema.Columns.Add(colvarPk_VencimentoParentalidadeFalta)
 
 				Dim colvarTipoTaxa As New TableSchema.TableColumn(schema)
 				colvarTipoTaxa.ColumnName = "TipoTaxa"
@@ -120,13 +120,33 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
-		<XmlAttribute("Pk_VencimentoParentalidadeFalta")> _
-		Public Property Pk_VencimentoParentalidadeFalta() As Integer
+		<XmlAttribute("Fk_FaltaFuncionario")> _
+		Public Property Fk_FaltaFuncionario() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_VencimentoParentalidadeFalta)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_VencimentoParentalidadeFalta, value)
+				SetColumnValue(Columns.Fk_FaltaFuncionario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_FaltaFuncionarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario)
+				If Not value Then
+					SetColumnValue(Columns.Fk_FaltaFuncionario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_FaltaFuncionario, 0)
+				End If
 			End Set
 		End Property
 
@@ -160,33 +180,13 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_FaltaFuncionario")> _
-		Public Property Fk_FaltaFuncionario() As Integer
+		<XmlAttribute("Pk_VencimentoParentalidadeFalta")> _
+		Public Property Pk_VencimentoParentalidadeFalta() As Integer
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of Integer)(Columns.Pk_VencimentoParentalidadeFalta)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_FaltaFuncionario, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_FaltaFuncionarioHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_FaltaFuncionario)
-				If Not value Then
-					SetColumnValue(Columns.Fk_FaltaFuncionario, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_FaltaFuncionario, 0)
-				End If
+				SetColumnValue(Columns.Pk_VencimentoParentalidadeFalta, value)
 			End Set
 		End Property
 
@@ -222,7 +222,7 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_VencimentoParentalidadeFaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_FaltaFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -234,7 +234,7 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_FaltaFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_VencimentoParentalidadeFaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -251,9 +251,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_VencimentoParentalidadeFalta As String = "PK_VencimentoParentalidadeFalta"
-			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared Fk_FaltaFuncionario As String = "FK_FaltaFuncionario"
+			Public Shared Fk_Vencimento As String = "FK_Vencimento"
+			Public Shared Pk_VencimentoParentalidadeFalta As String = "PK_VencimentoParentalidadeFalta"
 			Public Shared TipoTaxa As String = "TipoTaxa"
 		End Structure
 #End Region

@@ -75,6 +75,17 @@ Namespace DALPESSOAL
 				colvarFk_VencimentoParentalidade.IsReadOnly = False
 				schema.Columns.Add(colvarFk_VencimentoParentalidade)
 
+				Dim colvarValor As New TableSchema.TableColumn(schema)
+				colvarValor.ColumnName = "Valor"
+				colvarValor.DataType = DbType.Double
+				colvarValor.MaxLength = 0
+				colvarValor.AutoIncrement = False
+				colvarValor.IsNullable = True
+				colvarValor.IsPrimaryKey = False
+				colvarValor.IsForeignKey = False
+				colvarValor.IsReadOnly = False
+				schema.Columns.Add(colvarValor)
+
 				Dim colvarPk_VencimentosParentalidadeMese As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentosParentalidadeMese.ColumnName = "PK_VencimentosParentalidadeMese"
 				colvarPk_VencimentosParentalidadeMese.DataType = DbType.Int32
@@ -128,6 +139,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Valor")> _
+		Public Property Valor() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Valor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Valor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Valor)
+				If Not value Then
+					SetColumnValue(Columns.Valor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Valor, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_VencimentosParentalidadeMese")> _
 		Public Property Pk_VencimentosParentalidadeMese() As Integer
 			Get
@@ -146,9 +187,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentosParentalidadeMeseColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentosParentalidadeMeseColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -158,6 +205,7 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Fk_VencimentoParentalidade As String = "FK_VencimentoParentalidade"
+			Public Shared Valor As String = "Valor"
 			Public Shared Pk_VencimentosParentalidadeMese As String = "PK_VencimentosParentalidadeMese"
 		End Structure
 #End Region

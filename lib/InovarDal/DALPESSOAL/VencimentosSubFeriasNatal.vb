@@ -64,6 +64,17 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
+				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
+				colvarFk_Vencimento.DataType = DbType.Int32
+				colvarFk_Vencimento.MaxLength = 0
+				colvarFk_Vencimento.AutoIncrement = False
+				colvarFk_Vencimento.IsNullable = True
+				colvarFk_Vencimento.IsPrimaryKey = False
+				colvarFk_Vencimento.IsForeignKey = False
+				colvarFk_Vencimento.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Vencimento)
+
 				Dim colvarTotalF As New TableSchema.TableColumn(schema)
 				colvarTotalF.ColumnName = "TotalF"
 				colvarTotalF.DataType = DbType.Int32
@@ -85,17 +96,6 @@ Namespace DALPESSOAL
 				colvarTotalN.IsForeignKey = False
 				colvarTotalN.IsReadOnly = False
 				schema.Columns.Add(colvarTotalN)
-
-				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
-				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
-				colvarFk_Vencimento.DataType = DbType.Int32
-				colvarFk_Vencimento.MaxLength = 0
-				colvarFk_Vencimento.AutoIncrement = False
-				colvarFk_Vencimento.IsNullable = True
-				colvarFk_Vencimento.IsPrimaryKey = False
-				colvarFk_Vencimento.IsForeignKey = False
-				colvarFk_Vencimento.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Vencimento)
 
 				Dim colvarVencimentoBaseNatal As New TableSchema.TableColumn(schema)
 				colvarVencimentoBaseNatal.ColumnName = "VencimentoBaseNatal"
@@ -230,6 +230,36 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
+		<XmlAttribute("Fk_Vencimento")> _
+		Public Property Fk_Vencimento() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Vencimento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_VencimentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Vencimento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Vencimento, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("TotalF")> _
 		Public Property TotalF() As Integer
 			Get
@@ -286,36 +316,6 @@ Namespace DALPESSOAL
 					SetColumnValue(Columns.TotalN, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.TotalN, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Vencimento")> _
-		Public Property Fk_Vencimento() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Vencimento, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_VencimentoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Vencimento, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Vencimento, 0)
 				End If
 			End Set
 		End Property
@@ -632,19 +632,19 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property TotalFColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TotalNColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TotalFColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TotalNColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -721,9 +721,9 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared TotalF As String = "TotalF"
 			Public Shared TotalN As String = "TotalN"
-			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared VencimentoBaseNatal As String = "VencimentoBaseNatal"
 			Public Shared Pk_VencimentoSubFeriasNatal As String = "PK_VencimentoSubFeriasNatal"
 			Public Shared TotalRF As String = "TotalRF"

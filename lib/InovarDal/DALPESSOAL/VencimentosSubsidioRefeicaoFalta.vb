@@ -75,17 +75,6 @@ Namespace DALPESSOAL
 				colvarPk_VencimentoSubsidioRefeicaoFalta.IsReadOnly = False
 				schema.Columns.Add(colvarPk_VencimentoSubsidioRefeicaoFalta)
 
-				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
-				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
-				colvarFk_Vencimento.DataType = DbType.Int32
-				colvarFk_Vencimento.MaxLength = 0
-				colvarFk_Vencimento.AutoIncrement = False
-				colvarFk_Vencimento.IsNullable = True
-				colvarFk_Vencimento.IsPrimaryKey = False
-				colvarFk_Vencimento.IsForeignKey = False
-				colvarFk_Vencimento.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Vencimento)
-
 				Dim colvarFk_FaltaFuncionario As New TableSchema.TableColumn(schema)
 				colvarFk_FaltaFuncionario.ColumnName = "FK_FaltaFuncionario"
 				colvarFk_FaltaFuncionario.DataType = DbType.Int32
@@ -96,6 +85,17 @@ Namespace DALPESSOAL
 				colvarFk_FaltaFuncionario.IsForeignKey = False
 				colvarFk_FaltaFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarFk_FaltaFuncionario)
+
+				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
+				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
+				colvarFk_Vencimento.DataType = DbType.Int32
+				colvarFk_Vencimento.MaxLength = 0
+				colvarFk_Vencimento.AutoIncrement = False
+				colvarFk_Vencimento.IsNullable = True
+				colvarFk_Vencimento.IsPrimaryKey = False
+				colvarFk_Vencimento.IsForeignKey = False
+				colvarFk_Vencimento.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Vencimento)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("VencimentosSubsidioRefeicaoFaltas", schema)
@@ -116,36 +116,6 @@ Namespace DALPESSOAL
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_VencimentoSubsidioRefeicaoFalta, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Vencimento")> _
-		Public Property Fk_Vencimento() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Vencimento, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_VencimentoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Vencimento, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Vencimento, 0)
-				End If
 			End Set
 		End Property
 
@@ -178,6 +148,36 @@ Namespace DALPESSOAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_Vencimento")> _
+		Public Property Fk_Vencimento() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Vencimento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_VencimentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Vencimento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Vencimento, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -187,13 +187,13 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_FaltaFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_FaltaFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
@@ -205,8 +205,8 @@ Namespace DALPESSOAL
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_VencimentoSubsidioRefeicaoFalta As String = "PK_VencimentoSubsidioRefeicaoFalta"
-			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared Fk_FaltaFuncionario As String = "FK_FaltaFuncionario"
+			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 		End Structure
 #End Region
 	End Class

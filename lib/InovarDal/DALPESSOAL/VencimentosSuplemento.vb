@@ -64,17 +64,6 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
-				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
-				colvarFk_Vencimento.DataType = DbType.Int32
-				colvarFk_Vencimento.MaxLength = 0
-				colvarFk_Vencimento.AutoIncrement = False
-				colvarFk_Vencimento.IsNullable = True
-				colvarFk_Vencimento.IsPrimaryKey = False
-				colvarFk_Vencimento.IsForeignKey = False
-				colvarFk_Vencimento.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Vencimento)
-
 				Dim colvarValor As New TableSchema.TableColumn(schema)
 				colvarValor.ColumnName = "Valor"
 				colvarValor.DataType = DbType.Double
@@ -85,6 +74,17 @@ Namespace DALPESSOAL
 				colvarValor.IsForeignKey = False
 				colvarValor.IsReadOnly = False
 				schema.Columns.Add(colvarValor)
+
+				Dim colvarFk_Vencimento As New TableSchema.TableColumn(schema)
+				colvarFk_Vencimento.ColumnName = "FK_Vencimento"
+				colvarFk_Vencimento.DataType = DbType.Int32
+				colvarFk_Vencimento.MaxLength = 0
+				colvarFk_Vencimento.AutoIncrement = False
+				colvarFk_Vencimento.IsNullable = True
+				colvarFk_Vencimento.IsPrimaryKey = False
+				colvarFk_Vencimento.IsForeignKey = False
+				colvarFk_Vencimento.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Vencimento)
 
 				Dim colvarPk_VencimentosSuplemento As New TableSchema.TableColumn(schema)
 				colvarPk_VencimentosSuplemento.ColumnName = "PK_VencimentosSuplemento"
@@ -108,36 +108,6 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Props"
-
-		<XmlAttribute("Fk_Vencimento")> _
-		Public Property Fk_Vencimento() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Vencimento, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_VencimentoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Vencimento, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Vencimento, 0)
-				End If
-			End Set
-		End Property
 
 		<XmlAttribute("Valor")> _
 		Public Property Valor() As Double
@@ -169,6 +139,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Fk_Vencimento")> _
+		Public Property Fk_Vencimento() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Vencimento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_VencimentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Vencimento)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Vencimento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Vencimento, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_VencimentosSuplemento")> _
 		Public Property Pk_VencimentosSuplemento() As Integer
 			Get
@@ -181,13 +181,13 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_VencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -204,8 +204,8 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared Valor As String = "Valor"
+			Public Shared Fk_Vencimento As String = "FK_Vencimento"
 			Public Shared Pk_VencimentosSuplemento As String = "PK_VencimentosSuplemento"
 		End Structure
 #End Region

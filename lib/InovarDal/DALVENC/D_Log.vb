@@ -75,6 +75,17 @@ Namespace DALVENC
 				colvarRegistoLOG.IsReadOnly = False
 				schema.Columns.Add(colvarRegistoLOG)
 
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
 				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
 				colvarCreatedBy.ColumnName = "CreatedBy"
 				colvarCreatedBy.DataType = DbType.String
@@ -96,17 +107,6 @@ Namespace DALVENC
 				colvarTipoLOG.IsForeignKey = False
 				colvarTipoLOG.IsReadOnly = False
 				schema.Columns.Add(colvarTipoLOG)
-
-				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
-				colvarCreatedOn.ColumnName = "CreatedOn"
-				colvarCreatedOn.DataType = DbType.DateTime
-				colvarCreatedOn.MaxLength = 0
-				colvarCreatedOn.AutoIncrement = False
-				colvarCreatedOn.IsNullable = True
-				colvarCreatedOn.IsPrimaryKey = False
-				colvarCreatedOn.IsForeignKey = False
-				colvarCreatedOn.IsReadOnly = False
-				schema.Columns.Add(colvarCreatedOn)
 
 				Dim colvarPk_Log As New TableSchema.TableColumn(schema)
 				colvarPk_Log.ColumnName = "PK_Log"
@@ -138,6 +138,36 @@ Namespace DALVENC
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.RegistoLOG, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
 			End Set
 		End Property
 
@@ -181,36 +211,6 @@ Namespace DALVENC
 			End Set
 		End Property
 
-		<XmlAttribute("CreatedOn")> _
-		Public Property CreatedOn() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.CreatedOn, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CreatedOnHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
-				If Not value Then
-					SetColumnValue(Columns.CreatedOn, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Pk_Log")> _
 		Public Property Pk_Log() As Integer
 			Get
@@ -229,19 +229,19 @@ Namespace DALVENC
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoLOGColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoLOGColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -259,9 +259,9 @@ Namespace DALVENC
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared RegistoLOG As String = "RegistoLOG"
+			Public Shared CreatedOn As String = "CreatedOn"
 			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared TipoLOG As String = "TipoLOG"
-			Public Shared CreatedOn As String = "CreatedOn"
 			Public Shared Pk_Log As String = "PK_Log"
 		End Structure
 #End Region

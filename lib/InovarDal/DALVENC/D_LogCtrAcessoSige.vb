@@ -64,6 +64,17 @@ Namespace DALVENC
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarPk_LogCtrAcessoSige As New TableSchema.TableColumn(schema)
+				colvarPk_LogCtrAcessoSige.ColumnName = "PK_LogCtrAcessoSige"
+				colvarPk_LogCtrAcessoSige.DataType = DbType.Int32
+				colvarPk_LogCtrAcessoSige.MaxLength = 0
+				colvarPk_LogCtrAcessoSige.AutoIncrement = True
+				colvarPk_LogCtrAcessoSige.IsNullable = False
+				colvarPk_LogCtrAcessoSige.IsPrimaryKey = True
+				colvarPk_LogCtrAcessoSige.IsForeignKey = False
+				colvarPk_LogCtrAcessoSige.IsReadOnly = False
+				schema.Columns.Add(colvarPk_LogCtrAcessoSige)
+
 				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
 				colvarDeletedOn.ColumnName = "DeletedOn"
 				colvarDeletedOn.DataType = DbType.DateTime
@@ -75,16 +86,16 @@ Namespace DALVENC
 				colvarDeletedOn.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedOn)
 
-				Dim colvarPk_LogCtrAcessoSige As New TableSchema.TableColumn(schema)
-				colvarPk_LogCtrAcessoSige.ColumnName = "PK_LogCtrAcessoSige"
-				colvarPk_LogCtrAcessoSige.DataType = DbType.Int32
-				colvarPk_LogCtrAcessoSige.MaxLength = 0
-				colvarPk_LogCtrAcessoSige.AutoIncrement = True
-				colvarPk_LogCtrAcessoSige.IsNullable = False
-				colvarPk_LogCtrAcessoSige.IsPrimaryKey = True
-				colvarPk_LogCtrAcessoSige.IsForeignKey = False
-				colvarPk_LogCtrAcessoSige.IsReadOnly = False
-				schema.Columns.Add(colvarPk_LogCtrAcessoSige)
+				Dim colvarDia As New TableSchema.TableColumn(schema)
+				colvarDia.ColumnName = "Dia"
+				colvarDia.DataType = DbType.DateTime
+				colvarDia.MaxLength = 0
+				colvarDia.AutoIncrement = False
+				colvarDia.IsNullable = True
+				colvarDia.IsPrimaryKey = False
+				colvarDia.IsForeignKey = False
+				colvarDia.IsReadOnly = False
+				schema.Columns.Add(colvarDia)
 
 				Dim colvarTipoUtilizadores As New TableSchema.TableColumn(schema)
 				colvarTipoUtilizadores.ColumnName = "TipoUtilizadores"
@@ -108,17 +119,6 @@ Namespace DALVENC
 				colvarDeletedBy.IsReadOnly = False
 				schema.Columns.Add(colvarDeletedBy)
 
-				Dim colvarDia As New TableSchema.TableColumn(schema)
-				colvarDia.ColumnName = "Dia"
-				colvarDia.DataType = DbType.DateTime
-				colvarDia.MaxLength = 0
-				colvarDia.AutoIncrement = False
-				colvarDia.IsNullable = True
-				colvarDia.IsPrimaryKey = False
-				colvarDia.IsForeignKey = False
-				colvarDia.IsReadOnly = False
-				schema.Columns.Add(colvarDia)
-
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderVencimentos").AddSchema("D_LogCtrAcessoSiges", schema)
 			End If
@@ -130,6 +130,16 @@ Namespace DALVENC
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Pk_LogCtrAcessoSige")> _
+		Public Property Pk_LogCtrAcessoSige() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_LogCtrAcessoSige)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_LogCtrAcessoSige, value)
+			End Set
+		End Property
 
 		<XmlAttribute("DeletedOn")> _
 		Public Property DeletedOn() As DateTime
@@ -158,36 +168,6 @@ Namespace DALVENC
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.DeletedOn, New DateTime(1900, 1, 1))
 				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Pk_LogCtrAcessoSige")> _
-		Public Property Pk_LogCtrAcessoSige() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_LogCtrAcessoSige)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_LogCtrAcessoSige, value)
-			End Set
-		End Property
-
-		<XmlAttribute("TipoUtilizadores")> _
-		Public Property TipoUtilizadores() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.TipoUtilizadores)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.TipoUtilizadores, value)
-			End Set
-		End Property
-
-		<XmlAttribute("DeletedBy")> _
-		Public Property DeletedBy() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.DeletedBy)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.DeletedBy, value)
 			End Set
 		End Property
 
@@ -220,34 +200,54 @@ Namespace DALVENC
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("TipoUtilizadores")> _
+		Public Property TipoUtilizadores() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.TipoUtilizadores)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.TipoUtilizadores, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DeletedBy")> _
+		Public Property DeletedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.DeletedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.DeletedBy, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_LogCtrAcessoSigeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_LogCtrAcessoSigeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoUtilizadoresColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoUtilizadoresColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
@@ -258,11 +258,11 @@ Namespace DALVENC
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared DeletedOn As String = "DeletedOn"
 			Public Shared Pk_LogCtrAcessoSige As String = "PK_LogCtrAcessoSige"
+			Public Shared DeletedOn As String = "DeletedOn"
+			Public Shared Dia As String = "Dia"
 			Public Shared TipoUtilizadores As String = "TipoUtilizadores"
 			Public Shared DeletedBy As String = "DeletedBy"
-			Public Shared Dia As String = "Dia"
 		End Structure
 #End Region
 	End Class

@@ -64,6 +64,17 @@ Namespace DALVENC
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarId As New TableSchema.TableColumn(schema)
+				colvarId.ColumnName = "Id"
+				colvarId.DataType = DbType.Int32
+				colvarId.MaxLength = 0
+				colvarId.AutoIncrement = True
+				colvarId.IsNullable = False
+				colvarId.IsPrimaryKey = True
+				colvarId.IsForeignKey = False
+				colvarId.IsReadOnly = False
+				schema.Columns.Add(colvarId)
+
 				Dim colvarTipoDesconto As New TableSchema.TableColumn(schema)
 				colvarTipoDesconto.ColumnName = "TipoDesconto"
 				colvarTipoDesconto.DataType = DbType.Int32
@@ -74,17 +85,6 @@ Namespace DALVENC
 				colvarTipoDesconto.IsForeignKey = False
 				colvarTipoDesconto.IsReadOnly = False
 				schema.Columns.Add(colvarTipoDesconto)
-
-				Dim colvarPk_Desconto As New TableSchema.TableColumn(schema)
-				colvarPk_Desconto.ColumnName = "PK_Desconto"
-				colvarPk_Desconto.DataType = DbType.Int32
-				colvarPk_Desconto.MaxLength = 0
-				colvarPk_Desconto.AutoIncrement = True
-				colvarPk_Desconto.IsNullable = False
-				colvarPk_Desconto.IsPrimaryKey = True
-				colvarPk_Desconto.IsForeignKey = False
-				colvarPk_Desconto.IsReadOnly = False
-				schema.Columns.Add(colvarPk_Desconto)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderVencimentos").AddSchema("Descontos", schema)
@@ -97,6 +97,16 @@ Namespace DALVENC
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Id")> _
+		Public Property Id() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Id)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id, value)
+			End Set
+		End Property
 
 		<XmlAttribute("TipoDesconto")> _
 		Public Property TipoDesconto() As Integer
@@ -127,26 +137,16 @@ Namespace DALVENC
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("Pk_Desconto")> _
-		Public Property Pk_Desconto() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_Desconto)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_Desconto, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property TipoDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_DescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -157,8 +157,8 @@ Namespace DALVENC
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Id As String = "Id"
 			Public Shared TipoDesconto As String = "TipoDesconto"
-			Public Shared Pk_Desconto As String = "PK_Desconto"
 		End Structure
 #End Region
 	End Class

@@ -64,6 +64,28 @@ Namespace DALVENC
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarAutonomiaPedagogica As New TableSchema.TableColumn(schema)
+				colvarAutonomiaPedagogica.ColumnName = "AutonomiaPedagogica"
+				colvarAutonomiaPedagogica.DataType = DbType.String
+				colvarAutonomiaPedagogica.MaxLength = 0
+				colvarAutonomiaPedagogica.AutoIncrement = False
+				colvarAutonomiaPedagogica.IsNullable = True
+				colvarAutonomiaPedagogica.IsPrimaryKey = False
+				colvarAutonomiaPedagogica.IsForeignKey = False
+				colvarAutonomiaPedagogica.IsReadOnly = False
+				schema.Columns.Add(colvarAutonomiaPedagogica)
+
+				Dim colvarEscolaX As New TableSchema.TableColumn(schema)
+				colvarEscolaX.ColumnName = "EscolaX"
+				colvarEscolaX.DataType = DbType.String
+				colvarEscolaX.MaxLength = 0
+				colvarEscolaX.AutoIncrement = False
+				colvarEscolaX.IsNullable = True
+				colvarEscolaX.IsPrimaryKey = False
+				colvarEscolaX.IsForeignKey = False
+				colvarEscolaX.IsReadOnly = False
+				schema.Columns.Add(colvarEscolaX)
+
 				Dim colvarNc As New TableSchema.TableColumn(schema)
 				colvarNc.ColumnName = "Nc"
 				colvarNc.DataType = DbType.String
@@ -97,6 +119,17 @@ Namespace DALVENC
 				colvarFax.IsReadOnly = False
 				schema.Columns.Add(colvarFax)
 
+				Dim colvarAbreviatura As New TableSchema.TableColumn(schema)
+				colvarAbreviatura.ColumnName = "Abreviatura"
+				colvarAbreviatura.DataType = DbType.String
+				colvarAbreviatura.MaxLength = 0
+				colvarAbreviatura.AutoIncrement = False
+				colvarAbreviatura.IsNullable = True
+				colvarAbreviatura.IsPrimaryKey = False
+				colvarAbreviatura.IsForeignKey = False
+				colvarAbreviatura.IsReadOnly = False
+				schema.Columns.Add(colvarAbreviatura)
+
 				Dim colvarEmail As New TableSchema.TableColumn(schema)
 				colvarEmail.ColumnName = "Email"
 				colvarEmail.DataType = DbType.String
@@ -118,17 +151,6 @@ Namespace DALVENC
 				colvarCodigonovo.IsForeignKey = False
 				colvarCodigonovo.IsReadOnly = False
 				schema.Columns.Add(colvarCodigonovo)
-
-				Dim colvarEscolaX As New TableSchema.TableColumn(schema)
-				colvarEscolaX.ColumnName = "EscolaX"
-				colvarEscolaX.DataType = DbType.String
-				colvarEscolaX.MaxLength = 0
-				colvarEscolaX.AutoIncrement = False
-				colvarEscolaX.IsNullable = True
-				colvarEscolaX.IsPrimaryKey = False
-				colvarEscolaX.IsForeignKey = False
-				colvarEscolaX.IsReadOnly = False
-				schema.Columns.Add(colvarEscolaX)
 
 				Dim colvarLocal As New TableSchema.TableColumn(schema)
 				colvarLocal.ColumnName = "Local"
@@ -230,6 +252,26 @@ Namespace DALVENC
 
 #Region "Props"
 
+		<XmlAttribute("AutonomiaPedagogica")> _
+		Public Property AutonomiaPedagogica() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.AutonomiaPedagogica)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.AutonomiaPedagogica, value)
+			End Set
+		End Property
+
+		<XmlAttribute("EscolaX")> _
+		Public Property EscolaX() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EscolaX)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EscolaX, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Nc")> _
 		Public Property Nc() As String
 			Get
@@ -260,6 +302,16 @@ Namespace DALVENC
 			End Set
 		End Property
 
+		<XmlAttribute("Abreviatura")> _
+		Public Property Abreviatura() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Abreviatura)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Abreviatura, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Email")> _
 		Public Property Email() As String
 			Get
@@ -277,16 +329,6 @@ Namespace DALVENC
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Codigonovo, value)
-			End Set
-		End Property
-
-		<XmlAttribute("EscolaX")> _
-		Public Property EscolaX() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.EscolaX)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.EscolaX, value)
 			End Set
 		End Property
 
@@ -372,87 +414,99 @@ Namespace DALVENC
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property NcColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AutonomiaPedagogicaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TelefoneColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscolaXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FaxColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NcColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TelefoneColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodigonovoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FaxColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscolaXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AbreviaturaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LocalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NIFDiretorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigonovoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NIFDiretorPedagogicoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LocalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NibColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NIFDiretorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodigoSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NIFDiretorPedagogicoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NibColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_EscolaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumeroSSColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(14)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_EscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(15)
 			End Get
 		End Property
 
@@ -461,12 +515,14 @@ Namespace DALVENC
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared AutonomiaPedagogica As String = "AutonomiaPedagogica"
+			Public Shared EscolaX As String = "EscolaX"
 			Public Shared Nc As String = "Nc"
 			Public Shared Telefone As String = "Telefone"
 			Public Shared Fax As String = "Fax"
+			Public Shared Abreviatura As String = "Abreviatura"
 			Public Shared Email As String = "Email"
 			Public Shared Codigonovo As String = "Codigonovo"
-			Public Shared EscolaX As String = "EscolaX"
 			Public Shared Local As String = "Local"
 			Public Shared NIFDiretor As String = "NIFDiretor"
 			Public Shared NIFDiretorPedagogico As String = "NIFDiretorPedagogico"

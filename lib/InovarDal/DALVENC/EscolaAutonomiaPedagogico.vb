@@ -75,6 +75,17 @@ Namespace DALVENC
 				colvarId.IsReadOnly = False
 				schema.Columns.Add(colvarId)
 
+				Dim colvarIDAutonomia As New TableSchema.TableColumn(schema)
+				colvarIDAutonomia.ColumnName = "IDAutonomia"
+				colvarIDAutonomia.DataType = DbType.Int32
+				colvarIDAutonomia.MaxLength = 0
+				colvarIDAutonomia.AutoIncrement = False
+				colvarIDAutonomia.IsNullable = True
+				colvarIDAutonomia.IsPrimaryKey = False
+				colvarIDAutonomia.IsForeignKey = False
+				colvarIDAutonomia.IsReadOnly = False
+				schema.Columns.Add(colvarIDAutonomia)
+
 				Dim colvarDataAutonomia As New TableSchema.TableColumn(schema)
 				colvarDataAutonomia.ColumnName = "DataAutonomia"
 				colvarDataAutonomia.DataType = DbType.DateTime
@@ -105,6 +116,36 @@ Namespace DALVENC
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Id, value)
+			End Set
+		End Property
+
+		<XmlAttribute("IDAutonomia")> _
+		Public Property IDAutonomia() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDAutonomia)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IDAutonomia, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IDAutonomiaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDAutonomia) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDAutonomia)
+				If Not value Then
+					SetColumnValue(Columns.IDAutonomia, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IDAutonomia, 0)
+				End If
 			End Set
 		End Property
 
@@ -146,9 +187,15 @@ Namespace DALVENC
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataAutonomiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDAutonomiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataAutonomiaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -158,6 +205,7 @@ Namespace DALVENC
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Id As String = "Id"
+			Public Shared IDAutonomia As String = "IDAutonomia"
 			Public Shared DataAutonomia As String = "DataAutonomia"
 		End Structure
 #End Region

@@ -75,6 +75,17 @@ Namespace DALVENC
 				colvarId.IsReadOnly = False
 				schema.Columns.Add(colvarId)
 
+				Dim colvarIDPararelismo As New TableSchema.TableColumn(schema)
+				colvarIDPararelismo.ColumnName = "IDPararelismo"
+				colvarIDPararelismo.DataType = DbType.Int32
+				colvarIDPararelismo.MaxLength = 0
+				colvarIDPararelismo.AutoIncrement = False
+				colvarIDPararelismo.IsNullable = True
+				colvarIDPararelismo.IsPrimaryKey = False
+				colvarIDPararelismo.IsForeignKey = False
+				colvarIDPararelismo.IsReadOnly = False
+				schema.Columns.Add(colvarIDPararelismo)
+
 				Dim colvarDataParalelismo As New TableSchema.TableColumn(schema)
 				colvarDataParalelismo.ColumnName = "DataParalelismo"
 				colvarDataParalelismo.DataType = DbType.DateTime
@@ -105,6 +116,36 @@ Namespace DALVENC
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Id, value)
+			End Set
+		End Property
+
+		<XmlAttribute("IDPararelismo")> _
+		Public Property IDPararelismo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDPararelismo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IDPararelismo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IDPararelismoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDPararelismo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDPararelismo)
+				If Not value Then
+					SetColumnValue(Columns.IDPararelismo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IDPararelismo, 0)
+				End If
 			End Set
 		End Property
 
@@ -146,9 +187,15 @@ Namespace DALVENC
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataParalelismoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDPararelismoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataParalelismoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -158,6 +205,7 @@ Namespace DALVENC
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Id As String = "Id"
+			Public Shared IDPararelismo As String = "IDPararelismo"
 			Public Shared DataParalelismo As String = "DataParalelismo"
 		End Structure
 #End Region

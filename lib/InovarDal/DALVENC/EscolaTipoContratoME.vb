@@ -75,6 +75,17 @@ Namespace DALVENC
 				colvarId.IsReadOnly = False
 				schema.Columns.Add(colvarId)
 
+				Dim colvarIDTipoContrato As New TableSchema.TableColumn(schema)
+				colvarIDTipoContrato.ColumnName = "IDTipoContrato"
+				colvarIDTipoContrato.DataType = DbType.Int32
+				colvarIDTipoContrato.MaxLength = 0
+				colvarIDTipoContrato.AutoIncrement = False
+				colvarIDTipoContrato.IsNullable = True
+				colvarIDTipoContrato.IsPrimaryKey = False
+				colvarIDTipoContrato.IsForeignKey = False
+				colvarIDTipoContrato.IsReadOnly = False
+				schema.Columns.Add(colvarIDTipoContrato)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderVencimentos").AddSchema("EscolaTipoContratoME", schema)
 			End If
@@ -96,6 +107,36 @@ Namespace DALVENC
 				SetColumnValue(Columns.Id, value)
 			End Set
 		End Property
+
+		<XmlAttribute("IDTipoContrato")> _
+		Public Property IDTipoContrato() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDTipoContrato)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IDTipoContrato, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IDTipoContratoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IDTipoContrato) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IDTipoContrato)
+				If Not value Then
+					SetColumnValue(Columns.IDTipoContrato, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IDTipoContrato, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -105,12 +146,19 @@ Namespace DALVENC
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property IDTipoContratoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Id As String = "Id"
+			Public Shared IDTipoContrato As String = "IDTipoContrato"
 		End Structure
 #End Region
 	End Class

@@ -64,6 +64,28 @@ Namespace DALVENC
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarData_Falta As New TableSchema.TableColumn(schema)
+				colvarData_Falta.ColumnName = "Data_Falta"
+				colvarData_Falta.DataType = DbType.DateTime
+				colvarData_Falta.MaxLength = 0
+				colvarData_Falta.AutoIncrement = False
+				colvarData_Falta.IsNullable = True
+				colvarData_Falta.IsPrimaryKey = False
+				colvarData_Falta.IsForeignKey = False
+				colvarData_Falta.IsReadOnly = False
+				schema.Columns.Add(colvarData_Falta)
+
+				Dim colvarId As New TableSchema.TableColumn(schema)
+				colvarId.ColumnName = "Id"
+				colvarId.DataType = DbType.Int32
+				colvarId.MaxLength = 0
+				colvarId.AutoIncrement = True
+				colvarId.IsNullable = False
+				colvarId.IsPrimaryKey = True
+				colvarId.IsForeignKey = False
+				colvarId.IsReadOnly = False
+				schema.Columns.Add(colvarId)
+
 				Dim colvarId_Falta As New TableSchema.TableColumn(schema)
 				colvarId_Falta.ColumnName = "ID_Falta"
 				colvarId_Falta.DataType = DbType.Int32
@@ -74,17 +96,6 @@ Namespace DALVENC
 				colvarId_Falta.IsForeignKey = False
 				colvarId_Falta.IsReadOnly = False
 				schema.Columns.Add(colvarId_Falta)
-
-				Dim colvarPk_FaltasFuncionario As New TableSchema.TableColumn(schema)
-				colvarPk_FaltasFuncionario.ColumnName = "PK_FaltasFuncionario"
-				colvarPk_FaltasFuncionario.DataType = DbType.Int32
-				colvarPk_FaltasFuncionario.MaxLength = 0
-				colvarPk_FaltasFuncionario.AutoIncrement = True
-				colvarPk_FaltasFuncionario.IsNullable = False
-				colvarPk_FaltasFuncionario.IsPrimaryKey = True
-				colvarPk_FaltasFuncionario.IsForeignKey = False
-				colvarPk_FaltasFuncionario.IsReadOnly = False
-				schema.Columns.Add(colvarPk_FaltasFuncionario)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderVencimentos").AddSchema("FaltasFuncionarios", schema)
@@ -97,6 +108,46 @@ Namespace DALVENC
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Data_Falta")> _
+		Public Property Data_Falta() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Falta)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.Data_Falta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Data_FaltaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Falta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data_Falta)
+				If Not value Then
+					SetColumnValue(Columns.Data_Falta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Data_Falta, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Id")> _
+		Public Property Id() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Id)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id, value)
+			End Set
+		End Property
 
 		<XmlAttribute("Id_Falta")> _
 		Public Property Id_Falta() As Integer
@@ -127,28 +178,24 @@ Namespace DALVENC
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("Pk_FaltasFuncionario")> _
-		Public Property Pk_FaltasFuncionario() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_FaltasFuncionario)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_FaltasFuncionario, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Id_FaltaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Data_FaltaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FaltasFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Id_FaltaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -157,8 +204,9 @@ Namespace DALVENC
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Data_Falta As String = "Data_Falta"
+			Public Shared Id As String = "Id"
 			Public Shared Id_Falta As String = "ID_Falta"
-			Public Shared Pk_FaltasFuncionario As String = "PK_FaltasFuncionario"
 		End Structure
 #End Region
 	End Class

@@ -75,6 +75,17 @@ Namespace DALVENC
 				colvarAno.IsReadOnly = False
 				schema.Columns.Add(colvarAno)
 
+				Dim colvarMes As New TableSchema.TableColumn(schema)
+				colvarMes.ColumnName = "Mes"
+				colvarMes.DataType = DbType.Int32
+				colvarMes.MaxLength = 0
+				colvarMes.AutoIncrement = False
+				colvarMes.IsNullable = True
+				colvarMes.IsPrimaryKey = False
+				colvarMes.IsForeignKey = False
+				colvarMes.IsReadOnly = False
+				schema.Columns.Add(colvarMes)
+
 				Dim colvarPk_Ficheiross As New TableSchema.TableColumn(schema)
 				colvarPk_Ficheiross.ColumnName = "PK_Ficheiross"
 				colvarPk_Ficheiross.DataType = DbType.Int32
@@ -128,6 +139,36 @@ Namespace DALVENC
 			End Set
 		End Property
 
+		<XmlAttribute("Mes")> _
+		Public Property Mes() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Mes)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Mes, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MesHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Mes) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Mes)
+				If Not value Then
+					SetColumnValue(Columns.Mes, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Mes, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_Ficheiross")> _
 		Public Property Pk_Ficheiross() As Integer
 			Get
@@ -146,9 +187,15 @@ Namespace DALVENC
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_FicheirossColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_FicheirossColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -158,6 +205,7 @@ Namespace DALVENC
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Ano As String = "Ano"
+			Public Shared Mes As String = "Mes"
 			Public Shared Pk_Ficheiross As String = "PK_Ficheiross"
 		End Structure
 #End Region

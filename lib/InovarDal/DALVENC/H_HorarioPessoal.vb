@@ -64,6 +64,17 @@ Namespace DALVENC
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
 				Dim colvarDia As New TableSchema.TableColumn(schema)
 				colvarDia.ColumnName = "Dia"
 				colvarDia.DataType = DbType.DateTime
@@ -74,6 +85,17 @@ Namespace DALVENC
 				colvarDia.IsForeignKey = False
 				colvarDia.IsReadOnly = False
 				schema.Columns.Add(colvarDia)
+
+				Dim colvarHoraInicio As New TableSchema.TableColumn(schema)
+				colvarHoraInicio.ColumnName = "HoraInicio"
+				colvarHoraInicio.DataType = DbType.String
+				colvarHoraInicio.MaxLength = 0
+				colvarHoraInicio.AutoIncrement = False
+				colvarHoraInicio.IsNullable = True
+				colvarHoraInicio.IsPrimaryKey = False
+				colvarHoraInicio.IsForeignKey = False
+				colvarHoraInicio.IsReadOnly = False
+				schema.Columns.Add(colvarHoraInicio)
 
 				Dim colvarPk_HorarioPessoal As New TableSchema.TableColumn(schema)
 				colvarPk_HorarioPessoal.ColumnName = "PK_HorarioPessoal"
@@ -97,27 +119,16 @@ Namespace DALVENC
 				colvarHoraTermo.IsReadOnly = False
 				schema.Columns.Add(colvarHoraTermo)
 
-				Dim colvarHoraInicio As New TableSchema.TableColumn(schema)
-				colvarHoraInicio.ColumnName = "HoraInicio"
-				colvarHoraInicio.DataType = DbType.String
-				colvarHoraInicio.MaxLength = 0
-				colvarHoraInicio.AutoIncrement = False
-				colvarHoraInicio.IsNullable = True
-				colvarHoraInicio.IsPrimaryKey = False
-				colvarHoraInicio.IsForeignKey = False
-				colvarHoraInicio.IsReadOnly = False
-				schema.Columns.Add(colvarHoraInicio)
-
-				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
-				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.Int32
-				colvarFk_Pessoal.MaxLength = 0
-				colvarFk_Pessoal.AutoIncrement = False
-				colvarFk_Pessoal.IsNullable = True
-				colvarFk_Pessoal.IsPrimaryKey = False
-				colvarFk_Pessoal.IsForeignKey = False
-				colvarFk_Pessoal.IsReadOnly = False
-				schema.Columns.Add(colvarFk_Pessoal)
+				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
+				colvarObservacoes.ColumnName = "Observacoes"
+				colvarObservacoes.DataType = DbType.String
+				colvarObservacoes.MaxLength = 0
+				colvarObservacoes.AutoIncrement = False
+				colvarObservacoes.IsNullable = True
+				colvarObservacoes.IsPrimaryKey = False
+				colvarObservacoes.IsForeignKey = False
+				colvarObservacoes.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoes)
 
 				Dim colvarDeletedOn As New TableSchema.TableColumn(schema)
 				colvarDeletedOn.ColumnName = "DeletedOn"
@@ -141,6 +152,36 @@ Namespace DALVENC
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
+			End Set
+		End Property
 
 		<XmlAttribute("Dia")> _
 		Public Property Dia() As DateTime
@@ -172,6 +213,16 @@ Namespace DALVENC
 			End Set
 		End Property
 
+		<XmlAttribute("HoraInicio")> _
+		Public Property HoraInicio() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.HoraInicio)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.HoraInicio, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_HorarioPessoal")> _
 		Public Property Pk_HorarioPessoal() As Integer
 			Get
@@ -192,43 +243,13 @@ Namespace DALVENC
 			End Set
 		End Property
 
-		<XmlAttribute("HoraInicio")> _
-		Public Property HoraInicio() As String
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
 			Get
-				Return GetColumnValue(Of String)(Columns.HoraInicio)
+				Return GetColumnValue(Of String)(Columns.Observacoes)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.HoraInicio, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_Pessoal")> _
-		Public Property Fk_Pessoal() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_Pessoal, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_PessoalHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
-				If Not value Then
-					SetColumnValue(Columns.Fk_Pessoal, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_Pessoal, 0)
-				End If
+				SetColumnValue(Columns.Observacoes, value)
 			End Set
 		End Property
 
@@ -264,39 +285,45 @@ Namespace DALVENC
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property DiaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_HorarioPessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HoraTermoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HoraInicioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HoraInicioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_HorarioPessoalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HoraTermoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DeletedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -305,11 +332,12 @@ Namespace DALVENC
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Dia As String = "Dia"
+			Public Shared HoraInicio As String = "HoraInicio"
 			Public Shared Pk_HorarioPessoal As String = "PK_HorarioPessoal"
 			Public Shared HoraTermo As String = "HoraTermo"
-			Public Shared HoraInicio As String = "HoraInicio"
-			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared Observacoes As String = "Observacoes"
 			Public Shared DeletedOn As String = "DeletedOn"
 		End Structure
 #End Region

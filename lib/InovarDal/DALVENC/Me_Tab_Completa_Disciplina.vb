@@ -86,6 +86,17 @@ Namespace DALVENC
 				colvarId.IsReadOnly = False
 				schema.Columns.Add(colvarId)
 
+				Dim colvarDisciplina As New TableSchema.TableColumn(schema)
+				colvarDisciplina.ColumnName = "Disciplina"
+				colvarDisciplina.DataType = DbType.String
+				colvarDisciplina.MaxLength = 0
+				colvarDisciplina.AutoIncrement = False
+				colvarDisciplina.IsNullable = True
+				colvarDisciplina.IsPrimaryKey = False
+				colvarDisciplina.IsForeignKey = False
+				colvarDisciplina.IsReadOnly = False
+				schema.Columns.Add(colvarDisciplina)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderVencimentos").AddSchema("ME_Tab_Completa_Disciplinas", schema)
 			End If
@@ -117,6 +128,16 @@ Namespace DALVENC
 				SetColumnValue(Columns.Id, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Disciplina")> _
+		Public Property Disciplina() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Disciplina)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Disciplina, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -132,6 +153,12 @@ Namespace DALVENC
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property DisciplinaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -139,6 +166,7 @@ Namespace DALVENC
 			Dim x As Integer
 			Public Shared CodDisc As String = "CodDisc"
 			Public Shared Id As String = "Id"
+			Public Shared Disciplina As String = "Disciplina"
 		End Structure
 #End Region
 	End Class

@@ -97,28 +97,6 @@ Namespace DALVENC
 				colvarNumproc.IsReadOnly = False
 				schema.Columns.Add(colvarNumproc)
 
-				Dim colvarExportarME As New TableSchema.TableColumn(schema)
-				colvarExportarME.ColumnName = "ExportarME"
-				colvarExportarME.DataType = DbType.Boolean
-				colvarExportarME.MaxLength = 0
-				colvarExportarME.AutoIncrement = False
-				colvarExportarME.IsNullable = True
-				colvarExportarME.IsPrimaryKey = False
-				colvarExportarME.IsForeignKey = False
-				colvarExportarME.IsReadOnly = False
-				schema.Columns.Add(colvarExportarME)
-
-				Dim colvarActivo As New TableSchema.TableColumn(schema)
-				colvarActivo.ColumnName = "Activo"
-				colvarActivo.DataType = DbType.Boolean
-				colvarActivo.MaxLength = 0
-				colvarActivo.AutoIncrement = False
-				colvarActivo.IsNullable = True
-				colvarActivo.IsPrimaryKey = False
-				colvarActivo.IsForeignKey = False
-				colvarActivo.IsReadOnly = False
-				schema.Columns.Add(colvarActivo)
-
 				Dim colvarNome As New TableSchema.TableColumn(schema)
 				colvarNome.ColumnName = "NOME"
 				colvarNome.DataType = DbType.String
@@ -141,6 +119,50 @@ Namespace DALVENC
 				colvarDeleted.IsReadOnly = False
 				schema.Columns.Add(colvarDeleted)
 
+				Dim colvarExportarME As New TableSchema.TableColumn(schema)
+				colvarExportarME.ColumnName = "ExportarME"
+				colvarExportarME.DataType = DbType.Boolean
+				colvarExportarME.MaxLength = 0
+				colvarExportarME.AutoIncrement = False
+				colvarExportarME.IsNullable = True
+				colvarExportarME.IsPrimaryKey = False
+				colvarExportarME.IsForeignKey = False
+				colvarExportarME.IsReadOnly = False
+				schema.Columns.Add(colvarExportarME)
+
+				Dim colvarActivo As New TableSchema.TableColumn(schema)
+				colvarActivo.ColumnName = "Activo"
+				colvarActivo.DataType = DbType.Boolean
+				colvarActivo.MaxLength = 0
+				colvarActivo.AutoIncrement = False
+				colvarActivo.IsNullable = True
+				colvarActivo.IsPrimaryKey = False
+				colvarActivo.IsForeignKey = False
+				colvarActivo.IsReadOnly = False
+				schema.Columns.Add(colvarActivo)
+
+				Dim colvarCf As New TableSchema.TableColumn(schema)
+				colvarCf.ColumnName = "CF"
+				colvarCf.DataType = DbType.Double
+				colvarCf.MaxLength = 0
+				colvarCf.AutoIncrement = False
+				colvarCf.IsNullable = True
+				colvarCf.IsPrimaryKey = False
+				colvarCf.IsForeignKey = False
+				colvarCf.IsReadOnly = False
+				schema.Columns.Add(colvarCf)
+
+				Dim colvarVinculo As New TableSchema.TableColumn(schema)
+				colvarVinculo.ColumnName = "Vinculo"
+				colvarVinculo.DataType = DbType.Int32
+				colvarVinculo.MaxLength = 0
+				colvarVinculo.AutoIncrement = False
+				colvarVinculo.IsNullable = True
+				colvarVinculo.IsPrimaryKey = False
+				colvarVinculo.IsForeignKey = False
+				colvarVinculo.IsReadOnly = False
+				schema.Columns.Add(colvarVinculo)
+
 				Dim colvarId_CodPostal As New TableSchema.TableColumn(schema)
 				colvarId_CodPostal.ColumnName = "ID_CodPostal"
 				colvarId_CodPostal.DataType = DbType.Int32
@@ -152,9 +174,20 @@ Namespace DALVENC
 				colvarId_CodPostal.IsReadOnly = False
 				schema.Columns.Add(colvarId_CodPostal)
 
+				Dim colvarEmail As New TableSchema.TableColumn(schema)
+				colvarEmail.ColumnName = "EMAIL"
+				colvarEmail.DataType = DbType.String
+				colvarEmail.MaxLength = 0
+				colvarEmail.AutoIncrement = False
+				colvarEmail.IsNullable = True
+				colvarEmail.IsPrimaryKey = False
+				colvarEmail.IsForeignKey = False
+				colvarEmail.IsReadOnly = False
+				schema.Columns.Add(colvarEmail)
+
 				Dim colvarNumeroMinimoHorasTrab As New TableSchema.TableColumn(schema)
 				colvarNumeroMinimoHorasTrab.ColumnName = "NumeroMinimoHorasTrab"
-				colvarNumeroMinimoHorasTrab.DataType = DbType.String
+				colvarNumeroMinimoHorasTrab.DataType = DbType.Double
 				colvarNumeroMinimoHorasTrab.MaxLength = 0
 				colvarNumeroMinimoHorasTrab.AutoIncrement = False
 				colvarNumeroMinimoHorasTrab.IsNullable = True
@@ -173,17 +206,6 @@ Namespace DALVENC
 				colvarCaixaReligiosa.IsForeignKey = False
 				colvarCaixaReligiosa.IsReadOnly = False
 				schema.Columns.Add(colvarCaixaReligiosa)
-
-				Dim colvarVinculo As New TableSchema.TableColumn(schema)
-				colvarVinculo.ColumnName = "Vinculo"
-				colvarVinculo.DataType = DbType.Int32
-				colvarVinculo.MaxLength = 0
-				colvarVinculo.AutoIncrement = False
-				colvarVinculo.IsNullable = True
-				colvarVinculo.IsPrimaryKey = False
-				colvarVinculo.IsForeignKey = False
-				colvarVinculo.IsReadOnly = False
-				schema.Columns.Add(colvarVinculo)
 
 				Dim colvarTaxaSSFuncinarioDescCGA As New TableSchema.TableColumn(schema)
 				colvarTaxaSSFuncinarioDescCGA.ColumnName = "TaxaSSFuncinarioDescCGA"
@@ -218,6 +240,61 @@ Namespace DALVENC
 				colvarSegurancaSocial.IsReadOnly = False
 				schema.Columns.Add(colvarSegurancaSocial)
 
+				Dim colvarNacionalidade As New TableSchema.TableColumn(schema)
+				colvarNacionalidade.ColumnName = "Nacionalidade"
+				colvarNacionalidade.DataType = DbType.Int32
+				colvarNacionalidade.MaxLength = 0
+				colvarNacionalidade.AutoIncrement = False
+				colvarNacionalidade.IsNullable = True
+				colvarNacionalidade.IsPrimaryKey = False
+				colvarNacionalidade.IsForeignKey = False
+				colvarNacionalidade.IsReadOnly = False
+				schema.Columns.Add(colvarNacionalidade)
+
+				Dim colvarDistrito As New TableSchema.TableColumn(schema)
+				colvarDistrito.ColumnName = "Distrito"
+				colvarDistrito.DataType = DbType.Int32
+				colvarDistrito.MaxLength = 0
+				colvarDistrito.AutoIncrement = False
+				colvarDistrito.IsNullable = True
+				colvarDistrito.IsPrimaryKey = False
+				colvarDistrito.IsForeignKey = False
+				colvarDistrito.IsReadOnly = False
+				schema.Columns.Add(colvarDistrito)
+
+				Dim colvarConcelho As New TableSchema.TableColumn(schema)
+				colvarConcelho.ColumnName = "Concelho"
+				colvarConcelho.DataType = DbType.Int32
+				colvarConcelho.MaxLength = 0
+				colvarConcelho.AutoIncrement = False
+				colvarConcelho.IsNullable = True
+				colvarConcelho.IsPrimaryKey = False
+				colvarConcelho.IsForeignKey = False
+				colvarConcelho.IsReadOnly = False
+				schema.Columns.Add(colvarConcelho)
+
+				Dim colvarFreguesia As New TableSchema.TableColumn(schema)
+				colvarFreguesia.ColumnName = "Freguesia"
+				colvarFreguesia.DataType = DbType.Int32
+				colvarFreguesia.MaxLength = 0
+				colvarFreguesia.AutoIncrement = False
+				colvarFreguesia.IsNullable = True
+				colvarFreguesia.IsPrimaryKey = False
+				colvarFreguesia.IsForeignKey = False
+				colvarFreguesia.IsReadOnly = False
+				schema.Columns.Add(colvarFreguesia)
+
+				Dim colvarHabilitDocencia As New TableSchema.TableColumn(schema)
+				colvarHabilitDocencia.ColumnName = "HabilitDocencia"
+				colvarHabilitDocencia.DataType = DbType.String
+				colvarHabilitDocencia.MaxLength = 0
+				colvarHabilitDocencia.AutoIncrement = False
+				colvarHabilitDocencia.IsNullable = True
+				colvarHabilitDocencia.IsPrimaryKey = False
+				colvarHabilitDocencia.IsForeignKey = False
+				colvarHabilitDocencia.IsReadOnly = False
+				schema.Columns.Add(colvarHabilitDocencia)
+
 				Dim colvarMorada As New TableSchema.TableColumn(schema)
 				colvarMorada.ColumnName = "MORADA"
 				colvarMorada.DataType = DbType.String
@@ -251,17 +328,6 @@ Namespace DALVENC
 				colvarSexo.IsReadOnly = False
 				schema.Columns.Add(colvarSexo)
 
-				Dim colvarCf As New TableSchema.TableColumn(schema)
-				colvarCf.ColumnName = "CF"
-				colvarCf.DataType = DbType.Double
-				colvarCf.MaxLength = 0
-				colvarCf.AutoIncrement = False
-				colvarCf.IsNullable = True
-				colvarCf.IsPrimaryKey = False
-				colvarCf.IsForeignKey = False
-				colvarCf.IsReadOnly = False
-				schema.Columns.Add(colvarCf)
-
 				Dim colvarGr As New TableSchema.TableColumn(schema)
 				colvarGr.ColumnName = "GR"
 				colvarGr.DataType = DbType.String
@@ -294,17 +360,6 @@ Namespace DALVENC
 				colvarTelef.IsForeignKey = False
 				colvarTelef.IsReadOnly = False
 				schema.Columns.Add(colvarTelef)
-
-				Dim colvarEmail As New TableSchema.TableColumn(schema)
-				colvarEmail.ColumnName = "EMAIL"
-				colvarEmail.DataType = DbType.String
-				colvarEmail.MaxLength = 0
-				colvarEmail.AutoIncrement = False
-				colvarEmail.IsNullable = True
-				colvarEmail.IsPrimaryKey = False
-				colvarEmail.IsForeignKey = False
-				colvarEmail.IsReadOnly = False
-				schema.Columns.Add(colvarEmail)
 
 				Dim colvarHorasLectivas As New TableSchema.TableColumn(schema)
 				colvarHorasLectivas.ColumnName = "HorasLectivas"
@@ -451,7 +506,7 @@ Namespace DALVENC
 
 				Dim colvarAfectoCantina As New TableSchema.TableColumn(schema)
 				colvarAfectoCantina.ColumnName = "AfectoCantina"
-				colvarAfectoCantina.DataType = DbType.String
+				colvarAfectoCantina.DataType = DbType.Boolean
 				colvarAfectoCantina.MaxLength = 0
 				colvarAfectoCantina.AutoIncrement = False
 				colvarAfectoCantina.IsNullable = True
@@ -550,7 +605,7 @@ Namespace DALVENC
 
 				Dim colvarInscritoCGA15Dez As New TableSchema.TableColumn(schema)
 				colvarInscritoCGA15Dez.ColumnName = "InscritoCGA15Dez"
-				colvarInscritoCGA15Dez.DataType = DbType.String
+				colvarInscritoCGA15Dez.DataType = DbType.Boolean
 				colvarInscritoCGA15Dez.MaxLength = 0
 				colvarInscritoCGA15Dez.AutoIncrement = False
 				colvarInscritoCGA15Dez.IsNullable = True
@@ -558,6 +613,17 @@ Namespace DALVENC
 				colvarInscritoCGA15Dez.IsForeignKey = False
 				colvarInscritoCGA15Dez.IsReadOnly = False
 				schema.Columns.Add(colvarInscritoCGA15Dez)
+
+				Dim colvarTelemovel As New TableSchema.TableColumn(schema)
+				colvarTelemovel.ColumnName = "Telemovel"
+				colvarTelemovel.DataType = DbType.String
+				colvarTelemovel.MaxLength = 0
+				colvarTelemovel.AutoIncrement = False
+				colvarTelemovel.IsNullable = True
+				colvarTelemovel.IsPrimaryKey = False
+				colvarTelemovel.IsForeignKey = False
+				colvarTelemovel.IsReadOnly = False
+				schema.Columns.Add(colvarTelemovel)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderVencimentos").AddSchema("Pessoal", schema)
@@ -617,6 +683,46 @@ Namespace DALVENC
 					SetColumnValue(Columns.Numproc, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Numproc, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Nome")> _
+		Public Property Nome() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nome)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nome, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Deleted")> _
+		Public Property Deleted() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Deleted)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Deleted, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DeletedHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Deleted) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Deleted)
+				If Not value Then
+					SetColumnValue(Columns.Deleted, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Deleted, False)
 				End If
 			End Set
 		End Property
@@ -681,42 +787,62 @@ Namespace DALVENC
 			End Set
 		End Property
 
-		<XmlAttribute("Nome")> _
-		Public Property Nome() As String
+		<XmlAttribute("Cf")> _
+		Public Property Cf() As Double
 			Get
-				Return GetColumnValue(Of String)(Columns.Nome)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Nome, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Deleted")> _
-		Public Property Deleted() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Deleted)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Cf)
 				If columnValue Is Nothing Then
-					Return False
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.Deleted, value)
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Cf, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property DeletedHasValue() As Boolean
+		Public Property CfHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Deleted) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Cf) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Deleted)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Cf)
 				If Not value Then
-					SetColumnValue(Columns.Deleted, Nothing)
+					SetColumnValue(Columns.Cf, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Deleted, False)
+					SetColumnValue(Columns.Cf, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Vinculo")> _
+		Public Property Vinculo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Vinculo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Vinculo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property VinculoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Vinculo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Vinculo)
+				If Not value Then
+					SetColumnValue(Columns.Vinculo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Vinculo, 0)
 				End If
 			End Set
 		End Property
@@ -751,13 +877,43 @@ Namespace DALVENC
 			End Set
 		End Property
 
-		<XmlAttribute("NumeroMinimoHorasTrab")> _
-		Public Property NumeroMinimoHorasTrab() As String
+		<XmlAttribute("Email")> _
+		Public Property Email() As String
 			Get
-				Return GetColumnValue(Of String)(Columns.NumeroMinimoHorasTrab)
+				Return GetColumnValue(Of String)(Columns.Email)
 			End Get
 			Set(ByVal value As String)
+				SetColumnValue(Columns.Email, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroMinimoHorasTrab")> _
+		Public Property NumeroMinimoHorasTrab() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.NumeroMinimoHorasTrab)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
 				SetColumnValue(Columns.NumeroMinimoHorasTrab, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroMinimoHorasTrabHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.NumeroMinimoHorasTrab) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.NumeroMinimoHorasTrab)
+				If Not value Then
+					SetColumnValue(Columns.NumeroMinimoHorasTrab, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroMinimoHorasTrab, 0)
+				End If
 			End Set
 		End Property
 
@@ -768,36 +924,6 @@ Namespace DALVENC
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.CaixaReligiosa, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Vinculo")> _
-		Public Property Vinculo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Vinculo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Vinculo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property VinculoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Vinculo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Vinculo)
-				If Not value Then
-					SetColumnValue(Columns.Vinculo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Vinculo, 0)
-				End If
 			End Set
 		End Property
 
@@ -871,6 +997,136 @@ Namespace DALVENC
 			End Set
 		End Property
 
+		<XmlAttribute("Nacionalidade")> _
+		Public Property Nacionalidade() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Nacionalidade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NacionalidadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Nacionalidade)
+				If Not value Then
+					SetColumnValue(Columns.Nacionalidade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Nacionalidade, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Distrito")> _
+		Public Property Distrito() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Distrito)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Distrito, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DistritoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Distrito) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Distrito)
+				If Not value Then
+					SetColumnValue(Columns.Distrito, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Distrito, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Concelho")> _
+		Public Property Concelho() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Concelho, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ConcelhoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Concelho)
+				If Not value Then
+					SetColumnValue(Columns.Concelho, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Concelho, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Freguesia")> _
+		Public Property Freguesia() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Freguesia)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Freguesia, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FreguesiaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Freguesia) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Freguesia)
+				If Not value Then
+					SetColumnValue(Columns.Freguesia, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Freguesia, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("HabilitDocencia")> _
+		Public Property HabilitDocencia() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.HabilitDocencia)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.HabilitDocencia, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Morada")> _
 		Public Property Morada() As String
 			Get
@@ -921,36 +1177,6 @@ Namespace DALVENC
 			End Set
 		End Property
 
-		<XmlAttribute("Cf")> _
-		Public Property Cf() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Cf)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Cf, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CfHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Cf) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Cf)
-				If Not value Then
-					SetColumnValue(Columns.Cf, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Cf, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Gr")> _
 		Public Property Gr() As String
 			Get
@@ -998,16 +1224,6 @@ Namespace DALVENC
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Telef, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Email")> _
-		Public Property Email() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Email)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Email, value)
 			End Set
 		End Property
 
@@ -1302,12 +1518,32 @@ Namespace DALVENC
 		End Property
 
 		<XmlAttribute("AfectoCantina")> _
-		Public Property AfectoCantina() As String
+		Public Property AfectoCantina() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.AfectoCantina)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AfectoCantina)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.AfectoCantina, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AfectoCantinaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AfectoCantina) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AfectoCantina)
+				If Not value Then
+					SetColumnValue(Columns.AfectoCantina, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AfectoCantina, False)
+				End If
 			End Set
 		End Property
 
@@ -1492,12 +1728,42 @@ Namespace DALVENC
 		End Property
 
 		<XmlAttribute("InscritoCGA15Dez")> _
-		Public Property InscritoCGA15Dez() As String
+		Public Property InscritoCGA15Dez() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.InscritoCGA15Dez)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.InscritoCGA15Dez)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.InscritoCGA15Dez, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property InscritoCGA15DezHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.InscritoCGA15Dez) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.InscritoCGA15Dez)
+				If Not value Then
+					SetColumnValue(Columns.InscritoCGA15Dez, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.InscritoCGA15Dez, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Telemovel")> _
+		Public Property Telemovel() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Telemovel)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.InscritoCGA15Dez, value)
+				SetColumnValue(Columns.Telemovel, value)
 			End Set
 		End Property
 #End Region
@@ -1521,255 +1787,291 @@ Namespace DALVENC
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExportarMEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ActivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DeletedColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExportarMEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DeletedColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ActivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Id_CodPostalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CfColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroMinimoHorasTrabColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VinculoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CaixaReligiosaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Id_CodPostalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VinculoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaSSFuncinarioDescCGAColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroMinimoHorasTrabColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TaxaSSColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CaixaReligiosaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SegurancaSocialColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaSSFuncinarioDescCGAColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MoradaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TaxaSSColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Data_NasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SegurancaSocialColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NacionalidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CfColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DistritoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property GrColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ConcelhoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataConcProfColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FreguesiaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TelefColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HabilitDocenciaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MoradaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasLectivasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Data_NasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HorasNLectivasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property GrColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(24)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property InicioVinculoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataConcProfColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(25)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TermoVinculoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TelefColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoIdentificacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasLectivasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescrIdentificacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HorasNLectivasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Numero_CgaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscalaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoAcumulacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property InicioVinculoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExportarMEVencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TermoVinculoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(31)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SubstituicaoTemporariaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoIdentificacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(32)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SituacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescrIdentificacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(33)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoSituacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Numero_CgaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(34)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AfectoCantinaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoAcumulacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(35)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodMEGrupoDocenciaDancaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExportarMEVencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(36)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CodMEGrupoDocenciaMusicaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SubstituicaoTemporariaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(37)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CLPreColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SituacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(38)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CL1CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoSituacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(39)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CL2CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AfectoCantinaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(40)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CL3CicloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodMEGrupoDocenciaDancaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(41)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CLSecColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodMEGrupoDocenciaMusicaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(42)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CentroCustosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CLPreColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(43)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property InscritoCGA15DezColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CL1CicloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(44)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CL2CicloColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(45)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CL3CicloColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(46)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CLSecColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(47)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CentroCustosColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(48)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property InscritoCGA15DezColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(49)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(50)
 			End Get
 		End Property
 
@@ -1781,25 +2083,30 @@ Namespace DALVENC
 			Public Shared Pk_Pessoal As String = "PK_Pessoal"
 			Public Shared Docente As String = "DOCENTE"
 			Public Shared Numproc As String = "NUMPROC"
-			Public Shared ExportarME As String = "ExportarME"
-			Public Shared Activo As String = "Activo"
 			Public Shared Nome As String = "NOME"
 			Public Shared Deleted As String = "Deleted"
+			Public Shared ExportarME As String = "ExportarME"
+			Public Shared Activo As String = "Activo"
+			Public Shared Cf As String = "CF"
+			Public Shared Vinculo As String = "Vinculo"
 			Public Shared Id_CodPostal As String = "ID_CodPostal"
+			Public Shared Email As String = "EMAIL"
 			Public Shared NumeroMinimoHorasTrab As String = "NumeroMinimoHorasTrab"
 			Public Shared CaixaReligiosa As String = "CaixaReligiosa"
-			Public Shared Vinculo As String = "Vinculo"
 			Public Shared TaxaSSFuncinarioDescCGA As String = "TaxaSSFuncinarioDescCGA"
 			Public Shared TaxaSS As String = "TaxaSS"
 			Public Shared SegurancaSocial As String = "SegurancaSocial"
+			Public Shared Nacionalidade As String = "Nacionalidade"
+			Public Shared Distrito As String = "Distrito"
+			Public Shared Concelho As String = "Concelho"
+			Public Shared Freguesia As String = "Freguesia"
+			Public Shared HabilitDocencia As String = "HabilitDocencia"
 			Public Shared Morada As String = "MORADA"
 			Public Shared Data_Nas As String = "DATA_NAS"
 			Public Shared Sexo As String = "Sexo"
-			Public Shared Cf As String = "CF"
 			Public Shared Gr As String = "GR"
 			Public Shared DataConcProf As String = "DataConcProf"
 			Public Shared Telef As String = "TELEF"
-			Public Shared Email As String = "EMAIL"
 			Public Shared HorasLectivas As String = "HorasLectivas"
 			Public Shared HorasNLectivas As String = "HorasNLectivas"
 			Public Shared Escalao As String = "ESCALAO"
@@ -1823,6 +2130,7 @@ Namespace DALVENC
 			Public Shared CLSec As String = "CLSec"
 			Public Shared CentroCustos As String = "CentroCustos"
 			Public Shared InscritoCGA15Dez As String = "InscritoCGA15Dez"
+			Public Shared Telemovel As String = "Telemovel"
 		End Structure
 #End Region
 	End Class

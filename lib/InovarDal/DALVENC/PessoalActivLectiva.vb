@@ -66,7 +66,7 @@ Namespace DALVENC
 
 				Dim colvarDiretorDeTurma As New TableSchema.TableColumn(schema)
 				colvarDiretorDeTurma.ColumnName = "DiretorDeTurma"
-				colvarDiretorDeTurma.DataType = DbType.String
+				colvarDiretorDeTurma.DataType = DbType.Boolean
 				colvarDiretorDeTurma.MaxLength = 0
 				colvarDiretorDeTurma.AutoIncrement = False
 				colvarDiretorDeTurma.IsNullable = True
@@ -86,17 +86,6 @@ Namespace DALVENC
 				colvarIDDisciplina.IsReadOnly = False
 				schema.Columns.Add(colvarIDDisciplina)
 
-				Dim colvarDisciplina As New TableSchema.TableColumn(schema)
-				colvarDisciplina.ColumnName = "Disciplina"
-				colvarDisciplina.DataType = DbType.String
-				colvarDisciplina.MaxLength = 0
-				colvarDisciplina.AutoIncrement = False
-				colvarDisciplina.IsNullable = True
-				colvarDisciplina.IsPrimaryKey = False
-				colvarDisciplina.IsForeignKey = False
-				colvarDisciplina.IsReadOnly = False
-				schema.Columns.Add(colvarDisciplina)
-
 				Dim colvarIDFuncionario As New TableSchema.TableColumn(schema)
 				colvarIDFuncionario.ColumnName = "IDFuncionario"
 				colvarIDFuncionario.DataType = DbType.Int32
@@ -107,6 +96,17 @@ Namespace DALVENC
 				colvarIDFuncionario.IsForeignKey = False
 				colvarIDFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarIDFuncionario)
+
+				Dim colvarDisciplina As New TableSchema.TableColumn(schema)
+				colvarDisciplina.ColumnName = "Disciplina"
+				colvarDisciplina.DataType = DbType.String
+				colvarDisciplina.MaxLength = 0
+				colvarDisciplina.AutoIncrement = False
+				colvarDisciplina.IsNullable = True
+				colvarDisciplina.IsPrimaryKey = False
+				colvarDisciplina.IsForeignKey = False
+				colvarDisciplina.IsReadOnly = False
+				schema.Columns.Add(colvarDisciplina)
 
 				Dim colvarTurma As New TableSchema.TableColumn(schema)
 				colvarTurma.ColumnName = "Turma"
@@ -198,12 +198,32 @@ Namespace DALVENC
 #Region "Props"
 
 		<XmlAttribute("DiretorDeTurma")> _
-		Public Property DiretorDeTurma() As String
+		Public Property DiretorDeTurma() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.DiretorDeTurma)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.DiretorDeTurma)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.DiretorDeTurma, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DiretorDeTurmaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.DiretorDeTurma) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.DiretorDeTurma)
+				If Not value Then
+					SetColumnValue(Columns.DiretorDeTurma, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DiretorDeTurma, False)
+				End If
 			End Set
 		End Property
 
@@ -237,16 +257,6 @@ Namespace DALVENC
 			End Set
 		End Property
 
-		<XmlAttribute("Disciplina")> _
-		Public Property Disciplina() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Disciplina)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Disciplina, value)
-			End Set
-		End Property
-
 		<XmlAttribute("IDFuncionario")> _
 		Public Property IDFuncionario() As Integer
 			Get
@@ -274,6 +284,16 @@ Namespace DALVENC
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.IDFuncionario, 0)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Disciplina")> _
+		Public Property Disciplina() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Disciplina)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Disciplina, value)
 			End Set
 		End Property
 
@@ -441,13 +461,13 @@ Namespace DALVENC
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DisciplinaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IDFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DisciplinaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -502,8 +522,8 @@ Namespace DALVENC
 			Dim x As Integer
 			Public Shared DiretorDeTurma As String = "DiretorDeTurma"
 			Public Shared IDDisciplina As String = "IDDisciplina"
-			Public Shared Disciplina As String = "Disciplina"
 			Public Shared IDFuncionario As String = "IDFuncionario"
+			Public Shared Disciplina As String = "Disciplina"
 			Public Shared Turma As String = "Turma"
 			Public Shared IDCurso As String = "IDCurso"
 			Public Shared HorasTeoricas As String = "HorasTeoricas"

@@ -64,17 +64,6 @@ Namespace DALVENC
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarDias As New TableSchema.TableColumn(schema)
-				colvarDias.ColumnName = "Dias"
-				colvarDias.DataType = DbType.Double
-				colvarDias.MaxLength = 0
-				colvarDias.AutoIncrement = False
-				colvarDias.IsNullable = True
-				colvarDias.IsPrimaryKey = False
-				colvarDias.IsForeignKey = False
-				colvarDias.IsReadOnly = False
-				schema.Columns.Add(colvarDias)
-
 				Dim colvarIDVencimento As New TableSchema.TableColumn(schema)
 				colvarIDVencimento.ColumnName = "IDVencimento"
 				colvarIDVencimento.DataType = DbType.Int32
@@ -86,16 +75,16 @@ Namespace DALVENC
 				colvarIDVencimento.IsReadOnly = False
 				schema.Columns.Add(colvarIDVencimento)
 
-				Dim colvarTipo As New TableSchema.TableColumn(schema)
-				colvarTipo.ColumnName = "Tipo"
-				colvarTipo.DataType = DbType.Int32
-				colvarTipo.MaxLength = 0
-				colvarTipo.AutoIncrement = False
-				colvarTipo.IsNullable = True
-				colvarTipo.IsPrimaryKey = False
-				colvarTipo.IsForeignKey = False
-				colvarTipo.IsReadOnly = False
-				schema.Columns.Add(colvarTipo)
+				Dim colvarDias As New TableSchema.TableColumn(schema)
+				colvarDias.ColumnName = "Dias"
+				colvarDias.DataType = DbType.Double
+				colvarDias.MaxLength = 0
+				colvarDias.AutoIncrement = False
+				colvarDias.IsNullable = True
+				colvarDias.IsPrimaryKey = False
+				colvarDias.IsForeignKey = False
+				colvarDias.IsReadOnly = False
+				schema.Columns.Add(colvarDias)
 
 				Dim colvarIDFuncionario As New TableSchema.TableColumn(schema)
 				colvarIDFuncionario.ColumnName = "IDFuncionario"
@@ -107,6 +96,17 @@ Namespace DALVENC
 				colvarIDFuncionario.IsForeignKey = False
 				colvarIDFuncionario.IsReadOnly = False
 				schema.Columns.Add(colvarIDFuncionario)
+
+				Dim colvarTipo As New TableSchema.TableColumn(schema)
+				colvarTipo.ColumnName = "Tipo"
+				colvarTipo.DataType = DbType.Int32
+				colvarTipo.MaxLength = 0
+				colvarTipo.AutoIncrement = False
+				colvarTipo.IsNullable = True
+				colvarTipo.IsPrimaryKey = False
+				colvarTipo.IsForeignKey = False
+				colvarTipo.IsReadOnly = False
+				schema.Columns.Add(colvarTipo)
 
 				Dim colvarPk_Remun1 As New TableSchema.TableColumn(schema)
 				colvarPk_Remun1.ColumnName = "PK_Remun1"
@@ -130,36 +130,6 @@ Namespace DALVENC
 #End Region
 
 #Region "Props"
-
-		<XmlAttribute("Dias")> _
-		Public Property Dias() As Double
-			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Double)
-				SetColumnValue(Columns.Dias, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DiasHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Dias) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
-				If Not value Then
-					SetColumnValue(Columns.Dias, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Dias, 0)
-				End If
-			End Set
-		End Property
 
 		<XmlAttribute("IDVencimento")> _
 		Public Property IDVencimento() As Integer
@@ -191,32 +161,32 @@ Namespace DALVENC
 			End Set
 		End Property
 
-		<XmlAttribute("Tipo")> _
-		Public Property Tipo() As Integer
+		<XmlAttribute("Dias")> _
+		Public Property Dias() As Double
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tipo)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Tipo, value)
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.Dias, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property TipoHasValue() As Boolean
+		Public Property DiasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Tipo) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.Dias) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tipo)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Dias)
 				If Not value Then
-					SetColumnValue(Columns.Tipo, Nothing)
+					SetColumnValue(Columns.Dias, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Tipo, 0)
+					SetColumnValue(Columns.Dias, 0)
 				End If
 			End Set
 		End Property
@@ -251,6 +221,36 @@ Namespace DALVENC
 			End Set
 		End Property
 
+		<XmlAttribute("Tipo")> _
+		Public Property Tipo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tipo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Tipo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TipoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Tipo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tipo)
+				If Not value Then
+					SetColumnValue(Columns.Tipo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Tipo, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_Remun1")> _
 		Public Property Pk_Remun1() As Integer
 			Get
@@ -263,25 +263,25 @@ Namespace DALVENC
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property DiasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDVencimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IDVencimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DiasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IDFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -298,10 +298,10 @@ Namespace DALVENC
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Dias As String = "Dias"
 			Public Shared IDVencimento As String = "IDVencimento"
-			Public Shared Tipo As String = "Tipo"
+			Public Shared Dias As String = "Dias"
 			Public Shared IDFuncionario As String = "IDFuncionario"
+			Public Shared Tipo As String = "Tipo"
 			Public Shared Pk_Remun1 As String = "PK_Remun1"
 		End Structure
 #End Region

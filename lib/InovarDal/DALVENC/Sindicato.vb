@@ -77,7 +77,7 @@ Namespace DALVENC
 
 				Dim colvarNumero As New TableSchema.TableColumn(schema)
 				colvarNumero.ColumnName = "Numero"
-				colvarNumero.DataType = DbType.String
+				colvarNumero.DataType = DbType.Int32
 				colvarNumero.MaxLength = 0
 				colvarNumero.AutoIncrement = False
 				colvarNumero.IsNullable = True
@@ -175,12 +175,32 @@ Namespace DALVENC
 		End Property
 
 		<XmlAttribute("Numero")> _
-		Public Property Numero() As String
+		Public Property Numero() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Numero)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Numero)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Numero, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Numero) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Numero)
+				If Not value Then
+					SetColumnValue(Columns.Numero, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Numero, 0)
+				End If
 			End Set
 		End Property
 

@@ -143,7 +143,7 @@ Namespace DALVENC
 
 				Dim colvarPrivado As New TableSchema.TableColumn(schema)
 				colvarPrivado.ColumnName = "Privado"
-				colvarPrivado.DataType = DbType.String
+				colvarPrivado.DataType = DbType.Boolean
 				colvarPrivado.MaxLength = 0
 				colvarPrivado.AutoIncrement = False
 				colvarPrivado.IsNullable = True
@@ -154,7 +154,7 @@ Namespace DALVENC
 
 				Dim colvarRetroactivo As New TableSchema.TableColumn(schema)
 				colvarRetroactivo.ColumnName = "Retroactivo"
-				colvarRetroactivo.DataType = DbType.String
+				colvarRetroactivo.DataType = DbType.Boolean
 				colvarRetroactivo.MaxLength = 0
 				colvarRetroactivo.AutoIncrement = False
 				colvarRetroactivo.IsNullable = True
@@ -306,22 +306,62 @@ Namespace DALVENC
 		End Property
 
 		<XmlAttribute("Privado")> _
-		Public Property Privado() As String
+		Public Property Privado() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Privado)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Privado)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Privado, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Retroactivo")> _
-		Public Property Retroactivo() As String
+		<XmlIgnore()> _
+		Public Property PrivadoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Retroactivo)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Privado) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Privado)
+				If Not value Then
+					SetColumnValue(Columns.Privado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Privado, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Retroactivo")> _
+		Public Property Retroactivo() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Retroactivo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Retroactivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RetroactivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Retroactivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Retroactivo)
+				If Not value Then
+					SetColumnValue(Columns.Retroactivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Retroactivo, False)
+				End If
 			End Set
 		End Property
 #End Region

@@ -40,6 +40,7 @@ Namespace DALVENC
 		Public Shared Remun1Falta As String = "Remun1Faltas"
 		Public Shared Seguradora As String = "Seguradoras"
 		Public Shared Sindicato As String = "Sindicatos"
+		Public Shared T_Codigos_Postai As String = "T_CODIGOS_POSTAIS"
 		Public Shared TabelaOrcamento As String = "TabelaOrcamentos"
 		Public Shared TaxasSegurancaSocialMaior2010 As String = "TaxasSegurancaSocialMaior2010"
 		Public Shared Vencimento As String = "Vencimentos"

@@ -75,16 +75,16 @@ Namespace DALVENC
 				colvarValor1Taxa.IsReadOnly = False
 				schema.Columns.Add(colvarValor1Taxa)
 
-				Dim colvarPk_TaxasSegurancaSocialMaior2010 As New TableSchema.TableColumn(schema)
-				colvarPk_TaxasSegurancaSocialMaior2010.ColumnName = "PK_TaxasSegurancaSocialMaior2010"
-				colvarPk_TaxasSegurancaSocialMaior2010.DataType = DbType.Int32
-				colvarPk_TaxasSegurancaSocialMaior2010.MaxLength = 0
-				colvarPk_TaxasSegurancaSocialMaior2010.AutoIncrement = True
-				colvarPk_TaxasSegurancaSocialMaior2010.IsNullable = False
-				colvarPk_TaxasSegurancaSocialMaior2010.IsPrimaryKey = True
-				colvarPk_TaxasSegurancaSocialMaior2010.IsForeignKey = False
-				colvarPk_TaxasSegurancaSocialMaior2010.IsReadOnly = False
-				schema.Columns.Add(colvarPk_TaxasSegurancaSocialMaior2010)
+				Dim colvarId As New TableSchema.TableColumn(schema)
+				colvarId.ColumnName = "Id"
+				colvarId.DataType = DbType.Int32
+				colvarId.MaxLength = 0
+				colvarId.AutoIncrement = True
+				colvarId.IsNullable = False
+				colvarId.IsPrimaryKey = True
+				colvarId.IsForeignKey = False
+				colvarId.IsReadOnly = False
+				schema.Columns.Add(colvarId)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderVencimentos").AddSchema("TaxasSegurancaSocialMaior2010", schema)
@@ -128,13 +128,13 @@ Namespace DALVENC
 			End Set
 		End Property
 
-		<XmlAttribute("Pk_TaxasSegurancaSocialMaior2010")> _
-		Public Property Pk_TaxasSegurancaSocialMaior2010() As Integer
+		<XmlAttribute("Id")> _
+		Public Property Id() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_TaxasSegurancaSocialMaior2010)
+				Return GetColumnValue(Of Integer)(Columns.Id)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_TaxasSegurancaSocialMaior2010, value)
+				SetColumnValue(Columns.Id, value)
 			End Set
 		End Property
 #End Region
@@ -146,7 +146,7 @@ Namespace DALVENC
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_TaxasSegurancaSocialMaior2010Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -158,7 +158,7 @@ Namespace DALVENC
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Valor1Taxa As String = "Valor1Taxa"
-			Public Shared Pk_TaxasSegurancaSocialMaior2010 As String = "PK_TaxasSegurancaSocialMaior2010"
+			Public Shared Id As String = "Id"
 		End Structure
 #End Region
 	End Class

@@ -64,17 +64,6 @@ Namespace DALVENC
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarIDFuncionario As New TableSchema.TableColumn(schema)
-				colvarIDFuncionario.ColumnName = "IDFuncionario"
-				colvarIDFuncionario.DataType = DbType.Int32
-				colvarIDFuncionario.MaxLength = 0
-				colvarIDFuncionario.AutoIncrement = False
-				colvarIDFuncionario.IsNullable = True
-				colvarIDFuncionario.IsPrimaryKey = False
-				colvarIDFuncionario.IsForeignKey = False
-				colvarIDFuncionario.IsReadOnly = False
-				schema.Columns.Add(colvarIDFuncionario)
-
 				Dim colvarId As New TableSchema.TableColumn(schema)
 				colvarId.ColumnName = "Id"
 				colvarId.DataType = DbType.Int32
@@ -85,6 +74,17 @@ Namespace DALVENC
 				colvarId.IsForeignKey = False
 				colvarId.IsReadOnly = False
 				schema.Columns.Add(colvarId)
+
+				Dim colvarIDFuncionario As New TableSchema.TableColumn(schema)
+				colvarIDFuncionario.ColumnName = "IDFuncionario"
+				colvarIDFuncionario.DataType = DbType.Int32
+				colvarIDFuncionario.MaxLength = 0
+				colvarIDFuncionario.AutoIncrement = False
+				colvarIDFuncionario.IsNullable = True
+				colvarIDFuncionario.IsPrimaryKey = False
+				colvarIDFuncionario.IsForeignKey = False
+				colvarIDFuncionario.IsReadOnly = False
+				schema.Columns.Add(colvarIDFuncionario)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderVencimentos").AddSchema("Vencimentos", schema)
@@ -97,6 +97,16 @@ Namespace DALVENC
 #End Region
 
 #Region "Props"
+
+		<XmlAttribute("Id")> _
+		Public Property Id() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Id)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id, value)
+			End Set
+		End Property
 
 		<XmlAttribute("IDFuncionario")> _
 		Public Property IDFuncionario() As Integer
@@ -127,26 +137,16 @@ Namespace DALVENC
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("Id")> _
-		Public Property Id() As Integer
-			Get
-				Return GetColumnValue(Of Integer)(Columns.Id)
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Id, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property IDFuncionarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IdColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDFuncionarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
@@ -157,8 +157,8 @@ Namespace DALVENC
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared IDFuncionario As String = "IDFuncionario"
 			Public Shared Id As String = "Id"
+			Public Shared IDFuncionario As String = "IDFuncionario"
 		End Structure
 #End Region
 	End Class

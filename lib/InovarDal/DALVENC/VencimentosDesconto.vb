@@ -75,6 +75,17 @@ Namespace DALVENC
 				colvarIDVencimento.IsReadOnly = False
 				schema.Columns.Add(colvarIDVencimento)
 
+				Dim colvarValorDesconto As New TableSchema.TableColumn(schema)
+				colvarValorDesconto.ColumnName = "ValorDesconto"
+				colvarValorDesconto.DataType = DbType.Double
+				colvarValorDesconto.MaxLength = 0
+				colvarValorDesconto.AutoIncrement = False
+				colvarValorDesconto.IsNullable = True
+				colvarValorDesconto.IsPrimaryKey = False
+				colvarValorDesconto.IsForeignKey = False
+				colvarValorDesconto.IsReadOnly = False
+				schema.Columns.Add(colvarValorDesconto)
+
 				Dim colvarIDDesconto As New TableSchema.TableColumn(schema)
 				colvarIDDesconto.ColumnName = "IDDesconto"
 				colvarIDDesconto.DataType = DbType.Int32
@@ -139,6 +150,36 @@ Namespace DALVENC
 			End Set
 		End Property
 
+		<XmlAttribute("ValorDesconto")> _
+		Public Property ValorDesconto() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.ValorDesconto, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ValorDescontoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.ValorDesconto)
+				If Not value Then
+					SetColumnValue(Columns.ValorDesconto, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ValorDesconto, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("IDDesconto")> _
 		Public Property IDDesconto() As Integer
 			Get
@@ -187,15 +228,21 @@ Namespace DALVENC
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IDDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ValorDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_VencimentosDescontoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IDDescontoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_VencimentosDescontoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
 			End Get
 		End Property
 
@@ -205,6 +252,7 @@ Namespace DALVENC
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared IDVencimento As String = "IDVencimento"
+			Public Shared ValorDesconto As String = "ValorDesconto"
 			Public Shared IDDesconto As String = "IDDesconto"
 			Public Shared Pk_VencimentosDesconto As String = "PK_VencimentosDesconto"
 		End Structure
