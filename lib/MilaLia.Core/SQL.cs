@@ -11,7 +11,7 @@ namespace MilaLia.Core
     /// Runs SQL on SQL Server through System.Data.SqlClient: Q reads a table, X runs a statement.
     /// X also takes one parameter and then an array of more; EmptyParam stands for "no parameter".
     /// </summary>
-    public static class SQL
+    public static partial class SQL
     {
         /// <summary>No parameter: skipped by Q and X.</summary>
         public static SqlParameter EmptyParam => null;
@@ -19,6 +19,9 @@ namespace MilaLia.Core
         /// <summary>The connection string named after the database in the running program's config; null when it has none.</summary>
         public static string GetConnectionString(BdItem bd)
         {
+            string set;
+            lock (connectionStrings)
+                if (connectionStrings.TryGetValue(bd, out set)) return set;
             var setting = ConfigurationManager.ConnectionStrings[bd.ToString()];
             return setting?.ConnectionString;
         }
@@ -81,11 +84,12 @@ namespace MilaLia.Core
             return connectionString;
         }
 
-        private static int Run(string connectionString, string sql, SqlParameter[] parameters, Func<SqlCommand, int> action)
+        private static T Run<T>(string connectionString, string sql, SqlParameter[] parameters, Func<SqlCommand, T> action, int? timeout = null)
         {
             using (var connection = new SqlConnection(connectionString))
             using (var command = new SqlCommand(sql, connection))
             {
+                if (timeout.HasValue) command.CommandTimeout = timeout.Value;
                 if (parameters != null)
                     foreach (var p in parameters)
                         if (p != null) command.Parameters.Add(p);

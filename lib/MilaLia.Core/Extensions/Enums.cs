@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
 using System.Reflection;
@@ -27,6 +28,15 @@ namespace MilaLia.Core.Extensions
             foreach (Enum value in Enum.GetValues(typeof(T)))
                 table.Rows.Add(Convert.ToInt32(value), value.GetDescription());
             return table;
+        }
+
+        /// <summary>The values of enum T, each number to its description.</summary>
+        public static Dictionary<int, string> AsDictionary<T>()
+        {
+            var dictionary = new Dictionary<int, string>();
+            foreach (Enum value in Enum.GetValues(typeof(T)))
+                dictionary[Convert.ToInt32(value)] = value.GetDescription();
+            return dictionary;
         }
     }
 }

@@ -201,6 +201,16 @@ namespace MilaLia.Core.Shared
         Desktop,
         InovarPessoal,
         Schools,
-        Reporting
+        Reporting,
+        Serviços,
+        Profi,
+        Inovar3, // SQL.BD.Inovar3
+        INOVAR_ALUNOS, // SQL.BDs.InovarAlunos, SQL.BDs.INOVAR_ALUNOS
+        bd_movimentos, // SQL.Connection.bd_movimentos
+        bdidentmais, // SQL.bdidentmais
+        Administracao, // Instancia.Administracao
+        I9_Madeira, // Instancia.I9_Madeira
+        Adotar, // InovarBD.Adotar
+        Pro // Bd.Pro
     }
 }

@@ -16,5 +16,17 @@ namespace MilaLia.Core.Extensions.Data
         {
             return row.Try(column, default(T));
         }
+
+        /// <summary>The row's column as text; "" when the table has no such column or the value is null.</summary>
+        public static string Try(this DataRow row, string column)
+        {
+            return row.Try(column, "");
+        }
+
+        /// <summary>The defaults that stand for a null cell.</summary>
+        public static class NullValue
+        {
+            public const int Int = 0;
+        }
     }
 }
