@@ -56,5 +56,74 @@ namespace MilaLia.Core.Tests
             Assert.False((-1).Between(0, 4));
             Assert.False(5.Between(0, 4));
         }
+
+        [Fact]
+        public void Searches_CompareWithoutAccentsCaseOrExtraBlanks()
+        {
+            Assert.Equal("MATEMATICA A", "  Matemática 	 A ".NormComp2());
+            Assert.Contains("MAT".NormComp2(), "Matemática".NormComp2());
+            Assert.Equal("", ((string)null).NormComp2());
+            Assert.Equal("Conceicao e Joao", "Conceição e João".StripAccents());
+            Assert.True("".NullOrEmpty());
+            Assert.False(" ".NullOrEmpty());
+        }
+
+        [Fact]
+        public void TextConversions_FallBackToZeroFalseOrNothing()
+        {
+            Assert.Equal(42, " 42 ".CInteger());
+            Assert.Equal(0, "4a".CInteger());
+            Assert.True("1".CBoolean());
+            Assert.True("True".CBoolean());
+            Assert.False("talvez".CBoolean());
+            Assert.True(" 123 ".IsInteger());
+            Assert.False("12.5".IsInteger());
+            Assert.Null("31-02-2024".ToDate());
+            Assert.Equal(new DateTime(2024, 3, 5), "2024-03-05".ToDate());
+        }
+
+        [Fact]
+        public void Splits()
+        {
+            Assert.Equal(new[] { "12", "Matemática#A" }, "12#Matemática#A".SplitOnFirst("#"));
+            Assert.Equal(new[] { "sem" }, "sem".SplitOnFirst("#"));
+            Assert.Equal(new[] { "ab", "cde", "f" }, "abcdef".SplitIntoLengths(2, 3));
+            Assert.Equal(new[] { "ab", "" }, "ab".SplitIntoLengths(5));
+        }
+
+        [Fact]
+        public void Encrypt_IsRepeatableAndDependsOnTheKey()
+        {
+            var a = "segredo".Encrypt("chave1");
+            Assert.Equal(a, StringExt.Encrypt("segredo", "chave1"));
+            Assert.NotEqual(a, "segredo".Encrypt("chave2"));
+            Assert.NotEqual("segredo", a);
+            Convert.FromBase64String(a);
+            Assert.Throws<ArgumentException>(() => "x".Encrypt(""));
+        }
+
+        [Fact]
+        public void Dates_SqlAndPortugueseTexts()
+        {
+            var d = new DateTime(2024, 3, 5, 14, 30, 9);
+            Assert.Equal("20240305", d.ToSqlDate());
+            Assert.Equal("2024-03-05T14:30:09", d.ToSqlDateTime());
+            Assert.Equal("05-03-2024 14:30:09", d.To_ddmmyyyyhhmmss());
+            Assert.Equal("05-03-2024", ((DateTime?)d).To_ddmmyyyy_ZeroPadded("--"));
+            Assert.Equal("--", ((DateTime?)null).To_ddmmyyyy_ZeroPadded("--"));
+            Assert.Equal("Terça-Feira, 5 de Março de 2024", d.ToLongStringWithWeekDayPortuguese());
+        }
+
+        [Fact]
+        public void Dates_TimeOfDayAndNextWeekday()
+        {
+            var d = new DateTime(2024, 3, 5, 8, 0, 0);                          // a Tuesday
+            d.SetTimeTo("14:30");
+            Assert.Equal(new DateTime(2024, 3, 5, 14, 30, 0), d);
+            d.SetTimeTo("depois");
+            Assert.Equal(new DateTime(2024, 3, 5, 14, 30, 0), d);
+            Assert.Equal(new DateTime(2024, 3, 5), new DateTime(2024, 3, 5).GetNext(DayOfWeek.Tuesday));
+            Assert.Equal(new DateTime(2024, 3, 11), new DateTime(2024, 3, 5).GetNext(DayOfWeek.Monday));
+        }
     }
 }
