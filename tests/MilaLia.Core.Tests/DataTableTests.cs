@@ -25,6 +25,7 @@ namespace MilaLia.Core.Tests
             var dt = Table(new object[] { 3, "c" }, new object[] { "1", "a" }, new object[] { 3, "c" }, new object[] { DBNull.Value, "x" }, new object[] { "abc", "y" });
             Assert.Equal(new[] { 3, 1 }, dt.Distinct("Id"));
             Assert.Equal(new[] { 3, 1 }, dt.Distinct());                       // the first column
+            Assert.Equal(new[] { "3", "1", "abc" }, dt.Distinct<string>());
             Assert.Equal(new[] { "c", "a", "x", "y" }, DataTables.Distinct<string>(dt, "Nome"));
         }
 

@@ -11,6 +11,10 @@ using MilaLia.Core.Extensions.Statistical;
 using MilaLia.Core.Shared;
 using Xunit;
 
+// Two classes here draw with System.Drawing; Mono's libgdiplus is not safe to use from parallel
+// test classes, so the tests run one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace MilaLia.Core.Tests
 {
     public class SharedTests

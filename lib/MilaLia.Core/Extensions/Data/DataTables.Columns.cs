@@ -13,6 +13,12 @@ namespace MilaLia.Core.Extensions.Data
             return table.Distinct<int>(table.Columns[0].ColumnName);
         }
 
+        /// <summary>The first column's different values as T, in the order they first appear.</summary>
+        public static List<T> Distinct<T>(this DataTable table)
+        {
+            return table.Distinct<T>(table.Columns[0].ColumnName);
+        }
+
         /// <summary>The column's different values as integers (ids), in the order they first appear; null cells and values that are no number are left out.</summary>
         public static List<int> Distinct(this DataTable table, string column)
         {
