@@ -29,18 +29,17 @@ namespace MilaLia.Core.Tests
         }
 
         [Fact]
-        public void ProgressReporter_ReportsTheShareRoundedUp()
+        public void ProgressReporter_KeepsTheValueInItsRangeAndTheLastTexts()
         {
-            var reported = new List<int>();
-            var errors = new List<string>();
-            var p = new ProgressReporter { OnReportProgress = (n, m) => reported.Add(n), OnReportError = (n, m) => errors.Add(n + m) };
-            p.ReportProgress(3, 7);
-            p.ReportProgress(0, 0, "nada");
-            p.MaxProgress = 10;
-            p.ReportProgress(1, 3, "");
-            p.ReportError(2, 4, "!");
-            Assert.Equal(new[] { 43, 100, 4 }, reported);
-            Assert.Equal(new[] { "5!" }, errors);
+            var seen = new List<string>();
+            var bar = new ProgressReporter { OnReportProgress = p => seen.Add(p.Value + " " + p.Status) };
+            bar.SetMinMax(1, 4);
+            bar.ReportProgress(2, "Abriu a ligação", "A comunicar");
+            bar.ReportProgress(9);
+            Assert.Equal(4, bar.Value);                                          // kept within 1..4
+            Assert.Equal("Abriu a ligação", bar.Message);
+            Assert.Equal(new[] { "1 ", "2 A comunicar", "4 A comunicar" }, seen);
+            Assert.Throws<ArgumentException>(() => bar.SetMinMaxProgressBar(5, 1));
             new ProgressReporter().ReportProgress(50, "no one listens");
         }
 

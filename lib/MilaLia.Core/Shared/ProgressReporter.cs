@@ -2,45 +2,43 @@ using System;
 
 namespace MilaLia.Core.Shared
 {
-    /// <summary>Passes a long job's progress (a percentage and a message) and its errors to whoever shows them.</summary>
+    /// <summary>
+    /// A long job's progress bar: the job sets the bar's range, then reports each step's value
+    /// with a message (the log line) and a status (the short caption). OnReportProgress, set by
+    /// whoever shows the bar, is told of every change.
+    /// </summary>
     public class ProgressReporter
     {
-        /// <summary>The value that stands for "done".</summary>
-        public int MaxProgress { get; set; } = 100;
+        public int Minimum { get; private set; }
+        public int Maximum { get; private set; } = 100;
+        public int Value { get; private set; }
+        public string Message { get; private set; } = "";
+        public string Status { get; private set; } = "";
 
-        public Action<int, string> OnReportProgress;
-        public Action<int, string> OnReportError;
+        public Action<ProgressReporter> OnReportProgress;
 
-        public void ReportProgress(int counter, int total)
+        /// <summary>Sets the bar's range and puts it back at its start.</summary>
+        public void SetMinMax(int min, int max)
         {
-            ReportProgress(counter, total, "");
+            if (max < min) throw new ArgumentException("The maximum is below the minimum.", nameof(max));
+            Minimum = min;
+            Maximum = max;
+            Value = min;
+            OnReportProgress?.Invoke(this);
         }
 
-        /// <summary>Reports counter of total as its share of MaxProgress, rounded up (3 of 7 gives 43); a total of 0 reports MaxProgress.</summary>
-        public void ReportProgress(int counter, int total, string message)
+        public void SetMinMaxProgressBar(int min, int max)
         {
-            ReportProgress(Share(counter, total), message);
+            SetMinMax(min, max);
         }
 
-        public void ReportProgress(int percent, string message)
+        /// <summary>Moves the bar to value (kept within the range); a message or status left empty keeps the last one.</summary>
+        public void ReportProgress(int value, string message = "", string status = "")
         {
-            OnReportProgress?.Invoke(percent, message);
-        }
-
-        public void ReportError(int counter, int total, string message)
-        {
-            ReportError(Share(counter, total), message);
-        }
-
-        public void ReportError(int percent, string message)
-        {
-            OnReportError?.Invoke(percent, message);
-        }
-
-        private int Share(int counter, int total)
-        {
-            if (total == 0) return MaxProgress;
-            return (int)Math.Ceiling((decimal)counter / total * MaxProgress);
+            Value = Math.Max(Minimum, Math.Min(Maximum, value));
+            if (!string.IsNullOrEmpty(message)) Message = message;
+            if (!string.IsNullOrEmpty(status)) Status = status;
+            OnReportProgress?.Invoke(this);
         }
     }
 }
