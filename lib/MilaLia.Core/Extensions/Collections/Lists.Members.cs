@@ -20,10 +20,11 @@ namespace MilaLia.Core.Extensions.Collections
         {
             var read = Reader(typeof(T), member);
             var values = new List<TResult>();
+            var seen = new HashSet<TResult>();
             foreach (var item in items)
             {
                 object value;
-                if (Objects.TryConvert(read(item), typeof(TResult), out value) && !values.Contains((TResult)value))
+                if (Objects.TryConvert(read(item), typeof(TResult), out value) && seen.Add((TResult)value))
                     values.Add((TResult)value);
             }
             return values;
