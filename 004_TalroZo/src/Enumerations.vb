@@ -72,6 +72,28 @@ Public Class PasswordService
 
     End Sub
 
+    ''' <summary>
+    ''' Checks a new password against the rules of the configured Membership provider: its minimum
+    ''' length, its minimum number of characters that are neither letters nor digits, and its
+    ''' strength expression when it has one. Each broken rule adds one message.
+    ''' </summary>
+    Public Shared Function ValidatePassword(password As String) As PasswordValidationResult
+        Dim result As New PasswordValidationResult
+        Dim pw As String = If(password, "")
+
+        If pw.Length < Membership.MinRequiredPasswordLength Then
+            result.AddError(String.Format("A password deve ter pelo menos {0} caracteres.", Membership.MinRequiredPasswordLength))
+        End If
+        If pw.Count(Function(c) Not Char.IsLetterOrDigit(c)) < Membership.MinRequiredNonAlphanumericCharacters Then
+            result.AddError(String.Format("A password deve ter pelo menos {0} caracteres que não sejam letras nem algarismos.", Membership.MinRequiredNonAlphanumericCharacters))
+        End If
+        If Not String.IsNullOrEmpty(Membership.PasswordStrengthRegularExpression) AndAlso Not System.Text.RegularExpressions.Regex.IsMatch(pw, Membership.PasswordStrengthRegularExpression) Then
+            result.AddError("A password não cumpre as regras de segurança definidas.")
+        End If
+
+        Return result
+    End Function
+
 #End Region
 
 #Region "PRIVATE CONTROLS"

@@ -1,5 +1,5 @@
 Imports TalroZo.EnsinoBasico
-Imports MilaLia.Auxilio
+Imports BriteRix.NewModelPersistence
 Imports GalmelioDal
 
 Public Class GrelhaTemposService

@@ -1,4 +1,4 @@
-Imports MilaLia.Auxilio
+Imports BriteRix.NewModelPersistence
 
 ''' <summary>
 ''' The class both holds the setting and loads and saves it; Numero is the stored value.

@@ -566,7 +566,7 @@ Partial Public Class UtilzadoresService
         If String.IsNullOrWhiteSpace(newPassword) Then
             Return ValidationResult.NotValidResult("A nova password não pode estar vazia.")
         End If
-        Dim validaPwResult = MilaLia.Utilizadores.Password.PasswordService.ValidatePassword(newPassword)
+        Dim validaPwResult = PasswordService.ValidatePassword(newPassword)
         If (Not validaPwResult.IsValid()) Then
             Return ValidationResult.NotValidResult(validaPwResult.GetErrorsToString())
         End If

@@ -141,13 +141,13 @@ Namespace Semestres
                         .FK_TipoDisciplina = ld.IdTipo
                         .Fk_Matricula = idMatricula
                     End With
-                    Dim objAval As MilaLia.Avaliacoes.V3.Avaliacao = objsAval.FirstOrDefault(Function(x) x.Actividade = MilaLia.Avaliacoes.TiposDeAvaliacaoAPI.Avaliacao.ToString AndAlso x.Disciplina = lDisciplinaZ)
+                    Dim objAval As MilaLia.Avaliacoes.V3.Avaliacao = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.Avaliacao.ToString AndAlso x.Disciplina = lDisciplinaZ)
                     If m.AlunoComEnsinoArticulado Then
                         ' For articulated-teaching students without an exact match, the grade is
                         ' looked up again by parsed subject id and group, but only when that pair
                         ' occurs exactly once in the validation list.
                         If objAval Is Nothing AndAlso lDisciplinasValidacao.CountW(Function(x) x.IdDisciplina = ld.IdDisciplina And x.IdGrupo = ld.IdGrupo) = 1 Then
-                            objAval = objsAval.FirstOrDefault(Function(x) x.Actividade = MilaLia.Avaliacoes.TiposDeAvaliacaoAPI.Avaliacao.ToString AndAlso x.Disciplina.FromJson(Of TalroZo.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
+                            objAval = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.Avaliacao.ToString AndAlso x.Disciplina.FromJson(Of TalroZo.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
                         End If
                     End If
                     If objAval IsNot Nothing Then
@@ -156,13 +156,13 @@ Namespace Semestres
                         item.PostivaNota = objAval.NotaPositiva
                         item.NotaInterna = objAval.NotaFantasia
                     End If
-                    Dim objAlinea As MilaLia.Avaliacoes.V3.Avaliacao = objsAval.FirstOrDefault(Function(x) x.Actividade = MilaLia.Avaliacoes.TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString AndAlso x.Disciplina = lDisciplinaZ)
+                    Dim objAlinea As MilaLia.Avaliacoes.V3.Avaliacao = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString AndAlso x.Disciplina = lDisciplinaZ)
                     ' The sub-grade is looked up by id and group whenever the student has
                     ' articulated teaching, even after an exact match. For other students this
                     ' happens only when the exact match failed and the pair occurs exactly once in
                     ' the validation list.
                     If m.AlunoComEnsinoArticulado OrElse (objAlinea Is Nothing AndAlso lDisciplinasValidacao.CountW(Function(x) x.IdDisciplina = ld.IdDisciplina And x.IdGrupo = ld.IdGrupo) = 1) Then
-                        objAlinea = objsAval.FirstOrDefault(Function(x) x.Actividade = MilaLia.Avaliacoes.TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString AndAlso x.Disciplina.FromJson(Of TalroZo.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
+                        objAlinea = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString AndAlso x.Disciplina.FromJson(Of TalroZo.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
                     End If
                     ' Only a numeric value can key TabelaAvaliacaoAlinea. Otherwise Fk_Alinea
                     ' stays 0 and the sub-grade texts stay Nothing.

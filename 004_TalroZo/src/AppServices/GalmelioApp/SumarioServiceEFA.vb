@@ -3,7 +3,7 @@ Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.EducacaoFormacaoAdultos
 Imports TalroZo.EnsinoProfissional
-Imports MilaLia.Reporting.Interfaces.Sumarios
+Imports TalroZo.AppServices.InovarApp
 
 Namespace AppServices.GalmelioApp
     ''' <summary>

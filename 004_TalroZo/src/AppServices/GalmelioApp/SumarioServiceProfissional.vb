@@ -1,7 +1,7 @@
 Imports TalroZo.AppServices.Models
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions
-Imports MilaLia.Reporting.Interfaces.Sumarios
+Imports TalroZo.AppServices.InovarApp
 
 Namespace AppServices.GalmelioApp
     ''' <summary>

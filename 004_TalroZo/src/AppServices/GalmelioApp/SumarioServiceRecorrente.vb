@@ -4,7 +4,7 @@ Imports RecorrenteService.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports RecorrenteService
 Imports TalroZo.EducacaoFormacaoAdultos
-Imports MilaLia.Reporting.Interfaces.Sumarios
+Imports TalroZo.AppServices.InovarApp
 
 Namespace AppServices.GalmelioApp
     ''' <summary>

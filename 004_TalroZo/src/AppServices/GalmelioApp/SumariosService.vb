@@ -2,7 +2,7 @@ Imports TalroZo.AppServices.Models
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.EducacaoFormacaoAdultos
-Imports MilaLia.Reporting.Interfaces.Sumarios
+Imports TalroZo.AppServices.InovarApp
 Imports BriteRix.DAL
 Imports MilaLia.Core
 

@@ -759,7 +759,7 @@ Namespace GLOBAL_.Profissional
 
                 Dim destinatarios As New List(Of MensagemAlunoAppDestinatario)
 
-                Dim listaUsers As List(Of UtilizadorExterno) = MilaLia.Utilizadores.Services.UtilzadoresService.DaUtilizadorsAlunos(ia.NumeroProcesso)
+                Dim listaUsers As List(Of UtilizadorExterno) = UtilzadoresService.DaUtilizadorsAlunos(ia.NumeroProcesso)
                 For Each r In listaUsers
                     Dim uname As String = r.Login
 
