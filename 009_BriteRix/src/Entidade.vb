@@ -1,6 +1,7 @@
 Imports SubSonic
 Imports BriteRix.DALIDENT
 Imports BriteRix.DAL
+Imports DB = BriteRix.DALIDENT.DB
 
 
 ''' <summary>

@@ -307,7 +307,7 @@ Public Class EmpresaService
         Dim uService As New UtilService
 
         Dim myMatAlunoEmpresa As New DAL.MatriculaAlunoFCT(IDMatriculaFCT)
-        Dim myAluno As New DAL.Entidade
+        Dim myAluno As New Entidade
         myAluno.LoadAluno(myMatAlunoEmpresa.Fk_Aluno)
         Dim myEmpresa As New DAL.Empresa(myMatAlunoEmpresa.Fk_Empresa)
         Dim myMon As New DAL.MonitorEmpresa(myMatAlunoEmpresa.Fk_Monitor)
@@ -471,7 +471,7 @@ Public Class EmpresaService
             Where(DAL.MatriculaAlunoFCT.Columns.Fk_Empresa).IsEqualTo(IDEmpresa).OrderAsc(DAL.Turma.Columns.AnoLectivo).ExecuteDataSet
 
         For Each dtRow As DataRow In dt.Tables(0).Rows
-            Dim myAluno As New DAL.Entidade
+            Dim myAluno As New Entidade
             myAluno.LoadAluno(dtRow("FK_Aluno"))
             Dim myAnoL As String
             Dim myCA As String = ""

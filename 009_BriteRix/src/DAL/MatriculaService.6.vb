@@ -210,7 +210,7 @@ Namespace DAL
                            EncarregadoEducacao.Columns.Fk_Concelho, EncarregadoEducacao.Columns.Fk_Freguesia, EncarregadoEducacao.Columns.Fk_FormacaoProfissional, EncarregadoEducacao.Columns.Fk_Profissao, _
                            EncarregadoEducacao.Columns.Fk_SituacaoEmprego, EncarregadoEducacao.Columns.Residencia _
                            ).From(EncarregadoEducacao.Schema) _
-                            .InnerJoin(ParentescoMISI.IdColumn, EncarregadoEducacao.TipoColumn) _
+                            .InnerJoin(ParentescoMISI.Pk_ParentescoMISIColumn, EncarregadoEducacao.TipoColumn) _
                             .LeftOuterJoin(T_Codigos_Postai.IdColumn, EncarregadoEducacao.Fk_CodigoPostalColumn) _
                             .Where(EncarregadoEducacao.Columns.Pk_EncarregadoEducacao).IsEqualTo(IDEncEdu) _
                             .ExecuteDataSet

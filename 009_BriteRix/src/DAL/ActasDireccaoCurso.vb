@@ -1,0 +1,538 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the M_ActasDireccaoCurso table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class ActasDireccaoCurso
+		Inherits ActiveRecord(Of ActasDireccaoCurso)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("M_ActasDireccaoCurso", TableType.Table, DataService.GetInstance("SubSonicProvider"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_ActaDireccaoCurso As New TableSchema.TableColumn(schema)
+				colvarPk_ActaDireccaoCurso.ColumnName = "PK_ActaDireccaoCurso"
+				colvarPk_ActaDireccaoCurso.DataType = DbType.Int32
+				colvarPk_ActaDireccaoCurso.MaxLength = 0
+				colvarPk_ActaDireccaoCurso.AutoIncrement = True
+				colvarPk_ActaDireccaoCurso.IsNullable = False
+				colvarPk_ActaDireccaoCurso.IsPrimaryKey = True
+				colvarPk_ActaDireccaoCurso.IsForeignKey = False
+				colvarPk_ActaDireccaoCurso.IsReadOnly = False
+				schema.Columns.Add(colvarPk_ActaDireccaoCurso)
+
+				Dim colvarActa As New TableSchema.TableColumn(schema)
+				colvarActa.ColumnName = "Acta"
+				colvarActa.DataType = DbType.String
+				colvarActa.MaxLength = 0
+				colvarActa.AutoIncrement = False
+				colvarActa.IsNullable = True
+				colvarActa.IsPrimaryKey = False
+				colvarActa.IsForeignKey = False
+				colvarActa.IsReadOnly = False
+				schema.Columns.Add(colvarActa)
+
+				Dim colvarAnoLectivo As New TableSchema.TableColumn(schema)
+				colvarAnoLectivo.ColumnName = "AnoLectivo"
+				colvarAnoLectivo.DataType = DbType.Int32
+				colvarAnoLectivo.MaxLength = 0
+				colvarAnoLectivo.AutoIncrement = False
+				colvarAnoLectivo.IsNullable = True
+				colvarAnoLectivo.IsPrimaryKey = False
+				colvarAnoLectivo.IsForeignKey = False
+				colvarAnoLectivo.IsReadOnly = False
+				schema.Columns.Add(colvarAnoLectivo)
+
+				Dim colvarData As New TableSchema.TableColumn(schema)
+				colvarData.ColumnName = "Data"
+				colvarData.DataType = DbType.DateTime
+				colvarData.MaxLength = 0
+				colvarData.AutoIncrement = False
+				colvarData.IsNullable = True
+				colvarData.IsPrimaryKey = False
+				colvarData.IsForeignKey = False
+				colvarData.IsReadOnly = False
+				schema.Columns.Add(colvarData)
+
+				Dim colvarFk_Curso As New TableSchema.TableColumn(schema)
+				colvarFk_Curso.ColumnName = "FK_Curso"
+				colvarFk_Curso.DataType = DbType.Int32
+				colvarFk_Curso.MaxLength = 0
+				colvarFk_Curso.AutoIncrement = False
+				colvarFk_Curso.IsNullable = True
+				colvarFk_Curso.IsPrimaryKey = False
+				colvarFk_Curso.IsForeignKey = True
+				colvarFk_Curso.IsReadOnly = False
+				colvarFk_Curso.ForeignKeyTableName = "C_Curso"
+				schema.Columns.Add(colvarFk_Curso)
+
+				Dim colvarNumero As New TableSchema.TableColumn(schema)
+				colvarNumero.ColumnName = "Numero"
+				colvarNumero.DataType = DbType.Int32
+				colvarNumero.MaxLength = 0
+				colvarNumero.AutoIncrement = False
+				colvarNumero.IsNullable = True
+				colvarNumero.IsPrimaryKey = False
+				colvarNumero.IsForeignKey = False
+				colvarNumero.IsReadOnly = False
+				schema.Columns.Add(colvarNumero)
+
+				Dim colvarActaBloqueada As New TableSchema.TableColumn(schema)
+				colvarActaBloqueada.ColumnName = "ActaBloqueada"
+				colvarActaBloqueada.DataType = DbType.Boolean
+				colvarActaBloqueada.MaxLength = 0
+				colvarActaBloqueada.AutoIncrement = False
+				colvarActaBloqueada.IsNullable = True
+				colvarActaBloqueada.IsPrimaryKey = False
+				colvarActaBloqueada.IsForeignKey = False
+				colvarActaBloqueada.IsReadOnly = False
+				schema.Columns.Add(colvarActaBloqueada)
+
+				Dim colvarFk_Presidente As New TableSchema.TableColumn(schema)
+				colvarFk_Presidente.ColumnName = "FK_Presidente"
+				colvarFk_Presidente.DataType = DbType.Int32
+				colvarFk_Presidente.MaxLength = 0
+				colvarFk_Presidente.AutoIncrement = False
+				colvarFk_Presidente.IsNullable = True
+				colvarFk_Presidente.IsPrimaryKey = False
+				colvarFk_Presidente.IsForeignKey = False
+				colvarFk_Presidente.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Presidente)
+
+				Dim colvarFk_Secretario As New TableSchema.TableColumn(schema)
+				colvarFk_Secretario.ColumnName = "FK_Secretario"
+				colvarFk_Secretario.DataType = DbType.Int32
+				colvarFk_Secretario.MaxLength = 0
+				colvarFk_Secretario.AutoIncrement = False
+				colvarFk_Secretario.IsNullable = True
+				colvarFk_Secretario.IsPrimaryKey = False
+				colvarFk_Secretario.IsForeignKey = False
+				colvarFk_Secretario.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Secretario)
+
+				Dim colvarHora As New TableSchema.TableColumn(schema)
+				colvarHora.ColumnName = "Hora"
+				colvarHora.DataType = DbType.String
+				colvarHora.MaxLength = 10
+				colvarHora.AutoIncrement = False
+				colvarHora.IsNullable = True
+				colvarHora.IsPrimaryKey = False
+				colvarHora.IsForeignKey = False
+				colvarHora.IsReadOnly = False
+				schema.Columns.Add(colvarHora)
+
+				Dim colvarNomeSala As New TableSchema.TableColumn(schema)
+				colvarNomeSala.ColumnName = "NomeSala"
+				colvarNomeSala.DataType = DbType.String
+				colvarNomeSala.MaxLength = 0
+				colvarNomeSala.AutoIncrement = False
+				colvarNomeSala.IsNullable = True
+				colvarNomeSala.IsPrimaryKey = False
+				colvarNomeSala.IsForeignKey = False
+				colvarNomeSala.IsReadOnly = False
+				schema.Columns.Add(colvarNomeSala)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProvider").AddSchema("M_ActasDireccaoCurso", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_ActaDireccaoCurso")> _
+		Public Property Pk_ActaDireccaoCurso() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_ActaDireccaoCurso)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_ActaDireccaoCurso, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Acta")> _
+		Public Property Acta() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Acta)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Acta, value)
+			End Set
+		End Property
+
+		<XmlAttribute("AnoLectivo")> _
+		Public Property AnoLectivo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLectivo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.AnoLectivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoLectivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLectivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoLectivo)
+				If Not value Then
+					SetColumnValue(Columns.AnoLectivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AnoLectivo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Data")> _
+		Public Property Data() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.Data, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Data) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Data)
+				If Not value Then
+					SetColumnValue(Columns.Data, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Data, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Curso")> _
+		Public Property Fk_Curso() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Curso)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Curso, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_CursoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Curso) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Curso)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Curso, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Curso, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Numero")> _
+		Public Property Numero() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Numero)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Numero, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Numero) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Numero)
+				If Not value Then
+					SetColumnValue(Columns.Numero, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Numero, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ActaBloqueada")> _
+		Public Property ActaBloqueada() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.ActaBloqueada, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ActaBloqueadaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada)
+				If Not value Then
+					SetColumnValue(Columns.ActaBloqueada, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ActaBloqueada, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Presidente")> _
+		Public Property Fk_Presidente() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Presidente)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Presidente, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PresidenteHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Presidente) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Presidente)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Presidente, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Presidente, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Secretario")> _
+		Public Property Fk_Secretario() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Secretario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Secretario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_SecretarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Secretario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Secretario)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Secretario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Secretario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Hora")> _
+		Public Property Hora() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Hora)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Hora, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NomeSala")> _
+		Public Property NomeSala() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeSala)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeSala, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_ActaDireccaoCursoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ActaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AnoLectivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_CursoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumeroColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ActaBloqueadaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_PresidenteColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_SecretarioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property HoraColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NomeSalaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_ActaDireccaoCurso As String = "PK_ActaDireccaoCurso"
+			Public Shared Acta As String = "Acta"
+			Public Shared AnoLectivo As String = "AnoLectivo"
+			Public Shared Data As String = "Data"
+			Public Shared Fk_Curso As String = "FK_Curso"
+			Public Shared Numero As String = "Numero"
+			Public Shared ActaBloqueada As String = "ActaBloqueada"
+			Public Shared Fk_Presidente As String = "FK_Presidente"
+			Public Shared Fk_Secretario As String = "FK_Secretario"
+			Public Shared Hora As String = "Hora"
+			Public Shared NomeSala As String = "NomeSala"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,173 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the D_AgrupamentosMISI table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class AgrupamentosMISI
+		Inherits ActiveRecord(Of AgrupamentosMISI)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("D_AgrupamentosMISI", TableType.Table, DataService.GetInstance("SubSonicProvider"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_AgrupamentoMISI As New TableSchema.TableColumn(schema)
+				colvarPk_AgrupamentoMISI.ColumnName = "PK_AgrupamentoMISI"
+				colvarPk_AgrupamentoMISI.DataType = DbType.Int32
+				colvarPk_AgrupamentoMISI.MaxLength = 0
+				colvarPk_AgrupamentoMISI.AutoIncrement = True
+				colvarPk_AgrupamentoMISI.IsNullable = False
+				colvarPk_AgrupamentoMISI.IsPrimaryKey = True
+				colvarPk_AgrupamentoMISI.IsForeignKey = False
+				colvarPk_AgrupamentoMISI.IsReadOnly = False
+				schema.Columns.Add(colvarPk_AgrupamentoMISI)
+
+				Dim colvarCod_Agrupamento As New TableSchema.TableColumn(schema)
+				colvarCod_Agrupamento.ColumnName = "Cod_Agrupamento"
+				colvarCod_Agrupamento.DataType = DbType.String
+				colvarCod_Agrupamento.MaxLength = 0
+				colvarCod_Agrupamento.AutoIncrement = False
+				colvarCod_Agrupamento.IsNullable = True
+				colvarCod_Agrupamento.IsPrimaryKey = False
+				colvarCod_Agrupamento.IsForeignKey = False
+				colvarCod_Agrupamento.IsReadOnly = False
+				schema.Columns.Add(colvarCod_Agrupamento)
+
+				Dim colvarNome_Agrupamento As New TableSchema.TableColumn(schema)
+				colvarNome_Agrupamento.ColumnName = "Nome_Agrupamento"
+				colvarNome_Agrupamento.DataType = DbType.String
+				colvarNome_Agrupamento.MaxLength = 0
+				colvarNome_Agrupamento.AutoIncrement = False
+				colvarNome_Agrupamento.IsNullable = True
+				colvarNome_Agrupamento.IsPrimaryKey = False
+				colvarNome_Agrupamento.IsForeignKey = False
+				colvarNome_Agrupamento.IsReadOnly = False
+				schema.Columns.Add(colvarNome_Agrupamento)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProvider").AddSchema("D_AgrupamentosMISI", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_AgrupamentoMISI")> _
+		Public Property Pk_AgrupamentoMISI() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_AgrupamentoMISI)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_AgrupamentoMISI, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Cod_Agrupamento")> _
+		Public Property Cod_Agrupamento() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Cod_Agrupamento)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Cod_Agrupamento, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Nome_Agrupamento")> _
+		Public Property Nome_Agrupamento() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nome_Agrupamento)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nome_Agrupamento, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_AgrupamentoMISIColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Cod_AgrupamentoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Nome_AgrupamentoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_AgrupamentoMISI As String = "PK_AgrupamentoMISI"
+			Public Shared Cod_Agrupamento As String = "Cod_Agrupamento"
+			Public Shared Nome_Agrupamento As String = "Nome_Agrupamento"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,173 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the D_ConcelhosMISI table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class ConcelhosMISI
+		Inherits ActiveRecord(Of ConcelhosMISI)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("D_ConcelhosMISI", TableType.Table, DataService.GetInstance("SubSonicProvider"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_ConcelhosMISI As New TableSchema.TableColumn(schema)
+				colvarPk_ConcelhosMISI.ColumnName = "PK_ConcelhosMISI"
+				colvarPk_ConcelhosMISI.DataType = DbType.Int32
+				colvarPk_ConcelhosMISI.MaxLength = 0
+				colvarPk_ConcelhosMISI.AutoIncrement = True
+				colvarPk_ConcelhosMISI.IsNullable = False
+				colvarPk_ConcelhosMISI.IsPrimaryKey = True
+				colvarPk_ConcelhosMISI.IsForeignKey = False
+				colvarPk_ConcelhosMISI.IsReadOnly = False
+				schema.Columns.Add(colvarPk_ConcelhosMISI)
+
+				Dim colvarCodConc As New TableSchema.TableColumn(schema)
+				colvarCodConc.ColumnName = "CodConc"
+				colvarCodConc.DataType = DbType.String
+				colvarCodConc.MaxLength = 0
+				colvarCodConc.AutoIncrement = False
+				colvarCodConc.IsNullable = True
+				colvarCodConc.IsPrimaryKey = False
+				colvarCodConc.IsForeignKey = False
+				colvarCodConc.IsReadOnly = False
+				schema.Columns.Add(colvarCodConc)
+
+				Dim colvarConcelho As New TableSchema.TableColumn(schema)
+				colvarConcelho.ColumnName = "Concelho"
+				colvarConcelho.DataType = DbType.String
+				colvarConcelho.MaxLength = 0
+				colvarConcelho.AutoIncrement = False
+				colvarConcelho.IsNullable = True
+				colvarConcelho.IsPrimaryKey = False
+				colvarConcelho.IsForeignKey = False
+				colvarConcelho.IsReadOnly = False
+				schema.Columns.Add(colvarConcelho)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProvider").AddSchema("D_ConcelhosMISI", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_ConcelhosMISI")> _
+		Public Property Pk_ConcelhosMISI() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_ConcelhosMISI)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_ConcelhosMISI, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CodConc")> _
+		Public Property CodConc() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CodConc)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CodConc, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Concelho")> _
+		Public Property Concelho() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Concelho)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Concelho, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_ConcelhosMISIColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CodConcColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ConcelhoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_ConcelhosMISI As String = "PK_ConcelhosMISI"
+			Public Shared CodConc As String = "CodConc"
+			Public Shared Concelho As String = "Concelho"
+		End Structure
+#End Region
+	End Class
+End Namespace

@@ -1,0 +1,339 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DAL
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the M_EquipaPedagogicaSinteses table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class EquipaPedagogicaSintese
+		Inherits ActiveRecord(Of EquipaPedagogicaSintese)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("M_EquipaPedagogicaSinteses", TableType.Table, DataService.GetInstance("SubSonicProvider"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_EquipaPedagogicaSinteses As New TableSchema.TableColumn(schema)
+				colvarPk_EquipaPedagogicaSinteses.ColumnName = "PK_EquipaPedagogicaSinteses"
+				colvarPk_EquipaPedagogicaSinteses.DataType = DbType.Int32
+				colvarPk_EquipaPedagogicaSinteses.MaxLength = 0
+				colvarPk_EquipaPedagogicaSinteses.AutoIncrement = True
+				colvarPk_EquipaPedagogicaSinteses.IsNullable = False
+				colvarPk_EquipaPedagogicaSinteses.IsPrimaryKey = True
+				colvarPk_EquipaPedagogicaSinteses.IsForeignKey = False
+				colvarPk_EquipaPedagogicaSinteses.IsReadOnly = False
+				schema.Columns.Add(colvarPk_EquipaPedagogicaSinteses)
+
+				Dim colvarFk_Aluno As New TableSchema.TableColumn(schema)
+				colvarFk_Aluno.ColumnName = "FK_Aluno"
+				colvarFk_Aluno.DataType = DbType.Int32
+				colvarFk_Aluno.MaxLength = 0
+				colvarFk_Aluno.AutoIncrement = False
+				colvarFk_Aluno.IsNullable = True
+				colvarFk_Aluno.IsPrimaryKey = False
+				colvarFk_Aluno.IsForeignKey = False
+				colvarFk_Aluno.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Aluno)
+
+				Dim colvarFk_Turma As New TableSchema.TableColumn(schema)
+				colvarFk_Turma.ColumnName = "FK_Turma"
+				colvarFk_Turma.DataType = DbType.Int32
+				colvarFk_Turma.MaxLength = 0
+				colvarFk_Turma.AutoIncrement = False
+				colvarFk_Turma.IsNullable = True
+				colvarFk_Turma.IsPrimaryKey = False
+				colvarFk_Turma.IsForeignKey = True
+				colvarFk_Turma.IsReadOnly = False
+				colvarFk_Turma.ForeignKeyTableName = "M_Turma"
+				schema.Columns.Add(colvarFk_Turma)
+
+				Dim colvarPeriodo As New TableSchema.TableColumn(schema)
+				colvarPeriodo.ColumnName = "Periodo"
+				colvarPeriodo.DataType = DbType.Int32
+				colvarPeriodo.MaxLength = 0
+				colvarPeriodo.AutoIncrement = False
+				colvarPeriodo.IsNullable = True
+				colvarPeriodo.IsPrimaryKey = False
+				colvarPeriodo.IsForeignKey = False
+				colvarPeriodo.IsReadOnly = False
+				schema.Columns.Add(colvarPeriodo)
+
+				Dim colvarFk_Matricula As New TableSchema.TableColumn(schema)
+				colvarFk_Matricula.ColumnName = "FK_Matricula"
+				colvarFk_Matricula.DataType = DbType.Int32
+				colvarFk_Matricula.MaxLength = 0
+				colvarFk_Matricula.AutoIncrement = False
+				colvarFk_Matricula.IsNullable = True
+				colvarFk_Matricula.IsPrimaryKey = False
+				colvarFk_Matricula.IsForeignKey = True
+				colvarFk_Matricula.IsReadOnly = False
+				colvarFk_Matricula.ForeignKeyTableName = "M_Matricula"
+				schema.Columns.Add(colvarFk_Matricula)
+
+				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
+				colvarObservacoes.ColumnName = "Observacoes"
+				colvarObservacoes.DataType = DbType.String
+				colvarObservacoes.MaxLength = 0
+				colvarObservacoes.AutoIncrement = False
+				colvarObservacoes.IsNullable = True
+				colvarObservacoes.IsPrimaryKey = False
+				colvarObservacoes.IsForeignKey = False
+				colvarObservacoes.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoes)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProvider").AddSchema("M_EquipaPedagogicaSinteses", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_EquipaPedagogicaSinteses")> _
+		Public Property Pk_EquipaPedagogicaSinteses() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_EquipaPedagogicaSinteses)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_EquipaPedagogicaSinteses, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Aluno")> _
+		Public Property Fk_Aluno() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Aluno, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_AlunoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Aluno, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Aluno, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Turma")> _
+		Public Property Fk_Turma() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Turma)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Turma, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_TurmaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Turma) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Turma)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Turma, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Turma, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Periodo")> _
+		Public Property Periodo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Periodo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PeriodoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo)
+				If Not value Then
+					SetColumnValue(Columns.Periodo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Periodo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Matricula")> _
+		Public Property Fk_Matricula() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Matricula, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_MatriculaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Matricula, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Matricula, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacoes, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_EquipaPedagogicaSintesesColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_AlunoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_TurmaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property PeriodoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_MatriculaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_EquipaPedagogicaSinteses As String = "PK_EquipaPedagogicaSinteses"
+			Public Shared Fk_Aluno As String = "FK_Aluno"
+			Public Shared Fk_Turma As String = "FK_Turma"
+			Public Shared Periodo As String = "Periodo"
+			Public Shared Fk_Matricula As String = "FK_Matricula"
+			Public Shared Observacoes As String = "Observacoes"
+		End Structure
+#End Region
+	End Class
+End Namespace

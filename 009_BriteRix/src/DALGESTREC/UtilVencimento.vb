@@ -1,0 +1,117 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALGESTREC
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the UtilVencimentos table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class UtilVencimento
+		Inherits ActiveRecord(Of UtilVencimento)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("UtilVencimentos", TableType.Table, DataService.GetInstance("SubSonicProviderGestRec"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarId As New TableSchema.TableColumn(schema)
+				colvarId.ColumnName = "ID"
+				colvarId.DataType = DbType.Int32
+				colvarId.MaxLength = 0
+				colvarId.AutoIncrement = True
+				colvarId.IsNullable = False
+				colvarId.IsPrimaryKey = True
+				colvarId.IsForeignKey = False
+				colvarId.IsReadOnly = False
+				schema.Columns.Add(colvarId)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderGestRec").AddSchema("UtilVencimentos", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Id")> _
+		Public Property Id() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Id)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Id, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property IdColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Id As String = "ID"
+		End Structure
+#End Region
+	End Class
+End Namespace

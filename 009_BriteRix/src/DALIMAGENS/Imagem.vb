@@ -1,0 +1,193 @@
+Option Strict Off
+Option Explicit On
+
+Imports SubSonic
+Imports System.Xml.Serialization
+
+Namespace DALIMAGENS
+	''' <summary>
+	''' This is an ActiveRecord class which wraps the Imagem table.
+	''' </summary>
+	<Serializable()> _
+	Public Partial Class Imagem
+		Inherits ActiveRecord(Of Imagem)
+
+#Region ".ctors and Default Settings"
+		Public Sub New()
+			SetSQLProps()
+			InitSetDefaults()
+			MarkNew()
+		End Sub
+
+		Public Sub New(ByVal useDatabaseDefaults As Boolean)
+			SetSQLProps()
+			If useDatabaseDefaults Then
+				ForceDefaults()
+			End If
+			MarkNew()
+		End Sub
+
+		Private Sub InitSetDefaults()
+			SetDefaults()
+		End Sub
+
+		Public Sub New(ByVal keyID As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByKey(keyID)
+		End Sub
+
+		Public Sub New(ByVal columnName As String, ByVal columnValue As Object)
+			SetSQLProps()
+			InitSetDefaults()
+			LoadByParam(columnName, columnValue)
+		End Sub
+
+		Protected Shared Sub SetSQLProps()
+			GetTableSchema()
+		End Sub
+#End Region
+
+#Region "Schema and Query Accessor"
+		Public Shared ReadOnly Property Schema() As TableSchema.Table
+			Get
+				If BaseSchema Is Nothing Then
+					SetSQLProps()
+				End If
+				Return BaseSchema
+			End Get
+		End Property
+
+		Private Shared Sub GetTableSchema()
+			If Not IsSchemaInitialized Then
+				Dim schema As New TableSchema.Table("Imagem", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				schema.Columns = New TableSchema.TableColumnCollection()
+				schema.SchemaName = "dbo"
+
+				Dim colvarPk_Imagem As New TableSchema.TableColumn(schema)
+				colvarPk_Imagem.ColumnName = "PK_Imagem"
+				colvarPk_Imagem.DataType = DbType.Int32
+				colvarPk_Imagem.MaxLength = 0
+				colvarPk_Imagem.AutoIncrement = True
+				colvarPk_Imagem.IsNullable = False
+				colvarPk_Imagem.IsPrimaryKey = True
+				colvarPk_Imagem.IsForeignKey = False
+				colvarPk_Imagem.IsReadOnly = False
+				schema.Columns.Add(colvarPk_Imagem)
+
+				Dim colvarFk_Aluno As New TableSchema.TableColumn(schema)
+				colvarFk_Aluno.ColumnName = "FK_Aluno"
+				colvarFk_Aluno.DataType = DbType.Int32
+				colvarFk_Aluno.MaxLength = 0
+				colvarFk_Aluno.AutoIncrement = False
+				colvarFk_Aluno.IsNullable = True
+				colvarFk_Aluno.IsPrimaryKey = False
+				colvarFk_Aluno.IsForeignKey = False
+				colvarFk_Aluno.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Aluno)
+
+				Dim colvarImagemX As New TableSchema.TableColumn(schema)
+				colvarImagemX.ColumnName = "Imagem"
+				colvarImagemX.DataType = DbType.Binary
+				colvarImagemX.MaxLength = 0
+				colvarImagemX.AutoIncrement = False
+				colvarImagemX.IsNullable = True
+				colvarImagemX.IsPrimaryKey = False
+				colvarImagemX.IsForeignKey = False
+				colvarImagemX.IsReadOnly = False
+				schema.Columns.Add(colvarImagemX)
+
+				BaseSchema = schema
+				DataService.Providers("SubSonicProviderImagens").AddSchema("Imagem", schema)
+			End If
+		End Sub
+
+		Public Shared Function CreateQuery() As Query
+			Return New Query(Schema)
+		End Function
+#End Region
+
+#Region "Props"
+
+		<XmlAttribute("Pk_Imagem")> _
+		Public Property Pk_Imagem() As Integer
+			Get
+				Return GetColumnValue(Of Integer)(Columns.Pk_Imagem)
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Pk_Imagem, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Aluno")> _
+		Public Property Fk_Aluno() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Aluno, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_AlunoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Aluno, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Aluno, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ImagemX")> _
+		Public Property ImagemX() As Byte()
+			Get
+				Return GetColumnValue(Of Byte())(Columns.ImagemX)
+			End Get
+			Set(ByVal value As Byte())
+				SetColumnValue(Columns.ImagemX, value)
+			End Set
+		End Property
+#End Region
+
+#Region "Typed Columns"
+		Public Shared ReadOnly Property Pk_ImagemColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_AlunoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ImagemXColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+#End Region
+
+#Region "Columns Struct"
+		Public Structure Columns
+			Dim x As Integer
+			Public Shared Pk_Imagem As String = "PK_Imagem"
+			Public Shared Fk_Aluno As String = "FK_Aluno"
+			Public Shared ImagemX As String = "Imagem"
+		End Structure
+#End Region
+	End Class
+End Namespace
