@@ -93,16 +93,16 @@ Namespace DAL
             Dim TabelaHorasExcecao As DataSet
 
             Dim colunas(5) As Aggregate
-            colunas(0) = New Aggregate(MilaLia.Core.LinhaMatricula.DataSituacaoColumn, "DataSituacao", AggregateFunction.GroupBy)
-            colunas(1) = New Aggregate(MilaLia.Core.LinhaMatricula.Fk_SituacaoMatriculaColumn, "IDSituacaoMatricula", AggregateFunction.GroupBy)
-            colunas(2) = New Aggregate(MilaLia.Core.LinhaMatricula.Fk_MatriculaColumn, "IDMatricula", AggregateFunction.GroupBy)
-            colunas(3) = New Aggregate(MilaLia.Core.OfertaTurno.Pk_OfertaTurnoColumn, "IDOfertaTurno", AggregateFunction.GroupBy)
-            colunas(4) = New Aggregate(MilaLia.Core.LinhaMatricula.Fk_SituacaoMatriculaColumn, AggregateFunction.GroupBy)
-            colunas(5) = New Aggregate(MilaLia.Core.OfertaCurricular.Fk_TurmaColumn, AggregateFunction.GroupBy)
+            colunas(0) = New Aggregate(LinhaMatricula.DataSituacaoColumn, "DataSituacao", AggregateFunction.GroupBy)
+            colunas(1) = New Aggregate(LinhaMatricula.Fk_SituacaoMatriculaColumn, "IDSituacaoMatricula", AggregateFunction.GroupBy)
+            colunas(2) = New Aggregate(LinhaMatricula.Fk_MatriculaColumn, "IDMatricula", AggregateFunction.GroupBy)
+            colunas(3) = New Aggregate(OfertaTurno.Pk_OfertaTurnoColumn, "IDOfertaTurno", AggregateFunction.GroupBy)
+            colunas(4) = New Aggregate(LinhaMatricula.Fk_SituacaoMatriculaColumn, AggregateFunction.GroupBy)
+            colunas(5) = New Aggregate(OfertaCurricular.Fk_TurmaColumn, AggregateFunction.GroupBy)
 
             ' One row per enrolment line of the class, with its situation and date and its shift
             ' offer.
-            TabelaHorasExcecao = DB.Select(colunas).From(MilaLia.Core.LinhaMatricula.Schema).InnerJoin(MilaLia.Core.OfertaTurno.Pk_OfertaTurnoColumn, MilaLia.Core.LinhaMatricula.Fk_OfertaTurnoColumn).InnerJoin(MilaLia.Core.OfertaCurricular.Pk_OfertaCurricularColumn, MilaLia.Core.OfertaTurno.Fk_OfertaCurricularColumn).Where(MilaLia.Core.OfertaCurricular.Columns.Fk_Turma).IsEqualTo(IDTurma).ExecuteDataSet
+            TabelaHorasExcecao = DB.Select(colunas).From(LinhaMatricula.Schema).InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn).InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn).Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(IDTurma).ExecuteDataSet
 
             For Each Row As DataRow In TabelaHorasExcecao.Tables(0).Rows
                 Dim IDMatricula As Integer = 0
