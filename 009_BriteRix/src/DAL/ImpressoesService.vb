@@ -127,7 +127,7 @@ Partial Public Class ImpressoesService
 
         Dim ListaOfertasBD As List(Of String)
         Dim linha As LinhaMatricula
-        Dim Matricula As BriteRix.Matricula
+        Dim Matricula As BriteRix.DAL.Matricula
         Dim NIVEEL As String
         Dim NEE As String
         Dim NumOrdem As Integer
@@ -148,7 +148,7 @@ Partial Public Class ImpressoesService
             Dim splitText1 = Split(CStr(ROW.Item("OCLM1")), "#")
 
             linha = New LinhaMatricula(splitText1(1))
-            Matricula = New BriteRix.Matricula(linha.Fk_Matricula)
+            Matricula = New BriteRix.DAL.Matricula(linha.Fk_Matricula)
 
             NIVEEL = ""
             NEE = ""
