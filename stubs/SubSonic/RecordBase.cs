@@ -65,6 +65,12 @@ namespace SubSonic
                 setting.CurrentValue = value;
         }
 
+        /// <summary>Takes every column value of the other record, each as a change of this one.</summary>
+        public void CopyFrom(T copyInstance)
+        {
+            foreach (var s in copyInstance.columnSettings) SetColumnValue(s.ColumnName, s.CurrentValue);
+        }
+
         /// <summary>Every column starts out NULL and clean, so that an INSERT leaves unset columns to the database.</summary>
         protected void SetDefaults()
         {
@@ -219,6 +225,20 @@ namespace SubSonic
             var schema = TableSchemaOf;
             var cmd = new QueryCommand(null, schema.Provider.Name);
             cmd.CommandSql = "DELETE FROM " + schema.QualifiedName + " WHERE " + KeyFilter(schema, cmd, keyID);
+            return DataService.ExecuteQuery(cmd);
+        }
+
+        /// <summary>Like Delete(key), for the rows whose column holds the value.</summary>
+        public static int Delete(string columnName, object oValue)
+        {
+            var schema = TableSchemaOf;
+            var flag = schema.GetColumn("IsDeleted") ?? schema.GetColumn("Deleted");
+            var cmd = new QueryCommand(null, schema.Provider.Name);
+            var column = schema.GetColumn(columnName) ?? throw new ArgumentException("Table " + schema.Name + " has no column " + columnName + ".");
+            var where = " WHERE [" + column.ColumnName + "] = " + cmd.AddParameter(oValue, column.DataType);
+            cmd.CommandSql = flag == null
+                ? "DELETE FROM " + schema.QualifiedName + where
+                : "UPDATE " + schema.QualifiedName + " SET [" + flag.ColumnName + "] = 1" + where;
             return DataService.ExecuteQuery(cmd);
         }
     }
