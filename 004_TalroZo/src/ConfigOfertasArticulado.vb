@@ -6,6 +6,7 @@ Imports ServiceStack.DataAnnotations
 Imports System.Runtime.Serialization
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
+Imports MilaLia.Core.SQL
 
 
 Public Class ConfigOfertasArticulado

@@ -5,6 +5,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
+Imports MilaLia.Core.SQL
 Imports TalroZo.GLOBAL_
 Imports System.Collections.Generic
 Imports Newtonsoft.Json

@@ -2,6 +2,7 @@ Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
+Imports MilaLia.Core.SQL
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
 Namespace Auxilios

@@ -7,6 +7,7 @@ Imports ServiceStack.OrmLite
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.SQL
 
 Namespace EMAIL
 Partial Public Class EmailEnviadoService

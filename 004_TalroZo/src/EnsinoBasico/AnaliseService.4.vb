@@ -10,6 +10,7 @@ Imports MilaLia.Core.Linq
 Imports MilaLia.Core.Extensions.Data
 
 Imports MilaLia.Core
+Imports MilaLia.Core.SQL
 
 #End Region
 

@@ -6,6 +6,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 
 Namespace EnsinoBasico
     ''' <summary>

@@ -9,6 +9,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Strings
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Types
+Imports MilaLia.Core.SQL
 
 Namespace EnsinoBasico
 Partial Public Class CurriculosServiceNovoLayout

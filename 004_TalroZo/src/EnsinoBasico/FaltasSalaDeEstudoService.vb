@@ -3,6 +3,7 @@ Imports InovarDal.SubSonicHelper
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports TalroZo.DALDTOs
 Imports System.Data.SqlClient
 

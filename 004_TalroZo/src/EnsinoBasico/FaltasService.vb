@@ -10,6 +10,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Shared
+Imports MilaLia.Core.SQL
 Imports InovarDal
 Imports InovarDal.SubSonicHelper
 Imports InovarDal.SubSonicHelper.ConnString

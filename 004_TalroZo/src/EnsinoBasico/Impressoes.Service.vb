@@ -8,6 +8,7 @@ Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.SQL
 Imports TalroZo.types
 Imports TalroZo.DALDTOs
 

@@ -9,6 +9,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
+Imports MilaLia.Core.SQL
 Imports SubSonic
 
 Namespace EnsinoBasico

@@ -9,6 +9,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Module
+Imports MilaLia.Core.SQL
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico.EscolasComDadosAbertos
 Imports TalroZo.EnsinoBasico.Log

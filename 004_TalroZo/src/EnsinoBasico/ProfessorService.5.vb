@@ -4,6 +4,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports System.Web
 
 Namespace EnsinoBasico

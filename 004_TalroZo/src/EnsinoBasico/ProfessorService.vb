@@ -5,6 +5,7 @@ Imports InovarDal.model
 Imports Ionic.Zip
 Imports InovarDal.DALIDENT
 Imports MilaLia.Core
+Imports MilaLia.Core.SQL
 Imports InovarDal.DALMISI
 Imports InovarDal.DALALUNO
 Imports InovarDal.DALNEE

@@ -16,6 +16,7 @@ Imports Relatorios.Altas
 Imports System.IO
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports Relatorios.EFA
 Imports System.Data.SqlClient
 Imports Relatorios.Profissional

@@ -3,6 +3,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.SQL
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.DALMISI

@@ -8,6 +8,7 @@ Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
+Imports MilaLia.Core.SQL
 Imports TalroZo.DALDTOs
 Imports SubSonic
 #End Region

@@ -15,6 +15,7 @@ Imports TalroZo.EnsinoProfissionalCodigoEnumeradoService
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports SubSonic
 
 Namespace Semestres

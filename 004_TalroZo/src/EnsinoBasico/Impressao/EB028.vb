@@ -7,6 +7,7 @@ Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Data.DataRows
 Imports MilaLia.Core.Extensions.StringExt
+Imports MilaLia.Core.SQL
 Imports TalroZo.DALDTOs.EnsinoBasico
 Imports TalroZo.EnsinoBasico
 

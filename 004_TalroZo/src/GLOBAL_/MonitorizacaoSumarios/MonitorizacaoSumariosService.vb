@@ -4,6 +4,7 @@ Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports TalroZo.EnsinoBasico.Aluno
 Imports TalroZo.EnsinoBasico.Professor
 Imports System.Data.SqlClient

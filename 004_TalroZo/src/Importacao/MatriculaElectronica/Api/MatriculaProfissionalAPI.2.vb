@@ -1,5 +1,6 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports InovarDal.SubSonicHelper
 Imports InovarDal
 Imports InovarDal.DALIDENT

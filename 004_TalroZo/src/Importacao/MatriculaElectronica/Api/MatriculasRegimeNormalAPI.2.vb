@@ -2,6 +2,7 @@ Imports Materiais_Manuais
 Imports TalroZo.Importacao.MatriculaElectronica.DTO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports TalroZo.GLOBAL_
 Imports TalroZo.EnsinoBasico
 Imports InovarDal
