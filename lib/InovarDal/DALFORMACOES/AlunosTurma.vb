@@ -60,7 +60,7 @@ Namespace DALFORMACOES
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("F_AlunosTurma", TableType.Table, DataService.GetInstance("SubSonicProviderFormacoes"))
+				Dim schema As New TableSchema.Table("F_AlunosTurma", TableType.Table, DataService.GetInstance("SubSonicProviderEFA"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -143,7 +143,7 @@ Namespace DALFORMACOES
 				schema.Columns.Add(colvarProcesso)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderFormacoes").AddSchema("F_AlunosTurma", schema)
+				DataService.Providers("SubSonicProviderEFA").AddSchema("F_AlunosTurma", schema)
 			End If
 		End Sub
 

@@ -60,7 +60,7 @@ Namespace DALFORMACOES
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("F_Ausencia", TableType.Table, DataService.GetInstance("SubSonicProviderFormacoes"))
+				Dim schema As New TableSchema.Table("F_Ausencia", TableType.Table, DataService.GetInstance("SubSonicProviderEFA"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -134,7 +134,7 @@ Namespace DALFORMACOES
 				schema.Columns.Add(colvarPresenca)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderFormacoes").AddSchema("F_Ausencia", schema)
+				DataService.Providers("SubSonicProviderEFA").AddSchema("F_Ausencia", schema)
 			End If
 		End Sub
 

@@ -60,7 +60,7 @@ Namespace DALFORMACOES
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("F_ConfiguracaoDiverso", TableType.Table, DataService.GetInstance("SubSonicProviderFormacoes"))
+				Dim schema As New TableSchema.Table("F_ConfiguracaoDiverso", TableType.Table, DataService.GetInstance("SubSonicProviderEFA"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -87,7 +87,7 @@ Namespace DALFORMACOES
 				schema.Columns.Add(colvarUsaProgramaWinga)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderFormacoes").AddSchema("F_ConfiguracaoDiverso", schema)
+				DataService.Providers("SubSonicProviderEFA").AddSchema("F_ConfiguracaoDiverso", schema)
 			End If
 		End Sub
 

@@ -3,12 +3,12 @@ Imports SubSonic
 Namespace DALFORMACOES
 	Public Module DALFORMACOESShared
 	''' <summary>
-	''' The query entry points of the SubSonicProviderFormacoes provider.
+	''' The query entry points of the SubSonicProviderEFA provider.
 	''' </summary>
 	Public Partial Class DB
 		Public Shared ReadOnly Property Provider() As DataProvider
 			Get
-				Return DataService.GetInstance("SubSonicProviderFormacoes")
+				Return DataService.GetInstance("SubSonicProviderEFA")
 			End Get
 		End Property
 

@@ -60,7 +60,7 @@ Namespace DALFORMACOES
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("F_FModulares", TableType.Table, DataService.GetInstance("SubSonicProviderFormacoes"))
+				Dim schema As New TableSchema.Table("F_FModulares", TableType.Table, DataService.GetInstance("SubSonicProviderEFA"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -154,7 +154,7 @@ Namespace DALFORMACOES
 				schema.Columns.Add(colvarUnidadeFormacaoCurtaDuracao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderFormacoes").AddSchema("F_FModulares", schema)
+				DataService.Providers("SubSonicProviderEFA").AddSchema("F_FModulares", schema)
 			End If
 		End Sub
 

@@ -60,7 +60,7 @@ Namespace DALFORMACOES
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("F_Sumario", TableType.Table, DataService.GetInstance("SubSonicProviderFormacoes"))
+				Dim schema As New TableSchema.Table("F_Sumario", TableType.Table, DataService.GetInstance("SubSonicProviderEFA"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -143,7 +143,7 @@ Namespace DALFORMACOES
 				schema.Columns.Add(colvarNumeroSumario)
 
 				Dim colvarSumarioX As New TableSchema.TableColumn(schema)
-				colvarSumarioX.ColumnName = "SumarioX"
+				colvarSumarioX.ColumnName = "Sumario"
 				colvarSumarioX.DataType = DbType.String
 				colvarSumarioX.MaxLength = 0
 				colvarSumarioX.AutoIncrement = False
@@ -154,7 +154,7 @@ Namespace DALFORMACOES
 				schema.Columns.Add(colvarSumarioX)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderFormacoes").AddSchema("F_Sumario", schema)
+				DataService.Providers("SubSonicProviderEFA").AddSchema("F_Sumario", schema)
 			End If
 		End Sub
 
@@ -407,7 +407,7 @@ Namespace DALFORMACOES
 			Public Shared HoraFim As String = "HoraFim"
 			Public Shared HoraInicio As String = "HoraInicio"
 			Public Shared NumeroSumario As String = "NumeroSumario"
-			Public Shared SumarioX As String = "SumarioX"
+			Public Shared SumarioX As String = "Sumario"
 		End Structure
 #End Region
 	End Class

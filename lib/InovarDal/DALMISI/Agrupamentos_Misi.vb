@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_Agrupamentos_Misi table.
+	''' This is an ActiveRecord class which wraps the Agrupamentos_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Agrupamentos_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_Agrupamentos_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("Agrupamentos_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -120,7 +120,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarPk_AgrupamentoMISI)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_Agrupamentos_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("Agrupamentos_MISI", schema)
 			End If
 		End Sub
 

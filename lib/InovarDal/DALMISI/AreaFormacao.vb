@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_AreaFormacao table.
+	''' This is an ActiveRecord class which wraps the C_AreaFormacao table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class AreaFormacao
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_AreaFormacao", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("C_AreaFormacao", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -87,7 +87,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarCodigoME)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_AreaFormacao", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("C_AreaFormacao", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_ArquivoIdentificacao table.
+	''' This is an ActiveRecord class which wraps the D_ArquivoIdentificacao table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class ArquivoIdentificacao
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_ArquivoIdentificacao", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("D_ArquivoIdentificacao", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -87,7 +87,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarDescr)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_ArquivoIdentificacao", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("D_ArquivoIdentificacao", schema)
 			End If
 		End Sub
 

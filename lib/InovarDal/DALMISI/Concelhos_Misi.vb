@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_Concelhos_Misi table.
+	''' This is an ActiveRecord class which wraps the Concelhos_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Concelhos_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_Concelhos_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("Concelhos_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -98,7 +98,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarConcelho)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_Concelhos_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("Concelhos_MISI", schema)
 			End If
 		End Sub
 

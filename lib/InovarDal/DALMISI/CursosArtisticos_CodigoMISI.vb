@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_CursosArtisticos_CodigoMISI table.
+	''' This is an ActiveRecord class which wraps the CursosArtisticos_CodigoMISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class CursosArtisticos_CodigoMISI
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_CursosArtisticos_CodigoMISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("CursosArtisticos_CodigoMISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -121,7 +121,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarFk_Turma)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_CursosArtisticos_CodigoMISI", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("CursosArtisticos_CodigoMISI", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_CursosCEF_CodigoMISI table.
+	''' This is an ActiveRecord class which wraps the CursosCEF_CodigoMISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class CursosCEF_CodigoMISI
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_CursosCEF_CodigoMISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("CursosCEF_CodigoMISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -99,7 +99,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarFk_Curso)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_CursosCEF_CodigoMISI", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("CursosCEF_CodigoMISI", schema)
 			End If
 		End Sub
 

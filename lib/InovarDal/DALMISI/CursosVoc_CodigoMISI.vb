@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_CursosVoc_CodigoMISI table.
+	''' This is an ActiveRecord class which wraps the CursosVoc_CodigoMISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class CursosVoc_CodigoMISI
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_CursosVoc_CodigoMISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("CursosVoc_CodigoMISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -84,7 +84,7 @@ Namespace DALMISI
 				colvarFk_NivelEnsino.IsPrimaryKey = False
 				colvarFk_NivelEnsino.IsForeignKey = True
 				colvarFk_NivelEnsino.IsReadOnly = False
-				colvarFk_NivelEnsino.ForeignKeyTableName = "T_NivelEnsino"
+				colvarFk_NivelEnsino.ForeignKeyTableName = "C_NivelEnsino"
 				schema.Columns.Add(colvarFk_NivelEnsino)
 
 				Dim colvarFk_Turma As New TableSchema.TableColumn(schema)
@@ -100,7 +100,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarFk_Turma)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_CursosVoc_CodigoMISI", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("CursosVoc_CodigoMISI", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_Cursos_Ufcd table.
+	''' This is an ActiveRecord class which wraps the Cursos_UFCD table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Cursos_Ufcd
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_Cursos_Ufcd", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("Cursos_UFCD", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -219,7 +219,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarUfcd)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_Cursos_Ufcd", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("Cursos_UFCD", schema)
 			End If
 		End Sub
 

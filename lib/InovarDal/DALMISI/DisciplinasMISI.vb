@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_DisciplinasMISI table.
+	''' This is an ActiveRecord class which wraps the D_DisciplinasMISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DisciplinasMISI
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_DisciplinasMISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("D_DisciplinasMISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -406,7 +406,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarSec_Vocacional)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_DisciplinasMISI", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("D_DisciplinasMISI", schema)
 			End If
 		End Sub
 

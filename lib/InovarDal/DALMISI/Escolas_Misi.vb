@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_Escolas_Misi table.
+	''' This is an ActiveRecord class which wraps the Escolas_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Escolas_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_Escolas_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("Escolas_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -153,7 +153,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarSede)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_Escolas_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("Escolas_MISI", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_FormacaoAcademica_Misi table.
+	''' This is an ActiveRecord class which wraps the FormacaoAcademica_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class FormacaoAcademica_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_FormacaoAcademica_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("FormacaoAcademica_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -109,7 +109,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarPk_FormacaoAcademica_Misi)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_FormacaoAcademica_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("FormacaoAcademica_MISI", schema)
 			End If
 		End Sub
 

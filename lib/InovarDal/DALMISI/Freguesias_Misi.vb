@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_Freguesias_Misi table.
+	''' This is an ActiveRecord class which wraps the Freguesias_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Freguesias_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_Freguesias_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("Freguesias_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -98,7 +98,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarFreguesia)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_Freguesias_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("Freguesias_MISI", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_Nacionalidade_Misi table.
+	''' This is an ActiveRecord class which wraps the Nacionalidade_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Nacionalidade_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_Nacionalidade_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("Nacionalidade_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -109,7 +109,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarSigla)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_Nacionalidade_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("Nacionalidade_MISI", schema)
 			End If
 		End Sub
 

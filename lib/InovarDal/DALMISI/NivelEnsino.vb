@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_NivelEnsino table.
+	''' This is an ActiveRecord class which wraps the C_NivelEnsino table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class NivelEnsino
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_NivelEnsino", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("C_NivelEnsino", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -120,7 +120,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarTipo)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_NivelEnsino", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("C_NivelEnsino", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_Parentesco_Misi table.
+	''' This is an ActiveRecord class which wraps the Parentesco_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Parentesco_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_Parentesco_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("Parentesco_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -131,7 +131,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarParentesco)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_Parentesco_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("Parentesco_MISI", schema)
 			End If
 		End Sub
 

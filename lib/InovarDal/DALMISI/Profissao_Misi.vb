@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_Profissao_Misi table.
+	''' This is an ActiveRecord class which wraps the Profissao_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Profissao_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_Profissao_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("Profissao_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -120,7 +120,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarProfissao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_Profissao_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("Profissao_MISI", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_TipoAbonoFamilia table.
+	''' This is an ActiveRecord class which wraps the D_TipoAbonoFamilia table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class TipoAbonoFamilium
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_TipoAbonoFamilia", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("D_TipoAbonoFamilia", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -87,7 +87,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarDescricao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_TipoAbonoFamilia", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("D_TipoAbonoFamilia", schema)
 			End If
 		End Sub
 

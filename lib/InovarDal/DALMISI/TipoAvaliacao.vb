@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_TipoAvaliacao table.
+	''' This is an ActiveRecord class which wraps the C_TipoAvaliacao table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class TipoAvaliacao
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_TipoAvaliacao", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("C_TipoAvaliacao", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -98,7 +98,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarDesignacao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_TipoAvaliacao", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("C_TipoAvaliacao", schema)
 			End If
 		End Sub
 

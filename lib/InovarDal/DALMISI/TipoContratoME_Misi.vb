@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_TipoContratoME_Misi table.
+	''' This is an ActiveRecord class which wraps the TipoContratoME_MISI table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class TipoContratoME_Misi
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_TipoContratoME_Misi", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("TipoContratoME_MISI", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -131,7 +131,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarPk_TipoContratoME)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_TipoContratoME_Misi", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("TipoContratoME_MISI", schema)
 			End If
 		End Sub
 

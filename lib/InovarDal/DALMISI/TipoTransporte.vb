@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALMISI
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the T_TipoTransporte table.
+	''' This is an ActiveRecord class which wraps the D_TipoTransporte table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class TipoTransporte
@@ -60,7 +60,7 @@ Namespace DALMISI
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("T_TipoTransporte", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
+				Dim schema As New TableSchema.Table("D_TipoTransporte", TableType.Table, DataService.GetInstance("SubSonicProviderMISI"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -87,7 +87,7 @@ Namespace DALMISI
 				schema.Columns.Add(colvarDesignacao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderMISI").AddSchema("T_TipoTransporte", schema)
+				DataService.Providers("SubSonicProviderMISI").AddSchema("D_TipoTransporte", schema)
 			End If
 		End Sub
 

@@ -87,7 +87,7 @@ Namespace DALSASE
 				schema.Columns.Add(colvarActivo)
 
 				Dim colvarAnoEconomicoX As New TableSchema.TableColumn(schema)
-				colvarAnoEconomicoX.ColumnName = "AnoEconomicoX"
+				colvarAnoEconomicoX.ColumnName = "AnoEconomico"
 				colvarAnoEconomicoX.DataType = DbType.String
 				colvarAnoEconomicoX.MaxLength = 0
 				colvarAnoEconomicoX.AutoIncrement = False
@@ -469,7 +469,7 @@ Namespace DALSASE
 			Dim x As Integer
 			Public Shared Pk_AnoEconomico As String = "PK_AnoEconomico"
 			Public Shared Activo As String = "Activo"
-			Public Shared AnoEconomicoX As String = "AnoEconomicoX"
+			Public Shared AnoEconomicoX As String = "AnoEconomico"
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared SaldoInicialCredito As String = "SaldoInicialCredito"
 			Public Shared SaldoInicialDebito As String = "SaldoInicialDebito"

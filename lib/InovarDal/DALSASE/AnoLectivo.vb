@@ -98,7 +98,7 @@ Namespace DALSASE
 				schema.Columns.Add(colvarAno)
 
 				Dim colvarAnoLectivoX As New TableSchema.TableColumn(schema)
-				colvarAnoLectivoX.ColumnName = "AnoLectivoX"
+				colvarAnoLectivoX.ColumnName = "AnoLectivo"
 				colvarAnoLectivoX.DataType = DbType.String
 				colvarAnoLectivoX.MaxLength = 0
 				colvarAnoLectivoX.AutoIncrement = False
@@ -658,7 +658,7 @@ Namespace DALSASE
 			Public Shared Pk_AnoLectivo As String = "PK_AnoLectivo"
 			Public Shared Activo As String = "Activo"
 			Public Shared Ano As String = "Ano"
-			Public Shared AnoLectivoX As String = "AnoLectivoX"
+			Public Shared AnoLectivoX As String = "AnoLectivo"
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared P1DataFim As String = "P1DataFim"
 			Public Shared P1DataInicio As String = "P1DataInicio"

@@ -76,7 +76,7 @@ Namespace DALSASE
 				schema.Columns.Add(colvarPk_Cargo)
 
 				Dim colvarCargoX As New TableSchema.TableColumn(schema)
-				colvarCargoX.ColumnName = "CargoX"
+				colvarCargoX.ColumnName = "Cargo"
 				colvarCargoX.DataType = DbType.String
 				colvarCargoX.MaxLength = 0
 				colvarCargoX.AutoIncrement = False
@@ -435,7 +435,7 @@ Namespace DALSASE
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_Cargo As String = "PK_Cargo"
-			Public Shared CargoX As String = "CargoX"
+			Public Shared CargoX As String = "Cargo"
 			Public Shared CP1 As String = "CP1"
 			Public Shared CP2 As String = "CP2"
 			Public Shared Email As String = "Email"

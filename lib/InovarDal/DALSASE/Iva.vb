@@ -87,7 +87,7 @@ Namespace DALSASE
 				schema.Columns.Add(colvarDescricaoIVA)
 
 				Dim colvarIvaX As New TableSchema.TableColumn(schema)
-				colvarIvaX.ColumnName = "IvaX"
+				colvarIvaX.ColumnName = "Iva"
 				colvarIvaX.DataType = DbType.String
 				colvarIvaX.MaxLength = 0
 				colvarIvaX.AutoIncrement = False
@@ -166,7 +166,7 @@ Namespace DALSASE
 			Dim x As Integer
 			Public Shared Pk_Iva As String = "PK_Iva"
 			Public Shared DescricaoIVA As String = "DescricaoIVA"
-			Public Shared IvaX As String = "IvaX"
+			Public Shared IvaX As String = "Iva"
 		End Structure
 #End Region
 	End Class

@@ -87,7 +87,7 @@ Namespace DALSASE
 				schema.Columns.Add(colvarDescricao)
 
 				Dim colvarTrimestreX As New TableSchema.TableColumn(schema)
-				colvarTrimestreX.ColumnName = "TrimestreX"
+				colvarTrimestreX.ColumnName = "Trimestre"
 				colvarTrimestreX.DataType = DbType.String
 				colvarTrimestreX.MaxLength = 0
 				colvarTrimestreX.AutoIncrement = False
@@ -166,7 +166,7 @@ Namespace DALSASE
 			Dim x As Integer
 			Public Shared Pk_Trimestre As String = "PK_Trimestre"
 			Public Shared Descricao As String = "Descricao"
-			Public Shared TrimestreX As String = "TrimestreX"
+			Public Shared TrimestreX As String = "Trimestre"
 		End Structure
 #End Region
 	End Class
