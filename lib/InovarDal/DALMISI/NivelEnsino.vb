@@ -97,6 +97,17 @@ Namespace DALMISI
 				colvarDesignacao.IsReadOnly = False
 				schema.Columns.Add(colvarDesignacao)
 
+				Dim colvarNivelEnsino_Id As New TableSchema.TableColumn(schema)
+				colvarNivelEnsino_Id.ColumnName = "NivelEnsino_Id"
+				colvarNivelEnsino_Id.DataType = DbType.String
+				colvarNivelEnsino_Id.MaxLength = 0
+				colvarNivelEnsino_Id.AutoIncrement = False
+				colvarNivelEnsino_Id.IsNullable = True
+				colvarNivelEnsino_Id.IsPrimaryKey = False
+				colvarNivelEnsino_Id.IsForeignKey = False
+				colvarNivelEnsino_Id.IsReadOnly = False
+				schema.Columns.Add(colvarNivelEnsino_Id)
+
 				Dim colvarOrdem As New TableSchema.TableColumn(schema)
 				colvarOrdem.ColumnName = "Ordem"
 				colvarOrdem.DataType = DbType.Boolean
@@ -161,6 +172,16 @@ Namespace DALMISI
 			End Set
 		End Property
 
+		<XmlAttribute("NivelEnsino_Id")> _
+		Public Property NivelEnsino_Id() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NivelEnsino_Id)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NivelEnsino_Id, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Ordem")> _
 		Public Property Ordem() As Boolean
 			Get
@@ -221,15 +242,21 @@ Namespace DALMISI
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property OrdemColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NivelEnsino_IdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property OrdemColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
 			End Get
 		End Property
 
@@ -241,6 +268,7 @@ Namespace DALMISI
 			Public Shared Pk_NivelEnsino As String = "PK_NivelEnsino"
 			Public Shared Abreviatura As String = "Abreviatura"
 			Public Shared Designacao As String = "Designacao"
+			Public Shared NivelEnsino_Id As String = "NivelEnsino_Id"
 			Public Shared Ordem As String = "Ordem"
 			Public Shared Tipo As String = "Tipo"
 		End Structure

@@ -86,6 +86,17 @@ Namespace DAL
 				colvarAbreviatura.IsReadOnly = False
 				schema.Columns.Add(colvarAbreviatura)
 
+				Dim colvarDescricao As New TableSchema.TableColumn(schema)
+				colvarDescricao.ColumnName = "Descricao"
+				colvarDescricao.DataType = DbType.String
+				colvarDescricao.MaxLength = 0
+				colvarDescricao.AutoIncrement = False
+				colvarDescricao.IsNullable = True
+				colvarDescricao.IsPrimaryKey = False
+				colvarDescricao.IsForeignKey = False
+				colvarDescricao.IsReadOnly = False
+				schema.Columns.Add(colvarDescricao)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderInovarRecorrente").AddSchema("D_SituacaoMatricula", schema)
 			End If
@@ -117,6 +128,16 @@ Namespace DAL
 				SetColumnValue(Columns.Abreviatura, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Descricao")> _
+		Public Property Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Descricao, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -132,6 +153,12 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -139,6 +166,7 @@ Namespace DAL
 			Dim x As Integer
 			Public Shared Pk_SituacaoMatricula As String = "PK_SituacaoMatricula"
 			Public Shared Abreviatura As String = "Abreviatura"
+			Public Shared Descricao As String = "Descricao"
 		End Structure
 #End Region
 	End Class
