@@ -75,6 +75,17 @@ Namespace DALEducacaoFormacaoAdultos
 				colvarPk_Log.IsReadOnly = False
 				schema.Columns.Add(colvarPk_Log)
 
+				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
+				colvarCreatedBy.ColumnName = "CreatedBy"
+				colvarCreatedBy.DataType = DbType.String
+				colvarCreatedBy.MaxLength = 0
+				colvarCreatedBy.AutoIncrement = False
+				colvarCreatedBy.IsNullable = True
+				colvarCreatedBy.IsPrimaryKey = False
+				colvarCreatedBy.IsForeignKey = False
+				colvarCreatedBy.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedBy)
+
 				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
 				colvarCreatedOn.ColumnName = "CreatedOn"
 				colvarCreatedOn.DataType = DbType.DateTime
@@ -96,6 +107,39 @@ Namespace DALEducacaoFormacaoAdultos
 				colvarDescricao.IsForeignKey = False
 				colvarDescricao.IsReadOnly = False
 				schema.Columns.Add(colvarDescricao)
+
+				Dim colvarFicheiro As New TableSchema.TableColumn(schema)
+				colvarFicheiro.ColumnName = "Ficheiro"
+				colvarFicheiro.DataType = DbType.Binary
+				colvarFicheiro.MaxLength = 0
+				colvarFicheiro.AutoIncrement = False
+				colvarFicheiro.IsNullable = True
+				colvarFicheiro.IsPrimaryKey = False
+				colvarFicheiro.IsForeignKey = False
+				colvarFicheiro.IsReadOnly = False
+				schema.Columns.Add(colvarFicheiro)
+
+				Dim colvarIp As New TableSchema.TableColumn(schema)
+				colvarIp.ColumnName = "Ip"
+				colvarIp.DataType = DbType.String
+				colvarIp.MaxLength = 0
+				colvarIp.AutoIncrement = False
+				colvarIp.IsNullable = True
+				colvarIp.IsPrimaryKey = False
+				colvarIp.IsForeignKey = False
+				colvarIp.IsReadOnly = False
+				schema.Columns.Add(colvarIp)
+
+				Dim colvarNomeFicheiro As New TableSchema.TableColumn(schema)
+				colvarNomeFicheiro.ColumnName = "NomeFicheiro"
+				colvarNomeFicheiro.DataType = DbType.String
+				colvarNomeFicheiro.MaxLength = 0
+				colvarNomeFicheiro.AutoIncrement = False
+				colvarNomeFicheiro.IsNullable = True
+				colvarNomeFicheiro.IsPrimaryKey = False
+				colvarNomeFicheiro.IsForeignKey = False
+				colvarNomeFicheiro.IsReadOnly = False
+				schema.Columns.Add(colvarNomeFicheiro)
 
 				Dim colvarTipo As New TableSchema.TableColumn(schema)
 				colvarTipo.ColumnName = "Tipo"
@@ -127,6 +171,16 @@ Namespace DALEducacaoFormacaoAdultos
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_Log, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedBy")> _
+		Public Property CreatedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CreatedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CreatedBy, value)
 			End Set
 		End Property
 
@@ -170,6 +224,36 @@ Namespace DALEducacaoFormacaoAdultos
 			End Set
 		End Property
 
+		<XmlAttribute("Ficheiro")> _
+		Public Property Ficheiro() As Byte()
+			Get
+				Return GetColumnValue(Of Byte())(Columns.Ficheiro)
+			End Get
+			Set(ByVal value As Byte())
+				SetColumnValue(Columns.Ficheiro, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Ip")> _
+		Public Property Ip() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Ip)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Ip, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NomeFicheiro")> _
+		Public Property NomeFicheiro() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeFicheiro)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeFicheiro, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Tipo")> _
 		Public Property Tipo() As String
 			Get
@@ -188,21 +272,45 @@ Namespace DALEducacaoFormacaoAdultos
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property FicheiroColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property IpColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NomeFicheiroColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TipoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
 			End Get
 		End Property
 
@@ -212,8 +320,12 @@ Namespace DALEducacaoFormacaoAdultos
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_Log As String = "PK_Log"
+			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared CreatedOn As String = "CreatedOn"
 			Public Shared Descricao As String = "Descricao"
+			Public Shared Ficheiro As String = "Ficheiro"
+			Public Shared Ip As String = "Ip"
+			Public Shared NomeFicheiro As String = "NomeFicheiro"
 			Public Shared Tipo As String = "Tipo"
 		End Structure
 #End Region

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_ArmazenamentoDadosAnalogoAno table.
+	''' This is an ActiveRecord class which wraps the ArmazenamentoDadosAnalogoAno table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class ArmazenamentoDadosAnalogoAno
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_ArmazenamentoDadosAnalogoAno", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("ArmazenamentoDadosAnalogoAno", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -132,7 +132,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarValor3P)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_ArmazenamentoDadosAnalogoAno", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("ArmazenamentoDadosAnalogoAno", schema)
 			End If
 		End Sub
 

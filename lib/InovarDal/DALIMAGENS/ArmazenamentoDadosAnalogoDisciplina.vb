@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_ArmazenamentoDadosAnalogoDisciplina table.
+	''' This is an ActiveRecord class which wraps the ArmazenamentoDadosAnalogoDisciplina table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class ArmazenamentoDadosAnalogoDisciplina
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_ArmazenamentoDadosAnalogoDisciplina", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("ArmazenamentoDadosAnalogoDisciplina", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -144,7 +144,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarValor3P)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_ArmazenamentoDadosAnalogoDisciplina", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("ArmazenamentoDadosAnalogoDisciplina", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_ArmazenamentoDadosAvaliacoesGrafico table.
+	''' This is an ActiveRecord class which wraps the ArmazenamentoDadosAvaliacoesGrafico table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class ArmazenamentoDadosAvaliacoesGrafico
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_ArmazenamentoDadosAvaliacoesGrafico", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("ArmazenamentoDadosAvaliacoesGrafico", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -269,7 +269,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarTemInternet)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_ArmazenamentoDadosAvaliacoesGrafico", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("ArmazenamentoDadosAvaliacoesGrafico", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_ArmazenamentoDadosPorAnalogoDisciplinaEscolaAgrup table.
+	''' This is an ActiveRecord class which wraps the ArmazenamentoDadosPorAnalogoDisciplinaEscolaAgrup table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class ArmazenamentoDadosPorAnalogoDisciplinaEscolaAgrup
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_ArmazenamentoDadosPorAnalogoDisciplinaEscolaAgrup", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("ArmazenamentoDadosPorAnalogoDisciplinaEscolaAgrup", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -156,7 +156,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarValor3P)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_ArmazenamentoDadosPorAnalogoDisciplinaEscolaAgrup", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("ArmazenamentoDadosPorAnalogoDisciplinaEscolaAgrup", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_ControloAcessosSase table.
+	''' This is an ActiveRecord class which wraps the ControloAcessosSase table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class ControloAcessosSase
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_ControloAcessosSase", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("ControloAcessosSase", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -132,7 +132,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarTipoUtilizador)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_ControloAcessosSase", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("ControloAcessosSase", schema)
 			End If
 		End Sub
 

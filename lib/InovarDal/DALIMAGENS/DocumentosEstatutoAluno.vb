@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosEstatutoAluno table.
+	''' This is an ActiveRecord class which wraps the DocumentosEstatutoAluno table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosEstatutoAluno
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosEstatutoAluno", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosEstatutoAluno", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -166,7 +166,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarNomeFicheiro)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosEstatutoAluno", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosEstatutoAluno", schema)
 			End If
 		End Sub
 

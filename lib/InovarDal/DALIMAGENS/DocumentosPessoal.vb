@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosPessoal table.
+	''' This is an ActiveRecord class which wraps the DocumentosPessoal table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosPessoal
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosPessoal", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosPessoal", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -188,7 +188,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarSinalizacaoRGPD)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosPessoal", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosPessoal", schema)
 			End If
 		End Sub
 

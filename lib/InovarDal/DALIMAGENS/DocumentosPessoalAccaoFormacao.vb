@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosPessoalAccaoFormacao table.
+	''' This is an ActiveRecord class which wraps the DocumentosPessoalAccaoFormacao table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosPessoalAccaoFormacao
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosPessoalAccaoFormacao", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosPessoalAccaoFormacao", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -144,7 +144,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarPk_DocumentoPessoalAccaoFormacao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosPessoalAccaoFormacao", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosPessoalAccaoFormacao", schema)
 			End If
 		End Sub
 

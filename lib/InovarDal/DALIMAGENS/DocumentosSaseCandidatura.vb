@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosSaseCandidatura table.
+	''' This is an ActiveRecord class which wraps the DocumentosSaseCandidatura table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosSaseCandidatura
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosSaseCandidatura", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosSaseCandidatura", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -121,7 +121,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarNomeFicheiro)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosSaseCandidatura", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosSaseCandidatura", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosSaseEncargo table.
+	''' This is an ActiveRecord class which wraps the DocumentosSaseEncargo table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosSaseEncargo
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosSaseEncargo", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosSaseEncargo", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -88,7 +88,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarFk_Encargo)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosSaseEncargo", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosSaseEncargo", schema)
 			End If
 		End Sub
 

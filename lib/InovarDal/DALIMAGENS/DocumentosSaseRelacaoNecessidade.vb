@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosSaseRelacaoNecessidade table.
+	''' This is an ActiveRecord class which wraps the DocumentosSaseRelacaoNecessidade table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosSaseRelacaoNecessidade
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosSaseRelacaoNecessidade", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosSaseRelacaoNecessidade", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -132,7 +132,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarPk_DocumentoSaseRelacaoNecessidade)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosSaseRelacaoNecessidade", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosSaseRelacaoNecessidade", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosSaseSinistro table.
+	''' This is an ActiveRecord class which wraps the DocumentosSaseSinistro table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosSaseSinistro
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosSaseSinistro", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosSaseSinistro", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -132,7 +132,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarPk_DocumentoSaseSinistro)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosSaseSinistro", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosSaseSinistro", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosSumario table.
+	''' This is an ActiveRecord class which wraps the DocumentosSumario table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosSumario
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosSumario", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosSumario", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -155,7 +155,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarSumarioAulasConjuntas)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosSumario", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosSumario", schema)
 			End If
 		End Sub
 

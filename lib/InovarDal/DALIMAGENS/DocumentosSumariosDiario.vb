@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosSumariosDiario table.
+	''' This is an ActiveRecord class which wraps the DocumentosSumariosDiario table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosSumariosDiario
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosSumariosDiario", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosSumariosDiario", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -132,7 +132,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarSumarioAulasConjuntas)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosSumariosDiario", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosSumariosDiario", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosSumariosModulo table.
+	''' This is an ActiveRecord class which wraps the DocumentosSumariosModulo table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosSumariosModulo
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosSumariosModulo", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosSumariosModulo", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -143,7 +143,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarSumarioAulasConjuntas)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosSumariosModulo", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosSumariosModulo", schema)
 			End If
 		End Sub
 

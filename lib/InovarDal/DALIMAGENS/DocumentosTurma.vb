@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_DocumentosTurma table.
+	''' This is an ActiveRecord class which wraps the DocumentosTurma table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class DocumentosTurma
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_DocumentosTurma", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("DocumentosTurma", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -176,7 +176,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarPublicarAte)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_DocumentosTurma", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("DocumentosTurma", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_FicheirosEquipaPedagogicaActa table.
+	''' This is an ActiveRecord class which wraps the FicheirosEquipaPedagogicaActas table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class FicheirosEquipaPedagogicaActa
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_FicheirosEquipaPedagogicaActa", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("FicheirosEquipaPedagogicaActas", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -98,7 +98,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarNumero)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_FicheirosEquipaPedagogicaActa", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("FicheirosEquipaPedagogicaActas", schema)
 			End If
 		End Sub
 

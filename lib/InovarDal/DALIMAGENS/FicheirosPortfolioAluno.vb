@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_FicheirosPortfolioAluno table.
+	''' This is an ActiveRecord class which wraps the FicheirosPortfolioAluno table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class FicheirosPortfolioAluno
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_FicheirosPortfolioAluno", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("FicheirosPortfolioAluno", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -121,7 +121,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarNomeFicheiro)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_FicheirosPortfolioAluno", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("FicheirosPortfolioAluno", schema)
 			End If
 		End Sub
 

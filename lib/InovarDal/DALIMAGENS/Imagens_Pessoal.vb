@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_Imagens_Pessoal table.
+	''' This is an ActiveRecord class which wraps the Imagens_Pessoal table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Imagens_Pessoal
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_Imagens_Pessoal", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("Imagens_Pessoal", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -110,7 +110,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarPk_ImagensPessoal)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_Imagens_Pessoal", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("Imagens_Pessoal", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_JustificacaoFaltas_Pessoal table.
+	''' This is an ActiveRecord class which wraps the JustificacaoFaltas_Pessoal table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class JustificacaoFaltas_Pessoal
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_JustificacaoFaltas_Pessoal", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("JustificacaoFaltas_Pessoal", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -177,7 +177,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarPk_JustificacaoFaltaPessoal)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_JustificacaoFaltas_Pessoal", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("JustificacaoFaltas_Pessoal", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_Log table.
+	''' This is an ActiveRecord class which wraps the Log table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Log
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_Log", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("Log", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -98,7 +98,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarTipo)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_Log", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("Log", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_LogExportacoes table.
+	''' This is an ActiveRecord class which wraps the LogExportacoes table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class LogExportaco
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_LogExportacoes", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("LogExportacoes", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -120,7 +120,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarTipo)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_LogExportacoes", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("LogExportacoes", schema)
 			End If
 		End Sub
 

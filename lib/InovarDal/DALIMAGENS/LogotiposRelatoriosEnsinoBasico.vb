@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_LogotiposRelatoriosEnsinoBasico table.
+	''' This is an ActiveRecord class which wraps the LogotiposRelatoriosEnsinoBasico table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class LogotiposRelatoriosEnsinoBasico
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_LogotiposRelatoriosEnsinoBasico", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("LogotiposRelatoriosEnsinoBasico", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -231,7 +231,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarRodapeOficioNaImpressao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_LogotiposRelatoriosEnsinoBasico", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("LogotiposRelatoriosEnsinoBasico", schema)
 			End If
 		End Sub
 

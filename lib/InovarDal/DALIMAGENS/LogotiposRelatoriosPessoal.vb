@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_LogotiposRelatoriosPessoal table.
+	''' This is an ActiveRecord class which wraps the LogotiposRelatoriosPessoal table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class LogotiposRelatoriosPessoal
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_LogotiposRelatoriosPessoal", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("LogotiposRelatoriosPessoal", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -121,7 +121,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarLogotipoMinisterio)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_LogotiposRelatoriosPessoal", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("LogotiposRelatoriosPessoal", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_LogotiposRelatoriosSase table.
+	''' This is an ActiveRecord class which wraps the LogotiposRelatoriosSase table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class LogotiposRelatoriosSase
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_LogotiposRelatoriosSase", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("LogotiposRelatoriosSase", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -99,7 +99,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarLogoCamaraMunicipal)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_LogotiposRelatoriosSase", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("LogotiposRelatoriosSase", schema)
 			End If
 		End Sub
 

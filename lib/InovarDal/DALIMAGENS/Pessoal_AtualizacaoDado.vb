@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_Pessoal_AtualizacaoDados table.
+	''' This is an ActiveRecord class which wraps the Pessoal_AtualizacaoDados table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Pessoal_AtualizacaoDado
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_Pessoal_AtualizacaoDados", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("Pessoal_AtualizacaoDados", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -132,7 +132,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarTipoDeAnexo)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_Pessoal_AtualizacaoDados", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("Pessoal_AtualizacaoDados", schema)
 			End If
 		End Sub
 

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_Pessoal_AvaliacaoDesempenho table.
+	''' This is an ActiveRecord class which wraps the Pessoal_AvaliacaoDesempenho table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Pessoal_AvaliacaoDesempenho
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_Pessoal_AvaliacaoDesempenho", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("Pessoal_AvaliacaoDesempenho", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -144,7 +144,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarNomeFicheiro)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_Pessoal_AvaliacaoDesempenho", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("Pessoal_AvaliacaoDesempenho", schema)
 			End If
 		End Sub
 

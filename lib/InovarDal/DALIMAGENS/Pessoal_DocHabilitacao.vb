@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_Pessoal_DocHabilitacao table.
+	''' This is an ActiveRecord class which wraps the Pessoal_DocHabilitacao table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class Pessoal_DocHabilitacao
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_Pessoal_DocHabilitacao", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("Pessoal_DocHabilitacao", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -132,7 +132,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarNomeFicheiro)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_Pessoal_DocHabilitacao", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("Pessoal_DocHabilitacao", schema)
 			End If
 		End Sub
 

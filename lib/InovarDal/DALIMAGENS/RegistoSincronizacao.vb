@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 Namespace DALIMAGENS
 	''' <summary>
-	''' This is an ActiveRecord class which wraps the I_RegistoSincronizacao table.
+	''' This is an ActiveRecord class which wraps the RegistoSincronizacao table.
 	''' </summary>
 	<Serializable()> _
 	Public Partial Class RegistoSincronizacao
@@ -60,7 +60,7 @@ Namespace DALIMAGENS
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("I_RegistoSincronizacao", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
+				Dim schema As New TableSchema.Table("RegistoSincronizacao", TableType.Table, DataService.GetInstance("SubSonicProviderImagens"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -98,7 +98,7 @@ Namespace DALIMAGENS
 				schema.Columns.Add(colvarDescricao)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderImagens").AddSchema("I_RegistoSincronizacao", schema)
+				DataService.Providers("SubSonicProviderImagens").AddSchema("RegistoSincronizacao", schema)
 			End If
 		End Sub
 

@@ -87,6 +87,29 @@ Namespace DAL
 				colvarFk_Matricula.ForeignKeyTableName = "M_Matricula"
 				schema.Columns.Add(colvarFk_Matricula)
 
+				Dim colvarFk_TipologiaEscolaMISI As New TableSchema.TableColumn(schema)
+				colvarFk_TipologiaEscolaMISI.ColumnName = "FK_TipologiaEscolaMISI"
+				colvarFk_TipologiaEscolaMISI.DataType = DbType.Int32
+				colvarFk_TipologiaEscolaMISI.MaxLength = 0
+				colvarFk_TipologiaEscolaMISI.AutoIncrement = False
+				colvarFk_TipologiaEscolaMISI.IsNullable = True
+				colvarFk_TipologiaEscolaMISI.IsPrimaryKey = False
+				colvarFk_TipologiaEscolaMISI.IsForeignKey = True
+				colvarFk_TipologiaEscolaMISI.IsReadOnly = False
+				colvarFk_TipologiaEscolaMISI.ForeignKeyTableName = "D_TipologiaEscolaMISI"
+				schema.Columns.Add(colvarFk_TipologiaEscolaMISI)
+
+				Dim colvarNomeEscola As New TableSchema.TableColumn(schema)
+				colvarNomeEscola.ColumnName = "NomeEscola"
+				colvarNomeEscola.DataType = DbType.String
+				colvarNomeEscola.MaxLength = 0
+				colvarNomeEscola.AutoIncrement = False
+				colvarNomeEscola.IsNullable = True
+				colvarNomeEscola.IsPrimaryKey = False
+				colvarNomeEscola.IsForeignKey = False
+				colvarNomeEscola.IsReadOnly = False
+				schema.Columns.Add(colvarNomeEscola)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderInovarRecorrente").AddSchema("M_MatriculaTransferida", schema)
 			End If
@@ -138,6 +161,46 @@ Namespace DAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_TipologiaEscolaMISI")> _
+		Public Property Fk_TipologiaEscolaMISI() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipologiaEscolaMISI)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_TipologiaEscolaMISI, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_TipologiaEscolaMISIHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipologiaEscolaMISI) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TipologiaEscolaMISI)
+				If Not value Then
+					SetColumnValue(Columns.Fk_TipologiaEscolaMISI, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_TipologiaEscolaMISI, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NomeEscola")> _
+		Public Property NomeEscola() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeEscola)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeEscola, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -153,6 +216,18 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Fk_TipologiaEscolaMISIColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NomeEscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -160,6 +235,8 @@ Namespace DAL
 			Dim x As Integer
 			Public Shared Pk_MatriculaTransferida As String = "PK_MatriculaTransferida"
 			Public Shared Fk_Matricula As String = "FK_Matricula"
+			Public Shared Fk_TipologiaEscolaMISI As String = "FK_TipologiaEscolaMISI"
+			Public Shared NomeEscola As String = "NomeEscola"
 		End Structure
 #End Region
 	End Class
