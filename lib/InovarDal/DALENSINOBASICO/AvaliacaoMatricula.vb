@@ -75,6 +75,17 @@ Namespace DALENSINOBASICO
 				colvarPk_AvaliacaoMatricula.IsReadOnly = False
 				schema.Columns.Add(colvarPk_AvaliacaoMatricula)
 
+				Dim colvarAvaliacao As New TableSchema.TableColumn(schema)
+				colvarAvaliacao.ColumnName = "Avaliacao"
+				colvarAvaliacao.DataType = DbType.String
+				colvarAvaliacao.MaxLength = 0
+				colvarAvaliacao.AutoIncrement = False
+				colvarAvaliacao.IsNullable = True
+				colvarAvaliacao.IsPrimaryKey = False
+				colvarAvaliacao.IsForeignKey = False
+				colvarAvaliacao.IsReadOnly = False
+				schema.Columns.Add(colvarAvaliacao)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("D_AvaliacaoMatricula", schema)
 			End If
@@ -96,6 +107,16 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.Pk_AvaliacaoMatricula, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Avaliacao")> _
+		Public Property Avaliacao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Avaliacao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Avaliacao, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -105,12 +126,19 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property AvaliacaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_AvaliacaoMatricula As String = "PK_AvaliacaoMatricula"
+			Public Shared Avaliacao As String = "Avaliacao"
 		End Structure
 #End Region
 	End Class

@@ -163,6 +163,160 @@ Namespace DALENSINOBASICO
 				colvarEmailRemetente.IsReadOnly = False
 				schema.Columns.Add(colvarEmailRemetente)
 
+				Dim colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo As New TableSchema.TableColumn(schema)
+				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.ColumnName = "NumeroMaximoDiasParaFazerSumarioNaoLetivo"
+				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.DataType = DbType.Int32
+				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.MaxLength = 0
+				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.AutoIncrement = False
+				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.IsNullable = True
+				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.IsPrimaryKey = False
+				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.IsForeignKey = False
+				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo)
+
+				Dim colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo As New TableSchema.TableColumn(schema)
+				colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo.ColumnName = "NumeroMaximoMinutosParaFazerSumarioNaoLetivo"
+				colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo.DataType = DbType.Int32
+				colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo.MaxLength = 0
+				colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo.AutoIncrement = False
+				colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo.IsNullable = True
+				colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo.IsPrimaryKey = False
+				colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo.IsForeignKey = False
+				colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroMaximoMinutosParaFazerSumarioNaoLetivo)
+
+				Dim colvarVeSeAlunoJaTemSumario As New TableSchema.TableColumn(schema)
+				colvarVeSeAlunoJaTemSumario.ColumnName = "VeSeAlunoJaTemSumario"
+				colvarVeSeAlunoJaTemSumario.DataType = DbType.Int32
+				colvarVeSeAlunoJaTemSumario.MaxLength = 0
+				colvarVeSeAlunoJaTemSumario.AutoIncrement = False
+				colvarVeSeAlunoJaTemSumario.IsNullable = True
+				colvarVeSeAlunoJaTemSumario.IsPrimaryKey = False
+				colvarVeSeAlunoJaTemSumario.IsForeignKey = False
+				colvarVeSeAlunoJaTemSumario.IsReadOnly = False
+				schema.Columns.Add(colvarVeSeAlunoJaTemSumario)
+
+				Dim colvarSmtp As New TableSchema.TableColumn(schema)
+				colvarSmtp.ColumnName = "SMTP"
+				colvarSmtp.DataType = DbType.String
+				colvarSmtp.MaxLength = 0
+				colvarSmtp.AutoIncrement = False
+				colvarSmtp.IsNullable = True
+				colvarSmtp.IsPrimaryKey = False
+				colvarSmtp.IsForeignKey = False
+				colvarSmtp.IsReadOnly = False
+				schema.Columns.Add(colvarSmtp)
+
+				Dim colvarLoginSMTP As New TableSchema.TableColumn(schema)
+				colvarLoginSMTP.ColumnName = "LoginSMTP"
+				colvarLoginSMTP.DataType = DbType.String
+				colvarLoginSMTP.MaxLength = 0
+				colvarLoginSMTP.AutoIncrement = False
+				colvarLoginSMTP.IsNullable = True
+				colvarLoginSMTP.IsPrimaryKey = False
+				colvarLoginSMTP.IsForeignKey = False
+				colvarLoginSMTP.IsReadOnly = False
+				schema.Columns.Add(colvarLoginSMTP)
+
+				Dim colvarPasswSMTP As New TableSchema.TableColumn(schema)
+				colvarPasswSMTP.ColumnName = "PasswSMTP"
+				colvarPasswSMTP.DataType = DbType.String
+				colvarPasswSMTP.MaxLength = 0
+				colvarPasswSMTP.AutoIncrement = False
+				colvarPasswSMTP.IsNullable = True
+				colvarPasswSMTP.IsPrimaryKey = False
+				colvarPasswSMTP.IsForeignKey = False
+				colvarPasswSMTP.IsReadOnly = False
+				schema.Columns.Add(colvarPasswSMTP)
+
+				Dim colvarPortaSMTP As New TableSchema.TableColumn(schema)
+				colvarPortaSMTP.ColumnName = "PortaSMTP"
+				colvarPortaSMTP.DataType = DbType.String
+				colvarPortaSMTP.MaxLength = 0
+				colvarPortaSMTP.AutoIncrement = False
+				colvarPortaSMTP.IsNullable = True
+				colvarPortaSMTP.IsPrimaryKey = False
+				colvarPortaSMTP.IsForeignKey = False
+				colvarPortaSMTP.IsReadOnly = False
+				schema.Columns.Add(colvarPortaSMTP)
+
+				Dim colvarSMTPEnableSSL As New TableSchema.TableColumn(schema)
+				colvarSMTPEnableSSL.ColumnName = "SMTPEnableSSL"
+				colvarSMTPEnableSSL.DataType = DbType.Boolean
+				colvarSMTPEnableSSL.MaxLength = 0
+				colvarSMTPEnableSSL.AutoIncrement = False
+				colvarSMTPEnableSSL.IsNullable = True
+				colvarSMTPEnableSSL.IsPrimaryKey = False
+				colvarSMTPEnableSSL.IsForeignKey = False
+				colvarSMTPEnableSSL.IsReadOnly = False
+				schema.Columns.Add(colvarSMTPEnableSSL)
+
+				Dim colvarCalcularCIFRM As New TableSchema.TableColumn(schema)
+				colvarCalcularCIFRM.ColumnName = "CalcularCIFRM"
+				colvarCalcularCIFRM.DataType = DbType.String
+				colvarCalcularCIFRM.MaxLength = 0
+				colvarCalcularCIFRM.AutoIncrement = False
+				colvarCalcularCIFRM.IsNullable = True
+				colvarCalcularCIFRM.IsPrimaryKey = False
+				colvarCalcularCIFRM.IsForeignKey = False
+				colvarCalcularCIFRM.IsReadOnly = False
+				schema.Columns.Add(colvarCalcularCIFRM)
+
+				Dim colvarPDAsPriCicloPorDisciplina As New TableSchema.TableColumn(schema)
+				colvarPDAsPriCicloPorDisciplina.ColumnName = "PDAsPriCicloPorDisciplina"
+				colvarPDAsPriCicloPorDisciplina.DataType = DbType.String
+				colvarPDAsPriCicloPorDisciplina.MaxLength = 0
+				colvarPDAsPriCicloPorDisciplina.AutoIncrement = False
+				colvarPDAsPriCicloPorDisciplina.IsNullable = True
+				colvarPDAsPriCicloPorDisciplina.IsPrimaryKey = False
+				colvarPDAsPriCicloPorDisciplina.IsForeignKey = False
+				colvarPDAsPriCicloPorDisciplina.IsReadOnly = False
+				schema.Columns.Add(colvarPDAsPriCicloPorDisciplina)
+
+				Dim colvarUsaSige3 As New TableSchema.TableColumn(schema)
+				colvarUsaSige3.ColumnName = "UsaSige3"
+				colvarUsaSige3.DataType = DbType.Boolean
+				colvarUsaSige3.MaxLength = 0
+				colvarUsaSige3.AutoIncrement = False
+				colvarUsaSige3.IsNullable = True
+				colvarUsaSige3.IsPrimaryKey = False
+				colvarUsaSige3.IsForeignKey = False
+				colvarUsaSige3.IsReadOnly = False
+				schema.Columns.Add(colvarUsaSige3)
+
+				Dim colvarVerificaRF As New TableSchema.TableColumn(schema)
+				colvarVerificaRF.ColumnName = "VerificaRF"
+				colvarVerificaRF.DataType = DbType.String
+				colvarVerificaRF.MaxLength = 0
+				colvarVerificaRF.AutoIncrement = False
+				colvarVerificaRF.IsNullable = True
+				colvarVerificaRF.IsPrimaryKey = False
+				colvarVerificaRF.IsForeignKey = False
+				colvarVerificaRF.IsReadOnly = False
+				schema.Columns.Add(colvarVerificaRF)
+
+				Dim colvarEmailResponderPara As New TableSchema.TableColumn(schema)
+				colvarEmailResponderPara.ColumnName = "EmailResponderPara"
+				colvarEmailResponderPara.DataType = DbType.String
+				colvarEmailResponderPara.MaxLength = 0
+				colvarEmailResponderPara.AutoIncrement = False
+				colvarEmailResponderPara.IsNullable = True
+				colvarEmailResponderPara.IsPrimaryKey = False
+				colvarEmailResponderPara.IsForeignKey = False
+				colvarEmailResponderPara.IsReadOnly = False
+				schema.Columns.Add(colvarEmailResponderPara)
+
+				Dim colvarUsaCriteriosV2 As New TableSchema.TableColumn(schema)
+				colvarUsaCriteriosV2.ColumnName = "UsaCriteriosV2"
+				colvarUsaCriteriosV2.DataType = DbType.Boolean
+				colvarUsaCriteriosV2.MaxLength = 0
+				colvarUsaCriteriosV2.AutoIncrement = False
+				colvarUsaCriteriosV2.IsNullable = True
+				colvarUsaCriteriosV2.IsPrimaryKey = False
+				colvarUsaCriteriosV2.IsForeignKey = False
+				colvarUsaCriteriosV2.IsReadOnly = False
+				schema.Columns.Add(colvarUsaCriteriosV2)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("D_Configuracao", schema)
 			End If
@@ -364,6 +518,266 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.EmailRemetente, value)
 			End Set
 		End Property
+
+		<XmlAttribute("NumeroMaximoDiasParaFazerSumarioNaoLetivo")> _
+		Public Property NumeroMaximoDiasParaFazerSumarioNaoLetivo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroMaximoDiasParaFazerSumarioNaoLetivo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumeroMaximoDiasParaFazerSumarioNaoLetivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroMaximoDiasParaFazerSumarioNaoLetivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroMaximoDiasParaFazerSumarioNaoLetivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroMaximoDiasParaFazerSumarioNaoLetivo)
+				If Not value Then
+					SetColumnValue(Columns.NumeroMaximoDiasParaFazerSumarioNaoLetivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroMaximoDiasParaFazerSumarioNaoLetivo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroMaximoMinutosParaFazerSumarioNaoLetivo")> _
+		Public Property NumeroMaximoMinutosParaFazerSumarioNaoLetivo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroMaximoMinutosParaFazerSumarioNaoLetivo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumeroMaximoMinutosParaFazerSumarioNaoLetivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroMaximoMinutosParaFazerSumarioNaoLetivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroMaximoMinutosParaFazerSumarioNaoLetivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroMaximoMinutosParaFazerSumarioNaoLetivo)
+				If Not value Then
+					SetColumnValue(Columns.NumeroMaximoMinutosParaFazerSumarioNaoLetivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroMaximoMinutosParaFazerSumarioNaoLetivo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("VeSeAlunoJaTemSumario")> _
+		Public Property VeSeAlunoJaTemSumario() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.VeSeAlunoJaTemSumario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.VeSeAlunoJaTemSumario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property VeSeAlunoJaTemSumarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.VeSeAlunoJaTemSumario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.VeSeAlunoJaTemSumario)
+				If Not value Then
+					SetColumnValue(Columns.VeSeAlunoJaTemSumario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.VeSeAlunoJaTemSumario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Smtp")> _
+		Public Property Smtp() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Smtp)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Smtp, value)
+			End Set
+		End Property
+
+		<XmlAttribute("LoginSMTP")> _
+		Public Property LoginSMTP() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.LoginSMTP)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.LoginSMTP, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PasswSMTP")> _
+		Public Property PasswSMTP() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.PasswSMTP)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.PasswSMTP, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PortaSMTP")> _
+		Public Property PortaSMTP() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.PortaSMTP)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.PortaSMTP, value)
+			End Set
+		End Property
+
+		<XmlAttribute("SMTPEnableSSL")> _
+		Public Property SMTPEnableSSL() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SMTPEnableSSL)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.SMTPEnableSSL, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property SMTPEnableSSLHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SMTPEnableSSL) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SMTPEnableSSL)
+				If Not value Then
+					SetColumnValue(Columns.SMTPEnableSSL, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SMTPEnableSSL, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("CalcularCIFRM")> _
+		Public Property CalcularCIFRM() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CalcularCIFRM)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CalcularCIFRM, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PDAsPriCicloPorDisciplina")> _
+		Public Property PDAsPriCicloPorDisciplina() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.PDAsPriCicloPorDisciplina)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.PDAsPriCicloPorDisciplina, value)
+			End Set
+		End Property
+
+		<XmlAttribute("UsaSige3")> _
+		Public Property UsaSige3() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaSige3)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.UsaSige3, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property UsaSige3HasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaSige3) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaSige3)
+				If Not value Then
+					SetColumnValue(Columns.UsaSige3, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.UsaSige3, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("VerificaRF")> _
+		Public Property VerificaRF() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.VerificaRF)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.VerificaRF, value)
+			End Set
+		End Property
+
+		<XmlAttribute("EmailResponderPara")> _
+		Public Property EmailResponderPara() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EmailResponderPara)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EmailResponderPara, value)
+			End Set
+		End Property
+
+		<XmlAttribute("UsaCriteriosV2")> _
+		Public Property UsaCriteriosV2() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.UsaCriteriosV2, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property UsaCriteriosV2HasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2)
+				If Not value Then
+					SetColumnValue(Columns.UsaCriteriosV2, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.UsaCriteriosV2, False)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -421,6 +835,90 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property NumeroMaximoDiasParaFazerSumarioNaoLetivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumeroMaximoMinutosParaFazerSumarioNaoLetivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property VeSeAlunoJaTemSumarioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(11)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property SmtpColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(12)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property LoginSMTPColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(13)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property PasswSMTPColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(14)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property PortaSMTPColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(15)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property SMTPEnableSSLColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(16)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CalcularCIFRMColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(17)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property PDAsPriCicloPorDisciplinaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(18)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property UsaSige3Column() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(19)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property VerificaRFColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(20)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property EmailResponderParaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(21)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property UsaCriteriosV2Column() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(22)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -435,6 +933,20 @@ Namespace DALENSINOBASICO
 			Public Shared NumeroNaPautaProcesso As String = "NumeroNaPautaProcesso"
 			Public Shared OrdenarPautasAlfabeticamente As String = "OrdenarPautasAlfabeticamente"
 			Public Shared EmailRemetente As String = "EmailRemetente"
+			Public Shared NumeroMaximoDiasParaFazerSumarioNaoLetivo As String = "NumeroMaximoDiasParaFazerSumarioNaoLetivo"
+			Public Shared NumeroMaximoMinutosParaFazerSumarioNaoLetivo As String = "NumeroMaximoMinutosParaFazerSumarioNaoLetivo"
+			Public Shared VeSeAlunoJaTemSumario As String = "VeSeAlunoJaTemSumario"
+			Public Shared Smtp As String = "SMTP"
+			Public Shared LoginSMTP As String = "LoginSMTP"
+			Public Shared PasswSMTP As String = "PasswSMTP"
+			Public Shared PortaSMTP As String = "PortaSMTP"
+			Public Shared SMTPEnableSSL As String = "SMTPEnableSSL"
+			Public Shared CalcularCIFRM As String = "CalcularCIFRM"
+			Public Shared PDAsPriCicloPorDisciplina As String = "PDAsPriCicloPorDisciplina"
+			Public Shared UsaSige3 As String = "UsaSige3"
+			Public Shared VerificaRF As String = "VerificaRF"
+			Public Shared EmailResponderPara As String = "EmailResponderPara"
+			Public Shared UsaCriteriosV2 As String = "UsaCriteriosV2"
 		End Structure
 #End Region
 	End Class

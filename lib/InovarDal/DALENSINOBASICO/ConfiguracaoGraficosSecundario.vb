@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFim As New TableSchema.TableColumn(schema)
 				colvarFim.ColumnName = "Fim"
-				colvarFim.DataType = DbType.DateTime
+				colvarFim.DataType = DbType.Int32
 				colvarFim.MaxLength = 0
 				colvarFim.AutoIncrement = False
 				colvarFim.IsNullable = True
@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarInicio As New TableSchema.TableColumn(schema)
 				colvarInicio.ColumnName = "Inicio"
-				colvarInicio.DataType = DbType.DateTime
+				colvarInicio.DataType = DbType.Int32
 				colvarInicio.MaxLength = 0
 				colvarInicio.AutoIncrement = False
 				colvarInicio.IsNullable = True
@@ -172,16 +172,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Fim")> _
-		Public Property Fim() As DateTime
+		Public Property Fim() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fim)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Fim, value)
 			End Set
 		End Property
@@ -189,29 +189,29 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property FimHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fim) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fim)
 				If Not value Then
 					SetColumnValue(Columns.Fim, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fim, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.Fim, 0)
 				End If
 			End Set
 		End Property
 
 		<XmlAttribute("Inicio")> _
-		Public Property Inicio() As DateTime
+		Public Property Inicio() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Inicio)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Inicio, value)
 			End Set
 		End Property
@@ -219,14 +219,14 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property InicioHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Inicio) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Inicio)
 				If Not value Then
 					SetColumnValue(Columns.Inicio, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Inicio, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.Inicio, 0)
 				End If
 			End Set
 		End Property

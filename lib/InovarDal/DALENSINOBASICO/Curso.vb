@@ -240,6 +240,17 @@ Namespace DALENSINOBASICO
 				colvarSaidaProfissional.IsReadOnly = False
 				schema.Columns.Add(colvarSaidaProfissional)
 
+				Dim colvarDiretorDeCursoPodeEditarCurso As New TableSchema.TableColumn(schema)
+				colvarDiretorDeCursoPodeEditarCurso.ColumnName = "DiretorDeCursoPodeEditarCurso"
+				colvarDiretorDeCursoPodeEditarCurso.DataType = DbType.String
+				colvarDiretorDeCursoPodeEditarCurso.MaxLength = 0
+				colvarDiretorDeCursoPodeEditarCurso.AutoIncrement = False
+				colvarDiretorDeCursoPodeEditarCurso.IsNullable = True
+				colvarDiretorDeCursoPodeEditarCurso.IsPrimaryKey = False
+				colvarDiretorDeCursoPodeEditarCurso.IsForeignKey = False
+				colvarDiretorDeCursoPodeEditarCurso.IsReadOnly = False
+				schema.Columns.Add(colvarDiretorDeCursoPodeEditarCurso)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("C_Curso", schema)
 			End If
@@ -631,6 +642,16 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.SaidaProfissional, value)
 			End Set
 		End Property
+
+		<XmlAttribute("DiretorDeCursoPodeEditarCurso")> _
+		Public Property DiretorDeCursoPodeEditarCurso() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.DiretorDeCursoPodeEditarCurso)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.DiretorDeCursoPodeEditarCurso, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -730,6 +751,12 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property DiretorDeCursoPodeEditarCursoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(16)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -751,6 +778,7 @@ Namespace DALENSINOBASICO
 			Public Shared Fk_TipoAvaliacao As String = "FK_TipoAvaliacao"
 			Public Shared Nome As String = "Nome"
 			Public Shared SaidaProfissional As String = "SaidaProfissional"
+			Public Shared DiretorDeCursoPodeEditarCurso As String = "DiretorDeCursoPodeEditarCurso"
 		End Structure
 #End Region
 	End Class

@@ -121,7 +121,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarDia As New TableSchema.TableColumn(schema)
 				colvarDia.ColumnName = "Dia"
-				colvarDia.DataType = DbType.DateTime
+				colvarDia.DataType = DbType.Int32
 				colvarDia.MaxLength = 0
 				colvarDia.AutoIncrement = False
 				colvarDia.IsNullable = True
@@ -273,16 +273,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Dia")> _
-		Public Property Dia() As DateTime
+		Public Property Dia() As Integer
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Dia)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Dia, value)
 			End Set
 		End Property
@@ -290,14 +290,14 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property DiaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Dia) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Dia)
 				If Not value Then
 					SetColumnValue(Columns.Dia, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Dia, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.Dia, 0)
 				End If
 			End Set
 		End Property

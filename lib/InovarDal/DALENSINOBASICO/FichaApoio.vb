@@ -218,6 +218,83 @@ Namespace DALENSINOBASICO
 				colvarTerminadoEm.IsReadOnly = False
 				schema.Columns.Add(colvarTerminadoEm)
 
+				Dim colvarJustifcacaoProfessor As New TableSchema.TableColumn(schema)
+				colvarJustifcacaoProfessor.ColumnName = "JustifcacaoProfessor"
+				colvarJustifcacaoProfessor.DataType = DbType.String
+				colvarJustifcacaoProfessor.MaxLength = 0
+				colvarJustifcacaoProfessor.AutoIncrement = False
+				colvarJustifcacaoProfessor.IsNullable = True
+				colvarJustifcacaoProfessor.IsPrimaryKey = False
+				colvarJustifcacaoProfessor.IsForeignKey = False
+				colvarJustifcacaoProfessor.IsReadOnly = False
+				schema.Columns.Add(colvarJustifcacaoProfessor)
+
+				Dim colvarJustifcacaoDirectorTurma As New TableSchema.TableColumn(schema)
+				colvarJustifcacaoDirectorTurma.ColumnName = "JustifcacaoDirectorTurma"
+				colvarJustifcacaoDirectorTurma.DataType = DbType.String
+				colvarJustifcacaoDirectorTurma.MaxLength = 0
+				colvarJustifcacaoDirectorTurma.AutoIncrement = False
+				colvarJustifcacaoDirectorTurma.IsNullable = True
+				colvarJustifcacaoDirectorTurma.IsPrimaryKey = False
+				colvarJustifcacaoDirectorTurma.IsForeignKey = False
+				colvarJustifcacaoDirectorTurma.IsReadOnly = False
+				schema.Columns.Add(colvarJustifcacaoDirectorTurma)
+
+				Dim colvarJustifcacaoExecutivo As New TableSchema.TableColumn(schema)
+				colvarJustifcacaoExecutivo.ColumnName = "JustifcacaoExecutivo"
+				colvarJustifcacaoExecutivo.DataType = DbType.String
+				colvarJustifcacaoExecutivo.MaxLength = 0
+				colvarJustifcacaoExecutivo.AutoIncrement = False
+				colvarJustifcacaoExecutivo.IsNullable = True
+				colvarJustifcacaoExecutivo.IsPrimaryKey = False
+				colvarJustifcacaoExecutivo.IsForeignKey = False
+				colvarJustifcacaoExecutivo.IsReadOnly = False
+				schema.Columns.Add(colvarJustifcacaoExecutivo)
+
+				Dim colvarCreatedBy As New TableSchema.TableColumn(schema)
+				colvarCreatedBy.ColumnName = "CreatedBy"
+				colvarCreatedBy.DataType = DbType.String
+				colvarCreatedBy.MaxLength = 0
+				colvarCreatedBy.AutoIncrement = False
+				colvarCreatedBy.IsNullable = True
+				colvarCreatedBy.IsPrimaryKey = False
+				colvarCreatedBy.IsForeignKey = False
+				colvarCreatedBy.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedBy)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarModifiedBy As New TableSchema.TableColumn(schema)
+				colvarModifiedBy.ColumnName = "ModifiedBy"
+				colvarModifiedBy.DataType = DbType.String
+				colvarModifiedBy.MaxLength = 0
+				colvarModifiedBy.AutoIncrement = False
+				colvarModifiedBy.IsNullable = True
+				colvarModifiedBy.IsPrimaryKey = False
+				colvarModifiedBy.IsForeignKey = False
+				colvarModifiedBy.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedBy)
+
+				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
+				colvarModifiedOn.ColumnName = "ModifiedOn"
+				colvarModifiedOn.DataType = DbType.DateTime
+				colvarModifiedOn.MaxLength = 0
+				colvarModifiedOn.AutoIncrement = False
+				colvarModifiedOn.IsNullable = True
+				colvarModifiedOn.IsPrimaryKey = False
+				colvarModifiedOn.IsForeignKey = False
+				colvarModifiedOn.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedOn)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("A_FichaApoio", schema)
 			End If
@@ -241,16 +318,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("AceiteEm")> _
-		Public Property AceiteEm() As Date
+		Public Property AceiteEm() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.AceiteEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.AceiteEm)
 				If columnValue Is Nothing Then
 					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Date)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.AceiteEm, value)
 			End Set
 		End Property
@@ -258,10 +335,10 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property AceiteEmHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Date))(Columns.AceiteEm) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.AceiteEm) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.AceiteEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.AceiteEm)
 				If Not value Then
 					SetColumnValue(Columns.AceiteEm, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -331,16 +408,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("AvaliadoEm")> _
-		Public Property AvaliadoEm() As Date
+		Public Property AvaliadoEm() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.AvaliadoEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.AvaliadoEm)
 				If columnValue Is Nothing Then
 					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Date)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.AvaliadoEm, value)
 			End Set
 		End Property
@@ -348,10 +425,10 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property AvaliadoEmHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Date))(Columns.AvaliadoEm) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.AvaliadoEm) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.AvaliadoEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.AvaliadoEm)
 				If Not value Then
 					SetColumnValue(Columns.AvaliadoEm, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -531,16 +608,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("PropostoEm")> _
-		Public Property PropostoEm() As Date
+		Public Property PropostoEm() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.PropostoEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.PropostoEm)
 				If columnValue Is Nothing Then
 					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Date)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.PropostoEm, value)
 			End Set
 		End Property
@@ -548,10 +625,10 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property PropostoEmHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Date))(Columns.PropostoEm) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.PropostoEm) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.PropostoEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.PropostoEm)
 				If Not value Then
 					SetColumnValue(Columns.PropostoEm, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -561,16 +638,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("TerminadoEm")> _
-		Public Property TerminadoEm() As Date
+		Public Property TerminadoEm() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.TerminadoEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.TerminadoEm)
 				If columnValue Is Nothing Then
 					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Date)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.TerminadoEm, value)
 			End Set
 		End Property
@@ -578,14 +655,124 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property TerminadoEmHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Date))(Columns.TerminadoEm) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.TerminadoEm) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.TerminadoEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.TerminadoEm)
 				If Not value Then
 					SetColumnValue(Columns.TerminadoEm, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.TerminadoEm, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("JustifcacaoProfessor")> _
+		Public Property JustifcacaoProfessor() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.JustifcacaoProfessor)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.JustifcacaoProfessor, value)
+			End Set
+		End Property
+
+		<XmlAttribute("JustifcacaoDirectorTurma")> _
+		Public Property JustifcacaoDirectorTurma() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.JustifcacaoDirectorTurma)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.JustifcacaoDirectorTurma, value)
+			End Set
+		End Property
+
+		<XmlAttribute("JustifcacaoExecutivo")> _
+		Public Property JustifcacaoExecutivo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.JustifcacaoExecutivo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.JustifcacaoExecutivo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedBy")> _
+		Public Property CreatedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.CreatedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.CreatedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedBy")> _
+		Public Property ModifiedBy() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.ModifiedBy)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.ModifiedBy, value)
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedOn")> _
+		Public Property ModifiedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.ModifiedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ModifiedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If Not value Then
+					SetColumnValue(Columns.ModifiedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ModifiedOn, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -676,6 +863,48 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property JustifcacaoProfessorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(14)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property JustifcacaoDirectorTurmaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(15)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property JustifcacaoExecutivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(16)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CreatedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(17)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(18)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedByColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(19)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(20)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -695,6 +924,13 @@ Namespace DALENSINOBASICO
 			Public Shared IniciadoEm As String = "IniciadoEm"
 			Public Shared PropostoEm As String = "PropostoEm"
 			Public Shared TerminadoEm As String = "TerminadoEm"
+			Public Shared JustifcacaoProfessor As String = "JustifcacaoProfessor"
+			Public Shared JustifcacaoDirectorTurma As String = "JustifcacaoDirectorTurma"
+			Public Shared JustifcacaoExecutivo As String = "JustifcacaoExecutivo"
+			Public Shared CreatedBy As String = "CreatedBy"
+			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared ModifiedBy As String = "ModifiedBy"
+			Public Shared ModifiedOn As String = "ModifiedOn"
 		End Structure
 #End Region
 	End Class

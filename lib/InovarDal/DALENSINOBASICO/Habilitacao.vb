@@ -75,6 +75,39 @@ Namespace DALENSINOBASICO
 				colvarPk_Habilitacao.IsReadOnly = False
 				schema.Columns.Add(colvarPk_Habilitacao)
 
+				Dim colvarEct As New TableSchema.TableColumn(schema)
+				colvarEct.ColumnName = "Ect"
+				colvarEct.DataType = DbType.String
+				colvarEct.MaxLength = 0
+				colvarEct.AutoIncrement = False
+				colvarEct.IsNullable = True
+				colvarEct.IsPrimaryKey = False
+				colvarEct.IsForeignKey = False
+				colvarEct.IsReadOnly = False
+				schema.Columns.Add(colvarEct)
+
+				Dim colvarPaf As New TableSchema.TableColumn(schema)
+				colvarPaf.ColumnName = "Paf"
+				colvarPaf.DataType = DbType.String
+				colvarPaf.MaxLength = 0
+				colvarPaf.AutoIncrement = False
+				colvarPaf.IsNullable = True
+				colvarPaf.IsPrimaryKey = False
+				colvarPaf.IsForeignKey = False
+				colvarPaf.IsReadOnly = False
+				schema.Columns.Add(colvarPaf)
+
+				Dim colvarDataConclusao As New TableSchema.TableColumn(schema)
+				colvarDataConclusao.ColumnName = "DataConclusao"
+				colvarDataConclusao.DataType = DbType.DateTime
+				colvarDataConclusao.MaxLength = 0
+				colvarDataConclusao.AutoIncrement = False
+				colvarDataConclusao.IsNullable = True
+				colvarDataConclusao.IsPrimaryKey = False
+				colvarDataConclusao.IsForeignKey = False
+				colvarDataConclusao.IsReadOnly = False
+				schema.Columns.Add(colvarDataConclusao)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_Habilitacao", schema)
 			End If
@@ -96,6 +129,56 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.Pk_Habilitacao, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Ect")> _
+		Public Property Ect() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Ect)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Ect, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Paf")> _
+		Public Property Paf() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Paf)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Paf, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataConclusao")> _
+		Public Property DataConclusao() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusao)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataConclusao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataConclusaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConclusao)
+				If Not value Then
+					SetColumnValue(Columns.DataConclusao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataConclusao, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -105,12 +188,33 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property EctColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property PafColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataConclusaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_Habilitacao As String = "PK_Habilitacao"
+			Public Shared Ect As String = "Ect"
+			Public Shared Paf As String = "Paf"
+			Public Shared DataConclusao As String = "DataConclusao"
 		End Structure
 #End Region
 	End Class

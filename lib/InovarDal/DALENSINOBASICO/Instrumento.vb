@@ -86,6 +86,28 @@ Namespace DALENSINOBASICO
 				colvarDescricao.IsReadOnly = False
 				schema.Columns.Add(colvarDescricao)
 
+				Dim colvarNome As New TableSchema.TableColumn(schema)
+				colvarNome.ColumnName = "Nome"
+				colvarNome.DataType = DbType.String
+				colvarNome.MaxLength = 0
+				colvarNome.AutoIncrement = False
+				colvarNome.IsNullable = True
+				colvarNome.IsPrimaryKey = False
+				colvarNome.IsForeignKey = False
+				colvarNome.IsReadOnly = False
+				schema.Columns.Add(colvarNome)
+
+				Dim colvarCodigoInstrumento As New TableSchema.TableColumn(schema)
+				colvarCodigoInstrumento.ColumnName = "CodigoInstrumento"
+				colvarCodigoInstrumento.DataType = DbType.Int32
+				colvarCodigoInstrumento.MaxLength = 0
+				colvarCodigoInstrumento.AutoIncrement = False
+				colvarCodigoInstrumento.IsNullable = True
+				colvarCodigoInstrumento.IsPrimaryKey = False
+				colvarCodigoInstrumento.IsForeignKey = False
+				colvarCodigoInstrumento.IsReadOnly = False
+				schema.Columns.Add(colvarCodigoInstrumento)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_Instrumento", schema)
 			End If
@@ -117,6 +139,46 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.Descricao, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Nome")> _
+		Public Property Nome() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nome)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nome, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CodigoInstrumento")> _
+		Public Property CodigoInstrumento() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoInstrumento)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.CodigoInstrumento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CodigoInstrumentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoInstrumento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoInstrumento)
+				If Not value Then
+					SetColumnValue(Columns.CodigoInstrumento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CodigoInstrumento, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -132,6 +194,18 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CodigoInstrumentoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -139,6 +213,8 @@ Namespace DALENSINOBASICO
 			Dim x As Integer
 			Public Shared Pk_Instrumentos As String = "PK_Instrumentos"
 			Public Shared Descricao As String = "Descricao"
+			Public Shared Nome As String = "Nome"
+			Public Shared CodigoInstrumento As String = "CodigoInstrumento"
 		End Structure
 #End Region
 	End Class

@@ -264,16 +264,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("PropostoEm")> _
-		Public Property PropostoEm() As Date
+		Public Property PropostoEm() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.PropostoEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.PropostoEm)
 				If columnValue Is Nothing Then
 					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Date)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.PropostoEm, value)
 			End Set
 		End Property
@@ -281,10 +281,10 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property PropostoEmHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Date))(Columns.PropostoEm) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.PropostoEm) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Date) = GetColumnValue(Of Nullable(Of Date))(Columns.PropostoEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.PropostoEm)
 				If Not value Then
 					SetColumnValue(Columns.PropostoEm, Nothing)
 				ElseIf columnValue Is Nothing Then

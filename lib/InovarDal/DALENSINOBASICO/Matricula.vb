@@ -352,7 +352,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarEncaminhadoInicio As New TableSchema.TableColumn(schema)
 				colvarEncaminhadoInicio.ColumnName = "EncaminhadoInicio"
-				colvarEncaminhadoInicio.DataType = DbType.Boolean
+				colvarEncaminhadoInicio.DataType = DbType.DateTime
 				colvarEncaminhadoInicio.MaxLength = 0
 				colvarEncaminhadoInicio.AutoIncrement = False
 				colvarEncaminhadoInicio.IsNullable = True
@@ -374,7 +374,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarEncaminhadoValidade As New TableSchema.TableColumn(schema)
 				colvarEncaminhadoValidade.ColumnName = "EncaminhadoValidade"
-				colvarEncaminhadoValidade.DataType = DbType.Boolean
+				colvarEncaminhadoValidade.DataType = DbType.DateTime
 				colvarEncaminhadoValidade.MaxLength = 0
 				colvarEncaminhadoValidade.AutoIncrement = False
 				colvarEncaminhadoValidade.IsNullable = True
@@ -800,6 +800,83 @@ Namespace DALENSINOBASICO
 				colvarFk_Instrumento.IsForeignKey = False
 				colvarFk_Instrumento.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Instrumento)
+
+				Dim colvarTurmaRegular As New TableSchema.TableColumn(schema)
+				colvarTurmaRegular.ColumnName = "TurmaRegular"
+				colvarTurmaRegular.DataType = DbType.String
+				colvarTurmaRegular.MaxLength = 0
+				colvarTurmaRegular.AutoIncrement = False
+				colvarTurmaRegular.IsNullable = True
+				colvarTurmaRegular.IsPrimaryKey = False
+				colvarTurmaRegular.IsForeignKey = False
+				colvarTurmaRegular.IsReadOnly = False
+				schema.Columns.Add(colvarTurmaRegular)
+
+				Dim colvarDataAlteracaoEscalao As New TableSchema.TableColumn(schema)
+				colvarDataAlteracaoEscalao.ColumnName = "DataAlteracaoEscalao"
+				colvarDataAlteracaoEscalao.DataType = DbType.DateTime
+				colvarDataAlteracaoEscalao.MaxLength = 0
+				colvarDataAlteracaoEscalao.AutoIncrement = False
+				colvarDataAlteracaoEscalao.IsNullable = True
+				colvarDataAlteracaoEscalao.IsPrimaryKey = False
+				colvarDataAlteracaoEscalao.IsForeignKey = False
+				colvarDataAlteracaoEscalao.IsReadOnly = False
+				schema.Columns.Add(colvarDataAlteracaoEscalao)
+
+				Dim colvarEnsinoArtisticoSupletivo As New TableSchema.TableColumn(schema)
+				colvarEnsinoArtisticoSupletivo.ColumnName = "EnsinoArtisticoSupletivo"
+				colvarEnsinoArtisticoSupletivo.DataType = DbType.String
+				colvarEnsinoArtisticoSupletivo.MaxLength = 0
+				colvarEnsinoArtisticoSupletivo.AutoIncrement = False
+				colvarEnsinoArtisticoSupletivo.IsNullable = True
+				colvarEnsinoArtisticoSupletivo.IsPrimaryKey = False
+				colvarEnsinoArtisticoSupletivo.IsForeignKey = False
+				colvarEnsinoArtisticoSupletivo.IsReadOnly = False
+				schema.Columns.Add(colvarEnsinoArtisticoSupletivo)
+
+				Dim colvarEscalaoAlternativo1 As New TableSchema.TableColumn(schema)
+				colvarEscalaoAlternativo1.ColumnName = "EscalaoAlternativo1"
+				colvarEscalaoAlternativo1.DataType = DbType.Int32
+				colvarEscalaoAlternativo1.MaxLength = 0
+				colvarEscalaoAlternativo1.AutoIncrement = False
+				colvarEscalaoAlternativo1.IsNullable = True
+				colvarEscalaoAlternativo1.IsPrimaryKey = False
+				colvarEscalaoAlternativo1.IsForeignKey = False
+				colvarEscalaoAlternativo1.IsReadOnly = False
+				schema.Columns.Add(colvarEscalaoAlternativo1)
+
+				Dim colvarEscalaoAlternativo2 As New TableSchema.TableColumn(schema)
+				colvarEscalaoAlternativo2.ColumnName = "EscalaoAlternativo2"
+				colvarEscalaoAlternativo2.DataType = DbType.Int32
+				colvarEscalaoAlternativo2.MaxLength = 0
+				colvarEscalaoAlternativo2.AutoIncrement = False
+				colvarEscalaoAlternativo2.IsNullable = True
+				colvarEscalaoAlternativo2.IsPrimaryKey = False
+				colvarEscalaoAlternativo2.IsForeignKey = False
+				colvarEscalaoAlternativo2.IsReadOnly = False
+				schema.Columns.Add(colvarEscalaoAlternativo2)
+
+				Dim colvarAaaf As New TableSchema.TableColumn(schema)
+				colvarAaaf.ColumnName = "Aaaf"
+				colvarAaaf.DataType = DbType.String
+				colvarAaaf.MaxLength = 0
+				colvarAaaf.AutoIncrement = False
+				colvarAaaf.IsNullable = True
+				colvarAaaf.IsPrimaryKey = False
+				colvarAaaf.IsForeignKey = False
+				colvarAaaf.IsReadOnly = False
+				schema.Columns.Add(colvarAaaf)
+
+				Dim colvarCaf As New TableSchema.TableColumn(schema)
+				colvarCaf.ColumnName = "Caf"
+				colvarCaf.DataType = DbType.String
+				colvarCaf.MaxLength = 0
+				colvarCaf.AutoIncrement = False
+				colvarCaf.IsNullable = True
+				colvarCaf.IsPrimaryKey = False
+				colvarCaf.IsForeignKey = False
+				colvarCaf.IsReadOnly = False
+				schema.Columns.Add(colvarCaf)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_Matricula", schema)
@@ -1534,16 +1611,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("EncaminhadoInicio")> _
-		Public Property EncaminhadoInicio() As Boolean
+		Public Property EncaminhadoInicio() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EncaminhadoInicio)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.EncaminhadoInicio)
 				If columnValue Is Nothing Then
-					Return False
+					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Boolean)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.EncaminhadoInicio, value)
 			End Set
 		End Property
@@ -1551,14 +1628,14 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property EncaminhadoInicioHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.EncaminhadoInicio) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.EncaminhadoInicio) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EncaminhadoInicio)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.EncaminhadoInicio)
 				If Not value Then
 					SetColumnValue(Columns.EncaminhadoInicio, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EncaminhadoInicio, False)
+					SetColumnValue(Columns.EncaminhadoInicio, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -1594,16 +1671,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("EncaminhadoValidade")> _
-		Public Property EncaminhadoValidade() As Boolean
+		Public Property EncaminhadoValidade() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EncaminhadoValidade)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.EncaminhadoValidade)
 				If columnValue Is Nothing Then
-					Return False
+					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Boolean)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.EncaminhadoValidade, value)
 			End Set
 		End Property
@@ -1611,14 +1688,14 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property EncaminhadoValidadeHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.EncaminhadoValidade) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.EncaminhadoValidade) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EncaminhadoValidade)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.EncaminhadoValidade)
 				If Not value Then
 					SetColumnValue(Columns.EncaminhadoValidade, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EncaminhadoValidade, False)
+					SetColumnValue(Columns.EncaminhadoValidade, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
@@ -2622,6 +2699,136 @@ Namespace DALENSINOBASICO
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("TurmaRegular")> _
+		Public Property TurmaRegular() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.TurmaRegular)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.TurmaRegular, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataAlteracaoEscalao")> _
+		Public Property DataAlteracaoEscalao() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataAlteracaoEscalao)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataAlteracaoEscalao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataAlteracaoEscalaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataAlteracaoEscalao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataAlteracaoEscalao)
+				If Not value Then
+					SetColumnValue(Columns.DataAlteracaoEscalao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataAlteracaoEscalao, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("EnsinoArtisticoSupletivo")> _
+		Public Property EnsinoArtisticoSupletivo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EnsinoArtisticoSupletivo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EnsinoArtisticoSupletivo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("EscalaoAlternativo1")> _
+		Public Property EscalaoAlternativo1() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo1)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.EscalaoAlternativo1, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EscalaoAlternativo1HasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo1) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo1)
+				If Not value Then
+					SetColumnValue(Columns.EscalaoAlternativo1, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EscalaoAlternativo1, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("EscalaoAlternativo2")> _
+		Public Property EscalaoAlternativo2() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo2)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.EscalaoAlternativo2, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EscalaoAlternativo2HasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo2) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo2)
+				If Not value Then
+					SetColumnValue(Columns.EscalaoAlternativo2, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EscalaoAlternativo2, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Aaaf")> _
+		Public Property Aaaf() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Aaaf)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Aaaf, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Caf")> _
+		Public Property Caf() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Caf)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Caf, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -3027,6 +3234,48 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property TurmaRegularColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(67)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataAlteracaoEscalaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(68)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property EnsinoArtisticoSupletivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(69)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property EscalaoAlternativo1Column() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(70)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property EscalaoAlternativo2Column() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(71)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AaafColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(72)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CafColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(73)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -3099,6 +3348,13 @@ Namespace DALENSINOBASICO
 			Public Shared Zona As String = "Zona"
 			Public Shared Fk_AnoRegular As String = "FK_AnoRegular"
 			Public Shared Fk_Instrumento As String = "FK_Instrumento"
+			Public Shared TurmaRegular As String = "TurmaRegular"
+			Public Shared DataAlteracaoEscalao As String = "DataAlteracaoEscalao"
+			Public Shared EnsinoArtisticoSupletivo As String = "EnsinoArtisticoSupletivo"
+			Public Shared EscalaoAlternativo1 As String = "EscalaoAlternativo1"
+			Public Shared EscalaoAlternativo2 As String = "EscalaoAlternativo2"
+			Public Shared Aaaf As String = "Aaaf"
+			Public Shared Caf As String = "Caf"
 		End Structure
 #End Region
 	End Class

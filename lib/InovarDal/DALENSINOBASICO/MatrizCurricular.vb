@@ -77,7 +77,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCargaHorariaTotal As New TableSchema.TableColumn(schema)
 				colvarCargaHorariaTotal.ColumnName = "CargaHorariaTotal"
-				colvarCargaHorariaTotal.DataType = DbType.Int32
+				colvarCargaHorariaTotal.DataType = DbType.Double
 				colvarCargaHorariaTotal.MaxLength = 0
 				colvarCargaHorariaTotal.AutoIncrement = False
 				colvarCargaHorariaTotal.IsNullable = True
@@ -143,7 +143,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFk_GrupoOpcaoDisciplinar As New TableSchema.TableColumn(schema)
 				colvarFk_GrupoOpcaoDisciplinar.ColumnName = "FK_GrupoOpcaoDisciplinar"
-				colvarFk_GrupoOpcaoDisciplinar.DataType = DbType.String
+				colvarFk_GrupoOpcaoDisciplinar.DataType = DbType.Int32
 				colvarFk_GrupoOpcaoDisciplinar.MaxLength = 0
 				colvarFk_GrupoOpcaoDisciplinar.AutoIncrement = False
 				colvarFk_GrupoOpcaoDisciplinar.IsNullable = True
@@ -241,16 +241,16 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("CargaHorariaTotal")> _
-		Public Property CargaHorariaTotal() As Integer
+		Public Property CargaHorariaTotal() As Double
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CargaHorariaTotal)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.CargaHorariaTotal)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As Double)
 				SetColumnValue(Columns.CargaHorariaTotal, value)
 			End Set
 		End Property
@@ -258,10 +258,10 @@ Namespace DALENSINOBASICO
 		<XmlIgnore()> _
 		Public Property CargaHorariaTotalHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CargaHorariaTotal) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.CargaHorariaTotal) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CargaHorariaTotal)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.CargaHorariaTotal)
 				If Not value Then
 					SetColumnValue(Columns.CargaHorariaTotal, Nothing)
 				ElseIf columnValue Is Nothing Then
@@ -401,12 +401,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Fk_GrupoOpcaoDisciplinar")> _
-		Public Property Fk_GrupoOpcaoDisciplinar() As String
+		Public Property Fk_GrupoOpcaoDisciplinar() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Fk_GrupoOpcaoDisciplinar)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_GrupoOpcaoDisciplinar)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Fk_GrupoOpcaoDisciplinar, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_GrupoOpcaoDisciplinarHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_GrupoOpcaoDisciplinar) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_GrupoOpcaoDisciplinar)
+				If Not value Then
+					SetColumnValue(Columns.Fk_GrupoOpcaoDisciplinar, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_GrupoOpcaoDisciplinar, 0)
+				End If
 			End Set
 		End Property
 

@@ -99,7 +99,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFk_GrupoOpcaoDisciplinar As New TableSchema.TableColumn(schema)
 				colvarFk_GrupoOpcaoDisciplinar.ColumnName = "FK_GrupoOpcaoDisciplinar"
-				colvarFk_GrupoOpcaoDisciplinar.DataType = DbType.String
+				colvarFk_GrupoOpcaoDisciplinar.DataType = DbType.Int32
 				colvarFk_GrupoOpcaoDisciplinar.MaxLength = 0
 				colvarFk_GrupoOpcaoDisciplinar.AutoIncrement = False
 				colvarFk_GrupoOpcaoDisciplinar.IsNullable = True
@@ -213,12 +213,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Fk_GrupoOpcaoDisciplinar")> _
-		Public Property Fk_GrupoOpcaoDisciplinar() As String
+		Public Property Fk_GrupoOpcaoDisciplinar() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Fk_GrupoOpcaoDisciplinar)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_GrupoOpcaoDisciplinar)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Fk_GrupoOpcaoDisciplinar, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_GrupoOpcaoDisciplinarHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_GrupoOpcaoDisciplinar) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_GrupoOpcaoDisciplinar)
+				If Not value Then
+					SetColumnValue(Columns.Fk_GrupoOpcaoDisciplinar, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_GrupoOpcaoDisciplinar, 0)
+				End If
 			End Set
 		End Property
 

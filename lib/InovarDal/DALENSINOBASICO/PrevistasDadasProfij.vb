@@ -97,6 +97,17 @@ Namespace DALENSINOBASICO
 				colvarAulasDadas.IsReadOnly = False
 				schema.Columns.Add(colvarAulasDadas)
 
+				Dim colvarFK_LinhaMatricula As New TableSchema.TableColumn(schema)
+				colvarFK_LinhaMatricula.ColumnName = "FK_LinhaMatricula"
+				colvarFK_LinhaMatricula.DataType = DbType.Int32
+				colvarFK_LinhaMatricula.MaxLength = 0
+				colvarFK_LinhaMatricula.AutoIncrement = False
+				colvarFK_LinhaMatricula.IsNullable = True
+				colvarFK_LinhaMatricula.IsPrimaryKey = False
+				colvarFK_LinhaMatricula.IsForeignKey = False
+				colvarFK_LinhaMatricula.IsReadOnly = False
+				schema.Columns.Add(colvarFK_LinhaMatricula)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("A_PrevistasDadasProfij", schema)
 			End If
@@ -178,6 +189,36 @@ Namespace DALENSINOBASICO
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("FK_LinhaMatricula")> _
+		Public Property FK_LinhaMatricula() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.FK_LinhaMatricula, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FK_LinhaMatriculaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula)
+				If Not value Then
+					SetColumnValue(Columns.FK_LinhaMatricula, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FK_LinhaMatricula, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -199,6 +240,12 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property FK_LinhaMatriculaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -207,6 +254,7 @@ Namespace DALENSINOBASICO
 			Public Shared Pk_PrevistasDadasProfij As String = "PK_PrevistasDadasProfij"
 			Public Shared AulasPrevistas As String = "AulasPrevistas"
 			Public Shared AulasDadas As String = "AulasDadas"
+			Public Shared FK_LinhaMatricula As String = "FK_LinhaMatricula"
 		End Structure
 #End Region
 	End Class

@@ -174,6 +174,193 @@ Namespace DALENSINOBASICO
 				colvarObseracoesFC.IsReadOnly = False
 				schema.Columns.Add(colvarObseracoesFC)
 
+				Dim colvarTemNecessidadesVisao As New TableSchema.TableColumn(schema)
+				colvarTemNecessidadesVisao.ColumnName = "TemNecessidadesVisao"
+				colvarTemNecessidadesVisao.DataType = DbType.Boolean
+				colvarTemNecessidadesVisao.MaxLength = 0
+				colvarTemNecessidadesVisao.AutoIncrement = False
+				colvarTemNecessidadesVisao.IsNullable = True
+				colvarTemNecessidadesVisao.IsPrimaryKey = False
+				colvarTemNecessidadesVisao.IsForeignKey = False
+				colvarTemNecessidadesVisao.IsReadOnly = False
+				schema.Columns.Add(colvarTemNecessidadesVisao)
+
+				Dim colvarTemNecessidadesAudicao As New TableSchema.TableColumn(schema)
+				colvarTemNecessidadesAudicao.ColumnName = "TemNecessidadesAudicao"
+				colvarTemNecessidadesAudicao.DataType = DbType.Boolean
+				colvarTemNecessidadesAudicao.MaxLength = 0
+				colvarTemNecessidadesAudicao.AutoIncrement = False
+				colvarTemNecessidadesAudicao.IsNullable = True
+				colvarTemNecessidadesAudicao.IsPrimaryKey = False
+				colvarTemNecessidadesAudicao.IsForeignKey = False
+				colvarTemNecessidadesAudicao.IsReadOnly = False
+				schema.Columns.Add(colvarTemNecessidadesAudicao)
+
+				Dim colvarTemNecessidadesMotora As New TableSchema.TableColumn(schema)
+				colvarTemNecessidadesMotora.ColumnName = "TemNecessidadesMotora"
+				colvarTemNecessidadesMotora.DataType = DbType.Boolean
+				colvarTemNecessidadesMotora.MaxLength = 0
+				colvarTemNecessidadesMotora.AutoIncrement = False
+				colvarTemNecessidadesMotora.IsNullable = True
+				colvarTemNecessidadesMotora.IsPrimaryKey = False
+				colvarTemNecessidadesMotora.IsForeignKey = False
+				colvarTemNecessidadesMotora.IsReadOnly = False
+				schema.Columns.Add(colvarTemNecessidadesMotora)
+
+				Dim colvarTemNecessidadesCognitiva As New TableSchema.TableColumn(schema)
+				colvarTemNecessidadesCognitiva.ColumnName = "TemNecessidadesCognitiva"
+				colvarTemNecessidadesCognitiva.DataType = DbType.Boolean
+				colvarTemNecessidadesCognitiva.MaxLength = 0
+				colvarTemNecessidadesCognitiva.AutoIncrement = False
+				colvarTemNecessidadesCognitiva.IsNullable = True
+				colvarTemNecessidadesCognitiva.IsPrimaryKey = False
+				colvarTemNecessidadesCognitiva.IsForeignKey = False
+				colvarTemNecessidadesCognitiva.IsReadOnly = False
+				schema.Columns.Add(colvarTemNecessidadesCognitiva)
+
+				Dim colvarTemNecessidadesEmocionalPersonalidade As New TableSchema.TableColumn(schema)
+				colvarTemNecessidadesEmocionalPersonalidade.ColumnName = "TemNecessidadesEmocionalPersonalidade"
+				colvarTemNecessidadesEmocionalPersonalidade.DataType = DbType.Boolean
+				colvarTemNecessidadesEmocionalPersonalidade.MaxLength = 0
+				colvarTemNecessidadesEmocionalPersonalidade.AutoIncrement = False
+				colvarTemNecessidadesEmocionalPersonalidade.IsNullable = True
+				colvarTemNecessidadesEmocionalPersonalidade.IsPrimaryKey = False
+				colvarTemNecessidadesEmocionalPersonalidade.IsForeignKey = False
+				colvarTemNecessidadesEmocionalPersonalidade.IsReadOnly = False
+				schema.Columns.Add(colvarTemNecessidadesEmocionalPersonalidade)
+
+				Dim colvarTemNecessidadesSaude As New TableSchema.TableColumn(schema)
+				colvarTemNecessidadesSaude.ColumnName = "TemNecessidadesSaude"
+				colvarTemNecessidadesSaude.DataType = DbType.Boolean
+				colvarTemNecessidadesSaude.MaxLength = 0
+				colvarTemNecessidadesSaude.AutoIncrement = False
+				colvarTemNecessidadesSaude.IsNullable = True
+				colvarTemNecessidadesSaude.IsPrimaryKey = False
+				colvarTemNecessidadesSaude.IsForeignKey = False
+				colvarTemNecessidadesSaude.IsReadOnly = False
+				schema.Columns.Add(colvarTemNecessidadesSaude)
+
+				Dim colvarTemNecessidadesComunicacional As New TableSchema.TableColumn(schema)
+				colvarTemNecessidadesComunicacional.ColumnName = "TemNecessidadesComunicacional"
+				colvarTemNecessidadesComunicacional.DataType = DbType.Boolean
+				colvarTemNecessidadesComunicacional.MaxLength = 0
+				colvarTemNecessidadesComunicacional.AutoIncrement = False
+				colvarTemNecessidadesComunicacional.IsNullable = True
+				colvarTemNecessidadesComunicacional.IsPrimaryKey = False
+				colvarTemNecessidadesComunicacional.IsForeignKey = False
+				colvarTemNecessidadesComunicacional.IsReadOnly = False
+				schema.Columns.Add(colvarTemNecessidadesComunicacional)
+
+				Dim colvarNecessidadeConfirmada As New TableSchema.TableColumn(schema)
+				colvarNecessidadeConfirmada.ColumnName = "NecessidadeConfirmada"
+				colvarNecessidadeConfirmada.DataType = DbType.Int32
+				colvarNecessidadeConfirmada.MaxLength = 0
+				colvarNecessidadeConfirmada.AutoIncrement = False
+				colvarNecessidadeConfirmada.IsNullable = True
+				colvarNecessidadeConfirmada.IsPrimaryKey = False
+				colvarNecessidadeConfirmada.IsForeignKey = False
+				colvarNecessidadeConfirmada.IsReadOnly = False
+				schema.Columns.Add(colvarNecessidadeConfirmada)
+
+				Dim colvarRazoesNecessidade As New TableSchema.TableColumn(schema)
+				colvarRazoesNecessidade.ColumnName = "RazoesNecessidade"
+				colvarRazoesNecessidade.DataType = DbType.String
+				colvarRazoesNecessidade.MaxLength = 0
+				colvarRazoesNecessidade.AutoIncrement = False
+				colvarRazoesNecessidade.IsNullable = True
+				colvarRazoesNecessidade.IsPrimaryKey = False
+				colvarRazoesNecessidade.IsForeignKey = False
+				colvarRazoesNecessidade.IsReadOnly = False
+				schema.Columns.Add(colvarRazoesNecessidade)
+
+				Dim colvarFk_ProfessorProposta As New TableSchema.TableColumn(schema)
+				colvarFk_ProfessorProposta.ColumnName = "FK_ProfessorProposta"
+				colvarFk_ProfessorProposta.DataType = DbType.Int32
+				colvarFk_ProfessorProposta.MaxLength = 0
+				colvarFk_ProfessorProposta.AutoIncrement = False
+				colvarFk_ProfessorProposta.IsNullable = True
+				colvarFk_ProfessorProposta.IsPrimaryKey = False
+				colvarFk_ProfessorProposta.IsForeignKey = False
+				colvarFk_ProfessorProposta.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ProfessorProposta)
+
+				Dim colvarMedidasAdoptar As New TableSchema.TableColumn(schema)
+				colvarMedidasAdoptar.ColumnName = "MedidasAdoptar"
+				colvarMedidasAdoptar.DataType = DbType.String
+				colvarMedidasAdoptar.MaxLength = 0
+				colvarMedidasAdoptar.AutoIncrement = False
+				colvarMedidasAdoptar.IsNullable = True
+				colvarMedidasAdoptar.IsPrimaryKey = False
+				colvarMedidasAdoptar.IsForeignKey = False
+				colvarMedidasAdoptar.IsReadOnly = False
+				schema.Columns.Add(colvarMedidasAdoptar)
+
+				Dim colvarTemConcordanciaEE As New TableSchema.TableColumn(schema)
+				colvarTemConcordanciaEE.ColumnName = "TemConcordanciaEE"
+				colvarTemConcordanciaEE.DataType = DbType.Boolean
+				colvarTemConcordanciaEE.MaxLength = 0
+				colvarTemConcordanciaEE.AutoIncrement = False
+				colvarTemConcordanciaEE.IsNullable = True
+				colvarTemConcordanciaEE.IsPrimaryKey = False
+				colvarTemConcordanciaEE.IsForeignKey = False
+				colvarTemConcordanciaEE.IsReadOnly = False
+				schema.Columns.Add(colvarTemConcordanciaEE)
+
+				Dim colvarMedidasAdoptarElaboradoPor As New TableSchema.TableColumn(schema)
+				colvarMedidasAdoptarElaboradoPor.ColumnName = "MedidasAdoptarElaboradoPor"
+				colvarMedidasAdoptarElaboradoPor.DataType = DbType.String
+				colvarMedidasAdoptarElaboradoPor.MaxLength = 0
+				colvarMedidasAdoptarElaboradoPor.AutoIncrement = False
+				colvarMedidasAdoptarElaboradoPor.IsNullable = True
+				colvarMedidasAdoptarElaboradoPor.IsPrimaryKey = False
+				colvarMedidasAdoptarElaboradoPor.IsForeignKey = False
+				colvarMedidasAdoptarElaboradoPor.IsReadOnly = False
+				schema.Columns.Add(colvarMedidasAdoptarElaboradoPor)
+
+				Dim colvarCondenadorId As New TableSchema.TableColumn(schema)
+				colvarCondenadorId.ColumnName = "CondenadorId"
+				colvarCondenadorId.DataType = DbType.Int32
+				colvarCondenadorId.MaxLength = 0
+				colvarCondenadorId.AutoIncrement = False
+				colvarCondenadorId.IsNullable = True
+				colvarCondenadorId.IsPrimaryKey = False
+				colvarCondenadorId.IsForeignKey = False
+				colvarCondenadorId.IsReadOnly = False
+				schema.Columns.Add(colvarCondenadorId)
+
+				Dim colvarDataRelatorioMedidasAdoptar As New TableSchema.TableColumn(schema)
+				colvarDataRelatorioMedidasAdoptar.ColumnName = "DataRelatorioMedidasAdoptar"
+				colvarDataRelatorioMedidasAdoptar.DataType = DbType.DateTime
+				colvarDataRelatorioMedidasAdoptar.MaxLength = 0
+				colvarDataRelatorioMedidasAdoptar.AutoIncrement = False
+				colvarDataRelatorioMedidasAdoptar.IsNullable = True
+				colvarDataRelatorioMedidasAdoptar.IsPrimaryKey = False
+				colvarDataRelatorioMedidasAdoptar.IsForeignKey = False
+				colvarDataRelatorioMedidasAdoptar.IsReadOnly = False
+				schema.Columns.Add(colvarDataRelatorioMedidasAdoptar)
+
+				Dim colvarDataConcordanciaEE As New TableSchema.TableColumn(schema)
+				colvarDataConcordanciaEE.ColumnName = "DataConcordanciaEE"
+				colvarDataConcordanciaEE.DataType = DbType.DateTime
+				colvarDataConcordanciaEE.MaxLength = 0
+				colvarDataConcordanciaEE.AutoIncrement = False
+				colvarDataConcordanciaEE.IsNullable = True
+				colvarDataConcordanciaEE.IsPrimaryKey = False
+				colvarDataConcordanciaEE.IsForeignKey = False
+				colvarDataConcordanciaEE.IsReadOnly = False
+				schema.Columns.Add(colvarDataConcordanciaEE)
+
+				Dim colvarEstado As New TableSchema.TableColumn(schema)
+				colvarEstado.ColumnName = "Estado"
+				colvarEstado.DataType = DbType.Int32
+				colvarEstado.MaxLength = 0
+				colvarEstado.AutoIncrement = False
+				colvarEstado.IsNullable = True
+				colvarEstado.IsPrimaryKey = False
+				colvarEstado.IsForeignKey = False
+				colvarEstado.IsReadOnly = False
+				schema.Columns.Add(colvarEstado)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_ProcessoNEE", schema)
 			End If
@@ -405,6 +592,456 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.ObseracoesFC, value)
 			End Set
 		End Property
+
+		<XmlAttribute("TemNecessidadesVisao")> _
+		Public Property TemNecessidadesVisao() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesVisao)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.TemNecessidadesVisao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemNecessidadesVisaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesVisao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesVisao)
+				If Not value Then
+					SetColumnValue(Columns.TemNecessidadesVisao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TemNecessidadesVisao, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TemNecessidadesAudicao")> _
+		Public Property TemNecessidadesAudicao() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesAudicao)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.TemNecessidadesAudicao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemNecessidadesAudicaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesAudicao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesAudicao)
+				If Not value Then
+					SetColumnValue(Columns.TemNecessidadesAudicao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TemNecessidadesAudicao, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TemNecessidadesMotora")> _
+		Public Property TemNecessidadesMotora() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesMotora)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.TemNecessidadesMotora, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemNecessidadesMotoraHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesMotora) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesMotora)
+				If Not value Then
+					SetColumnValue(Columns.TemNecessidadesMotora, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TemNecessidadesMotora, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TemNecessidadesCognitiva")> _
+		Public Property TemNecessidadesCognitiva() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesCognitiva)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.TemNecessidadesCognitiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemNecessidadesCognitivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesCognitiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesCognitiva)
+				If Not value Then
+					SetColumnValue(Columns.TemNecessidadesCognitiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TemNecessidadesCognitiva, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TemNecessidadesEmocionalPersonalidade")> _
+		Public Property TemNecessidadesEmocionalPersonalidade() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesEmocionalPersonalidade)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.TemNecessidadesEmocionalPersonalidade, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemNecessidadesEmocionalPersonalidadeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesEmocionalPersonalidade) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesEmocionalPersonalidade)
+				If Not value Then
+					SetColumnValue(Columns.TemNecessidadesEmocionalPersonalidade, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TemNecessidadesEmocionalPersonalidade, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TemNecessidadesSaude")> _
+		Public Property TemNecessidadesSaude() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesSaude)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.TemNecessidadesSaude, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemNecessidadesSaudeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesSaude) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesSaude)
+				If Not value Then
+					SetColumnValue(Columns.TemNecessidadesSaude, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TemNecessidadesSaude, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TemNecessidadesComunicacional")> _
+		Public Property TemNecessidadesComunicacional() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesComunicacional)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.TemNecessidadesComunicacional, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemNecessidadesComunicacionalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesComunicacional) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemNecessidadesComunicacional)
+				If Not value Then
+					SetColumnValue(Columns.TemNecessidadesComunicacional, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TemNecessidadesComunicacional, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NecessidadeConfirmada")> _
+		Public Property NecessidadeConfirmada() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NecessidadeConfirmada)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NecessidadeConfirmada, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NecessidadeConfirmadaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NecessidadeConfirmada) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NecessidadeConfirmada)
+				If Not value Then
+					SetColumnValue(Columns.NecessidadeConfirmada, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NecessidadeConfirmada, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RazoesNecessidade")> _
+		Public Property RazoesNecessidade() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.RazoesNecessidade)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.RazoesNecessidade, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_ProfessorProposta")> _
+		Public Property Fk_ProfessorProposta() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_ProfessorProposta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ProfessorPropostaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta)
+				If Not value Then
+					SetColumnValue(Columns.Fk_ProfessorProposta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_ProfessorProposta, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("MedidasAdoptar")> _
+		Public Property MedidasAdoptar() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.MedidasAdoptar)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.MedidasAdoptar, value)
+			End Set
+		End Property
+
+		<XmlAttribute("TemConcordanciaEE")> _
+		Public Property TemConcordanciaEE() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemConcordanciaEE)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.TemConcordanciaEE, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TemConcordanciaEEHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.TemConcordanciaEE) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.TemConcordanciaEE)
+				If Not value Then
+					SetColumnValue(Columns.TemConcordanciaEE, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TemConcordanciaEE, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("MedidasAdoptarElaboradoPor")> _
+		Public Property MedidasAdoptarElaboradoPor() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.MedidasAdoptarElaboradoPor)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.MedidasAdoptarElaboradoPor, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CondenadorId")> _
+		Public Property CondenadorId() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CondenadorId)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.CondenadorId, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CondenadorIdHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CondenadorId) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CondenadorId)
+				If Not value Then
+					SetColumnValue(Columns.CondenadorId, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CondenadorId, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataRelatorioMedidasAdoptar")> _
+		Public Property DataRelatorioMedidasAdoptar() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataRelatorioMedidasAdoptar)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataRelatorioMedidasAdoptar, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataRelatorioMedidasAdoptarHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataRelatorioMedidasAdoptar) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataRelatorioMedidasAdoptar)
+				If Not value Then
+					SetColumnValue(Columns.DataRelatorioMedidasAdoptar, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataRelatorioMedidasAdoptar, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataConcordanciaEE")> _
+		Public Property DataConcordanciaEE() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataConcordanciaEE, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataConcordanciaEEHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE)
+				If Not value Then
+					SetColumnValue(Columns.DataConcordanciaEE, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataConcordanciaEE, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Estado")> _
+		Public Property Estado() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Estado)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Estado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EstadoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Estado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Estado)
+				If Not value Then
+					SetColumnValue(Columns.Estado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Estado, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -468,6 +1105,108 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property TemNecessidadesVisaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TemNecessidadesAudicaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(11)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TemNecessidadesMotoraColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(12)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TemNecessidadesCognitivaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(13)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TemNecessidadesEmocionalPersonalidadeColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(14)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TemNecessidadesSaudeColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(15)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TemNecessidadesComunicacionalColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(16)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NecessidadeConfirmadaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(17)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property RazoesNecessidadeColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(18)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_ProfessorPropostaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(19)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property MedidasAdoptarColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(20)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TemConcordanciaEEColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(21)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property MedidasAdoptarElaboradoPorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(22)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CondenadorIdColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(23)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataRelatorioMedidasAdoptarColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(24)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataConcordanciaEEColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(25)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property EstadoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(26)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -483,6 +1222,23 @@ Namespace DALENSINOBASICO
 			Public Shared ObseracoesAP As String = "ObseracoesAP"
 			Public Shared ObseracoesFA As String = "ObseracoesFA"
 			Public Shared ObseracoesFC As String = "ObseracoesFC"
+			Public Shared TemNecessidadesVisao As String = "TemNecessidadesVisao"
+			Public Shared TemNecessidadesAudicao As String = "TemNecessidadesAudicao"
+			Public Shared TemNecessidadesMotora As String = "TemNecessidadesMotora"
+			Public Shared TemNecessidadesCognitiva As String = "TemNecessidadesCognitiva"
+			Public Shared TemNecessidadesEmocionalPersonalidade As String = "TemNecessidadesEmocionalPersonalidade"
+			Public Shared TemNecessidadesSaude As String = "TemNecessidadesSaude"
+			Public Shared TemNecessidadesComunicacional As String = "TemNecessidadesComunicacional"
+			Public Shared NecessidadeConfirmada As String = "NecessidadeConfirmada"
+			Public Shared RazoesNecessidade As String = "RazoesNecessidade"
+			Public Shared Fk_ProfessorProposta As String = "FK_ProfessorProposta"
+			Public Shared MedidasAdoptar As String = "MedidasAdoptar"
+			Public Shared TemConcordanciaEE As String = "TemConcordanciaEE"
+			Public Shared MedidasAdoptarElaboradoPor As String = "MedidasAdoptarElaboradoPor"
+			Public Shared CondenadorId As String = "CondenadorId"
+			Public Shared DataRelatorioMedidasAdoptar As String = "DataRelatorioMedidasAdoptar"
+			Public Shared DataConcordanciaEE As String = "DataConcordanciaEE"
+			Public Shared Estado As String = "Estado"
 		End Structure
 #End Region
 	End Class

@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarProtocoloX As New TableSchema.TableColumn(schema)
 				colvarProtocoloX.ColumnName = "ProtocoloX"
-				colvarProtocoloX.DataType = DbType.Int32
+				colvarProtocoloX.DataType = DbType.String
 				colvarProtocoloX.MaxLength = 0
 				colvarProtocoloX.AutoIncrement = False
 				colvarProtocoloX.IsNullable = True
@@ -150,32 +150,12 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("ProtocoloX")> _
-		Public Property ProtocoloX() As Integer
+		Public Property ProtocoloX() As String
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ProtocoloX)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.ProtocoloX)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.ProtocoloX, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ProtocoloXHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ProtocoloX) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ProtocoloX)
-				If Not value Then
-					SetColumnValue(Columns.ProtocoloX, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ProtocoloX, 0)
-				End If
 			End Set
 		End Property
 #End Region

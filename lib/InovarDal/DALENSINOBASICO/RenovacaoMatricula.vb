@@ -187,7 +187,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarLeii As New TableSchema.TableColumn(schema)
 				colvarLeii.ColumnName = "Leii"
-				colvarLeii.DataType = DbType.String
+				colvarLeii.DataType = DbType.Int32
 				colvarLeii.MaxLength = 0
 				colvarLeii.AutoIncrement = False
 				colvarLeii.IsNullable = True
@@ -305,6 +305,237 @@ Namespace DALENSINOBASICO
 				colvarTransita.IsForeignKey = False
 				colvarTransita.IsReadOnly = False
 				schema.Columns.Add(colvarTransita)
+
+				Dim colvarFk_EncarregadoEducacao As New TableSchema.TableColumn(schema)
+				colvarFk_EncarregadoEducacao.ColumnName = "FK_EncarregadoEducacao"
+				colvarFk_EncarregadoEducacao.DataType = DbType.Int32
+				colvarFk_EncarregadoEducacao.MaxLength = 0
+				colvarFk_EncarregadoEducacao.AutoIncrement = False
+				colvarFk_EncarregadoEducacao.IsNullable = True
+				colvarFk_EncarregadoEducacao.IsPrimaryKey = False
+				colvarFk_EncarregadoEducacao.IsForeignKey = False
+				colvarFk_EncarregadoEducacao.IsReadOnly = False
+				schema.Columns.Add(colvarFk_EncarregadoEducacao)
+
+				Dim colvarTipoEE As New TableSchema.TableColumn(schema)
+				colvarTipoEE.ColumnName = "TipoEE"
+				colvarTipoEE.DataType = DbType.Int32
+				colvarTipoEE.MaxLength = 0
+				colvarTipoEE.AutoIncrement = False
+				colvarTipoEE.IsNullable = True
+				colvarTipoEE.IsPrimaryKey = False
+				colvarTipoEE.IsForeignKey = False
+				colvarTipoEE.IsReadOnly = False
+				schema.Columns.Add(colvarTipoEE)
+
+				Dim colvarTelefone As New TableSchema.TableColumn(schema)
+				colvarTelefone.ColumnName = "Telefone"
+				colvarTelefone.DataType = DbType.String
+				colvarTelefone.MaxLength = 0
+				colvarTelefone.AutoIncrement = False
+				colvarTelefone.IsNullable = True
+				colvarTelefone.IsPrimaryKey = False
+				colvarTelefone.IsForeignKey = False
+				colvarTelefone.IsReadOnly = False
+				schema.Columns.Add(colvarTelefone)
+
+				Dim colvarTelemovel As New TableSchema.TableColumn(schema)
+				colvarTelemovel.ColumnName = "Telemovel"
+				colvarTelemovel.DataType = DbType.String
+				colvarTelemovel.MaxLength = 0
+				colvarTelemovel.AutoIncrement = False
+				colvarTelemovel.IsNullable = True
+				colvarTelemovel.IsPrimaryKey = False
+				colvarTelemovel.IsForeignKey = False
+				colvarTelemovel.IsReadOnly = False
+				schema.Columns.Add(colvarTelemovel)
+
+				Dim colvarIdTipoIdentificacao As New TableSchema.TableColumn(schema)
+				colvarIdTipoIdentificacao.ColumnName = "IdTipoIdentificacao"
+				colvarIdTipoIdentificacao.DataType = DbType.Int32
+				colvarIdTipoIdentificacao.MaxLength = 0
+				colvarIdTipoIdentificacao.AutoIncrement = False
+				colvarIdTipoIdentificacao.IsNullable = True
+				colvarIdTipoIdentificacao.IsPrimaryKey = False
+				colvarIdTipoIdentificacao.IsForeignKey = False
+				colvarIdTipoIdentificacao.IsReadOnly = False
+				schema.Columns.Add(colvarIdTipoIdentificacao)
+
+				Dim colvarNumIdentificacao As New TableSchema.TableColumn(schema)
+				colvarNumIdentificacao.ColumnName = "NumIdentificacao"
+				colvarNumIdentificacao.DataType = DbType.Int32
+				colvarNumIdentificacao.MaxLength = 0
+				colvarNumIdentificacao.AutoIncrement = False
+				colvarNumIdentificacao.IsNullable = True
+				colvarNumIdentificacao.IsPrimaryKey = False
+				colvarNumIdentificacao.IsForeignKey = False
+				colvarNumIdentificacao.IsReadOnly = False
+				schema.Columns.Add(colvarNumIdentificacao)
+
+				Dim colvarDataNascimento As New TableSchema.TableColumn(schema)
+				colvarDataNascimento.ColumnName = "DataNascimento"
+				colvarDataNascimento.DataType = DbType.DateTime
+				colvarDataNascimento.MaxLength = 0
+				colvarDataNascimento.AutoIncrement = False
+				colvarDataNascimento.IsNullable = True
+				colvarDataNascimento.IsPrimaryKey = False
+				colvarDataNascimento.IsForeignKey = False
+				colvarDataNascimento.IsReadOnly = False
+				schema.Columns.Add(colvarDataNascimento)
+
+				Dim colvarSexo As New TableSchema.TableColumn(schema)
+				colvarSexo.ColumnName = "Sexo"
+				colvarSexo.DataType = DbType.String
+				colvarSexo.MaxLength = 0
+				colvarSexo.AutoIncrement = False
+				colvarSexo.IsNullable = True
+				colvarSexo.IsPrimaryKey = False
+				colvarSexo.IsForeignKey = False
+				colvarSexo.IsReadOnly = False
+				schema.Columns.Add(colvarSexo)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
+				colvarModifiedOn.ColumnName = "ModifiedOn"
+				colvarModifiedOn.DataType = DbType.DateTime
+				colvarModifiedOn.MaxLength = 0
+				colvarModifiedOn.AutoIncrement = False
+				colvarModifiedOn.IsNullable = True
+				colvarModifiedOn.IsPrimaryKey = False
+				colvarModifiedOn.IsForeignKey = False
+				colvarModifiedOn.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedOn)
+
+				Dim colvarIdOfertaComplementar As New TableSchema.TableColumn(schema)
+				colvarIdOfertaComplementar.ColumnName = "IdOfertaComplementar"
+				colvarIdOfertaComplementar.DataType = DbType.Int32
+				colvarIdOfertaComplementar.MaxLength = 0
+				colvarIdOfertaComplementar.AutoIncrement = False
+				colvarIdOfertaComplementar.IsNullable = True
+				colvarIdOfertaComplementar.IsPrimaryKey = False
+				colvarIdOfertaComplementar.IsForeignKey = False
+				colvarIdOfertaComplementar.IsReadOnly = False
+				schema.Columns.Add(colvarIdOfertaComplementar)
+
+				Dim colvarNomeEscolaIrmaoFrequenta As New TableSchema.TableColumn(schema)
+				colvarNomeEscolaIrmaoFrequenta.ColumnName = "NomeEscolaIrmaoFrequenta"
+				colvarNomeEscolaIrmaoFrequenta.DataType = DbType.String
+				colvarNomeEscolaIrmaoFrequenta.MaxLength = 0
+				colvarNomeEscolaIrmaoFrequenta.AutoIncrement = False
+				colvarNomeEscolaIrmaoFrequenta.IsNullable = True
+				colvarNomeEscolaIrmaoFrequenta.IsPrimaryKey = False
+				colvarNomeEscolaIrmaoFrequenta.IsForeignKey = False
+				colvarNomeEscolaIrmaoFrequenta.IsReadOnly = False
+				schema.Columns.Add(colvarNomeEscolaIrmaoFrequenta)
+
+				Dim colvarNomeIrmao As New TableSchema.TableColumn(schema)
+				colvarNomeIrmao.ColumnName = "NomeIrmao"
+				colvarNomeIrmao.DataType = DbType.String
+				colvarNomeIrmao.MaxLength = 0
+				colvarNomeIrmao.AutoIncrement = False
+				colvarNomeIrmao.IsNullable = True
+				colvarNomeIrmao.IsPrimaryKey = False
+				colvarNomeIrmao.IsForeignKey = False
+				colvarNomeIrmao.IsReadOnly = False
+				schema.Columns.Add(colvarNomeIrmao)
+
+				Dim colvarAnoEscolaridadeIrmao As New TableSchema.TableColumn(schema)
+				colvarAnoEscolaridadeIrmao.ColumnName = "AnoEscolaridadeIrmao"
+				colvarAnoEscolaridadeIrmao.DataType = DbType.Int32
+				colvarAnoEscolaridadeIrmao.MaxLength = 0
+				colvarAnoEscolaridadeIrmao.AutoIncrement = False
+				colvarAnoEscolaridadeIrmao.IsNullable = True
+				colvarAnoEscolaridadeIrmao.IsPrimaryKey = False
+				colvarAnoEscolaridadeIrmao.IsForeignKey = False
+				colvarAnoEscolaridadeIrmao.IsReadOnly = False
+				schema.Columns.Add(colvarAnoEscolaridadeIrmao)
+
+				Dim colvarIdadeIrmao As New TableSchema.TableColumn(schema)
+				colvarIdadeIrmao.ColumnName = "IdadeIrmao"
+				colvarIdadeIrmao.DataType = DbType.Int32
+				colvarIdadeIrmao.MaxLength = 0
+				colvarIdadeIrmao.AutoIncrement = False
+				colvarIdadeIrmao.IsNullable = True
+				colvarIdadeIrmao.IsPrimaryKey = False
+				colvarIdadeIrmao.IsForeignKey = False
+				colvarIdadeIrmao.IsReadOnly = False
+				schema.Columns.Add(colvarIdadeIrmao)
+
+				Dim colvarMoralNaEscolaPretendida As New TableSchema.TableColumn(schema)
+				colvarMoralNaEscolaPretendida.ColumnName = "MoralNaEscolaPretendida"
+				colvarMoralNaEscolaPretendida.DataType = DbType.String
+				colvarMoralNaEscolaPretendida.MaxLength = 0
+				colvarMoralNaEscolaPretendida.AutoIncrement = False
+				colvarMoralNaEscolaPretendida.IsNullable = True
+				colvarMoralNaEscolaPretendida.IsPrimaryKey = False
+				colvarMoralNaEscolaPretendida.IsForeignKey = False
+				colvarMoralNaEscolaPretendida.IsReadOnly = False
+				schema.Columns.Add(colvarMoralNaEscolaPretendida)
+
+				Dim colvarNomeMoralNaEscolaPretendida As New TableSchema.TableColumn(schema)
+				colvarNomeMoralNaEscolaPretendida.ColumnName = "NomeMoralNaEscolaPretendida"
+				colvarNomeMoralNaEscolaPretendida.DataType = DbType.String
+				colvarNomeMoralNaEscolaPretendida.MaxLength = 0
+				colvarNomeMoralNaEscolaPretendida.AutoIncrement = False
+				colvarNomeMoralNaEscolaPretendida.IsNullable = True
+				colvarNomeMoralNaEscolaPretendida.IsPrimaryKey = False
+				colvarNomeMoralNaEscolaPretendida.IsForeignKey = False
+				colvarNomeMoralNaEscolaPretendida.IsReadOnly = False
+				schema.Columns.Add(colvarNomeMoralNaEscolaPretendida)
+
+				Dim colvarLEIEscolaPretendida As New TableSchema.TableColumn(schema)
+				colvarLEIEscolaPretendida.ColumnName = "LEIEscolaPretendida"
+				colvarLEIEscolaPretendida.DataType = DbType.String
+				colvarLEIEscolaPretendida.MaxLength = 0
+				colvarLEIEscolaPretendida.AutoIncrement = False
+				colvarLEIEscolaPretendida.IsNullable = True
+				colvarLEIEscolaPretendida.IsPrimaryKey = False
+				colvarLEIEscolaPretendida.IsForeignKey = False
+				colvarLEIEscolaPretendida.IsReadOnly = False
+				schema.Columns.Add(colvarLEIEscolaPretendida)
+
+				Dim colvarLEIIEscolaPretendida As New TableSchema.TableColumn(schema)
+				colvarLEIIEscolaPretendida.ColumnName = "LEIIEscolaPretendida"
+				colvarLEIIEscolaPretendida.DataType = DbType.String
+				colvarLEIIEscolaPretendida.MaxLength = 0
+				colvarLEIIEscolaPretendida.AutoIncrement = False
+				colvarLEIIEscolaPretendida.IsNullable = True
+				colvarLEIIEscolaPretendida.IsPrimaryKey = False
+				colvarLEIIEscolaPretendida.IsForeignKey = False
+				colvarLEIIEscolaPretendida.IsReadOnly = False
+				schema.Columns.Add(colvarLEIIEscolaPretendida)
+
+				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
+				colvarObservacoes.ColumnName = "Observacoes"
+				colvarObservacoes.DataType = DbType.String
+				colvarObservacoes.MaxLength = 0
+				colvarObservacoes.AutoIncrement = False
+				colvarObservacoes.IsNullable = True
+				colvarObservacoes.IsPrimaryKey = False
+				colvarObservacoes.IsForeignKey = False
+				colvarObservacoes.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoes)
+
+				Dim colvarAreaCurricularDesc As New TableSchema.TableColumn(schema)
+				colvarAreaCurricularDesc.ColumnName = "AreaCurricularDesc"
+				colvarAreaCurricularDesc.DataType = DbType.String
+				colvarAreaCurricularDesc.MaxLength = 0
+				colvarAreaCurricularDesc.AutoIncrement = False
+				colvarAreaCurricularDesc.IsNullable = True
+				colvarAreaCurricularDesc.IsPrimaryKey = False
+				colvarAreaCurricularDesc.IsForeignKey = False
+				colvarAreaCurricularDesc.IsReadOnly = False
+				schema.Columns.Add(colvarAreaCurricularDesc)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_RenovacaoMatricula", schema)
@@ -549,12 +780,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Leii")> _
-		Public Property Leii() As String
+		Public Property Leii() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Leii)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Leii)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Leii, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property LeiiHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Leii) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Leii)
+				If Not value Then
+					SetColumnValue(Columns.Leii, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Leii, 0)
+				End If
 			End Set
 		End Property
 
@@ -817,6 +1068,416 @@ Namespace DALENSINOBASICO
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_EncarregadoEducacao")> _
+		Public Property Fk_EncarregadoEducacao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_EncarregadoEducacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_EncarregadoEducacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_EncarregadoEducacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_EncarregadoEducacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_EncarregadoEducacao)
+				If Not value Then
+					SetColumnValue(Columns.Fk_EncarregadoEducacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_EncarregadoEducacao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TipoEE")> _
+		Public Property TipoEE() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEE)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.TipoEE, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TipoEEHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEE) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoEE)
+				If Not value Then
+					SetColumnValue(Columns.TipoEE, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TipoEE, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Telefone")> _
+		Public Property Telefone() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Telefone)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Telefone, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Telemovel")> _
+		Public Property Telemovel() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Telemovel)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Telemovel, value)
+			End Set
+		End Property
+
+		<XmlAttribute("IdTipoIdentificacao")> _
+		Public Property IdTipoIdentificacao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoIdentificacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IdTipoIdentificacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IdTipoIdentificacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoIdentificacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdTipoIdentificacao)
+				If Not value Then
+					SetColumnValue(Columns.IdTipoIdentificacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IdTipoIdentificacao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumIdentificacao")> _
+		Public Property NumIdentificacao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumIdentificacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumIdentificacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumIdentificacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumIdentificacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumIdentificacao)
+				If Not value Then
+					SetColumnValue(Columns.NumIdentificacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumIdentificacao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataNascimento")> _
+		Public Property DataNascimento() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimento)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataNascimento, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataNascimentoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimento) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimento)
+				If Not value Then
+					SetColumnValue(Columns.DataNascimento, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataNascimento, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Sexo")> _
+		Public Property Sexo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Sexo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Sexo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedOn")> _
+		Public Property ModifiedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.ModifiedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ModifiedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If Not value Then
+					SetColumnValue(Columns.ModifiedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ModifiedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("IdOfertaComplementar")> _
+		Public Property IdOfertaComplementar() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdOfertaComplementar)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IdOfertaComplementar, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IdOfertaComplementarHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IdOfertaComplementar) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdOfertaComplementar)
+				If Not value Then
+					SetColumnValue(Columns.IdOfertaComplementar, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IdOfertaComplementar, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NomeEscolaIrmaoFrequenta")> _
+		Public Property NomeEscolaIrmaoFrequenta() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeEscolaIrmaoFrequenta)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeEscolaIrmaoFrequenta, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NomeIrmao")> _
+		Public Property NomeIrmao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeIrmao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeIrmao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("AnoEscolaridadeIrmao")> _
+		Public Property AnoEscolaridadeIrmao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoEscolaridadeIrmao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.AnoEscolaridadeIrmao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoEscolaridadeIrmaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AnoEscolaridadeIrmao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoEscolaridadeIrmao)
+				If Not value Then
+					SetColumnValue(Columns.AnoEscolaridadeIrmao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AnoEscolaridadeIrmao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("IdadeIrmao")> _
+		Public Property IdadeIrmao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdadeIrmao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.IdadeIrmao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property IdadeIrmaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IdadeIrmao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdadeIrmao)
+				If Not value Then
+					SetColumnValue(Columns.IdadeIrmao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.IdadeIrmao, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("MoralNaEscolaPretendida")> _
+		Public Property MoralNaEscolaPretendida() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.MoralNaEscolaPretendida)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.MoralNaEscolaPretendida, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NomeMoralNaEscolaPretendida")> _
+		Public Property NomeMoralNaEscolaPretendida() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeMoralNaEscolaPretendida)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeMoralNaEscolaPretendida, value)
+			End Set
+		End Property
+
+		<XmlAttribute("LEIEscolaPretendida")> _
+		Public Property LEIEscolaPretendida() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.LEIEscolaPretendida)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.LEIEscolaPretendida, value)
+			End Set
+		End Property
+
+		<XmlAttribute("LEIIEscolaPretendida")> _
+		Public Property LEIIEscolaPretendida() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.LEIIEscolaPretendida)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.LEIIEscolaPretendida, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacoes, value)
+			End Set
+		End Property
+
+		<XmlAttribute("AreaCurricularDesc")> _
+		Public Property AreaCurricularDesc() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.AreaCurricularDesc)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.AreaCurricularDesc, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -952,6 +1613,132 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Fk_EncarregadoEducacaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(22)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TipoEEColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(23)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TelefoneColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(24)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(25)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property IdTipoIdentificacaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(26)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumIdentificacaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(27)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataNascimentoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(28)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(29)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(30)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(31)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property IdOfertaComplementarColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(32)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NomeEscolaIrmaoFrequentaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(33)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NomeIrmaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(34)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AnoEscolaridadeIrmaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(35)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property IdadeIrmaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(36)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property MoralNaEscolaPretendidaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(37)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NomeMoralNaEscolaPretendidaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(38)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property LEIEscolaPretendidaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(39)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property LEIIEscolaPretendidaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(40)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(41)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AreaCurricularDescColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(42)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -979,6 +1766,27 @@ Namespace DALENSINOBASICO
 			Public Shared NomeEE As String = "NomeEE"
 			Public Shared TemIrmaosNasEscolasPretendidas As String = "TemIrmaosNasEscolasPretendidas"
 			Public Shared Transita As String = "Transita"
+			Public Shared Fk_EncarregadoEducacao As String = "FK_EncarregadoEducacao"
+			Public Shared TipoEE As String = "TipoEE"
+			Public Shared Telefone As String = "Telefone"
+			Public Shared Telemovel As String = "Telemovel"
+			Public Shared IdTipoIdentificacao As String = "IdTipoIdentificacao"
+			Public Shared NumIdentificacao As String = "NumIdentificacao"
+			Public Shared DataNascimento As String = "DataNascimento"
+			Public Shared Sexo As String = "Sexo"
+			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared ModifiedOn As String = "ModifiedOn"
+			Public Shared IdOfertaComplementar As String = "IdOfertaComplementar"
+			Public Shared NomeEscolaIrmaoFrequenta As String = "NomeEscolaIrmaoFrequenta"
+			Public Shared NomeIrmao As String = "NomeIrmao"
+			Public Shared AnoEscolaridadeIrmao As String = "AnoEscolaridadeIrmao"
+			Public Shared IdadeIrmao As String = "IdadeIrmao"
+			Public Shared MoralNaEscolaPretendida As String = "MoralNaEscolaPretendida"
+			Public Shared NomeMoralNaEscolaPretendida As String = "NomeMoralNaEscolaPretendida"
+			Public Shared LEIEscolaPretendida As String = "LEIEscolaPretendida"
+			Public Shared LEIIEscolaPretendida As String = "LEIIEscolaPretendida"
+			Public Shared Observacoes As String = "Observacoes"
+			Public Shared AreaCurricularDesc As String = "AreaCurricularDesc"
 		End Structure
 #End Region
 	End Class

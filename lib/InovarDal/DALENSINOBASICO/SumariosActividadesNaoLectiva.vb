@@ -132,7 +132,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarFK_ActividadeNaoLectiva As New TableSchema.TableColumn(schema)
 				colvarFK_ActividadeNaoLectiva.ColumnName = "FK_ActividadeNaoLectiva"
-				colvarFK_ActividadeNaoLectiva.DataType = DbType.String
+				colvarFK_ActividadeNaoLectiva.DataType = DbType.Int32
 				colvarFK_ActividadeNaoLectiva.MaxLength = 0
 				colvarFK_ActividadeNaoLectiva.AutoIncrement = False
 				colvarFK_ActividadeNaoLectiva.IsNullable = True
@@ -362,12 +362,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("FK_ActividadeNaoLectiva")> _
-		Public Property FK_ActividadeNaoLectiva() As String
+		Public Property FK_ActividadeNaoLectiva() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.FK_ActividadeNaoLectiva)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FK_ActividadeNaoLectiva)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.FK_ActividadeNaoLectiva, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FK_ActividadeNaoLectivaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FK_ActividadeNaoLectiva) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FK_ActividadeNaoLectiva)
+				If Not value Then
+					SetColumnValue(Columns.FK_ActividadeNaoLectiva, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FK_ActividadeNaoLectiva, 0)
+				End If
 			End Set
 		End Property
 

@@ -218,6 +218,204 @@ Namespace DALENSINOBASICO
 				colvarModifiedOn.IsReadOnly = False
 				schema.Columns.Add(colvarModifiedOn)
 
+				Dim colvarPrevistas1P As New TableSchema.TableColumn(schema)
+				colvarPrevistas1P.ColumnName = "Previstas1P"
+				colvarPrevistas1P.DataType = DbType.Int32
+				colvarPrevistas1P.MaxLength = 0
+				colvarPrevistas1P.AutoIncrement = False
+				colvarPrevistas1P.IsNullable = True
+				colvarPrevistas1P.IsPrimaryKey = False
+				colvarPrevistas1P.IsForeignKey = False
+				colvarPrevistas1P.IsReadOnly = False
+				schema.Columns.Add(colvarPrevistas1P)
+
+				Dim colvarPrevistas2P As New TableSchema.TableColumn(schema)
+				colvarPrevistas2P.ColumnName = "Previstas2P"
+				colvarPrevistas2P.DataType = DbType.Int32
+				colvarPrevistas2P.MaxLength = 0
+				colvarPrevistas2P.AutoIncrement = False
+				colvarPrevistas2P.IsNullable = True
+				colvarPrevistas2P.IsPrimaryKey = False
+				colvarPrevistas2P.IsForeignKey = False
+				colvarPrevistas2P.IsReadOnly = False
+				schema.Columns.Add(colvarPrevistas2P)
+
+				Dim colvarPrevistas3P As New TableSchema.TableColumn(schema)
+				colvarPrevistas3P.ColumnName = "Previstas3P"
+				colvarPrevistas3P.DataType = DbType.Int32
+				colvarPrevistas3P.MaxLength = 0
+				colvarPrevistas3P.AutoIncrement = False
+				colvarPrevistas3P.IsNullable = True
+				colvarPrevistas3P.IsPrimaryKey = False
+				colvarPrevistas3P.IsForeignKey = False
+				colvarPrevistas3P.IsReadOnly = False
+				schema.Columns.Add(colvarPrevistas3P)
+
+				Dim colvarPrevistas1PBloqueadas As New TableSchema.TableColumn(schema)
+				colvarPrevistas1PBloqueadas.ColumnName = "Previstas1PBloqueadas"
+				colvarPrevistas1PBloqueadas.DataType = DbType.Boolean
+				colvarPrevistas1PBloqueadas.MaxLength = 0
+				colvarPrevistas1PBloqueadas.AutoIncrement = False
+				colvarPrevistas1PBloqueadas.IsNullable = True
+				colvarPrevistas1PBloqueadas.IsPrimaryKey = False
+				colvarPrevistas1PBloqueadas.IsForeignKey = False
+				colvarPrevistas1PBloqueadas.IsReadOnly = False
+				schema.Columns.Add(colvarPrevistas1PBloqueadas)
+
+				Dim colvarPrevistas2PBloqueadas As New TableSchema.TableColumn(schema)
+				colvarPrevistas2PBloqueadas.ColumnName = "Previstas2PBloqueadas"
+				colvarPrevistas2PBloqueadas.DataType = DbType.Boolean
+				colvarPrevistas2PBloqueadas.MaxLength = 0
+				colvarPrevistas2PBloqueadas.AutoIncrement = False
+				colvarPrevistas2PBloqueadas.IsNullable = True
+				colvarPrevistas2PBloqueadas.IsPrimaryKey = False
+				colvarPrevistas2PBloqueadas.IsForeignKey = False
+				colvarPrevistas2PBloqueadas.IsReadOnly = False
+				schema.Columns.Add(colvarPrevistas2PBloqueadas)
+
+				Dim colvarPrevistas3PBloqueadas As New TableSchema.TableColumn(schema)
+				colvarPrevistas3PBloqueadas.ColumnName = "Previstas3PBloqueadas"
+				colvarPrevistas3PBloqueadas.DataType = DbType.Boolean
+				colvarPrevistas3PBloqueadas.MaxLength = 0
+				colvarPrevistas3PBloqueadas.AutoIncrement = False
+				colvarPrevistas3PBloqueadas.IsNullable = True
+				colvarPrevistas3PBloqueadas.IsPrimaryKey = False
+				colvarPrevistas3PBloqueadas.IsForeignKey = False
+				colvarPrevistas3PBloqueadas.IsReadOnly = False
+				schema.Columns.Add(colvarPrevistas3PBloqueadas)
+
+				Dim colvarIntercalares1P As New TableSchema.TableColumn(schema)
+				colvarIntercalares1P.ColumnName = "Intercalares1P"
+				colvarIntercalares1P.DataType = DbType.Int32
+				colvarIntercalares1P.MaxLength = 0
+				colvarIntercalares1P.AutoIncrement = False
+				colvarIntercalares1P.IsNullable = True
+				colvarIntercalares1P.IsPrimaryKey = False
+				colvarIntercalares1P.IsForeignKey = False
+				colvarIntercalares1P.IsReadOnly = False
+				schema.Columns.Add(colvarIntercalares1P)
+
+				Dim colvarIntercalares2P As New TableSchema.TableColumn(schema)
+				colvarIntercalares2P.ColumnName = "Intercalares2P"
+				colvarIntercalares2P.DataType = DbType.Int32
+				colvarIntercalares2P.MaxLength = 0
+				colvarIntercalares2P.AutoIncrement = False
+				colvarIntercalares2P.IsNullable = True
+				colvarIntercalares2P.IsPrimaryKey = False
+				colvarIntercalares2P.IsForeignKey = False
+				colvarIntercalares2P.IsReadOnly = False
+				schema.Columns.Add(colvarIntercalares2P)
+
+				Dim colvarIntercalares3P As New TableSchema.TableColumn(schema)
+				colvarIntercalares3P.ColumnName = "Intercalares3P"
+				colvarIntercalares3P.DataType = DbType.Int32
+				colvarIntercalares3P.MaxLength = 0
+				colvarIntercalares3P.AutoIncrement = False
+				colvarIntercalares3P.IsNullable = True
+				colvarIntercalares3P.IsPrimaryKey = False
+				colvarIntercalares3P.IsForeignKey = False
+				colvarIntercalares3P.IsReadOnly = False
+				schema.Columns.Add(colvarIntercalares3P)
+
+				Dim colvarIntercalares1PBloqueadas As New TableSchema.TableColumn(schema)
+				colvarIntercalares1PBloqueadas.ColumnName = "Intercalares1PBloqueadas"
+				colvarIntercalares1PBloqueadas.DataType = DbType.Boolean
+				colvarIntercalares1PBloqueadas.MaxLength = 0
+				colvarIntercalares1PBloqueadas.AutoIncrement = False
+				colvarIntercalares1PBloqueadas.IsNullable = True
+				colvarIntercalares1PBloqueadas.IsPrimaryKey = False
+				colvarIntercalares1PBloqueadas.IsForeignKey = False
+				colvarIntercalares1PBloqueadas.IsReadOnly = False
+				schema.Columns.Add(colvarIntercalares1PBloqueadas)
+
+				Dim colvarIntercalares2PBloqueadas As New TableSchema.TableColumn(schema)
+				colvarIntercalares2PBloqueadas.ColumnName = "Intercalares2PBloqueadas"
+				colvarIntercalares2PBloqueadas.DataType = DbType.Boolean
+				colvarIntercalares2PBloqueadas.MaxLength = 0
+				colvarIntercalares2PBloqueadas.AutoIncrement = False
+				colvarIntercalares2PBloqueadas.IsNullable = True
+				colvarIntercalares2PBloqueadas.IsPrimaryKey = False
+				colvarIntercalares2PBloqueadas.IsForeignKey = False
+				colvarIntercalares2PBloqueadas.IsReadOnly = False
+				schema.Columns.Add(colvarIntercalares2PBloqueadas)
+
+				Dim colvarIntercalares3PBloqueadas As New TableSchema.TableColumn(schema)
+				colvarIntercalares3PBloqueadas.ColumnName = "Intercalares3PBloqueadas"
+				colvarIntercalares3PBloqueadas.DataType = DbType.Boolean
+				colvarIntercalares3PBloqueadas.MaxLength = 0
+				colvarIntercalares3PBloqueadas.AutoIncrement = False
+				colvarIntercalares3PBloqueadas.IsNullable = True
+				colvarIntercalares3PBloqueadas.IsPrimaryKey = False
+				colvarIntercalares3PBloqueadas.IsForeignKey = False
+				colvarIntercalares3PBloqueadas.IsReadOnly = False
+				schema.Columns.Add(colvarIntercalares3PBloqueadas)
+
+				Dim colvarFk_ProfessorSecretario As New TableSchema.TableColumn(schema)
+				colvarFk_ProfessorSecretario.ColumnName = "FK_ProfessorSecretario"
+				colvarFk_ProfessorSecretario.DataType = DbType.Int32
+				colvarFk_ProfessorSecretario.MaxLength = 0
+				colvarFk_ProfessorSecretario.AutoIncrement = False
+				colvarFk_ProfessorSecretario.IsNullable = True
+				colvarFk_ProfessorSecretario.IsPrimaryKey = False
+				colvarFk_ProfessorSecretario.IsForeignKey = False
+				colvarFk_ProfessorSecretario.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ProfessorSecretario)
+
+				Dim colvarObservacao1Periodo As New TableSchema.TableColumn(schema)
+				colvarObservacao1Periodo.ColumnName = "Observacao1Periodo"
+				colvarObservacao1Periodo.DataType = DbType.String
+				colvarObservacao1Periodo.MaxLength = 0
+				colvarObservacao1Periodo.AutoIncrement = False
+				colvarObservacao1Periodo.IsNullable = True
+				colvarObservacao1Periodo.IsPrimaryKey = False
+				colvarObservacao1Periodo.IsForeignKey = False
+				colvarObservacao1Periodo.IsReadOnly = False
+				schema.Columns.Add(colvarObservacao1Periodo)
+
+				Dim colvarObservacao2Periodo As New TableSchema.TableColumn(schema)
+				colvarObservacao2Periodo.ColumnName = "Observacao2Periodo"
+				colvarObservacao2Periodo.DataType = DbType.String
+				colvarObservacao2Periodo.MaxLength = 0
+				colvarObservacao2Periodo.AutoIncrement = False
+				colvarObservacao2Periodo.IsNullable = True
+				colvarObservacao2Periodo.IsPrimaryKey = False
+				colvarObservacao2Periodo.IsForeignKey = False
+				colvarObservacao2Periodo.IsReadOnly = False
+				schema.Columns.Add(colvarObservacao2Periodo)
+
+				Dim colvarObservacao3Periodo As New TableSchema.TableColumn(schema)
+				colvarObservacao3Periodo.ColumnName = "Observacao3Periodo"
+				colvarObservacao3Periodo.DataType = DbType.String
+				colvarObservacao3Periodo.MaxLength = 0
+				colvarObservacao3Periodo.AutoIncrement = False
+				colvarObservacao3Periodo.IsNullable = True
+				colvarObservacao3Periodo.IsPrimaryKey = False
+				colvarObservacao3Periodo.IsForeignKey = False
+				colvarObservacao3Periodo.IsReadOnly = False
+				schema.Columns.Add(colvarObservacao3Periodo)
+
+				Dim colvarFk_TempoLectivoTurmaDTTempoAtende As New TableSchema.TableColumn(schema)
+				colvarFk_TempoLectivoTurmaDTTempoAtende.ColumnName = "FK_TempoLectivoTurmaDTTempoAtende"
+				colvarFk_TempoLectivoTurmaDTTempoAtende.DataType = DbType.Int32
+				colvarFk_TempoLectivoTurmaDTTempoAtende.MaxLength = 0
+				colvarFk_TempoLectivoTurmaDTTempoAtende.AutoIncrement = False
+				colvarFk_TempoLectivoTurmaDTTempoAtende.IsNullable = True
+				colvarFk_TempoLectivoTurmaDTTempoAtende.IsPrimaryKey = False
+				colvarFk_TempoLectivoTurmaDTTempoAtende.IsForeignKey = False
+				colvarFk_TempoLectivoTurmaDTTempoAtende.IsReadOnly = False
+				schema.Columns.Add(colvarFk_TempoLectivoTurmaDTTempoAtende)
+
+				Dim colvarNumeroOfertaCurso As New TableSchema.TableColumn(schema)
+				colvarNumeroOfertaCurso.ColumnName = "NumeroOfertaCurso"
+				colvarNumeroOfertaCurso.DataType = DbType.Int32
+				colvarNumeroOfertaCurso.MaxLength = 0
+				colvarNumeroOfertaCurso.AutoIncrement = False
+				colvarNumeroOfertaCurso.IsNullable = True
+				colvarNumeroOfertaCurso.IsPrimaryKey = False
+				colvarNumeroOfertaCurso.IsForeignKey = False
+				colvarNumeroOfertaCurso.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroOfertaCurso)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_Turma", schema)
 			End If
@@ -549,6 +747,486 @@ Namespace DALENSINOBASICO
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Previstas1P")> _
+		Public Property Previstas1P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas1P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Previstas1P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Previstas1PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas1P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas1P)
+				If Not value Then
+					SetColumnValue(Columns.Previstas1P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas1P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas2P")> _
+		Public Property Previstas2P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas2P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Previstas2P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Previstas2PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas2P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas2P)
+				If Not value Then
+					SetColumnValue(Columns.Previstas2P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas2P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas3P")> _
+		Public Property Previstas3P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas3P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Previstas3P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Previstas3PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas3P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Previstas3P)
+				If Not value Then
+					SetColumnValue(Columns.Previstas3P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas3P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas1PBloqueadas")> _
+		Public Property Previstas1PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas1PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Previstas1PBloqueadas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Previstas1PBloqueadasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas1PBloqueadas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas1PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Previstas1PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas1PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas2PBloqueadas")> _
+		Public Property Previstas2PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas2PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Previstas2PBloqueadas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Previstas2PBloqueadasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas2PBloqueadas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas2PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Previstas2PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas2PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Previstas3PBloqueadas")> _
+		Public Property Previstas3PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas3PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Previstas3PBloqueadas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Previstas3PBloqueadasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas3PBloqueadas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Previstas3PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Previstas3PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Previstas3PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares1P")> _
+		Public Property Intercalares1P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares1P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Intercalares1P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Intercalares1PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares1P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares1P)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares1P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares1P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares2P")> _
+		Public Property Intercalares2P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares2P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Intercalares2P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Intercalares2PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares2P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares2P)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares2P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares2P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares3P")> _
+		Public Property Intercalares3P() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares3P)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Intercalares3P, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Intercalares3PHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares3P) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Intercalares3P)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares3P, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares3P, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares1PBloqueadas")> _
+		Public Property Intercalares1PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares1PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Intercalares1PBloqueadas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Intercalares1PBloqueadasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares1PBloqueadas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares1PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares1PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares1PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares2PBloqueadas")> _
+		Public Property Intercalares2PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares2PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Intercalares2PBloqueadas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Intercalares2PBloqueadasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares2PBloqueadas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares2PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares2PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares2PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Intercalares3PBloqueadas")> _
+		Public Property Intercalares3PBloqueadas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares3PBloqueadas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Intercalares3PBloqueadas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Intercalares3PBloqueadasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares3PBloqueadas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Intercalares3PBloqueadas)
+				If Not value Then
+					SetColumnValue(Columns.Intercalares3PBloqueadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Intercalares3PBloqueadas, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_ProfessorSecretario")> _
+		Public Property Fk_ProfessorSecretario() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_ProfessorSecretario, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ProfessorSecretarioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario)
+				If Not value Then
+					SetColumnValue(Columns.Fk_ProfessorSecretario, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_ProfessorSecretario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Observacao1Periodo")> _
+		Public Property Observacao1Periodo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacao1Periodo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacao1Periodo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Observacao2Periodo")> _
+		Public Property Observacao2Periodo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacao2Periodo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacao2Periodo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Observacao3Periodo")> _
+		Public Property Observacao3Periodo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacao3Periodo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacao3Periodo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_TempoLectivoTurmaDTTempoAtende")> _
+		Public Property Fk_TempoLectivoTurmaDTTempoAtende() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TempoLectivoTurmaDTTempoAtende)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_TempoLectivoTurmaDTTempoAtende, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_TempoLectivoTurmaDTTempoAtendeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TempoLectivoTurmaDTTempoAtende) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TempoLectivoTurmaDTTempoAtende)
+				If Not value Then
+					SetColumnValue(Columns.Fk_TempoLectivoTurmaDTTempoAtende, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_TempoLectivoTurmaDTTempoAtende, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroOfertaCurso")> _
+		Public Property NumeroOfertaCurso() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroOfertaCurso)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumeroOfertaCurso, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroOfertaCursoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroOfertaCurso) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroOfertaCurso)
+				If Not value Then
+					SetColumnValue(Columns.NumeroOfertaCurso, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroOfertaCurso, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -636,6 +1314,114 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Previstas1PColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(14)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Previstas2PColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(15)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Previstas3PColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(16)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Previstas1PBloqueadasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(17)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Previstas2PBloqueadasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(18)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Previstas3PBloqueadasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(19)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Intercalares1PColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(20)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Intercalares2PColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(21)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Intercalares3PColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(22)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Intercalares1PBloqueadasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(23)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Intercalares2PBloqueadasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(24)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Intercalares3PBloqueadasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(25)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_ProfessorSecretarioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(26)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Observacao1PeriodoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(27)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Observacao2PeriodoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(28)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Observacao3PeriodoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(29)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_TempoLectivoTurmaDTTempoAtendeColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(30)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumeroOfertaCursoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(31)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -655,6 +1441,24 @@ Namespace DALENSINOBASICO
 			Public Shared HoraTermoDTAtende As String = "HoraTermoDTAtende"
 			Public Shared MigrouTurmaParaNovoAno As String = "MigrouTurmaParaNovoAno"
 			Public Shared ModifiedOn As String = "ModifiedOn"
+			Public Shared Previstas1P As String = "Previstas1P"
+			Public Shared Previstas2P As String = "Previstas2P"
+			Public Shared Previstas3P As String = "Previstas3P"
+			Public Shared Previstas1PBloqueadas As String = "Previstas1PBloqueadas"
+			Public Shared Previstas2PBloqueadas As String = "Previstas2PBloqueadas"
+			Public Shared Previstas3PBloqueadas As String = "Previstas3PBloqueadas"
+			Public Shared Intercalares1P As String = "Intercalares1P"
+			Public Shared Intercalares2P As String = "Intercalares2P"
+			Public Shared Intercalares3P As String = "Intercalares3P"
+			Public Shared Intercalares1PBloqueadas As String = "Intercalares1PBloqueadas"
+			Public Shared Intercalares2PBloqueadas As String = "Intercalares2PBloqueadas"
+			Public Shared Intercalares3PBloqueadas As String = "Intercalares3PBloqueadas"
+			Public Shared Fk_ProfessorSecretario As String = "FK_ProfessorSecretario"
+			Public Shared Observacao1Periodo As String = "Observacao1Periodo"
+			Public Shared Observacao2Periodo As String = "Observacao2Periodo"
+			Public Shared Observacao3Periodo As String = "Observacao3Periodo"
+			Public Shared Fk_TempoLectivoTurmaDTTempoAtende As String = "FK_TempoLectivoTurmaDTTempoAtende"
+			Public Shared NumeroOfertaCurso As String = "NumeroOfertaCurso"
 		End Structure
 #End Region
 	End Class

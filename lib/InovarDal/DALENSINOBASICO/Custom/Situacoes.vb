@@ -1,15 +1,21 @@
 Namespace DALENSINOBASICO
 ''' <summary>
-''' Values of FK_SituacaoMatricula (D_SituacaoMatricula keys) that callers compare against.
+''' Values of FK_SituacaoMatricula (D_SituacaoMatricula keys) that callers compare against. They sit in a module so that
+''' a bare SituacaoMatricula in a file that also imports DALMISI means DALMISI's record (a type declared directly in an
+''' imported namespace is found before one nested in a module).
 ''' </summary>
-Public Enum SituacoesMatricula
-    Anulada = 2
-    Transferido = 3
-    ' Printed as "EF" (excluded for absences).
-    EncarregadoEducao = 4
-End Enum
+Public Module Situacoes
 
-Public Enum SituacaoMatricula
-    Tranferido = 3
-End Enum
+    Public Enum SituacoesMatricula
+        Anulada = 2
+        Transferido = 3
+        ' Printed as "EF" (excluded for absences).
+        EncarregadoEducao = 4
+    End Enum
+
+    Public Enum SituacaoMatricula
+        Tranferido = 3
+    End Enum
+
+End Module
 End Namespace
