@@ -119,50 +119,6 @@ Namespace DALENSINOBASICO
 				colvarURLSige.IsReadOnly = False
 				schema.Columns.Add(colvarURLSige)
 
-				Dim colvarTotalAulasFaltasPorPeriodo As New TableSchema.TableColumn(schema)
-				colvarTotalAulasFaltasPorPeriodo.ColumnName = "TotalAulasFaltasPorPeriodo"
-				colvarTotalAulasFaltasPorPeriodo.DataType = DbType.Int32
-				colvarTotalAulasFaltasPorPeriodo.MaxLength = 0
-				colvarTotalAulasFaltasPorPeriodo.AutoIncrement = False
-				colvarTotalAulasFaltasPorPeriodo.IsNullable = True
-				colvarTotalAulasFaltasPorPeriodo.IsPrimaryKey = False
-				colvarTotalAulasFaltasPorPeriodo.IsForeignKey = False
-				colvarTotalAulasFaltasPorPeriodo.IsReadOnly = False
-				schema.Columns.Add(colvarTotalAulasFaltasPorPeriodo)
-
-				Dim colvarNumeroNaPautaProcesso As New TableSchema.TableColumn(schema)
-				colvarNumeroNaPautaProcesso.ColumnName = "NumeroNaPautaProcesso"
-				colvarNumeroNaPautaProcesso.DataType = DbType.Boolean
-				colvarNumeroNaPautaProcesso.MaxLength = 0
-				colvarNumeroNaPautaProcesso.AutoIncrement = False
-				colvarNumeroNaPautaProcesso.IsNullable = True
-				colvarNumeroNaPautaProcesso.IsPrimaryKey = False
-				colvarNumeroNaPautaProcesso.IsForeignKey = False
-				colvarNumeroNaPautaProcesso.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroNaPautaProcesso)
-
-				Dim colvarOrdenarPautasAlfabeticamente As New TableSchema.TableColumn(schema)
-				colvarOrdenarPautasAlfabeticamente.ColumnName = "OrdenarPautasAlfabeticamente"
-				colvarOrdenarPautasAlfabeticamente.DataType = DbType.Boolean
-				colvarOrdenarPautasAlfabeticamente.MaxLength = 0
-				colvarOrdenarPautasAlfabeticamente.AutoIncrement = False
-				colvarOrdenarPautasAlfabeticamente.IsNullable = True
-				colvarOrdenarPautasAlfabeticamente.IsPrimaryKey = False
-				colvarOrdenarPautasAlfabeticamente.IsForeignKey = False
-				colvarOrdenarPautasAlfabeticamente.IsReadOnly = False
-				schema.Columns.Add(colvarOrdenarPautasAlfabeticamente)
-
-				Dim colvarEmailRemetente As New TableSchema.TableColumn(schema)
-				colvarEmailRemetente.ColumnName = "EmailRemetente"
-				colvarEmailRemetente.DataType = DbType.String
-				colvarEmailRemetente.MaxLength = 0
-				colvarEmailRemetente.AutoIncrement = False
-				colvarEmailRemetente.IsNullable = True
-				colvarEmailRemetente.IsPrimaryKey = False
-				colvarEmailRemetente.IsForeignKey = False
-				colvarEmailRemetente.IsReadOnly = False
-				schema.Columns.Add(colvarEmailRemetente)
-
 				Dim colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo As New TableSchema.TableColumn(schema)
 				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.ColumnName = "NumeroMaximoDiasParaFazerSumarioNaoLetivo"
 				colvarNumeroMaximoDiasParaFazerSumarioNaoLetivo.DataType = DbType.Int32
@@ -229,6 +185,17 @@ Namespace DALENSINOBASICO
 				colvarPasswSMTP.IsReadOnly = False
 				schema.Columns.Add(colvarPasswSMTP)
 
+				Dim colvarEmailRemetente As New TableSchema.TableColumn(schema)
+				colvarEmailRemetente.ColumnName = "EmailRemetente"
+				colvarEmailRemetente.DataType = DbType.String
+				colvarEmailRemetente.MaxLength = 0
+				colvarEmailRemetente.AutoIncrement = False
+				colvarEmailRemetente.IsNullable = True
+				colvarEmailRemetente.IsPrimaryKey = False
+				colvarEmailRemetente.IsForeignKey = False
+				colvarEmailRemetente.IsReadOnly = False
+				schema.Columns.Add(colvarEmailRemetente)
+
 				Dim colvarPortaSMTP As New TableSchema.TableColumn(schema)
 				colvarPortaSMTP.ColumnName = "PortaSMTP"
 				colvarPortaSMTP.DataType = DbType.String
@@ -250,6 +217,61 @@ Namespace DALENSINOBASICO
 				colvarSMTPEnableSSL.IsForeignKey = False
 				colvarSMTPEnableSSL.IsReadOnly = False
 				schema.Columns.Add(colvarSMTPEnableSSL)
+
+				Dim colvarTotalAulasFaltasPorPeriodo As New TableSchema.TableColumn(schema)
+				colvarTotalAulasFaltasPorPeriodo.ColumnName = "TotalAulasFaltasPorPeriodo"
+				colvarTotalAulasFaltasPorPeriodo.DataType = DbType.Int32
+				colvarTotalAulasFaltasPorPeriodo.MaxLength = 0
+				colvarTotalAulasFaltasPorPeriodo.AutoIncrement = False
+				colvarTotalAulasFaltasPorPeriodo.IsNullable = True
+				colvarTotalAulasFaltasPorPeriodo.IsPrimaryKey = False
+				colvarTotalAulasFaltasPorPeriodo.IsForeignKey = False
+				colvarTotalAulasFaltasPorPeriodo.IsReadOnly = False
+				schema.Columns.Add(colvarTotalAulasFaltasPorPeriodo)
+
+				Dim colvarNumeroNaPautaProcesso As New TableSchema.TableColumn(schema)
+				colvarNumeroNaPautaProcesso.ColumnName = "NumeroNaPautaProcesso"
+				colvarNumeroNaPautaProcesso.DataType = DbType.Boolean
+				colvarNumeroNaPautaProcesso.MaxLength = 0
+				colvarNumeroNaPautaProcesso.AutoIncrement = False
+				colvarNumeroNaPautaProcesso.IsNullable = True
+				colvarNumeroNaPautaProcesso.IsPrimaryKey = False
+				colvarNumeroNaPautaProcesso.IsForeignKey = False
+				colvarNumeroNaPautaProcesso.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroNaPautaProcesso)
+
+				Dim colvarOrdenarPautasAlfabeticamente As New TableSchema.TableColumn(schema)
+				colvarOrdenarPautasAlfabeticamente.ColumnName = "OrdenarPautasAlfabeticamente"
+				colvarOrdenarPautasAlfabeticamente.DataType = DbType.Boolean
+				colvarOrdenarPautasAlfabeticamente.MaxLength = 0
+				colvarOrdenarPautasAlfabeticamente.AutoIncrement = False
+				colvarOrdenarPautasAlfabeticamente.IsNullable = True
+				colvarOrdenarPautasAlfabeticamente.IsPrimaryKey = False
+				colvarOrdenarPautasAlfabeticamente.IsForeignKey = False
+				colvarOrdenarPautasAlfabeticamente.IsReadOnly = False
+				schema.Columns.Add(colvarOrdenarPautasAlfabeticamente)
+
+				Dim colvarVerificaRF As New TableSchema.TableColumn(schema)
+				colvarVerificaRF.ColumnName = "VerificaRF"
+				colvarVerificaRF.DataType = DbType.String
+				colvarVerificaRF.MaxLength = 0
+				colvarVerificaRF.AutoIncrement = False
+				colvarVerificaRF.IsNullable = True
+				colvarVerificaRF.IsPrimaryKey = False
+				colvarVerificaRF.IsForeignKey = False
+				colvarVerificaRF.IsReadOnly = False
+				schema.Columns.Add(colvarVerificaRF)
+
+				Dim colvarUsaCriteriosV2 As New TableSchema.TableColumn(schema)
+				colvarUsaCriteriosV2.ColumnName = "UsaCriteriosV2"
+				colvarUsaCriteriosV2.DataType = DbType.Boolean
+				colvarUsaCriteriosV2.MaxLength = 0
+				colvarUsaCriteriosV2.AutoIncrement = False
+				colvarUsaCriteriosV2.IsNullable = True
+				colvarUsaCriteriosV2.IsPrimaryKey = False
+				colvarUsaCriteriosV2.IsForeignKey = False
+				colvarUsaCriteriosV2.IsReadOnly = False
+				schema.Columns.Add(colvarUsaCriteriosV2)
 
 				Dim colvarCalcularCIFRM As New TableSchema.TableColumn(schema)
 				colvarCalcularCIFRM.ColumnName = "CalcularCIFRM"
@@ -284,17 +306,6 @@ Namespace DALENSINOBASICO
 				colvarUsaSige3.IsReadOnly = False
 				schema.Columns.Add(colvarUsaSige3)
 
-				Dim colvarVerificaRF As New TableSchema.TableColumn(schema)
-				colvarVerificaRF.ColumnName = "VerificaRF"
-				colvarVerificaRF.DataType = DbType.String
-				colvarVerificaRF.MaxLength = 0
-				colvarVerificaRF.AutoIncrement = False
-				colvarVerificaRF.IsNullable = True
-				colvarVerificaRF.IsPrimaryKey = False
-				colvarVerificaRF.IsForeignKey = False
-				colvarVerificaRF.IsReadOnly = False
-				schema.Columns.Add(colvarVerificaRF)
-
 				Dim colvarEmailResponderPara As New TableSchema.TableColumn(schema)
 				colvarEmailResponderPara.ColumnName = "EmailResponderPara"
 				colvarEmailResponderPara.DataType = DbType.String
@@ -305,17 +316,6 @@ Namespace DALENSINOBASICO
 				colvarEmailResponderPara.IsForeignKey = False
 				colvarEmailResponderPara.IsReadOnly = False
 				schema.Columns.Add(colvarEmailResponderPara)
-
-				Dim colvarUsaCriteriosV2 As New TableSchema.TableColumn(schema)
-				colvarUsaCriteriosV2.ColumnName = "UsaCriteriosV2"
-				colvarUsaCriteriosV2.DataType = DbType.Boolean
-				colvarUsaCriteriosV2.MaxLength = 0
-				colvarUsaCriteriosV2.AutoIncrement = False
-				colvarUsaCriteriosV2.IsNullable = True
-				colvarUsaCriteriosV2.IsPrimaryKey = False
-				colvarUsaCriteriosV2.IsForeignKey = False
-				colvarUsaCriteriosV2.IsReadOnly = False
-				schema.Columns.Add(colvarUsaCriteriosV2)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("D_Configuracao", schema)
@@ -416,106 +416,6 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.URLSige, value)
-			End Set
-		End Property
-
-		<XmlAttribute("TotalAulasFaltasPorPeriodo")> _
-		Public Property TotalAulasFaltasPorPeriodo() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TotalAulasFaltasPorPeriodo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.TotalAulasFaltasPorPeriodo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property TotalAulasFaltasPorPeriodoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TotalAulasFaltasPorPeriodo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TotalAulasFaltasPorPeriodo)
-				If Not value Then
-					SetColumnValue(Columns.TotalAulasFaltasPorPeriodo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.TotalAulasFaltasPorPeriodo, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("NumeroNaPautaProcesso")> _
-		Public Property NumeroNaPautaProcesso() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NumeroNaPautaProcesso)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.NumeroNaPautaProcesso, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NumeroNaPautaProcessoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.NumeroNaPautaProcesso) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NumeroNaPautaProcesso)
-				If Not value Then
-					SetColumnValue(Columns.NumeroNaPautaProcesso, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.NumeroNaPautaProcesso, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("OrdenarPautasAlfabeticamente")> _
-		Public Property OrdenarPautasAlfabeticamente() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.OrdenarPautasAlfabeticamente, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property OrdenarPautasAlfabeticamenteHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente)
-				If Not value Then
-					SetColumnValue(Columns.OrdenarPautasAlfabeticamente, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.OrdenarPautasAlfabeticamente, False)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("EmailRemetente")> _
-		Public Property EmailRemetente() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.EmailRemetente)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.EmailRemetente, value)
 			End Set
 		End Property
 
@@ -639,6 +539,16 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		<XmlAttribute("EmailRemetente")> _
+		Public Property EmailRemetente() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EmailRemetente)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EmailRemetente, value)
+			End Set
+		End Property
+
 		<XmlAttribute("PortaSMTP")> _
 		Public Property PortaSMTP() As String
 			Get
@@ -675,6 +585,136 @@ Namespace DALENSINOBASICO
 					SetColumnValue(Columns.SMTPEnableSSL, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.SMTPEnableSSL, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("TotalAulasFaltasPorPeriodo")> _
+		Public Property TotalAulasFaltasPorPeriodo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TotalAulasFaltasPorPeriodo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.TotalAulasFaltasPorPeriodo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TotalAulasFaltasPorPeriodoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TotalAulasFaltasPorPeriodo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TotalAulasFaltasPorPeriodo)
+				If Not value Then
+					SetColumnValue(Columns.TotalAulasFaltasPorPeriodo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TotalAulasFaltasPorPeriodo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroNaPautaProcesso")> _
+		Public Property NumeroNaPautaProcesso() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NumeroNaPautaProcesso)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.NumeroNaPautaProcesso, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroNaPautaProcessoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.NumeroNaPautaProcesso) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.NumeroNaPautaProcesso)
+				If Not value Then
+					SetColumnValue(Columns.NumeroNaPautaProcesso, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroNaPautaProcesso, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("OrdenarPautasAlfabeticamente")> _
+		Public Property OrdenarPautasAlfabeticamente() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.OrdenarPautasAlfabeticamente, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property OrdenarPautasAlfabeticamenteHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdenarPautasAlfabeticamente)
+				If Not value Then
+					SetColumnValue(Columns.OrdenarPautasAlfabeticamente, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.OrdenarPautasAlfabeticamente, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("VerificaRF")> _
+		Public Property VerificaRF() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.VerificaRF)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.VerificaRF, value)
+			End Set
+		End Property
+
+		<XmlAttribute("UsaCriteriosV2")> _
+		Public Property UsaCriteriosV2() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.UsaCriteriosV2, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property UsaCriteriosV2HasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2)
+				If Not value Then
+					SetColumnValue(Columns.UsaCriteriosV2, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.UsaCriteriosV2, False)
 				End If
 			End Set
 		End Property
@@ -729,16 +769,6 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("VerificaRF")> _
-		Public Property VerificaRF() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.VerificaRF)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.VerificaRF, value)
-			End Set
-		End Property
-
 		<XmlAttribute("EmailResponderPara")> _
 		Public Property EmailResponderPara() As String
 			Get
@@ -746,36 +776,6 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.EmailResponderPara, value)
-			End Set
-		End Property
-
-		<XmlAttribute("UsaCriteriosV2")> _
-		Public Property UsaCriteriosV2() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.UsaCriteriosV2, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property UsaCriteriosV2HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.UsaCriteriosV2)
-				If Not value Then
-					SetColumnValue(Columns.UsaCriteriosV2, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.UsaCriteriosV2, False)
-				End If
 			End Set
 		End Property
 #End Region
@@ -811,109 +811,109 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TotalAulasFaltasPorPeriodoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroMaximoDiasParaFazerSumarioNaoLetivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroNaPautaProcessoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroMaximoMinutosParaFazerSumarioNaoLetivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property OrdenarPautasAlfabeticamenteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VeSeAlunoJaTemSumarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailRemetenteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SmtpColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroMaximoDiasParaFazerSumarioNaoLetivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LoginSMTPColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroMaximoMinutosParaFazerSumarioNaoLetivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PasswSMTPColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VeSeAlunoJaTemSumarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailRemetenteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SmtpColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PortaSMTPColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LoginSMTPColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SMTPEnableSSLColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PasswSMTPColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TotalAulasFaltasPorPeriodoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PortaSMTPColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroNaPautaProcessoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SMTPEnableSSLColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property OrdenarPautasAlfabeticamenteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CalcularCIFRMColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property VerificaRFColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PDAsPriCicloPorDisciplinaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property UsaCriteriosV2Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property UsaSige3Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CalcularCIFRMColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property VerificaRFColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PDAsPriCicloPorDisciplinaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EmailResponderParaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property UsaSige3Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property UsaCriteriosV2Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EmailResponderParaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
@@ -929,24 +929,24 @@ Namespace DALENSINOBASICO
 			Public Shared Sige3WebServiceURL As String = "Sige3WebServiceURL"
 			Public Shared UsaSumarios As String = "UsaSumarios"
 			Public Shared URLSige As String = "URLSige"
-			Public Shared TotalAulasFaltasPorPeriodo As String = "TotalAulasFaltasPorPeriodo"
-			Public Shared NumeroNaPautaProcesso As String = "NumeroNaPautaProcesso"
-			Public Shared OrdenarPautasAlfabeticamente As String = "OrdenarPautasAlfabeticamente"
-			Public Shared EmailRemetente As String = "EmailRemetente"
 			Public Shared NumeroMaximoDiasParaFazerSumarioNaoLetivo As String = "NumeroMaximoDiasParaFazerSumarioNaoLetivo"
 			Public Shared NumeroMaximoMinutosParaFazerSumarioNaoLetivo As String = "NumeroMaximoMinutosParaFazerSumarioNaoLetivo"
 			Public Shared VeSeAlunoJaTemSumario As String = "VeSeAlunoJaTemSumario"
 			Public Shared Smtp As String = "SMTP"
 			Public Shared LoginSMTP As String = "LoginSMTP"
 			Public Shared PasswSMTP As String = "PasswSMTP"
+			Public Shared EmailRemetente As String = "EmailRemetente"
 			Public Shared PortaSMTP As String = "PortaSMTP"
 			Public Shared SMTPEnableSSL As String = "SMTPEnableSSL"
+			Public Shared TotalAulasFaltasPorPeriodo As String = "TotalAulasFaltasPorPeriodo"
+			Public Shared NumeroNaPautaProcesso As String = "NumeroNaPautaProcesso"
+			Public Shared OrdenarPautasAlfabeticamente As String = "OrdenarPautasAlfabeticamente"
+			Public Shared VerificaRF As String = "VerificaRF"
+			Public Shared UsaCriteriosV2 As String = "UsaCriteriosV2"
 			Public Shared CalcularCIFRM As String = "CalcularCIFRM"
 			Public Shared PDAsPriCicloPorDisciplina As String = "PDAsPriCicloPorDisciplina"
 			Public Shared UsaSige3 As String = "UsaSige3"
-			Public Shared VerificaRF As String = "VerificaRF"
 			Public Shared EmailResponderPara As String = "EmailResponderPara"
-			Public Shared UsaCriteriosV2 As String = "UsaCriteriosV2"
 		End Structure
 #End Region
 	End Class

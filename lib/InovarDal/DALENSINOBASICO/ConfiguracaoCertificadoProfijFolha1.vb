@@ -75,6 +75,248 @@ Namespace DALENSINOBASICO
 				colvarPk_ConfiguracaoCertificadoProfijFolha1.IsReadOnly = False
 				schema.Columns.Add(colvarPk_ConfiguracaoCertificadoProfijFolha1)
 
+				Dim colvarNomeDiplomadoX As New TableSchema.TableColumn(schema)
+				colvarNomeDiplomadoX.ColumnName = "NomeDiplomadoX"
+				colvarNomeDiplomadoX.DataType = DbType.Int32
+				colvarNomeDiplomadoX.MaxLength = 0
+				colvarNomeDiplomadoX.AutoIncrement = False
+				colvarNomeDiplomadoX.IsNullable = True
+				colvarNomeDiplomadoX.IsPrimaryKey = False
+				colvarNomeDiplomadoX.IsForeignKey = False
+				colvarNomeDiplomadoX.IsReadOnly = False
+				schema.Columns.Add(colvarNomeDiplomadoX)
+
+				Dim colvarNomeDiplomadoY As New TableSchema.TableColumn(schema)
+				colvarNomeDiplomadoY.ColumnName = "NomeDiplomadoY"
+				colvarNomeDiplomadoY.DataType = DbType.Int32
+				colvarNomeDiplomadoY.MaxLength = 0
+				colvarNomeDiplomadoY.AutoIncrement = False
+				colvarNomeDiplomadoY.IsNullable = True
+				colvarNomeDiplomadoY.IsPrimaryKey = False
+				colvarNomeDiplomadoY.IsForeignKey = False
+				colvarNomeDiplomadoY.IsReadOnly = False
+				schema.Columns.Add(colvarNomeDiplomadoY)
+
+				Dim colvarConcelhoDiplomadoX As New TableSchema.TableColumn(schema)
+				colvarConcelhoDiplomadoX.ColumnName = "ConcelhoDiplomadoX"
+				colvarConcelhoDiplomadoX.DataType = DbType.Int32
+				colvarConcelhoDiplomadoX.MaxLength = 0
+				colvarConcelhoDiplomadoX.AutoIncrement = False
+				colvarConcelhoDiplomadoX.IsNullable = True
+				colvarConcelhoDiplomadoX.IsPrimaryKey = False
+				colvarConcelhoDiplomadoX.IsForeignKey = False
+				colvarConcelhoDiplomadoX.IsReadOnly = False
+				schema.Columns.Add(colvarConcelhoDiplomadoX)
+
+				Dim colvarConcelhoDiplomadoY As New TableSchema.TableColumn(schema)
+				colvarConcelhoDiplomadoY.ColumnName = "ConcelhoDiplomadoY"
+				colvarConcelhoDiplomadoY.DataType = DbType.Int32
+				colvarConcelhoDiplomadoY.MaxLength = 0
+				colvarConcelhoDiplomadoY.AutoIncrement = False
+				colvarConcelhoDiplomadoY.IsNullable = True
+				colvarConcelhoDiplomadoY.IsPrimaryKey = False
+				colvarConcelhoDiplomadoY.IsForeignKey = False
+				colvarConcelhoDiplomadoY.IsReadOnly = False
+				schema.Columns.Add(colvarConcelhoDiplomadoY)
+
+				Dim colvarDataNascimentoDiplomadoX As New TableSchema.TableColumn(schema)
+				colvarDataNascimentoDiplomadoX.ColumnName = "DataNascimentoDiplomadoX"
+				colvarDataNascimentoDiplomadoX.DataType = DbType.Int32
+				colvarDataNascimentoDiplomadoX.MaxLength = 0
+				colvarDataNascimentoDiplomadoX.AutoIncrement = False
+				colvarDataNascimentoDiplomadoX.IsNullable = True
+				colvarDataNascimentoDiplomadoX.IsPrimaryKey = False
+				colvarDataNascimentoDiplomadoX.IsForeignKey = False
+				colvarDataNascimentoDiplomadoX.IsReadOnly = False
+				schema.Columns.Add(colvarDataNascimentoDiplomadoX)
+
+				Dim colvarDataNascimentoDiplomadoY As New TableSchema.TableColumn(schema)
+				colvarDataNascimentoDiplomadoY.ColumnName = "DataNascimentoDiplomadoY"
+				colvarDataNascimentoDiplomadoY.DataType = DbType.Int32
+				colvarDataNascimentoDiplomadoY.MaxLength = 0
+				colvarDataNascimentoDiplomadoY.AutoIncrement = False
+				colvarDataNascimentoDiplomadoY.IsNullable = True
+				colvarDataNascimentoDiplomadoY.IsPrimaryKey = False
+				colvarDataNascimentoDiplomadoY.IsForeignKey = False
+				colvarDataNascimentoDiplomadoY.IsReadOnly = False
+				schema.Columns.Add(colvarDataNascimentoDiplomadoY)
+
+				Dim colvarNumeroCCX As New TableSchema.TableColumn(schema)
+				colvarNumeroCCX.ColumnName = "NumeroCCX"
+				colvarNumeroCCX.DataType = DbType.Int32
+				colvarNumeroCCX.MaxLength = 0
+				colvarNumeroCCX.AutoIncrement = False
+				colvarNumeroCCX.IsNullable = True
+				colvarNumeroCCX.IsPrimaryKey = False
+				colvarNumeroCCX.IsForeignKey = False
+				colvarNumeroCCX.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroCCX)
+
+				Dim colvarNumeroCCY As New TableSchema.TableColumn(schema)
+				colvarNumeroCCY.ColumnName = "NumeroCCY"
+				colvarNumeroCCY.DataType = DbType.Int32
+				colvarNumeroCCY.MaxLength = 0
+				colvarNumeroCCY.AutoIncrement = False
+				colvarNumeroCCY.IsNullable = True
+				colvarNumeroCCY.IsPrimaryKey = False
+				colvarNumeroCCY.IsForeignKey = False
+				colvarNumeroCCY.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroCCY)
+
+				Dim colvarLocalCCX As New TableSchema.TableColumn(schema)
+				colvarLocalCCX.ColumnName = "LocalCCX"
+				colvarLocalCCX.DataType = DbType.Int32
+				colvarLocalCCX.MaxLength = 0
+				colvarLocalCCX.AutoIncrement = False
+				colvarLocalCCX.IsNullable = True
+				colvarLocalCCX.IsPrimaryKey = False
+				colvarLocalCCX.IsForeignKey = False
+				colvarLocalCCX.IsReadOnly = False
+				schema.Columns.Add(colvarLocalCCX)
+
+				Dim colvarLocalCCY As New TableSchema.TableColumn(schema)
+				colvarLocalCCY.ColumnName = "LocalCCY"
+				colvarLocalCCY.DataType = DbType.Int32
+				colvarLocalCCY.MaxLength = 0
+				colvarLocalCCY.AutoIncrement = False
+				colvarLocalCCY.IsNullable = True
+				colvarLocalCCY.IsPrimaryKey = False
+				colvarLocalCCY.IsForeignKey = False
+				colvarLocalCCY.IsReadOnly = False
+				schema.Columns.Add(colvarLocalCCY)
+
+				Dim colvarDataCCX As New TableSchema.TableColumn(schema)
+				colvarDataCCX.ColumnName = "DataCCX"
+				colvarDataCCX.DataType = DbType.Int32
+				colvarDataCCX.MaxLength = 0
+				colvarDataCCX.AutoIncrement = False
+				colvarDataCCX.IsNullable = True
+				colvarDataCCX.IsPrimaryKey = False
+				colvarDataCCX.IsForeignKey = False
+				colvarDataCCX.IsReadOnly = False
+				schema.Columns.Add(colvarDataCCX)
+
+				Dim colvarDataCCY As New TableSchema.TableColumn(schema)
+				colvarDataCCY.ColumnName = "DataCCY"
+				colvarDataCCY.DataType = DbType.Int32
+				colvarDataCCY.MaxLength = 0
+				colvarDataCCY.AutoIncrement = False
+				colvarDataCCY.IsNullable = True
+				colvarDataCCY.IsPrimaryKey = False
+				colvarDataCCY.IsForeignKey = False
+				colvarDataCCY.IsReadOnly = False
+				schema.Columns.Add(colvarDataCCY)
+
+				Dim colvarEscolaX As New TableSchema.TableColumn(schema)
+				colvarEscolaX.ColumnName = "EscolaX"
+				colvarEscolaX.DataType = DbType.Int32
+				colvarEscolaX.MaxLength = 0
+				colvarEscolaX.AutoIncrement = False
+				colvarEscolaX.IsNullable = True
+				colvarEscolaX.IsPrimaryKey = False
+				colvarEscolaX.IsForeignKey = False
+				colvarEscolaX.IsReadOnly = False
+				schema.Columns.Add(colvarEscolaX)
+
+				Dim colvarEscolaY As New TableSchema.TableColumn(schema)
+				colvarEscolaY.ColumnName = "EscolaY"
+				colvarEscolaY.DataType = DbType.Int32
+				colvarEscolaY.MaxLength = 0
+				colvarEscolaY.AutoIncrement = False
+				colvarEscolaY.IsNullable = True
+				colvarEscolaY.IsPrimaryKey = False
+				colvarEscolaY.IsForeignKey = False
+				colvarEscolaY.IsReadOnly = False
+				schema.Columns.Add(colvarEscolaY)
+
+				Dim colvarProfissaoX As New TableSchema.TableColumn(schema)
+				colvarProfissaoX.ColumnName = "ProfissaoX"
+				colvarProfissaoX.DataType = DbType.Int32
+				colvarProfissaoX.MaxLength = 0
+				colvarProfissaoX.AutoIncrement = False
+				colvarProfissaoX.IsNullable = True
+				colvarProfissaoX.IsPrimaryKey = False
+				colvarProfissaoX.IsForeignKey = False
+				colvarProfissaoX.IsReadOnly = False
+				schema.Columns.Add(colvarProfissaoX)
+
+				Dim colvarProfissaoY As New TableSchema.TableColumn(schema)
+				colvarProfissaoY.ColumnName = "ProfissaoY"
+				colvarProfissaoY.DataType = DbType.Int32
+				colvarProfissaoY.MaxLength = 0
+				colvarProfissaoY.AutoIncrement = False
+				colvarProfissaoY.IsNullable = True
+				colvarProfissaoY.IsPrimaryKey = False
+				colvarProfissaoY.IsForeignKey = False
+				colvarProfissaoY.IsReadOnly = False
+				schema.Columns.Add(colvarProfissaoY)
+
+				Dim colvarTipoX As New TableSchema.TableColumn(schema)
+				colvarTipoX.ColumnName = "TipoX"
+				colvarTipoX.DataType = DbType.Int32
+				colvarTipoX.MaxLength = 0
+				colvarTipoX.AutoIncrement = False
+				colvarTipoX.IsNullable = True
+				colvarTipoX.IsPrimaryKey = False
+				colvarTipoX.IsForeignKey = False
+				colvarTipoX.IsReadOnly = False
+				schema.Columns.Add(colvarTipoX)
+
+				Dim colvarTipoY As New TableSchema.TableColumn(schema)
+				colvarTipoY.ColumnName = "TipoY"
+				colvarTipoY.DataType = DbType.Int32
+				colvarTipoY.MaxLength = 0
+				colvarTipoY.AutoIncrement = False
+				colvarTipoY.IsNullable = True
+				colvarTipoY.IsPrimaryKey = False
+				colvarTipoY.IsForeignKey = False
+				colvarTipoY.IsReadOnly = False
+				schema.Columns.Add(colvarTipoY)
+
+				Dim colvarNivelX As New TableSchema.TableColumn(schema)
+				colvarNivelX.ColumnName = "NivelX"
+				colvarNivelX.DataType = DbType.Int32
+				colvarNivelX.MaxLength = 0
+				colvarNivelX.AutoIncrement = False
+				colvarNivelX.IsNullable = True
+				colvarNivelX.IsPrimaryKey = False
+				colvarNivelX.IsForeignKey = False
+				colvarNivelX.IsReadOnly = False
+				schema.Columns.Add(colvarNivelX)
+
+				Dim colvarNivelY As New TableSchema.TableColumn(schema)
+				colvarNivelY.ColumnName = "NivelY"
+				colvarNivelY.DataType = DbType.Int32
+				colvarNivelY.MaxLength = 0
+				colvarNivelY.AutoIncrement = False
+				colvarNivelY.IsNullable = True
+				colvarNivelY.IsPrimaryKey = False
+				colvarNivelY.IsForeignKey = False
+				colvarNivelY.IsReadOnly = False
+				schema.Columns.Add(colvarNivelY)
+
+				Dim colvarPortariaX As New TableSchema.TableColumn(schema)
+				colvarPortariaX.ColumnName = "PortariaX"
+				colvarPortariaX.DataType = DbType.Int32
+				colvarPortariaX.MaxLength = 0
+				colvarPortariaX.AutoIncrement = False
+				colvarPortariaX.IsNullable = True
+				colvarPortariaX.IsPrimaryKey = False
+				colvarPortariaX.IsForeignKey = False
+				colvarPortariaX.IsReadOnly = False
+				schema.Columns.Add(colvarPortariaX)
+
+				Dim colvarPortariaY As New TableSchema.TableColumn(schema)
+				colvarPortariaY.ColumnName = "PortariaY"
+				colvarPortariaY.DataType = DbType.Int32
+				colvarPortariaY.MaxLength = 0
+				colvarPortariaY.AutoIncrement = False
+				colvarPortariaY.IsNullable = True
+				colvarPortariaY.IsPrimaryKey = False
+				colvarPortariaY.IsForeignKey = False
+				colvarPortariaY.IsReadOnly = False
+				schema.Columns.Add(colvarPortariaY)
+
 				Dim colvarPosicao1 As New TableSchema.TableColumn(schema)
 				colvarPosicao1.ColumnName = "Posicao1"
 				colvarPosicao1.DataType = DbType.String
@@ -405,17 +647,6 @@ Namespace DALENSINOBASICO
 				colvarPosicaoDominioFormacaoY.IsReadOnly = False
 				schema.Columns.Add(colvarPosicaoDominioFormacaoY)
 
-				Dim colvarPosicaoDuracaoY As New TableSchema.TableColumn(schema)
-				colvarPosicaoDuracaoY.ColumnName = "PosicaoDuracaoY"
-				colvarPosicaoDuracaoY.DataType = DbType.Int32
-				colvarPosicaoDuracaoY.MaxLength = 0
-				colvarPosicaoDuracaoY.AutoIncrement = False
-				colvarPosicaoDuracaoY.IsNullable = True
-				colvarPosicaoDuracaoY.IsPrimaryKey = False
-				colvarPosicaoDuracaoY.IsForeignKey = False
-				colvarPosicaoDuracaoY.IsReadOnly = False
-				schema.Columns.Add(colvarPosicaoDuracaoY)
-
 				Dim colvarPosicaoClassicacaoY As New TableSchema.TableColumn(schema)
 				colvarPosicaoClassicacaoY.ColumnName = "PosicaoClassicacaoY"
 				colvarPosicaoClassicacaoY.DataType = DbType.Int32
@@ -427,247 +658,16 @@ Namespace DALENSINOBASICO
 				colvarPosicaoClassicacaoY.IsReadOnly = False
 				schema.Columns.Add(colvarPosicaoClassicacaoY)
 
-				Dim colvarNomeDiplomadoX As New TableSchema.TableColumn(schema)
-				colvarNomeDiplomadoX.ColumnName = "NomeDiplomadoX"
-				colvarNomeDiplomadoX.DataType = DbType.Int32
-				colvarNomeDiplomadoX.MaxLength = 0
-				colvarNomeDiplomadoX.AutoIncrement = False
-				colvarNomeDiplomadoX.IsNullable = True
-				colvarNomeDiplomadoX.IsPrimaryKey = False
-				colvarNomeDiplomadoX.IsForeignKey = False
-				colvarNomeDiplomadoX.IsReadOnly = False
-				schema.Columns.Add(colvarNomeDiplomadoX)
-
-				Dim colvarNomeDiplomadoY As New TableSchema.TableColumn(schema)
-				colvarNomeDiplomadoY.ColumnName = "NomeDiplomadoY"
-				colvarNomeDiplomadoY.DataType = DbType.Int32
-				colvarNomeDiplomadoY.MaxLength = 0
-				colvarNomeDiplomadoY.AutoIncrement = False
-				colvarNomeDiplomadoY.IsNullable = True
-				colvarNomeDiplomadoY.IsPrimaryKey = False
-				colvarNomeDiplomadoY.IsForeignKey = False
-				colvarNomeDiplomadoY.IsReadOnly = False
-				schema.Columns.Add(colvarNomeDiplomadoY)
-
-				Dim colvarConcelhoDiplomadoX As New TableSchema.TableColumn(schema)
-				colvarConcelhoDiplomadoX.ColumnName = "ConcelhoDiplomadoX"
-				colvarConcelhoDiplomadoX.DataType = DbType.Int32
-				colvarConcelhoDiplomadoX.MaxLength = 0
-				colvarConcelhoDiplomadoX.AutoIncrement = False
-				colvarConcelhoDiplomadoX.IsNullable = True
-				colvarConcelhoDiplomadoX.IsPrimaryKey = False
-				colvarConcelhoDiplomadoX.IsForeignKey = False
-				colvarConcelhoDiplomadoX.IsReadOnly = False
-				schema.Columns.Add(colvarConcelhoDiplomadoX)
-
-				Dim colvarConcelhoDiplomadoY As New TableSchema.TableColumn(schema)
-				colvarConcelhoDiplomadoY.ColumnName = "ConcelhoDiplomadoY"
-				colvarConcelhoDiplomadoY.DataType = DbType.Int32
-				colvarConcelhoDiplomadoY.MaxLength = 0
-				colvarConcelhoDiplomadoY.AutoIncrement = False
-				colvarConcelhoDiplomadoY.IsNullable = True
-				colvarConcelhoDiplomadoY.IsPrimaryKey = False
-				colvarConcelhoDiplomadoY.IsForeignKey = False
-				colvarConcelhoDiplomadoY.IsReadOnly = False
-				schema.Columns.Add(colvarConcelhoDiplomadoY)
-
-				Dim colvarDataNascimentoDiplomadoX As New TableSchema.TableColumn(schema)
-				colvarDataNascimentoDiplomadoX.ColumnName = "DataNascimentoDiplomadoX"
-				colvarDataNascimentoDiplomadoX.DataType = DbType.Int32
-				colvarDataNascimentoDiplomadoX.MaxLength = 0
-				colvarDataNascimentoDiplomadoX.AutoIncrement = False
-				colvarDataNascimentoDiplomadoX.IsNullable = True
-				colvarDataNascimentoDiplomadoX.IsPrimaryKey = False
-				colvarDataNascimentoDiplomadoX.IsForeignKey = False
-				colvarDataNascimentoDiplomadoX.IsReadOnly = False
-				schema.Columns.Add(colvarDataNascimentoDiplomadoX)
-
-				Dim colvarDataNascimentoDiplomadoY As New TableSchema.TableColumn(schema)
-				colvarDataNascimentoDiplomadoY.ColumnName = "DataNascimentoDiplomadoY"
-				colvarDataNascimentoDiplomadoY.DataType = DbType.Int32
-				colvarDataNascimentoDiplomadoY.MaxLength = 0
-				colvarDataNascimentoDiplomadoY.AutoIncrement = False
-				colvarDataNascimentoDiplomadoY.IsNullable = True
-				colvarDataNascimentoDiplomadoY.IsPrimaryKey = False
-				colvarDataNascimentoDiplomadoY.IsForeignKey = False
-				colvarDataNascimentoDiplomadoY.IsReadOnly = False
-				schema.Columns.Add(colvarDataNascimentoDiplomadoY)
-
-				Dim colvarNumeroCCX As New TableSchema.TableColumn(schema)
-				colvarNumeroCCX.ColumnName = "NumeroCCX"
-				colvarNumeroCCX.DataType = DbType.Int32
-				colvarNumeroCCX.MaxLength = 0
-				colvarNumeroCCX.AutoIncrement = False
-				colvarNumeroCCX.IsNullable = True
-				colvarNumeroCCX.IsPrimaryKey = False
-				colvarNumeroCCX.IsForeignKey = False
-				colvarNumeroCCX.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroCCX)
-
-				Dim colvarNumeroCCY As New TableSchema.TableColumn(schema)
-				colvarNumeroCCY.ColumnName = "NumeroCCY"
-				colvarNumeroCCY.DataType = DbType.Int32
-				colvarNumeroCCY.MaxLength = 0
-				colvarNumeroCCY.AutoIncrement = False
-				colvarNumeroCCY.IsNullable = True
-				colvarNumeroCCY.IsPrimaryKey = False
-				colvarNumeroCCY.IsForeignKey = False
-				colvarNumeroCCY.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroCCY)
-
-				Dim colvarLocalCCX As New TableSchema.TableColumn(schema)
-				colvarLocalCCX.ColumnName = "LocalCCX"
-				colvarLocalCCX.DataType = DbType.Int32
-				colvarLocalCCX.MaxLength = 0
-				colvarLocalCCX.AutoIncrement = False
-				colvarLocalCCX.IsNullable = True
-				colvarLocalCCX.IsPrimaryKey = False
-				colvarLocalCCX.IsForeignKey = False
-				colvarLocalCCX.IsReadOnly = False
-				schema.Columns.Add(colvarLocalCCX)
-
-				Dim colvarLocalCCY As New TableSchema.TableColumn(schema)
-				colvarLocalCCY.ColumnName = "LocalCCY"
-				colvarLocalCCY.DataType = DbType.Int32
-				colvarLocalCCY.MaxLength = 0
-				colvarLocalCCY.AutoIncrement = False
-				colvarLocalCCY.IsNullable = True
-				colvarLocalCCY.IsPrimaryKey = False
-				colvarLocalCCY.IsForeignKey = False
-				colvarLocalCCY.IsReadOnly = False
-				schema.Columns.Add(colvarLocalCCY)
-
-				Dim colvarDataCCX As New TableSchema.TableColumn(schema)
-				colvarDataCCX.ColumnName = "DataCCX"
-				colvarDataCCX.DataType = DbType.Int32
-				colvarDataCCX.MaxLength = 0
-				colvarDataCCX.AutoIncrement = False
-				colvarDataCCX.IsNullable = True
-				colvarDataCCX.IsPrimaryKey = False
-				colvarDataCCX.IsForeignKey = False
-				colvarDataCCX.IsReadOnly = False
-				schema.Columns.Add(colvarDataCCX)
-
-				Dim colvarDataCCY As New TableSchema.TableColumn(schema)
-				colvarDataCCY.ColumnName = "DataCCY"
-				colvarDataCCY.DataType = DbType.Int32
-				colvarDataCCY.MaxLength = 0
-				colvarDataCCY.AutoIncrement = False
-				colvarDataCCY.IsNullable = True
-				colvarDataCCY.IsPrimaryKey = False
-				colvarDataCCY.IsForeignKey = False
-				colvarDataCCY.IsReadOnly = False
-				schema.Columns.Add(colvarDataCCY)
-
-				Dim colvarEscolaX As New TableSchema.TableColumn(schema)
-				colvarEscolaX.ColumnName = "EscolaX"
-				colvarEscolaX.DataType = DbType.Int32
-				colvarEscolaX.MaxLength = 0
-				colvarEscolaX.AutoIncrement = False
-				colvarEscolaX.IsNullable = True
-				colvarEscolaX.IsPrimaryKey = False
-				colvarEscolaX.IsForeignKey = False
-				colvarEscolaX.IsReadOnly = False
-				schema.Columns.Add(colvarEscolaX)
-
-				Dim colvarEscolaY As New TableSchema.TableColumn(schema)
-				colvarEscolaY.ColumnName = "EscolaY"
-				colvarEscolaY.DataType = DbType.Int32
-				colvarEscolaY.MaxLength = 0
-				colvarEscolaY.AutoIncrement = False
-				colvarEscolaY.IsNullable = True
-				colvarEscolaY.IsPrimaryKey = False
-				colvarEscolaY.IsForeignKey = False
-				colvarEscolaY.IsReadOnly = False
-				schema.Columns.Add(colvarEscolaY)
-
-				Dim colvarProfissaoX As New TableSchema.TableColumn(schema)
-				colvarProfissaoX.ColumnName = "ProfissaoX"
-				colvarProfissaoX.DataType = DbType.Int32
-				colvarProfissaoX.MaxLength = 0
-				colvarProfissaoX.AutoIncrement = False
-				colvarProfissaoX.IsNullable = True
-				colvarProfissaoX.IsPrimaryKey = False
-				colvarProfissaoX.IsForeignKey = False
-				colvarProfissaoX.IsReadOnly = False
-				schema.Columns.Add(colvarProfissaoX)
-
-				Dim colvarProfissaoY As New TableSchema.TableColumn(schema)
-				colvarProfissaoY.ColumnName = "ProfissaoY"
-				colvarProfissaoY.DataType = DbType.Int32
-				colvarProfissaoY.MaxLength = 0
-				colvarProfissaoY.AutoIncrement = False
-				colvarProfissaoY.IsNullable = True
-				colvarProfissaoY.IsPrimaryKey = False
-				colvarProfissaoY.IsForeignKey = False
-				colvarProfissaoY.IsReadOnly = False
-				schema.Columns.Add(colvarProfissaoY)
-
-				Dim colvarNivelX As New TableSchema.TableColumn(schema)
-				colvarNivelX.ColumnName = "NivelX"
-				colvarNivelX.DataType = DbType.Int32
-				colvarNivelX.MaxLength = 0
-				colvarNivelX.AutoIncrement = False
-				colvarNivelX.IsNullable = True
-				colvarNivelX.IsPrimaryKey = False
-				colvarNivelX.IsForeignKey = False
-				colvarNivelX.IsReadOnly = False
-				schema.Columns.Add(colvarNivelX)
-
-				Dim colvarNivelY As New TableSchema.TableColumn(schema)
-				colvarNivelY.ColumnName = "NivelY"
-				colvarNivelY.DataType = DbType.Int32
-				colvarNivelY.MaxLength = 0
-				colvarNivelY.AutoIncrement = False
-				colvarNivelY.IsNullable = True
-				colvarNivelY.IsPrimaryKey = False
-				colvarNivelY.IsForeignKey = False
-				colvarNivelY.IsReadOnly = False
-				schema.Columns.Add(colvarNivelY)
-
-				Dim colvarTipoX As New TableSchema.TableColumn(schema)
-				colvarTipoX.ColumnName = "TipoX"
-				colvarTipoX.DataType = DbType.Int32
-				colvarTipoX.MaxLength = 0
-				colvarTipoX.AutoIncrement = False
-				colvarTipoX.IsNullable = True
-				colvarTipoX.IsPrimaryKey = False
-				colvarTipoX.IsForeignKey = False
-				colvarTipoX.IsReadOnly = False
-				schema.Columns.Add(colvarTipoX)
-
-				Dim colvarTipoY As New TableSchema.TableColumn(schema)
-				colvarTipoY.ColumnName = "TipoY"
-				colvarTipoY.DataType = DbType.Int32
-				colvarTipoY.MaxLength = 0
-				colvarTipoY.AutoIncrement = False
-				colvarTipoY.IsNullable = True
-				colvarTipoY.IsPrimaryKey = False
-				colvarTipoY.IsForeignKey = False
-				colvarTipoY.IsReadOnly = False
-				schema.Columns.Add(colvarTipoY)
-
-				Dim colvarPortariaX As New TableSchema.TableColumn(schema)
-				colvarPortariaX.ColumnName = "PortariaX"
-				colvarPortariaX.DataType = DbType.Int32
-				colvarPortariaX.MaxLength = 0
-				colvarPortariaX.AutoIncrement = False
-				colvarPortariaX.IsNullable = True
-				colvarPortariaX.IsPrimaryKey = False
-				colvarPortariaX.IsForeignKey = False
-				colvarPortariaX.IsReadOnly = False
-				schema.Columns.Add(colvarPortariaX)
-
-				Dim colvarPortariaY As New TableSchema.TableColumn(schema)
-				colvarPortariaY.ColumnName = "PortariaY"
-				colvarPortariaY.DataType = DbType.Int32
-				colvarPortariaY.MaxLength = 0
-				colvarPortariaY.AutoIncrement = False
-				colvarPortariaY.IsNullable = True
-				colvarPortariaY.IsPrimaryKey = False
-				colvarPortariaY.IsForeignKey = False
-				colvarPortariaY.IsReadOnly = False
-				schema.Columns.Add(colvarPortariaY)
+				Dim colvarPosicaoDuracaoY As New TableSchema.TableColumn(schema)
+				colvarPosicaoDuracaoY.ColumnName = "PosicaoDuracaoY"
+				colvarPosicaoDuracaoY.DataType = DbType.Int32
+				colvarPosicaoDuracaoY.MaxLength = 0
+				colvarPosicaoDuracaoY.AutoIncrement = False
+				colvarPosicaoDuracaoY.IsNullable = True
+				colvarPosicaoDuracaoY.IsPrimaryKey = False
+				colvarPosicaoDuracaoY.IsForeignKey = False
+				colvarPosicaoDuracaoY.IsReadOnly = False
+				schema.Columns.Add(colvarPosicaoDuracaoY)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("D_ConfiguracaoCertificadoProfijFolha1", schema)
@@ -688,386 +688,6 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_ConfiguracaoCertificadoProfijFolha1, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao1")> _
-		Public Property Posicao1() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao1)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao1, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao2")> _
-		Public Property Posicao2() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao2)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao2, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao3")> _
-		Public Property Posicao3() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao3)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao3, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao4")> _
-		Public Property Posicao4() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao4)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao4, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao5")> _
-		Public Property Posicao5() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao5)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao5, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao6")> _
-		Public Property Posicao6() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao6)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao6, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao7")> _
-		Public Property Posicao7() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao7)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao7, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao8")> _
-		Public Property Posicao8() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao8)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao8, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao9")> _
-		Public Property Posicao9() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao9)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao9, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao10")> _
-		Public Property Posicao10() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao10)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao10, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao11")> _
-		Public Property Posicao11() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao11)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao11, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao12")> _
-		Public Property Posicao12() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao12)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao12, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao13")> _
-		Public Property Posicao13() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao13)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao13, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao14")> _
-		Public Property Posicao14() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao14)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao14, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao15")> _
-		Public Property Posicao15() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao15)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao15, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao16")> _
-		Public Property Posicao16() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao16)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao16, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao17")> _
-		Public Property Posicao17() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao17)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao17, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao18")> _
-		Public Property Posicao18() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao18)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao18, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao19")> _
-		Public Property Posicao19() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao19)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao19, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao20")> _
-		Public Property Posicao20() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao20)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao20, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao21")> _
-		Public Property Posicao21() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao21)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao21, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao22")> _
-		Public Property Posicao22() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao22)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao22, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao23")> _
-		Public Property Posicao23() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao23)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao23, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao24")> _
-		Public Property Posicao24() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao24)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao24, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao25")> _
-		Public Property Posicao25() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao25)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao25, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao26")> _
-		Public Property Posicao26() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao26)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao26, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao27")> _
-		Public Property Posicao27() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao27)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao27, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao28")> _
-		Public Property Posicao28() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao28)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao28, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Posicao29")> _
-		Public Property Posicao29() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Posicao29)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Posicao29, value)
-			End Set
-		End Property
-
-		<XmlAttribute("PosicaoDominioFormacaoY")> _
-		Public Property PosicaoDominioFormacaoY() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.PosicaoDominioFormacaoY, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property PosicaoDominioFormacaoYHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY)
-				If Not value Then
-					SetColumnValue(Columns.PosicaoDominioFormacaoY, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.PosicaoDominioFormacaoY, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("PosicaoDuracaoY")> _
-		Public Property PosicaoDuracaoY() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.PosicaoDuracaoY, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property PosicaoDuracaoYHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY)
-				If Not value Then
-					SetColumnValue(Columns.PosicaoDuracaoY, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.PosicaoDuracaoY, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("PosicaoClassicacaoY")> _
-		Public Property PosicaoClassicacaoY() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.PosicaoClassicacaoY, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property PosicaoClassicacaoYHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY)
-				If Not value Then
-					SetColumnValue(Columns.PosicaoClassicacaoY, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.PosicaoClassicacaoY, 0)
-				End If
 			End Set
 		End Property
 
@@ -1551,66 +1171,6 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("NivelX")> _
-		Public Property NivelX() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NivelX)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.NivelX, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NivelXHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NivelX) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NivelX)
-				If Not value Then
-					SetColumnValue(Columns.NivelX, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.NivelX, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("NivelY")> _
-		Public Property NivelY() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NivelY)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.NivelY, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NivelYHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NivelY) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NivelY)
-				If Not value Then
-					SetColumnValue(Columns.NivelY, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.NivelY, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("TipoX")> _
 		Public Property TipoX() As Integer
 			Get
@@ -1667,6 +1227,66 @@ Namespace DALENSINOBASICO
 					SetColumnValue(Columns.TipoY, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.TipoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NivelX")> _
+		Public Property NivelX() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NivelX)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NivelX, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NivelXHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NivelX) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NivelX)
+				If Not value Then
+					SetColumnValue(Columns.NivelX, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NivelX, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NivelY")> _
+		Public Property NivelY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NivelY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NivelY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NivelYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NivelY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NivelY)
+				If Not value Then
+					SetColumnValue(Columns.NivelY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NivelY, 0)
 				End If
 			End Set
 		End Property
@@ -1730,6 +1350,386 @@ Namespace DALENSINOBASICO
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Posicao1")> _
+		Public Property Posicao1() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao1)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao1, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao2")> _
+		Public Property Posicao2() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao2)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao2, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao3")> _
+		Public Property Posicao3() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao3)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao3, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao4")> _
+		Public Property Posicao4() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao4)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao4, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao5")> _
+		Public Property Posicao5() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao5)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao5, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao6")> _
+		Public Property Posicao6() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao6)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao6, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao7")> _
+		Public Property Posicao7() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao7)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao7, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao8")> _
+		Public Property Posicao8() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao8)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao8, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao9")> _
+		Public Property Posicao9() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao9)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao9, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao10")> _
+		Public Property Posicao10() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao10)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao10, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao11")> _
+		Public Property Posicao11() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao11)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao11, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao12")> _
+		Public Property Posicao12() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao12)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao12, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao13")> _
+		Public Property Posicao13() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao13)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao13, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao14")> _
+		Public Property Posicao14() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao14)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao14, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao15")> _
+		Public Property Posicao15() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao15)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao15, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao16")> _
+		Public Property Posicao16() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao16)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao16, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao17")> _
+		Public Property Posicao17() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao17)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao17, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao18")> _
+		Public Property Posicao18() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao18)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao18, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao19")> _
+		Public Property Posicao19() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao19)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao19, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao20")> _
+		Public Property Posicao20() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao20)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao20, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao21")> _
+		Public Property Posicao21() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao21)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao21, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao22")> _
+		Public Property Posicao22() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao22)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao22, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao23")> _
+		Public Property Posicao23() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao23)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao23, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao24")> _
+		Public Property Posicao24() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao24)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao24, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao25")> _
+		Public Property Posicao25() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao25)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao25, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao26")> _
+		Public Property Posicao26() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao26)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao26, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao27")> _
+		Public Property Posicao27() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao27)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao27, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao28")> _
+		Public Property Posicao28() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao28)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao28, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Posicao29")> _
+		Public Property Posicao29() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Posicao29)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Posicao29, value)
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoDominioFormacaoY")> _
+		Public Property PosicaoDominioFormacaoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.PosicaoDominioFormacaoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PosicaoDominioFormacaoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDominioFormacaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoDominioFormacaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoDominioFormacaoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoClassicacaoY")> _
+		Public Property PosicaoClassicacaoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.PosicaoClassicacaoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PosicaoClassicacaoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoClassicacaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoClassicacaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoClassicacaoY, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PosicaoDuracaoY")> _
+		Public Property PosicaoDuracaoY() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.PosicaoDuracaoY, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PosicaoDuracaoYHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.PosicaoDuracaoY)
+				If Not value Then
+					SetColumnValue(Columns.PosicaoDuracaoY, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PosicaoDuracaoY, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -1739,325 +1739,325 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao1Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeDiplomadoXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao2Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeDiplomadoYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao3Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ConcelhoDiplomadoXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao4Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ConcelhoDiplomadoYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao5Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataNascimentoDiplomadoXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao6Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataNascimentoDiplomadoYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao7Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroCCXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao8Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroCCYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao9Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LocalCCXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao10Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property LocalCCYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao11Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataCCXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao12Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataCCYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao13Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscolaXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao14Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscolaYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao15Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ProfissaoXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao16Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ProfissaoYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao17Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao18Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao19Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NivelXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao20Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NivelYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao21Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PortariaXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao22Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PortariaYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao23Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao1Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao24Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao2Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(24)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao25Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao3Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(25)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao26Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao4Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao27Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao5Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao28Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao6Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Posicao29Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao7Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PosicaoDominioFormacaoYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao8Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PosicaoDuracaoYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao9Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(31)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PosicaoClassicacaoYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao10Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(32)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeDiplomadoXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao11Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(33)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeDiplomadoYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao12Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(34)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ConcelhoDiplomadoXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao13Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(35)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ConcelhoDiplomadoYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao14Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(36)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataNascimentoDiplomadoXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao15Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(37)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataNascimentoDiplomadoYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao16Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(38)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroCCXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao17Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(39)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroCCYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao18Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(40)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LocalCCXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao19Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(41)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property LocalCCYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao20Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(42)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataCCXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao21Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(43)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataCCYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao22Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(44)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscolaXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao23Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(45)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscolaYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao24Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(46)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ProfissaoXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao25Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(47)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ProfissaoYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao26Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(48)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NivelXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao27Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(49)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NivelYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao28Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(50)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Posicao29Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(51)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PosicaoDominioFormacaoYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(52)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PortariaXColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PosicaoClassicacaoYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(53)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PortariaYColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PosicaoDuracaoYColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(54)
 			End Get
@@ -2069,6 +2069,28 @@ Namespace DALENSINOBASICO
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_ConfiguracaoCertificadoProfijFolha1 As String = "PK_ConfiguracaoCertificadoProfijFolha1"
+			Public Shared NomeDiplomadoX As String = "NomeDiplomadoX"
+			Public Shared NomeDiplomadoY As String = "NomeDiplomadoY"
+			Public Shared ConcelhoDiplomadoX As String = "ConcelhoDiplomadoX"
+			Public Shared ConcelhoDiplomadoY As String = "ConcelhoDiplomadoY"
+			Public Shared DataNascimentoDiplomadoX As String = "DataNascimentoDiplomadoX"
+			Public Shared DataNascimentoDiplomadoY As String = "DataNascimentoDiplomadoY"
+			Public Shared NumeroCCX As String = "NumeroCCX"
+			Public Shared NumeroCCY As String = "NumeroCCY"
+			Public Shared LocalCCX As String = "LocalCCX"
+			Public Shared LocalCCY As String = "LocalCCY"
+			Public Shared DataCCX As String = "DataCCX"
+			Public Shared DataCCY As String = "DataCCY"
+			Public Shared EscolaX As String = "EscolaX"
+			Public Shared EscolaY As String = "EscolaY"
+			Public Shared ProfissaoX As String = "ProfissaoX"
+			Public Shared ProfissaoY As String = "ProfissaoY"
+			Public Shared TipoX As String = "TipoX"
+			Public Shared TipoY As String = "TipoY"
+			Public Shared NivelX As String = "NivelX"
+			Public Shared NivelY As String = "NivelY"
+			Public Shared PortariaX As String = "PortariaX"
+			Public Shared PortariaY As String = "PortariaY"
 			Public Shared Posicao1 As String = "Posicao1"
 			Public Shared Posicao2 As String = "Posicao2"
 			Public Shared Posicao3 As String = "Posicao3"
@@ -2099,30 +2121,8 @@ Namespace DALENSINOBASICO
 			Public Shared Posicao28 As String = "Posicao28"
 			Public Shared Posicao29 As String = "Posicao29"
 			Public Shared PosicaoDominioFormacaoY As String = "PosicaoDominioFormacaoY"
-			Public Shared PosicaoDuracaoY As String = "PosicaoDuracaoY"
 			Public Shared PosicaoClassicacaoY As String = "PosicaoClassicacaoY"
-			Public Shared NomeDiplomadoX As String = "NomeDiplomadoX"
-			Public Shared NomeDiplomadoY As String = "NomeDiplomadoY"
-			Public Shared ConcelhoDiplomadoX As String = "ConcelhoDiplomadoX"
-			Public Shared ConcelhoDiplomadoY As String = "ConcelhoDiplomadoY"
-			Public Shared DataNascimentoDiplomadoX As String = "DataNascimentoDiplomadoX"
-			Public Shared DataNascimentoDiplomadoY As String = "DataNascimentoDiplomadoY"
-			Public Shared NumeroCCX As String = "NumeroCCX"
-			Public Shared NumeroCCY As String = "NumeroCCY"
-			Public Shared LocalCCX As String = "LocalCCX"
-			Public Shared LocalCCY As String = "LocalCCY"
-			Public Shared DataCCX As String = "DataCCX"
-			Public Shared DataCCY As String = "DataCCY"
-			Public Shared EscolaX As String = "EscolaX"
-			Public Shared EscolaY As String = "EscolaY"
-			Public Shared ProfissaoX As String = "ProfissaoX"
-			Public Shared ProfissaoY As String = "ProfissaoY"
-			Public Shared NivelX As String = "NivelX"
-			Public Shared NivelY As String = "NivelY"
-			Public Shared TipoX As String = "TipoX"
-			Public Shared TipoY As String = "TipoY"
-			Public Shared PortariaX As String = "PortariaX"
-			Public Shared PortariaY As String = "PortariaY"
+			Public Shared PosicaoDuracaoY As String = "PosicaoDuracaoY"
 		End Structure
 #End Region
 	End Class

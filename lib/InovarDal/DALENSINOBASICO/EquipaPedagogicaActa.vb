@@ -130,17 +130,6 @@ Namespace DALENSINOBASICO
 				colvarHora.IsReadOnly = False
 				schema.Columns.Add(colvarHora)
 
-				Dim colvarActaBloqueada As New TableSchema.TableColumn(schema)
-				colvarActaBloqueada.ColumnName = "ActaBloqueada"
-				colvarActaBloqueada.DataType = DbType.Boolean
-				colvarActaBloqueada.MaxLength = 0
-				colvarActaBloqueada.AutoIncrement = False
-				colvarActaBloqueada.IsNullable = True
-				colvarActaBloqueada.IsPrimaryKey = False
-				colvarActaBloqueada.IsForeignKey = False
-				colvarActaBloqueada.IsReadOnly = False
-				schema.Columns.Add(colvarActaBloqueada)
-
 				Dim colvarFk_Presidente As New TableSchema.TableColumn(schema)
 				colvarFk_Presidente.ColumnName = "FK_Presidente"
 				colvarFk_Presidente.DataType = DbType.Int32
@@ -151,6 +140,28 @@ Namespace DALENSINOBASICO
 				colvarFk_Presidente.IsForeignKey = False
 				colvarFk_Presidente.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Presidente)
+
+				Dim colvarActa As New TableSchema.TableColumn(schema)
+				colvarActa.ColumnName = "Acta"
+				colvarActa.DataType = DbType.String
+				colvarActa.MaxLength = 0
+				colvarActa.AutoIncrement = False
+				colvarActa.IsNullable = True
+				colvarActa.IsPrimaryKey = False
+				colvarActa.IsForeignKey = False
+				colvarActa.IsReadOnly = False
+				schema.Columns.Add(colvarActa)
+
+				Dim colvarActaBloqueada As New TableSchema.TableColumn(schema)
+				colvarActaBloqueada.ColumnName = "ActaBloqueada"
+				colvarActaBloqueada.DataType = DbType.Boolean
+				colvarActaBloqueada.MaxLength = 0
+				colvarActaBloqueada.AutoIncrement = False
+				colvarActaBloqueada.IsNullable = True
+				colvarActaBloqueada.IsPrimaryKey = False
+				colvarActaBloqueada.IsForeignKey = False
+				colvarActaBloqueada.IsReadOnly = False
+				schema.Columns.Add(colvarActaBloqueada)
 
 				Dim colvarAnexo As New TableSchema.TableColumn(schema)
 				colvarAnexo.ColumnName = "Anexo"
@@ -173,17 +184,6 @@ Namespace DALENSINOBASICO
 				colvarNomeFicheiroAnexo.IsForeignKey = False
 				colvarNomeFicheiroAnexo.IsReadOnly = False
 				schema.Columns.Add(colvarNomeFicheiroAnexo)
-
-				Dim colvarActa As New TableSchema.TableColumn(schema)
-				colvarActa.ColumnName = "Acta"
-				colvarActa.DataType = DbType.String
-				colvarActa.MaxLength = 0
-				colvarActa.AutoIncrement = False
-				colvarActa.IsNullable = True
-				colvarActa.IsPrimaryKey = False
-				colvarActa.IsForeignKey = False
-				colvarActa.IsReadOnly = False
-				schema.Columns.Add(colvarActa)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_EquipaPedagogicaActas", schema)
@@ -337,36 +337,6 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("ActaBloqueada")> _
-		Public Property ActaBloqueada() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.ActaBloqueada, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ActaBloqueadaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada)
-				If Not value Then
-					SetColumnValue(Columns.ActaBloqueada, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ActaBloqueada, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Fk_Presidente")> _
 		Public Property Fk_Presidente() As Integer
 			Get
@@ -397,6 +367,46 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		<XmlAttribute("Acta")> _
+		Public Property Acta() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Acta)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Acta, value)
+			End Set
+		End Property
+
+		<XmlAttribute("ActaBloqueada")> _
+		Public Property ActaBloqueada() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.ActaBloqueada, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ActaBloqueadaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ActaBloqueada)
+				If Not value Then
+					SetColumnValue(Columns.ActaBloqueada, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ActaBloqueada, False)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Anexo")> _
 		Public Property Anexo() As String
 			Get
@@ -414,16 +424,6 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.NomeFicheiroAnexo, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Acta")> _
-		Public Property Acta() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Acta)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Acta, value)
 			End Set
 		End Property
 #End Region
@@ -465,31 +465,31 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ActaBloqueadaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_PresidenteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_PresidenteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ActaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnexoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ActaBloqueadaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeFicheiroAnexoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnexoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ActaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeFicheiroAnexoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
@@ -506,11 +506,11 @@ Namespace DALENSINOBASICO
 			Public Shared Fk_Sala As String = "FK_Sala"
 			Public Shared Fk_Secretario As String = "FK_Secretario"
 			Public Shared Hora As String = "Hora"
-			Public Shared ActaBloqueada As String = "ActaBloqueada"
 			Public Shared Fk_Presidente As String = "FK_Presidente"
+			Public Shared Acta As String = "Acta"
+			Public Shared ActaBloqueada As String = "ActaBloqueada"
 			Public Shared Anexo As String = "Anexo"
 			Public Shared NomeFicheiroAnexo As String = "NomeFicheiroAnexo"
-			Public Shared Acta As String = "Acta"
 		End Structure
 #End Region
 	End Class

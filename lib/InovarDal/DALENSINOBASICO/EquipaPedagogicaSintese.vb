@@ -97,17 +97,6 @@ Namespace DALENSINOBASICO
 				colvarMedidasApoio.IsReadOnly = False
 				schema.Columns.Add(colvarMedidasApoio)
 
-				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
-				colvarObservacoes.ColumnName = "Observacoes"
-				colvarObservacoes.DataType = DbType.String
-				colvarObservacoes.MaxLength = 0
-				colvarObservacoes.AutoIncrement = False
-				colvarObservacoes.IsNullable = True
-				colvarObservacoes.IsPrimaryKey = False
-				colvarObservacoes.IsForeignKey = False
-				colvarObservacoes.IsReadOnly = False
-				schema.Columns.Add(colvarObservacoes)
-
 				Dim colvarFk_Matricula As New TableSchema.TableColumn(schema)
 				colvarFk_Matricula.ColumnName = "FK_Matricula"
 				colvarFk_Matricula.DataType = DbType.Int32
@@ -169,16 +158,6 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.MedidasApoio, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Observacoes")> _
-		Public Property Observacoes() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Observacoes)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Observacoes, value)
 			End Set
 		End Property
 
@@ -262,21 +241,15 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_MatriculaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_MatriculaColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(4)
-			End Get
-		End Property
-
 		Public Shared ReadOnly Property PeriodoColumn() As TableSchema.TableColumn
 			Get
-				Return Schema.Columns(5)
+				Return Schema.Columns(4)
 			End Get
 		End Property
 
@@ -288,7 +261,6 @@ Namespace DALENSINOBASICO
 			Public Shared Pk_EquipaPedagogicaSinteses As String = "PK_EquipaPedagogicaSinteses"
 			Public Shared ApreciacaoGlobal As String = "ApreciacaoGlobal"
 			Public Shared MedidasApoio As String = "MedidasApoio"
-			Public Shared Observacoes As String = "Observacoes"
 			Public Shared Fk_Matricula As String = "FK_Matricula"
 			Public Shared Periodo As String = "Periodo"
 		End Structure

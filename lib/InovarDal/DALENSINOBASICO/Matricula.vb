@@ -823,42 +823,9 @@ Namespace DALENSINOBASICO
 				colvarDataAlteracaoEscalao.IsReadOnly = False
 				schema.Columns.Add(colvarDataAlteracaoEscalao)
 
-				Dim colvarEnsinoArtisticoSupletivo As New TableSchema.TableColumn(schema)
-				colvarEnsinoArtisticoSupletivo.ColumnName = "EnsinoArtisticoSupletivo"
-				colvarEnsinoArtisticoSupletivo.DataType = DbType.String
-				colvarEnsinoArtisticoSupletivo.MaxLength = 0
-				colvarEnsinoArtisticoSupletivo.AutoIncrement = False
-				colvarEnsinoArtisticoSupletivo.IsNullable = True
-				colvarEnsinoArtisticoSupletivo.IsPrimaryKey = False
-				colvarEnsinoArtisticoSupletivo.IsForeignKey = False
-				colvarEnsinoArtisticoSupletivo.IsReadOnly = False
-				schema.Columns.Add(colvarEnsinoArtisticoSupletivo)
-
-				Dim colvarEscalaoAlternativo1 As New TableSchema.TableColumn(schema)
-				colvarEscalaoAlternativo1.ColumnName = "EscalaoAlternativo1"
-				colvarEscalaoAlternativo1.DataType = DbType.Int32
-				colvarEscalaoAlternativo1.MaxLength = 0
-				colvarEscalaoAlternativo1.AutoIncrement = False
-				colvarEscalaoAlternativo1.IsNullable = True
-				colvarEscalaoAlternativo1.IsPrimaryKey = False
-				colvarEscalaoAlternativo1.IsForeignKey = False
-				colvarEscalaoAlternativo1.IsReadOnly = False
-				schema.Columns.Add(colvarEscalaoAlternativo1)
-
-				Dim colvarEscalaoAlternativo2 As New TableSchema.TableColumn(schema)
-				colvarEscalaoAlternativo2.ColumnName = "EscalaoAlternativo2"
-				colvarEscalaoAlternativo2.DataType = DbType.Int32
-				colvarEscalaoAlternativo2.MaxLength = 0
-				colvarEscalaoAlternativo2.AutoIncrement = False
-				colvarEscalaoAlternativo2.IsNullable = True
-				colvarEscalaoAlternativo2.IsPrimaryKey = False
-				colvarEscalaoAlternativo2.IsForeignKey = False
-				colvarEscalaoAlternativo2.IsReadOnly = False
-				schema.Columns.Add(colvarEscalaoAlternativo2)
-
 				Dim colvarAaaf As New TableSchema.TableColumn(schema)
 				colvarAaaf.ColumnName = "Aaaf"
-				colvarAaaf.DataType = DbType.String
+				colvarAaaf.DataType = DbType.Boolean
 				colvarAaaf.MaxLength = 0
 				colvarAaaf.AutoIncrement = False
 				colvarAaaf.IsNullable = True
@@ -869,7 +836,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarCaf As New TableSchema.TableColumn(schema)
 				colvarCaf.ColumnName = "Caf"
-				colvarCaf.DataType = DbType.String
+				colvarCaf.DataType = DbType.Boolean
 				colvarCaf.MaxLength = 0
 				colvarCaf.AutoIncrement = False
 				colvarCaf.IsNullable = True
@@ -877,6 +844,39 @@ Namespace DALENSINOBASICO
 				colvarCaf.IsForeignKey = False
 				colvarCaf.IsReadOnly = False
 				schema.Columns.Add(colvarCaf)
+
+				Dim colvarEnsinoArtisticoSupletivo As New TableSchema.TableColumn(schema)
+				colvarEnsinoArtisticoSupletivo.ColumnName = "EnsinoArtisticoSupletivo"
+				colvarEnsinoArtisticoSupletivo.DataType = DbType.Boolean
+				colvarEnsinoArtisticoSupletivo.MaxLength = 0
+				colvarEnsinoArtisticoSupletivo.AutoIncrement = False
+				colvarEnsinoArtisticoSupletivo.IsNullable = True
+				colvarEnsinoArtisticoSupletivo.IsPrimaryKey = False
+				colvarEnsinoArtisticoSupletivo.IsForeignKey = False
+				colvarEnsinoArtisticoSupletivo.IsReadOnly = False
+				schema.Columns.Add(colvarEnsinoArtisticoSupletivo)
+
+				Dim colvarEscalaoAlternativo1 As New TableSchema.TableColumn(schema)
+				colvarEscalaoAlternativo1.ColumnName = "EscalaoAlternativo1"
+				colvarEscalaoAlternativo1.DataType = DbType.String
+				colvarEscalaoAlternativo1.MaxLength = 0
+				colvarEscalaoAlternativo1.AutoIncrement = False
+				colvarEscalaoAlternativo1.IsNullable = True
+				colvarEscalaoAlternativo1.IsPrimaryKey = False
+				colvarEscalaoAlternativo1.IsForeignKey = False
+				colvarEscalaoAlternativo1.IsReadOnly = False
+				schema.Columns.Add(colvarEscalaoAlternativo1)
+
+				Dim colvarEscalaoAlternativo2 As New TableSchema.TableColumn(schema)
+				colvarEscalaoAlternativo2.ColumnName = "EscalaoAlternativo2"
+				colvarEscalaoAlternativo2.DataType = DbType.String
+				colvarEscalaoAlternativo2.MaxLength = 0
+				colvarEscalaoAlternativo2.AutoIncrement = False
+				colvarEscalaoAlternativo2.IsNullable = True
+				colvarEscalaoAlternativo2.IsPrimaryKey = False
+				colvarEscalaoAlternativo2.IsForeignKey = False
+				colvarEscalaoAlternativo2.IsReadOnly = False
+				schema.Columns.Add(colvarEscalaoAlternativo2)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_Matricula", schema)
@@ -2740,93 +2740,113 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("EnsinoArtisticoSupletivo")> _
-		Public Property EnsinoArtisticoSupletivo() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.EnsinoArtisticoSupletivo)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.EnsinoArtisticoSupletivo, value)
-			End Set
-		End Property
-
-		<XmlAttribute("EscalaoAlternativo1")> _
-		Public Property EscalaoAlternativo1() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo1)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.EscalaoAlternativo1, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property EscalaoAlternativo1HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo1) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo1)
-				If Not value Then
-					SetColumnValue(Columns.EscalaoAlternativo1, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EscalaoAlternativo1, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("EscalaoAlternativo2")> _
-		Public Property EscalaoAlternativo2() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo2)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.EscalaoAlternativo2, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property EscalaoAlternativo2HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo2) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscalaoAlternativo2)
-				If Not value Then
-					SetColumnValue(Columns.EscalaoAlternativo2, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EscalaoAlternativo2, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Aaaf")> _
-		Public Property Aaaf() As String
+		Public Property Aaaf() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Aaaf)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Aaaf)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Aaaf, value)
 			End Set
 		End Property
 
-		<XmlAttribute("Caf")> _
-		Public Property Caf() As String
+		<XmlIgnore()> _
+		Public Property AaafHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Caf)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Aaaf) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Aaaf)
+				If Not value Then
+					SetColumnValue(Columns.Aaaf, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Aaaf, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Caf")> _
+		Public Property Caf() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Caf)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Caf, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CafHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Caf) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Caf)
+				If Not value Then
+					SetColumnValue(Columns.Caf, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Caf, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("EnsinoArtisticoSupletivo")> _
+		Public Property EnsinoArtisticoSupletivo() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EnsinoArtisticoSupletivo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.EnsinoArtisticoSupletivo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EnsinoArtisticoSupletivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.EnsinoArtisticoSupletivo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EnsinoArtisticoSupletivo)
+				If Not value Then
+					SetColumnValue(Columns.EnsinoArtisticoSupletivo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EnsinoArtisticoSupletivo, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("EscalaoAlternativo1")> _
+		Public Property EscalaoAlternativo1() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EscalaoAlternativo1)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.Caf, value)
+				SetColumnValue(Columns.EscalaoAlternativo1, value)
+			End Set
+		End Property
+
+		<XmlAttribute("EscalaoAlternativo2")> _
+		Public Property EscalaoAlternativo2() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EscalaoAlternativo2)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EscalaoAlternativo2, value)
 			End Set
 		End Property
 #End Region
@@ -3246,31 +3266,31 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EnsinoArtisticoSupletivoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AaafColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(69)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscalaoAlternativo1Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CafColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(70)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EscalaoAlternativo2Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EnsinoArtisticoSupletivoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(71)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AaafColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscalaoAlternativo1Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(72)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CafColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EscalaoAlternativo2Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(73)
 			End Get
@@ -3350,11 +3370,11 @@ Namespace DALENSINOBASICO
 			Public Shared Fk_Instrumento As String = "FK_Instrumento"
 			Public Shared TurmaRegular As String = "TurmaRegular"
 			Public Shared DataAlteracaoEscalao As String = "DataAlteracaoEscalao"
+			Public Shared Aaaf As String = "Aaaf"
+			Public Shared Caf As String = "Caf"
 			Public Shared EnsinoArtisticoSupletivo As String = "EnsinoArtisticoSupletivo"
 			Public Shared EscalaoAlternativo1 As String = "EscalaoAlternativo1"
 			Public Shared EscalaoAlternativo2 As String = "EscalaoAlternativo2"
-			Public Shared Aaaf As String = "Aaaf"
-			Public Shared Caf As String = "Caf"
 		End Structure
 #End Region
 	End Class

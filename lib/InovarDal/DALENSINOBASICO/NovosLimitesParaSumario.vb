@@ -75,17 +75,6 @@ Namespace DALENSINOBASICO
 				colvarPk_NovosLimitesParaSumarios.IsReadOnly = False
 				schema.Columns.Add(colvarPk_NovosLimitesParaSumarios)
 
-				Dim colvarNovoLimite As New TableSchema.TableColumn(schema)
-				colvarNovoLimite.ColumnName = "NovoLimite"
-				colvarNovoLimite.DataType = DbType.String
-				colvarNovoLimite.MaxLength = 0
-				colvarNovoLimite.AutoIncrement = False
-				colvarNovoLimite.IsNullable = True
-				colvarNovoLimite.IsPrimaryKey = False
-				colvarNovoLimite.IsForeignKey = False
-				colvarNovoLimite.IsReadOnly = False
-				schema.Columns.Add(colvarNovoLimite)
-
 				Dim colvarFk_Disciplina As New TableSchema.TableColumn(schema)
 				colvarFk_Disciplina.ColumnName = "FK_Disciplina"
 				colvarFk_Disciplina.DataType = DbType.Int32
@@ -130,6 +119,17 @@ Namespace DALENSINOBASICO
 				colvarTermo.IsReadOnly = False
 				schema.Columns.Add(colvarTermo)
 
+				Dim colvarNovoLimite As New TableSchema.TableColumn(schema)
+				colvarNovoLimite.ColumnName = "NovoLimite"
+				colvarNovoLimite.DataType = DbType.String
+				colvarNovoLimite.MaxLength = 0
+				colvarNovoLimite.AutoIncrement = False
+				colvarNovoLimite.IsNullable = True
+				colvarNovoLimite.IsPrimaryKey = False
+				colvarNovoLimite.IsForeignKey = False
+				colvarNovoLimite.IsReadOnly = False
+				schema.Columns.Add(colvarNovoLimite)
+
 				Dim colvarFk_ProfessorSumario As New TableSchema.TableColumn(schema)
 				colvarFk_ProfessorSumario.ColumnName = "FK_ProfessorSumario"
 				colvarFk_ProfessorSumario.DataType = DbType.Int32
@@ -160,16 +160,6 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_NovosLimitesParaSumarios, value)
-			End Set
-		End Property
-
-		<XmlAttribute("NovoLimite")> _
-		Public Property NovoLimite() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.NovoLimite)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.NovoLimite, value)
 			End Set
 		End Property
 
@@ -273,6 +263,16 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		<XmlAttribute("NovoLimite")> _
+		Public Property NovoLimite() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NovoLimite)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NovoLimite, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Fk_ProfessorSumario")> _
 		Public Property Fk_ProfessorSumario() As Integer
 			Get
@@ -311,31 +311,31 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NovoLimiteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_DisciplinaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_DisciplinaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ModalidadeEnsinoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ModalidadeEnsinoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property InicioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property InicioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TermoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TermoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NovoLimiteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
@@ -353,11 +353,11 @@ Namespace DALENSINOBASICO
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_NovosLimitesParaSumarios As String = "PK_NovosLimitesParaSumarios"
-			Public Shared NovoLimite As String = "NovoLimite"
 			Public Shared Fk_Disciplina As String = "FK_Disciplina"
 			Public Shared ModalidadeEnsino As String = "ModalidadeEnsino"
 			Public Shared Inicio As String = "Inicio"
 			Public Shared Termo As String = "Termo"
+			Public Shared NovoLimite As String = "NovoLimite"
 			Public Shared Fk_ProfessorSumario As String = "FK_ProfessorSumario"
 		End Structure
 #End Region

@@ -75,6 +75,17 @@ Namespace DALENSINOBASICO
 				colvarPk_PrevistasDadasProfij.IsReadOnly = False
 				schema.Columns.Add(colvarPk_PrevistasDadasProfij)
 
+				Dim colvarFK_LinhaMatricula As New TableSchema.TableColumn(schema)
+				colvarFK_LinhaMatricula.ColumnName = "FK_LinhaMatricula"
+				colvarFK_LinhaMatricula.DataType = DbType.Int32
+				colvarFK_LinhaMatricula.MaxLength = 0
+				colvarFK_LinhaMatricula.AutoIncrement = False
+				colvarFK_LinhaMatricula.IsNullable = True
+				colvarFK_LinhaMatricula.IsPrimaryKey = False
+				colvarFK_LinhaMatricula.IsForeignKey = False
+				colvarFK_LinhaMatricula.IsReadOnly = False
+				schema.Columns.Add(colvarFK_LinhaMatricula)
+
 				Dim colvarAulasPrevistas As New TableSchema.TableColumn(schema)
 				colvarAulasPrevistas.ColumnName = "AulasPrevistas"
 				colvarAulasPrevistas.DataType = DbType.Int32
@@ -97,17 +108,6 @@ Namespace DALENSINOBASICO
 				colvarAulasDadas.IsReadOnly = False
 				schema.Columns.Add(colvarAulasDadas)
 
-				Dim colvarFK_LinhaMatricula As New TableSchema.TableColumn(schema)
-				colvarFK_LinhaMatricula.ColumnName = "FK_LinhaMatricula"
-				colvarFK_LinhaMatricula.DataType = DbType.Int32
-				colvarFK_LinhaMatricula.MaxLength = 0
-				colvarFK_LinhaMatricula.AutoIncrement = False
-				colvarFK_LinhaMatricula.IsNullable = True
-				colvarFK_LinhaMatricula.IsPrimaryKey = False
-				colvarFK_LinhaMatricula.IsForeignKey = False
-				colvarFK_LinhaMatricula.IsReadOnly = False
-				schema.Columns.Add(colvarFK_LinhaMatricula)
-
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("A_PrevistasDadasProfij", schema)
 			End If
@@ -127,6 +127,36 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Pk_PrevistasDadasProfij, value)
+			End Set
+		End Property
+
+		<XmlAttribute("FK_LinhaMatricula")> _
+		Public Property FK_LinhaMatricula() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.FK_LinhaMatricula, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FK_LinhaMatriculaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula)
+				If Not value Then
+					SetColumnValue(Columns.FK_LinhaMatricula, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.FK_LinhaMatricula, 0)
+				End If
 			End Set
 		End Property
 
@@ -189,36 +219,6 @@ Namespace DALENSINOBASICO
 				End If
 			End Set
 		End Property
-
-		<XmlAttribute("FK_LinhaMatricula")> _
-		Public Property FK_LinhaMatricula() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.FK_LinhaMatricula, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property FK_LinhaMatriculaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.FK_LinhaMatricula)
-				If Not value Then
-					SetColumnValue(Columns.FK_LinhaMatricula, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.FK_LinhaMatricula, 0)
-				End If
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -228,19 +228,19 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AulasPrevistasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property FK_LinhaMatriculaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(1)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AulasDadasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AulasPrevistasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property FK_LinhaMatriculaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AulasDadasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
@@ -252,9 +252,9 @@ Namespace DALENSINOBASICO
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_PrevistasDadasProfij As String = "PK_PrevistasDadasProfij"
+			Public Shared FK_LinhaMatricula As String = "FK_LinhaMatricula"
 			Public Shared AulasPrevistas As String = "AulasPrevistas"
 			Public Shared AulasDadas As String = "AulasDadas"
-			Public Shared FK_LinhaMatricula As String = "FK_LinhaMatricula"
 		End Structure
 #End Region
 	End Class

@@ -174,6 +174,17 @@ Namespace DALENSINOBASICO
 				colvarObseracoesFC.IsReadOnly = False
 				schema.Columns.Add(colvarObseracoesFC)
 
+				Dim colvarEstado As New TableSchema.TableColumn(schema)
+				colvarEstado.ColumnName = "Estado"
+				colvarEstado.DataType = DbType.Int32
+				colvarEstado.MaxLength = 0
+				colvarEstado.AutoIncrement = False
+				colvarEstado.IsNullable = True
+				colvarEstado.IsPrimaryKey = False
+				colvarEstado.IsForeignKey = False
+				colvarEstado.IsReadOnly = False
+				schema.Columns.Add(colvarEstado)
+
 				Dim colvarTemNecessidadesVisao As New TableSchema.TableColumn(schema)
 				colvarTemNecessidadesVisao.ColumnName = "TemNecessidadesVisao"
 				colvarTemNecessidadesVisao.DataType = DbType.Boolean
@@ -262,27 +273,16 @@ Namespace DALENSINOBASICO
 				colvarNecessidadeConfirmada.IsReadOnly = False
 				schema.Columns.Add(colvarNecessidadeConfirmada)
 
-				Dim colvarRazoesNecessidade As New TableSchema.TableColumn(schema)
-				colvarRazoesNecessidade.ColumnName = "RazoesNecessidade"
-				colvarRazoesNecessidade.DataType = DbType.String
-				colvarRazoesNecessidade.MaxLength = 0
-				colvarRazoesNecessidade.AutoIncrement = False
-				colvarRazoesNecessidade.IsNullable = True
-				colvarRazoesNecessidade.IsPrimaryKey = False
-				colvarRazoesNecessidade.IsForeignKey = False
-				colvarRazoesNecessidade.IsReadOnly = False
-				schema.Columns.Add(colvarRazoesNecessidade)
-
-				Dim colvarFk_ProfessorProposta As New TableSchema.TableColumn(schema)
-				colvarFk_ProfessorProposta.ColumnName = "FK_ProfessorProposta"
-				colvarFk_ProfessorProposta.DataType = DbType.Int32
-				colvarFk_ProfessorProposta.MaxLength = 0
-				colvarFk_ProfessorProposta.AutoIncrement = False
-				colvarFk_ProfessorProposta.IsNullable = True
-				colvarFk_ProfessorProposta.IsPrimaryKey = False
-				colvarFk_ProfessorProposta.IsForeignKey = False
-				colvarFk_ProfessorProposta.IsReadOnly = False
-				schema.Columns.Add(colvarFk_ProfessorProposta)
+				Dim colvarTemConcordanciaEE As New TableSchema.TableColumn(schema)
+				colvarTemConcordanciaEE.ColumnName = "TemConcordanciaEE"
+				colvarTemConcordanciaEE.DataType = DbType.Boolean
+				colvarTemConcordanciaEE.MaxLength = 0
+				colvarTemConcordanciaEE.AutoIncrement = False
+				colvarTemConcordanciaEE.IsNullable = True
+				colvarTemConcordanciaEE.IsPrimaryKey = False
+				colvarTemConcordanciaEE.IsForeignKey = False
+				colvarTemConcordanciaEE.IsReadOnly = False
+				schema.Columns.Add(colvarTemConcordanciaEE)
 
 				Dim colvarMedidasAdoptar As New TableSchema.TableColumn(schema)
 				colvarMedidasAdoptar.ColumnName = "MedidasAdoptar"
@@ -295,28 +295,6 @@ Namespace DALENSINOBASICO
 				colvarMedidasAdoptar.IsReadOnly = False
 				schema.Columns.Add(colvarMedidasAdoptar)
 
-				Dim colvarTemConcordanciaEE As New TableSchema.TableColumn(schema)
-				colvarTemConcordanciaEE.ColumnName = "TemConcordanciaEE"
-				colvarTemConcordanciaEE.DataType = DbType.Boolean
-				colvarTemConcordanciaEE.MaxLength = 0
-				colvarTemConcordanciaEE.AutoIncrement = False
-				colvarTemConcordanciaEE.IsNullable = True
-				colvarTemConcordanciaEE.IsPrimaryKey = False
-				colvarTemConcordanciaEE.IsForeignKey = False
-				colvarTemConcordanciaEE.IsReadOnly = False
-				schema.Columns.Add(colvarTemConcordanciaEE)
-
-				Dim colvarMedidasAdoptarElaboradoPor As New TableSchema.TableColumn(schema)
-				colvarMedidasAdoptarElaboradoPor.ColumnName = "MedidasAdoptarElaboradoPor"
-				colvarMedidasAdoptarElaboradoPor.DataType = DbType.String
-				colvarMedidasAdoptarElaboradoPor.MaxLength = 0
-				colvarMedidasAdoptarElaboradoPor.AutoIncrement = False
-				colvarMedidasAdoptarElaboradoPor.IsNullable = True
-				colvarMedidasAdoptarElaboradoPor.IsPrimaryKey = False
-				colvarMedidasAdoptarElaboradoPor.IsForeignKey = False
-				colvarMedidasAdoptarElaboradoPor.IsReadOnly = False
-				schema.Columns.Add(colvarMedidasAdoptarElaboradoPor)
-
 				Dim colvarCondenadorId As New TableSchema.TableColumn(schema)
 				colvarCondenadorId.ColumnName = "CondenadorId"
 				colvarCondenadorId.DataType = DbType.Int32
@@ -328,16 +306,16 @@ Namespace DALENSINOBASICO
 				colvarCondenadorId.IsReadOnly = False
 				schema.Columns.Add(colvarCondenadorId)
 
-				Dim colvarDataRelatorioMedidasAdoptar As New TableSchema.TableColumn(schema)
-				colvarDataRelatorioMedidasAdoptar.ColumnName = "DataRelatorioMedidasAdoptar"
-				colvarDataRelatorioMedidasAdoptar.DataType = DbType.DateTime
-				colvarDataRelatorioMedidasAdoptar.MaxLength = 0
-				colvarDataRelatorioMedidasAdoptar.AutoIncrement = False
-				colvarDataRelatorioMedidasAdoptar.IsNullable = True
-				colvarDataRelatorioMedidasAdoptar.IsPrimaryKey = False
-				colvarDataRelatorioMedidasAdoptar.IsForeignKey = False
-				colvarDataRelatorioMedidasAdoptar.IsReadOnly = False
-				schema.Columns.Add(colvarDataRelatorioMedidasAdoptar)
+				Dim colvarRazoesNecessidade As New TableSchema.TableColumn(schema)
+				colvarRazoesNecessidade.ColumnName = "RazoesNecessidade"
+				colvarRazoesNecessidade.DataType = DbType.String
+				colvarRazoesNecessidade.MaxLength = 0
+				colvarRazoesNecessidade.AutoIncrement = False
+				colvarRazoesNecessidade.IsNullable = True
+				colvarRazoesNecessidade.IsPrimaryKey = False
+				colvarRazoesNecessidade.IsForeignKey = False
+				colvarRazoesNecessidade.IsReadOnly = False
+				schema.Columns.Add(colvarRazoesNecessidade)
 
 				Dim colvarDataConcordanciaEE As New TableSchema.TableColumn(schema)
 				colvarDataConcordanciaEE.ColumnName = "DataConcordanciaEE"
@@ -350,16 +328,38 @@ Namespace DALENSINOBASICO
 				colvarDataConcordanciaEE.IsReadOnly = False
 				schema.Columns.Add(colvarDataConcordanciaEE)
 
-				Dim colvarEstado As New TableSchema.TableColumn(schema)
-				colvarEstado.ColumnName = "Estado"
-				colvarEstado.DataType = DbType.Int32
-				colvarEstado.MaxLength = 0
-				colvarEstado.AutoIncrement = False
-				colvarEstado.IsNullable = True
-				colvarEstado.IsPrimaryKey = False
-				colvarEstado.IsForeignKey = False
-				colvarEstado.IsReadOnly = False
-				schema.Columns.Add(colvarEstado)
+				Dim colvarFk_ProfessorProposta As New TableSchema.TableColumn(schema)
+				colvarFk_ProfessorProposta.ColumnName = "FK_ProfessorProposta"
+				colvarFk_ProfessorProposta.DataType = DbType.Int32
+				colvarFk_ProfessorProposta.MaxLength = 0
+				colvarFk_ProfessorProposta.AutoIncrement = False
+				colvarFk_ProfessorProposta.IsNullable = True
+				colvarFk_ProfessorProposta.IsPrimaryKey = False
+				colvarFk_ProfessorProposta.IsForeignKey = False
+				colvarFk_ProfessorProposta.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ProfessorProposta)
+
+				Dim colvarDataRelatorioMedidasAdoptar As New TableSchema.TableColumn(schema)
+				colvarDataRelatorioMedidasAdoptar.ColumnName = "DataRelatorioMedidasAdoptar"
+				colvarDataRelatorioMedidasAdoptar.DataType = DbType.DateTime
+				colvarDataRelatorioMedidasAdoptar.MaxLength = 0
+				colvarDataRelatorioMedidasAdoptar.AutoIncrement = False
+				colvarDataRelatorioMedidasAdoptar.IsNullable = True
+				colvarDataRelatorioMedidasAdoptar.IsPrimaryKey = False
+				colvarDataRelatorioMedidasAdoptar.IsForeignKey = False
+				colvarDataRelatorioMedidasAdoptar.IsReadOnly = False
+				schema.Columns.Add(colvarDataRelatorioMedidasAdoptar)
+
+				Dim colvarMedidasAdoptarElaboradoPor As New TableSchema.TableColumn(schema)
+				colvarMedidasAdoptarElaboradoPor.ColumnName = "MedidasAdoptarElaboradoPor"
+				colvarMedidasAdoptarElaboradoPor.DataType = DbType.String
+				colvarMedidasAdoptarElaboradoPor.MaxLength = 0
+				colvarMedidasAdoptarElaboradoPor.AutoIncrement = False
+				colvarMedidasAdoptarElaboradoPor.IsNullable = True
+				colvarMedidasAdoptarElaboradoPor.IsPrimaryKey = False
+				colvarMedidasAdoptarElaboradoPor.IsForeignKey = False
+				colvarMedidasAdoptarElaboradoPor.IsReadOnly = False
+				schema.Columns.Add(colvarMedidasAdoptarElaboradoPor)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_ProcessoNEE", schema)
@@ -590,6 +590,36 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.ObseracoesFC, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Estado")> _
+		Public Property Estado() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Estado)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Estado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EstadoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Estado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Estado)
+				If Not value Then
+					SetColumnValue(Columns.Estado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Estado, 0)
+				End If
 			End Set
 		End Property
 
@@ -833,56 +863,6 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("RazoesNecessidade")> _
-		Public Property RazoesNecessidade() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.RazoesNecessidade)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.RazoesNecessidade, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Fk_ProfessorProposta")> _
-		Public Property Fk_ProfessorProposta() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_ProfessorProposta, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_ProfessorPropostaHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta)
-				If Not value Then
-					SetColumnValue(Columns.Fk_ProfessorProposta, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_ProfessorProposta, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("MedidasAdoptar")> _
-		Public Property MedidasAdoptar() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.MedidasAdoptar)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.MedidasAdoptar, value)
-			End Set
-		End Property
-
 		<XmlAttribute("TemConcordanciaEE")> _
 		Public Property TemConcordanciaEE() As Boolean
 			Get
@@ -913,13 +893,13 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("MedidasAdoptarElaboradoPor")> _
-		Public Property MedidasAdoptarElaboradoPor() As String
+		<XmlAttribute("MedidasAdoptar")> _
+		Public Property MedidasAdoptar() As String
 			Get
-				Return GetColumnValue(Of String)(Columns.MedidasAdoptarElaboradoPor)
+				Return GetColumnValue(Of String)(Columns.MedidasAdoptar)
 			End Get
 			Set(ByVal value As String)
-				SetColumnValue(Columns.MedidasAdoptarElaboradoPor, value)
+				SetColumnValue(Columns.MedidasAdoptar, value)
 			End Set
 		End Property
 
@@ -949,6 +929,76 @@ Namespace DALENSINOBASICO
 					SetColumnValue(Columns.CondenadorId, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.CondenadorId, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("RazoesNecessidade")> _
+		Public Property RazoesNecessidade() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.RazoesNecessidade)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.RazoesNecessidade, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DataConcordanciaEE")> _
+		Public Property DataConcordanciaEE() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataConcordanciaEE, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataConcordanciaEEHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE)
+				If Not value Then
+					SetColumnValue(Columns.DataConcordanciaEE, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataConcordanciaEE, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_ProfessorProposta")> _
+		Public Property Fk_ProfessorProposta() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_ProfessorProposta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ProfessorPropostaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorProposta)
+				If Not value Then
+					SetColumnValue(Columns.Fk_ProfessorProposta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_ProfessorProposta, 0)
 				End If
 			End Set
 		End Property
@@ -983,63 +1033,13 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("DataConcordanciaEE")> _
-		Public Property DataConcordanciaEE() As DateTime
+		<XmlAttribute("MedidasAdoptarElaboradoPor")> _
+		Public Property MedidasAdoptarElaboradoPor() As String
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.MedidasAdoptarElaboradoPor)
 			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.DataConcordanciaEE, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property DataConcordanciaEEHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataConcordanciaEE)
-				If Not value Then
-					SetColumnValue(Columns.DataConcordanciaEE, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataConcordanciaEE, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("Estado")> _
-		Public Property Estado() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Estado)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Estado, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property EstadoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Estado) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Estado)
-				If Not value Then
-					SetColumnValue(Columns.Estado, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Estado, 0)
-				End If
+			Set(ByVal value As String)
+				SetColumnValue(Columns.MedidasAdoptarElaboradoPor, value)
 			End Set
 		End Property
 #End Region
@@ -1105,61 +1105,61 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemNecessidadesVisaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EstadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemNecessidadesAudicaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemNecessidadesVisaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemNecessidadesMotoraColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemNecessidadesAudicaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemNecessidadesCognitivaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemNecessidadesMotoraColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemNecessidadesEmocionalPersonalidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemNecessidadesCognitivaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemNecessidadesSaudeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemNecessidadesEmocionalPersonalidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemNecessidadesComunicacionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemNecessidadesSaudeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NecessidadeConfirmadaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemNecessidadesComunicacionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property RazoesNecessidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NecessidadeConfirmadaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_ProfessorPropostaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TemConcordanciaEEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
@@ -1171,37 +1171,37 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TemConcordanciaEEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CondenadorIdColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MedidasAdoptarElaboradoPorColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property RazoesNecessidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CondenadorIdColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataConcordanciaEEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataRelatorioMedidasAdoptarColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_ProfessorPropostaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(24)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataConcordanciaEEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataRelatorioMedidasAdoptarColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(25)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EstadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MedidasAdoptarElaboradoPorColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
@@ -1222,6 +1222,7 @@ Namespace DALENSINOBASICO
 			Public Shared ObseracoesAP As String = "ObseracoesAP"
 			Public Shared ObseracoesFA As String = "ObseracoesFA"
 			Public Shared ObseracoesFC As String = "ObseracoesFC"
+			Public Shared Estado As String = "Estado"
 			Public Shared TemNecessidadesVisao As String = "TemNecessidadesVisao"
 			Public Shared TemNecessidadesAudicao As String = "TemNecessidadesAudicao"
 			Public Shared TemNecessidadesMotora As String = "TemNecessidadesMotora"
@@ -1230,15 +1231,14 @@ Namespace DALENSINOBASICO
 			Public Shared TemNecessidadesSaude As String = "TemNecessidadesSaude"
 			Public Shared TemNecessidadesComunicacional As String = "TemNecessidadesComunicacional"
 			Public Shared NecessidadeConfirmada As String = "NecessidadeConfirmada"
-			Public Shared RazoesNecessidade As String = "RazoesNecessidade"
-			Public Shared Fk_ProfessorProposta As String = "FK_ProfessorProposta"
-			Public Shared MedidasAdoptar As String = "MedidasAdoptar"
 			Public Shared TemConcordanciaEE As String = "TemConcordanciaEE"
-			Public Shared MedidasAdoptarElaboradoPor As String = "MedidasAdoptarElaboradoPor"
+			Public Shared MedidasAdoptar As String = "MedidasAdoptar"
 			Public Shared CondenadorId As String = "CondenadorId"
-			Public Shared DataRelatorioMedidasAdoptar As String = "DataRelatorioMedidasAdoptar"
+			Public Shared RazoesNecessidade As String = "RazoesNecessidade"
 			Public Shared DataConcordanciaEE As String = "DataConcordanciaEE"
-			Public Shared Estado As String = "Estado"
+			Public Shared Fk_ProfessorProposta As String = "FK_ProfessorProposta"
+			Public Shared DataRelatorioMedidasAdoptar As String = "DataRelatorioMedidasAdoptar"
+			Public Shared MedidasAdoptarElaboradoPor As String = "MedidasAdoptarElaboradoPor"
 		End Structure
 #End Region
 	End Class

@@ -350,6 +350,17 @@ Namespace DALENSINOBASICO
 				colvarListaAlunos.IsReadOnly = False
 				schema.Columns.Add(colvarListaAlunos)
 
+				Dim colvarSumarioNaoNumerado As New TableSchema.TableColumn(schema)
+				colvarSumarioNaoNumerado.ColumnName = "SumarioNaoNumerado"
+				colvarSumarioNaoNumerado.DataType = DbType.String
+				colvarSumarioNaoNumerado.MaxLength = 0
+				colvarSumarioNaoNumerado.AutoIncrement = False
+				colvarSumarioNaoNumerado.IsNullable = True
+				colvarSumarioNaoNumerado.IsPrimaryKey = False
+				colvarSumarioNaoNumerado.IsForeignKey = False
+				colvarSumarioNaoNumerado.IsReadOnly = False
+				schema.Columns.Add(colvarSumarioNaoNumerado)
+
 				Dim colvarNumeroSumario As New TableSchema.TableColumn(schema)
 				colvarNumeroSumario.ColumnName = "NumeroSumario"
 				colvarNumeroSumario.DataType = DbType.Int32
@@ -993,6 +1004,16 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		<XmlAttribute("SumarioNaoNumerado")> _
+		Public Property SumarioNaoNumerado() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.SumarioNaoNumerado)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.SumarioNaoNumerado, value)
+			End Set
+		End Property
+
 		<XmlAttribute("NumeroSumario")> _
 		Public Property NumeroSumario() As Integer
 			Get
@@ -1181,9 +1202,15 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroSumarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SumarioNaoNumeradoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumeroSumarioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(27)
 			End Get
 		End Property
 
@@ -1218,6 +1245,7 @@ Namespace DALENSINOBASICO
 			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared Fk_TempoLectivoTurma As String = "FK_TempoLectivoTurma"
 			Public Shared ListaAlunos As String = "ListaAlunos"
+			Public Shared SumarioNaoNumerado As String = "SumarioNaoNumerado"
 			Public Shared NumeroSumario As String = "NumeroSumario"
 		End Structure
 #End Region

@@ -306,6 +306,61 @@ Namespace DALENSINOBASICO
 				colvarIDEscola.IsReadOnly = False
 				schema.Columns.Add(colvarIDEscola)
 
+				Dim colvarEMRStatus As New TableSchema.TableColumn(schema)
+				colvarEMRStatus.ColumnName = "EMRStatus"
+				colvarEMRStatus.DataType = DbType.Int32
+				colvarEMRStatus.MaxLength = 0
+				colvarEMRStatus.AutoIncrement = False
+				colvarEMRStatus.IsNullable = True
+				colvarEMRStatus.IsPrimaryKey = False
+				colvarEMRStatus.IsForeignKey = False
+				colvarEMRStatus.IsReadOnly = False
+				schema.Columns.Add(colvarEMRStatus)
+
+				Dim colvarEMRDesc As New TableSchema.TableColumn(schema)
+				colvarEMRDesc.ColumnName = "EMRDesc"
+				colvarEMRDesc.DataType = DbType.String
+				colvarEMRDesc.MaxLength = 0
+				colvarEMRDesc.AutoIncrement = False
+				colvarEMRDesc.IsNullable = True
+				colvarEMRDesc.IsPrimaryKey = False
+				colvarEMRDesc.IsForeignKey = False
+				colvarEMRDesc.IsReadOnly = False
+				schema.Columns.Add(colvarEMRDesc)
+
+				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
+				colvarObservacoes.ColumnName = "Observacoes"
+				colvarObservacoes.DataType = DbType.String
+				colvarObservacoes.MaxLength = 0
+				colvarObservacoes.AutoIncrement = False
+				colvarObservacoes.IsNullable = True
+				colvarObservacoes.IsPrimaryKey = False
+				colvarObservacoes.IsForeignKey = False
+				colvarObservacoes.IsReadOnly = False
+				schema.Columns.Add(colvarObservacoes)
+
+				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
+				colvarCreatedOn.ColumnName = "CreatedOn"
+				colvarCreatedOn.DataType = DbType.DateTime
+				colvarCreatedOn.MaxLength = 0
+				colvarCreatedOn.AutoIncrement = False
+				colvarCreatedOn.IsNullable = True
+				colvarCreatedOn.IsPrimaryKey = False
+				colvarCreatedOn.IsForeignKey = False
+				colvarCreatedOn.IsReadOnly = False
+				schema.Columns.Add(colvarCreatedOn)
+
+				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
+				colvarModifiedOn.ColumnName = "ModifiedOn"
+				colvarModifiedOn.DataType = DbType.DateTime
+				colvarModifiedOn.MaxLength = 0
+				colvarModifiedOn.AutoIncrement = False
+				colvarModifiedOn.IsNullable = True
+				colvarModifiedOn.IsPrimaryKey = False
+				colvarModifiedOn.IsForeignKey = False
+				colvarModifiedOn.IsReadOnly = False
+				schema.Columns.Add(colvarModifiedOn)
+
 				Dim colvarFk_EncarregadoEducacao As New TableSchema.TableColumn(schema)
 				colvarFk_EncarregadoEducacao.ColumnName = "FK_EncarregadoEducacao"
 				colvarFk_EncarregadoEducacao.DataType = DbType.Int32
@@ -394,50 +449,6 @@ Namespace DALENSINOBASICO
 				colvarSexo.IsReadOnly = False
 				schema.Columns.Add(colvarSexo)
 
-				Dim colvarEMRStatus As New TableSchema.TableColumn(schema)
-				colvarEMRStatus.ColumnName = "EMRStatus"
-				colvarEMRStatus.DataType = DbType.Int32
-				colvarEMRStatus.MaxLength = 0
-				colvarEMRStatus.AutoIncrement = False
-				colvarEMRStatus.IsNullable = True
-				colvarEMRStatus.IsPrimaryKey = False
-				colvarEMRStatus.IsForeignKey = False
-				colvarEMRStatus.IsReadOnly = False
-				schema.Columns.Add(colvarEMRStatus)
-
-				Dim colvarEMRDesc As New TableSchema.TableColumn(schema)
-				colvarEMRDesc.ColumnName = "EMRDesc"
-				colvarEMRDesc.DataType = DbType.String
-				colvarEMRDesc.MaxLength = 0
-				colvarEMRDesc.AutoIncrement = False
-				colvarEMRDesc.IsNullable = True
-				colvarEMRDesc.IsPrimaryKey = False
-				colvarEMRDesc.IsForeignKey = False
-				colvarEMRDesc.IsReadOnly = False
-				schema.Columns.Add(colvarEMRDesc)
-
-				Dim colvarCreatedOn As New TableSchema.TableColumn(schema)
-				colvarCreatedOn.ColumnName = "CreatedOn"
-				colvarCreatedOn.DataType = DbType.DateTime
-				colvarCreatedOn.MaxLength = 0
-				colvarCreatedOn.AutoIncrement = False
-				colvarCreatedOn.IsNullable = True
-				colvarCreatedOn.IsPrimaryKey = False
-				colvarCreatedOn.IsForeignKey = False
-				colvarCreatedOn.IsReadOnly = False
-				schema.Columns.Add(colvarCreatedOn)
-
-				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
-				colvarModifiedOn.ColumnName = "ModifiedOn"
-				colvarModifiedOn.DataType = DbType.DateTime
-				colvarModifiedOn.MaxLength = 0
-				colvarModifiedOn.AutoIncrement = False
-				colvarModifiedOn.IsNullable = True
-				colvarModifiedOn.IsPrimaryKey = False
-				colvarModifiedOn.IsForeignKey = False
-				colvarModifiedOn.IsReadOnly = False
-				schema.Columns.Add(colvarModifiedOn)
-
 				Dim colvarNomeEscolaIrmaoFrequenta As New TableSchema.TableColumn(schema)
 				colvarNomeEscolaIrmaoFrequenta.ColumnName = "NomeEscolaIrmaoFrequenta"
 				colvarNomeEscolaIrmaoFrequenta.DataType = DbType.String
@@ -514,17 +525,6 @@ Namespace DALENSINOBASICO
 				colvarCursoPretendido.IsForeignKey = False
 				colvarCursoPretendido.IsReadOnly = False
 				schema.Columns.Add(colvarCursoPretendido)
-
-				Dim colvarObservacoes As New TableSchema.TableColumn(schema)
-				colvarObservacoes.ColumnName = "Observacoes"
-				colvarObservacoes.DataType = DbType.String
-				colvarObservacoes.MaxLength = 0
-				colvarObservacoes.AutoIncrement = False
-				colvarObservacoes.IsNullable = True
-				colvarObservacoes.IsPrimaryKey = False
-				colvarObservacoes.IsForeignKey = False
-				colvarObservacoes.IsReadOnly = False
-				schema.Columns.Add(colvarObservacoes)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_RenovacaoMatricula9ano", schema)
@@ -1018,6 +1018,116 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		<XmlAttribute("EMRStatus")> _
+		Public Property EMRStatus() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EMRStatus)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.EMRStatus, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EMRStatusHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EMRStatus) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EMRStatus)
+				If Not value Then
+					SetColumnValue(Columns.EMRStatus, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EMRStatus, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("EMRDesc")> _
+		Public Property EMRDesc() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.EMRDesc)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.EMRDesc, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Observacoes")> _
+		Public Property Observacoes() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Observacoes)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Observacoes, value)
+			End Set
+		End Property
+
+		<XmlAttribute("CreatedOn")> _
+		Public Property CreatedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.CreatedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CreatedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
+				If Not value Then
+					SetColumnValue(Columns.CreatedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ModifiedOn")> _
+		Public Property ModifiedOn() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.ModifiedOn, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ModifiedOnHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
+				If Not value Then
+					SetColumnValue(Columns.ModifiedOn, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ModifiedOn, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Fk_EncarregadoEducacao")> _
 		Public Property Fk_EncarregadoEducacao() As Integer
 			Get
@@ -1198,106 +1308,6 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("EMRStatus")> _
-		Public Property EMRStatus() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EMRStatus)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.EMRStatus, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property EMRStatusHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EMRStatus) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EMRStatus)
-				If Not value Then
-					SetColumnValue(Columns.EMRStatus, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.EMRStatus, 0)
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("EMRDesc")> _
-		Public Property EMRDesc() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.EMRDesc)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.EMRDesc, value)
-			End Set
-		End Property
-
-		<XmlAttribute("CreatedOn")> _
-		Public Property CreatedOn() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.CreatedOn, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property CreatedOnHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.CreatedOn)
-				If Not value Then
-					SetColumnValue(Columns.CreatedOn, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.CreatedOn, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
-		<XmlAttribute("ModifiedOn")> _
-		Public Property ModifiedOn() As DateTime
-			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As DateTime)
-				SetColumnValue(Columns.ModifiedOn, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property ModifiedOnHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.ModifiedOn)
-				If Not value Then
-					SetColumnValue(Columns.ModifiedOn, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ModifiedOn, New DateTime(1900, 1, 1))
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("NomeEscolaIrmaoFrequenta")> _
 		Public Property NomeEscolaIrmaoFrequenta() As String
 			Get
@@ -1405,16 +1415,6 @@ Namespace DALENSINOBASICO
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.CursoPretendido, value)
-			End Set
-		End Property
-
-		<XmlAttribute("Observacoes")> _
-		Public Property Observacoes() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.Observacoes)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.Observacoes, value)
 			End Set
 		End Property
 #End Region
@@ -1552,121 +1552,121 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_EncarregadoEducacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EMRStatusColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TipoEEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EMRDescColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TelefoneColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(24)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(25)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IdTipoIdentificacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumIdentificacaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_EncarregadoEducacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataNascimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TipoEEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TelefoneColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EMRStatusColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EMRDescColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdTipoIdentificacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(31)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumIdentificacaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(32)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DataNascimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(33)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeEscolaIrmaoFrequentaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(34)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeIrmaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeEscolaIrmaoFrequentaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(35)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AnoEscolaridadeIrmaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeIrmaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(36)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property IdadeIrmaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoEscolaridadeIrmaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(37)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property MoralNaEscolaPretendidaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property IdadeIrmaoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(38)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeMoralNaEscolaPretendidaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MoralNaEscolaPretendidaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(39)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CursoPretendidoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeMoralNaEscolaPretendidaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(40)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservacoesColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CursoPretendidoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(41)
 			End Get
@@ -1699,6 +1699,11 @@ Namespace DALENSINOBASICO
 			Public Shared TemIrmaosNasEscolasPretendidas As String = "TemIrmaosNasEscolasPretendidas"
 			Public Shared Transita As String = "Transita"
 			Public Shared IDEscola As String = "IDEscola"
+			Public Shared EMRStatus As String = "EMRStatus"
+			Public Shared EMRDesc As String = "EMRDesc"
+			Public Shared Observacoes As String = "Observacoes"
+			Public Shared CreatedOn As String = "CreatedOn"
+			Public Shared ModifiedOn As String = "ModifiedOn"
 			Public Shared Fk_EncarregadoEducacao As String = "FK_EncarregadoEducacao"
 			Public Shared TipoEE As String = "TipoEE"
 			Public Shared Telefone As String = "Telefone"
@@ -1707,10 +1712,6 @@ Namespace DALENSINOBASICO
 			Public Shared NumIdentificacao As String = "NumIdentificacao"
 			Public Shared DataNascimento As String = "DataNascimento"
 			Public Shared Sexo As String = "Sexo"
-			Public Shared EMRStatus As String = "EMRStatus"
-			Public Shared EMRDesc As String = "EMRDesc"
-			Public Shared CreatedOn As String = "CreatedOn"
-			Public Shared ModifiedOn As String = "ModifiedOn"
 			Public Shared NomeEscolaIrmaoFrequenta As String = "NomeEscolaIrmaoFrequenta"
 			Public Shared NomeIrmao As String = "NomeIrmao"
 			Public Shared AnoEscolaridadeIrmao As String = "AnoEscolaridadeIrmao"
@@ -1718,7 +1719,6 @@ Namespace DALENSINOBASICO
 			Public Shared MoralNaEscolaPretendida As String = "MoralNaEscolaPretendida"
 			Public Shared NomeMoralNaEscolaPretendida As String = "NomeMoralNaEscolaPretendida"
 			Public Shared CursoPretendido As String = "CursoPretendido"
-			Public Shared Observacoes As String = "Observacoes"
 		End Structure
 #End Region
 	End Class

@@ -119,17 +119,6 @@ Namespace DALENSINOBASICO
 				colvarFk_Escola.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Escola)
 
-				Dim colvarFk_NivelEnsino As New TableSchema.TableColumn(schema)
-				colvarFk_NivelEnsino.ColumnName = "FK_NivelEnsino"
-				colvarFk_NivelEnsino.DataType = DbType.Int32
-				colvarFk_NivelEnsino.MaxLength = 0
-				colvarFk_NivelEnsino.AutoIncrement = False
-				colvarFk_NivelEnsino.IsNullable = True
-				colvarFk_NivelEnsino.IsPrimaryKey = False
-				colvarFk_NivelEnsino.IsForeignKey = False
-				colvarFk_NivelEnsino.IsReadOnly = False
-				schema.Columns.Add(colvarFk_NivelEnsino)
-
 				Dim colvarActiva As New TableSchema.TableColumn(schema)
 				colvarActiva.ColumnName = "Activa"
 				colvarActiva.DataType = DbType.Boolean
@@ -140,6 +129,17 @@ Namespace DALENSINOBASICO
 				colvarActiva.IsForeignKey = False
 				colvarActiva.IsReadOnly = False
 				schema.Columns.Add(colvarActiva)
+
+				Dim colvarFk_NivelEnsino As New TableSchema.TableColumn(schema)
+				colvarFk_NivelEnsino.ColumnName = "FK_NivelEnsino"
+				colvarFk_NivelEnsino.DataType = DbType.Int32
+				colvarFk_NivelEnsino.MaxLength = 0
+				colvarFk_NivelEnsino.AutoIncrement = False
+				colvarFk_NivelEnsino.IsNullable = True
+				colvarFk_NivelEnsino.IsPrimaryKey = False
+				colvarFk_NivelEnsino.IsForeignKey = False
+				colvarFk_NivelEnsino.IsReadOnly = False
+				schema.Columns.Add(colvarFk_NivelEnsino)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("D_TabelaAvaliacaoAlinea", schema)
@@ -243,36 +243,6 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_NivelEnsino")> _
-		Public Property Fk_NivelEnsino() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_NivelEnsino)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_NivelEnsino, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_NivelEnsinoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_NivelEnsino) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_NivelEnsino)
-				If Not value Then
-					SetColumnValue(Columns.Fk_NivelEnsino, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_NivelEnsino, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Activa")> _
 		Public Property Activa() As Boolean
 			Get
@@ -299,6 +269,36 @@ Namespace DALENSINOBASICO
 					SetColumnValue(Columns.Activa, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Activa, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_NivelEnsino")> _
+		Public Property Fk_NivelEnsino() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_NivelEnsino)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_NivelEnsino, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_NivelEnsinoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_NivelEnsino) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_NivelEnsino)
+				If Not value Then
+					SetColumnValue(Columns.Fk_NivelEnsino, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_NivelEnsino, 0)
 				End If
 			End Set
 		End Property
@@ -335,13 +335,13 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_NivelEnsinoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ActivaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ActivaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_NivelEnsinoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
@@ -357,8 +357,8 @@ Namespace DALENSINOBASICO
 			Public Shared Descricao As String = "Descricao"
 			Public Shared Valor As String = "Valor"
 			Public Shared Fk_Escola As String = "FK_Escola"
-			Public Shared Fk_NivelEnsino As String = "FK_NivelEnsino"
 			Public Shared Activa As String = "Activa"
+			Public Shared Fk_NivelEnsino As String = "FK_NivelEnsino"
 		End Structure
 #End Region
 	End Class

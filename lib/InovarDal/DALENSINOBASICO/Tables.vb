@@ -85,7 +85,6 @@ Namespace DALENSINOBASICO
 		Public Shared BlocosTempo As String = "M_BlocosTempos"
 		Public Shared BlocosTrumasReunio As String = "M_BlocosTrumasReunioes"
 		Public Shared BotoesImpressaoVisivei As String = "M_BotoesImpressaoVisiveis"
-		Public Shared CandidaturasLog As String = "M_CandidaturasLog"
 		Public Shared CategoriasDificuldade As String = "M_CategoriasDificuldades"
 		Public Shared ConfiguracoesMeta As String = "M_ConfiguracoesMetas"
 		Public Shared ConfiguracoesObsMonitorizacao As String = "M_ConfiguracoesObsMonitorizacao"

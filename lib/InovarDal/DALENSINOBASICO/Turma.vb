@@ -350,17 +350,6 @@ Namespace DALENSINOBASICO
 				colvarIntercalares3PBloqueadas.IsReadOnly = False
 				schema.Columns.Add(colvarIntercalares3PBloqueadas)
 
-				Dim colvarFk_ProfessorSecretario As New TableSchema.TableColumn(schema)
-				colvarFk_ProfessorSecretario.ColumnName = "FK_ProfessorSecretario"
-				colvarFk_ProfessorSecretario.DataType = DbType.Int32
-				colvarFk_ProfessorSecretario.MaxLength = 0
-				colvarFk_ProfessorSecretario.AutoIncrement = False
-				colvarFk_ProfessorSecretario.IsNullable = True
-				colvarFk_ProfessorSecretario.IsPrimaryKey = False
-				colvarFk_ProfessorSecretario.IsForeignKey = False
-				colvarFk_ProfessorSecretario.IsReadOnly = False
-				schema.Columns.Add(colvarFk_ProfessorSecretario)
-
 				Dim colvarObservacao1Periodo As New TableSchema.TableColumn(schema)
 				colvarObservacao1Periodo.ColumnName = "Observacao1Periodo"
 				colvarObservacao1Periodo.DataType = DbType.String
@@ -405,16 +394,16 @@ Namespace DALENSINOBASICO
 				colvarFk_TempoLectivoTurmaDTTempoAtende.IsReadOnly = False
 				schema.Columns.Add(colvarFk_TempoLectivoTurmaDTTempoAtende)
 
-				Dim colvarNumeroOfertaCurso As New TableSchema.TableColumn(schema)
-				colvarNumeroOfertaCurso.ColumnName = "NumeroOfertaCurso"
-				colvarNumeroOfertaCurso.DataType = DbType.Int32
-				colvarNumeroOfertaCurso.MaxLength = 0
-				colvarNumeroOfertaCurso.AutoIncrement = False
-				colvarNumeroOfertaCurso.IsNullable = True
-				colvarNumeroOfertaCurso.IsPrimaryKey = False
-				colvarNumeroOfertaCurso.IsForeignKey = False
-				colvarNumeroOfertaCurso.IsReadOnly = False
-				schema.Columns.Add(colvarNumeroOfertaCurso)
+				Dim colvarFk_ProfessorSecretario As New TableSchema.TableColumn(schema)
+				colvarFk_ProfessorSecretario.ColumnName = "FK_ProfessorSecretario"
+				colvarFk_ProfessorSecretario.DataType = DbType.Int32
+				colvarFk_ProfessorSecretario.MaxLength = 0
+				colvarFk_ProfessorSecretario.AutoIncrement = False
+				colvarFk_ProfessorSecretario.IsNullable = True
+				colvarFk_ProfessorSecretario.IsPrimaryKey = False
+				colvarFk_ProfessorSecretario.IsForeignKey = False
+				colvarFk_ProfessorSecretario.IsReadOnly = False
+				schema.Columns.Add(colvarFk_ProfessorSecretario)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_Turma", schema)
@@ -1108,36 +1097,6 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("Fk_ProfessorSecretario")> _
-		Public Property Fk_ProfessorSecretario() As Integer
-			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Fk_ProfessorSecretario, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Fk_ProfessorSecretarioHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario)
-				If Not value Then
-					SetColumnValue(Columns.Fk_ProfessorSecretario, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fk_ProfessorSecretario, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Observacao1Periodo")> _
 		Public Property Observacao1Periodo() As String
 			Get
@@ -1198,10 +1157,10 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
-		<XmlAttribute("NumeroOfertaCurso")> _
-		Public Property NumeroOfertaCurso() As Integer
+		<XmlAttribute("Fk_ProfessorSecretario")> _
+		Public Property Fk_ProfessorSecretario() As Integer
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroOfertaCurso)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario)
 				If columnValue Is Nothing Then
 					Return 0
 				Else
@@ -1209,21 +1168,21 @@ Namespace DALENSINOBASICO
 				End If
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.NumeroOfertaCurso, value)
+				SetColumnValue(Columns.Fk_ProfessorSecretario, value)
 			End Set
 		End Property
 
 		<XmlIgnore()> _
-		Public Property NumeroOfertaCursoHasValue() As Boolean
+		Public Property Fk_ProfessorSecretarioHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroOfertaCurso) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroOfertaCurso)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorSecretario)
 				If Not value Then
-					SetColumnValue(Columns.NumeroOfertaCurso, Nothing)
+					SetColumnValue(Columns.Fk_ProfessorSecretario, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.NumeroOfertaCurso, 0)
+					SetColumnValue(Columns.Fk_ProfessorSecretario, 0)
 				End If
 			End Set
 		End Property
@@ -1386,39 +1345,33 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_ProfessorSecretarioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Observacao1PeriodoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Observacao1PeriodoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Observacao2PeriodoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Observacao2PeriodoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Observacao3PeriodoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Observacao3PeriodoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_TempoLectivoTurmaDTTempoAtendeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_TempoLectivoTurmaDTTempoAtendeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_ProfessorSecretarioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
-			End Get
-		End Property
-
-		Public Shared ReadOnly Property NumeroOfertaCursoColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(31)
 			End Get
 		End Property
 
@@ -1453,12 +1406,11 @@ Namespace DALENSINOBASICO
 			Public Shared Intercalares1PBloqueadas As String = "Intercalares1PBloqueadas"
 			Public Shared Intercalares2PBloqueadas As String = "Intercalares2PBloqueadas"
 			Public Shared Intercalares3PBloqueadas As String = "Intercalares3PBloqueadas"
-			Public Shared Fk_ProfessorSecretario As String = "FK_ProfessorSecretario"
 			Public Shared Observacao1Periodo As String = "Observacao1Periodo"
 			Public Shared Observacao2Periodo As String = "Observacao2Periodo"
 			Public Shared Observacao3Periodo As String = "Observacao3Periodo"
 			Public Shared Fk_TempoLectivoTurmaDTTempoAtende As String = "FK_TempoLectivoTurmaDTTempoAtende"
-			Public Shared NumeroOfertaCurso As String = "NumeroOfertaCurso"
+			Public Shared Fk_ProfessorSecretario As String = "FK_ProfessorSecretario"
 		End Structure
 #End Region
 	End Class
