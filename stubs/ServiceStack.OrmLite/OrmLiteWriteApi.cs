@@ -107,6 +107,9 @@ namespace ServiceStack.OrmLite
             db.Insert(obj);
             return true;
         }
+
+        /// <summary>Saves each row, in order; the number inserted.</summary>
+        public static int SaveAll<T>(this IDbConnection db, IEnumerable<T> objs) => objs.Count(obj => db.Save(obj));
     }
 
     public static partial class OrmLiteWriteExpressionsApi

@@ -34,7 +34,7 @@ namespace PAAServices.AnosLetivos
 
         public static List<AnoLetivo> Get()
         {
-            var anos = InovarDal.DALIDENT.DB.Select()
+            var anos = InovarDal.DALIDENT.DALIDENTShared.DB.Select()
                         .From(AnoLectivo.Schema)
                         .ExecuteAsCollection<AnoLectivoCollection>()
                         .Where(x => x.Ano > 2013)

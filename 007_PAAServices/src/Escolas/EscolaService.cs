@@ -5,7 +5,6 @@ using PAAServices.Data;
 using PAAServices.Turmas;
 using SisoDb;
 using InovarDal.DALIDENT;
-using InovarRecorrenteDAL.DAL;
 
 namespace PAAServices.Escolas {
     public class EscolaService {

@@ -3,8 +3,6 @@ using System.Collections.Generic;
 using PAAServices;
 using System.ServiceModel;
 using PAAServices.Atividades;
-using InovarDal.DALALUNOS;
-using InovarDal.DALPROFISSIONAL;
 
 namespace PAAServices.ExternalConnection
 {

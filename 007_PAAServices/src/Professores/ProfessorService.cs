@@ -18,7 +18,7 @@ namespace PAAServices.Professores
             // Joins user links to teachers, keeps only rows with Apagado = 0, and returns each
             // user id once even if it is linked to several teachers.
             return
-                InovarDal.DALIDENT.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador)
+                InovarDal.DALIDENT.DALIDENTShared.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador)
                 .From(Professor.Schema).InnerJoin(LigacaoUtilizadorProfessor.Fk_ProfessorColumn, Professor.Pk_ProfessorColumn)
                 .Where(Professor.Columns.Apagado).IsEqualTo(0).ExecuteDataSet().Tables[0]
                     .Distinct<int>(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador).ToList();

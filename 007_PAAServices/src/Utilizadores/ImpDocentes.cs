@@ -23,7 +23,7 @@ namespace PAAServices.Utilizadores
             if (user == null)
                 return false;
 
-            string nifDono = InovarDal.DALIDENT.DB.Select(Professor.Columns.NumeroContribuinte)
+            string nifDono = InovarDal.DALIDENT.DALIDENTShared.DB.Select(Professor.Columns.NumeroContribuinte)
                 .From(LigacaoUtilizadorProfessor.Schema)
                 .InnerJoin(Professor.Pk_ProfessorColumn, LigacaoUtilizadorProfessor.Fk_ProfessorColumn)
                 .Where(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador).IsEqualTo(user.ProviderUserKey)
@@ -140,7 +140,7 @@ namespace PAAServices.Utilizadores
 
         private static int GetUserKeyFromNIF(string nif)
         {
-            return InovarDal.DALIDENT.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador)
+            return InovarDal.DALIDENT.DALIDENTShared.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador)
                 .From(Professor.Schema)
                 .InnerJoin(LigacaoUtilizadorProfessor.Fk_ProfessorColumn, Professor.Pk_ProfessorColumn)
                 .Where(Professor.Columns.NumeroContribuinte).IsEqualTo(nif).ExecuteDataSet().Tables[0].FirstCell<int>(0);
@@ -153,7 +153,7 @@ namespace PAAServices.Utilizadores
 
         private static int GetUserKeyFromBI(string bi)
         {
-            return InovarDal.DALIDENT.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador)
+            return InovarDal.DALIDENT.DALIDENTShared.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador)
                 .From(Professor.Schema)
                 .InnerJoin(LigacaoUtilizadorProfessor.Fk_ProfessorColumn, Professor.Pk_ProfessorColumn)
                 .Where(Professor.Columns.NumID).IsEqualTo(bi).ExecuteDataSet().Tables[0].FirstCell<int>(0);
@@ -179,7 +179,7 @@ namespace PAAServices.Utilizadores
 
         private static void ApagaLigacaoPeloUtilizadorOuProfessor(int pkProfessor, int pkUtilizador)
         {
-            InovarDal.DALIDENT.DB.Delete().From(LigacaoUtilizadorProfessor.Schema)
+            InovarDal.DALIDENT.DALIDENTShared.DB.Delete().From(LigacaoUtilizadorProfessor.Schema)
                 .Where(LigacaoUtilizadorProfessor.Columns.Fk_Professor).In(0, pkProfessor)
                 .Or(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador).In(0, pkUtilizador)
                 .Execute();

@@ -50,7 +50,7 @@ namespace PAAServices.Utilizadores
             hash = new Dictionary<object, string>();
             #region colocar utilizadores de todos
 
-            using (var dtNomes = InovarDal.DALIDENT.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador + " Fk_Utilizador", Professor.Columns.Nome + " Nome")
+            using (var dtNomes = InovarDal.DALIDENT.DALIDENTShared.DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador + " Fk_Utilizador", Professor.Columns.Nome + " Nome")
                 .From(LigacaoUtilizadorProfessor.Schema)
                 .InnerJoin(Professor.Pk_ProfessorColumn, LigacaoUtilizadorProfessor.Fk_ProfessorColumn)
                 .ExecuteDataSet().Tables[0])

@@ -99,6 +99,17 @@ Namespace DALEducacaoFormacaoAdultos
 				colvarFk_Turma.ForeignKeyTableName = "M_Turma"
 				schema.Columns.Add(colvarFk_Turma)
 
+				Dim colvarFk_Situacao As New TableSchema.TableColumn(schema)
+				colvarFk_Situacao.ColumnName = "FK_Situacao"
+				colvarFk_Situacao.DataType = DbType.Int32
+				colvarFk_Situacao.MaxLength = 0
+				colvarFk_Situacao.AutoIncrement = False
+				colvarFk_Situacao.IsNullable = True
+				colvarFk_Situacao.IsPrimaryKey = False
+				colvarFk_Situacao.IsForeignKey = False
+				colvarFk_Situacao.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Situacao)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEFA").AddSchema("M_Matricula", schema)
 			End If
@@ -180,6 +191,36 @@ Namespace DALEducacaoFormacaoAdultos
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_Situacao")> _
+		Public Property Fk_Situacao() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Situacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Situacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_SituacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Situacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Situacao)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Situacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Situacao, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -201,6 +242,12 @@ Namespace DALEducacaoFormacaoAdultos
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Fk_SituacaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -209,6 +256,7 @@ Namespace DALEducacaoFormacaoAdultos
 			Public Shared Pk_Matricula As String = "PK_Matricula"
 			Public Shared Fk_Aluno As String = "FK_Aluno"
 			Public Shared Fk_Turma As String = "FK_Turma"
+			Public Shared Fk_Situacao As String = "FK_Situacao"
 		End Structure
 #End Region
 	End Class

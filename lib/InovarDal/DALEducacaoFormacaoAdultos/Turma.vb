@@ -112,7 +112,7 @@ Namespace DALEducacaoFormacaoAdultos
 
 				Dim colvarTermo As New TableSchema.TableColumn(schema)
 				colvarTermo.ColumnName = "Termo"
-				colvarTermo.DataType = DbType.DateTime
+				colvarTermo.DataType = DbType.Boolean
 				colvarTermo.MaxLength = 0
 				colvarTermo.AutoIncrement = False
 				colvarTermo.IsNullable = True
@@ -120,6 +120,51 @@ Namespace DALEducacaoFormacaoAdultos
 				colvarTermo.IsForeignKey = False
 				colvarTermo.IsReadOnly = False
 				schema.Columns.Add(colvarTermo)
+
+				Dim colvarFim As New TableSchema.TableColumn(schema)
+				colvarFim.ColumnName = "Fim"
+				colvarFim.DataType = DbType.DateTime
+				colvarFim.MaxLength = 0
+				colvarFim.AutoIncrement = False
+				colvarFim.IsNullable = True
+				colvarFim.IsPrimaryKey = False
+				colvarFim.IsForeignKey = False
+				colvarFim.IsReadOnly = False
+				schema.Columns.Add(colvarFim)
+
+				Dim colvarFk_ProfessorDirectorTurma As New TableSchema.TableColumn(schema)
+				colvarFk_ProfessorDirectorTurma.ColumnName = "FK_ProfessorDirectorTurma"
+				colvarFk_ProfessorDirectorTurma.DataType = DbType.Int32
+				colvarFk_ProfessorDirectorTurma.MaxLength = 0
+				colvarFk_ProfessorDirectorTurma.AutoIncrement = False
+				colvarFk_ProfessorDirectorTurma.IsNullable = True
+				colvarFk_ProfessorDirectorTurma.IsPrimaryKey = False
+				colvarFk_ProfessorDirectorTurma.IsForeignKey = True
+				colvarFk_ProfessorDirectorTurma.IsReadOnly = False
+				colvarFk_ProfessorDirectorTurma.ForeignKeyTableName = "P_Professor"
+				schema.Columns.Add(colvarFk_ProfessorDirectorTurma)
+
+				Dim colvarInicio As New TableSchema.TableColumn(schema)
+				colvarInicio.ColumnName = "Inicio"
+				colvarInicio.DataType = DbType.DateTime
+				colvarInicio.MaxLength = 0
+				colvarInicio.AutoIncrement = False
+				colvarInicio.IsNullable = True
+				colvarInicio.IsPrimaryKey = False
+				colvarInicio.IsForeignKey = False
+				colvarInicio.IsReadOnly = False
+				schema.Columns.Add(colvarInicio)
+
+				Dim colvarNome As New TableSchema.TableColumn(schema)
+				colvarNome.ColumnName = "Nome"
+				colvarNome.DataType = DbType.String
+				colvarNome.MaxLength = 0
+				colvarNome.AutoIncrement = False
+				colvarNome.IsNullable = True
+				colvarNome.IsPrimaryKey = False
+				colvarNome.IsForeignKey = False
+				colvarNome.IsReadOnly = False
+				schema.Columns.Add(colvarNome)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEFA").AddSchema("M_Turma", schema)
@@ -214,16 +259,16 @@ Namespace DALEducacaoFormacaoAdultos
 		End Property
 
 		<XmlAttribute("Termo")> _
-		Public Property Termo() As DateTime
+		Public Property Termo() As Boolean
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Termo)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Termo)
 				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
+					Return False
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Termo, value)
 			End Set
 		End Property
@@ -231,15 +276,115 @@ Namespace DALEducacaoFormacaoAdultos
 		<XmlIgnore()> _
 		Public Property TermoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Termo) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Termo) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Termo)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Termo)
 				If Not value Then
 					SetColumnValue(Columns.Termo, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Termo, New DateTime(1900, 1, 1))
+					SetColumnValue(Columns.Termo, False)
 				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fim")> _
+		Public Property Fim() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.Fim, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property FimHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim)
+				If Not value Then
+					SetColumnValue(Columns.Fim, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fim, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_ProfessorDirectorTurma")> _
+		Public Property Fk_ProfessorDirectorTurma() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorDirectorTurma)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_ProfessorDirectorTurma, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ProfessorDirectorTurmaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorDirectorTurma) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_ProfessorDirectorTurma)
+				If Not value Then
+					SetColumnValue(Columns.Fk_ProfessorDirectorTurma, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_ProfessorDirectorTurma, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Inicio")> _
+		Public Property Inicio() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.Inicio, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property InicioHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio)
+				If Not value Then
+					SetColumnValue(Columns.Inicio, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Inicio, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Nome")> _
+		Public Property Nome() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Nome)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Nome, value)
 			End Set
 		End Property
 #End Region
@@ -275,6 +420,30 @@ Namespace DALEducacaoFormacaoAdultos
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property FimColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_ProfessorDirectorTurmaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property InicioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -285,6 +454,10 @@ Namespace DALEducacaoFormacaoAdultos
 			Public Shared Fk_Curso As String = "FK_Curso"
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared Termo As String = "Termo"
+			Public Shared Fim As String = "Fim"
+			Public Shared Fk_ProfessorDirectorTurma As String = "FK_ProfessorDirectorTurma"
+			Public Shared Inicio As String = "Inicio"
+			Public Shared Nome As String = "Nome"
 		End Structure
 #End Region
 	End Class

@@ -111,7 +111,7 @@ Namespace DALIDENT
 
 				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
 				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
-				colvarFk_Pessoal.DataType = DbType.String
+				colvarFk_Pessoal.DataType = DbType.Int32
 				colvarFk_Pessoal.MaxLength = 0
 				colvarFk_Pessoal.AutoIncrement = False
 				colvarFk_Pessoal.IsNullable = True
@@ -189,7 +189,7 @@ Namespace DALIDENT
 
 				Dim colvarNumID As New TableSchema.TableColumn(schema)
 				colvarNumID.ColumnName = "NumID"
-				colvarNumID.DataType = DbType.Int32
+				colvarNumID.DataType = DbType.String
 				colvarNumID.MaxLength = 0
 				colvarNumID.AutoIncrement = False
 				colvarNumID.IsNullable = True
@@ -200,7 +200,7 @@ Namespace DALIDENT
 
 				Dim colvarProfessorExternoEscola As New TableSchema.TableColumn(schema)
 				colvarProfessorExternoEscola.ColumnName = "ProfessorExternoEscola"
-				colvarProfessorExternoEscola.DataType = DbType.Int32
+				colvarProfessorExternoEscola.DataType = DbType.Boolean
 				colvarProfessorExternoEscola.MaxLength = 0
 				colvarProfessorExternoEscola.AutoIncrement = False
 				colvarProfessorExternoEscola.IsNullable = True
@@ -313,12 +313,32 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("Fk_Pessoal")> _
-		Public Property Fk_Pessoal() As String
+		Public Property Fk_Pessoal() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Fk_Pessoal)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
 			End Set
 		End Property
 
@@ -423,46 +443,26 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("NumID")> _
-		Public Property NumID() As Integer
+		Public Property NumID() As String
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumID)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.NumID)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.NumID, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property NumIDHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumID) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumID)
-				If Not value Then
-					SetColumnValue(Columns.NumID, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.NumID, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("ProfessorExternoEscola")> _
-		Public Property ProfessorExternoEscola() As Integer
+		Public Property ProfessorExternoEscola() As Boolean
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ProfessorExternoEscola)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorExternoEscola)
 				If columnValue Is Nothing Then
-					Return 0
+					Return False
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.ProfessorExternoEscola, value)
 			End Set
 		End Property
@@ -470,14 +470,14 @@ Namespace DALIDENT
 		<XmlIgnore()> _
 		Public Property ProfessorExternoEscolaHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ProfessorExternoEscola) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorExternoEscola) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ProfessorExternoEscola)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorExternoEscola)
 				If Not value Then
 					SetColumnValue(Columns.ProfessorExternoEscola, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.ProfessorExternoEscola, 0)
+					SetColumnValue(Columns.ProfessorExternoEscola, False)
 				End If
 			End Set
 		End Property
