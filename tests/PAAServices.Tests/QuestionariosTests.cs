@@ -62,6 +62,15 @@ namespace PAAServices.Tests
         }
 
         [Fact]
+        public void AnalysisListsEachSubQuestionDepthFirstAfterItsParent()
+        {
+            var q = Tree();
+
+            Assert.Equal(new[] { "C", "D", "B" }, AnalysisHelper.GetSubs("A", q.Perguntas).Select(x => x.ID));
+            Assert.Empty(AnalysisHelper.GetSubs("E", q.Perguntas));
+        }
+
+        [Fact]
         public void BaseQuestionsAreTheActiveOnesWithoutLinks()
         {
             var q = Tree();
