@@ -10,7 +10,7 @@ Public Class AskToAIService
 
     Private Shared ReadOnly Property ApiKey() As String
         Get
-            Return galnevex.Services.CredentialManager.Service.GetApiKey(galnevex.Services.CredentialManager.ApiKeyKeys.ASKTOAI_API.Id)?.Key
+            Return i9.Services.CredentialManager.Service.GetApiKey(i9.Services.CredentialManager.ApiKeyKeys.ASKTOAI_API.Id)?.Key
         End Get
     End Property
 

@@ -5,7 +5,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
-Imports galnevex.Services.CredentialManager
+Imports i9.Services.CredentialManager
 
 Namespace GalmelioProfij
 Partial Public Class TurmasService

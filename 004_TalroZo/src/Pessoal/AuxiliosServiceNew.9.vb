@@ -74,7 +74,7 @@ Imports TalroZo.VencimentosService.cls_Vencimentos_RemuneracaoMensal
 Imports GalmelioDal.DALPESSOAL.BancoHorasView
 Imports GalmelioDal.DALPESSOAL.Historico_Impressao_Membro_Equipa_View
 Imports MilaLia.Core.Enumerations
-Imports galnevex.Services.CredentialManager
+Imports i9.Services.CredentialManager
 Imports GalmelioWebProxy.E360WsProxy
 Imports SubSonic
 Imports MilaLia.Auxilio

@@ -19,7 +19,7 @@ Imports TalroZo.DALDTOs.DadosAbertos
 Imports TalroZo.GLOBAL_.UtilService
 Imports TalroZo.Pessoal.PessoalService
 Imports GalmelioDal.DALPESSOAL
-Imports galnevex.Services.CredentialManager
+Imports i9.Services.CredentialManager
 
 Namespace Pessoal
     Public Class PessoalCaboVerdeService

@@ -58,7 +58,7 @@ Namespace Pessoal
 
             ' Export and import resolve the same stored credential, so both schools must hold the
             ' same password under PESSOAL_ZIP_EXPORT.
-            Dim cred As galnevex.Services.CredentialManager.Credential = galnevex.Services.CredentialManager.Service.GetLogin(galnevex.Services.CredentialManager.LoginKeys.PESSOAL_ZIP_EXPORT.Id)
+            Dim cred As i9.Services.CredentialManager.Credential = i9.Services.CredentialManager.Service.GetLogin(i9.Services.CredentialManager.LoginKeys.PESSOAL_ZIP_EXPORT.Id)
 
             ' On failure the plain .sr file is removed and Nothing is returned. Callers must check
             ' for Nothing before using the path.
@@ -83,7 +83,7 @@ Namespace Pessoal
             Dim ListaOG As New List(Of RegistoPessoal)
 
             Using zip As ZipFile = ZipFile.Read(CaminhoFicheiro)
-                Dim cred As galnevex.Services.CredentialManager.Credential = galnevex.Services.CredentialManager.Service.GetLogin(galnevex.Services.CredentialManager.LoginKeys.PESSOAL_ZIP_EXPORT.Id)
+                Dim cred As i9.Services.CredentialManager.Credential = i9.Services.CredentialManager.Service.GetLogin(i9.Services.CredentialManager.LoginKeys.PESSOAL_ZIP_EXPORT.Id)
                 zip.Password = cred?.Password
                 ' Validation must come before extraction. Existing files with the same name are
                 ' overwritten without warning.
@@ -117,7 +117,7 @@ Namespace Pessoal
             Dim ListaOG As New List(Of RegistoPessoal)
 
             Using zip As ZipFile = ZipFile.Read(Fich)
-                Dim cred As galnevex.Services.CredentialManager.Credential = galnevex.Services.CredentialManager.Service.GetLogin(galnevex.Services.CredentialManager.LoginKeys.PESSOAL_ZIP_EXPORT.Id)
+                Dim cred As i9.Services.CredentialManager.Credential = i9.Services.CredentialManager.Service.GetLogin(i9.Services.CredentialManager.LoginKeys.PESSOAL_ZIP_EXPORT.Id)
                 zip.Password = cred?.Password
                 ValidaEntradasZip(zip, CaminhoDescomp)
                 zip.ExtractAll(CaminhoDescomp, ExtractExistingFileAction.OverwriteSilently)
