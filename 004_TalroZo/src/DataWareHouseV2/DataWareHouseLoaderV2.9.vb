@@ -1,10 +1,9 @@
 Imports System.ServiceModel.Channels
 Imports GalmelioDal
 Imports MilaLia.Core.Extensions.Collections
-Imports TalroZo.DataWareHouseV2.DW.WareHouse
+Imports DW.WareHouse
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
-Imports DW = TalroZo.DataWareHouseV2.DW
 
 Namespace DataWareHouseV2
 Partial Public Class DataWareHouseLoaderV2
