@@ -66,43 +66,44 @@ Namespace Entities
 
     End Class
 
-    ''' <summary>
-    ''' A grade: the moment and the organisation's period it was given in, the grade (numeric or
-    ''' qualitative), whether it is positive, and its alinea.
-    ''' </summary>
-    Public Class Nota
-        Public Property Period As PeriodsEnum
-        Public Property PeriodOrg As PeriodsOrgEnum
-        Public Property Classification As String
-        Public Property Positive As Boolean
-        Public Property Alinea As String
-
-        Public Sub New(period As PeriodsEnum, periodOrg As PeriodsOrgEnum, classification As String, positive As Boolean, alinea As String)
-            Me.Period = period
-            Me.PeriodOrg = periodOrg
-            Me.Classification = classification
-            Me.Positive = positive
-            Me.Alinea = alinea
-        End Sub
-
-        ''' <summary>Whether neither the grade nor the alinea holds anything.</summary>
-        Public ReadOnly Property IsEmpty As Boolean
-            Get
-                Return Utils.ISEmptyRate(Classification) AndAlso Utils.ISEmptyRate(Alinea)
-            End Get
-        End Property
-    End Class
-
-    Public Class Falta
-        Public Property Day As Date
-        Public Property HoraInicio As String
-        Public Property HoraTermo As String
-        Public Property Type As AbsenceTypeEnum
-    End Class
-
-    Public Class Comportamento
-        Public Property Data As Date
-        Public Property Positivo As Boolean
-    End Class
-
 End Namespace
+
+''' <summary>
+''' A grade: the moment and the organisation's period it was given in, the grade (numeric or
+''' qualitative), whether it is positive, and its alinea.
+''' </summary>
+Public Class Nota
+    Public Property Period As PeriodsEnum
+    Public Property PeriodOrg As PeriodsOrgEnum
+    Public Property Classification As String
+    Public Property Positive As Boolean
+    Public Property Alinea As String
+
+    Public Sub New(period As PeriodsEnum, periodOrg As PeriodsOrgEnum, classification As String, positive As Boolean, alinea As String)
+        Me.Period = period
+        Me.PeriodOrg = periodOrg
+        Me.Classification = classification
+        Me.Positive = positive
+        Me.Alinea = alinea
+    End Sub
+
+    ''' <summary>Whether neither the grade nor the alinea holds anything.</summary>
+    Public ReadOnly Property IsEmpty As Boolean
+        Get
+            Return Utils.ISEmptyRate(Classification) AndAlso Utils.ISEmptyRate(Alinea)
+        End Get
+    End Property
+End Class
+
+Public Class Falta
+    Public Property Day As Date
+    Public Property HoraInicio As String
+    Public Property HoraTermo As String
+    Public Property Type As AbsenceTypeEnum
+End Class
+
+Public Class Comportamento
+    Public Property Data As Date
+    Public Property Positivo As Boolean
+End Class
+
