@@ -74,7 +74,7 @@ Imports TalroZo.VencimentosService.cls_Vencimentos_RemuneracaoMensal
 Imports InovarDal.DALPESSOAL.BancoHorasView
 Imports InovarDal.DALPESSOAL.Historico_Impressao_Membro_Equipa_View
 Imports MilaLia.Core.Enumerations
-Imports galnevex.Services.CredentialManager
+Imports i9.Services.CredentialManager
 Imports GalmelioWebProxy.E360WsProxy
 Imports SubSonic
 Imports MilaLia.Auxilio
