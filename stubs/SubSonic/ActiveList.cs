@@ -1,5 +1,6 @@
 // Stand-in for SubSonic 2.x's record collections: BindingListEx, AbstractList (column conditions, ordering, Load
-// from the table or a reader), ActiveList (SaveAll, BatchSave) and ReadOnlyList, with the Where they keep.
+// from the table or a reader, copies into another list), ActiveList (SaveAll, BatchSave) and ReadOnlyList, with
+// the Where they keep.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -90,6 +91,12 @@ namespace SubSonic
                 (orderBys.Count == 0 ? "" : " ORDER BY " + string.Join(", ", orderBys));
             LoadAndCloseReader(DataService.GetReader(cmd));
             return (ListType)this;
+        }
+
+        /// <summary>Adds a copy (Clone) of each item to the other list.</summary>
+        public void CopyTo(ListType copyInstance)
+        {
+            foreach (var item in this.ToList()) copyInstance.Add(item.Clone());
         }
 
         public void LoadAndCloseReader(IDataReader rdr)

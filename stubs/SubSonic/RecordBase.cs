@@ -1,5 +1,5 @@
-// Stand-in for SubSonic 2.x's record bases: RecordBase (column values, new/old/dirty state, loading from a reader),
-// ReadOnlyRecord (loading by key or column, FetchByID) and ActiveRecord (Save as INSERT or UPDATE, Delete, Destroy).
+// Stand-in for SubSonic 2.x's record bases: RecordBase (column values, new/old/dirty state, loading from a reader,
+// copies), ReadOnlyRecord (loading by key or column, FetchByID) and ActiveRecord (Save as INSERT or UPDATE, Delete, Destroy).
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -11,7 +11,7 @@ using SubSonic.Utilities;
 namespace SubSonic
 {
     [Serializable]
-    public class RecordBase<T> where T : RecordBase<T>, new()
+    public class RecordBase<T> : IDisposable where T : RecordBase<T>, new()
     {
         private static TableSchema.Table baseSchema;
         private readonly TableSchema.TableColumnSettingCollection columnSettings = new TableSchema.TableColumnSettingCollection();
@@ -39,7 +39,11 @@ namespace SubSonic
         [XmlIgnore] public bool IsLoaded { get; set; }
         [XmlIgnore] public bool IsDirty => columnSettings.Any(s => s.IsDirty);
 
-        public TableSchema.Table GetSchema() => TableSchemaOf;
+        /// <summary>The table of T (shared, as callers also ask it of the record type).</summary>
+        public static TableSchema.Table GetSchema() => TableSchemaOf;
+
+        /// <summary>The key column of T's table (Nothing when it has none).</summary>
+        public static TableSchema.TableColumn PrimaryKey => TableSchemaOf.PrimaryKey;
 
         public void MarkNew() { IsNew = true; }
         public void MarkOld() { IsNew = false; }
@@ -70,6 +74,20 @@ namespace SubSonic
         {
             foreach (var s in copyInstance.columnSettings) SetColumnValue(s.ColumnName, s.CurrentValue);
         }
+
+        /// <summary>Gives every column value of this record to the other one, each as a change of it; its new/old state stays.</summary>
+        public void CopyTo(T copyInstance) => copyInstance.CopyFrom((T)this);
+
+        /// <summary>A new record holding the same column values (saving it inserts a row).</summary>
+        public T Clone()
+        {
+            var copy = new T();
+            copy.CopyFrom((T)this);
+            return copy;
+        }
+
+        /// <summary>A record holds no connection (its reader is closed once it has loaded), so there is nothing to release.</summary>
+        public void Dispose() { }
 
         /// <summary>Every column starts out NULL and clean, so that an INSERT leaves unset columns to the database.</summary>
         protected void SetDefaults()

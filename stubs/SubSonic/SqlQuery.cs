@@ -231,7 +231,7 @@ namespace SubSonic
             return this;
         }
 
-        public SqlQuery From<T>() where T : RecordBase<T>, new() => From(new T().GetSchema());
+        public SqlQuery From<T>() where T : RecordBase<T>, new() => From(RecordBase<T>.GetSchema());
 
         // JOIN: the first column's table is joined on first = second (unless it is already in the query).
 
