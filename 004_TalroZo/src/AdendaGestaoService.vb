@@ -201,7 +201,7 @@ Public Class AdendaGestaoService
     ''' are included, and the filters are combined with AND. Returns Nothing for an application
     ''' other than these two, when vocational is requested but inactive, or when no rows match.
     ''' </summary>
-    Public Shared Function GetDadosExcel(inicio As DateTime, fim As DateTime, idTurma As Integer, app As AppItem, idProfessor As Integer, idDisciplina As Integer) As List(Of i9.ExcelManager.PrettyXLSX.Cell())
+    Public Shared Function GetDadosExcel(inicio As DateTime, fim As DateTime, idTurma As Integer, app As AppItem, idProfessor As Integer, idDisciplina As Integer) As List(Of ManageExcel.PretyXLS2007.Cell())
         Dim result As New List(Of InfoExcel)
         Dim query As String
         Dim titulo As String
@@ -270,7 +270,7 @@ Public Class AdendaGestaoService
     ''' Layout: a title row, a header row, one row per student, then a footer. Returns Nothing
     ''' for an empty list, so callers must handle Nothing.
     ''' </summary>
-    Private Shared Function GenerateExcel(lista As List(Of InfoExcel), titulo As String) As List(Of i9.ExcelManager.PrettyXLSX.Cell())
+    Private Shared Function GenerateExcel(lista As List(Of InfoExcel), titulo As String) As List(Of ManageExcel.PretyXLS2007.Cell())
         If Not lista.Any Then Return Nothing
 
 
@@ -280,28 +280,28 @@ Public Class AdendaGestaoService
         ' One column per addendum, in summary-date order.
         Dim adendas = (From l In lista Select l.IdAdenda, l.DataSumario, l.Tipo Distinct).OrderBy(Function(x) x.DataSumario).ToList
 
-        Dim table As New List(Of i9.ExcelManager.PrettyXLSX.Cell)
-        Dim listTitles As New List(Of i9.ExcelManager.PrettyXLSX.Cell)
-        Dim result As New List(Of i9.ExcelManager.PrettyXLSX.Cell())
+        Dim table As New List(Of ManageExcel.PretyXLS2007.Cell)
+        Dim listTitles As New List(Of ManageExcel.PretyXLS2007.Cell)
+        Dim result As New List(Of ManageExcel.PretyXLS2007.Cell())
 
         Dim fontSizeExcel As Int16 = 64
-        Dim alignmentConsulta As i9.ExcelManager.HorizontalAlignment = i9.ExcelManager.HorizontalAlignment.Center
-        Dim alignmentNomeAluno As i9.ExcelManager.HorizontalAlignment = i9.ExcelManager.HorizontalAlignment.Left
+        Dim alignmentConsulta As NPOI.SS.UserModel.HorizontalAlignment = NPOI.SS.UserModel.HorizontalAlignment.Center
+        Dim alignmentNomeAluno As NPOI.SS.UserModel.HorizontalAlignment = NPOI.SS.UserModel.HorizontalAlignment.Left
 
         ' The title spans adendas.Count + 2 cells, e.g. 5 for three addenda.
-        table.Add(New i9.ExcelManager.PrettyXLSX.Cell(titulo, adendas.Count + 2, fontSizeExcel, alignmentConsulta))
+        table.Add(New ManageExcel.PretyXLS2007.Cell(titulo, adendas.Count + 2, fontSizeExcel, alignmentConsulta))
         result.Add(table.ToArray)
 
-        listTitles.Add(New i9.ExcelManager.PrettyXLSX.Cell("Proc.", 1, fontSizeExcel, alignmentConsulta))
-        listTitles.Add(New i9.ExcelManager.PrettyXLSX.Cell("Aluno", 1, fontSizeExcel, alignmentNomeAluno))
+        listTitles.Add(New ManageExcel.PretyXLS2007.Cell("Proc.", 1, fontSizeExcel, alignmentConsulta))
+        listTitles.Add(New ManageExcel.PretyXLS2007.Cell("Aluno", 1, fontSizeExcel, alignmentNomeAluno))
 
         adendas.ForEach(Sub(x)
                             ' Tipo 1 is labelled TC and any other value PT. CStr formats the
                             ' date in the current culture.
-                            listTitles.Add(New i9.ExcelManager.PrettyXLSX.Cell(CStr(x.DataSumario) & " - " & If(x.Tipo = 1, "TC", "PT"), 1, fontSizeExcel, alignmentNomeAluno))
+                            listTitles.Add(New ManageExcel.PretyXLS2007.Cell(CStr(x.DataSumario) & " - " & If(x.Tipo = 1, "TC", "PT"), 1, fontSizeExcel, alignmentNomeAluno))
                         End Sub)
 
-        listTitles.Add(New i9.ExcelManager.PrettyXLSX.Cell("Total", 1, fontSizeExcel, alignmentNomeAluno))
+        listTitles.Add(New ManageExcel.PretyXLS2007.Cell("Total", 1, fontSizeExcel, alignmentNomeAluno))
 
         result.Add(listTitles.ToArray)
 
@@ -311,9 +311,9 @@ Public Class AdendaGestaoService
 
         For Each l In listaNumerosProcessoNomeAluno
             Dim res As List(Of InfoExcel) = lista.FindAll(Function(x) x.NumeroProcesso = l.NumeroProcesso)
-            Dim row As New List(Of i9.ExcelManager.PrettyXLSX.Cell)
-            row.Add(New i9.ExcelManager.PrettyXLSX.Cell(CStr(l.NumeroProcesso), 1, fontSizeExcel, alignmentNomeAluno))
-            row.Add(New i9.ExcelManager.PrettyXLSX.Cell(l.Nome, 1, fontSizeExcel, alignmentNomeAluno))
+            Dim row As New List(Of ManageExcel.PretyXLS2007.Cell)
+            row.Add(New ManageExcel.PretyXLS2007.Cell(CStr(l.NumeroProcesso), 1, fontSizeExcel, alignmentNomeAluno))
+            row.Add(New ManageExcel.PretyXLS2007.Cell(l.Nome, 1, fontSizeExcel, alignmentNomeAluno))
             Dim tcount As Integer = 0
 
             For Each d_ In adendas
@@ -332,24 +332,24 @@ Public Class AdendaGestaoService
                     d(d_.IdAdenda) += 1
                 End If
 
-                row.Add(New i9.ExcelManager.PrettyXLSX.Cell(isEmpty, 1, fontSizeExcel, alignmentConsulta))
+                row.Add(New ManageExcel.PretyXLS2007.Cell(isEmpty, 1, fontSizeExcel, alignmentConsulta))
             Next
 
             ' For example, a student who handed in two of three addenda shows X, X, blank and
             ' a total of 2.
-            row.Add(New i9.ExcelManager.PrettyXLSX.Cell(tcount.ToString, 1, fontSizeExcel, i9.ExcelManager.HorizontalAlignment.Right))
+            row.Add(New ManageExcel.PretyXLS2007.Cell(tcount.ToString, 1, fontSizeExcel, NPOI.SS.UserModel.HorizontalAlignment.Right))
 
             result.Add(row.ToArray)
         Next
 
-        Dim last As New List(Of i9.ExcelManager.PrettyXLSX.Cell)
+        Dim last As New List(Of ManageExcel.PretyXLS2007.Cell)
         ' The label spans two cells so the totals line up under the addendum columns.
-        last.Add(New i9.ExcelManager.PrettyXLSX.Cell("Total", 2, fontSizeExcel, alignmentNomeAluno))
+        last.Add(New ManageExcel.PretyXLS2007.Cell("Total", 2, fontSizeExcel, alignmentNomeAluno))
 
         ' The footer cells follow the dictionary's enumeration order, which must match the
         ' column order of adendas.
         For Each v In d
-            last.Add(New i9.ExcelManager.PrettyXLSX.Cell(CStr(v.Value), 1, fontSizeExcel, i9.ExcelManager.HorizontalAlignment.Right))
+            last.Add(New ManageExcel.PretyXLS2007.Cell(CStr(v.Value), 1, fontSizeExcel, NPOI.SS.UserModel.HorizontalAlignment.Right))
         Next
 
         result.Add(last.ToArray)

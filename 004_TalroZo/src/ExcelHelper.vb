@@ -7,7 +7,7 @@ Public Class ExcelHelper
 
     Public Class PretyExcelSheetHelper
         Public Property Name As String
-        Public Property Cells As New List(Of galnevex.ExcelManager.PrettyXLSX.Cell())
+        Public Property Cells As New List(Of ManageExcel.PretyXLS2007.Cell())
         Public Property FontSize As Integer
     End Class
 

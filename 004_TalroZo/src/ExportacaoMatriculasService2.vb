@@ -1,5 +1,5 @@
 Imports System.IO
-Imports i9.ExcelManager
+Imports ManageExcel, NPOI.SS.UserModel, PrettyXLSX = ManageExcel.PretyXLS2007
 Imports GalmelioDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared

@@ -1,5 +1,5 @@
-Imports i9.ExcelManager.PrettyXLSX
-Imports i9.ExcelManager
+Imports ManageExcel.PretyXLS2007
+Imports ManageExcel, NPOI.SS.UserModel, PrettyXLSX = ManageExcel.PretyXLS2007
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data.DataTables
 Imports MilaLia.Reporting

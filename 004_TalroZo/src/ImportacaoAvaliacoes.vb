@@ -1,5 +1,5 @@
 Imports System.IO
-Imports i9.ExcelManager
+Imports ManageExcel
 Imports GalmelioDal
 Imports MilaLia.Core
 Imports SubSonic
@@ -53,7 +53,7 @@ Public Class ImportacaoAvaliacoes
         Try
 
             Using fs As FileStream = File.OpenRead(ficheiro)
-                dt = i9.ExcelManager.Extensions.ExportFirstSheetToDataTable(fs, False)
+                dt = ManageExcel.Extensions.ExportFirstSheetToDataTable(fs, False)
             End Using
 
         Catch ex As Exception

@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations
-Imports i9.ExcelManager
-Imports i9.ExcelManager.PrettyXLSX
+Imports ManageExcel, NPOI.SS.UserModel, PrettyXLSX = ManageExcel.PretyXLS2007
+Imports ManageExcel.PretyXLS2007
 Imports MilaLia.Core.Web.SIOE.Imports
 Imports InovarDal
 Imports MilaLia.Auxilio

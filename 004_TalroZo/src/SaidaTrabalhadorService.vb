@@ -7,7 +7,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
-Imports i9.ExcelManager
+Imports ManageExcel, NPOI.SS.UserModel, PrettyXLSX = ManageExcel.PretyXLS2007
 Imports ServiceStack.OrmLite
 
 ''' <summary>

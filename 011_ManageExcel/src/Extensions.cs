@@ -14,7 +14,7 @@ namespace ManageExcel
 	using System.Linq;
 	using System.Runtime.CompilerServices;
 
-    public static class Extensions
+    public static partial class Extensions
     {
         public static List<ICell> GetCells(this ISheet sheet, int rowStartIndex, int colStartIndex)
         {

@@ -13,7 +13,7 @@ using NPOI.XSSF.UserModel;
 
 namespace ManageExcel
 {
-    public class PretyXLS2007
+    public partial class PretyXLS2007
     {
         private XSSFWorkbook hssfworkbook = new XSSFWorkbook();
         public ISheet sheet;
@@ -74,7 +74,7 @@ namespace ManageExcel
                 cell.SetCellValue(cel.Value);
                 // A cell FontSize of 0 means "use the row's fontSize". Equal settings share one
                 // cached style.
-                cell.CellStyle = GetCellStyte(cel.FontSize == 0 ? fontSize : cel.FontSize, cel.ColorIndex, cel.CellAlign, cel.EuroCurrencyFormat, cel.ShowBorders, cel.DataFormat);
+                cell.CellStyle = GetCellStyte(cel.FontSize == 0 ? fontSize : cel.FontSize, cel.ColorIndex, cel.CellAlign, cel.EuroCurrencyFormat, cel.ShowBorders, cel.DataFormat, cel.VerticalAlign, cel.Bold);
                 if (cel.IsFormula)
                 {
                     cell.SetCellType(CellType.Formula);
@@ -130,7 +130,7 @@ namespace ManageExcel
                 ICell cell = row.CreateCell(i);
 
                 cell.SetCellValue(cel.Value);
-                cell.CellStyle = GetCellStyte(cel.FontSize == 0 ? fontSize : cel.FontSize, cel.ColorIndex, cel.CellAlign, cel.EuroCurrencyFormat, cel.ShowBorders, cel.DataFormat);
+                cell.CellStyle = GetCellStyte(cel.FontSize == 0 ? fontSize : cel.FontSize, cel.ColorIndex, cel.CellAlign, cel.EuroCurrencyFormat, cel.ShowBorders, cel.DataFormat, cel.VerticalAlign, cel.Bold);
                 if (cel.IsFormula)
                 {
                     cell.SetCellType(CellType.Formula);
@@ -202,7 +202,7 @@ namespace ManageExcel
                 {
                     ICell cell = row.CreateCell(i);
                     cell.SetCellValue(cel.Value);
-                    cell.CellStyle = GetCellStyte(cel.FontSize == 0 ? fontSize : cel.FontSize, cel.ColorIndex, cel.CellAlign, cel.EuroCurrencyFormat, cel.ShowBorders, cel.DataFormat);
+                    cell.CellStyle = GetCellStyte(cel.FontSize == 0 ? fontSize : cel.FontSize, cel.ColorIndex, cel.CellAlign, cel.EuroCurrencyFormat, cel.ShowBorders, cel.DataFormat, cel.VerticalAlign, cel.Bold);
 
                     if (cel.IsFormula)
                     {
@@ -315,10 +315,10 @@ namespace ManageExcel
         /// each cell would add a style and a font to the workbook, and the workbook's style count
         /// is limited.
         /// </summary>
-        private ICellStyle GetCellStyte(int fontSize, short npoiIndex, HorizontalAlignment ha, bool euroCurrencyFormat, bool withBorders, string dataFormat)
+        private ICellStyle GetCellStyte(int fontSize, short npoiIndex, HorizontalAlignment ha, bool euroCurrencyFormat, bool withBorders, string dataFormat, VerticalAlignment va, bool bold)
         {
             var alreadyUsed = UsedStyles.FirstOrDefault(s => s.FontSize == fontSize && s.ColorIndex == npoiIndex && s.HAlignment == ha && s.euroCurrencyFormat == euroCurrencyFormat
-                                                             && s.dataFormat == dataFormat && s.withBorders == withBorders);
+                                                             && s.dataFormat == dataFormat && s.withBorders == withBorders && s.VAlignment == va && s.Bold == bold);
             if (alreadyUsed == null)
             {
                 var cellStyle = hssfworkbook.CreateCellStyle();
@@ -349,15 +349,17 @@ namespace ManageExcel
 
 
                 cellStyle.Alignment = ha;
+                cellStyle.VerticalAlignment = va;
 
                 // Each new style gets its own font, with only the height set.
                 IFont font = hssfworkbook.CreateFont();
                 font.FontHeightInPoints = (short)fontSize;
+                font.IsBold = bold;
                 cellStyle.SetFont(font);
 
                 // The key stores dataFormat as passed, so null and "" are cached as separate
                 // entries.
-                UsedStyles.Add(new MyCellStyles() { ColorIndex = npoiIndex, HAlignment = ha, FontSize = fontSize, Style = cellStyle, euroCurrencyFormat = euroCurrencyFormat, dataFormat = dataFormat, withBorders = withBorders });
+                UsedStyles.Add(new MyCellStyles() { ColorIndex = npoiIndex, HAlignment = ha, FontSize = fontSize, Style = cellStyle, euroCurrencyFormat = euroCurrencyFormat, dataFormat = dataFormat, withBorders = withBorders, VAlignment = va, Bold = bold });
                 return cellStyle;
             }
 
@@ -411,7 +413,7 @@ namespace ManageExcel
         /// Describes one cell for AddRow and AddSheet. CollSpan also sets how far the next cell
         /// moves to the right.
         /// </summary>
-        public class Cell
+        public partial class Cell
         {
             public int CollSpan { get; set; }
 
@@ -497,6 +499,8 @@ namespace ManageExcel
             public bool euroCurrencyFormat { get; set; }
             public string dataFormat { get; set; }
             public bool withBorders { get; set; }
+            public VerticalAlignment VAlignment { get; set; }
+            public bool Bold { get; set; }
         }
 
     }

@@ -44,7 +44,15 @@ namespace ServiceStack.OrmLite
         public IDbTransaction BeginTransaction(IsolationLevel il) => DbConnection.BeginTransaction(il);
         public void ChangeDatabase(string databaseName) => DbConnection.ChangeDatabase(databaseName);
         public void Close() => DbConnection.Close();
-        public IDbCommand CreateCommand() => DbConnection.CreateCommand();
+        /// <summary>The open transaction (OpenTransaction) that the connection's commands take part in.</summary>
+        public OrmLiteTransaction Transaction { get; set; }
+
+        public IDbCommand CreateCommand()
+        {
+            var cmd = DbConnection.CreateCommand();
+            cmd.Transaction = Transaction?.DbTransaction;
+            return cmd;
+        }
         public void Open() { if (DbConnection.State != ConnectionState.Open) DbConnection.Open(); }
 
         public void Dispose()

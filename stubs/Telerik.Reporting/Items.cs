@@ -100,8 +100,11 @@ namespace Telerik.Reporting
         public PaperKind PaperKind { get; set; }
     }
 
-    public class Report : ReportItemBase, ISupportInitialize
+    public class Report : ReportItemBase, ISupportInitialize, IReportDocument
     {
+        /// <summary>A report prints itself alone.</summary>
+        public ReportCollection Reports => new ReportCollection { this };
+
         /// <summary>The data the report binds to: an object, a list, a DataTable or an ObjectDataSource.</summary>
         public object DataSource { get; set; }
         public GroupCollection Groups { get; } = new GroupCollection();

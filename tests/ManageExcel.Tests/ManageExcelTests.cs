@@ -65,6 +65,27 @@ namespace ManageExcel.Tests
         }
 
         [Fact]
+        public void Xlsx_RowsAtAnIndexWithBoldAndVerticalAlignment_ReadBackFromAStreamWithOrWithoutHeader()
+        {
+            var xlsx = new PretyXLS2007();
+            xlsx.CreatSingleShet("Docentes");
+            xlsx.AddRow(new[] { new PretyXLS2007.Cell("Nome", 1, 31, HorizontalAlignment.Center, VerticalAlignment.Center, 12, true) { Bold = true } }, 14);
+            xlsx.AddRow(new[] { new PretyXLS2007.Cell("Ana", hAlign: HorizontalAlignment.Left, width: 30) }, rowIndex: 2);
+
+            var rows = xlsx.AsStream().ExportToDataTables(false).Single();
+            var withHeader = xlsx.AsStream().ExportFirstSheetToDataTable(true);
+
+            Assert.Equal(new[] { "Nome", null, "Ana" }, rows.Rows.Cast<DataRow>().Select(r => r[0] as string));
+            Assert.Equal("Docentes", rows.TableName);
+            Assert.Equal("Nome", withHeader.Columns[0].ColumnName);
+            var sheet = Utils.LoadExcel(xlsx.AsStream()).GetSheet("Docentes");
+            var style = sheet.GetRow(0).GetCell(0).CellStyle;
+            Assert.True(style.GetFont(sheet.Workbook).IsBold);
+            Assert.Equal(VerticalAlignment.Center, style.VerticalAlignment);
+            Assert.Equal(30 * 256, sheet.GetColumnWidth(0));
+        }
+
+        [Fact]
         public void FillExcel_KeepsTemplateHeaderAndReplacesAllOldRows()
         {
             var template = new XSSFWorkbook();

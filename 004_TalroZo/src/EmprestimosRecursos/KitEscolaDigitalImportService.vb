@@ -1,4 +1,4 @@
-Imports i9.ExcelManager
+Imports ManageExcel, PrettyXLSX = ManageExcel.PretyXLS2007
 
 Imports InovarDal.IdentOrmModel
 

@@ -3,8 +3,8 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
-Imports i9.ExcelManager
-Imports i9.ExcelManager.PrettyXLSX
+Imports ManageExcel, NPOI.SS.UserModel, PrettyXLSX = ManageExcel.PretyXLS2007
+Imports ManageExcel.PretyXLS2007
 
 Namespace Municipios
 Public Class MunicipioAECService

@@ -8,7 +8,7 @@ Imports TalroZo.Profissional
 Imports MilaLia.Core.SQL
 Imports BriteRix
 Imports MilaLia.Core.Extensions.Data
-Imports i9.ExcelManager
+Imports ManageExcel, NPOI.SS.UserModel, PrettyXLSX = ManageExcel.PretyXLS2007
 
 Namespace Pessoal
     Public Class ExportacaoHorasExtraService

@@ -31,7 +31,7 @@ Public Class EB228
     ''' </summary>
     Public Shared Function Imprime(anoLetivoAtual As Integer, temProfissional As Boolean) As Byte()
 
-        Using p As New i9.ExcelManager.PrettyXLSX()
+        Using p As New ManageExcel.PretyXLS2007()
             p.AddShet(GetFolha(anoLetivoAtual, True, temProfissional), "Alunos novos", 10, 0)
             p.AddShet(GetFolha(anoLetivoAtual, False, temProfissional), "Alunos que deixaram a escola", 10, 0)
             Return p.AsByteArray()
@@ -181,38 +181,38 @@ Public Class EB228
     ''' Layout is a title row, then an empty row, then a header row, then one row per student. The
     ''' widths 2, 6 and 2 must stay the same in the header and in the data rows.
     ''' </summary>
-    Private Shared Function GetFolha(anoLetivoAtual As Integer, alunosNovos As Boolean, temProfissional As Boolean) As List(Of i9.ExcelManager.PrettyXLSX.Cell())
+    Private Shared Function GetFolha(anoLetivoAtual As Integer, alunosNovos As Boolean, temProfissional As Boolean) As List(Of ManageExcel.PretyXLS2007.Cell())
 
-        Dim folha As New List(Of i9.ExcelManager.PrettyXLSX.Cell())
+        Dim folha As New List(Of ManageExcel.PretyXLS2007.Cell())
 
         Dim COLOR_BLUE As Short = 31
         Dim COLOR_GRAY_LIGHT As Short = 64
 
-        Dim alinhamentoCentrado As i9.ExcelManager.HorizontalAlignment = i9.ExcelManager.HorizontalAlignment.Left
-        Dim alinhamentoJustificado As i9.ExcelManager.HorizontalAlignment = i9.ExcelManager.HorizontalAlignment.Justified
+        Dim alinhamentoCentrado As NPOI.SS.UserModel.HorizontalAlignment = NPOI.SS.UserModel.HorizontalAlignment.Left
+        Dim alinhamentoJustificado As NPOI.SS.UserModel.HorizontalAlignment = NPOI.SS.UserModel.HorizontalAlignment.Justify
         Dim tamanhoLetraTítulo As Integer = 10
 
         Dim titulo = If(alunosNovos,
                         "Alunos matriculados no ano letivo atual que não tinham matrícula no ano letivo anterior",
                         "Alunos matriculados no ano letivo anterior que não têm matrícula no ano letivo atual")
 
-        Dim tituloList As New List(Of i9.ExcelManager.PrettyXLSX.Cell)
+        Dim tituloList As New List(Of ManageExcel.PretyXLS2007.Cell)
 
-        tituloList.Add(New i9.ExcelManager.PrettyXLSX.Cell(titulo, tamanhoLetraTítulo, COLOR_GRAY_LIGHT, i9.ExcelManager.HorizontalAlignment.Center))
+        tituloList.Add(New ManageExcel.PretyXLS2007.Cell(titulo, tamanhoLetraTítulo, COLOR_GRAY_LIGHT, NPOI.SS.UserModel.HorizontalAlignment.Center))
         folha.Add(tituloList.ToArray)
 
-        Dim cabecalho1 As New List(Of i9.ExcelManager.PrettyXLSX.Cell)
+        Dim cabecalho1 As New List(Of ManageExcel.PretyXLS2007.Cell)
 
         ' cabecalho1 never gets cells, so it adds an empty spacer row between the title and the
         ' header.
         folha.Add(cabecalho1.ToArray)
 
-        Dim cabecalho2 As New List(Of i9.ExcelManager.PrettyXLSX.Cell)
+        Dim cabecalho2 As New List(Of ManageExcel.PretyXLS2007.Cell)
 
-        cabecalho2.Add(New i9.ExcelManager.PrettyXLSX.Cell("N.º processo", 2, COLOR_BLUE, i9.ExcelManager.HorizontalAlignment.Center))
-        cabecalho2.Add(New i9.ExcelManager.PrettyXLSX.Cell("Nome", 6, COLOR_BLUE, i9.ExcelManager.HorizontalAlignment.Center))
+        cabecalho2.Add(New ManageExcel.PretyXLS2007.Cell("N.º processo", 2, COLOR_BLUE, NPOI.SS.UserModel.HorizontalAlignment.Center))
+        cabecalho2.Add(New ManageExcel.PretyXLS2007.Cell("Nome", 6, COLOR_BLUE, NPOI.SS.UserModel.HorizontalAlignment.Center))
 
-        cabecalho2.Add(New i9.ExcelManager.PrettyXLSX.Cell("NIF", 2, COLOR_BLUE, i9.ExcelManager.HorizontalAlignment.Center))
+        cabecalho2.Add(New ManageExcel.PretyXLS2007.Cell("NIF", 2, COLOR_BLUE, NPOI.SS.UserModel.HorizontalAlignment.Center))
 
         folha.Add(cabecalho2.ToArray)
 
@@ -221,11 +221,11 @@ Public Class EB228
         ' When there are no students, the sheet has only its title, spacer and header rows.
         For Each aluno As Aluno In alunos
 
-            Dim l As New List(Of i9.ExcelManager.PrettyXLSX.Cell)
-            l.Add(New i9.ExcelManager.PrettyXLSX.Cell(aluno.NumeroProcesso, 2, COLOR_GRAY_LIGHT, i9.ExcelManager.HorizontalAlignment.Center))
-            l.Add(New i9.ExcelManager.PrettyXLSX.Cell(aluno.Nome, 6, COLOR_GRAY_LIGHT, alinhamentoCentrado))
+            Dim l As New List(Of ManageExcel.PretyXLS2007.Cell)
+            l.Add(New ManageExcel.PretyXLS2007.Cell(aluno.NumeroProcesso, 2, COLOR_GRAY_LIGHT, NPOI.SS.UserModel.HorizontalAlignment.Center))
+            l.Add(New ManageExcel.PretyXLS2007.Cell(aluno.Nome, 6, COLOR_GRAY_LIGHT, alinhamentoCentrado))
 
-            l.Add(New i9.ExcelManager.PrettyXLSX.Cell(aluno.NIF, 2, COLOR_GRAY_LIGHT, i9.ExcelManager.HorizontalAlignment.Center))
+            l.Add(New ManageExcel.PretyXLS2007.Cell(aluno.NIF, 2, COLOR_GRAY_LIGHT, NPOI.SS.UserModel.HorizontalAlignment.Center))
 
             folha.Add(l.ToArray)
 

@@ -1,6 +1,7 @@
 // Stand-in for the Gizmox.WebGUI.Common.Interfaces the parts use: the context of a running
 // application (its session and, when hosted on the web, its HttpContext), gateway handlers and
 // client events.
+using System.Collections.Specialized;
 using System.Web;
 using Gizmox.WebGUI.Forms;
 
@@ -12,6 +13,10 @@ namespace Gizmox.WebGUI.Common.Interfaces
         /// <summary>The current web request; null when no web host runs the application.</summary>
         HttpContext HttpContext { get; }
         HttpServerUtility Server { get; }
+        /// <summary>The arguments the application was opened with (the address's query).</summary>
+        NameValueCollection Arguments { get; }
+        /// <summary>Sends the client to another address.</summary>
+        void Redirect(string url);
     }
 
     public interface IApplicationContext

@@ -1,4 +1,4 @@
-Imports i9.ExcelManager
+Imports ManageExcel, NPOI.SS.UserModel, PrettyXLSX = ManageExcel.PretyXLS2007
 
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
@@ -8,7 +8,7 @@ Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Utils
 
-Imports i9.ExcelManager.Extensions
+Imports ManageExcel.Extensions
 Imports MilaLia.Reporting
 
 Imports InovarDal
@@ -234,7 +234,7 @@ Namespace EnsinoBasico.Importacao.QUALATIA.Identificacao
         ' Headers follow OrdemColuna order, which matches the positions ReadExcel and the CSV
         ' reader index by.
         ppt.AddRow(
-            dcols.OrderBy(Function(col) col.OrdemColuna).Select(Function(col) New PrettyXLSX.Cell(col.Coluna, width:=__Width, HAlign:=HorizontalAlignment.Default)).ToArray(), _
+            dcols.OrderBy(Function(col) col.OrdemColuna).Select(Function(col) New PrettyXLSX.Cell(col.Coluna, width:=__Width, HAlign:=HorizontalAlignment.General)).ToArray(), _
             rowIndex:=10, _
             startColumnIndex:=0
         )

@@ -1,0 +1,11 @@
+// Stand-in for CrystalDecisions.Shared (Crystal Reports for .NET): the export formats the parts name.
+namespace CrystalDecisions.Shared
+{
+    public enum ExportFormatType
+    {
+        WordForWindows,
+        Excel,
+        PortableDocFormat,
+        Text,
+    }
+}

@@ -1,0 +1,153 @@
+// Stand-in for the ServiceStack.OrmLite members 004 calls beside those of the other files: counts, scalars, typed
+// lists from the caller's SQL, reads and deletes by key (the older *Param names too), CreateTable, TableExists by
+// name, transactions, and the SqlExpression<T> of CreateExpression.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Linq.Expressions;
+
+namespace ServiceStack.OrmLite
+{
+    public static partial class OrmLiteReadApi
+    {
+        /// <summary>The number of rows that match.</summary>
+        public static long Count<T>(this IDbConnection db, Expression<Func<T, bool>> predicate)
+        {
+            var q = db.GetDialectProvider().ExpressionVisitor<T>().Where(predicate);
+            using (var cmd = db.CreateCommand("SELECT COUNT(*) FROM " + q.DialectProvider.GetQuotedTableName(q.ModelDef) + q.ToWhereSql(), q.Params))
+                return Convert.ToInt64(cmd.ExecuteScalar());
+        }
+
+        /// <summary>The field of the first row that matches; default(TKey) when none does or it is NULL.</summary>
+        public static TKey GetScalar<T, TKey>(this IDbConnection db, Expression<Func<T, TKey>> field, Expression<Func<T, bool>> predicate)
+        {
+            var q = db.GetDialectProvider().ExpressionVisitor<T>().Where(predicate);
+            var body = field.Body is UnaryExpression u && u.NodeType == ExpressionType.Convert ? u.Operand : field.Body;
+            var column = q.ModelDef.GetFieldDefinition(((MemberExpression)body).Member.Name);
+            var sql = "SELECT " + q.DialectProvider.GetQuotedColumnName(column.FieldName)
+                      + " FROM " + q.DialectProvider.GetQuotedTableName(q.ModelDef) + q.ToWhereSql();
+            using (var cmd = db.CreateCommand(sql, q.Params))
+            {
+                var value = cmd.ExecuteScalar();
+                if (value == null || value is DBNull) return default(TKey);
+                var target = Nullable.GetUnderlyingType(typeof(TKey)) ?? typeof(TKey);
+                return (TKey)Convert.ChangeType(value, target);
+            }
+        }
+
+        /// <summary>The rows of the caller's SQL, columns matched to T's fields by name; the properties of anonType
+        /// are its @parameters.</summary>
+        public static List<T> SqlList<T>(this IDbConnection db, string sql, object anonType = null) where T : new()
+        {
+            var args = anonType == null
+                ? null
+                : anonType.GetType().GetProperties().Select(p => new KeyValuePair<string, object>(db.GetDialectProvider().ParamString + p.Name, p.GetValue(anonType, null)));
+            var modelDef = ModelDefinition<T>.Definition;
+            var rows = new List<T>();
+            using (var cmd = db.CreateCommand(sql, args))
+            using (var reader = cmd.ExecuteReader())
+                while (reader.Read()) rows.Add(modelDef.Populate<T>(reader));
+            return rows;
+        }
+
+        /// <summary>The rows that match (the older name of Select).</summary>
+        public static List<T> SelectParam<T>(this IDbConnection db, Expression<Func<T, bool>> predicate) where T : new() =>
+            db.Select(predicate);
+
+        /// <summary>The row with that key, or default(T).</summary>
+        public static T GetByIdParam<T>(this IDbConnection db, object id) where T : new()
+        {
+            var dialect = db.GetDialectProvider();
+            var q = dialect.ExpressionVisitor<T>();
+            var pk = q.ModelDef.PrimaryKey;
+            var sql = q.ToSelectStatement() + " WHERE " + dialect.GetQuotedColumnName(pk.FieldName) + "=" + dialect.ParamString + pk.Name;
+            using (var cmd = db.CreateCommand(sql, new[] { new KeyValuePair<string, object>(dialect.ParamString + pk.Name, id) }))
+            using (var reader = cmd.ExecuteReader())
+                return reader.Read() ? q.ModelDef.Populate<T>(reader) : default(T);
+        }
+
+        /// <summary>A query on T's table to narrow (Where, And, SelectDistinct) and run with SqlList.</summary>
+        public static SqlExpression<T> CreateExpression<T>(this IDbConnection db) => db.GetDialectProvider().ExpressionVisitor<T>();
+    }
+
+    public static partial class OrmLiteWriteApi
+    {
+        /// <summary>Inserts each row, in order.</summary>
+        public static void Insert<T>(this IDbConnection db, params T[] objs)
+        {
+            foreach (var obj in objs) db.Insert(obj);
+        }
+
+        /// <summary>Saves each row (insert or update by key); the number inserted.</summary>
+        public static int Save<T>(this IDbConnection db, params T[] objs) => objs.Count(obj => db.Save(obj));
+
+        /// <summary>Deletes the row with that key (the older name of DeleteById).</summary>
+        public static int DeleteByIdParam<T>(this IDbConnection db, object id) => db.DeleteById<T>(id);
+
+        /// <summary>Deletes the rows with those keys; the number deleted.</summary>
+        public static int DeleteByIds<T>(this IDbConnection db, IEnumerable idValues)
+        {
+            var dialect = db.GetDialectProvider();
+            var modelDef = ModelDefinition<T>.Definition;
+            var args = idValues.Cast<object>().Select((id, i) => new KeyValuePair<string, object>(dialect.ParamString + i, id)).ToList();
+            if (args.Count == 0) return 0;
+            var sql = "DELETE FROM " + dialect.GetQuotedTableName(modelDef)
+                      + " WHERE " + dialect.GetQuotedColumnName(modelDef.PrimaryKey.FieldName) + " IN (" + string.Join(",", args.Select(a => a.Key)) + ")";
+            using (var cmd = db.CreateCommand(sql, args))
+                return cmd.ExecuteNonQuery();
+        }
+
+        /// <summary>Begins a transaction that the connection's later commands take part in, until it ends.</summary>
+        public static IDbTransaction OpenTransaction(this IDbConnection db)
+        {
+            if (!(db is OrmLiteConnection conn)) return db.BeginTransaction();
+            return conn.Transaction = new OrmLiteTransaction(conn, conn.DbConnection.BeginTransaction());
+        }
+    }
+
+    public static partial class OrmLiteSchemaApi
+    {
+        /// <summary>Whether a table of that name exists.</summary>
+        public static bool TableExists(this IDbConnection db, string tableName)
+        {
+            using (var cmd = db.CreateCommand())
+                return db.GetDialectProvider().DoesTableExist(cmd, tableName);
+        }
+
+        /// <summary>Creates T's table; with overwrite, drops it first when it exists.</summary>
+        public static void CreateTable<T>(this IDbConnection db, bool overwrite = false)
+        {
+            var dialect = db.GetDialectProvider();
+            if (overwrite && db.TableExists<T>())
+                db.ExecuteSql("DROP TABLE " + dialect.GetQuotedTableName(ModelDefinition<T>.Definition));
+            db.ExecuteSql(dialect.ToCreateTableStatement(typeof(T)));
+        }
+    }
+
+    /// <summary>A transaction of an OrmLiteConnection; once it ends the connection's commands run without one.</summary>
+    public class OrmLiteTransaction : IDbTransaction
+    {
+        private readonly OrmLiteConnection _conn;
+        private readonly IDbTransaction _tr;
+
+        public OrmLiteTransaction(OrmLiteConnection conn, IDbTransaction tr)
+        {
+            _conn = conn;
+            _tr = tr;
+        }
+
+        public IDbTransaction DbTransaction => _tr;
+        public IDbConnection Connection => _conn;
+        public IsolationLevel IsolationLevel => _tr.IsolationLevel;
+        public void Commit() { _tr.Commit(); End(); }
+        public void Rollback() { _tr.Rollback(); End(); }
+        public void Dispose() { _tr.Dispose(); End(); }
+
+        private void End()
+        {
+            if (_conn.Transaction == this) _conn.Transaction = null;
+        }
+    }
+}
