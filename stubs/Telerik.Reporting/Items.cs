@@ -100,8 +100,11 @@ namespace Telerik.Reporting
         public PaperKind PaperKind { get; set; }
     }
 
-    public class Report : ReportItemBase, ISupportInitialize, IReportDocument
+    public class Report : ReportItemBase, ISupportInitialize, IReportDocument, System.IDisposable
     {
+        /// <summary>A report holds no resources here.</summary>
+        public void Dispose() { }
+
         /// <summary>A report prints itself alone.</summary>
         public ReportCollection Reports => new ReportCollection { this };
 

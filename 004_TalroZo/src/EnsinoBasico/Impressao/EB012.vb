@@ -43,15 +43,15 @@ Public Class EB012
         Return Exportar(dadosFinais, conf, textocoordenadorescola)
     End Function
 
-    Private Function GetDadosFinais(idsAlunos As List(Of Integer), conf As Input) As List(Of Formula)
-        Dim dadosFinais = New List(Of Formula)
+    Private Function GetDadosFinais(idsAlunos As List(Of Integer), conf As Input) As List(Of Relatorios.Alunos.EB012.Formula)
+        Dim dadosFinais = New List(Of Relatorios.Alunos.EB012.Formula)
         For Each idAluno In idsAlunos
             dadosFinais.AddRange(GetDadosAluno(idAluno, conf))
         Next
         Return dadosFinais
     End Function
 
-    Private Function Exportar(dadosFinais As List(Of Formula), conf As Input, textocoordenadorescola As String) As Byte()
+    Private Function Exportar(dadosFinais As List(Of Relatorios.Alunos.EB012.Formula), conf As Input, textocoordenadorescola As String) As Byte()
         Dim rep = New Relatorios.Alunos.EB012.Relatorio(conf.TipoChefeServicosAdministrativos, conf.Landscape, conf.IdRelatorio, textocoordenadorescola)
         rep.SetToReport(dadosFinais)
         Return rep.Export(conf.ContentType)
@@ -62,20 +62,20 @@ Public Class EB012
     ''' If there are no tables and no first-cycle evaluations, the list is empty and the pupil adds
     ''' nothing to the report.
     ''' </summary>
-    Private Function GetDadosAluno(idAluno As Integer, conf As Input) As List(Of Formula)
+    Private Function GetDadosAluno(idAluno As Integer, conf As Input) As List(Of Relatorios.Alunos.EB012.Formula)
 
         Dim legenda As New List(Of String)
-        Dim awnsers = New List(Of Formula)()
+        Dim awnsers = New List(Of Relatorios.Alunos.EB012.Formula)()
 
         Dim dadosAluno = GetStudentData(idAluno)
 
-        Dim avaliacoes = New List(Of Formula.Avaliacao)
+        Dim avaliacoes = New List(Of Relatorios.Alunos.EB012.Formula.Avaliacao)
         Dim pksMatricula = New List(Of Integer)
 
         If conf.PriCicloSeparado Then
             Dim _part = New ImpressoesService
             Dim dtSubRelatorio = _part.ImprimeSubRelatorioEB012(idAluno, conf.Periodo, conf.AnoLetivo, Not conf.PriCicloPDAsPorDisciplina)
-            avaliacoes = dtSubRelatorio.ToTypedList(Of Formula.Avaliacao)()
+            avaliacoes = dtSubRelatorio.ToTypedList(Of Relatorios.Alunos.EB012.Formula.Avaliacao)()
             pksMatricula.AddRange(GetPKsMatricula(dtSubRelatorio))
         End If
 
@@ -96,14 +96,14 @@ Public Class EB012
                 Dim pksMatr = GetPKsMatricula(dt)
                 pksMatricula.AddRange(pksMatr)
 
-                Dim awnser = New Formula
+                Dim awnser = New Relatorios.Alunos.EB012.Formula
                 awnser.Aluno = dadosAluno
                 ' The separately printed first-cycle evaluations go only on the first entry, so
                 ' they appear once per pupil.
                 If groupAvaliacoes = 1 Then awnser.Avaliacoes = avaliacoes
                 awnser.GrupoAvaliacoes = groupAvaliacoes.ToString
 
-                Dim avaliacoesAnuais As List(Of Formula.AvaliacaoAnual) = dt.ToTypedList(Of Formula.AvaliacaoAnual)()
+                Dim avaliacoesAnuais As List(Of Relatorios.Alunos.EB012.Formula.AvaliacaoAnual) = dt.ToTypedList(Of Relatorios.Alunos.EB012.Formula.AvaliacaoAnual)()
                 awnser.AvaliacoesAnuais = avaliacoesAnuais
                 ' The final results and enrolment keys for slots 1 to 4 are read from the first
                 ' row only.
@@ -145,7 +145,7 @@ Public Class EB012
         ' This fallback keeps a pupil who has only first-cycle evaluations. That entry has no
         ' GrupoAvaliacoes.
         If Not awnsers.Any() AndAlso avaliacoes.Any() Then
-            Dim awnser = New Formula
+            Dim awnser = New Relatorios.Alunos.EB012.Formula
             awnser.Aluno = dadosAluno
             awnser.Avaliacoes = avaliacoes
 
@@ -303,8 +303,8 @@ Public Class EB012
         Return data
     End Function
 
-    Private Function GetStudentData(pkAluno As Integer) As Formula.DadosAluno
-        Dim reportData As Formula.DadosAluno = New Formula.DadosAluno()
+    Private Function GetStudentData(pkAluno As Integer) As Relatorios.Alunos.EB012.Formula.DadosAluno
+        Dim reportData As Relatorios.Alunos.EB012.Formula.DadosAluno = New Relatorios.Alunos.EB012.Formula.DadosAluno()
         Dim ident = New InovarDal.DALIDENT.IdentAluno(pkAluno)
         Dim _GLOBAL As New ImpressoesService()
 

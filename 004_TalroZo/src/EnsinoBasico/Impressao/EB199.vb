@@ -85,18 +85,18 @@ Namespace EnsinoBasico.Impressao
                 ' Convocatoria". Ficheiros must not be null when ComAnexos is set.
                 result.Anexos = String.Join(Environment.NewLine, dtoReuniao.Ficheiros.Select(Function(x) String.Format("{0} - {1}", x.Num, x.Descricao)))
             End If
-            result.OrdemTrabalhos = New List(Of Formula.OrdemT)
+            result.OrdemTrabalhos = New List(Of Relatorios.Alunos.EB199_AtaReuniaoComEE.Formula.OrdemT)
             ' Agenda items are numbered from 1 in the order Ordens is given, so three items print
             ' as 1, 2 and 3.
             Dim count As Integer = 1
             For Each ordem In Ordens
-                Dim obj As New Formula.OrdemT
+                Dim obj As New Relatorios.Alunos.EB199_AtaReuniaoComEE.Formula.OrdemT
                 obj.Numeracao = count
                 obj.Ordens = ordem.OrdemTrabalho
                 result.OrdemTrabalhos.Add(obj)
                 count += 1
             Next
-            result.TabelaAlunos = New List(Of Formula.Aluno)
+            result.TabelaAlunos = New List(Of Relatorios.Alunos.EB199_AtaReuniaoComEE.Formula.Aluno)
             Dim turmadal As New TurmaServiceNovoLayout()
             Dim serv As New UtilService
             ' The student rows come from this call, keyed by the meeting's PK and fkTurma.
@@ -111,7 +111,7 @@ Namespace EnsinoBasico.Impressao
             End If
 
             For Each Aluno In alunosTurmaComHist
-                Dim obj As New Formula.Aluno
+                Dim obj As New Relatorios.Alunos.EB199_AtaReuniaoComEE.Formula.Aluno
                 If usaNumeroProcesso Then
                     obj.Numeracao = Aluno.Processo.ToString()
                 Else

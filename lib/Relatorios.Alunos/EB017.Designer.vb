@@ -1,0 +1,296 @@
+Partial Class EB017
+    Inherits Telerik.Reporting.Report
+
+    'NOTE: The following procedure is required by the telerik Reporting Designer
+    'It can be modified using the telerik Reporting Designer.
+    'Do not modify it using the code editor.
+    Private Sub InitializeComponent()
+        Me.detail = New Telerik.Reporting.DetailSection()
+        Me.txtAnoAnterior = New Telerik.Reporting.TextBox()
+        Me.txtAnoLectivo = New Telerik.Reporting.TextBox()
+        Me.txtAnoLectivoSeguinte = New Telerik.Reporting.TextBox()
+        Me.txtAnoSeguinte = New Telerik.Reporting.TextBox()
+        Me.txtCodigoPostal3 = New Telerik.Reporting.TextBox()
+        Me.txtCodigoPostal4 = New Telerik.Reporting.TextBox()
+        Me.txtComentario = New Telerik.Reporting.TextBox()
+        Me.txtDataNascimento = New Telerik.Reporting.TextBox()
+        Me.txtDataNascimentoEE = New Telerik.Reporting.TextBox()
+        Me.txtDataValidade = New Telerik.Reporting.TextBox()
+        Me.txtEmail = New Telerik.Reporting.TextBox()
+        Me.picFoto = New Telerik.Reporting.PictureBox()
+        Me.txtId = New Telerik.Reporting.TextBox()
+        Me.txtLEI = New Telerik.Reporting.TextBox()
+        Me.txtLEII = New Telerik.Reporting.TextBox()
+        Me.txtLocalidadeAluno = New Telerik.Reporting.TextBox()
+        Me.txtNIF = New Telerik.Reporting.TextBox()
+        Me.txtNISS = New Telerik.Reporting.TextBox()
+        Me.txtNISSEE = New Telerik.Reporting.TextBox()
+        Me.txtNRSIGO = New Telerik.Reporting.TextBox()
+        Me.txtNaturalidade = New Telerik.Reporting.TextBox()
+        Me.txtNomeAluno = New Telerik.Reporting.TextBox()
+        Me.txtNomeEE = New Telerik.Reporting.TextBox()
+        Me.txtNomeMae = New Telerik.Reporting.TextBox()
+        Me.txtNomePai = New Telerik.Reporting.TextBox()
+        Me.txtNumBI = New Telerik.Reporting.TextBox()
+        Me.txtNumProcesso = New Telerik.Reporting.TextBox()
+        Me.txtNumeroDocumentoIdentificacaoEE = New Telerik.Reporting.TextBox()
+        Me.txtParentesco = New Telerik.Reporting.TextBox()
+        Me.txtResidenciaAluno = New Telerik.Reporting.TextBox()
+        Me.txtSNSEE = New Telerik.Reporting.TextBox()
+        Me.txtTelefoneAluno = New Telerik.Reporting.TextBox()
+        Me.txtTelefoneEE = New Telerik.Reporting.TextBox()
+        Me.txtTelemovelAluno = New Telerik.Reporting.TextBox()
+        Me.txtTelemovelEE = New Telerik.Reporting.TextBox()
+        Me.txtTextoRodape = New Telerik.Reporting.TextBox()
+        Me.txtTipoDocumentoIdentificacaoEE = New Telerik.Reporting.TextBox()
+        Me.txtTituloTextoRodape = New Telerik.Reporting.TextBox()
+        Me.txtTurmaAnterior = New Telerik.Reporting.TextBox()
+        CType(Me, System.ComponentModel.ISupportInitialize).BeginInit()
+        '
+        'txtAnoAnterior
+        '
+        Me.txtAnoAnterior.Name = "txtAnoAnterior"
+        Me.txtAnoAnterior.Value = "= Fields.AnoAnterior"
+        '
+        'txtAnoLectivo
+        '
+        Me.txtAnoLectivo.Name = "txtAnoLectivo"
+        Me.txtAnoLectivo.Value = "= Fields.AnoLectivo"
+        '
+        'txtAnoLectivoSeguinte
+        '
+        Me.txtAnoLectivoSeguinte.Name = "txtAnoLectivoSeguinte"
+        Me.txtAnoLectivoSeguinte.Value = "= Fields.AnoLectivoSeguinte"
+        '
+        'txtAnoSeguinte
+        '
+        Me.txtAnoSeguinte.Name = "txtAnoSeguinte"
+        Me.txtAnoSeguinte.Value = "= Fields.AnoSeguinte"
+        '
+        'txtCodigoPostal3
+        '
+        Me.txtCodigoPostal3.Name = "txtCodigoPostal3"
+        Me.txtCodigoPostal3.Value = "= Fields.CodigoPostal3"
+        '
+        'txtCodigoPostal4
+        '
+        Me.txtCodigoPostal4.Name = "txtCodigoPostal4"
+        Me.txtCodigoPostal4.Value = "= Fields.CodigoPostal4"
+        '
+        'txtComentario
+        '
+        Me.txtComentario.Name = "txtComentario"
+        Me.txtComentario.Value = "= Fields.Comentario"
+        '
+        'txtDataNascimento
+        '
+        Me.txtDataNascimento.Name = "txtDataNascimento"
+        Me.txtDataNascimento.Value = "= Fields.DataNascimento"
+        '
+        'txtDataNascimentoEE
+        '
+        Me.txtDataNascimentoEE.Name = "txtDataNascimentoEE"
+        Me.txtDataNascimentoEE.Value = "= Fields.DataNascimentoEE"
+        '
+        'txtDataValidade
+        '
+        Me.txtDataValidade.Name = "txtDataValidade"
+        Me.txtDataValidade.Value = "= Fields.DataValidade"
+        '
+        'txtEmail
+        '
+        Me.txtEmail.Name = "txtEmail"
+        Me.txtEmail.Value = "= Fields.Email"
+        '
+        'picFoto
+        '
+        Me.picFoto.Name = "picFoto"
+        Me.picFoto.Value = "= Fields.Foto"
+        '
+        'txtId
+        '
+        Me.txtId.Name = "txtId"
+        Me.txtId.Value = "= Fields.Id"
+        '
+        'txtLEI
+        '
+        Me.txtLEI.Name = "txtLEI"
+        Me.txtLEI.Value = "= Fields.LEI"
+        '
+        'txtLEII
+        '
+        Me.txtLEII.Name = "txtLEII"
+        Me.txtLEII.Value = "= Fields.LEII"
+        '
+        'txtLocalidadeAluno
+        '
+        Me.txtLocalidadeAluno.Name = "txtLocalidadeAluno"
+        Me.txtLocalidadeAluno.Value = "= Fields.LocalidadeAluno"
+        '
+        'txtNIF
+        '
+        Me.txtNIF.Name = "txtNIF"
+        Me.txtNIF.Value = "= Fields.NIF"
+        '
+        'txtNISS
+        '
+        Me.txtNISS.Name = "txtNISS"
+        Me.txtNISS.Value = "= Fields.NISS"
+        '
+        'txtNISSEE
+        '
+        Me.txtNISSEE.Name = "txtNISSEE"
+        Me.txtNISSEE.Value = "= Fields.NISSEE"
+        '
+        'txtNRSIGO
+        '
+        Me.txtNRSIGO.Name = "txtNRSIGO"
+        Me.txtNRSIGO.Value = "= Fields.NRSIGO"
+        '
+        'txtNaturalidade
+        '
+        Me.txtNaturalidade.Name = "txtNaturalidade"
+        Me.txtNaturalidade.Value = "= Fields.Naturalidade"
+        '
+        'txtNomeAluno
+        '
+        Me.txtNomeAluno.Name = "txtNomeAluno"
+        Me.txtNomeAluno.Value = "= Fields.NomeAluno"
+        '
+        'txtNomeEE
+        '
+        Me.txtNomeEE.Name = "txtNomeEE"
+        Me.txtNomeEE.Value = "= Fields.NomeEE"
+        '
+        'txtNomeMae
+        '
+        Me.txtNomeMae.Name = "txtNomeMae"
+        Me.txtNomeMae.Value = "= Fields.NomeMae"
+        '
+        'txtNomePai
+        '
+        Me.txtNomePai.Name = "txtNomePai"
+        Me.txtNomePai.Value = "= Fields.NomePai"
+        '
+        'txtNumBI
+        '
+        Me.txtNumBI.Name = "txtNumBI"
+        Me.txtNumBI.Value = "= Fields.NumBI"
+        '
+        'txtNumProcesso
+        '
+        Me.txtNumProcesso.Name = "txtNumProcesso"
+        Me.txtNumProcesso.Value = "= Fields.NumProcesso"
+        '
+        'txtNumeroDocumentoIdentificacaoEE
+        '
+        Me.txtNumeroDocumentoIdentificacaoEE.Name = "txtNumeroDocumentoIdentificacaoEE"
+        Me.txtNumeroDocumentoIdentificacaoEE.Value = "= Fields.NumeroDocumentoIdentificacaoEE"
+        '
+        'txtParentesco
+        '
+        Me.txtParentesco.Name = "txtParentesco"
+        Me.txtParentesco.Value = "= Fields.Parentesco"
+        '
+        'txtResidenciaAluno
+        '
+        Me.txtResidenciaAluno.Name = "txtResidenciaAluno"
+        Me.txtResidenciaAluno.Value = "= Fields.ResidenciaAluno"
+        '
+        'txtSNSEE
+        '
+        Me.txtSNSEE.Name = "txtSNSEE"
+        Me.txtSNSEE.Value = "= Fields.SNSEE"
+        '
+        'txtTelefoneAluno
+        '
+        Me.txtTelefoneAluno.Name = "txtTelefoneAluno"
+        Me.txtTelefoneAluno.Value = "= Fields.TelefoneAluno"
+        '
+        'txtTelefoneEE
+        '
+        Me.txtTelefoneEE.Name = "txtTelefoneEE"
+        Me.txtTelefoneEE.Value = "= Fields.TelefoneEE"
+        '
+        'txtTelemovelAluno
+        '
+        Me.txtTelemovelAluno.Name = "txtTelemovelAluno"
+        Me.txtTelemovelAluno.Value = "= Fields.TelemovelAluno"
+        '
+        'txtTelemovelEE
+        '
+        Me.txtTelemovelEE.Name = "txtTelemovelEE"
+        Me.txtTelemovelEE.Value = "= Fields.TelemovelEE"
+        '
+        'txtTextoRodape
+        '
+        Me.txtTextoRodape.Name = "txtTextoRodape"
+        Me.txtTextoRodape.Value = "= Fields.TextoRodape"
+        '
+        'txtTipoDocumentoIdentificacaoEE
+        '
+        Me.txtTipoDocumentoIdentificacaoEE.Name = "txtTipoDocumentoIdentificacaoEE"
+        Me.txtTipoDocumentoIdentificacaoEE.Value = "= Fields.TipoDocumentoIdentificacaoEE"
+        '
+        'txtTituloTextoRodape
+        '
+        Me.txtTituloTextoRodape.Name = "txtTituloTextoRodape"
+        Me.txtTituloTextoRodape.Value = "= Fields.TituloTextoRodape"
+        '
+        'txtTurmaAnterior
+        '
+        Me.txtTurmaAnterior.Name = "txtTurmaAnterior"
+        Me.txtTurmaAnterior.Value = "= Fields.TurmaAnterior"
+        '
+        'detail
+        '
+        Me.detail.Items.AddRange(New Telerik.Reporting.ReportItemBase() {Me.txtAnoAnterior, Me.txtAnoLectivo, Me.txtAnoLectivoSeguinte, Me.txtAnoSeguinte, Me.txtCodigoPostal3, Me.txtCodigoPostal4, Me.txtComentario, Me.txtDataNascimento, Me.txtDataNascimentoEE, Me.txtDataValidade, Me.txtEmail, Me.picFoto, Me.txtId, Me.txtLEI, Me.txtLEII, Me.txtLocalidadeAluno, Me.txtNIF, Me.txtNISS, Me.txtNISSEE, Me.txtNRSIGO, Me.txtNaturalidade, Me.txtNomeAluno, Me.txtNomeEE, Me.txtNomeMae, Me.txtNomePai, Me.txtNumBI, Me.txtNumProcesso, Me.txtNumeroDocumentoIdentificacaoEE, Me.txtParentesco, Me.txtResidenciaAluno, Me.txtSNSEE, Me.txtTelefoneAluno, Me.txtTelefoneEE, Me.txtTelemovelAluno, Me.txtTelemovelEE, Me.txtTextoRodape, Me.txtTipoDocumentoIdentificacaoEE, Me.txtTituloTextoRodape, Me.txtTurmaAnterior})
+        Me.detail.Name = "detail"
+        '
+        'EB017
+        '
+        Me.Items.AddRange(New Telerik.Reporting.ReportItemBase() {Me.detail})
+        Me.Name = "EB017"
+        CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
+    End Sub
+    Friend WithEvents detail As Telerik.Reporting.DetailSection
+    Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox
+    Friend WithEvents txtAnoLectivo As Telerik.Reporting.TextBox
+    Friend WithEvents txtAnoLectivoSeguinte As Telerik.Reporting.TextBox
+    Friend WithEvents txtAnoSeguinte As Telerik.Reporting.TextBox
+    Friend WithEvents txtCodigoPostal3 As Telerik.Reporting.TextBox
+    Friend WithEvents txtCodigoPostal4 As Telerik.Reporting.TextBox
+    Friend WithEvents txtComentario As Telerik.Reporting.TextBox
+    Friend WithEvents txtDataNascimento As Telerik.Reporting.TextBox
+    Friend WithEvents txtDataNascimentoEE As Telerik.Reporting.TextBox
+    Friend WithEvents txtDataValidade As Telerik.Reporting.TextBox
+    Friend WithEvents txtEmail As Telerik.Reporting.TextBox
+    Friend WithEvents picFoto As Telerik.Reporting.PictureBox
+    Friend WithEvents txtId As Telerik.Reporting.TextBox
+    Friend WithEvents txtLEI As Telerik.Reporting.TextBox
+    Friend WithEvents txtLEII As Telerik.Reporting.TextBox
+    Friend WithEvents txtLocalidadeAluno As Telerik.Reporting.TextBox
+    Friend WithEvents txtNIF As Telerik.Reporting.TextBox
+    Friend WithEvents txtNISS As Telerik.Reporting.TextBox
+    Friend WithEvents txtNISSEE As Telerik.Reporting.TextBox
+    Friend WithEvents txtNRSIGO As Telerik.Reporting.TextBox
+    Friend WithEvents txtNaturalidade As Telerik.Reporting.TextBox
+    Friend WithEvents txtNomeAluno As Telerik.Reporting.TextBox
+    Friend WithEvents txtNomeEE As Telerik.Reporting.TextBox
+    Friend WithEvents txtNomeMae As Telerik.Reporting.TextBox
+    Friend WithEvents txtNomePai As Telerik.Reporting.TextBox
+    Friend WithEvents txtNumBI As Telerik.Reporting.TextBox
+    Friend WithEvents txtNumProcesso As Telerik.Reporting.TextBox
+    Friend WithEvents txtNumeroDocumentoIdentificacaoEE As Telerik.Reporting.TextBox
+    Friend WithEvents txtParentesco As Telerik.Reporting.TextBox
+    Friend WithEvents txtResidenciaAluno As Telerik.Reporting.TextBox
+    Friend WithEvents txtSNSEE As Telerik.Reporting.TextBox
+    Friend WithEvents txtTelefoneAluno As Telerik.Reporting.TextBox
+    Friend WithEvents txtTelefoneEE As Telerik.Reporting.TextBox
+    Friend WithEvents txtTelemovelAluno As Telerik.Reporting.TextBox
+    Friend WithEvents txtTelemovelEE As Telerik.Reporting.TextBox
+    Friend WithEvents txtTextoRodape As Telerik.Reporting.TextBox
+    Friend WithEvents txtTipoDocumentoIdentificacaoEE As Telerik.Reporting.TextBox
+    Friend WithEvents txtTituloTextoRodape As Telerik.Reporting.TextBox
+    Friend WithEvents txtTurmaAnterior As Telerik.Reporting.TextBox
+End Class

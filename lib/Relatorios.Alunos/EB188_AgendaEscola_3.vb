@@ -1,0 +1,35 @@
+Namespace EB188_AgendaEscola_3
+    ''' <summary>
+    ''' A time of a day of the agenda of the classes of a school and its activities; Colorir marks
+    ''' a time of the timetable with an activity.
+    ''' </summary>
+    Public Class Formula
+        Public Property IDRelatorio As String
+        Public Property Ano As String
+        Public Property Mes As String
+        Public Property Data As String
+        Public Property Turma As String
+        Public Property Tempo As String
+        Public Property Atividade As String
+        Public Property Colorir As Boolean
+    End Class
+
+    ''' <summary>
+    ''' The agenda of the classes of a school, a month at a time.
+    ''' </summary>
+    Partial Public Class RelatorioEB188
+        Inherits Telerik.Reporting.Report
+
+        ''' <param name="designacoesPortugal">The labels used in Portugal (False in Angola).</param>
+        Public Sub New(designacoesPortugal As Boolean)
+            InitializeComponent()
+            Me.DesignacoesPortugal = designacoesPortugal
+        End Sub
+
+        Public ReadOnly Property DesignacoesPortugal As Boolean
+
+        Public Sub SetToReport(formulas As List(Of Formula))
+            DataSource = formulas
+        End Sub
+    End Class
+End Namespace
