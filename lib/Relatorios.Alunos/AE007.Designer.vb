@@ -181,6 +181,7 @@ Partial Class AE007
         Me.Name = "AE007"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLectivoCorrente As Telerik.Reporting.TextBox

@@ -205,6 +205,7 @@ Partial Class AE017
         Me.Name = "AE017"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLectivo As Telerik.Reporting.TextBox

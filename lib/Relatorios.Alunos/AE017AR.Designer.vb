@@ -211,6 +211,7 @@ Partial Class AE017AR
         Me.Name = "AE017AR"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLectivo As Telerik.Reporting.TextBox

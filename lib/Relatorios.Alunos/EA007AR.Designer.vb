@@ -199,6 +199,7 @@ Partial Class EA007AR
         Me.Name = "EA007AR"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLectivoCorrente As Telerik.Reporting.TextBox

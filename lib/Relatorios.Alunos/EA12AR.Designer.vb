@@ -181,6 +181,7 @@ Partial Class EA12AR
         Me.Name = "EA12AR"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLetivoSeguinte As Telerik.Reporting.TextBox

@@ -211,6 +211,7 @@ Partial Class EB007
         Me.Name = "EB007"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLectivoCorrente As Telerik.Reporting.TextBox

@@ -119,6 +119,7 @@ Namespace EB012
             Me.Name = "Relatorio"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
         Friend WithEvents txtTipoChefeServicosAdministrativos As Telerik.Reporting.TextBox
         Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox

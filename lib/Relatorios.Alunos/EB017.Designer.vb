@@ -253,6 +253,7 @@ Partial Class EB017
         Me.Name = "EB017"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLectivo As Telerik.Reporting.TextBox

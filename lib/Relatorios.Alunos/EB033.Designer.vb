@@ -93,6 +93,7 @@ Partial Class EB033
         Me.Name = "EB033"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox

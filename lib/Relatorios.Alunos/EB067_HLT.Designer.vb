@@ -80,6 +80,7 @@ Partial Class EB067_HLT
         Me.Name = "EB067_HLT"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtLabelMediadorDiretorTurma As Telerik.Reporting.TextBox

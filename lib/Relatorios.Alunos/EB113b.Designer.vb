@@ -79,6 +79,7 @@ Namespace EB113b
             Me.Name = "Relatorio"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
         Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
         Friend WithEvents detail As Telerik.Reporting.DetailSection

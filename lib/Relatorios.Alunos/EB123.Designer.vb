@@ -68,6 +68,7 @@ Namespace EB123
             Me.Name = "Relatorio"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents detail As Telerik.Reporting.DetailSection
         Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
         Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox

@@ -67,6 +67,7 @@ Namespace EB158AA
             Me.Name = "Relatorio"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
         Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
         Friend WithEvents detail As Telerik.Reporting.DetailSection

@@ -177,6 +177,7 @@ Namespace EB173_Ralnetra
             Me.Name = "Relatorio"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
         Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
         Friend WithEvents txtNome As Telerik.Reporting.TextBox

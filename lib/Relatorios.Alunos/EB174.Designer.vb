@@ -83,6 +83,7 @@ Partial Class EB174
         Me.Name = "EB174"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtDia As Telerik.Reporting.TextBox

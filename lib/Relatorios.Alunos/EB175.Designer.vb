@@ -130,6 +130,7 @@ Partial Class EB175
         Me.Name = "EB175"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox

@@ -97,6 +97,7 @@ Partial Class EB178b
         Me.Name = "EB178b"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox

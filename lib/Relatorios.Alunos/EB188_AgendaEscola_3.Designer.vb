@@ -62,6 +62,7 @@ Namespace EB188_AgendaEscola_3
             Me.Name = "RelatorioEB188"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents detail As Telerik.Reporting.DetailSection
         Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
         Friend WithEvents txtAno As Telerik.Reporting.TextBox

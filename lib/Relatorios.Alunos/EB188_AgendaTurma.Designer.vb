@@ -80,6 +80,7 @@ Namespace EB188_AgendaTurma
             Me.Name = "RelatorioEB188"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents detail As Telerik.Reporting.DetailSection
         Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
         Friend WithEvents txtAno As Telerik.Reporting.TextBox

@@ -85,6 +85,7 @@ Namespace EB196
             Me.Name = "RelatorioEB196"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
         Friend WithEvents txtNomeProfessor As Telerik.Reporting.TextBox
         Friend WithEvents detail As Telerik.Reporting.DetailSection

@@ -108,6 +108,7 @@ Namespace EB199_AtaReuniaoComEE
             Me.Name = "Relatorio"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
         Friend WithEvents txtDiaDoMes As Telerik.Reporting.TextBox
         Friend WithEvents txtMes As Telerik.Reporting.TextBox

@@ -82,6 +82,7 @@ Partial Class EB200
         Me.Name = "EB200"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox
     Friend WithEvents txtData As Telerik.Reporting.TextBox

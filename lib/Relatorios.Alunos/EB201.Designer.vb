@@ -77,6 +77,7 @@ Partial Class EB201
         Me.Name = "EB201"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox
     Friend WithEvents txtIdRelatorio As Telerik.Reporting.TextBox

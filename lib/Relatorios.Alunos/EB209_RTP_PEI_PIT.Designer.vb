@@ -120,6 +120,7 @@ Partial Class EB209_RTP_PEI_PIT
         Me.Name = "EB209_RTP_PEI_PIT"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtTipo As Telerik.Reporting.TextBox
     Friend WithEvents detail As Telerik.Reporting.DetailSection

@@ -62,6 +62,7 @@ Namespace EB216
             Me.Name = "RelatorioEB216"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents detail As Telerik.Reporting.DetailSection
         Friend WithEvents txtMes As Telerik.Reporting.TextBox
         Friend WithEvents txtNomeProfessor As Telerik.Reporting.TextBox

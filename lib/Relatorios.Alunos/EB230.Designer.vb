@@ -49,6 +49,7 @@ Partial Class EB230
         Me.Name = "EB230"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtNomeAluno As Telerik.Reporting.TextBox

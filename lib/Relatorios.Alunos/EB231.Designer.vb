@@ -25,6 +25,7 @@ Partial Class EB231
         Me.Name = "EB231"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox
 End Class

@@ -94,6 +94,7 @@ Partial Class EB234
         Me.Name = "EB234"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtCicloEnsino As Telerik.Reporting.TextBox

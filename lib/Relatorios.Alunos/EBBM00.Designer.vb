@@ -493,6 +493,7 @@ Partial Class EBBM00
         Me.Name = "EBBM00"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents detail As Telerik.Reporting.DetailSection
     Friend WithEvents txtAcompanhado As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoAnterior As Telerik.Reporting.TextBox

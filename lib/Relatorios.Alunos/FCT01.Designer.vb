@@ -115,6 +115,7 @@ Partial Class FCT01
         Me.Name = "FCT01"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox

@@ -133,6 +133,7 @@ Partial Class FCT03
         Me.Name = "FCT03"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoLetivo As Telerik.Reporting.TextBox

@@ -144,6 +144,7 @@ Namespace SEC008_RequerimentoV2
             Me.Name = "Relatorio"
             CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
         End Sub
+
         Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
         Friend WithEvents txtIDRelatorio As Telerik.Reporting.TextBox
         Friend WithEvents txtPedidoConsulta As Telerik.Reporting.TextBox

@@ -79,6 +79,7 @@ Partial Class P51
         Me.Name = "P51"
         CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
     End Sub
+
     Friend WithEvents pageHeaderSection1 As Telerik.Reporting.PageHeaderSection
     Friend WithEvents txtNomeCurso As Telerik.Reporting.TextBox
     Friend WithEvents txtAnoInicioFim As Telerik.Reporting.TextBox
