@@ -1,6 +1,6 @@
-// Stand-in for the ServiceStack.OrmLite members 004 calls beside those of the other files: counts, scalars, typed
-// lists from the caller's SQL, reads and deletes by key (the older *Param names too), CreateTable, TableExists by
-// name, transactions, and the SqlExpression<T> of CreateExpression.
+// Stand-in for the ServiceStack.OrmLite members 004 calls beside those of the other files: typed lists from the
+// caller's SQL, array inserts and saves, CreateTable, TableExists by name, transactions, and the SqlExpression<T>
+// of CreateExpression.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -12,31 +12,6 @@ namespace ServiceStack.OrmLite
 {
     public static partial class OrmLiteReadApi
     {
-        /// <summary>The number of rows that match.</summary>
-        public static long Count<T>(this IDbConnection db, Expression<Func<T, bool>> predicate)
-        {
-            var q = db.GetDialectProvider().ExpressionVisitor<T>().Where(predicate);
-            using (var cmd = db.CreateCommand("SELECT COUNT(*) FROM " + q.DialectProvider.GetQuotedTableName(q.ModelDef) + q.ToWhereSql(), q.Params))
-                return Convert.ToInt64(cmd.ExecuteScalar());
-        }
-
-        /// <summary>The field of the first row that matches; default(TKey) when none does or it is NULL.</summary>
-        public static TKey GetScalar<T, TKey>(this IDbConnection db, Expression<Func<T, TKey>> field, Expression<Func<T, bool>> predicate)
-        {
-            var q = db.GetDialectProvider().ExpressionVisitor<T>().Where(predicate);
-            var body = field.Body is UnaryExpression u && u.NodeType == ExpressionType.Convert ? u.Operand : field.Body;
-            var column = q.ModelDef.GetFieldDefinition(((MemberExpression)body).Member.Name);
-            var sql = "SELECT " + q.DialectProvider.GetQuotedColumnName(column.FieldName)
-                      + " FROM " + q.DialectProvider.GetQuotedTableName(q.ModelDef) + q.ToWhereSql();
-            using (var cmd = db.CreateCommand(sql, q.Params))
-            {
-                var value = cmd.ExecuteScalar();
-                if (value == null || value is DBNull) return default(TKey);
-                var target = Nullable.GetUnderlyingType(typeof(TKey)) ?? typeof(TKey);
-                return (TKey)Convert.ChangeType(value, target);
-            }
-        }
-
         /// <summary>The rows of the caller's SQL, columns matched to T's fields by name; the properties of anonType
         /// are its @parameters.</summary>
         public static List<T> SqlList<T>(this IDbConnection db, string sql, object anonType = null) where T : new()
@@ -50,22 +25,6 @@ namespace ServiceStack.OrmLite
             using (var reader = cmd.ExecuteReader())
                 while (reader.Read()) rows.Add(modelDef.Populate<T>(reader));
             return rows;
-        }
-
-        /// <summary>The rows that match (the older name of Select).</summary>
-        public static List<T> SelectParam<T>(this IDbConnection db, Expression<Func<T, bool>> predicate) where T : new() =>
-            db.Select(predicate);
-
-        /// <summary>The row with that key, or default(T).</summary>
-        public static T GetByIdParam<T>(this IDbConnection db, object id) where T : new()
-        {
-            var dialect = db.GetDialectProvider();
-            var q = dialect.ExpressionVisitor<T>();
-            var pk = q.ModelDef.PrimaryKey;
-            var sql = q.ToSelectStatement() + " WHERE " + dialect.GetQuotedColumnName(pk.FieldName) + "=" + dialect.ParamString + pk.Name;
-            using (var cmd = db.CreateCommand(sql, new[] { new KeyValuePair<string, object>(dialect.ParamString + pk.Name, id) }))
-            using (var reader = cmd.ExecuteReader())
-                return reader.Read() ? q.ModelDef.Populate<T>(reader) : default(T);
         }
 
         /// <summary>A query on T's table to narrow (Where, And, SelectDistinct) and run with SqlList.</summary>
@@ -82,22 +41,6 @@ namespace ServiceStack.OrmLite
 
         /// <summary>Saves each row (insert or update by key); the number inserted.</summary>
         public static int Save<T>(this IDbConnection db, params T[] objs) => objs.Count(obj => db.Save(obj));
-
-        /// <summary>Deletes the row with that key (the older name of DeleteById).</summary>
-        public static int DeleteByIdParam<T>(this IDbConnection db, object id) => db.DeleteById<T>(id);
-
-        /// <summary>Deletes the rows with those keys; the number deleted.</summary>
-        public static int DeleteByIds<T>(this IDbConnection db, IEnumerable idValues)
-        {
-            var dialect = db.GetDialectProvider();
-            var modelDef = ModelDefinition<T>.Definition;
-            var args = idValues.Cast<object>().Select((id, i) => new KeyValuePair<string, object>(dialect.ParamString + i, id)).ToList();
-            if (args.Count == 0) return 0;
-            var sql = "DELETE FROM " + dialect.GetQuotedTableName(modelDef)
-                      + " WHERE " + dialect.GetQuotedColumnName(modelDef.PrimaryKey.FieldName) + " IN (" + string.Join(",", args.Select(a => a.Key)) + ")";
-            using (var cmd = db.CreateCommand(sql, args))
-                return cmd.ExecuteNonQuery();
-        }
 
         /// <summary>Begins a transaction that the connection's later commands take part in, until it ends.</summary>
         public static IDbTransaction OpenTransaction(this IDbConnection db)
