@@ -22,6 +22,7 @@ Namespace DALIMAGENS
 		Public Shared DocumentosSumariosDiario As String = "DocumentosSumariosDiario"
 		Public Shared DocumentosSumariosModulo As String = "DocumentosSumariosModulo"
 		Public Shared DocumentosSumariosProfissional As String = "DocumentosSumariosProfissional"
+		Public Shared DocumentosSumariosRecorrente As String = "DocumentosSumariosRecorrente"
 		Public Shared DocumentosTurma As String = "DocumentosTurma"
 		Public Shared FicheiroAtasDCProfissional As String = "FicheiroAtasDCProfissional"
 		Public Shared FicheiroAtasDTProfissional As String = "FicheiroAtasDTProfissional"

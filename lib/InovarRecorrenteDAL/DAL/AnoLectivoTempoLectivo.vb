@@ -111,7 +111,7 @@ Namespace DAL
 
 				Dim colvarTempo As New TableSchema.TableColumn(schema)
 				colvarTempo.ColumnName = "Tempo"
-				colvarTempo.DataType = DbType.Boolean
+				colvarTempo.DataType = DbType.Int32
 				colvarTempo.MaxLength = 0
 				colvarTempo.AutoIncrement = False
 				colvarTempo.IsNullable = True
@@ -193,16 +193,16 @@ Namespace DAL
 		End Property
 
 		<XmlAttribute("Tempo")> _
-		Public Property Tempo() As Boolean
+		Public Property Tempo() As Integer
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Tempo)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tempo)
 				If columnValue Is Nothing Then
-					Return False
+					Return 0
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Boolean)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Tempo, value)
 			End Set
 		End Property
@@ -210,14 +210,14 @@ Namespace DAL
 		<XmlIgnore()> _
 		Public Property TempoHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Tempo) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Tempo) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Tempo)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Tempo)
 				If Not value Then
 					SetColumnValue(Columns.Tempo, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Tempo, False)
+					SetColumnValue(Columns.Tempo, 0)
 				End If
 			End Set
 		End Property

@@ -122,6 +122,28 @@ Namespace DAL
 				colvarFk_Turma.ForeignKeyTableName = "M_Turma"
 				schema.Columns.Add(colvarFk_Turma)
 
+				Dim colvarNumMaxFaltInjustificadas As New TableSchema.TableColumn(schema)
+				colvarNumMaxFaltInjustificadas.ColumnName = "NumMaxFaltInjustificadas"
+				colvarNumMaxFaltInjustificadas.DataType = DbType.Int32
+				colvarNumMaxFaltInjustificadas.MaxLength = 0
+				colvarNumMaxFaltInjustificadas.AutoIncrement = False
+				colvarNumMaxFaltInjustificadas.IsNullable = True
+				colvarNumMaxFaltInjustificadas.IsPrimaryKey = False
+				colvarNumMaxFaltInjustificadas.IsForeignKey = False
+				colvarNumMaxFaltInjustificadas.IsReadOnly = False
+				schema.Columns.Add(colvarNumMaxFaltInjustificadas)
+
+				Dim colvarNumMaximoFaltas As New TableSchema.TableColumn(schema)
+				colvarNumMaximoFaltas.ColumnName = "NumMaximoFaltas"
+				colvarNumMaximoFaltas.DataType = DbType.Int32
+				colvarNumMaximoFaltas.MaxLength = 0
+				colvarNumMaximoFaltas.AutoIncrement = False
+				colvarNumMaximoFaltas.IsNullable = True
+				colvarNumMaximoFaltas.IsPrimaryKey = False
+				colvarNumMaximoFaltas.IsForeignKey = False
+				colvarNumMaximoFaltas.IsReadOnly = False
+				schema.Columns.Add(colvarNumMaximoFaltas)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderInovarRecorrente").AddSchema("M_OfertaCurricular", schema)
 			End If
@@ -263,6 +285,66 @@ Namespace DAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("NumMaxFaltInjustificadas")> _
+		Public Property NumMaxFaltInjustificadas() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumMaxFaltInjustificadas)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumMaxFaltInjustificadas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumMaxFaltInjustificadasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumMaxFaltInjustificadas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumMaxFaltInjustificadas)
+				If Not value Then
+					SetColumnValue(Columns.NumMaxFaltInjustificadas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumMaxFaltInjustificadas, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumMaximoFaltas")> _
+		Public Property NumMaximoFaltas() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumMaximoFaltas)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumMaximoFaltas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumMaximoFaltasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumMaximoFaltas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumMaximoFaltas)
+				If Not value Then
+					SetColumnValue(Columns.NumMaximoFaltas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumMaximoFaltas, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -296,6 +378,18 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property NumMaxFaltInjustificadasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumMaximoFaltasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -306,6 +400,8 @@ Namespace DAL
 			Public Shared Fk_Escola As String = "FK_Escola"
 			Public Shared Fk_MatrizCurricular As String = "FK_MatrizCurricular"
 			Public Shared Fk_Turma As String = "FK_Turma"
+			Public Shared NumMaxFaltInjustificadas As String = "NumMaxFaltInjustificadas"
+			Public Shared NumMaximoFaltas As String = "NumMaximoFaltas"
 		End Structure
 #End Region
 	End Class

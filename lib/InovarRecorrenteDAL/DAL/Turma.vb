@@ -97,6 +97,17 @@ Namespace DAL
 				colvarDesignacao.IsReadOnly = False
 				schema.Columns.Add(colvarDesignacao)
 
+				Dim colvarDTDiaSemanaAtende As New TableSchema.TableColumn(schema)
+				colvarDTDiaSemanaAtende.ColumnName = "DTDiaSemanaAtende"
+				colvarDTDiaSemanaAtende.DataType = DbType.Int32
+				colvarDTDiaSemanaAtende.MaxLength = 0
+				colvarDTDiaSemanaAtende.AutoIncrement = False
+				colvarDTDiaSemanaAtende.IsNullable = True
+				colvarDTDiaSemanaAtende.IsPrimaryKey = False
+				colvarDTDiaSemanaAtende.IsForeignKey = False
+				colvarDTDiaSemanaAtende.IsReadOnly = False
+				schema.Columns.Add(colvarDTDiaSemanaAtende)
+
 				Dim colvarExportarMISI As New TableSchema.TableColumn(schema)
 				colvarExportarMISI.ColumnName = "ExportarMISI"
 				colvarExportarMISI.DataType = DbType.Boolean
@@ -131,6 +142,18 @@ Namespace DAL
 				colvarFk_ProfessorDirectorTurma.IsReadOnly = False
 				colvarFk_ProfessorDirectorTurma.ForeignKeyTableName = "M_ProfessorDirectorTurma"
 				schema.Columns.Add(colvarFk_ProfessorDirectorTurma)
+
+				Dim colvarFk_TempoLectivoDTTempoAtende As New TableSchema.TableColumn(schema)
+				colvarFk_TempoLectivoDTTempoAtende.ColumnName = "FK_TempoLectivoDTTempoAtende"
+				colvarFk_TempoLectivoDTTempoAtende.DataType = DbType.Int32
+				colvarFk_TempoLectivoDTTempoAtende.MaxLength = 0
+				colvarFk_TempoLectivoDTTempoAtende.AutoIncrement = False
+				colvarFk_TempoLectivoDTTempoAtende.IsNullable = True
+				colvarFk_TempoLectivoDTTempoAtende.IsPrimaryKey = False
+				colvarFk_TempoLectivoDTTempoAtende.IsForeignKey = True
+				colvarFk_TempoLectivoDTTempoAtende.IsReadOnly = False
+				colvarFk_TempoLectivoDTTempoAtende.ForeignKeyTableName = "D_AnoLectivoTempoLectivo"
+				schema.Columns.Add(colvarFk_TempoLectivoDTTempoAtende)
 
 				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
 				colvarModifiedOn.ColumnName = "ModifiedOn"
@@ -213,6 +236,36 @@ Namespace DAL
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Designacao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("DTDiaSemanaAtende")> _
+		Public Property DTDiaSemanaAtende() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DTDiaSemanaAtende)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.DTDiaSemanaAtende, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DTDiaSemanaAtendeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.DTDiaSemanaAtende) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.DTDiaSemanaAtende)
+				If Not value Then
+					SetColumnValue(Columns.DTDiaSemanaAtende, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DTDiaSemanaAtende, 0)
+				End If
 			End Set
 		End Property
 
@@ -306,6 +359,36 @@ Namespace DAL
 			End Set
 		End Property
 
+		<XmlAttribute("Fk_TempoLectivoDTTempoAtende")> _
+		Public Property Fk_TempoLectivoDTTempoAtende() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TempoLectivoDTTempoAtende)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_TempoLectivoDTTempoAtende, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_TempoLectivoDTTempoAtendeHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TempoLectivoDTTempoAtende) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_TempoLectivoDTTempoAtende)
+				If Not value Then
+					SetColumnValue(Columns.Fk_TempoLectivoDTTempoAtende, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_TempoLectivoDTTempoAtende, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("ModifiedOn")> _
 		Public Property ModifiedOn() As DateTime
 			Get
@@ -386,33 +469,45 @@ Namespace DAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ExportarMISIColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DTDiaSemanaAtendeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_AnoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ExportarMISIColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_ProfessorDirectorTurmaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_ProfessorDirectorTurmaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(6)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroOfertaCursoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_TempoLectivoDTTempoAtendeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumeroOfertaCursoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
 			End Get
 		End Property
 
@@ -424,9 +519,11 @@ Namespace DAL
 			Public Shared Pk_Turma As String = "PK_Turma"
 			Public Shared AnoLectivo As String = "AnoLectivo"
 			Public Shared Designacao As String = "Designacao"
+			Public Shared DTDiaSemanaAtende As String = "DTDiaSemanaAtende"
 			Public Shared ExportarMISI As String = "ExportarMISI"
 			Public Shared Fk_Ano As String = "FK_Ano"
 			Public Shared Fk_ProfessorDirectorTurma As String = "FK_ProfessorDirectorTurma"
+			Public Shared Fk_TempoLectivoDTTempoAtende As String = "FK_TempoLectivoDTTempoAtende"
 			Public Shared ModifiedOn As String = "ModifiedOn"
 			Public Shared NumeroOfertaCurso As String = "NumeroOfertaCurso"
 		End Structure

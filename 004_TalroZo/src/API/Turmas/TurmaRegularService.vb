@@ -245,7 +245,7 @@ Namespace API.Turmas
             End If
             Dim lstDisciplinas As New List(Of DisciplinaTurma)
             ' The flag passed on is the inverse of isDT.
-            Dim lstOfertas As List(Of RecorrenteService.DALDTOs.DTODisciplinasProfessorMenuSumariosWeb) = New RecorrenteService.Services.ProfessorService().DaListaDisciplinasProfessorMenuSumariosWeb(idTurma, idProfessor, Not isDT)
+            Dim lstOfertas As List(Of BriteRix.DALDTOs.DTODisciplinasProfessorMenuSumariosWeb) = New RecorrenteService.Services.ProfessorService().DaListaDisciplinasProfessorMenuSumariosWeb(idTurma, idProfessor, Not isDT)
             For Each od In lstOfertas
                 If Not comTodosTurnos AndAlso od.Nome_Disciplina.Contains("<Todos") Then Continue For
                 Dim disc As New DisciplinaTurma

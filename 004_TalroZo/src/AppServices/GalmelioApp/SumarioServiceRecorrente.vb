@@ -1,6 +1,6 @@
 Imports TalroZo.AppServices.Models
 Imports TalroZo.DALDTOs
-Imports RecorrenteService.DALDTOs
+Imports BriteRix.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports RecorrenteService
 Imports TalroZo.EducacaoFormacaoAdultos
