@@ -7,7 +7,7 @@ namespace Telerik.Reporting
 {
     public class InstanceReportSource
     {
-        public Report ReportDocument { get; set; }
+        public IReportDocument ReportDocument { get; set; }
     }
 }
 

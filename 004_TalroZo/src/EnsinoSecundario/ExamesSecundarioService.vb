@@ -1,5 +1,5 @@
 Imports CeC_Encoding
-Imports galnevex.relatorios.consulta.Badis
+Imports i9.relatorios.consulta.Badis
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.DALIDENT

@@ -1,4 +1,4 @@
-Imports galnevex.relatorios.consulta
+Imports i9.relatorios.consulta
 
 Imports System.Collections.Generic
 Imports ServiceStack.Text

@@ -2,7 +2,7 @@ Imports EXCEL = Microsoft.Office.Interop.Excel
 Imports MilaLia.Utilizadores
 Imports galnevex.Services.Utilizadores
 Imports MilaLia.Reporting
-Imports galnevex.relatorios.consulta
+Imports i9.relatorios.consulta
 Imports MilaLia.Core.Web
 Imports galnevex.Services.E360
 Imports MilaLia.Core.Shared

@@ -11,7 +11,7 @@ Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Enums
 Imports MilaLia.Core.Extensions.Strings
 Imports MilaLia.Core.Shared
-Imports MilaLia.Reporting.Extensions
+Imports MilaLia.Reporting
 Imports TalroZo.Consulta
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
