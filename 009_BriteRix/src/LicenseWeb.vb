@@ -87,6 +87,32 @@ Public Class LicenseWeb
 
     End Sub
 
+    ''' <summary>
+    ''' Reads a licence as Encrypt writes it. A licence that is empty or cannot be read (not of
+    ''' this scheme, or cut short) reads as Unlicensed, version 0.
+    ''' </summary>
+    Public Sub New(ByVal encrypted As String)
+        mLicenseState = State.Unlicensed
+        If String.IsNullOrEmpty(encrypted) Then Return
+        Try
+            Dim Tokens As String() = DecryptString(encrypted, salt).Split("|"c)
+            Dim dataTokens As String() = Tokens(1).Split("-"c)
+            Dim versao As Integer = CInt(Tokens(0))
+            Dim data As New Date(CInt(dataTokens(0)), CInt(dataTokens(1)), CInt(dataTokens(2)))
+            Dim estado As State = CType(CInt(Tokens(2)), State)
+            Dim app As Application = CType(CInt(Tokens(5)), Application)
+            mVersion = versao
+            mStateEndDate = data
+            mLicenseState = estado
+            mNIFEscola = Tokens(3)
+            mSchoolName = Tokens(4)
+            mAplicacao = app
+        Catch ex As Exception
+            mVersion = 0
+            mLicenseState = State.Unlicensed
+        End Try
+    End Sub
+
     Public Function Encrypt() As String
         ' The application comes last, so the first five fields keep the License layout:
         ' version|date|state|NIF|name|app.

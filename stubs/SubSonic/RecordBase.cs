@@ -213,6 +213,20 @@ namespace SubSonic
             return DataService.ExecuteQuery(cmd);
         }
 
+        /// <summary>Deletes (as Delete by key does) every row whose column holds the value.</summary>
+        public static int Delete(string columnName, object value)
+        {
+            var schema = TableSchemaOf;
+            var column = schema.GetColumn(columnName) ?? throw new ArgumentException("Table " + schema.Name + " has no column " + columnName + ".");
+            var flag = schema.GetColumn("IsDeleted") ?? schema.GetColumn("Deleted");
+            var cmd = new QueryCommand(null, schema.Provider.Name);
+            var filter = "[" + column.ColumnName + "] = " + cmd.AddParameter(value, column.DataType);
+            cmd.CommandSql = flag == null
+                ? "DELETE FROM " + schema.QualifiedName + " WHERE " + filter
+                : "UPDATE " + schema.QualifiedName + " SET [" + flag.ColumnName + "] = 1 WHERE " + filter;
+            return DataService.ExecuteQuery(cmd);
+        }
+
         /// <summary>Removes the row.</summary>
         public static int Destroy(object keyID)
         {

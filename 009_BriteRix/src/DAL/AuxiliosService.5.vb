@@ -289,7 +289,7 @@ SAI:
                         SQL = "UPDATE M_Matricula SET EncarregadoEducacao = " & EENovo & " WHERE (PK_Matricula = " & FKMatriculaNova & ")"
                         Util.ExecuteSQL(cnn, SQL)
 
-                        Log.SaveLog("COPIAR EE DO ANO LETIVO ANTERIOR", "", "FKALuno: " & FKAluno & " # FKMatricula: " & FKMatriculaNova & " # EEAntigo: " & EEAntigo & " # EENovo: " & EENovo & "", "", , "INOVAR")
+                        Log.SaveLog("COPIAR EE DO ANO LETIVO ANTERIOR", "", "FKALuno: " & FKAluno & " # FKMatricula: " & FKMatriculaNova & " # EEAntigo: " & EEAntigo & " # EENovo: " & EENovo & "", "", Nothing, "INOVAR")
                     End If
                 End If
 
@@ -356,7 +356,7 @@ SAI:
 
             Obs = Obs & ", FKModulo: " & FK_Modulo & ", DataNota: " & Nota & ", FKEpoca: " & FK_EpocaRecuperacao
 
-            LogSR.SaveLog("APAGOU INSCRICAO EPOCA RECUPERACAO", EnderecoIP, Obs, "", , UtilizadorLog)
+            LogSR.SaveLog("APAGOU INSCRICAO EPOCA RECUPERACAO", EnderecoIP, Obs, "", Nothing, UtilizadorLog)
 
             ActiveRecord(Of ProvaRecuperacao).Delete(PKProvaRecuperacao)
 
@@ -389,7 +389,7 @@ SAI:
 
             Dim Obs As String = "Apagou Escalao PKMatricula: " & PKMatricula & ", FKALuno: " & FK_Aluno & ", FKTurma: " & FK_Turma & ", Escalao: " & EscalaoAsmae & " "
 
-            LogSR.SaveLog("APAGOU ESCALOES ANO LETIVO", EnderecoIP, Obs, "", , UtilizadorLog)
+            LogSR.SaveLog("APAGOU ESCALOES ANO LETIVO", EnderecoIP, Obs, "", Nothing, UtilizadorLog)
 
             SQL = "update M_Matricula set M_Matricula.EscalaoAse = '' WHERE (PK_Matricula = " & PKMatricula & ") "
             UtilService.ExecuteSQL(cnn, SQL)
@@ -443,7 +443,7 @@ SAI:
         Mat.EscalaoAbonoFamilia = AbonoFamilia
         Mat.Save("AUXILIO IMPORTAR ESCALOES CSV")
         Dim Log As New LogService
-        Log.SaveLog("AUXILIO IMPORTAR ESCALOES CSV", EnderecoIP, "ALTEROU MATRICULA PK: " & Mat.Pk_Matricula & " ESCALAO: " & Escalao & " ABONO FAMILIA: " & AbonoFamilia, "", , Utilizador)
+        Log.SaveLog("AUXILIO IMPORTAR ESCALOES CSV", EnderecoIP, "ALTEROU MATRICULA PK: " & Mat.Pk_Matricula & " ESCALAO: " & Escalao & " ABONO FAMILIA: " & AbonoFamilia, "", Nothing, Utilizador)
     End Sub
 
 End Class

@@ -89,7 +89,7 @@ Partial Public Class ImpressoesService
         Dim ListaIDProfessor2 As List(Of Integer) = DataTables.Distinct(DataSet.Tables(0), ProfessorSumario.Columns.Fk_Professor).ToList
         ' When no professor was found, the IN list gets a single 0 so the query still has a value
         ' to compare. The teachers are loaded once here rather than once per row.
-        Dim ListaProfessores As List(Of Professor) = New ProfessorCollection().Where(Professor.Columns.Pk_Professor, Comparison.In, IIf(ListaIDProfessor2.Count = 0, New Integer() {0}.ToList, ListaIDProfessor2)).Load.GetList
+        Dim ListaProfessores As List(Of Professor) = New ProfessorCollection().Where(DALIDENT.Professor.Columns.Pk_Professor, Comparison.In, IIf(ListaIDProfessor2.Count = 0, New Integer() {0}.ToList, ListaIDProfessor2)).Load.GetList
 
         Dim Professor As Professor
         Dim DataRowDataSet As DataRow

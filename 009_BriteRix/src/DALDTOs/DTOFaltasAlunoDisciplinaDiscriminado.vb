@@ -164,5 +164,30 @@ Public Class DTOFaltasAlunoDisciplinaDiscriminado
         _Nome_Disciplina = NomeDisciplina
         _Descricao_Modulo = DescricaoModulo
     End Sub
+
+    ''' <summary>The enrolment, the shift and the training component (module cycle) the absence belongs to.</summary>
+    Public Property FK_TurmaMatriculaAluno As Integer
+    Public Property FK_OfertaTurnoAluno As Integer
+    Public Property FK_ModuloCicloAvaliacao As Integer
+
+    ''' <summary>PK_Aluno, PK_Modulo and FK_Disciplina under the names the attendance maps use.</summary>
+    Public ReadOnly Property FK_Aluno As Integer
+        Get
+            Return PK_Aluno
+        End Get
+    End Property
+
+    Public ReadOnly Property FK_ModuloCurricular As Integer
+        Get
+            Return PK_Modulo
+        End Get
+    End Property
+
+    Public ReadOnly Property FK_DisciplinaCurso As Integer
+        Get
+            Return FK_Disciplina
+        End Get
+    End Property
+
 End Class
 End Namespace

@@ -30,6 +30,11 @@ Namespace DALDTOs
 
         End Sub
 
+
+        Public Sub New(PKAnoLectivoTempoLectivo As Integer, FKAnoLectivo As Integer, TempoLectivo As Integer, InicioTempo As String, TermoTempo As String)
+            Me.New(PKAnoLectivoTempoLectivo, FKAnoLectivo, TempoLectivo, InicioTempo, TermoTempo, 0)
+        End Sub
+
     End Class
 
 End Namespace

@@ -156,6 +156,25 @@ Public Class DTOSinteses
         _Observacoes = Obs
     End Sub
 
+
+    Public Property Dificuldades1Periodo As String
+    Public Property Estrategia1Periodo As String
+    Public Property Dificuldades2Periodo As String
+    Public Property Estrategia2Periodo As String
+    Public Property Dificuldades3Periodo As String
+    Public Property Estrategia3Periodo As String
+
+    ''' <summary>The difficulties and strategies of each term, as the vocational summaries keep them.</summary>
+    Public Sub New(PKProfessorSintese As Integer, Dificuldade1 As String, Estrategia1 As String, Dificuldade2 As String, Estrategia2 As String, Dificuldade3 As String, Estrategia3 As String)
+        Me.PK_ProfessorSintese = PKProfessorSintese
+        Dificuldades1Periodo = Dificuldade1
+        Estrategia1Periodo = Estrategia1
+        Dificuldades2Periodo = Dificuldade2
+        Estrategia2Periodo = Estrategia2
+        Dificuldades3Periodo = Dificuldade3
+        Estrategia3Periodo = Estrategia3
+    End Sub
+
 End Class
 
 End Namespace

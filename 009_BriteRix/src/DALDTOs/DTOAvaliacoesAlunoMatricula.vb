@@ -128,6 +128,28 @@ Namespace DALDTOs
             Me.HoraTermo = horaTermo
         End Sub
 
+
+        ''' <summary>
+        ''' An assessment of an enrolment line (M_LinhaMatriculaRegistoAvaliacao) as part 009 lists
+        ''' them: no subject and no times.
+        ''' </summary>
+        Public Sub New(ByVal PKLinhaMatriculaRegistoAvaliacao As Integer, ByVal FKLinhaMatricula As Integer, ByVal DataDaAvaliacao As DateTime, ByVal TipoDaAvaliacao As String, ByVal NotaAvaliacao As String, ByVal ComentariosAvaliacao As String, ByVal FKProfessor As Integer)
+            Me.New(PKLinhaMatriculaRegistoAvaliacao, FKLinhaMatricula, DataDaAvaliacao, TipoDaAvaliacao, NotaAvaliacao, ComentariosAvaliacao, FKProfessor, 0, "", "", "")
+        End Sub
+
+        ''' <summary>The key and the enrolment key under the names of the enrolment-line form.</summary>
+        Public ReadOnly Property Pk_LinhaMatriculaRegistoAvaliacao As Integer
+            Get
+                Return Pk_MatriculaRegistoAvaliacao
+            End Get
+        End Property
+
+        Public ReadOnly Property Fk_LinhaMatricula As Integer
+            Get
+                Return Fk_Matricula
+            End Get
+        End Property
+
     End Class
 
 End Namespace

@@ -49,5 +49,26 @@ Namespace DALDTOs
             Me.Fk_Motivo = FKMotivo
         End Sub
 
+
+        Public Property PK_ProfessorTurno As Integer
+        Public Property NomeReduzido As String
+        Public Property FK_ProfessorSubstitui As Integer?
+
+        ''' <summary>A teacher of one shift (ProfessorTurno) of the subject, as part 009 keeps them.</summary>
+        Public Sub New(ByVal PKProfessorTurno As Integer, ByVal FKOfertaTurno As Integer, ByVal NumeroTurno As Integer, ByVal FKProfessor As Integer,
+                       ByVal Professor As String, ByVal NomeReduzido As String, ByVal InicioActivo As Date, ByVal FimActivo As Date,
+                       ByVal ProfessorActivo As Boolean, ByVal FKProfessorSubstitui As Integer?)
+            Me.PK_ProfessorTurno = PKProfessorTurno
+            Me.FK_OfertaTurno = FKOfertaTurno
+            Me.Turno = NumeroTurno
+            Me.FK_Professor = FKProfessor
+            Me.Professor = Professor
+            Me.NomeReduzido = NomeReduzido
+            Me.Inicio = InicioActivo
+            Me.Fim = FimActivo
+            Me.Activo = ProfessorActivo
+            Me.FK_ProfessorSubstitui = FKProfessorSubstitui
+        End Sub
+
     End Class
 End Namespace

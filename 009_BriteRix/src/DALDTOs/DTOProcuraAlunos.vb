@@ -31,5 +31,11 @@ Public Class DTOProcuraAlunos
         FK_Turma = IDTurma
         FK_Matricula = pkMatricula
     End Sub
+
+    ''' <summary>The search result as part 009 builds it: no school name and no enrolment key.</summary>
+    Public Sub New(ByVal PKAluno As Integer, ByVal ProcessoAluno As Integer, ByVal NomeAluno As String, ByVal ResultadoPesquisa As String, _
+            ByVal AnoAluno As String, ByVal TurmaAluno As String, ByVal IDTurma As Integer)
+        Me.New(PKAluno, ProcessoAluno, NomeAluno, ResultadoPesquisa, "", AnoAluno, TurmaAluno, IDTurma, 0)
+    End Sub
 End Class
 End Namespace

@@ -142,5 +142,9 @@ Namespace DALDTOs
 
         End Sub
 
+
+        ''' <summary>The hours of the third year, for three-year courses; set after construction.</summary>
+        Public Property Horas3Ano As Double
+
     End Class
 End Namespace

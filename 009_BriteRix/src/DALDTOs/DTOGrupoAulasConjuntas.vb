@@ -122,5 +122,23 @@ Namespace DALDTOs
             _Fk_Escola = fkEscola
             _Fk_Ano = fkAno
         End Sub
+
+        Public Property PK_GrupoAulasConjuntas As Integer
+        Public Property Grupo As Integer
+
+        ''' <summary>One teacher's subject of a class in one group of joint lessons (GrupoAulasConjunta).</summary>
+        Public Sub New(pkGrupoAulasConjuntas As Integer, fkOfertaProfessor As Integer, grupo As Integer, pkTurma As Integer, designacaoTurma As String,
+                       pkDisciplina As Integer, disciplina As String, fkAno As Integer)
+            Me.PK_GrupoAulasConjuntas = pkGrupoAulasConjuntas
+            _FK_OfertaProfessor = fkOfertaProfessor
+            Me.Grupo = grupo
+            _Grupos = New Dictionary(Of Integer, Integer)
+            _PK_Turma = pkTurma
+            _Designacao = designacaoTurma
+            _PK_Disciplina = pkDisciplina
+            _NomeExtenso = disciplina
+            _Fk_Ano = fkAno
+        End Sub
+
     End Class
 End Namespace

@@ -64,5 +64,14 @@ Public Class DTOAlunosDaDisciplinaDoProfessor
         Me.TotalFaltas = totalfaltas
         Me.AplicacaoOrigem = aplicacaoOrigem
     End Sub
+
+    Public NumeroTurno As Integer
+
+    ''' <summary>A student of the subject with the shift he attends, as part 009 lists them.</summary>
+    Public Sub New(NumeroOrdemTurma As Integer, FKAluno As Integer, NomeDoAluno As String, IdadeAluno As Integer, SituacaoMatricula As String,
+                   NumeroProcesso As Integer, PKMatricula As Integer, PKLinhaMatricula As Integer, NumeroDoTurno As Integer)
+        Me.New(NumeroOrdemTurma, FKAluno, NomeDoAluno, IdadeAluno, SituacaoMatricula, NumeroProcesso, PKMatricula, PKLinhaMatricula, 0, 0, 0, 0, 0)
+        NumeroTurno = NumeroDoTurno
+    End Sub
 End Class
 End Namespace

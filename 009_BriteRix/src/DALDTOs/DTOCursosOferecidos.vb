@@ -112,5 +112,19 @@ Namespace DALDTOs
 
         End Sub
 
+
+        Public Property Turma1 As String
+        Public Property Turma2 As String
+        Public Property Turma3 As String
+
+        ''' <summary>The course with the name of each year's class beside its key.</summary>
+        Public Sub New(ByVal NomeCurso As String, ByVal Ano1Curso As String, ByVal Ano2Curso As String, ByVal Ano3Curso As String, ByVal FKCurso As Int32,
+                       ByVal PKTurma1Ano As Int32, ByVal NomeTurma1Ano As String, ByVal PKTurma2Ano As Int32, ByVal NomeTurma2Ano As String, ByVal PKTurma3Ano As Int32, ByVal NomeTurma3Ano As String)
+            Me.New(NomeCurso, Ano1Curso, Ano2Curso, Ano3Curso, FKCurso, PKTurma1Ano, PKTurma2Ano, PKTurma3Ano)
+            Turma1 = NomeTurma1Ano
+            Turma2 = NomeTurma2Ano
+            Turma3 = NomeTurma3Ano
+        End Sub
+
     End Class
 End Namespace

@@ -114,5 +114,19 @@ Namespace DALDTOs
     Sumario_AulasConjuntos = SumarioAulasConjuntas
     Numero_Sumario = NumeroSumario
   End Sub
+
+  ''' <summary>A further note of the summary (observation, turn or joint-lesson text) that some lists show.</summary>
+  Public Property Observacoes As String
+
+  ''' <summary>The form the lists of part 009 use: header text, summary, joint lessons and a further note.</summary>
+  Public Sub New(ByVal PKProfessorSumario As Integer, ByVal FKProfessor As Integer, ByVal DataSumarioEGravacao As String, ByVal DescricaoSumario As String, ByVal SumarioAulasConjuntas As String, ByVal Observacao As String)
+    Pk_ProfessorSumario = PKProfessorSumario
+    FK_Professor = FKProfessor
+    Datas = DataSumarioEGravacao
+    Sumario = DescricaoSumario
+    Sumario_AulasConjuntos = SumarioAulasConjuntas
+    Observacoes = Observacao
+  End Sub
+
   End Class
 End Namespace

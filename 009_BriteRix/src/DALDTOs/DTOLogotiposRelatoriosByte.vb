@@ -33,5 +33,28 @@ Public Class DTOLogotiposRelatoriosByte
 
     End Sub
 
+
+    ''' <summary>The logo of the ministry of labour, which vocational prints carry.</summary>
+    Public Property Logotipo_MT As Byte()
+    ''' <summary>True when the school logo goes on the right of the header.</summary>
+    Public Property LogotipoEscola_Direita As Boolean
+
+    ''' <summary>Logotipo_FundoSocialEuropeu under the name the vocational prints use.</summary>
+    Public Property Logotipo_FSE As Byte()
+        Get
+            Return Logotipo_FundoSocialEuropeu
+        End Get
+        Set(value As Byte())
+            Logotipo_FundoSocialEuropeu = value
+        End Set
+    End Property
+
+    ''' <summary>The vocational form: school, ministry, labour ministry and FSE logos, all printed.</summary>
+    Public Sub New(ByVal LogotipoEscola As Byte(), ByVal LogotipoME As Byte(), ByVal LogotipoMT As Byte(), ByVal logoFSE As Byte(), ByVal EscolaDireita As Boolean)
+        Me.New(LogotipoEscola, LogotipoME, "", logoFSE, "", "", True, True, True)
+        Logotipo_MT = LogotipoMT
+        LogotipoEscola_Direita = EscolaDireita
+    End Sub
+
 End Class
 End Namespace

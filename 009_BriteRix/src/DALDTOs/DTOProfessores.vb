@@ -43,6 +43,30 @@ Namespace DALDTOs
             Me.GrupoDisciplinar = grupoDisciplinar
         End Sub
 
+
+        ''' <summary>
+        ''' The form the teacher lists of part 009 use: Apagado and FKPessoal as text ("" reads as
+        ''' False and 0), no process number or subject group.
+        ''' </summary>
+        Public Sub New(ByVal NomeProfessor As String, ByVal NomeReduzProfessor As String, ByVal NIF As String, ByVal EmailProfessor As String, ByVal FKEscola As Integer, ByVal PKProfessor As Integer, ByVal TelefoneProfessor As String,
+                       ByVal NumeroID As String, ByVal Apagado As String, ByVal FKPessoal As String, ByVal ProfessorExternoEscola As Boolean)
+            Me.New(NomeProfessor, NomeReduzProfessor, NIF, EmailProfessor, FKEscola, PKProfessor, TelefoneProfessor, NumeroID,
+                   String.Equals(Apagado, "True", StringComparison.OrdinalIgnoreCase) OrElse Apagado = "1", CInt(Val(FKPessoal)), ProfessorExternoEscola, 0, "")
+        End Sub
+
+        ''' <summary>NumID (the identity document number) under the name part 009 uses.</summary>
+        Public ReadOnly Property NumeroIdentificacao As String
+            Get
+                Return NumID
+            End Get
+        End Property
+
+        Public ReadOnly Property Professor_Externo As Boolean
+            Get
+                Return Professor_ExternoEscola
+            End Get
+        End Property
+
     End Class
 
 End Namespace

@@ -1,0 +1,5 @@
+Namespace DAL
+    Public Class ApoiosService
+
+    End Class
+End Namespace

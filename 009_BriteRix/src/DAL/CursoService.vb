@@ -1,0 +1,5 @@
+Namespace DAL
+    Public Class CursoService
+
+    End Class
+End Namespace

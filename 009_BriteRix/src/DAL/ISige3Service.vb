@@ -1,0 +1,5 @@
+Namespace DAL
+    Public Interface ISige3Service
+
+    End Interface
+End Namespace

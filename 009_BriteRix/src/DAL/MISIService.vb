@@ -1,0 +1,5 @@
+Namespace DAL
+    Public Class MISIService
+
+    End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace DAL
+    Public Class ModuloService
+
+    End Class
+End Namespace

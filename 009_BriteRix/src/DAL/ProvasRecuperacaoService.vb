@@ -1,0 +1,5 @@
+Namespace DAL
+    Public Class ProvasRecuperacaoService
+
+    End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace DAL
+    Public Class TurmaWebService
+
+    End Class
+End Namespace

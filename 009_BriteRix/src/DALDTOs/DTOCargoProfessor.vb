@@ -1,0 +1,18 @@
+Namespace DALDTOs
+    ''' <summary>
+    ''' A post a teacher holds in a class (1 class director, 2 course director) and its label.
+    ''' </summary>
+    Public Class DTOCargoProfessor
+
+        Public Property FK_Turma As Integer
+        Public Property Tipo_Cargo As Integer
+        Public Property Descricao As String
+
+        Public Sub New(ByVal FK_Turma As Integer, ByVal Tipo_Cargo As Integer, ByVal Descricao As String)
+            Me.FK_Turma = FK_Turma
+            Me.Tipo_Cargo = Tipo_Cargo
+            Me.Descricao = Descricao
+        End Sub
+
+    End Class
+End Namespace
