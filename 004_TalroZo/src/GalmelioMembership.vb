@@ -5,13 +5,8 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 
 Public Class GalmelioMembership
-    Public Const PROVIDER_NAME As String = "GalmelioMiretecMembershipProvider"
+    Inherits BriteRix.GalmelioMembership
     Public Const PasswordMask As String = "        "
-    ''' <summary>
-    ''' Resolved once per process; every lookup and change here goes through this named
-    ''' provider, whichever provider is the default.
-    ''' </summary>
-    Private Shared I9Provider As MembershipProvider = Membership.Providers(PROVIDER_NAME)
 
     Public Shared Function IsProviderGalmelio() As Boolean
         Return (Membership.Provider.Name = PROVIDER_NAME)
@@ -83,24 +78,6 @@ Public Class GalmelioMembership
             ' logins.
             Return CInt(user.ProviderUserKey)
         End If
-    End Function
-
-    Public Shared Function GetUser(ByVal login As String) As MembershipUser
-        Dim result = I9Provider.GetUser(login, False)
-        Return result
-    End Function
-
-    Public Shared Function GetUser(ByVal userId As Integer) As MembershipUser
-        Dim result = I9Provider.GetUser(userId, False)
-        Return result
-    End Function
-
-    Public Shared Function CreateUser(ByVal login As String, ByVal password As String, ByVal email As String) As MembershipUser
-        Dim status As MembershipCreateStatus
-        ' A Nothing email is stored as ""; the question and answer are empty and the account
-        ' starts approved. Callers get only the returned user, not the create status.
-        Dim result = I9Provider.CreateUser(login, password, If(email Is Nothing, "", email), "", "", True, Nothing, status)
-        Return result
     End Function
 
     Public Shared Sub UpdateUser(ByVal user As MembershipUser)

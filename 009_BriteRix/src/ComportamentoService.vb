@@ -1,6 +1,6 @@
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
-Imports ServiceStack.Text
+Imports ServiceStack
 
 Public Class Comportamento
     Public Property Texto As String

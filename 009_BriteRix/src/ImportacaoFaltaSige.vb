@@ -137,7 +137,7 @@ Public Class ImportacaoFaltaSige
                   " And " & DAL.HorarioData.Columns.Fk_OfertaCurricular & " = " & idOfertaCurricular & " And " & DAL.HorarioData.Columns.Data & " = '" & s.DataSumario.Year & s.DataSumario.Month.ToString().PadLeft(2, "0"c) & s.DataSumario.Day.ToString().PadLeft(2, "0"c) & "'" & _
                   " Order by TempoLectivo "
 
-        Dim rsHorario = SQL.Q(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
+        Dim rsHorario = MilaLia.Core.SQL.Q(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
         Dim tInicio = s.HoraInicio
         Dim tFim = s.HoraFim
 

@@ -48,7 +48,7 @@ Public Class NewModelPersistence
     Public Shared Sub SerializeModel(Of T)(ByVal m As T, key As String)
         CreateDataStore()
 
-        Dim serialized = ServiceStack.Text.StringExtensions.ToJson(m)
+        Dim serialized = ServiceStack.StringExtensions.ToJson(m)
         Save(key, serialized)
     End Sub
 
@@ -63,7 +63,7 @@ Public Class NewModelPersistence
 
         'Deserialize and return
         Dim Serialized = Load(key)
-        Dim m = ServiceStack.Text.StringExtensions.FromJson(Of T)(Serialized)
+        Dim m = ServiceStack.StringExtensions.FromJson(Of T)(Serialized)
 
         Return m
     End Function
@@ -80,7 +80,7 @@ Public Class NewModelPersistence
 
         'Deserialize and return
         Dim Serialized = Load(key)
-        Dim m = ServiceStack.Text.StringExtensions.FromJson(Of T)(Serialized)
+        Dim m = ServiceStack.StringExtensions.FromJson(Of T)(Serialized)
 
         Return m
     End Function

@@ -65,6 +65,16 @@ namespace SubSonic
                 setting.CurrentValue = value;
         }
 
+        /// <summary>Takes every column value of the record given except its primary key, so that this record stays as new or old as it was.</summary>
+        public void CopyFrom(RecordBase<T> copyInstance)
+        {
+            if (copyInstance == null) throw new ArgumentNullException(nameof(copyInstance));
+            var pk = TableSchemaOf.PrimaryKey;
+            foreach (var setting in copyInstance.columnSettings)
+                if (pk == null || !string.Equals(setting.ColumnName, pk.ColumnName, StringComparison.OrdinalIgnoreCase))
+                    SetColumnValue(setting.ColumnName, setting.CurrentValue);
+        }
+
         /// <summary>Every column starts out NULL and clean, so that an INSERT leaves unset columns to the database.</summary>
         protected void SetDefaults()
         {

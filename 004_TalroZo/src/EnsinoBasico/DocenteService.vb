@@ -7,20 +7,10 @@ Imports MilaLia.Core.Extensions.Data
 
 Namespace EnsinoBasico
 Public Class DocenteService
+    Inherits BriteRix.DAL.DocenteService
 
 #Region "Assign a PK Professor to a Utilizador"
 
-    Public Sub CriaLigacaoEntreUtilizadorEProfessor(pkuser As Integer, pkprof As Integer, user As String, ip As String)
-
-        ' Removes every existing link for this professor and for this user first, so each ends up
-        ' with exactly one link after the insert below.
-        ApagaLigacaoPeloUtilizadorOuProfessor(pkprof, pkuser)
-        Dim l As New LigacaoUtilizadorProfessor()
-        l.Fk_Professor = pkprof
-        l.Fk_Utilizador = pkuser
-        l.Save(BuildBySubSonic(user, ip, 50))
-
-    End Sub
 #End Region
 
     Public Function VerificaSeLoginExistente(login As String) As Boolean
@@ -155,28 +145,8 @@ Public Class DocenteService
         Return New DALDTOs.DTOProfessores(doc.Nome, doc.NomeReduzido, doc.NumeroContribuinte, doc.Email, doc.Fk_Escola, doc.Pk_Professor, doc.Telefone, doc.NumID, doc.Apagado, doc.Fk_Pessoal, doc.ProfessorExternoEscola, nProcesso, "")
     End Function
 
-    Public Function VerificaSeDocenteTemUtilizador(pkProf As Integer) As Boolean
-        If pkProf = 0 Then Return False
-        Dim docsE As SubSonic.SqlQuery = DB.Select(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador).From(LigacaoUtilizadorProfessor.Schema).Where(LigacaoUtilizadorProfessor.Columns.Fk_Professor).IsEqualTo(pkProf)
-        Dim l As List(Of Integer) = docsE.ExecuteDataSet().Tables(0).Distinct(Of Integer)(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador)
-        ' Zero keys are dropped. Only the first linked user is checked, and a link to a user row
-        ' that no longer exists counts as no user.
-        l.RemoveAll(Function(x) x = 0)
-        If Not l.HasItems Then Return False
-        Return VerificaSePkUtilizadorExiste(l(0))
-    End Function
 
-    Public Function VerificaSePkUtilizadorExiste(ByVal pkUtilizador As Integer) As Boolean
-        Using dt As DataTable = SQL.Q(SQL.BD.Inovar3, "SELECT PK_Utilizador FROM Utilizador WHERE PK_Utilizador = @pkUtilizador", SQL.Parameter("pkUtilizador", pkUtilizador))
-            Return dt.Rows.Count > 0
-        End Using
-    End Function
 
-    Public Sub ApagaLigacaoPeloUtilizadorOuProfessor(pkProfessor As Integer, pkUtilizador As Integer)
-        ' Also deletes links whose professor or user key is 0, so half-filled links are cleared
-        ' together with those of either side.
-        DB.Delete.From(LigacaoUtilizadorProfessor.Schema).Where(LigacaoUtilizadorProfessor.Columns.Fk_Professor).In(0, pkProfessor).Or(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador).In(0, pkUtilizador).Execute()
-    End Sub
 
     Public Sub ApagaLigacaoUtilizadorProfessorAMais()
         ' Deletes links whose professor no longer exists in the Professor table.
@@ -324,33 +294,6 @@ Public Class DocenteService
         Return p.Pk_Professor
     End Function
 
-    ''' <summary>
-    ''' Every field is overwritten from the DTO. The record is logged before and after the save, so
-    ''' the log holds both states.
-    ''' </summary>
-    Public Function GravaDocente(ByVal docente As DALDTOs.DTOProfessores, ByVal user As String, ByVal ip As String) As Integer
-        Dim Log As New LogService(user, ip)
-
-        Dim u As New GLOBAL_.UtilService
-        Dim p As New Professor(docente.PK_Professor)
-        Log.SetLog("0F889BA5-7774-4E3C-998A-036FBA6FDB01", p)
-        p.Nome = docente.Nome
-        p.NomeReduzido = docente.NomeReduzido
-        p.NumeroContribuinte = docente.NumeroContribuinte
-        p.Email = docente.Email
-        p.Telefone = docente.Telefone
-        p.NumID = docente.NumID
-        p.Fk_Escola = docente.FK_Escola
-        p.Apagado = docente.Apagado
-        p.Fk_Pessoal = docente.FK_Pessoal
-        p.ProfessorExternoEscola = docente.Professor_ExternoEscola
-        p.NumeroDeProcesso = docente._NumeroProcesso
-        p.Save(BuildBySubSonic(user, ip, 50))
-        Log.SetLog("2EFBE64C-119A-4AC3-8699-0276F6874F42", p)
-        Return p.Pk_Professor
-
-
-    End Function
 #End Region
 
     ''' <summary>

@@ -384,7 +384,7 @@ Partial Public Class ImpressoesService
                     listacampos.Add(NotafotFaltas)
                 Else
                     Dim averb As String = ""
-                    Dim ListaAverbamentoAluno As List(Of String) = ServicoMatricula.GetAverbamentoMatricula(DTA.IDMatricula)
+                    Dim ListaAverbamentoAluno As List(Of String) = New List(Of String) From {CStr(ServicoMatricula.GetAverbamentoMatricula(DTA.IDMatricula))}
                     Dim ListaAverbamentoFiltrada As List(Of DALDTOs.DTOGenericoPK_Valor)
 
                     ListaAverbamentoFiltrada = ListaValoresAverbamentoTurma.Where(Function(DesignacaoTurma) ListaAverbamentoAluno.Contains(DesignacaoTurma.Codigo_Campo)).ToList

@@ -27,7 +27,7 @@ Partial Public Class ImpressoesService
                                                   ByVal SoNotasNoIntervalo As Boolean) As DataTable
 
 
-        Dim DB As New MISIService
+        Dim ServicoMISI As New MISIService
         Dim dtNotas As New DataTable
         ' Column counter. Generated columns are named from Campo3 upward, and Campo1 is kept for
         ' the annotation column added later.
@@ -397,7 +397,7 @@ Partial Public Class ImpressoesService
                 ' An EF status is shown only when the student is excluded for absences in every
                 ' subject. Otherwise the enrolment's own annotation is used.
                 If NotaAverbamento = "EF" Then
-                    MostrarAverbamento = DB.VerificaAlunoExcluidoFaltasTodasDisciplinas(DrMatricula.IDMatricula)
+                    MostrarAverbamento = ServicoMISI.VerificaAlunoExcluidoFaltasTodasDisciplinas(DrMatricula.IDMatricula)
                 End If
                 If NotaAverbamento <> "" And MostrarAverbamento = True Then
                     DrNovo.Add(NotaAverbamento)

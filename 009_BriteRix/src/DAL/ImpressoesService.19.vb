@@ -345,7 +345,7 @@ Partial Public Class ImpressoesService
                     Dim mediaAverbada As String = ""
                     Dim Averbamento = ServicoMatricula.GetAverbamentoMatricula(aluno.IDMatricula)
                     ' With no matching credited value the cell stays blank.
-                    Dim ListaIDs As List(Of DTOGenericoPK_Valor) = (From i In ListaValoresAverbamento Where i.PK_ID = Averbamento.FK_Averbamento).ToList
+                    Dim ListaIDs As List(Of DTOGenericoPK_Valor) = (From i In ListaValoresAverbamento Where i.PK_ID = Averbamento).ToList
                     If Not (ListaIDs Is Nothing) AndAlso ListaIDs.Count <> 0 Then
                         mediaAverbada = ListaIDs(0).Valor_Registo
                     End If

@@ -268,7 +268,7 @@ Namespace DAL
                         Dim extValAverbamento As String = ""
                         Dim NovaLista As List(Of DTOGenericoPK_Valor)
 
-                        NovaLista = ServicoMatricula.GetAverbamentoMatricula(itemAluno.IDMatricula)
+                        NovaLista = LTipoAverbamento.Where(Function(a) a.PK_ID = ServicoMatricula.GetAverbamentoMatricula(itemAluno.IDMatricula)).ToList
 
                         ' Entries keep the catalogue order, so the first catalogue value held by
                         ' the enrolment wins.

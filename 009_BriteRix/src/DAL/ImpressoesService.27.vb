@@ -186,7 +186,7 @@ Namespace DAL
                     If DicionarioSiglas.ContainsKey(DisciplinaID) Then Obs = DicionarioSiglas(DisciplinaID)
 
                     Dim Habilitacao As List(Of DTODisciplinasHabilitacoes) = (From Hab As DTODisciplinasHabilitacoes In Habilitacoes
-                                                                          Where Hab.Fk_Disciplina = DisciplinaID).ToList
+                                                                          Where Hab.Pk_Disciplina = DisciplinaID).ToList
 
                     If Habilitacao IsNot Nothing AndAlso Habilitacao.Count > 0 Then
                         Classificacao = ServicoUtil.TryGetValue(Of Double)(Habilitacao(0).ClassificacaoFinal, 0)
@@ -337,7 +337,7 @@ Namespace DAL
                 ' ListaAverbamentos order, has ID 3 or 4.
                 If Turma.Fk_Ano = 16 Then
                     If {"Não Admitido PAP", "Admitido PAP", "Não Concluiu", "Concluiu"}.Contains(CFC) Then
-                        Dim ListaAverbamentosRegistados = ServicoMatricula.GetAverbamentoMatricula(IDMatricula)
+                        Dim ListaAverbamentosRegistados = New List(Of Integer) From {ServicoMatricula.GetAverbamentoMatricula(IDMatricula)}
                         Dim RegistoAnálisado = (From Averb As DTOGenericoPK_Valor In ListaAverbamentos Where ListaAverbamentosRegistados.Contains(Averb.PK_Registo)).ToList()
                         If RegistoAnálisado IsNot Nothing AndAlso RegistoAnálisado.Count <> 0 Then
                             If {3, 4}.Contains(RegistoAnálisado(0).PK_Registo) Then

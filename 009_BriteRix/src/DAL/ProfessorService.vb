@@ -117,16 +117,16 @@ Partial Public Class ProfessorService
         End If
     End Sub
 
-    Function GravaProfessor(Lista As List(Of TalroZo.DALDTOs.DTOProfessores), LoginPretendido As String, PasswPretendida As String, LoginBI As Boolean, PasswBI As Boolean, user As String, ip As String) As Dictionary(Of Integer, String)
+    Function GravaProfessor(Lista As List(Of DTOProfessores), LoginPretendido As String, PasswPretendida As String, LoginBI As Boolean, PasswBI As Boolean, user As String, ip As String) As Dictionary(Of Integer, String)
 
         Dim Result As New Dictionary(Of Integer, String)
-        Dim Servico As New TalroZo.EnsinoBasico.DocenteService
+        Dim Servico As New DocenteService
         Dim NovoProfessor As Boolean
         Dim Login, Passw As String
         Dim existeUtilizador As MembershipUser
         Dim novoUtilizador As MembershipUser
 
-        For Each Professor As TalroZo.DALDTOs.DTOProfessores In Lista
+        For Each Professor As DTOProfessores In Lista
 
             NovoProfessor = False
             If Professor.PK_Professor = 0 Then

@@ -474,7 +474,7 @@ Namespace DAL
                     ' Per-day lunch exits are only written when lunch exit is allowed. Otherwise
                     ' the day flags keep the values read from the service.
                     If UtilizadorSIGE.AutorizaSaidaAlmoco Then
-                        Dim ExtraMat As New TalroZo.GLOBAL_.DadosMatriculaExtra(Mat.Extra)
+                        Dim ExtraMat As New GLOBAL_.DadosMatriculaExtra(Mat.Extra)
                         UtilizadorSIGE.AutorizaSaidaAlmocoSeg = ExtraMat.SaidasParaAlmoco(DayOfWeek.Monday)
                         UtilizadorSIGE.AutorizaSaidaAlmocoTer = ExtraMat.SaidasParaAlmoco(DayOfWeek.Tuesday)
                         UtilizadorSIGE.AutorizaSaidaAlmocoQua = ExtraMat.SaidasParaAlmoco(DayOfWeek.Wednesday)
@@ -679,7 +679,7 @@ Namespace DAL
                                         End Try
                                     End If
                                     If UtilizadorSIGE.AutorizaSaidaAlmoco Then
-                                        Dim ExtraMat As New TalroZo.GLOBAL_.DadosMatriculaExtra(Mat.Extra)
+                                        Dim ExtraMat As New GLOBAL_.DadosMatriculaExtra(Mat.Extra)
                                         UtilizadorSIGE.AutorizaSaidaAlmocoSeg = ExtraMat.SaidasParaAlmoco(DayOfWeek.Monday)
                                         UtilizadorSIGE.AutorizaSaidaAlmocoTer = ExtraMat.SaidasParaAlmoco(DayOfWeek.Tuesday)
                                         UtilizadorSIGE.AutorizaSaidaAlmocoQua = ExtraMat.SaidasParaAlmoco(DayOfWeek.Wednesday)

@@ -43,13 +43,27 @@ Namespace DAL
         ''' "(1, 2, 3)" for an IN clause. An empty list gives "(Vazio)" where Vazio is the value
         ''' given for it, or "(0)" when that is empty too, so the SQL stays valid and matches no key.
         ''' </summary>
-        Public Shared Function BuildIN(Of T)(ByVal Lista As IEnumerable(Of T), ByVal Vazio As String) As String
+        Public Shared Function BuildIN(Of T)(ByVal Lista As IEnumerable(Of T), Optional ByVal Vazio As String = "") As String
             Dim valores As New List(Of String)
             For Each v As T In Lista
                 valores.Add(ValorSQL(v))
             Next
             If valores.Count = 0 Then valores.Add(If(String.IsNullOrEmpty(Vazio), "0", Vazio))
             Return "(" & String.Join(", ", valores) & ")"
+        End Function
+
+        ''' <summary>
+        ''' "(@Nome0, @Nome1, ...)" for an IN clause of new SQL, adding one parameter per value to
+        ''' Parametros; an empty list gives "(NULL)", which matches nothing.
+        ''' </summary>
+        Friend Shared Function ParametrosIN(Of T)(ByVal Nome As String, ByVal Valores As IEnumerable(Of T), ByVal Parametros As List(Of SqlParameter)) As String
+            Dim nomes As New List(Of String)
+            For Each v As T In Valores
+                Dim n As String = "@" & Nome & nomes.Count
+                nomes.Add(n)
+                Parametros.Add(MilaLia.Core.SQL.Parameter(n, v))
+            Next
+            Return "(" & If(nomes.Count = 0, "NULL", String.Join(", ", nomes)) & ")"
         End Function
 
         Private Shared Function ValorSQL(ByVal v As Object) As String
@@ -188,15 +202,20 @@ Namespace DAL
             Return nome
         End Function
 
-        ''' <summary>The days of month Mes, of the school year that starts in AnoLectivo (September on) or in the next year (January to August).</summary>
-        Public Shared Function ConstroiListaDiasMes(ByVal Mes As Integer, ByVal AnoLectivo As Integer, ByVal SemFimDeSemana As Boolean) As List(Of Date)
-            Dim ano As Integer = If(Mes >= 9, AnoLectivo, AnoLectivo + 1)
-            Dim dias As New List(Of Date)
-            For d As Integer = 1 To Date.DaysInMonth(ano, Mes)
-                Dim dia As New Date(ano, Mes, d)
-                If SemFimDeSemana AndAlso (dia.DayOfWeek = DayOfWeek.Saturday OrElse dia.DayOfWeek = DayOfWeek.Sunday) Then Continue For
-                dias.Add(dia)
+        ''' <summary>
+        ''' The day numbers ("1" to "31") of month Mes of year Ano, without Saturdays and Sundays
+        ''' when SoDiasUteis, then "0" (a blank day) up to the 23 day columns of the monthly maps.
+        ''' </summary>
+        Public Shared Function ConstroiListaDiasMes(ByVal Mes As Integer, ByVal Ano As Integer, ByVal SoDiasUteis As Boolean) As List(Of String)
+            Dim dias As New List(Of String)
+            For d As Integer = 1 To Date.DaysInMonth(Ano, Mes)
+                Dim dia As New Date(Ano, Mes, d)
+                If SoDiasUteis AndAlso (dia.DayOfWeek = DayOfWeek.Saturday OrElse dia.DayOfWeek = DayOfWeek.Sunday) Then Continue For
+                dias.Add(CStr(d))
             Next
+            Do While dias.Count < 23
+                dias.Add("0")
+            Loop
             Return dias
         End Function
 
@@ -389,16 +408,16 @@ Namespace DAL
         End Function
 
         ''' <summary>
-        ''' The annotations (D_Averbamento) an enrolment can hold, each as key, internal code and
-        ''' text; CodigoInterno 0 gives them all.
+        ''' The annotations (D_Averbamento) an enrolment can hold (M_Matricula.FK_Averbamento): each
+        ''' key, as number and as text, and its text; CodigoInterno 0 gives them all.
         ''' </summary>
         Public Shared Function GetListaValoresAverbamento(ByVal CodigoInterno As Integer) As List(Of DTOGenericoPK_Valor)
-            Dim sql As String = "SELECT PK_Averbamento, CodigoInterno, Abreviatura, Averbamento FROM " & Tables.Averbamento
-            If CodigoInterno <> 0 Then sql &= " WHERE CodigoInterno = " & CodigoInterno
-            sql &= " ORDER BY CodigoInterno"
+            Dim sql As String = "SELECT PK_Averbamento, CodigoInterno, Abreviatura, Averbamento FROM " & Tables.Averbamento &
+                " WHERE @Codigo = 0 OR CodigoInterno = @Codigo ORDER BY CodigoInterno"
             Dim lista As New List(Of DTOGenericoPK_Valor)
-            For Each r As DataRow In GetDataSet(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql).Tables(0).Rows
-                lista.Add(New DTOGenericoPK_Valor(r.Try(Of Integer)("PK_Averbamento", 0), r.Try(Of Integer)("CodigoInterno", 0), r.Try(Of String)("Abreviatura", ""), r.Try(Of String)("Averbamento", "")))
+            For Each r As DataRow In MilaLia.Core.SQL.Q(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql, MilaLia.Core.SQL.Parameter("@Codigo", CodigoInterno)).Rows
+                Dim pk As Integer = r.Try(Of Integer)("PK_Averbamento", 0)
+                lista.Add(New DTOGenericoPK_Valor(pk, pk, CStr(pk), r.Try(Of String)("Averbamento", "")))
             Next
             Return lista
         End Function
@@ -414,7 +433,7 @@ Namespace DAL
             If ds.Tables(0).Rows.Count > 0 Then porHoras = ds.Tables(0).Rows(0).Try(Of Boolean)("SumariosPorHoraInicioFim", False)
 
             Dim valores As New Dictionary(Of Integer, Double)
-            For Each r As DataRow In GetDataSet(cnn, "SELECT Ano, NumMinutosTempoLetivo FROM D_AnoLectivo WHERE FK_Escola = " & IDEscola).Tables(0).Rows
+            For Each r As DataRow In MilaLia.Core.SQL.Q(cnn, "SELECT Ano, NumMinutosTempoLetivo FROM D_AnoLectivo WHERE FK_Escola = @Escola", MilaLia.Core.SQL.Parameter("@Escola", IDEscola)).Rows
                 Dim ano As Integer = r.Try(Of Integer)("Ano", 0)
                 Dim minutos As Double = r.Try(Of Double)("NumMinutosTempoLetivo", 0)
                 If minutos = 0 Then minutos = 45

@@ -97,7 +97,7 @@ Public Class UtilizadoresService
     'tentar arranjar um nome de utilizador
     Dim Nome As String = ""
     'primeiro tenta na tabela de nomes
-    Dim m As MembershipUser = TalroZo.InovarMembership.GetUser(IDUtilizador)
+    Dim m As MembershipUser = GalmelioMembership.GetUser(IDUtilizador)
 
     Dim l As New LigacaoUtilizadorProfessor(LigacaoUtilizadorProfessor.Columns.Fk_Utilizador, IDUtilizador)
     If l.IsNew Then
@@ -214,7 +214,7 @@ Public Class UtilizadoresService
         NomeCompleto = DataRows.Try(drr.First, "Nome", "")
       End If
       If NomeCompleto = "" Then
-        Dim m1 As MembershipUser = TalroZo.InovarMembership.GetUser(IDUtilizador)
+        Dim m1 As MembershipUser = GalmelioMembership.GetUser(IDUtilizador)
         If m1 IsNot Nothing Then
           NomeCompleto = m1.UserName
         End If
@@ -255,7 +255,7 @@ Public Class UtilizadoresService
 
     'TÀ HARDCODE!!!!
     If (UCase(Login) = "INOVAR" Or UCase(Login) = "APRESENTACAO") _
-    And New TalroZo.GLOBAL_.UtilService().ToMD5(Passw) = "<PASSWORD_HASH>" Then
+    And New UtilService().ToMD5(Passw) = "<PASSWORD_HASH>" Then
       Return True
     End If
 

@@ -100,6 +100,11 @@ Namespace DALDTOs
         End Sub
 
 
+        ''' <summary>The access as part 009 lists it, without observations.</summary>
+        Public Sub New(ByVal PKControloAcesso As Int32, ByVal FKUtilizador As Int32, ByVal TipoUtilizador As String, ByVal NomeUtilizador As String, ByVal EnderecoIP As String, ByVal DataEntrada As String, ByVal DataSaida As String)
+            Me.New(PKControloAcesso, FKUtilizador, TipoUtilizador, NomeUtilizador, EnderecoIP, DataEntrada, DataSaida, "")
+        End Sub
+
     End Class
 
 End Namespace

@@ -69,5 +69,13 @@ Namespace DALDTOs
             Me.HoraAtendimento = HoraTexto
         End Sub
 
+        ''' <summary>The lesson time (D_AnoLectivoTempoLectivo) in which the class director receives.</summary>
+        Public Property FK_TempoLectivoAtendimento As Integer
+
+        Public Sub New(PKProfessor As Integer, NomeDT As String, DiaSemanaInteiro As Integer, DiaSemanaTexto As String, FKTempoLectivo As Integer, HoraTexto As String)
+            Me.New(PKProfessor, NomeDT, DiaSemanaInteiro, DiaSemanaTexto, HoraTexto)
+            FK_TempoLectivoAtendimento = FKTempoLectivo
+        End Sub
+
     End Class
 End Namespace

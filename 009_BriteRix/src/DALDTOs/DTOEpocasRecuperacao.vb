@@ -23,5 +23,20 @@ Namespace DALDTOs
             _Epoca_Activa = EpocaActiva
         End Sub
 
+        ''' <summary>The season's dates and the most subjects and modules a student may sit in it.</summary>
+        Property DataInicio As Date
+        Property DataFim As Date
+        Property MaximoDisciplinas As Integer
+        Property MaximoModulos As Integer
+
+        Sub New(ByVal PKEpocaRecuperacao As Integer, ByVal FKEscola As Integer, ByVal AnoLectInteiro As Integer, ByVal AnoLectTexto As String, ByVal NomeEpoca As String, ByVal EpocaActiva As Boolean,
+                ByVal Inicio As Date, ByVal Fim As Date, ByVal MaxDisciplinas As Integer, ByVal MaxModulos As Integer)
+            Me.New(PKEpocaRecuperacao, FKEscola, AnoLectInteiro, AnoLectTexto, NomeEpoca, EpocaActiva)
+            DataInicio = Inicio
+            DataFim = Fim
+            MaximoDisciplinas = MaxDisciplinas
+            MaximoModulos = MaxModulos
+        End Sub
+
     End Class
 End Namespace

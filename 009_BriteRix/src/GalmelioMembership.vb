@@ -1,0 +1,33 @@
+Imports System.Web.Security
+
+''' <summary>
+''' The users of the applications, kept by the membership provider named PROVIDER_NAME in the
+''' program's config. Part 004 adds the rest of its user handling to this class.
+''' </summary>
+Public Class GalmelioMembership
+    Public Const PROVIDER_NAME As String = "GalmelioMiretecMembershipProvider"
+    ''' <summary>
+    ''' Resolved once per process; every lookup and change here goes through this named
+    ''' provider, whichever provider is the default.
+    ''' </summary>
+    Protected Shared ReadOnly I9Provider As MembershipProvider = Membership.Providers(PROVIDER_NAME)
+
+    Public Shared Function GetUser(ByVal login As String) As MembershipUser
+        Dim result = I9Provider.GetUser(login, False)
+        Return result
+    End Function
+
+    Public Shared Function GetUser(ByVal userId As Integer) As MembershipUser
+        Dim result = I9Provider.GetUser(userId, False)
+        Return result
+    End Function
+
+    Public Shared Function CreateUser(ByVal login As String, ByVal password As String, ByVal email As String) As MembershipUser
+        Dim status As MembershipCreateStatus
+        ' A Nothing email is stored as ""; the question and answer are empty and the account
+        ' starts approved. Callers get only the returned user, not the create status.
+        Dim result = I9Provider.CreateUser(login, password, If(email Is Nothing, "", email), "", "", True, Nothing, status)
+        Return result
+    End Function
+
+End Class
