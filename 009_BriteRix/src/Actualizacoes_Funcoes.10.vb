@@ -1,3 +1,5 @@
+Imports BriteRix.Actualizacoes_Funcoes2
+
 Partial Public Class Actualizacoes_Funcoes
 
     ''' <summary>

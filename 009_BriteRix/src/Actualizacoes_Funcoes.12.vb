@@ -3,8 +3,8 @@ Imports SubSonic.Utilities
 Imports System.Data 'Necessário para preencher DataSet
 
 Imports System.Data.SqlClient
+Imports BriteRix.Actualizacoes_Funcoes2
 
-Imports TalroZo
 
 Partial Public Class Actualizacoes_Funcoes
 

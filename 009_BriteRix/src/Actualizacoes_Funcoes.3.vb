@@ -1,4 +1,4 @@
-Imports TalroZo
+
 
 
 Partial Public Class Actualizacoes_Funcoes

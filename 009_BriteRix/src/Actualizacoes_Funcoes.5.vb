@@ -6,7 +6,6 @@ Imports ServiceStack.Text
 Imports MilaLia.Core
 Imports BriteRix.EF
 
-Imports TalroZo.Erros
 
 Partial Public Class Actualizacoes_Funcoes
 

@@ -1,4 +1,3 @@
-Imports TalroZo
 Imports MilaLia.Core
 
 Partial Public Class Actualizacoes_Funcoes

@@ -1,3 +1,6 @@
+Imports BriteRix.Actualizacoes_Funcoes2
+Imports BriteRix.Actualizacoes_Funcoes3
+
 Partial Public Class Actualizacoes_Funcoes
 
     ''' <summary>

@@ -1,9 +1,6 @@
 Imports System.Data.SqlClient
 
 Imports SubSonic
-Imports TalroZo
-Imports TalroZo.GalmelioApps
-Imports TalroZo.GalmelioMessages
 Imports MilaLia.Core.Ext
 Imports MilaLia.Core
 Imports ServiceStack.Text

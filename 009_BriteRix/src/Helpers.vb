@@ -1,4 +1,3 @@
-Imports TalroZo.BLL.services.Avaliacao
 Imports BriteRix.Options
 Imports MilaLia.Core.Ext
 Imports System.Web.Script.Serialization

@@ -10,6 +10,9 @@ Imports System.Data.SqlClient
 Namespace DAL
   Partial Public Class ActualizacaoService
 
+    ' The errors of one web update (EscreveLogErro adds, FazActualizacoesWeb returns them).
+    Private Shared ListaErrosActualizacaoWeb As New List(Of String)
+
 
 #Region "Área Pública"
 

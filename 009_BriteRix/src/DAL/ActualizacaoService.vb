@@ -3,8 +3,6 @@ Imports MilaLia.Core
 Namespace DAL
     Partial Public Class ActualizacaoService
 
-        Private Shared ListaErrosActualizacaoWeb As New List(Of String)
-
         Public Function FazActualizacoesWeb(IDEscola As Integer, Versao As String, CaminhoSite As String) As List(Of String)
             ' A new list for each call, so errors from an earlier update are not returned again.
             ListaErrosActualizacaoWeb = New List(Of String)

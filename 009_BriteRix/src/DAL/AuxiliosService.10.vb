@@ -3,7 +3,6 @@ Imports System.Data.SqlClient
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports BriteRix.DALDTOs
-Imports TalroZo.GLOBAL_
 Imports BriteRix.DAL
 Imports System.Data
 Imports System.Util

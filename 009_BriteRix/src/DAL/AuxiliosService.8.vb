@@ -8,7 +8,6 @@ Imports System.Data.Sql
 Imports System.Collections.Generic
 Imports SubSonic
 Imports BriteRix.DALDTOs
-Imports TalroZo
 
 Namespace DAL
 Partial Public Class AuxiliosService

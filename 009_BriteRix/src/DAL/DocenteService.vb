@@ -50,7 +50,7 @@ Public Class DocenteService
     ''' </summary>
     Public Function GravaDocente(ByVal docente As DTOProfessores, ByVal user As String, ByVal ip As String) As Integer
         Dim Log As New LogService
-        Dim p As New Professor(docente.PK_Professor)
+        Dim p As New DALIDENT.Professor(docente.PK_Professor)
         Dim antes As String = If(p.IsNew, "(novo)", DescreveDocente(p))
         p.Nome = docente.Nome
         p.NomeReduzido = docente.NomeReduzido
@@ -68,7 +68,7 @@ Public Class DocenteService
         Return p.Pk_Professor
     End Function
 
-    Private Shared Function DescreveDocente(ByVal p As Professor) As String
+    Private Shared Function DescreveDocente(ByVal p As DALIDENT.Professor) As String
         Return "PK:" & p.Pk_Professor & "; Nome:" & p.Nome & "; NIF:" & p.NumeroContribuinte & "; NumID:" & p.NumID & "; Email:" & p.Email & "; Apagado:" & p.Apagado
     End Function
 

@@ -198,11 +198,11 @@ Partial Public Class ImpressoesService
                 ' Only the three curricular years get a prefix. For any other year the designation
                 ' is the class name alone, e.g. "2(11) A" versus "A".
                 Select Case CInt(rwResultado("IDAno"))
-                    Case CInt(Enumeracoes.AnoCurricular.Décimo)
+                    Case CInt(AnoCurricular.Décimo)
                         sDesignacaoTurma = "1(10) "
-                    Case CInt(Enumeracoes.AnoCurricular.Décimo_Primeiro)
+                    Case CInt(AnoCurricular.Undécimo)
                         sDesignacaoTurma = "2(11) "
-                    Case CInt(Enumeracoes.AnoCurricular.Décimo_Segundo)
+                    Case CInt(AnoCurricular.Décimo_Segundo)
                         sDesignacaoTurma = "3(12) "
                 End Select
             End If
@@ -315,11 +315,11 @@ Partial Public Class ImpressoesService
                 '' - formatada <ANO>(codigo do ano) <DESIGNACAO>
                 If Not rwResultado("IDAno") Is DBNull.Value Then
                     Select Case CInt(rwResultado("IDAno"))
-                        Case CInt(Enumeracoes.AnoCurricular.Décimo)
+                        Case CInt(AnoCurricular.Décimo)
                             sAnoTurma = "1(10) "
-                        Case CInt(Enumeracoes.AnoCurricular.Décimo_Primeiro)
+                        Case CInt(AnoCurricular.Undécimo)
                             sAnoTurma = "2(11) "
-                        Case CInt(Enumeracoes.AnoCurricular.Décimo_Segundo)
+                        Case CInt(AnoCurricular.Décimo_Segundo)
                             sAnoTurma = "3(12) "
                     End Select
                 End If
@@ -388,11 +388,11 @@ Partial Public Class ImpressoesService
         Select Case oTurma.Fk_Ano
             ' For any other year sTurma stays "", and the rows are printed without a class
             ' designation.
-            Case Enumeracoes.AnoCurricular.Décimo
+            Case AnoCurricular.Décimo
                 sTurma = "1(10) " & oTurma.Designacao
-            Case Enumeracoes.AnoCurricular.Décimo_Primeiro
+            Case AnoCurricular.Undécimo
                 sTurma = "2(11) " & oTurma.Designacao
-            Case Enumeracoes.AnoCurricular.Décimo_Segundo
+            Case AnoCurricular.Décimo_Segundo
                 sTurma = "3(12) " & oTurma.Designacao
         End Select
         sSQL = DB.Select(ProfessorSumario.Columns.Fk_OfertaTurno, ProfessorSumario.Columns.DataSumario, AnoLectivoTempoLectivo.Columns.Tempo).From(ProfessorSumario.Schema).InnerJoin(AnoLectivoTempoLectivo.Pk_AnoLectivoTempoLectivoColumn, ProfessorSumario.Fk_TempoLectivoColumn).BuildSqlStatement()

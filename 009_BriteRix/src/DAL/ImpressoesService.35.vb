@@ -6,7 +6,6 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Text
 Imports MilaLia.Core.Extensions.Framework
 Imports BriteRix.Historicos.Fenix
-Imports TalroZo.Services
 Imports ServiceStack.Text
 
 Namespace DAL

@@ -1,6 +1,5 @@
 Imports SubSonic
 Imports MilaLia.Core
-Imports TalroZo
 Imports MilaLia.Core.Extensions.DateTimeExtensions
 Imports MilaLia.Core.Extensions.StringExtensions
 Imports BriteRix.DALDTOs

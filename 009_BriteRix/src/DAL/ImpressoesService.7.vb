@@ -1,5 +1,4 @@
 Imports SubSonic
-Imports MilaLia.TalroZo
 
 Namespace DAL
 Partial Public Class ImpressoesService

@@ -4,7 +4,6 @@ Imports SubSonic
 Imports System.Data
 Imports MilaLia.Core.Extensions.Data
 Imports System.Runtime.CompilerServices
-Imports TalroZo
 
 Namespace DAL
     Partial Public Class ImpressoesService

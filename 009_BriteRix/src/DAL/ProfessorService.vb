@@ -4,7 +4,6 @@ Imports BriteRix.DALIDENT
 Imports System.Web
 Imports System.Web.Security
 
-Imports TalroZo
 
 Imports MilaLia.Core
 Imports MilaLia.Core.Ext

@@ -86,6 +86,17 @@ Namespace DAL
 				colvarVacina.IsReadOnly = False
 				schema.Columns.Add(colvarVacina)
 
+				Dim colvarObrigatoria As New TableSchema.TableColumn(schema)
+				colvarObrigatoria.ColumnName = "Obrigatoria"
+				colvarObrigatoria.DataType = DbType.Boolean
+				colvarObrigatoria.MaxLength = 0
+				colvarObrigatoria.AutoIncrement = False
+				colvarObrigatoria.IsNullable = True
+				colvarObrigatoria.IsPrimaryKey = False
+				colvarObrigatoria.IsForeignKey = False
+				colvarObrigatoria.IsReadOnly = False
+				schema.Columns.Add(colvarObrigatoria)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProvider").AddSchema("D_TipoVacina", schema)
 			End If
@@ -117,6 +128,36 @@ Namespace DAL
 				SetColumnValue(Columns.Vacina, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Obrigatoria")> _
+		Public Property Obrigatoria() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Obrigatoria)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Obrigatoria, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ObrigatoriaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Obrigatoria) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Obrigatoria)
+				If Not value Then
+					SetColumnValue(Columns.Obrigatoria, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Obrigatoria, False)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -132,6 +173,12 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property ObrigatoriaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -139,6 +186,7 @@ Namespace DAL
 			Dim x As Integer
 			Public Shared Pk_TipoVacina As String = "PK_TipoVacina"
 			Public Shared Vacina As String = "Vacina"
+			Public Shared Obrigatoria As String = "Obrigatoria"
 		End Structure
 #End Region
 	End Class

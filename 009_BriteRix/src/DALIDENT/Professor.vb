@@ -174,6 +174,28 @@ Namespace DALIDENT
 				colvarTelefone.IsReadOnly = False
 				schema.Columns.Add(colvarTelefone)
 
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
+				Dim colvarProfessorExternoEscola As New TableSchema.TableColumn(schema)
+				colvarProfessorExternoEscola.ColumnName = "ProfessorExternoEscola"
+				colvarProfessorExternoEscola.DataType = DbType.Boolean
+				colvarProfessorExternoEscola.MaxLength = 0
+				colvarProfessorExternoEscola.AutoIncrement = False
+				colvarProfessorExternoEscola.IsNullable = True
+				colvarProfessorExternoEscola.IsPrimaryKey = False
+				colvarProfessorExternoEscola.IsForeignKey = False
+				colvarProfessorExternoEscola.IsReadOnly = False
+				schema.Columns.Add(colvarProfessorExternoEscola)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_Professor", schema)
 			End If
@@ -345,6 +367,66 @@ Namespace DALIDENT
 				SetColumnValue(Columns.Telefone, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("ProfessorExternoEscola")> _
+		Public Property ProfessorExternoEscola() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorExternoEscola)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.ProfessorExternoEscola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ProfessorExternoEscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorExternoEscola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ProfessorExternoEscola)
+				If Not value Then
+					SetColumnValue(Columns.ProfessorExternoEscola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ProfessorExternoEscola, False)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -408,6 +490,18 @@ Namespace DALIDENT
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ProfessorExternoEscolaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(11)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -423,6 +517,8 @@ Namespace DALIDENT
 			Public Shared NumeroContribuinte As String = "NumeroContribuinte"
 			Public Shared NumeroDeProcesso As String = "NumeroDeProcesso"
 			Public Shared Telefone As String = "Telefone"
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
+			Public Shared ProfessorExternoEscola As String = "ProfessorExternoEscola"
 		End Structure
 #End Region
 	End Class

@@ -389,7 +389,7 @@ Public Class EmailService
         Dim emailsProfsTurma = professorSvc.GetListaEmailsProfsDaTurma(acta.Fk_Turma)
 
         '# Adicionar Email do Presidente do Conselho, caso nao seja um dos professores da turma
-        Dim presidenteConselho = New Professor(acta.Fk_Presidente)
+        Dim presidenteConselho = New DALIDENT.Professor(acta.Fk_Presidente)
         ' Contains is an exact, case-sensitive match. It stops the same address being added twice
         ' to Bcc.
         If utilSvc.EmailValido(presidenteConselho.Email) AndAlso Not emailsProfsTurma.Contains(presidenteConselho.Email) Then
@@ -397,14 +397,14 @@ Public Class EmailService
         End If
 
         '# Adicionar Email do Director de Turma/Secretario do Conselho, caso nao seja um dos professores da turma
-        Dim secretarioConselho = New Professor(acta.Fk_Secretario)
+        Dim secretarioConselho = New DALIDENT.Professor(acta.Fk_Secretario)
         If utilSvc.EmailValido(secretarioConselho.Email) AndAlso Not emailsProfsTurma.Contains(secretarioConselho.Email) Then
             emailsProfsTurma.Add(secretarioConselho.Email)
         End If
 
         Dim turma = New Turma(acta.Fk_Turma)
         Dim anoEscolar = New NomeAnoEscolar(turma.Fk_Ano)
-        Dim director = New Professor(turma.Fk_ProfessorDirectorTurma)
+        Dim director = New DALIDENT.Professor(turma.Fk_ProfessorDirectorTurma)
 
         ' The date uses the current culture's short date format.
         Dim texto = "Convocam-se os senhores Professores do Conselho de Turma do " & anoEscolar.Designacao & "º " & turma.Designacao & " para uma reunião a realizar no dia " & acta.Data.ToShortDateString() & ", pelas " & acta.Hora & " horas, com a seguinte ordem de trabalhos:" & vbNewLine & vbNewLine
