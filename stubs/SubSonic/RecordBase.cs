@@ -69,16 +69,20 @@ namespace SubSonic
                 setting.CurrentValue = value;
         }
 
-        /// <summary>Takes every column value of the other record, each as a change of this one.</summary>
-        public void CopyFrom(T copyInstance)
+        /// <summary>Takes every column value of the record given except its primary key, so that this record stays as new or old as it was.</summary>
+        public void CopyFrom(RecordBase<T> copyInstance)
         {
-            foreach (var s in copyInstance.columnSettings) SetColumnValue(s.ColumnName, s.CurrentValue);
+            if (copyInstance == null) throw new ArgumentNullException(nameof(copyInstance));
+            var pk = TableSchemaOf.PrimaryKey;
+            foreach (var setting in copyInstance.columnSettings)
+                if (pk == null || !string.Equals(setting.ColumnName, pk.ColumnName, StringComparison.OrdinalIgnoreCase))
+                    SetColumnValue(setting.ColumnName, setting.CurrentValue);
         }
 
-        /// <summary>Gives every column value of this record to the other one, each as a change of it; its new/old state stays.</summary>
+        /// <summary>Gives the column values of this record (but its key) to the other one, each as a change of it; its new/old state stays.</summary>
         public void CopyTo(T copyInstance) => copyInstance.CopyFrom((T)this);
 
-        /// <summary>A new record holding the same column values (saving it inserts a row).</summary>
+        /// <summary>A new record holding the same column values but the key (saving it inserts a row).</summary>
         public T Clone()
         {
             var copy = new T();
@@ -234,6 +238,20 @@ namespace SubSonic
             if (flag == null) return Destroy(keyID);
             var cmd = new QueryCommand(null, schema.Provider.Name);
             cmd.CommandSql = "UPDATE " + schema.QualifiedName + " SET [" + flag.ColumnName + "] = 1 WHERE " + KeyFilter(schema, cmd, keyID);
+            return DataService.ExecuteQuery(cmd);
+        }
+
+        /// <summary>Deletes (as Delete by key does) every row whose column holds the value.</summary>
+        public static int Delete(string columnName, object value)
+        {
+            var schema = TableSchemaOf;
+            var column = schema.GetColumn(columnName) ?? throw new ArgumentException("Table " + schema.Name + " has no column " + columnName + ".");
+            var flag = schema.GetColumn("IsDeleted") ?? schema.GetColumn("Deleted");
+            var cmd = new QueryCommand(null, schema.Provider.Name);
+            var filter = "[" + column.ColumnName + "] = " + cmd.AddParameter(value, column.DataType);
+            cmd.CommandSql = flag == null
+                ? "DELETE FROM " + schema.QualifiedName + " WHERE " + filter
+                : "UPDATE " + schema.QualifiedName + " SET [" + flag.ColumnName + "] = 1 WHERE " + filter;
             return DataService.ExecuteQuery(cmd);
         }
 
