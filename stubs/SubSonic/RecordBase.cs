@@ -263,19 +263,5 @@ namespace SubSonic
             cmd.CommandSql = "DELETE FROM " + schema.QualifiedName + " WHERE " + KeyFilter(schema, cmd, keyID);
             return DataService.ExecuteQuery(cmd);
         }
-
-        /// <summary>Like Delete(key), for the rows whose column holds the value.</summary>
-        public static int Delete(string columnName, object oValue)
-        {
-            var schema = TableSchemaOf;
-            var flag = schema.GetColumn("IsDeleted") ?? schema.GetColumn("Deleted");
-            var cmd = new QueryCommand(null, schema.Provider.Name);
-            var column = schema.GetColumn(columnName) ?? throw new ArgumentException("Table " + schema.Name + " has no column " + columnName + ".");
-            var where = " WHERE [" + column.ColumnName + "] = " + cmd.AddParameter(oValue, column.DataType);
-            cmd.CommandSql = flag == null
-                ? "DELETE FROM " + schema.QualifiedName + where
-                : "UPDATE " + schema.QualifiedName + " SET [" + flag.ColumnName + "] = 1" + where;
-            return DataService.ExecuteQuery(cmd);
-        }
     }
 }

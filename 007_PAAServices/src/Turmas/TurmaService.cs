@@ -6,6 +6,7 @@ using BriteRix.DAL;
 using InovarRecorrenteDAL.DAL;
 using PAAServices.Anos;
 using PAAServices.Escolas;
+using EscolaService = PAAServices.Escolas.EscolaService;
 using PAAServices.Momentos;
 using PAAServices.PlanosAnuais;
 using PAAServices.Utilizadores;
