@@ -486,7 +486,7 @@ Namespace EnsinoBasico
         End Function
 
         Public Function DaTextoTransicaoRegistosManuais(transita As Boolean, fkAno As Integer) As String
-            If CheckIfYearIsEndOfLevel(fkAno) Then
+            If IsLastYearOfCicle(fkAno) Then
                 ' For example, transita False at the end of a level gives "Não Aprovado", and
                 ' otherwise "Não Transita".
                 Return If(transita, "", "Não ") & "Aprovado"

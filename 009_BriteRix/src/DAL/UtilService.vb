@@ -195,7 +195,7 @@ Namespace DAL
             Return Math.Max(idade, 0)
         End Function
 
-        Public Shared Function DaNomeMes(ByVal Mes As Integer, ByVal Abreviado As Boolean, ByVal Maiusculas As Boolean) As String
+        Public Shared Function DaNomeMes(ByVal Mes As Integer, Optional ByVal Abreviado As Boolean = False, Optional ByVal Maiusculas As Boolean = False) As String
             If Mes < 1 OrElse Mes > 12 Then Return ""
             Dim nome As String = If(Abreviado, CulturaPT.DateTimeFormat.GetAbbreviatedMonthName(Mes), CulturaPT.DateTimeFormat.GetMonthName(Mes))
             nome = If(Maiusculas, nome.ToUpper(CulturaPT), CulturaPT.TextInfo.ToTitleCase(nome))
@@ -239,6 +239,10 @@ Namespace DAL
         End Function
 
         Public Shared ReadOnly Property Datas As New Calendario
+
+        Public Shared Function DiaFeriado(ByVal Data As Date) As Boolean
+            Return Datas.DiaFeriado(Data)
+        End Function
 
         ''' <summary>The national holidays of Portugal.</summary>
         Public Class Calendario
@@ -440,6 +444,35 @@ Namespace DAL
                 If Not valores.ContainsKey(ano) Then valores.Add(ano, If(porHoras, 1, minutos / 60))
             Next
             Return valores
+        End Function
+
+        ''' <summary>True when the school counts the summaries by their start and end time (D_Configuracao.SumariosPorHoraInicioFim).</summary>
+        Public Shared Function GetSumariosPorHoraInicioFim() As Boolean
+            Dim ds As DataSet = GetDataSet(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString, "SELECT DISTINCT SumariosPorHoraInicioFim FROM D_Configuracao")
+            Return ds.Tables(0).Rows.Count > 0 AndAlso ds.Tables(0).Rows(0).Try(Of Boolean)("SumariosPorHoraInicioFim", False)
+        End Function
+
+        ''' <summary>
+        ''' The name of a curricular year of the professional courses, from its id (14, 15, 16, or
+        ''' AnoCurricular's 5, 6, 7: "10º Ano" to "12º Ano"; another id N gives year N - 4). With
+        ''' AnoCurricular123 the course's own years are named: "1º Ano" to "3º Ano" (11 to 13 too).
+        ''' </summary>
+        Public Shared Function GetDescricaoAnoCurricular(ByVal IDAno As Integer, ByVal AnoCurricular123 As Boolean) As String
+            Dim ano As Integer
+            If AnoCurricular123 Then
+                Select Case IDAno
+                    Case 5, 11, 14 : ano = 1
+                    Case 6, 12, 15 : ano = 2
+                    Case 7, 13, 16 : ano = 3
+                    Case Else : Return ""
+                End Select
+            Else
+                Select Case IDAno
+                    Case 5, 6, 7 : ano = IDAno + 5
+                    Case Else : ano = IDAno - 4
+                End Select
+            End If
+            Return ano & "º Ano"
         End Function
 
         ''' <summary>The value of the class's school year in Valores, or Defeito.</summary>
