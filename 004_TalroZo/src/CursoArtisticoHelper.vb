@@ -103,7 +103,7 @@ Partial Public Class CursoArtisticoHelper
                 Dim cursoMetrop As CursoArtisticoAntigoBase = New CursoArtisticoAntigoBase().CursoByID(idCurso)
 
                 If Not cursoMetrop Is Nothing Then
-                    Return curso.Disciplinas
+                    Return cursoMetrop.Disciplinas
                 End If
 
             End If
@@ -128,7 +128,7 @@ Partial Public Class CursoArtisticoHelper
                 Dim cursoMetrop As CursoArtisticoAntigoBase = New CursoArtisticoAntigoBase().CursoByID(idCurso)
 
                 If Not cursoMetrop Is Nothing Then
-                    Return curso.DisciplinasArtistico
+                    Return cursoMetrop.DisciplinasArtistico
                 End If
 
             End If

@@ -1,27 +1,11 @@
 Namespace Cursos
     Public Class CursoArtisticoAntigoBase
-        Property ID As Integer
-        Property Nome As String
-        Property Nivel As NivelEnsinoAN
-        Property Disciplinas As New List(Of Curso.Disciplina)
-        Property AnoFinalCurso As Integer
-        Property AreaFormacao As String
-        Property TipoEnsino As TipoEnsinoArtistico
-        Property DecretoLei As String
-
-        ''' <summary>
-        ''' Years are derived from Nivel, so Nivel must be set before any ConstroiDisciplina call,
-        ''' since each call checks its cargas against these years.
-        ''' </summary>
-        Public Function ListaAnosCurso() As AnoEscolar()
-            Return AnoEscolar.AnosNivel(Nivel)
-        End Function
-
+        Inherits Curso
         ''' <summary>
         ''' Builds a new list on every call, but the courses in it are the shared Instance of each
         ''' course class.
         ''' </summary>
-        Public Function ListaCursos() As List(Of CursoArtisticoAntigoBase)
+        Public Shadows Function ListaCursos() As List(Of CursoArtisticoAntigoBase)
             Return ListaCursosArtisticos()
         End Function
 
@@ -29,7 +13,7 @@ Namespace Cursos
         ''' <summary>
         ''' Returns the first course whose ID matches, or Nothing when none does.
         ''' </summary>
-        Function CursoByID(ByVal idCurso As Integer) As CursoArtisticoAntigoBase
+        Shadows Function CursoByID(ByVal idCurso As Integer) As CursoArtisticoAntigoBase
 
             Dim curso As CursoArtisticoAntigoBase = ListaCursos().Find(Function(x) x.ID = idCurso)
             Return curso
@@ -47,9 +31,7 @@ Namespace Cursos
             Return curso.DisciplinasArtistico
         End Function
 
-        Public Property DisciplinasArtistico As New List(Of Curso.Disciplina)
-
-        Public Function ListaCursosArtisticos() As List(Of CursoArtisticoAntigoBase)
+        Public Shadows Function ListaCursosArtisticos() As List(Of CursoArtisticoAntigoBase)
 
             Dim l As New List(Of CursoArtisticoAntigoBase)
 
@@ -60,48 +42,12 @@ Namespace Cursos
             Return l
 
         End Function
-        Public Function ListaCursosArtisticosArticuladosSupletivos() As List(Of CursoArtisticoAntigoBase)
+        Public Shadows Function ListaCursosArtisticosArticuladosSupletivos() As List(Of CursoArtisticoAntigoBase)
             Dim l As New List(Of CursoArtisticoAntigoBase)
             l.Add(CursoBasicoDeMusica2CicloArticuladoSupletivo_225_2012.Instance)
             l.Add(CursoBasicoDeMusica3CicloArticuladoSupletivo_225_2012.Instance)
             Return l
         End Function
 
-        ''' <summary>
-        ''' cargas holds one weekly load per school year, in the order AnosNivel returns the years.
-        ''' For example, {3, 3, 2} on a three-year level gives 3, 3 and 2 hours. Any other length
-        ''' throws.
-        ''' </summary>
-        Protected Function ConstroiDisciplina(ByVal idDisciplina As Integer, ByVal cargas() As Double, ByVal comp As Componente) As Curso.Disciplina
-            If ListaAnosCurso.Count <> cargas.Count Then
-                Throw New Exception("Numero de cargas inválidas, " & ListaAnosCurso.Count & " cargas esperadas. IDDisciplina " & idDisciplina)
-            End If
-            Dim rL As New List(Of Curso.Disciplina.RegrasLectivas)
-            For i = 1 To ListaAnosCurso.Count
-                rL.Add(New Curso.Disciplina.RegrasLectivas() With {.Ano = ListaAnosCurso()(i - 1), .Carga = cargas(i - 1), .Componentes = {comp}})
-            Next
-            ConstroiDisciplina = New Curso.Disciplina() With {.IDDisciplina = idDisciplina, .IDGrupo = Grupo.SemGrupo, .Distribuicao = rL}
-        End Function
-        Protected Function ConstroiDisciplina(ByVal idDisciplina As Integer, ByVal cargas() As Double, group As Grupo, ByVal comp As Componente) As Curso.Disciplina
-            If ListaAnosCurso.Count <> cargas.Count Then
-                Throw New Exception("Numero de cargas inválidas, " & ListaAnosCurso.Count & " cargas esperadas. IDDisciplina " & idDisciplina)
-            End If
-            Dim rL As New List(Of Curso.Disciplina.RegrasLectivas)
-            For i = 1 To ListaAnosCurso.Count
-                rL.Add(New Curso.Disciplina.RegrasLectivas() With {.Ano = ListaAnosCurso()(i - 1), .Carga = cargas(i - 1), .Componentes = {comp}})
-            Next
-            ConstroiDisciplina = New Curso.Disciplina() With {.IDDisciplina = idDisciplina, .IDGrupo = group, .Distribuicao = rL}
-        End Function
-        ''' <summary>
-        ''' Numbers Ordem 1, 2, 3 and so on, following the order in which subjects were added to
-        ''' Disciplinas.
-        ''' </summary>
-        Protected Sub SetOrdemOnDisciplinasByIndex()
-            Dim idx As Integer = 1
-            For Each d In Disciplinas
-                d.Ordem = idx
-                idx += 1
-            Next
-        End Sub
     End Class
 End Namespace

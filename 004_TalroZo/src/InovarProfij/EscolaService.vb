@@ -2,8 +2,8 @@ Imports InovarDal.DALIdent
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
 
-Namespace InovarProfij
-Public Class EscolaService
+Namespace GLOBAL_
+Partial Public Class EscolaService
 
     Public Function DaListaEscolasAgrupamento(ByVal IDEscola As Integer) As List(Of DALDTOs.DTOEscolasAgrup)
 
@@ -12,7 +12,7 @@ Public Class EscolaService
         ' The inner joins keep only schools with at least one teaching level that has a
         ' school-year period. Grouping on every selected column folds the duplicate rows the joins
         ' produce into one row per school.
-        Dim Dataset = DB.Select(New Aggregate(EscolasAgrupamento.Pk_EscolaAgrupamentoColumn, "Pk_EscolaAgrupamento", AggregateFunction.GroupBy),
+        Dim Dataset = InovarDal.DALIDENT.DB.Select(New Aggregate(EscolasAgrupamento.Pk_EscolaAgrupamentoColumn, "Pk_EscolaAgrupamento", AggregateFunction.GroupBy),
                               New Aggregate(EscolasAgrupamento.Fk_EscolaColumn, "Fk_Escola", AggregateFunction.GroupBy),
                               New Aggregate(EscolasAgrupamento.Fk_EscolaSedeColumn, "Fk_EscolaSede", AggregateFunction.GroupBy),
                               New Aggregate(EscolasAgrupamento.CodigoEscolaColumn, "CodigoEscola", AggregateFunction.GroupBy),
@@ -37,7 +37,7 @@ Public Class EscolaService
     Public Function DaListaNiveisEnsinoEscolaAgrupamento(idEscolaAgrupamento As Integer) As List(Of Integer)
         ' Only levels marked as offered (Oferecido not 0) are returned. Repeated levels are
         ' collapsed, and the list is empty when there are none.
-        Return DB.Select(EscolasAgrupamentoNivelEnsino.Columns.Fk_NivelEnsino) _
+        Return InovarDal.DALIDENT.DB.Select(EscolasAgrupamentoNivelEnsino.Columns.Fk_NivelEnsino) _
                          .From(EscolasAgrupamentoNivelEnsino.Schema) _
                          .Where(EscolasAgrupamentoNivelEnsino.Columns.Fk_EscolaAgrupamento).IsEqualTo(idEscolaAgrupamento) _
                          .And(EscolasAgrupamentoNivelEnsino.Columns.Oferecido).IsNotEqualTo(0) _
