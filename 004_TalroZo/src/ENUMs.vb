@@ -112,6 +112,8 @@ End Enum
 Public Enum TipoEnsinoArtistico
     <Description("Integrado")> Integrado = 1
     <Description("Articulado")> Articulado = 2
+    <Description("Integrado com regime livre")> IntegradoComRegimeLivre = 3
+    <Description("Regime livre")> RegimeLivre = 4
 End Enum
 
 ''' <summary>

@@ -75,7 +75,7 @@ Namespace CalculoAverbSecundario
     End Enum
 
     ''' <summary>
-    ''' Values run 1 to 6. Nothing is 0, so an unset value matches no outcome.
+    ''' Values run 1 to 9; None (0) is the value of an outcome not yet worked out.
     ''' </summary>
     Public Enum Averbamentos
         Progride = 1
@@ -84,6 +84,10 @@ Namespace CalculoAverbSecundario
         NaoAprovado = 4
         AdmitidoExame = 5
         NaoAplicado = 6
+        None = 0
+        Transita = 7
+        Transferido = 8
+        Exame = 9
     End Enum
 
     Public Enum AverbFinalMatricula

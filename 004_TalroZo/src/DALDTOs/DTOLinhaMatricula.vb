@@ -50,6 +50,27 @@ Public Class DTOInformacaoMatricula
     Public Property vNotaFinal As Validacao
 
     ''' <summary>
+    ''' The subject of the line, as the enrolment code matches it.
+    ''' </summary>
+    Public ReadOnly Property CodigoDisciplina As Int32
+        Get
+            Return Fk_Disciplina
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The first year (14, 15, 16: 10º, 11º, 12º) in which the student has the subject, by class or by mark; 0 when none.
+    ''' </summary>
+    Public ReadOnly Property AnoLetivoDisciplina As Int32
+        Get
+            If ID_Turma10Ano > 0 OrElse Not String.IsNullOrWhiteSpace(Nota10) Then Return 14
+            If ID_Turma11Ano > 0 OrElse Not String.IsNullOrWhiteSpace(Nota11) Then Return 15
+            If ID_Turma12Ano > 0 OrElse Not String.IsNullOrWhiteSpace(Nota12) Then Return 16
+            Return 0
+        End Get
+    End Property
+
+    ''' <summary>
     ''' All 38 values are positional. EA comes before the transita flags here, unlike the property
     ''' order, so check each argument position when calling.
     ''' </summary>
