@@ -240,7 +240,7 @@ Public Class CEFModulosDefaultHelper
            New Modulo("4", "Desenho de Observação I", 21, True, False),
            New Modulo("5", "O Desenho no Processo de Design I", 21, False, True)
        }
-        dicDisciplinasModulosCientificos(69) = Extensions.Clone(tempDesenhoGeo)
+        dicDisciplinasModulosCientificos(69) = TalroZoExtensions.Clone(tempDesenhoGeo)
 
 
         ' Psicologia

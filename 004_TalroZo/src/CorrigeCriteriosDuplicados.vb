@@ -114,7 +114,7 @@ Public Class CorrigeCriteriosDuplicados
     ''' MoveDadosDaTabelaComDadosBonsParaCriterios.
     ''' </summary>
     Public Sub CalcularIndexesCriterios()
-        Using c = DB.GetSession()
+        Using c = DBSiso.GetSession()
             c.DbClient.Driver.CommandTimeout = 600
             c.Db.Maintenance.RegenerateQueryIndexesFor(Of AnosCriteriosAvaliacao)()
         End Using

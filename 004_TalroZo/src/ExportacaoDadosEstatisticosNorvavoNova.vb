@@ -99,7 +99,7 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
 
             'nome do agrupamento
             Dim nomeAgrupamento As String
-            nomeAgrupamento = Extensions.StringToCSVCell(GetNomeAgrupamento(codEscola), " -")
+            nomeAgrupamento = TalroZoExtensions.StringToCSVCell(GetNomeAgrupamento(codEscola), " -")
 
             Dim ensinoNoturnoSupDisciplinasOficiais As HashSet(Of String)
             ' Entries use the form "tipo#nome#sigla", the same format IsDisciplinaOficial builds.
@@ -142,24 +142,24 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
                     dr("HashNomeNascimento") = GetHashNomeNascimento(ale)
                     dr("Data Nascimento") = DateToString(ale.Nascimento)
                     dr("Sexo") = CStr(ale.Sexo.ToString.FirstOrDefault)
-                    dr("Naturalidade") = Extensions.StringToCSVCell(Trim(ale.Naturalidade), " -")
-                    dr("Nacionalidade") = Extensions.StringToCSVCell(Trim(ale.Nacionalidade), " -")
+                    dr("Naturalidade") = TalroZoExtensions.StringToCSVCell(Trim(ale.Naturalidade), " -")
+                    dr("Nacionalidade") = TalroZoExtensions.StringToCSVCell(Trim(ale.Nacionalidade), " -")
                     dr("Morada") = FormataMorada(ale.CP4, ale.CP3, ale.LocalidadeCP)
-                    dr("Concelho de Residência") = Extensions.StringToCSVCell(ale.ConcelhoResi, " -")
-                    dr("Freguesia de Residência") = Extensions.StringToCSVCell(ale.FreguesiaResi, " -")
+                    dr("Concelho de Residência") = TalroZoExtensions.StringToCSVCell(ale.ConcelhoResi, " -")
+                    dr("Freguesia de Residência") = TalroZoExtensions.StringToCSVCell(ale.FreguesiaResi, " -")
                     ' A household size of zero or less gives an empty cell.
                     dr("Tamanho Agregado Familiar") = If(ale.NElementosAgregado > 0, ale.NElementosAgregado, "")
                     dr("Agrupamento") = nomeAgrupamento
-                    dr("Escola") = Extensions.StringToCSVCell(c.Escola, " -")
-                    dr("Curso") = Extensions.StringToCSVCell(c.Curriculo, " -")
-                    dr("Ano") = Extensions.StringToCSVCell(c.Level.NomeReduzido, " -")
-                    dr("Turma") = Extensions.StringToCSVCell(c.Nome, " -")
-                    dr("Ano na turma") = Extensions.StringToCSVCell(ale.Matricula.Level.NomeReduzido, " -")
-                    dr("Nível na turma") = Extensions.StringToCSVCell(ale.Matricula.Level.NivelDeEnsino.Nome, " -")
+                    dr("Escola") = TalroZoExtensions.StringToCSVCell(c.Escola, " -")
+                    dr("Curso") = TalroZoExtensions.StringToCSVCell(c.Curriculo, " -")
+                    dr("Ano") = TalroZoExtensions.StringToCSVCell(c.Level.NomeReduzido, " -")
+                    dr("Turma") = TalroZoExtensions.StringToCSVCell(c.Nome, " -")
+                    dr("Ano na turma") = TalroZoExtensions.StringToCSVCell(ale.Matricula.Level.NomeReduzido, " -")
+                    dr("Nível na turma") = TalroZoExtensions.StringToCSVCell(ale.Matricula.Level.NivelDeEnsino.Nome, " -")
                     dr("Tem Computador") = BoolToString(ale.Matricula.HasComputer)
                     dr("Tem Internet") = BoolToString(ale.Matricula.HasInternet)
                     dr("Escalão ASE") = FormataEscalaoASE(ale.Matricula.EscalaoAse)
-                    dr("Escalão Abono Família") = Extensions.StringToCSVCell(If(ale.Matricula.EscalaoAbonoFamilia > 0, CStr(ale.Matricula.EscalaoAbonoFamilia), ""), " -")
+                    dr("Escalão Abono Família") = TalroZoExtensions.StringToCSVCell(If(ale.Matricula.EscalaoAbonoFamilia > 0, CStr(ale.Matricula.EscalaoAbonoFamilia), ""), " -")
                     dr("Usa Transporte Escolar") = BoolToString(ale.Matricula.UsaTransporte)
                     dr("Ensino Articulado") = BoolToString(ale.Matricula.EnsinoArticulado)
                     dr("NEE") = BoolToString(ale.Matricula.NEE)
@@ -176,30 +176,30 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
                     dr("Averbamento") = BoolToString(ale.Matricula.Aproved)
 
                     dr("Mãe CP4-CP3 Localidade") = FormataMorada(ale.Mae.CP4, ale.Mae.CP3, ale.Mae.LocalidadeCP)
-                    dr("Mãe Nacionalidade") = Extensions.StringToCSVCell(ale.Mae.Nacionalidade, " -")
-                    dr("Mãe Naturalidade") = Extensions.StringToCSVCell(ale.Mae.Naturalidade, " -")
+                    dr("Mãe Nacionalidade") = TalroZoExtensions.StringToCSVCell(ale.Mae.Nacionalidade, " -")
+                    dr("Mãe Naturalidade") = TalroZoExtensions.StringToCSVCell(ale.Mae.Naturalidade, " -")
                     dr("Mãe Data Nascimento") = DateToString(ale.Mae.Nascimento)
                     ' A profession code that is not in the map gives an empty cell.
                     dr("Mãe Área Profissional") = codProfDescricaoClasseProf.Try(ale.Mae.CodigoProfissao, "")
-                    dr("Mãe Situação Emprego") = Extensions.StringToCSVCell(descricaoSituacaoEmprego.Try(ale.Mae.IdSituacaoEmprego, ""), " -")
+                    dr("Mãe Situação Emprego") = TalroZoExtensions.StringToCSVCell(descricaoSituacaoEmprego.Try(ale.Mae.IdSituacaoEmprego, ""), " -")
                     ' This is filled for every HabEnum value, so the indexer never misses.
                     dr("Mãe Formação Académica") = habEnumDescricao(ale.Mae.Habilitacao)
 
                     dr("Pai CP4-CP3 Localidade") = FormataMorada(ale.Pai.CP4, ale.Pai.CP3, ale.Pai.LocalidadeCP)
-                    dr("Pai Nacionalidade") = Extensions.StringToCSVCell(ale.Pai.Nacionalidade, " -")
-                    dr("Pai Naturalidade") = Extensions.StringToCSVCell(ale.Pai.Naturalidade, " -")
+                    dr("Pai Nacionalidade") = TalroZoExtensions.StringToCSVCell(ale.Pai.Nacionalidade, " -")
+                    dr("Pai Naturalidade") = TalroZoExtensions.StringToCSVCell(ale.Pai.Naturalidade, " -")
                     dr("Pai Data Nascimento") = DateToString(ale.Pai.Nascimento)
                     dr("Pai Área Profissional") = codProfDescricaoClasseProf.Try(ale.Pai.CodigoProfissao, "")
-                    dr("Pai Situação Emprego") = Extensions.StringToCSVCell(descricaoSituacaoEmprego.Try(ale.Pai.IdSituacaoEmprego, ""), " -")
+                    dr("Pai Situação Emprego") = TalroZoExtensions.StringToCSVCell(descricaoSituacaoEmprego.Try(ale.Pai.IdSituacaoEmprego, ""), " -")
                     dr("Pai Formação Académica") = habEnumDescricao(ale.Pai.Habilitacao)
 
                     dr("EE Parentesco") = ale.EncEduParentesco
                     dr("EE CP4-CP3 Localidade") = FormataMorada(ale.EncEdu.CP4, ale.EncEdu.CP3, ale.EncEdu.LocalidadeCP)
-                    dr("EE Nacionalidade") = Extensions.StringToCSVCell(ale.EncEdu.Nacionalidade, " -")
-                    dr("EE Naturalidade") = Extensions.StringToCSVCell(ale.EncEdu.Naturalidade, " -")
+                    dr("EE Nacionalidade") = TalroZoExtensions.StringToCSVCell(ale.EncEdu.Nacionalidade, " -")
+                    dr("EE Naturalidade") = TalroZoExtensions.StringToCSVCell(ale.EncEdu.Naturalidade, " -")
                     dr("EE Data Nascimento") = DateToString(ale.EncEdu.Nascimento)
                     dr("EE Área Profissional") = codProfDescricaoClasseProf.Try(ale.EncEdu.CodigoProfissao, "")
-                    dr("EE Situação Emprego") = Extensions.StringToCSVCell(descricaoSituacaoEmprego.Try(ale.EncEdu.IdSituacaoEmprego, ""), " -")
+                    dr("EE Situação Emprego") = TalroZoExtensions.StringToCSVCell(descricaoSituacaoEmprego.Try(ale.EncEdu.IdSituacaoEmprego, ""), " -")
                     dr("EE Formação Académica") = habEnumDescricao(ale.EncEdu.Habilitacao)
 
 
@@ -212,8 +212,8 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
 
                         ' A student's subject matches a class subject by name, sigla and option,
                         ' where an option of zero and an empty option count as equal.
-                        disc = ale.Disciplinas.FirstOrDefault(Function(x) x.Nome = d.Nome AndAlso x.Sigla = d.Sigla AndAlso Extensions.IfZeroReturnEmpty(x.OpcaoDisciplinar) _
-                                                                = Extensions.IfZeroReturnEmpty(d.OpcaoDisciplinar))
+                        disc = ale.Disciplinas.FirstOrDefault(Function(x) x.Nome = d.Nome AndAlso x.Sigla = d.Sigla AndAlso TalroZoExtensions.IfZeroReturnEmpty(x.OpcaoDisciplinar) _
+                                                                = TalroZoExtensions.IfZeroReturnEmpty(d.OpcaoDisciplinar))
 
 
                         ' A subject the student is not enrolled in leaves its cells empty.
@@ -410,7 +410,7 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
 
         ' The key is cleaned the same way as every other cell, so the stored column name is the
         ' cleaned key and later lookups find it.
-        key = Extensions.StringToCSVCell(key, " -")
+        key = TalroZoExtensions.StringToCSVCell(key, " -")
         ret = dt.Columns.IndexOf(key)
 
         If ret < 0 Then
@@ -554,7 +554,7 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
             ExecuteDataSet.Tables(0)
 
         For Each r As DataRow In dt.Rows
-            ret(r.Try(Of String)(DALMISI.Profissao_Misi.Columns.CodProf, "")) = Extensions.StringToCSVCell(r.Try(Of String)(DALMISI.ClasseProfissao_Misi.Columns.Classe_Profissao, ""), " -")
+            ret(r.Try(Of String)(DALMISI.Profissao_Misi.Columns.CodProf, "")) = TalroZoExtensions.StringToCSVCell(r.Try(Of String)(DALMISI.ClasseProfissao_Misi.Columns.Classe_Profissao, ""), " -")
         Next
 
         Return ret
@@ -629,7 +629,7 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
         If cp4 = 0 Then
             ret = morada
         Else
-            ret = Extensions.StringToCSVCell(String.Format("{0}-{1} {2}", cp4, cp3.ToString.PadLeft(3, "0"c), morada), " -")
+            ret = TalroZoExtensions.StringToCSVCell(String.Format("{0}-{1} {2}", cp4, cp3.ToString.PadLeft(3, "0"c), morada), " -")
         End If
 
         Return ret

@@ -4,7 +4,7 @@ Imports sysEDra
 Imports sysGeral
 
 'COLOCAR AQUI EXTENSÕES WCF
-Public Module Extensions
+Partial Public Module TalroZoExtensions
 	''' <summary>
 	''' Yields schema copies holding up to chunkSize rows each; an empty table yields none.
 	''' chunkSize must be positive.

@@ -1,5 +1,5 @@
 Imports System.Runtime.CompilerServices
-Public Module Extensions
+Partial Public Module TalroZoExtensions
    <Extension()> Public Function [Select](Of T)(ByVal data As IEnumerable, ByVal fieldname As String) As IEnumerable(Of T)
       Dim prop As Reflection.PropertyInfo = data.GetType().GetGenericArguments()(0).GetProperty(fieldname)
       Return From r As T In data Select prop.GetValue(r, Nothing)

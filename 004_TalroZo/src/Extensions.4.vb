@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
 
-Public Module Extensions
+Partial Public Module TalroZoExtensions
     <Extension()>
     Public Iterator Function BatchCopy(table As DataTable, batchSize As Integer) As IEnumerable(Of DataTable)
         Dim clonedTable = table.Clone()

@@ -17,7 +17,7 @@ Imports System.Net
 Imports System.Drawing
 Imports System.Drawing.Imaging
 
-Public Module Extensions
+Partial Public Module TalroZoExtensions
 
     <Runtime.CompilerServices.Extension>
     Public Function ToASCII(value As String) As String

@@ -9,7 +9,7 @@ Imports MilaLia.Core
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.DALDTOs
 
-Public Class FichaApoio
+Public Class FichaApoioAluno
 
     Private _idFichaApoio As Integer
     Private _idAluno As Integer

@@ -55,7 +55,7 @@ Public Module GeraFicheiro
             result.Add(3, Mensagens)
             Return result
         End If
-        Dim Turmas As List(Of XElement) = Turma.DadosTurmas(IDEscola, AnoLectivoInteiro, ListaTBasico, ListaTSecundario, ListaTProfissional, ListaTRecorrente, ListaTEFA, ListaDeTurmasNormalMisi, ListaDeTurmasProfMisi)
+        Dim Turmas As List(Of XElement) = TurmasMISI.DadosTurmas(IDEscola, AnoLectivoInteiro, ListaTBasico, ListaTSecundario, ListaTProfissional, ListaTRecorrente, ListaTEFA, ListaDeTurmasNormalMisi, ListaDeTurmasProfMisi)
         Dim ListaPreEscolar As List(Of XElement) = PreEscolar.DadosPreEscolar(IDEscola, Momento)
 
         Dim Root As XElement = EscolaBasico.Root(CodigoEscola, AnoLectivoTexto, Momento, Escola, Alunos, Turmas, ListaPreEscolar)

@@ -107,7 +107,7 @@ Public Class GestaoCriteriosEspeciaisHelper
         Next
 
         For Each item In l
-            Using s = GLOBAL_.DB.GetSession
+            Using s = GLOBAL_.DBSiso.GetSession
                 ' Id 0 marks a row not yet stored, so it is inserted. Any other Id is updated.
                 ' Each item uses its own session.
                 If item.Id = 0 Then
@@ -173,7 +173,7 @@ Public Class GestaoCriteriosEspeciaisHelper
         Public Property AnoLetivo As Integer
     End Class
     Public Shared Function GetEquivalencias(idCurso As Integer, anoLetivo As Integer) As List(Of EscalaCriterios)
-        Using s = GLOBAL_.DB.GetSession
+        Using s = GLOBAL_.DBSiso.GetSession
             Dim q = s.Query(Of EscalaCriterios).Where(Function(x) x.IDCurso = idCurso AndAlso x.AnoLetivo = anoLetivo).ToList
             ' If no scale is stored, a default is returned so callers always get rows to edit.
             If q.Count = 0 Then Return GetEquivalenciasDefault(idCurso, anoLetivo)

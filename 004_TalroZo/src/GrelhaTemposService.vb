@@ -15,7 +15,7 @@ Public Class GrelhaTemposService
         If l Is Nothing Then
             l = New List(Of GrelhaTempos)
             Dim anoLectivoService As New AnoLectivoService
-            Dim lTempos As List(Of DALDTOs.DTOTemposLectivos) = anoLectivoService.DaListaTemposLectivosDefault
+            Dim lTempos As List(Of BriteRix.DALDTOs.DTOTemposLectivos) = anoLectivoService.DaListaTemposLectivosDefault
             For Each t In lTempos
                 l.Add(New GrelhaTempos() With {.Inicio = t.HoraInicio, .Fim = t.HoraTermo})
             Next

@@ -291,7 +291,7 @@ Partial Public Class InstrumentosDeAvaliacao
         ' lookup below.
         situacoesRaw(0) = ""
 
-        Dim av = New API("", AppItem.Profissional)
+        Dim av = New MilaLia.Avaliacoes.V3.API("", AppItem.Profissional)
 
         Dim avs = av.ListarAvaliacoesDaTurmaEDisciplinaEActividade(
             instrumento.IDTurma.ToString(), instrumento.IDDisciplina.ToString(),

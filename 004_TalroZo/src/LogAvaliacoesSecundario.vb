@@ -193,7 +193,7 @@ Public Class LogAvaliacoesSecundario
 
         Dim tipos = {Semestres.TiposDeAvaliacaoAPI.Avaliacao.ToString, Semestres.TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString}
 
-        Dim avaliacaoService = New API(EnsinoBasico.UtilService.BuildBySubSonic("", "", 255), AppItem.Semestres)
+        Dim avaliacaoService = New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic("", "", 255), AppItem.Semestres)
         Dim lAvaliacoes As List(Of MilaLia.Avaliacoes.V3.Avaliacao) = avaliacaoService.ListarAvaliacoesDoAlunoTurmaMomentosAtividades(CStr(idTurma), CStr(idAluno), (From p In lPeriodosSemAlinea Select CStr(p.Id)), tipos).ToList()
 
         'Filtra pela matricula do aluno (para o caso de haver aluno com 2 matriculas)

@@ -2,7 +2,7 @@ Imports TalroZo.ISIS
 Imports TalroZo.GLOBAL_.UtilService
 Imports System.Web
 Imports System.Xml.Linq
-Public Module Turma
+Public Module TurmasMISI
 
     Private ServicoMISI As New GLOBAL_.MISIService
 

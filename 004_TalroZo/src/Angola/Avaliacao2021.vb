@@ -2,7 +2,7 @@ Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.DALIDENT
 Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core.Extensions
-Imports TalroZo.Matricula.DTO
+Imports TalroZo.MatriculaDTO
 Imports subsonic = SubSonic
 
 Namespace Angola
@@ -20,7 +20,7 @@ Namespace Angola
         ''' curriculum and year. grupoOpcaoDisciplinarId is not used.
         ''' </summary>
         Public Overrides Sub GravarQualitativo(turmaId As Integer, disciplinaId As Integer, grupoOpcaoDisciplinarId As Integer, professorId As Integer, avaliacoes As IEnumerable(Of PorAlunoEPeriodos), user As String, ip As String, idEscola As Integer, idMatriz As Integer, idAno As Integer)
-            Dim api As New API(EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 255), 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 255), 2)
             Dim turma As New Turma(turmaId)
             Dim curService As New EnsinoBasico.CurriculosService
             Dim listaQualitativa As List(Of DALDTOs.DTOTipoAvaliacao) = curService.DaListaNotasAvaliacaoPeloTipo(idEscola, idMatriz, idAno, False, True)
@@ -89,7 +89,7 @@ Namespace Angola
         ''' for each term from the grid row.
         ''' </summary>
         Public Overrides Sub Gravar(turmaId As Integer, disciplinaId As Integer, grupoOpcaoDisciplinarId As Integer, professorId As Integer, avaliacoes As IEnumerable(Of PorAlunoEPeriodos), user As String, ip As String)
-            Dim api As New API(EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 255), 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 255), 2)
             Dim turma As New Turma(turmaId)
 
             For Each av As PorAlunoEPeriodos In avaliacoes
@@ -153,7 +153,7 @@ Namespace Angola
         Public Overrides Function Listar(turmaId As Integer, disciplinaId As Integer, grupoOpcaoDisciplinarId As Integer, turno As Integer) As List(Of PorAlunoEPeriodos)
             Dim toRet As New List(Of PorAlunoEPeriodos)
             Dim ms As New EnsinoBasico.MatriculaService
-            Dim api As New API("", 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API("", 2)
             Dim avaliacoes As New List(Of Avaliacao)
 
             ' Every evaluation of the class and subject is kept here, whatever group its activity
@@ -249,7 +249,7 @@ Namespace Angola
         Public Overrides Function ListarComFaltas(turmaId As Integer, disciplinaId As Integer, grupoOpcaoDisciplinarId As Integer, turno As Integer) As List(Of PorAlunoEPeriodos)
             Dim toRet As New List(Of PorAlunoEPeriodos)
             Dim ms As New EnsinoBasico.MatriculaService
-            Dim api As New API("", 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API("", 2)
             Dim avaliacoes As New List(Of Avaliacao)
 
             For Each av As Avaliacao In api.ListarAvaliacoesDaTurmaEDisciplina(turmaId, disciplinaId)
@@ -399,7 +399,7 @@ Namespace Angola
         ''' </summary>
         Public Overrides Function ListarAvaliacaoMatricula(matriculaId As Integer, periodo As Integer) As List(Of AvaliacaoDisciplina)
             Dim toRet As New List(Of AvaliacaoDisciplina)
-            Dim api As New API("", 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API("", 2)
             Dim matricula As New GalmelioDal.DALENSINOBASICO.Matricula(matriculaId)
             ' The records are looked up by the enrolment's student and class, so every subject of
             ' that class comes back; the term filter is applied afterwards.
@@ -427,7 +427,7 @@ Namespace Angola
         ''' Saves one term's mark for each subject of a single enrolment.
         ''' </summary>
         Public Overrides Sub GravarAvaliacaoMatricula(matriculaId As Integer, periodo As Integer, professorId As Integer, notas As List(Of AvaliacaoDisciplina), user As String, ip As String)
-            Dim api As New API(EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 255), 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 255), 2)
             Dim matricula As New GalmelioDal.DALENSINOBASICO.Matricula(matriculaId)
             Dim turma As New Turma(matricula.Fk_Turma)
             For Each n As AvaliacaoDisciplina In notas

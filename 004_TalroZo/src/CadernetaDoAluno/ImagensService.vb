@@ -14,7 +14,7 @@ Public Class ImagensService
     ''' Returns Nothing when no row has this key. Descricao and Documento are converted without a
     ''' DBNull check, so the row must hold values in them.
     ''' </summary>
-    Public Shared Function DaDadosDocumentoSumarioDiario(ByVal IDDocumentoSumarioDiario As Integer) As DALDTOs.DTODocumentosSumario
+    Public Shared Function DaDadosDocumentoSumarioDiario(ByVal IDDocumentoSumarioDiario As Integer) As BriteRix.DALDTOs.DTODocumentosSumario
         Dim Ds As DataSet
 
         Ds = DALIMAGENS.DB.Select() _
@@ -22,9 +22,9 @@ Public Class ImagensService
         .Where(DALIMAGENS.DocumentosSumariosDiario.Columns.Pk_DocumentoSumarioDiario).IsEqualTo(IDDocumentoSumarioDiario) _
         .ExecuteDataSet()
 
-        Dim nImagem As DALDTOs.DTODocumentosSumario = Nothing
+        Dim nImagem As BriteRix.DALDTOs.DTODocumentosSumario = Nothing
         For Each R As DataRow In Ds.Tables(0).Rows
-            nImagem = New DALDTOs.DTODocumentosSumario(CInt(R("PK_DocumentoSumario")),
+            nImagem = New BriteRix.DALDTOs.DTODocumentosSumario(CInt(R("PK_DocumentoSumario")),
                                                        CInt(R("FK_Sumario")),
                                                        CStr(R("NomeFicheiro")),
                                                        CStr(R("Descricao")),
@@ -39,7 +39,7 @@ Public Class ImagensService
     ''' Rows are ordered by file name. A missing Documento is replaced by the empty array passed as
     ''' fallback, so each DTO gets a non-null array.
     ''' </summary>
-    Public Shared Function DaListaDocumentosSumarioDiario(ByVal pkSumarioDiario As Integer) As List(Of DALDTOs.DTODocumentosSumario)
+    Public Shared Function DaListaDocumentosSumarioDiario(ByVal pkSumarioDiario As Integer) As List(Of BriteRix.DALDTOs.DTODocumentosSumario)
 
         Dim d = DALIMAGENS.DB.Select() _
         .From(DALIMAGENS.DocumentosSumariosDiario.Schema) _
@@ -47,13 +47,13 @@ Public Class ImagensService
         .OrderAsc(DALIMAGENS.DocumentosSumariosDiario.Columns.NomeFicheiro) _
         .ExecuteAsCollection(Of DALIMAGENS.DocumentosSumariosDiarioCollection)()
 
-        Dim lista As New List(Of DALDTOs.DTODocumentosSumario)()
+        Dim lista As New List(Of BriteRix.DALDTOs.DTODocumentosSumario)()
 
         Dim ListaUtils As New GLOBAL_.UtilService
 
         For Each R As DALIMAGENS.DocumentosSumariosDiario In d
             Dim DDs As Byte() = ListaUtils.TryGetValue(Of Byte())(R.Documento, New Byte() {})
-            lista.Add(New DALDTOs.DTODocumentosSumario(R.Pk_DocumentoSumarioDiario, R.Fk_SumarioDiario, R.NomeFicheiro, R.Descricao, DDs))
+            lista.Add(New BriteRix.DALDTOs.DTODocumentosSumario(R.Pk_DocumentoSumarioDiario, R.Fk_SumarioDiario, R.NomeFicheiro, R.Descricao, DDs))
         Next
 
         Return lista

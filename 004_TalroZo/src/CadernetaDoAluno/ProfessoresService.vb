@@ -66,8 +66,8 @@ Namespace CadernetaDoAluno
         End Function
 
         Public Function GetListAlunosProfessor(pkProfessor As Integer, pkTurma As Integer, pkDisciplina As Integer, pkOfertaTurno As Integer, excluiNF As Boolean, trazDaTurmaSeDT As Boolean, _
-                                               usaSumarios As Boolean, ByVal lDatasPeriodo As List(Of DateTime), ByVal anoLectivo As Integer, ByVal periodo As Integer) As List(Of TalroZo.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
-            Dim result As New List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+                                               usaSumarios As Boolean, ByVal lDatasPeriodo As List(Of DateTime), ByVal anoLectivo As Integer, ByVal periodo As Integer) As List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+            Dim result As New List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
 
             Dim FAulaS As New AulasPrevistaEDadasIntercalaresCaderneta
             Dim service As New TalroZo.EnsinoBasico.ProfessorServiceNovoLayout
@@ -213,7 +213,7 @@ Namespace CadernetaDoAluno
                 ' of 30 gives 20.
                 Dim PF As Double = If(MaxFA <> 0, (FN / MaxFA) * 100, 0)
 
-                result.Add(New DALDTOs.DTOAlunosDaDisciplinaDoProfessor(numMec, aux, identAluno.Nome, IDade,
+                result.Add(New BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor(numMec, aux, identAluno.Nome, IDade,
                        eSituacao.Abreviatura, identAluno.NumeroProcesso, idMatricula, dr.Try("IDLinhaMatricula", 0), pkTurma, dr.Try("IDAnoEscolar", 0),
                                             PF, eSituacao.Pk_SituacaoMatricula, FN))
             Next

@@ -88,7 +88,7 @@ Namespace CalculoAverbSecundario
         End Sub
 
         Public Shared Function FundeHabilitacoesComMatricula(disciplinasDaMatricula As List(Of DTODisciplinasDaMatricula), disciplinasHabil As List(Of DTODisciplinaDaHabilitacao), anoLetivo As Integer, anoMatricula As Integer, idAluno As Integer) As List(Of DTODisciplinaDaHabilitacao)
-            Dim novaHab As List(Of DTODisciplinaDaHabilitacao) = Extensions.Clone(disciplinasHabil)
+            Dim novaHab As List(Of DTODisciplinaDaHabilitacao) = TalroZoExtensions.Clone(disciplinasHabil)
 
             Dim util As New GLOBAL_.UtilService
 

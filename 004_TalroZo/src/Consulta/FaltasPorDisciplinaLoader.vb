@@ -2,7 +2,7 @@ Imports ICSharpCode.SharpZipLib.Zip.Compression
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
-Imports TalroZo.EnsinoBasico.Configuracao
+Imports TalroZo.EnsinoBasico.ConfiguracaoEscola
 Imports BriteRix.DAL
 Imports BriteRix.DAL.FaltasService
 Imports BelmeRex.API
@@ -33,10 +33,10 @@ Namespace Consulta
 
             Dim faltasSvc As New EnsinoBasico.FaltasService()
             Dim aluno As Integer = pkMatricula
-            Dim confEscola As New Configuracao.Escola()
+            Dim confEscola As New ConfiguracaoEscola.Escola()
 
             Dim _turmaBO As New TurmaServiceNovoLayout
-            Dim configEscola As Configuracao.Escola.DTOConfiguracao = confEscola.Listar(1)
+            Dim configEscola As ConfiguracaoEscola.Escola.DTOConfiguracao = confEscola.Listar(1)
 
             'qcad vai na coluna fk_turma mas depois atribui ao turma na list :/
             Dim NIF = GLOBAL_.EscolaService.GetNIFEscola(1, AppItem.E_B)

@@ -65,7 +65,7 @@ Namespace Consulta
                 Return New List(Of InstrumentoDeAvaliacaoSybenia)
             End If
 
-            Dim avaliacoesService = New API("", AppItem.MaisSybenia)
+            Dim avaliacoesService = New MilaLia.Avaliacoes.V3.API("", AppItem.MaisSybenia)
 
             ' The turma must have a nivel de ensino, because First throws on an empty sequence.
             Dim ne = NivelDeEnsino.GetNivelEnsinoTurma(idTurma, AppItem.MaisSybenia).First
@@ -116,7 +116,7 @@ Namespace Consulta
             Next
 
 
-            Dim avaliacoesService = New API("", AppItem.MaisSybenia)
+            Dim avaliacoesService = New MilaLia.Avaliacoes.V3.API("", AppItem.MaisSybenia)
 
             Dim avaliacoes = avaliacoesService.ListarAvaliacoesDasActividades(idAluno.ToString, listaAtividades)
             Dim avaliacoesDictionary = avaliacoes.ToDictionaryKeepLast(Function(x) x.Actividade, Function(z) z)
@@ -281,7 +281,7 @@ Namespace Consulta
                 Return New List(Of InstrumentoDeAvaliacao)
             End If
 
-            Dim avaliacoesService = New API("", AplicacaoOrigem)
+            Dim avaliacoesService = New MilaLia.Avaliacoes.V3.API("", AplicacaoOrigem)
 
             ' Same requirement: the turma needs at least one nivel de ensino.
             Dim nivelEnsino = NivelDeEnsino.GetNivelEnsinoTurma(idTurma, AplicacaoOrigem).First
@@ -353,7 +353,7 @@ Namespace Consulta
                 .And(ProfessorTeste.Columns.AplicacaoOrigem).IsEqualTo(AppItem.BlocosEnsinoSecundario) _
                 .ExecuteTypedList(Of HelperTestes)()
 
-            Dim avaliacoesService As New API("", AppItem.BlocosEnsinoSecundario)
+            Dim avaliacoesService As New MilaLia.Avaliacoes.V3.API("", AppItem.BlocosEnsinoSecundario)
 
             'Ele pega somente a partir da data da primeira matricula na turma
             Dim nivel = NivelDeEnsino.GetNivelEnsinoTurma(idsTurmas.FirstOrDefault, AppItem.BlocosEnsinoSecundario).First
@@ -414,7 +414,7 @@ Namespace Consulta
             '#########
             'Parte 2: Pega todos os registos do banco atraves de uma consulta única
 
-            Dim avaliacoesService = New API("", AplicacaoOrigem)
+            Dim avaliacoesService = New MilaLia.Avaliacoes.V3.API("", AplicacaoOrigem)
 
             Dim avaliacoes = avaliacoesService.ListarAvaliacoesDasActividades(idAluno.ToString, listaAtividades)
             Dim avaliacoesDictionary = avaliacoes.ToDictionaryKeepLast(Function(x) x.Actividade, Function(z) z)

@@ -13,7 +13,7 @@ Namespace CriteriosDeAvaliacaoSybenia
         ''' ToList runs inside the Using, so the results are read before the session is disposed.
         ''' </summary>
         Private Shared Function GetSavedConfig(idCurriculo As Integer, AplicacaoOrigem As AppItem) As List(Of AnosCriteriosAvaliacao)
-            Using session = GLOBAL_.DB.GetSession()
+            Using session = GLOBAL_.DBSiso.GetSession()
                 Dim savedCriteriosCurriculo = session.Query(Of AnosCriteriosAvaliacao).Where(Function(x) x.IDCurriculo = idCurriculo AndAlso x.AplicacaoOrigem = AplicacaoOrigem).ToList()
 
                 Return savedCriteriosCurriculo
@@ -21,7 +21,7 @@ Namespace CriteriosDeAvaliacaoSybenia
         End Function
 
         Public Shared Sub ApagaCriteriosDoDominio(idDominio As Integer)
-            Using session = GLOBAL_.DB.GetSession()
+            Using session = GLOBAL_.DBSiso.GetSession()
                 ' The domain sits inside each record's Dominios list, so all records are loaded
                 ' and filtered here.
                 Dim anosCriterios As IList(Of AnosCriteriosAvaliacao) = session.Query(Of AnosCriteriosAvaliacao).ToList()
@@ -38,7 +38,7 @@ Namespace CriteriosDeAvaliacaoSybenia
         Public Shared Sub Save(anosCriterios As IEnumerable(Of Models.AnosCriteriosAvaliacao))
             For Each AnoCriteriosAvaliacao In anosCriterios
                 ' Each item gets its own session, so the items are not written as a single unit.
-                Using session = GLOBAL_.DB.GetSession()
+                Using session = GLOBAL_.DBSiso.GetSession()
                     ' Id 0 marks a record never stored, so it is inserted; any other Id is
                     ' updated.
                     If AnoCriteriosAvaliacao.Id = 0 Then
@@ -88,7 +88,7 @@ Namespace CriteriosDeAvaliacaoSybenia
 
             If hasUpdated Then Exit Sub
 
-            Using session = GLOBAL_.DB.GetSession()
+            Using session = GLOBAL_.DBSiso.GetSession()
                 Try
 
                     ' The _ALL flag is stored True only after the index regeneration succeeds; on
@@ -114,7 +114,7 @@ Namespace CriteriosDeAvaliacaoSybenia
             ' Either the global _ALL flag or this year's own flag skips the work.
             If HasUpdatedAplicacaoCriterios(anoLectivo) Then Return True
 
-            Using session = GLOBAL_.DB.GetSession()
+            Using session = GLOBAL_.DBSiso.GetSession()
                 ' The year filter runs in memory after ToEnumerable, so every stored record is
                 ' read.
                 Dim allCrit = session.Query(Of AnosCriteriosAvaliacao).ToEnumerable().Where(Function(x) x.AnoLetivo = anoLectivo)
@@ -176,7 +176,7 @@ Namespace CriteriosDeAvaliacaoSybenia
         Public Shared Sub UpdateAplicacaoCriteriosAll()
             Dim key As String = "CriteriosAvaliacaoHelper.UpdateAplicacaoCriterios_ALL"
 
-            Using session = GLOBAL_.DB.GetSession()
+            Using session = GLOBAL_.DBSiso.GetSession()
                 Dim allCrit = session.Query(Of AnosCriteriosAvaliacao).ToEnumerable()
 
                 Dim critEmpty = allCrit.Where(Function(x) IsNothing(x.AplicacaoOrigem) OrElse x.AplicacaoOrigem = 0)

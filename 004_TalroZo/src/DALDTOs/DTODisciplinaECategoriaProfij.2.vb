@@ -1,14 +1,11 @@
 Imports TalroZo.InovarProfij
 
 Namespace DALDTOs
-Public Class DTODisciplinaECategoriaProfij
+Partial Public Class DTODisciplinaECategoriaProfij
 
-    Public Property Pk_Disciplina As Integer
     Public Property NomeReduzido As String
     Public Property NomeExtenso As String
     Public Property Categoria As Componente
-    Public Property Fk_Ano As Integer
-    Public Property CargaHoraria As Integer
     Public Property MostraDisciplinaNaPauta As Boolean
 
 

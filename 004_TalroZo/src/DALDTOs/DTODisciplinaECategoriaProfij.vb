@@ -3,7 +3,7 @@ Namespace DALDTOs
     ''' A subject with its component, year and hour load. The constructor parameters start with an
     ''' underscore, and _carga is exposed as CargaHoraria, a Double, so fractional values are kept.
     ''' </summary>
-    Public Class DTODisciplinaECategoriaProfij
+    Partial Public Class DTODisciplinaECategoriaProfij
 
         Public Sub New(ByVal _componente As TalroZo.InovarProfij.Componente, ByVal _pkDisciplina As Int32, ByVal _disciplina As String, ByVal _fkAno As Integer, ByVal _disciplinaExtenso As String, ByVal _carga As Double, ByVal _fkGrupoOpcaoDisciplinar As Integer)
             Me.Componente = _componente

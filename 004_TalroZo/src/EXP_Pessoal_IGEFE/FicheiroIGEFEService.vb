@@ -900,19 +900,19 @@ Namespace EXP_Pessoal_IGEFE
                                 Case "FichPessoal.json"
                                     ' Encoding.Default is the system ANSI code page on .NET
                                     ' Framework.
-                                    LFichPessoal = Extensions.TryGetJsonListFromString(Of JS_Pessoal)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
+                                    LFichPessoal = TalroZoExtensions.TryGetJsonListFromString(Of JS_Pessoal)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
 
                                 Case "FichVencimento.json"
-                                    LFichVenc = Extensions.TryGetJsonListFromString(Of JS_ReciboVencimento)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
+                                    LFichVenc = TalroZoExtensions.TryGetJsonListFromString(Of JS_ReciboVencimento)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
 
                                 Case "FichAssiduidade.json"
-                                    LFichAssid = Extensions.TryGetJsonListFromString(Of JS_Ausencia)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
+                                    LFichAssid = TalroZoExtensions.TryGetJsonListFromString(Of JS_Ausencia)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
 
                                 Case "FichTempoServico.json"
-                                    LFichTempoServ = Extensions.TryGetJsonListFromString(Of JS_TempoServico)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
+                                    LFichTempoServ = TalroZoExtensions.TryGetJsonListFromString(Of JS_TempoServico)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
 
                                 Case "FichCessacaoFuncoes.json"
-                                    LFichCessacao = Extensions.TryGetJsonListFromString(Of JS_Cessacao)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
+                                    LFichCessacao = TalroZoExtensions.TryGetJsonListFromString(Of JS_Cessacao)(GetConteudo_Ficheiro(stmArchive, buff.Length, Encoding.Default))
 
                             End Select
                         End While

@@ -107,7 +107,7 @@ Public Class ActasService
 
     Public Function GravaActaEquipaPegagogica(pkacta As Integer, pkTurma As Integer, data As Date, hora As String, pkPresidente As Integer,
                                               pkSecretario As Integer, textoacta As String, bloqueada As Boolean,
-                                              lactas As List(Of DALDTOs.DTOActasOrdemTrabalho), loutros As List(Of DALDTOs.DTOActasOutrosElementos),
+                                              lactas As List(Of BriteRix.DALDTOs.DTOActasOrdemTrabalho), loutros As List(Of BriteRix.DALDTOs.DTOActasOutrosElementos),
                                               numAta As Integer, idSala As Integer) As Integer
 
         ' The minute is saved first because its key is copied into every agenda item and member
@@ -158,9 +158,9 @@ Public Class ActasService
     ''' Lists the teachers of the class's modules and UFCD modules, plus the mediator teacher,
     ''' sorted by full name.
     ''' </summary>
-    Public Function DaListaProfessoresTurma(ByVal pkTurma As Integer) As List(Of DALDTOs.DTOProfessores)
+    Public Function DaListaProfessoresTurma(ByVal pkTurma As Integer) As List(Of BriteRix.DALDTOs.DTOProfessores)
 
-        Dim listaprofs As New List(Of DALDTOs.DTOProfessores)
+        Dim listaprofs As New List(Of BriteRix.DALDTOs.DTOProfessores)
         Dim oUTIL As New GLOBAL_.UtilService
 
         Dim seld As String = "select mp.Fk_Professor from M_Turma join M_ModuloTurma mt on Pk_Turma = mt.Fk_Turma "
@@ -193,7 +193,7 @@ Public Class ActasService
                 proc = i.NumeroDeProcesso
             End If
 
-            listaprofs.Add(New DALDTOs.DTOProfessores(i.Nome, nomereduzido, i.NumeroContribuinte, i.Email, i.Fk_Escola, i.Pk_Professor, i.Telefone, i.NumID, i.Apagado, i.Fk_Pessoal, oUTIL.TryGetValue(i.ProfessorExternoEscola, False), proc, ""))
+            listaprofs.Add(New BriteRix.DALDTOs.DTOProfessores(i.Nome, nomereduzido, i.NumeroContribuinte, i.Email, i.Fk_Escola, i.Pk_Professor, i.Telefone, i.NumID, i.Apagado, i.Fk_Pessoal, oUTIL.TryGetValue(i.ProfessorExternoEscola, False), proc, ""))
 
         Next
 

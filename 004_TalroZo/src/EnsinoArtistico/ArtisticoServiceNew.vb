@@ -1174,7 +1174,7 @@ Public Class ArtisticoServiceNew
         'APURAR AS DISCIPLINAS QUE NAO ESTAO NO CURRICULO
         Dim lDisciplinas As New List(Of DTOHabilitacoesSecundarioNotasArt)
         ' Collected first and removed afterwards, so the list being iterated is never modified.
-        For Each dTO In listaDeDisciplinas
+        For Each dTO As DTOHabilitacoesSecundarioNotasArt In listaDeDisciplinas
             Dim row = dtDisciplina.Select(MatrizCurricular.Columns.Fk_Disciplina & " = " & dTO.FK_Disciplina)
             If row.Length = 0 Then
                 lDisciplinas.Add(dTO)
@@ -1183,7 +1183,7 @@ Public Class ArtisticoServiceNew
         For Each remVal In lDisciplinas
             lApuradas.Remove(remVal)
         Next
-        For Each dTO In lApuradas
+        For Each dTO As DTOHabilitacoesSecundarioNotasArt In lApuradas
             'Codigo para esquivar as algumas situaçoes de notas infernais dos exames afetados por pandemia
             If dTO.FK_Disciplina = 11 Or dTO.FK_Disciplina = 12 Or dTO.FK_Disciplina = 1006 Then Continue For
             ' A subject with no type has no distribution pattern to match, so it neither passes

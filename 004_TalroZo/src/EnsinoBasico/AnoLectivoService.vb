@@ -470,20 +470,20 @@ Namespace EnsinoBasico
 
 
         End Sub
-        Public Function DaTemposLectivos(idEscolaAgrupamento As Integer, IDAnoLectivo As Integer, idNivelEnsino As Integer) As List(Of DALDTOs.DTOTemposLectivos)
+        Public Function DaTemposLectivos(idEscolaAgrupamento As Integer, IDAnoLectivo As Integer, idNivelEnsino As Integer) As List(Of BriteRix.DALDTOs.DTOTemposLectivos)
             Dim _lista = SQL.Q(BdItem.MilaLia, InovarDal.DALIDENT.DB.Select().From(InovarDal.DALIDENT.AnoLectivoTempoLectivo.Schema) _
                                         .InnerJoin(InovarDal.DALIDENT.EscolasAgrupamentoNivelEnsino.Pk_EscolasAgrupamentoNivelEnsinoColumn, InovarDal.DALIDENT.AnoLectivoTempoLectivo.Fk_EscolaAgrupamentoNivelEnsinoColumn).BuildSqlStatement() & " WHERE " & InovarDal.DALIDENT.AnoLectivoTempoLectivo.Columns.Fk_AnoLectivo & " = @IDAnoLectivo  AND " & InovarDal.DALIDENT.EscolasAgrupamentoNivelEnsino.Fk_EscolaAgrupamentoColumn.QualifiedName & " = @idEscolaAgrupamento  AND " & InovarDal.DALIDENT.EscolasAgrupamentoNivelEnsino.Columns.Fk_NivelEnsino & " = @idNivelEnsino ",
-                                Parameter("IDAnoLectivo", IDAnoLectivo), Parameter("idEscolaAgrupamento", idEscolaAgrupamento), Parameter("idNivelEnsino", idNivelEnsino)).ToTypedList(Of DALDTOs.DTOTemposLectivos)()
+                                Parameter("IDAnoLectivo", IDAnoLectivo), Parameter("idEscolaAgrupamento", idEscolaAgrupamento), Parameter("idNivelEnsino", idNivelEnsino)).ToTypedList(Of BriteRix.DALDTOs.DTOTemposLectivos)()
             ' When the class's level has no slots of its own, the default template (key 0) is
             ' returned.
             If _lista.Count > 0 Then Return _lista
             Return DaListaTemposLectivosDefault()
         End Function
-        Public Function DaListaTemposLectivosDefault() As List(Of DALDTOs.DTOTemposLectivos)
+        Public Function DaListaTemposLectivosDefault() As List(Of BriteRix.DALDTOs.DTOTemposLectivos)
             Return InovarDal.DALIDENT.DB.Select().From(InovarDal.DALIDENT.AnoLectivoTempoLectivo.Schema) _
-                          .Where(InovarDal.DALIDENT.AnoLectivoTempoLectivo.Columns.Fk_EscolaAgrupamentoNivelEnsino).IsEqualTo(0).ExecuteTypedList(Of DALDTOs.DTOTemposLectivos)()
+                          .Where(InovarDal.DALIDENT.AnoLectivoTempoLectivo.Columns.Fk_EscolaAgrupamentoNivelEnsino).IsEqualTo(0).ExecuteTypedList(Of BriteRix.DALDTOs.DTOTemposLectivos)()
         End Function
-        Public Function DaTemposLectivos(Optional pkTurma As Integer = 0) As List(Of DALDTOs.DTOTemposLectivos)
+        Public Function DaTemposLectivos(Optional pkTurma As Integer = 0) As List(Of BriteRix.DALDTOs.DTOTemposLectivos)
             Dim _pkEscola As Integer = 0
             Dim _pkNivel As Integer = 0
             Dim _pkAno As Integer = 0
@@ -532,7 +532,7 @@ Namespace EnsinoBasico
             Return _return
         End Function
 
-        Public Sub GravaTemposLectivosDefault(tempos As List(Of DALDTOs.DTOTemposLectivos))
+        Public Sub GravaTemposLectivosDefault(tempos As List(Of BriteRix.DALDTOs.DTOTemposLectivos))
             Dim _lista = (New InovarDal.DALIDENT.AnoLectivoTempoLectivoCollection()).Where(InovarDal.DALIDENT.AnoLectivoTempoLectivo.Columns.Fk_EscolaAgrupamentoNivelEnsino, 0).Load()
             For Each _tl In _lista
                 ' Only existing template rows are updated. Incoming slots with no matching Tempo

@@ -31,7 +31,7 @@ Public Class AnoLectivoServiceNovoLayout
     ''' Grava List<DTOTemposLectivos> para o AnoLectivo
     ''' </summary>
     ''' <param name="lTempos">Lista de DTOTemposLectivos a gravar</param>
-    Sub GravaTemposLectivosDefault(lTempos As List(Of DALDTOs.DTOTemposLectivos))
+    Sub GravaTemposLectivosDefault(lTempos As List(Of BriteRix.DALDTOs.DTOTemposLectivos))
         Dim lATT As New DALIDENT.AnoLectivoTempoLectivoCollection
         For Each Tem In lTempos
             ' Loading by key keeps the other columns of each row; only the start and end times

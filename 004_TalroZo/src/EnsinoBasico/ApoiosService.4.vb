@@ -22,8 +22,8 @@ Partial Public Class ApoiosService
 
 #Region "PROXIES - PASTA APOIOS"
 
-    Public Function DaListaAlunosProfessor(pkProfessor As Integer, pksTurma As Integer, pkDisciplina As Integer, pksOfertaTurno As Integer(), anoLectivo As Integer, Optional excluiNF As Boolean = False) As List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
-        Dim resultado As New List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+    Public Function DaListaAlunosProfessor(pkProfessor As Integer, pksTurma As Integer, pkDisciplina As Integer, pksOfertaTurno As Integer(), anoLectivo As Integer, Optional excluiNF As Boolean = False) As List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+        Dim resultado As New List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
 
         ' Grouping by every selected column works like SELECT DISTINCT. Rows that differ in any
         ' grouped column stay separate.
@@ -97,7 +97,7 @@ Partial Public Class ApoiosService
                 idadeAluno = utilServices.CalculaIdade(aluno.Nascimento.Date, utilServices.CDateMinha("01-09-" & anoLectivo))
             End If
 
-            resultado.Add(New DALDTOs.DTOAlunosDaDisciplinaDoProfessor(row.Try("NumeroOrdem", 0),
+            resultado.Add(New BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor(row.Try("NumeroOrdem", 0),
                                                                        row.Try("IDAluno", 0),
                                                                        aluno.Nome,
                                                                        idadeAluno,
@@ -140,8 +140,8 @@ Partial Public Class ApoiosService
     End Function
 
     ''' <summary> Listar os alunos em apoio com uma ficha aberta, a frequentar alguma disciplina de apoio de um determinado professor </summary>
-    Public Function DaListaAulasApoio(idProfessor As Integer, anoLectivo As Integer) As List(Of DALDTOs.DTOAlunoEmApoio)
-        Dim resultado As New List(Of DALDTOs.DTOAlunoEmApoio)()
+    Public Function DaListaAulasApoio(idProfessor As Integer, anoLectivo As Integer) As List(Of BriteRix.DALDTOs.DTOAlunoEmApoio)
+        Dim resultado As New List(Of BriteRix.DALDTOs.DTOAlunoEmApoio)()
 
         Dim selectPart = DB.Select(
               "Distinct " & Turma.Columns.Fk_Ano & " AS IDAno",
@@ -217,7 +217,7 @@ Partial Public Class ApoiosService
 
             ' The class label is the year name, a space and the class name, such as "5º" and "A"
             ' giving "5º A". A missing year leaves a leading space.
-            resultado.Add(New DALDTOs.DTOAlunoEmApoio(
+            resultado.Add(New BriteRix.DALDTOs.DTOAlunoEmApoio(
                         linha.Try("Pk_FichaApoio", 0),
                         numProceso,
                         IDAluno,

@@ -222,10 +222,10 @@ Namespace EnsinoBasico
 
         Public Sub GravaMatrizEDistribuicaoNovasDisciplinas(lista As Dictionary(Of Integer, String), pkCurso As Integer, fkEscola As Integer, ordem As Integer, anoLectivo As Integer, pkTurma As Integer, user As String, ip As String)
             'Vamos usar para isto o matrizCursoService
-            Dim mm = New MatrizCurricular.Curso.Service(user, ip)
+            Dim mm = New MatrizCurricularCurso.Service(user, ip)
             ' Only the keys of lista are used, as subject ids. The service receives them for
             ' pkCurso and anoLectivo.
-            mm.GravarNovasDisciplinasNoCurso((From x In lista Select New MatrizCurricular.Curso.DTO.MatrizCurso With {.PK_Disciplina = x.Key}), pkCurso, anoLectivo)
+            mm.GravarNovasDisciplinasNoCurso((From x In lista Select New MatrizCurricularCurso.DTO.MatrizCurso With {.PK_Disciplina = x.Key}), pkCurso, anoLectivo)
         End Sub
 
         ''' <summary>

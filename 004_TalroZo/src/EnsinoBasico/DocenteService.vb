@@ -129,7 +129,7 @@ Public Class DocenteService
     ''' Always returns a DTO. For an unknown key nothing is saved, and a missing process number
     ''' becomes 0.
     ''' </summary>
-    Public Function ActivarDocente(ByVal pkProfessor As Integer, UtilizadorLOG As String) As DALDTOs.DTOProfessores
+    Public Function ActivarDocente(ByVal pkProfessor As Integer, UtilizadorLOG As String) As BriteRix.DALDTOs.DTOProfessores
         Dim doc As New Professor(pkProfessor)
         doc.Apagado = False
         If Not doc.IsNew Then
@@ -142,7 +142,7 @@ Public Class DocenteService
             nProcesso = doc.NumeroDeProcesso
         End If
 
-        Return New DALDTOs.DTOProfessores(doc.Nome, doc.NomeReduzido, doc.NumeroContribuinte, doc.Email, doc.Fk_Escola, doc.Pk_Professor, doc.Telefone, doc.NumID, doc.Apagado, doc.Fk_Pessoal, doc.ProfessorExternoEscola, nProcesso, "")
+        Return New BriteRix.DALDTOs.DTOProfessores(doc.Nome, doc.NomeReduzido, doc.NumeroContribuinte, doc.Email, doc.Fk_Escola, doc.Pk_Professor, doc.Telefone, doc.NumID, doc.Apagado, doc.Fk_Pessoal, doc.ProfessorExternoEscola, nProcesso, "")
     End Function
 
 
@@ -261,7 +261,7 @@ Public Class DocenteService
 
 #Region "Metodos novos APRESENTACAO"
 
-    Public Function GravaDocenteImportacao(docente As DALDTOs.DTOProfessores, LGrupos As List(Of String), user As String, ip As String) As Integer
+    Public Function GravaDocenteImportacao(docente As BriteRix.DALDTOs.DTOProfessores, LGrupos As List(Of String), user As String, ip As String) As Integer
         Dim u As New GLOBAL_.UtilService
         Dim p As New Professor(docente.PK_Professor)
         ' Only an existing record is logged before the merge.

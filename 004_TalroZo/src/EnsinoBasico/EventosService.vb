@@ -63,7 +63,7 @@ Public Class EventosService
 
         ' Newest first. Sources that add events in another order, such as by student name, get
         ' their final order only from this sort.
-        l.Sort(New DALDTOs.ComparadorDTOEventoDecrescenteDataTempo)
+        l.Sort(New BriteRix.DALDTOs.ComparadorDTOEventoDecrescenteDataTempo)
 
         Return l
 

@@ -6,7 +6,7 @@ Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.GLOBAL_
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 Imports TalroZo.EnsinoBasico.Sumarios
 
 Namespace EnsinoBasico
@@ -294,7 +294,7 @@ DB.Select(Horario.Columns.Pk_Horario & " Pk_Horario",
         Dim mUtilService As New GLOBAL_.UtilService
 
         ' Built over the whole date range, so each slot is then checked against the same data.
-        Dim mProfessorChecker As New EnsinoBasico.Professor.ProfessorFaltasChecker(mintervaloInicio.Date, mintervalotermo.Date, pkProfessor)
+        Dim mProfessorChecker As New EnsinoBasico.PresencasProfessor.ProfessorFaltasChecker(mintervaloInicio.Date, mintervalotermo.Date, pkProfessor)
 
         ' The query compares Dia against the bounds' dates only. On the first and last day it can
         ' return slots outside the hour window, which the IsBetween check below removes.

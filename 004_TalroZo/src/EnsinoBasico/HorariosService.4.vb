@@ -11,7 +11,7 @@ Imports MilaLia.Core.SQL
 Imports MilaLia.E360WsProxy
 Imports MilaLia.Utilizadores
 Imports TalroZo.DALDTOs
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 Imports TalroZo.GLOBAL_
 Imports SubSonic
 Imports System.Data.SqlClient

@@ -90,7 +90,7 @@ Public Class ImagensService
     ''' Marked obsolete as an error: any call to this member fails to compile.
     ''' </summary>
     <Obsolete("Usar EnsinoBasico.SumariosAnexosService.GetAnexosSumario", True)>
-    Public Function DaListaDocumentosSumario(pkSumario As Integer, keyAulasConj As String) As List(Of DALDTOs.DTODocumentosSumario)
+    Public Function DaListaDocumentosSumario(pkSumario As Integer, keyAulasConj As String) As List(Of BriteRix.DALDTOs.DTODocumentosSumario)
 
         Dim Lista As New DALIMAGENS.DocumentosSumarioCollection
         If Not keyAulasConj.NullOrEmpty Then
@@ -99,7 +99,7 @@ Public Class ImagensService
             Lista = DB.Select.From(DocumentosSumario.Schema).Where(DocumentosSumario.Columns.Fk_Sumario).IsEqualTo(pkSumario).OrderAsc(DocumentosSumario.Columns.NomeFicheiro).ExecuteAsCollection(Of DocumentosSumarioCollection)()
         End If
 
-        Dim Result As New List(Of DALDTOs.DTODocumentosSumario)
+        Dim Result As New List(Of BriteRix.DALDTOs.DTODocumentosSumario)
 
         Dim util As New GLOBAL_.UtilService
 
@@ -108,7 +108,7 @@ Public Class ImagensService
             ' A null document becomes an empty byte array in the DTO.
             Dim _Documento As Byte() = util.TryGetValue(DocumentoSumario.Documento, New Byte() {})
 
-            Result.Add(New DALDTOs.DTODocumentosSumario(DocumentoSumario.Pk_DocumentoSumario, DocumentoSumario.Fk_Sumario, DocumentoSumario.NomeFicheiro, DocumentoSumario.Descricao, _Documento))
+            Result.Add(New BriteRix.DALDTOs.DTODocumentosSumario(DocumentoSumario.Pk_DocumentoSumario, DocumentoSumario.Fk_Sumario, DocumentoSumario.NomeFicheiro, DocumentoSumario.Descricao, _Documento))
 
         Next
 
@@ -117,7 +117,7 @@ Public Class ImagensService
     End Function
 
     <Obsolete("Usar EnsinoBasico.SumariosAnexosService.GetAnexosSumario", True)>
-    Public Function DaDadosDocumentoSumario(IDDocumentoSumario As Integer) As DALDTOs.DTODocumentosSumario
+    Public Function DaDadosDocumentoSumario(IDDocumentoSumario As Integer) As BriteRix.DALDTOs.DTODocumentosSumario
 
         Dim Tabela As DataSet = DB.Select.From(DocumentosSumario.Schema).Where(DocumentosSumario.Columns.Pk_DocumentoSumario).IsEqualTo(IDDocumentoSumario).ExecuteDataSet()
 
@@ -433,7 +433,7 @@ Public Class ImagensService
     ''' Reads LogotiposRelatoriosProfissional and fills only the three logos; positions and print
     ''' flags keep the constructor defaults.
     ''' </summary>
-    Public Function DaLogotiposRelatoriosProfissionalByte(IDEscola As Integer) As DalDtos.DTOLogotiposRelatoriosByte
+    Public Function DaLogotiposRelatoriosProfissionalByte(IDEscola As Integer) As BriteRix.DALDTOs.DTOLogotiposRelatoriosByte
 
         Dim logoRel As New DTOLogotiposRelatoriosByte(Nothing, Nothing, "C", Nothing, "D", "D", True, True, True)
         Dim util As New GLOBAL_.UtilService

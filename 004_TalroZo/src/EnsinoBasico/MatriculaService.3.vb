@@ -66,7 +66,7 @@ Partial Class MatriculaService
         Return items
     End Function
 
-    Public Function ListarDisciplinaEAluno(pkLinhaMatricula As Integer) As Matricula.DTO.MatriculaEDisciplina
+    Public Function ListarDisciplinaEAluno(pkLinhaMatricula As Integer) As MatriculaDTO.MatriculaEDisciplina
         Using tDadosDisc As DataTable = _
            DALENSINOBASICO.DB.Select(Disciplina.Columns.NomeExtenso & " Disciplina", _
                        InovarDal.DALENSINOBASICO.Matricula.Columns.Fk_Aluno & " PK_Aluno", _
@@ -90,13 +90,13 @@ Partial Class MatriculaService
                            .LeftOuterJoin(CorrespondenciaTipoDisciplinasSecundario.Fk_MatrizCurricularColumn, MatrizCurricular.Pk_MatrizCurricularColumn) _
                            .Where(LinhaMatricula.Columns.Pk_LinhaMatricula).IsEqualTo(pkLinhaMatricula).ExecuteDataSet().Tables(0)
             ' When no line matches, an empty DTO is returned instead of Nothing.
-            If tDadosDisc.Rows.Count = 0 Then Return New Matricula.DTO.MatriculaEDisciplina
+            If tDadosDisc.Rows.Count = 0 Then Return New MatriculaDTO.MatriculaEDisciplina
             ' Only the first row is used. The left join on
             ' CorrespondenciaTipoDisciplinasSecundario can return several rows, or none, in which
             ' case PK_TipoDisciplina falls back to 0.
             Dim dr As DataRow = tDadosDisc.Rows(0)
 
-            Dim medResult As New Matricula.DTO.MatriculaEDisciplina
+            Dim medResult As New MatriculaDTO.MatriculaEDisciplina
             medResult.Disciplina = dr.Try("Disciplina")
             medResult.PK_Aluno = dr.Try("PK_Aluno", 0)
             medResult.PK_Disciplina = dr.Try("PK_Disciplina", 0)

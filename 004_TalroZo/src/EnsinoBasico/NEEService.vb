@@ -374,13 +374,13 @@ Namespace EnsinoBasico
                                                                 pkDisciplina As Integer,
                                                                 pksOfertaTurno As IEnumerable(Of Integer),
                                                                 Optional excluiNF As Boolean = False
-                                                                ) As List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+                                                                ) As List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
 
             ' Ids of zero or below are ignored. When none are left, no shift-offer filter is
             ' applied at all, so an empty list or a list like {0, -1} returns the pupils of every
             ' shift offer of this teacher's subject in the class.
             Dim ofertasTurnoSEL As IEnumerable(Of Integer) = pksOfertaTurno.Where(Function(x) x > 0)
-            Dim returnList As New List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+            Dim returnList As New List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
             Dim q As SubSonic.SqlQuery = DALENSINOBASICO.DB.Select(
                                                         New SubSonic.Aggregate(DALENSINOBASICO.Matricula.NumeroOrdemTurmaColumn, "NumeroOrdem", SubSonic.AggregateFunction.GroupBy),
                                                         New SubSonic.Aggregate(DALENSINOBASICO.Matricula.Fk_AlunoColumn, "IDAluno", SubSonic.AggregateFunction.GroupBy),
@@ -447,7 +447,7 @@ Namespace EnsinoBasico
                     ' birth date the age stays 0.
                     idade = servicoUtil.CalculaIdade(curAluno.Nascimento.Date, New Date(loadedTurma.AnoLectivo, 9, 1))
                 End If
-                returnList.Add(New DALDTOs.DTOAlunosDaDisciplinaDoProfessor(
+                returnList.Add(New BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor(
                                DataRows.Try(curRow, "NumeroOrdem", 0),
                                aluno,
                                curAluno.Nome,
@@ -471,9 +471,9 @@ Namespace EnsinoBasico
         ''' enrolments in any situation are returned. The inner joins still require a teacher row on
         ''' the pupil's shift offer.
         ''' </summary>
-        Public Function DaListaAlunosEscola(idEscola As Integer, Optional ByVal excluiNF As Boolean = False) As List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+        Public Function DaListaAlunosEscola(idEscola As Integer, Optional ByVal excluiNF As Boolean = False) As List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
 
-            Dim returnList As New List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+            Dim returnList As New List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
             Dim q As SubSonic.SqlQuery = DALENSINOBASICO.DB.Select(
                                                         New SubSonic.Aggregate(DALENSINOBASICO.Matricula.NumeroOrdemTurmaColumn, "NumeroOrdem", SubSonic.AggregateFunction.GroupBy),
                                                         New SubSonic.Aggregate(DALENSINOBASICO.Matricula.Fk_AlunoColumn, "IDAluno", SubSonic.AggregateFunction.GroupBy),
@@ -525,7 +525,7 @@ Namespace EnsinoBasico
                 If IsDate(curAluno.Nascimento) Then
                     idade = servicoUtil.CalculaIdade(curAluno.Nascimento.Date, New Date(loadedTurma.AnoLectivo, 9, 1))
                 End If
-                returnList.Add(New DALDTOs.DTOAlunosDaDisciplinaDoProfessor(
+                returnList.Add(New BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor(
                                DataRows.Try(curRow, "NumeroOrdem", 0),
                                aluno,
                                curAluno.Nome,

@@ -3,7 +3,7 @@ Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.[Shared]
 Imports TalroZo.EnsinoBasico.SimNaoService
 Imports TalroZo.EnsinoBasico.TurmaServiceNovoLayout
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 Imports TalroZo.GLOBAL_.Profissional
 Imports TalroZo.Semestres
 

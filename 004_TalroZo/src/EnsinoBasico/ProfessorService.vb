@@ -4,6 +4,7 @@ Imports InovarDal
 Imports InovarDal.model
 Imports Ionic.Zip
 Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports InovarDal.DALMISI
@@ -70,7 +71,7 @@ Partial Public Class ProfessorService
     ''' Shortcut that passes subject 0 and an empty shift list.
     ''' </summary>
     Public Function DaListaAlunosProfessor(pkProfessor As Integer, pkTurma As Integer, preenchePercentagemFaltas As Boolean,
-                                           vocacionalContagemPorHoras As Boolean, usaSemestres As Boolean) As List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+                                           vocacionalContagemPorHoras As Boolean, usaSemestres As Boolean) As List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
         Return DaListaAlunosProfessor(pkProfessor, pkTurma, 0, New List(Of Integer), preenchePercentagemFaltas, True, vocacionalContagemPorHoras, usaSemestres)
     End Function
 
@@ -79,11 +80,11 @@ Partial Public Class ProfessorService
     ''' filtered to pkDisciplina.
     ''' </summary>
     Public Function DaListaAlunosProfessor(pkProfessor As Integer, pkTurma As Integer, pkDisciplina As Integer, pksOfertaTurno As List(Of Integer), preenchePercentagemFaltas As Boolean,
-                                           vocacionalContagemPorHoras As Boolean, usaSemestres As Boolean, excluirNF As Boolean) As List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+                                           vocacionalContagemPorHoras As Boolean, usaSemestres As Boolean, excluirNF As Boolean) As List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
         Return DaListaAlunosProfessor(pkProfessor, pkTurma, pkDisciplina, pksOfertaTurno, preenchePercentagemFaltas, False, vocacionalContagemPorHoras, usaSemestres, excluirNF)
     End Function
     Public Function DaListaAlunosProfessor(pkProfessor As Integer, pkTurma As Integer, pkDisciplina As Integer, pksOfertaTurno As List(Of Integer), preenchePercentagemFaltas As Boolean,
-                                           IgnorarDisciplinaSeProfessor As Boolean,vocacionalContagemPorHoras As Boolean, usaSemestres As Boolean, excluirNF As Boolean) As List(Of DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+                                           IgnorarDisciplinaSeProfessor As Boolean,vocacionalContagemPorHoras As Boolean, usaSemestres As Boolean, excluirNF As Boolean) As List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
         'Remoção dos registos com valor 0 na lista
         pksOfertaTurno.RemoveAll(Function(x) x = 0)
         ' RemoveAll above changes the caller's own list, so the caller also loses its zeros. If
@@ -248,7 +249,7 @@ Partial Public Class ProfessorService
     ''' dataTermo therefore matches only if its time part is midnight. The values go in as
     ''' parameters, not concatenated text.
     ''' </summary>
-    Public Function DaListaAvaliacoesAluno(matriculaId As Integer, dataInicio As Date, dataTermo As Date) As List(Of DalDTOs.DTOAvaliacoesAlunoMatricula)
+    Public Function DaListaAvaliacoesAluno(matriculaId As Integer, dataInicio As Date, dataTermo As Date) As List(Of BriteRix.DALDTOs.DTOAvaliacoesAlunoMatricula)
         Dim result As New List(Of DTOAvaliacoesAlunoMatricula)
 
         Dim utilServ As New GLOBAL_.UtilService
@@ -289,7 +290,7 @@ Partial Public Class ProfessorService
     End Function
     Public Function DaListaAvaliacoesAlunoProfessor(IDMatricula As Integer,
                                                     IDProfessor As Integer,
-                                                    IDDisciplina As Integer) As List(Of DalDTOs.DTOAvaliacoesAlunoMatricula)
+                                                    IDDisciplina As Integer) As List(Of BriteRix.DALDTOs.DTOAvaliacoesAlunoMatricula)
         Dim result As List(Of DTOAvaliacoesAlunoMatricula) = New List(Of DTOAvaliacoesAlunoMatricula)()
         Dim dsAvaliacoesAluno As DataSet = New DataSet
         ' With IDProfessor 0, every record of the enrolment is returned and IDDisciplina is

@@ -102,7 +102,7 @@ Partial Public Class ProfessorServiceNovoLayout
 
     End Function
 
-    Public Function DaListaProfessoresTurma(pkTurma As Integer) As List(Of DALDTOs.DTOProfessoresDaDisciplina)
+    Public Function DaListaProfessoresTurma(pkTurma As Integer) As List(Of BriteRix.DALDTOs.DTOProfessoresDaDisciplina)
         ' Grouping by every selected column removes duplicate rows. Inactive assignments are
         ' included here and the flag is returned as Activo.
         Dim dt As DataTable = DB.Select(SubsonicExtensions.Group(OfertaProfessor.ActivoColumn, "Activo"),
@@ -118,12 +118,12 @@ Partial Public Class ProfessorServiceNovoLayout
             .InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn) _
             .Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteDataSet().Tables(0)
 
-        Dim dtOut As New List(Of DALDTOs.DTOProfessoresDaDisciplina)
+        Dim dtOut As New List(Of BriteRix.DALDTOs.DTOProfessoresDaDisciplina)
 
         Dim dicProfessores = UtilService.DaIdentProfs(DataTables.Distinct(dt, "Fk_Professor"))
 
         For Each dr As DataRow In dt.Rows
-            dtOut.Add(New DALDTOs.DTOProfessoresDaDisciplina(
+            dtOut.Add(New BriteRix.DALDTOs.DTOProfessoresDaDisciplina(
                 DataRows.Try(dr, "Pk_OfertaProfessor", 0),
                 DataRows.Try(dr, "Pk_OfertaCurricular", 0),
                 DataRows.Try(dr, "Fk_Professor", 0),

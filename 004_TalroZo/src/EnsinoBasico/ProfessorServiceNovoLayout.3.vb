@@ -198,11 +198,11 @@ Partial Public Class ProfessorServiceNovoLayout
     ''' Returns one entry per student with a support record for this professor, discipline, group
     ''' and school year.
     ''' </summary>
-    Public Function DaListaAlunosApoioIndividual(ByVal pkProfessor As Integer, ByVal pkDisciplina As Integer, ByVal grupo As String, ByVal anoLectivo As Integer) As List(Of DALDTOs.DTOAlunoEmApoio)
-        Dim lRes As New List(Of DALDTOs.DTOAlunoEmApoio)
+    Public Function DaListaAlunosApoioIndividual(ByVal pkProfessor As Integer, ByVal pkDisciplina As Integer, ByVal grupo As String, ByVal anoLectivo As Integer) As List(Of BriteRix.DALDTOs.DTOAlunoEmApoio)
+        Dim lRes As New List(Of BriteRix.DALDTOs.DTOAlunoEmApoio)
 
         'estou a utilizar um dicionário auxiliar para eliminar duplicados
-        Dim dic As New Dictionary(Of Integer, DALDTOs.DTOAlunoEmApoio)
+        Dim dic As New Dictionary(Of Integer, BriteRix.DALDTOs.DTOAlunoEmApoio)
         Dim msi = New MatriculaService
         ' Both FichaApoio and Turma are filtered by anoLectivo, so only enrolments in classes of
         ' the same school year are joined.
@@ -236,7 +236,7 @@ Partial Public Class ProfessorServiceNovoLayout
             ' and the enrolment-line lookup below runs only for that row.
             If dic.ContainsKey(DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_Aluno, 0)) Then Continue For
             dic(DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_Aluno, 0)) =
-                New DALDTOs.DTOAlunoEmApoio(DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Pk_FichaApoio, 0), ia.NumeroProcesso, DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_Aluno, 0), ia.Nome, DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_ProfessorApoio, 0), DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_Disciplina, 0), "", DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Grupo), DataRows.Try(Of Boolean)(r, DALENSINOBASICO.FichaApoio.Columns.AprovadoExecutivo, False), "", 0, "", DataRows.Try(r, DALENSINOBASICO.Matricula.Columns.Pk_Matricula, 0), msi.DaIDLinhaMatriculaAlunoPelaMatriculaDisciplina(DataRows.Try(r, DALENSINOBASICO.Matricula.Columns.Pk_Matricula, 0), DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_Disciplina, 0), 0), DataRows.Try(Of DateTime?)(r, DALENSINOBASICO.FichaApoio.Columns.IniciadoEm), DataRows.Try(r, DALENSINOBASICO.Matricula.Columns.NumeroOrdemTurma, 0), DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_TipoApoio, 0), DataRows.Try(Of DateTime?)(r, DALENSINOBASICO.FichaApoio.Columns.TerminadoEm))
+                New BriteRix.DALDTOs.DTOAlunoEmApoio(DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Pk_FichaApoio, 0), ia.NumeroProcesso, DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_Aluno, 0), ia.Nome, DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_ProfessorApoio, 0), DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_Disciplina, 0), "", DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Grupo), DataRows.Try(Of Boolean)(r, DALENSINOBASICO.FichaApoio.Columns.AprovadoExecutivo, False), "", 0, "", DataRows.Try(r, DALENSINOBASICO.Matricula.Columns.Pk_Matricula, 0), msi.DaIDLinhaMatriculaAlunoPelaMatriculaDisciplina(DataRows.Try(r, DALENSINOBASICO.Matricula.Columns.Pk_Matricula, 0), DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_Disciplina, 0), 0), DataRows.Try(Of DateTime?)(r, DALENSINOBASICO.FichaApoio.Columns.IniciadoEm), DataRows.Try(r, DALENSINOBASICO.Matricula.Columns.NumeroOrdemTurma, 0), DataRows.Try(r, DALENSINOBASICO.FichaApoio.Columns.Fk_TipoApoio, 0), DataRows.Try(Of DateTime?)(r, DALENSINOBASICO.FichaApoio.Columns.TerminadoEm))
         Next
 
         Return dic.Values.ToList

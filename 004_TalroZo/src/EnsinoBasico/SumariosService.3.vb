@@ -8,7 +8,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports System.Data.SqlClient
 Imports TalroZo.GLOBAL_
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 
 Namespace EnsinoBasico
 Partial Public Class SumariosService
@@ -95,7 +95,7 @@ Partial Public Class SumariosService
 
         ' Absences are looked up once for the whole period and then matched in memory for each
         ' lesson.
-        Dim faltas As DataTable = Professor.PresencaService.ListarFaltasParaMonitorizacaoSumarios(dataInicio, dataTermoMinima, AppItem.ENSINO_BASICO, 0)
+        Dim faltas As DataTable = PresencasProfessor.PresencaService.ListarFaltasParaMonitorizacaoSumarios(dataInicio, dataTermoMinima, AppItem.ENSINO_BASICO, 0)
 
         ' Names are loaded in bulk from the distinct ids in the schedule, so the loop needs no
         ' query per lesson.

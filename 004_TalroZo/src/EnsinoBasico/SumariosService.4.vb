@@ -87,7 +87,7 @@ Partial Public Class SumariosService
 
         ' Absences are read for the same period as the schedule, so every lesson can be matched
         ' against them.
-        Dim dtFaltas As DataTable = Professor.PresencaService.ListarFaltasParaMonitorizacaoSumarios(dataInicio, dataTermoMinima, AppItem.Galmelio, idProfessor)
+        Dim dtFaltas As DataTable = PresencasProfessor.PresencaService.ListarFaltasParaMonitorizacaoSumarios(dataInicio, dataTermoMinima, AppItem.Galmelio, idProfessor)
 
 
         'Novos limites

@@ -13,7 +13,7 @@ Imports MilaLia.Core.Extensions.Data.DataTables
 Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico.Sumarios
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 
 Namespace EnsinoBasico
     Partial Public Class SumariosService

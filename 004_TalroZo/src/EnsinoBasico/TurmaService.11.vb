@@ -9,7 +9,7 @@ Imports ServiceStack.Text
 Imports MilaLia.Core
 Imports TalroZo.GLOBAL_
 Imports TalroZo.EnsinoBasico
-Imports TalroZo.EnsinoBasico.Turma.DTO
+Imports TalroZo.EnsinoBasico.TurmaDTO
 Imports TalroZo.EnsinoBasico.Log
 Imports InovarDal
 Imports InovarDal.DALIDENT
@@ -84,7 +84,7 @@ Namespace EnsinoBasico
         ''' <param name="forcarInsercaoNaTurma">Pode ter o valor False se e só se as disciplinas passadas tiverem carga horaria definida (Por ex as AECs não têm, é NULL)</param>
         ''' <param name="user">Utilizador para os Logs</param>
         ''' <param name="ip">IP do utilizador para os Logs</param>
-        Public Sub GravarNovasDisciplinasNasTurmas(pksTurmas As IEnumerable(Of Int32), disciplinas As IEnumerable(Of TalroZo.EnsinoBasico.MatrizCurricular.Curso.DTO.MatrizCurso), forcarInsercaoNaTurma As Boolean, user As String, ip As String)
+        Public Sub GravarNovasDisciplinasNasTurmas(pksTurmas As IEnumerable(Of Int32), disciplinas As IEnumerable(Of TalroZo.EnsinoBasico.MatrizCurricularCurso.DTO.MatrizCurso), forcarInsercaoNaTurma As Boolean, user As String, ip As String)
             ' Each class is handled on its own with the same subject list and the same forcing
             ' flag.
             For Each pkTurma In pksTurmas
@@ -101,7 +101,7 @@ Namespace EnsinoBasico
         ''' <param name="forcarInsercaoNaTurma">Pode ter o valor False se e só se as disciplinas passadas tiverem carga horaria definida (Por ex as AECs não têm, é NULL)</param>
         ''' <param name="user">Utilizador para os Logs</param>
         ''' <param name="ip">IP do utilizador para os Logs</param>
-        Public Sub GravarNovasDisciplinasNasTurmas(anoLectivo As Int32, nivel As NivelEnsino, disciplinas As IEnumerable(Of TalroZo.EnsinoBasico.MatrizCurricular.Curso.DTO.MatrizCurso), forcarInsercaoNaTurma As Boolean, user As String, ip As String)
+        Public Sub GravarNovasDisciplinasNasTurmas(anoLectivo As Int32, nivel As NivelEnsino, disciplinas As IEnumerable(Of TalroZo.EnsinoBasico.MatrizCurricularCurso.DTO.MatrizCurso), forcarInsercaoNaTurma As Boolean, user As String, ip As String)
             ' Runs the per-class insertion for every class that DaListaTurmas returns for this
             ' school year and level.
             For Each pkTurma In DaListaTurmas(1, anoLectivo, nivel)
@@ -109,7 +109,7 @@ Namespace EnsinoBasico
             Next
         End Sub
 
-        Public Sub GravarNovasDisciplinasNaTurma(pkTurma As Integer, disciplinas As IEnumerable(Of TalroZo.EnsinoBasico.MatrizCurricular.Curso.DTO.MatrizCurso), forcarInsercaoNaTurma As Boolean, user As String, ip As String)
+        Public Sub GravarNovasDisciplinasNaTurma(pkTurma As Integer, disciplinas As IEnumerable(Of TalroZo.EnsinoBasico.MatrizCurricularCurso.DTO.MatrizCurso), forcarInsercaoNaTurma As Boolean, user As String, ip As String)
             ' An empty list returns before the class and its services are loaded.
             If disciplinas.Count = 0 Then Return
             Dim svcCurriculo As New CurriculosService
@@ -197,7 +197,7 @@ Namespace EnsinoBasico
         ''' <param name="pkTurma"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function ListarIDsReferentesAMatrizEOfertasDaTurma(ByVal pkTurma As Int32) As List(Of EnsinoBasico.Turma.DTO.MatrizOfertaCurricularDaTurma)
+        Public Function ListarIDsReferentesAMatrizEOfertasDaTurma(ByVal pkTurma As Int32) As List(Of EnsinoBasico.TurmaDTO.MatrizOfertaCurricularDaTurma)
 
             ' One row per shift, so a subject offered in two shifts appears twice.
             Return DALENSINOBASICO.DB.Select(MatrizCurricular.Columns.Pk_MatrizCurricular & " PK_MatrizCurricular",
@@ -210,7 +210,7 @@ Namespace EnsinoBasico
                         .InnerJoin(OfertaCurricular.Fk_MatrizCurricularColumn, MatrizCurricular.Pk_MatrizCurricularColumn) _
                         .InnerJoin(OfertaTurno.Fk_OfertaCurricularColumn, OfertaCurricular.Pk_OfertaCurricularColumn) _
                         .Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(pkTurma) _
-                        .ExecuteTypedList(Of EnsinoBasico.Turma.DTO.MatrizOfertaCurricularDaTurma)()
+                        .ExecuteTypedList(Of EnsinoBasico.TurmaDTO.MatrizOfertaCurricularDaTurma)()
         End Function
 
         ''' <summary>

@@ -254,33 +254,6 @@ Partial Public Class TurmaService
         Return result
     End Function
 
-    Public Class DTODisciplinaDaTurma
-        Public Property PK_Turma As Integer
-        Public Property PK_GrupoOpcaoDisciplinar As Integer
-        Public Property PK_Disciplina As Integer
-        Public Property PK_MatrizCurricular As Integer
-        Public Property Disciplina As String
-        Public Property Abreviatura As String
-        Public Property GrupoOpcaoDisciplinar As String
-        Public Property Ordem As Integer
-        Public Property PK_OfertaCurricular As Integer
-        Public Property Componente As String
-    End Class
-    Public Class DTODisciplinasTurmasDoProfessor
-        Public Property PK_Turma As Integer
-        Public Property Turma As String
-        Public Property PK_GrupoOpcaoDisciplinar As Integer
-        Public Property PK_Disciplina As Integer
-        Public Property PK_MatrizCurricular As Integer
-        Public Property Disciplina As String
-        Public Property Abreviatura As String
-        Public Property GrupoOpcaoDisciplinar As String
-        Public Property Ordem As Integer
-        Public Property PK_OfertaCurricular As Integer
-        Public Property Componente As String
-        Public Property Turno As String
-        Public Property Ano As String
-    End Class
     Public Function ListarDisciplinasDaTurma(pkTurma As Integer) As List(Of DTODisciplinaDaTurma)
         ' The indexer cannot miss, because every requested id gets a key, possibly with an empty
         ' list.

@@ -14,7 +14,7 @@ Namespace Faltas
 
             Dim currentDate As Date
             ' The window check uses the lesson date plus its start time.
-            currentDate = Extensions.AddTime(dataFalta.Date, horaInicio)
+            currentDate = TalroZoExtensions.AddTime(dataFalta.Date, horaInicio)
             res = TalroZo.EnsinoBasico.SumariosService.VerificaPodeEditarFalta(currentDate, idTurma, idDisciplina, anoLetivo)
             ' If the normal editing window rejects the lesson, a new limit for this teacher and
             ' lesson can still allow it. Otherwise the window's own failure is returned.

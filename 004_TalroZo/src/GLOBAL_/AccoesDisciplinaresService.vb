@@ -197,8 +197,8 @@ Public Class AccoesDisciplinaresService
                    vbCrLf & " AND " & DALIDENT.RegistoDisciplinar.Columns.Fk_Turma & " IN " & UtilService.BuildIN(pksTurmas, "") &
                    vbCrLf & " AND " & DALIDENT.RegistoDisciplinar.Columns.AplicacaoOrigem & " = @p1"
         Dim lresults As DataTable = SQL.Q(BdItem.IDENT, SQuery, SQL.Parameter("p1", CInt(app)),
-                                          SQL.Parameter("dataInicio", Extensions.StartOfDay(dataInicio).Date),
-                                          SQL.Parameter("dataFim", Extensions.EndOfDay(dataFim).Date))
+                                          SQL.Parameter("dataInicio", TalroZoExtensions.StartOfDay(dataInicio).Date),
+                                          SQL.Parameter("dataFim", TalroZoExtensions.EndOfDay(dataFim).Date))
 
         For Each r As DataRow In lresults.Rows
             lRegistos.Add(RegistoFromDataRow(r))

@@ -11,9 +11,9 @@ Imports MilaLia.Core.Shared
 Imports InovarRecorrenteDAL
 Imports BriteRix
 Imports TalroZo.DALDTOs
-Imports EnsinoBasico = InovarDal.DALENSINOBASICO
-Imports Profissional = BriteRix.DAL
-Imports Recorrente = InovarRecorrenteDAL
+Imports EnsinoBasicoDAL = InovarDal.DALENSINOBASICO
+Imports ProfissionalDAL = BriteRix.DAL
+Imports RecorrenteDAL = InovarRecorrenteDAL
 
 Namespace GLOBAL_
     Partial Public Class AlunoService
@@ -67,20 +67,20 @@ Namespace GLOBAL_
                 ' others) the first time they appear. Rows from sources that do not select a
                 ' column hold DBNull in it.
                 tListaIDsAnosPresencial.Merge(
-                    EnsinoBasico.DB.Select(String.Concat(EnsinoBasico.Matricula.Fk_NivelColumn.QualifiedName, " IDAno"),
-                    String.Concat(EnsinoBasico.Turma.DesignacaoColumn.QualifiedName, " Turma"),
-                    String.Concat(EnsinoBasico.Turma.Pk_TurmaColumn.QualifiedName, " IDTurma"),
-                    String.Concat(EnsinoBasico.Turma.Fk_EscolaColumn.QualifiedName, " Fk_Escola"),
-                    String.Concat(EnsinoBasico.Matricula.Fk_AlunoColumn.QualifiedName, " Fk_Aluno"),
-                    String.Concat(EnsinoBasico.Matricula.Pk_MatriculaColumn.QualifiedName, " Pk_Matricula"),
-                    String.Concat(EnsinoBasico.Matricula.Fk_SituacaoDaMatriculaColumn.QualifiedName, " Fk_SituacaoDaMatricula"),
-                    String.Concat(EnsinoBasico.Matricula.NumeroOrdemTurmaColumn.QualifiedName, " NumeroOrdem"),
+                    EnsinoBasicoDAL.DB.Select(String.Concat(EnsinoBasicoDAL.Matricula.Fk_NivelColumn.QualifiedName, " IDAno"),
+                    String.Concat(EnsinoBasicoDAL.Turma.DesignacaoColumn.QualifiedName, " Turma"),
+                    String.Concat(EnsinoBasicoDAL.Turma.Pk_TurmaColumn.QualifiedName, " IDTurma"),
+                    String.Concat(EnsinoBasicoDAL.Turma.Fk_EscolaColumn.QualifiedName, " Fk_Escola"),
+                    String.Concat(EnsinoBasicoDAL.Matricula.Fk_AlunoColumn.QualifiedName, " Fk_Aluno"),
+                    String.Concat(EnsinoBasicoDAL.Matricula.Pk_MatriculaColumn.QualifiedName, " Pk_Matricula"),
+                    String.Concat(EnsinoBasicoDAL.Matricula.Fk_SituacaoDaMatriculaColumn.QualifiedName, " Fk_SituacaoDaMatricula"),
+                    String.Concat(EnsinoBasicoDAL.Matricula.NumeroOrdemTurmaColumn.QualifiedName, " NumeroOrdem"),
                     String.Concat(CStr(AppItem.Presencial), " AppItem")
                     ) _
-                    .From(EnsinoBasico.Turma.Schema) _
-                    .InnerJoin(EnsinoBasico.Matricula.Fk_TurmaColumn, EnsinoBasico.Turma.Pk_TurmaColumn) _
-                    .Where(EnsinoBasico.Matricula.Columns.Fk_Aluno).In(subList).And(EnsinoBasico.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
-                    .And(EnsinoBasico.Matricula.Columns.Fk_SituacaoDaMatricula).IsNotEqualTo(7).ExecuteDataSet().Tables(0)
+                    .From(EnsinoBasicoDAL.Turma.Schema) _
+                    .InnerJoin(EnsinoBasicoDAL.Matricula.Fk_TurmaColumn, EnsinoBasicoDAL.Turma.Pk_TurmaColumn) _
+                    .Where(EnsinoBasicoDAL.Matricula.Columns.Fk_Aluno).In(subList).And(EnsinoBasicoDAL.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
+                    .And(EnsinoBasicoDAL.Matricula.Columns.Fk_SituacaoDaMatricula).IsNotEqualTo(7).ExecuteDataSet().Tables(0)
                 )
             Next
 
@@ -105,19 +105,19 @@ Namespace GLOBAL_
                 Dim tListaIDsAnosProf As DataTable
                 For Each subList In us.GetSplittedList(ListaIDsAlunos.ToList, 2000)
                     tListaIDsAnosProf =
-                        Profissional.DB.Select("DISTINCT " & Profissional.Turma.Fk_AnoColumn.QualifiedName & " IDAno",
-                            "'Prof - ' + " & Profissional.Turma.DesignacaoColumn.QualifiedName & " Turma",
-                            Profissional.Turma.Pk_TurmaColumn.QualifiedName & " IDTurma",
-                            Profissional.Matricula.Fk_AlunoColumn.QualifiedName & " Fk_Aluno",
-                            Profissional.Matricula.Pk_MatriculaColumn.QualifiedName & " Pk_Matricula",
+                        ProfissionalDAL.DB.Select("DISTINCT " & ProfissionalDAL.Turma.Fk_AnoColumn.QualifiedName & " IDAno",
+                            "'Prof - ' + " & ProfissionalDAL.Turma.DesignacaoColumn.QualifiedName & " Turma",
+                            ProfissionalDAL.Turma.Pk_TurmaColumn.QualifiedName & " IDTurma",
+                            ProfissionalDAL.Matricula.Fk_AlunoColumn.QualifiedName & " Fk_Aluno",
+                            ProfissionalDAL.Matricula.Pk_MatriculaColumn.QualifiedName & " Pk_Matricula",
                             String.Concat(CStr(AppItem.Profissional), " AppItem")
                             ) _
-                            .From(Profissional.Turma.Schema) _
-                            .InnerJoin(Profissional.OfertaCurricular.Fk_TurmaColumn, Profissional.Turma.Pk_TurmaColumn) _
-                            .InnerJoin(Profissional.OfertaTurno.Fk_OfertaCurricularColumn, Profissional.OfertaCurricular.Pk_OfertaCurricularColumn) _
-                            .InnerJoin(Profissional.LinhaMatricula.Fk_OfertaTurnoColumn, Profissional.OfertaTurno.Pk_OfertaTurnoColumn) _
-                            .InnerJoin(Profissional.Matricula.Pk_MatriculaColumn, Profissional.LinhaMatricula.Fk_MatriculaColumn) _
-                            .Where(Profissional.Matricula.Columns.Fk_Aluno).In(subList).And(Profissional.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
+                            .From(ProfissionalDAL.Turma.Schema) _
+                            .InnerJoin(ProfissionalDAL.OfertaCurricular.Fk_TurmaColumn, ProfissionalDAL.Turma.Pk_TurmaColumn) _
+                            .InnerJoin(ProfissionalDAL.OfertaTurno.Fk_OfertaCurricularColumn, ProfissionalDAL.OfertaCurricular.Pk_OfertaCurricularColumn) _
+                            .InnerJoin(ProfissionalDAL.LinhaMatricula.Fk_OfertaTurnoColumn, ProfissionalDAL.OfertaTurno.Pk_OfertaTurnoColumn) _
+                            .InnerJoin(ProfissionalDAL.Matricula.Pk_MatriculaColumn, ProfissionalDAL.LinhaMatricula.Fk_MatriculaColumn) _
+                            .Where(ProfissionalDAL.Matricula.Columns.Fk_Aluno).In(subList).And(ProfissionalDAL.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
                             .ExecuteDataSet().Tables(0)
 
                     tListaIDsAnosPresencial.Merge(tListaIDsAnosProf)
@@ -128,17 +128,17 @@ Namespace GLOBAL_
                 Dim tListaIDsAnosRec As DataTable
                 For Each subList In us.GetSplittedList(ListaIDsAlunos.ToList, 2000)
                     tListaIDsAnosRec =
-                    Recorrente.DAL.DB.Select("DISTINCT " & Recorrente.DAL.Turma.Fk_AnoColumn.QualifiedName & " IDAno",
-                            "'Rec - ' + " & Recorrente.DAL.Turma.DesignacaoColumn.QualifiedName & " Turma",
-                            Recorrente.DAL.Matricula.Fk_AlunoColumn.QualifiedName & " Fk_Aluno",
+                    RecorrenteDAL.DAL.DB.Select("DISTINCT " & RecorrenteDAL.DAL.Turma.Fk_AnoColumn.QualifiedName & " IDAno",
+                            "'Rec - ' + " & RecorrenteDAL.DAL.Turma.DesignacaoColumn.QualifiedName & " Turma",
+                            RecorrenteDAL.DAL.Matricula.Fk_AlunoColumn.QualifiedName & " Fk_Aluno",
                             String.Concat(CStr(AppItem.Recorrente), " AppItem")
                             ) _
-                            .From(Recorrente.DAL.Turma.Schema) _
-                            .InnerJoin(Recorrente.DAL.OfertaCurricular.Fk_TurmaColumn, Recorrente.DAL.Turma.Pk_TurmaColumn) _
-                            .InnerJoin(Recorrente.DAL.OfertaTurno.Fk_OfertaCurricularColumn, Recorrente.DAL.OfertaCurricular.Pk_OfertaCurricularColumn) _
-                            .InnerJoin(Recorrente.DAL.LinhaMatricula.Fk_OfertaTurnoColumn, Recorrente.DAL.OfertaTurno.Pk_OfertaTurnoColumn) _
-                            .InnerJoin(Recorrente.DAL.Matricula.Pk_MatriculaColumn, Recorrente.DAL.LinhaMatricula.Fk_MatriculaColumn) _
-                            .Where(Recorrente.DAL.Matricula.Columns.Fk_Aluno).In(subList).And(Recorrente.DAL.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
+                            .From(RecorrenteDAL.DAL.Turma.Schema) _
+                            .InnerJoin(RecorrenteDAL.DAL.OfertaCurricular.Fk_TurmaColumn, RecorrenteDAL.DAL.Turma.Pk_TurmaColumn) _
+                            .InnerJoin(RecorrenteDAL.DAL.OfertaTurno.Fk_OfertaCurricularColumn, RecorrenteDAL.DAL.OfertaCurricular.Pk_OfertaCurricularColumn) _
+                            .InnerJoin(RecorrenteDAL.DAL.LinhaMatricula.Fk_OfertaTurnoColumn, RecorrenteDAL.DAL.OfertaTurno.Pk_OfertaTurnoColumn) _
+                            .InnerJoin(RecorrenteDAL.DAL.Matricula.Pk_MatriculaColumn, RecorrenteDAL.DAL.LinhaMatricula.Fk_MatriculaColumn) _
+                            .Where(RecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno).In(subList).And(RecorrenteDAL.DAL.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
                             .ExecuteDataSet().Tables(0)
 
                     tListaIDsAnosPresencial.Merge(tListaIDsAnosRec)
@@ -395,12 +395,12 @@ Namespace GLOBAL_
 
             Dim FiltroProcura = If(FiltroProcuraParametro, "")
 
-            Dim queryPresencial = EnsinoBasico.DB.Select(EnsinoBasico.Matricula.Columns.Fk_Aluno).From(EnsinoBasico.Turma.Schema).InnerJoin(EnsinoBasico.Matricula.Fk_TurmaColumn, EnsinoBasico.Turma.Pk_TurmaColumn).BuildSqlStatement() &
-                    "WHERE (" & EnsinoBasico.Matricula.Columns.Fk_Aluno & " IN " &
+            Dim queryPresencial = EnsinoBasicoDAL.DB.Select(EnsinoBasicoDAL.Matricula.Columns.Fk_Aluno).From(EnsinoBasicoDAL.Turma.Schema).InnerJoin(EnsinoBasicoDAL.Matricula.Fk_TurmaColumn, EnsinoBasicoDAL.Turma.Pk_TurmaColumn).BuildSqlStatement() &
+                    "WHERE (" & EnsinoBasicoDAL.Matricula.Columns.Fk_Aluno & " IN " &
                     "(" & QueryAlunos & ")) " &
-                    "AND (" & EnsinoBasico.Turma.Columns.AnoLectivo & " = @anoLetivo)"
+                    "AND (" & EnsinoBasicoDAL.Turma.Columns.AnoLectivo & " = @anoLetivo)"
             ' @Procura is not used in the outer text. It is passed for QueryAlunos.
-            Dim dAlunos As List(Of Integer) = DataTables.Distinct(Q(BdItem.EnsinoBasico, queryPresencial, Parameter("anoLetivo", AnoLectivo), Parameter("Procura", FiltroProcura)), EnsinoBasico.Matricula.Columns.Fk_Aluno).ToList()
+            Dim dAlunos As List(Of Integer) = DataTables.Distinct(Q(BdItem.EnsinoBasico, queryPresencial, Parameter("anoLetivo", AnoLectivo), Parameter("Procura", FiltroProcura)), EnsinoBasicoDAL.Matricula.Columns.Fk_Aluno).ToList()
 
             If temEfa Then
                 ' An EFA class with a null Fim is treated as open-ended. Enrolment must fall
@@ -416,23 +416,23 @@ Namespace GLOBAL_
             End If
 
             If temProfissional Then
-                Dim queryProf = Profissional.DB.Select("DISTINCT " & Profissional.Matricula.Columns.Fk_Aluno).From(Profissional.Turma.Schema).InnerJoin(Profissional.OfertaCurricular.Fk_TurmaColumn, Profissional.Turma.Pk_TurmaColumn).InnerJoin(Profissional.OfertaTurno.Fk_OfertaCurricularColumn, Profissional.OfertaCurricular.Pk_OfertaCurricularColumn).InnerJoin(Profissional.LinhaMatricula.Fk_OfertaTurnoColumn, Profissional.OfertaTurno.Pk_OfertaTurnoColumn).InnerJoin(Profissional.Matricula.Pk_MatriculaColumn, Profissional.LinhaMatricula.Fk_MatriculaColumn).BuildSqlStatement() &
-                    "WHERE (" & Profissional.Matricula.Columns.Fk_Aluno & " IN " &
+                Dim queryProf = ProfissionalDAL.DB.Select("DISTINCT " & ProfissionalDAL.Matricula.Columns.Fk_Aluno).From(ProfissionalDAL.Turma.Schema).InnerJoin(ProfissionalDAL.OfertaCurricular.Fk_TurmaColumn, ProfissionalDAL.Turma.Pk_TurmaColumn).InnerJoin(ProfissionalDAL.OfertaTurno.Fk_OfertaCurricularColumn, ProfissionalDAL.OfertaCurricular.Pk_OfertaCurricularColumn).InnerJoin(ProfissionalDAL.LinhaMatricula.Fk_OfertaTurnoColumn, ProfissionalDAL.OfertaTurno.Pk_OfertaTurnoColumn).InnerJoin(ProfissionalDAL.Matricula.Pk_MatriculaColumn, ProfissionalDAL.LinhaMatricula.Fk_MatriculaColumn).BuildSqlStatement() &
+                    "WHERE (" & ProfissionalDAL.Matricula.Columns.Fk_Aluno & " IN " &
                     "(" & QueryAlunos & ")) " &
-                    "AND (" & Profissional.Turma.Columns.AnoLectivo & " = @anoLetivo)"
+                    "AND (" & ProfissionalDAL.Turma.Columns.AnoLectivo & " = @anoLetivo)"
                 ' The column is read by the EnsinoBasico Fk_Aluno name, so this relies on the
                 ' Profissional column having the same name.
-                dAlunos.AddRange(DataTables.Distinct(Q(BdItem.Profissional, queryProf, Parameter("anoLetivo", AnoLectivo), Parameter("Procura", FiltroProcura)), EnsinoBasico.Matricula.Columns.Fk_Aluno))
+                dAlunos.AddRange(DataTables.Distinct(Q(BdItem.Profissional, queryProf, Parameter("anoLetivo", AnoLectivo), Parameter("Procura", FiltroProcura)), EnsinoBasicoDAL.Matricula.Columns.Fk_Aluno))
             End If
 
             If temRecorrente Then
-                Dim queryRec = Recorrente.DAL.DB.Select("DISTINCT " & Recorrente.DAL.Matricula.Columns.Fk_Aluno).From(Recorrente.DAL.Turma.Schema).InnerJoin(Recorrente.DAL.OfertaCurricular.Fk_TurmaColumn, Recorrente.DAL.Turma.Pk_TurmaColumn).InnerJoin(Recorrente.DAL.OfertaTurno.Fk_OfertaCurricularColumn, Recorrente.DAL.OfertaCurricular.Pk_OfertaCurricularColumn).InnerJoin(Recorrente.DAL.LinhaMatricula.Fk_OfertaTurnoColumn, Recorrente.DAL.OfertaTurno.Pk_OfertaTurnoColumn).InnerJoin(Recorrente.DAL.Matricula.Pk_MatriculaColumn, Recorrente.DAL.LinhaMatricula.Fk_MatriculaColumn).BuildSqlStatement() &
-               "WHERE (" & Recorrente.DAL.Matricula.Columns.Fk_Aluno & " IN " &
+                Dim queryRec = RecorrenteDAL.DAL.DB.Select("DISTINCT " & RecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno).From(RecorrenteDAL.DAL.Turma.Schema).InnerJoin(RecorrenteDAL.DAL.OfertaCurricular.Fk_TurmaColumn, RecorrenteDAL.DAL.Turma.Pk_TurmaColumn).InnerJoin(RecorrenteDAL.DAL.OfertaTurno.Fk_OfertaCurricularColumn, RecorrenteDAL.DAL.OfertaCurricular.Pk_OfertaCurricularColumn).InnerJoin(RecorrenteDAL.DAL.LinhaMatricula.Fk_OfertaTurnoColumn, RecorrenteDAL.DAL.OfertaTurno.Pk_OfertaTurnoColumn).InnerJoin(RecorrenteDAL.DAL.Matricula.Pk_MatriculaColumn, RecorrenteDAL.DAL.LinhaMatricula.Fk_MatriculaColumn).BuildSqlStatement() &
+               "WHERE (" & RecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno & " IN " &
                "(" & QueryAlunos & ")) " &
-               "AND (" & Recorrente.DAL.Turma.Columns.AnoLectivo & " = @anoLetivo)"
+               "AND (" & RecorrenteDAL.DAL.Turma.Columns.AnoLectivo & " = @anoLetivo)"
                 ' As above, this relies on the Recorrente Fk_Aluno column sharing the EnsinoBasico
                 ' name.
-                dAlunos.AddRange(DataTables.Distinct(Q(BdItem.Recorrente, queryRec, Parameter("anoLetivo", AnoLectivo), Parameter("Procura", FiltroProcura)), EnsinoBasico.Matricula.Columns.Fk_Aluno))
+                dAlunos.AddRange(DataTables.Distinct(Q(BdItem.Recorrente, queryRec, Parameter("anoLetivo", AnoLectivo), Parameter("Procura", FiltroProcura)), EnsinoBasicoDAL.Matricula.Columns.Fk_Aluno))
             End If
 
             ' A student enrolled in several sources appears once per source before this point.

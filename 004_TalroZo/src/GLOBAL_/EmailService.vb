@@ -102,7 +102,7 @@ Public Class EmailService
                 mail.Subject = subject
                 ' The body is escaped before the footer is added, so the footer's HTML still
                 ' renders as markup.
-                mail.Body = Extensions.EscapeToHTML(body) + emailFooter
+                mail.Body = TalroZoExtensions.EscapeToHTML(body) + emailFooter
                 mail.HeadersEncoding = Encoding.UTF8
                 mail.BodyEncoding = Encoding.UTF8
                 mail.IsBodyHtml = True

@@ -17,8 +17,8 @@ Partial Public Class ExportacaoMISIService
     ''' weekly hours but no teacher in any of its shifts. It returns one entry per class and
     ''' subject.
     ''' </summary>
-    Public Function DaListaDisciplinasSemDocenteProfissional_MISI(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer) As List(Of DALDTOs.DTOProfessores)
-        Dim Lista As New List(Of DALDTOs.DTOProfessores)
+    Public Function DaListaDisciplinasSemDocenteProfissional_MISI(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer) As List(Of BriteRix.DALDTOs.DTOProfessores)
+        Dim Lista As New List(Of BriteRix.DALDTOs.DTOProfessores)
 
         Dim subQuery As String
         ' Correlated subquery on the IDENT database, so the table name is prefixed with that
@@ -67,7 +67,7 @@ Partial Public Class ExportacaoMISIService
                 End Select
                 Dim NomeTurma = "{0} {1}".FormatWith(strAno, DataRows.Try(row, "Turma"))
                 Dim NomeDisciplina = DataRows.Try(row, "Disciplina")
-                Lista.Add(New DALDTOs.DTOProfessores(NomeDisciplina, "ENSINO PROFISSIONAL", NomeTurma, "", IDEscola, 0, "", "", False, 0, False, 0, ""))
+                Lista.Add(New BriteRix.DALDTOs.DTOProfessores(NomeDisciplina, "ENSINO PROFISSIONAL", NomeTurma, "", IDEscola, 0, "", "", False, 0, False, 0, ""))
             Next
         End Using
 

@@ -13,18 +13,18 @@ Public Class SincronizarUtilizadoresPessoalService
         End Try
 
         Dim tabelaDr = DALPESSOAL.DB.Select(
-            Pessoal.Columns.Nome & " AS Nome",
-            Pessoal.Columns.Cf & " AS Cf",
-            Pessoal.Columns.EmailInstitucional & " AS Email",
-            Pessoal.Columns.Numproc & " AS Numproc",
-            Pessoal.Columns.TelemovelInstitucional & " AS TelemInst",
-            Pessoal.Columns.NumeroIdentificacao & " AS NumeroIdentificacao",
-            Pessoal.Columns.Docente & " Docente",
-            Pessoal.Columns.Fk_TabelaUtilizadores & " FK_Utilizador",
-            Pessoal.Columns.Activo & " Activo",
-            Pessoal.Columns.Deleted & " Apagado"
-        ).From(Pessoal.Schema) _
-        .Where(Pessoal.Columns.Deleted) _
+            DALPESSOAL.Pessoal.Columns.Nome & " AS Nome",
+            DALPESSOAL.Pessoal.Columns.Cf & " AS Cf",
+            DALPESSOAL.Pessoal.Columns.EmailInstitucional & " AS Email",
+            DALPESSOAL.Pessoal.Columns.Numproc & " AS Numproc",
+            DALPESSOAL.Pessoal.Columns.TelemovelInstitucional & " AS TelemInst",
+            DALPESSOAL.Pessoal.Columns.NumeroIdentificacao & " AS NumeroIdentificacao",
+            DALPESSOAL.Pessoal.Columns.Docente & " Docente",
+            DALPESSOAL.Pessoal.Columns.Fk_TabelaUtilizadores & " FK_Utilizador",
+            DALPESSOAL.Pessoal.Columns.Activo & " Activo",
+            DALPESSOAL.Pessoal.Columns.Deleted & " Apagado"
+        ).From(DALPESSOAL.Pessoal.Schema) _
+        .Where(DALPESSOAL.Pessoal.Columns.Deleted) _
         .IsEqualTo(0) _
         .ExecuteDataSet.Tables(0)
 

@@ -633,13 +633,13 @@ Public Class SumariosService
                 ' An address that fails EmailValido is neither sent to nor recorded.
                 If util.EmailValido(emailEE) Then
                     Dim assunto = nomeEscola & ": faltas injustificadas de educando"
-                    Dim erro = emailService.SendEmailComAnexos_V2(nomeEscola, smtp, loginSMTP, passwSMTP, portaSMTP, smtpEnableSSL, assunto, emailDT, emailEE, corpo, New List(Of TalroZo.DALDTOs.DTOAnexoEmail), emailNomeAmigavel.Item1, emailDT, Nothing)
+                    Dim erro = emailService.SendEmailComAnexos_V2(nomeEscola, smtp, loginSMTP, passwSMTP, portaSMTP, smtpEnableSSL, assunto, emailDT, emailEE, corpo, New List(Of BriteRix.DALDTOs.DTOAnexoEmail), emailNomeAmigavel.Item1, emailDT, Nothing)
                     ' An empty error string from the send means success. The record below is saved
                     ' for failures too, carrying the error text.
                     Dim enviado = String.IsNullOrEmpty(erro)
                     ' Stores the enrolment id as its negative (1234 becomes -1234). Code that
                     ' matches these records by enrolment must use the same sign.
-                    Dim emailEnviado = New TalroZo.DALDTOs.DTOEmailEnviado(0, aplicacao, 0, 0, 0, Now, emailDT, emailEE, assunto, corpo, nomeEE, enviado, erro, New List(Of TalroZo.DALDTOs.DTOAnexoEmail), -1 * pkMatricula)
+                    Dim emailEnviado = New BriteRix.DALDTOs.DTOEmailEnviado(0, aplicacao, 0, 0, 0, Now, emailDT, emailEE, assunto, corpo, nomeEE, enviado, erro, New List(Of BriteRix.DALDTOs.DTOAnexoEmail), -1 * pkMatricula)
                     emailService.GravaEmailEnviado(emailEnviado, 0, "INOVAR EMAIL AUTOMATICO FALTAS", "", "INOVAR EMAIL AUTOMATICO FALTAS")
                 End If
             Next

@@ -193,7 +193,7 @@ Namespace GLOBAL_
 
         Public Function RecuperaActualizaDadosGestRecP(ByVal pkEscola As Integer, usaGestRecP As Boolean, ByVal user As String, ByVal ip As String, loginNIF As Boolean, ActualizaEMail As Boolean) As Integer
             Dim docService As New EnsinoBasico.DocenteService
-            Dim escService As New EnsinoBasico.Configuracao.Escola
+            Dim escService As New EnsinoBasico.ConfiguracaoEscola.Escola
             Dim servicoUtil As New UtilService
             Dim logservice As New EnsinoBasico.LogService(user, ip)
 
@@ -201,7 +201,7 @@ Namespace GLOBAL_
 
             Dim docentesAAtualizar As New ProfessorCollection
 
-            Dim listDto As EnsinoBasico.Configuracao.Escola.DTOConfiguracao = escService.Listar(pkEscola)
+            Dim listDto As EnsinoBasico.ConfiguracaoEscola.Escola.DTOConfiguracao = escService.Listar(pkEscola)
 
             Dim indiceProfessores As Dictionary(Of String, List(Of Integer)) = GetUsersIDsByNames(False)
             Dim tbPessoal = DALGESTREC.DB.Select(DALGESTREC.Pessoal.Columns.Nome,
@@ -323,11 +323,11 @@ Namespace GLOBAL_
             Dim docService As New EnsinoBasico.DocenteService
             Dim servicoUtil As New UtilService
             Dim logservice As New EnsinoBasico.LogService(user, ip)
-            Dim escService As New EnsinoBasico.Configuracao.Escola
+            Dim escService As New EnsinoBasico.ConfiguracaoEscola.Escola
             Dim msgService = New MensagensService
 
 
-            Dim listDto As EnsinoBasico.Configuracao.Escola.DTOConfiguracao = escService.Listar(pkEscola)
+            Dim listDto As EnsinoBasico.ConfiguracaoEscola.Escola.DTOConfiguracao = escService.Listar(pkEscola)
 
             Dim indiceProfessores As Dictionary(Of String, List(Of Integer)) = GetUsersIDsByNames(False)
             Dim tbPessoal As DataTable = DALPESSOAL.DB.Select(DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " AS Pk_Pessoal",

@@ -6,7 +6,7 @@ Namespace GalmelioProfij
 Public Class FicheirosService
 
 
-    Public Function DaListaDocumentosSumarioModulo(ByVal pkSumario As Integer) As List(Of TalroZo.DALDTOs.DTODocumentosSumario)
+    Public Function DaListaDocumentosSumarioModulo(ByVal pkSumario As Integer) As List(Of BriteRix.DALDTOs.DTODocumentosSumario)
 
         ' Filters by summary and sorts by file name; a summary with no files yields an empty list,
         ' not Nothing.
@@ -17,7 +17,7 @@ Public Class FicheirosService
                                 .ExecuteAsCollection(Of DocumentosSumariosModuloCollection)()
 
 
-        Dim lista As New List(Of TalroZo.DALDTOs.DTODocumentosSumario)
+        Dim lista As New List(Of BriteRix.DALDTOs.DTODocumentosSumario)
         Dim util As New TalroZo.GLOBAL_.UtilService()
         For Each item In listaModulos
 
@@ -25,23 +25,23 @@ Public Class FicheirosService
             ' DTO.
             Dim documentoByte As Byte() = util.TryGetValue(Of Byte())(item.Documento, New Byte() {})
 
-            lista.Add(New TalroZo.DALDTOs.DTODocumentosSumario(item.Pk_DocumentoSumarioModulo, item.Fk_Sumario, item.NomeFicheiro, item.Descricao, documentoByte))
+            lista.Add(New BriteRix.DALDTOs.DTODocumentosSumario(item.Pk_DocumentoSumarioModulo, item.Fk_Sumario, item.NomeFicheiro, item.Descricao, documentoByte))
 
         Next
 
         Return lista
     End Function
 
-    Public Function DaDadosDocumentoSumarioModulo(ByVal IDDocumentoSumario As Integer) As TalroZo.DALDTOs.DTODocumentosSumario
+    Public Function DaDadosDocumentoSumarioModulo(ByVal IDDocumentoSumario As Integer) As BriteRix.DALDTOs.DTODocumentosSumario
         Dim ds = GalmelioDal.DALIMAGENS.DB.Select().From(DocumentosSumariosModulo.Schema) _
                        .Where(DocumentosSumariosModulo.Columns.Pk_DocumentoSumarioModulo).IsEqualTo(IDDocumentoSumario) _
                        .ExecuteDataSet()
 
         ' Stays Nothing when no row has this key.
-        Dim dto As TalroZo.DALDTOs.DTODocumentosSumario = Nothing
+        Dim dto As BriteRix.DALDTOs.DTODocumentosSumario = Nothing
         For Each dr As DataRow In ds.Tables(0).Rows
             ' No fallback here: a DBNull Descricao or Documento makes the cast throw.
-            dto = New TalroZo.DALDTOs.DTODocumentosSumario(CInt(dr(DocumentosSumariosModulo.Columns.Pk_DocumentoSumarioModulo)), CInt(dr("FK_Sumario")), CStr(dr("NomeFicheiro")), CStr(dr("Descricao")), CType(dr("Documento"), Byte()))
+            dto = New BriteRix.DALDTOs.DTODocumentosSumario(CInt(dr(DocumentosSumariosModulo.Columns.Pk_DocumentoSumarioModulo)), CInt(dr("FK_Sumario")), CStr(dr("NomeFicheiro")), CStr(dr("Descricao")), CType(dr("Documento"), Byte()))
         Next
 
         Return dto

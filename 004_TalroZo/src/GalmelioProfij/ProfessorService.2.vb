@@ -333,12 +333,12 @@ Partial Public Class ProfessorService
     ''' ignored. Otherwise only that teacher's assessments for that module are returned. Both lists
     ''' are ordered by assessment date.
     ''' </summary>
-    Public Function DaListaAvaliacoesAlunoProfessor(IDMatricula As Integer, IDProfessor As Integer, IDDisciplina As Integer) As List(Of DALDTOs.DTOAvaliacoesAlunoMatricula)
+    Public Function DaListaAvaliacoesAlunoProfessor(IDMatricula As Integer, IDProfessor As Integer, IDDisciplina As Integer) As List(Of BriteRix.DALDTOs.DTOAvaliacoesAlunoMatricula)
         Dim matricula = New DALENSINOBASICO.Matricula(IDMatricula)
 
         Dim dtModulos = DaHashModulosDoCursoPelaTurma(matricula.Fk_Turma)
 
-        Dim res = New List(Of DALDTOs.DTOAvaliacoesAlunoMatricula)()
+        Dim res = New List(Of BriteRix.DALDTOs.DTOAvaliacoesAlunoMatricula)()
         Dim dtAvaliacoesAluno = New DataTable
         If IDProfessor = 0 Then
             dtAvaliacoesAluno = DB.Select(GalmelioDal.DALENSINOBASICO.MatriculaRegistoAvaliacaoModulo.Columns.Pk_MatriculaRegistoAvaliacaoModulo,
@@ -377,7 +377,7 @@ Partial Public Class ProfessorService
             ' case-insensitive match of Fk_Modulo. The module must be in the map for the course of
             ' the student's class, or this lookup throws.
             Dim tempDisc = dtModulos(CInt(rowAMR("FK_Modulo"))).Ufcd
-            res.Add(New DALDTOs.DTOAvaliacoesAlunoMatricula(CInt(rowAMR("Pk_MatriculaRegistoAvaliacaoModulo")), CInt(rowAMR("Fk_Matricula")), GLOBAL_.UtilService.CDateMinha(CStr(rowAMR("DataAvaliacao"))), CStr(rowAMR("TipoAvaliacao")), notaToShow, CStr(rowAMR("Comentarios")), CInt(rowAMR("Fk_Professor")), CInt(rowAMR("FK_Modulo")), tempDisc, "", ""))
+            res.Add(New BriteRix.DALDTOs.DTOAvaliacoesAlunoMatricula(CInt(rowAMR("Pk_MatriculaRegistoAvaliacaoModulo")), CInt(rowAMR("Fk_Matricula")), GLOBAL_.UtilService.CDateMinha(CStr(rowAMR("DataAvaliacao"))), CStr(rowAMR("TipoAvaliacao")), notaToShow, CStr(rowAMR("Comentarios")), CInt(rowAMR("Fk_Professor")), CInt(rowAMR("FK_Modulo")), tempDisc, "", ""))
         Next
 
         Return res

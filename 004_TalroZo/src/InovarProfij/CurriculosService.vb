@@ -449,8 +449,8 @@ Public Class CurriculosService
                     Continue For
                 End If
 
-                ' Modular and CursoArquivado are always False here. The course director goes into
-                ' Fk_ProfessorResponsavel and Codigo_Interno into CodigoMatrizCurso.
+                ' Desactivado and DirectorCursoPodeEditarCurso are always False here. The course director
+                ' goes into FK_DirectorCurso and Codigo_Interno into Codigo_Interno.
                 l.Add(New DTOCursos(
                         rowCurso(Curso.Columns.Pk_Curso),
                         rowCurso(Curso.Columns.Nome),
@@ -496,8 +496,8 @@ Public Class CurriculosService
             Dim pkAno = ano.Pk_NomeAnoEscolar
 
 
-            ' The short name is the upper-cased abbreviation. The stored abbreviation goes
-            ' unchanged into NomeDoAnoCompleto.
+            ' Designacao is the upper-cased abbreviation. The stored abbreviation goes unchanged
+            ' into NomeAbreviadoParaTurma.
             l.Add(New DTONomeAnoEscolar(pkAno, nomeAbre.ToUpper(), ano.OrdemNoNivel, ano.Fk_NivelEnsino, ano.NomeAbreviadoParaTurma))
 
         Next

@@ -575,7 +575,7 @@ Public Class FaltasService
 
         Dim dtFaltas As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, [Select], SQL.Parameter("dataInicio", dataInicio.Date), SQL.Parameter("dataTermo", dataTermo.Date), SQL.Parameter("pkTurma", pkTurma))
         ' The columns are made writable before DataFalta is assigned in the loop below.
-        Extensions.ColumnsAsReadOnly(dtFaltas, False)
+        TalroZoExtensions.ColumnsAsReadOnly(dtFaltas, False)
 
         For Each dr As DataRow In dtFaltas.Rows
             ' A null date becomes 1900-01-01 and is written as 01-01-1900.

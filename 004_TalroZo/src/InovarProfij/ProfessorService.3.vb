@@ -27,7 +27,7 @@ Partial Public Class ProfessorService
     ''' <param name="trazDaTurmaSeDT"> 1- para Ultima checkcox Ativa a checkbox e o campo do pkprofessor nao fica null 2- Powerboard vai trazer tudo/acesso </param>
     Public Function DaListaAlunosModuloProfessor(pkProfessor As Integer, pkTurma As Integer, pkDisciplina As Integer, pkOfertaTurno As Integer, excluiNF As Boolean, trazDaTurmaSeDT As Boolean) As List(Of DTOAlunosDaDisciplinaDoProfessor)
 
-        Dim list As New List(Of TalroZo.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
+        Dim list As New List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
         Dim PProfessName As New TalroZo.EnsinoBasico.ProfessorServiceNovoLayout
         Dim qry As SubSonic.SqlQuery
         Dim deselValTdistP As Boolean = False

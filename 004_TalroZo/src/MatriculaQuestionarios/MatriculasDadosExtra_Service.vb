@@ -182,7 +182,7 @@ Partial Public Class MatriculasDadosExtra_Service
 
         Dim IsNew As Boolean = registo.IsNew
 
-        Using sess = DB.GetSession
+        Using sess = DBSiso.GetSession
 
             If IsNew Then
                 'Gera o id
@@ -225,7 +225,7 @@ Partial Public Class MatriculasDadosExtra_Service
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function GetRegistoDadosEE(pkAluno As Integer, anoLectivo As Integer) As MatriculaDadosEncEdu
-        Using sess = DB.GetSession
+        Using sess = DBSiso.GetSession
 
             Dim r As New MatriculaDadosEncEdu
             Dim dados = GetRegisto(pkAluno, anoLectivo)
@@ -253,7 +253,7 @@ Partial Public Class MatriculasDadosExtra_Service
     End Function
 
     Public Shared Function GetRegistoDadosEE(pksAlunos As List(Of Integer), anoLectivo As Integer) As Dictionary(Of Integer, MatriculaDadosEncEdu)
-        Using sess = DB.GetSession
+        Using sess = DBSiso.GetSession
 
             Dim registos = GetRegisto(pksAlunos, anoLectivo)
             Dim RD As New Dictionary(Of Integer, MatriculaDadosEncEdu)
@@ -290,7 +290,7 @@ Partial Public Class MatriculasDadosExtra_Service
 
     Public Shared Function GetRegistos(predicate As Func(Of MatriculaDadosExtra, Boolean)) As IEnumerable(Of MatriculaDadosExtra)
 
-        Using sess = DB.GetSession
+        Using sess = DBSiso.GetSession
             ' ToList runs the query while the session is still open. The predicate then filters
             ' the loaded documents in memory, so the result can be enumerated after the session
             ' closes.
@@ -301,7 +301,7 @@ Partial Public Class MatriculasDadosExtra_Service
     End Function
 
     Public Shared Function GetNextIdRegisto() As Integer
-        Using sess = DB.GetSession
+        Using sess = DBSiso.GetSession
             Dim lista = (From x In sess.Query(Of MatriculaDadosExtra).ToList Select x).ToList
 
             'GARANTIR MAIOR QUE ZERO. SE LISTA VAZIA OU ERRO PARA PROCESSAMENTO MAX RETORNAR 1
@@ -347,7 +347,7 @@ Partial Public Class MatriculasDadosExtra_Service
 
     Public Shared Sub Eliminar(idRegisto As Integer)
 
-        Using sess = DB.GetSession
+        Using sess = DBSiso.GetSession
             sess.DeleteById(Of MatriculaDadosExtra)(idRegisto)
 
         End Using
@@ -356,7 +356,7 @@ Partial Public Class MatriculasDadosExtra_Service
 
     Public Shared Function PerguntaJaRespondinda(idQuestionario As String, anoLectivo As Integer, idPergunta As String) As Boolean
 
-        Using sess = DB.GetSession
+        Using sess = DBSiso.GetSession
             ' True if any record of this questionnaire and year has an entry for the question.
             ' Here the key must match exactly, including case.
             Dim ListaRegistos = (From x In sess.Query(Of MatriculaDadosExtra).ToList()

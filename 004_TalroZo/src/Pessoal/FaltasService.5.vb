@@ -38,11 +38,11 @@ Namespace Pessoal
 
             ' Obter todas as comunicações de falta não autorizadas para docentes
             Dim sqlDocentes As String = DB.Select(ComunicacaoFalta.Pk_ComunicacaoFaltasColumn.QualifiedName,
-                                                  Pessoal.Pk_PessoalColumn.QualifiedName,
+                                                  DALPESSOAL.Pessoal.Pk_PessoalColumn.QualifiedName,
                                                   ComunicacaoFalta.GrupoComunicacaoColumn.QualifiedName,
-                                                  Pessoal.DocenteColumn.QualifiedName,
-                                                  Pessoal.NumprocColumn.QualifiedName,
-                                                  Pessoal.NomeColumn.QualifiedName,
+                                                  DALPESSOAL.Pessoal.DocenteColumn.QualifiedName,
+                                                  DALPESSOAL.Pessoal.NumprocColumn.QualifiedName,
+                                                  DALPESSOAL.Pessoal.NomeColumn.QualifiedName,
                                                   ComunicacaoFalta.EntregouPlanoColumn.QualifiedName,
                                                   ComunicacaoFalta.TipoFaltaColumn.QualifiedName,
                                                   ComunicacaoFalta.AutorizacaoColumn.QualifiedName,
@@ -57,13 +57,13 @@ Namespace Pessoal
                 From(ComunicacaoFalta.Schema).
                 LeftOuterJoin(Falta.Pk_FaltaColumn, ComunicacaoFalta.IDFaltaColumn).
                 LeftOuterJoin(D_ClassificacaoFaltum.Pk_ClassificacaoFaltaColumn, ComunicacaoFalta.Fk_ClassificacaoFaltaColumn).
-                InnerJoin(Pessoal.Pk_PessoalColumn, ComunicacaoFalta.Fk_FuncionarioColumn).
+                InnerJoin(DALPESSOAL.Pessoal.Pk_PessoalColumn, ComunicacaoFalta.Fk_FuncionarioColumn).
                 BuildSqlStatement()
 
             ' A teaching-staff notice counts as awaiting authorization only while its
             ' authorization date is NULL. Staff whose Docente value is neither 'S' nor 'N' appear
             ' in neither branch.
-            sqlDocentes &= "WHERE (" & ComunicacaoFalta.DataAutorizacaoColumn.QualifiedName & " IS NULL) AND (" & Pessoal.DocenteColumn.QualifiedName & " = 'S') "
+            sqlDocentes &= "WHERE (" & ComunicacaoFalta.DataAutorizacaoColumn.QualifiedName & " IS NULL) AND (" & DALPESSOAL.Pessoal.DocenteColumn.QualifiedName & " = 'S') "
             ' Holiday requests use a later upper bound than other absences, and both share the
             ' same start. For example, with DataFim 31 Jan and DataFimFerias 31 Aug, a holiday
             ' request for 15 Jul is listed but another absence on 15 Jul is not.
@@ -76,11 +76,11 @@ Namespace Pessoal
 
             ' Obter todas as comunicações de falta não autorizadas para não docentes
             Dim sqlNaoDocentes As String = DB.Select(ComunicacaoFalta.Pk_ComunicacaoFaltasColumn.QualifiedName,
-                                                    Pessoal.Pk_PessoalColumn.QualifiedName,
+                                                    DALPESSOAL.Pessoal.Pk_PessoalColumn.QualifiedName,
                                                     ComunicacaoFalta.GrupoComunicacaoColumn.QualifiedName,
-                                                    Pessoal.DocenteColumn.QualifiedName,
-                                                    Pessoal.NumprocColumn.QualifiedName,
-                                                    Pessoal.NomeColumn.QualifiedName,
+                                                    DALPESSOAL.Pessoal.DocenteColumn.QualifiedName,
+                                                    DALPESSOAL.Pessoal.NumprocColumn.QualifiedName,
+                                                    DALPESSOAL.Pessoal.NomeColumn.QualifiedName,
                                                     ComunicacaoFalta.EntregouPlanoColumn.QualifiedName,
                                                     ComunicacaoFalta.TipoFaltaColumn.QualifiedName,
                                                     ComunicacaoFalta.AutorizacaoColumn.QualifiedName,
@@ -95,19 +95,19 @@ Namespace Pessoal
                 From(ComunicacaoFalta.Schema).
                 LeftOuterJoin(Falta.Pk_FaltaColumn, ComunicacaoFalta.IDFaltaColumn).
                 LeftOuterJoin(D_ClassificacaoFaltum.Pk_ClassificacaoFaltaColumn, ComunicacaoFalta.Fk_ClassificacaoFaltaColumn).
-                InnerJoin(Pessoal.Pk_PessoalColumn, ComunicacaoFalta.Fk_FuncionarioColumn).
+                InnerJoin(DALPESSOAL.Pessoal.Pk_PessoalColumn, ComunicacaoFalta.Fk_FuncionarioColumn).
                 BuildSqlStatement()
 
             ' Non-teaching staff are filtered by the calendar year of the absence day, not by the
             ' date range. The date parameters go unused in this branch.
-            sqlNaoDocentes &= "WHERE (" & ComunicacaoFalta.DataAutorizacaoColumn.QualifiedName & " IS NULL) AND (" & Pessoal.DocenteColumn.QualifiedName & " = 'N') AND (YEAR(" & ComunicacaoFalta.DiaFaltaColumn.QualifiedName & ") = @AnoCivil) "
+            sqlNaoDocentes &= "WHERE (" & ComunicacaoFalta.DataAutorizacaoColumn.QualifiedName & " IS NULL) AND (" & DALPESSOAL.Pessoal.DocenteColumn.QualifiedName & " = 'N') AND (YEAR(" & ComunicacaoFalta.DiaFaltaColumn.QualifiedName & ") = @AnoCivil) "
             ' Only absences dated in the same calendar year exclude a notice here. A notice linked
             ' to an absence dated in another year is still listed.
             sqlNaoDocentes &= "AND (" & ComunicacaoFalta.Pk_ComunicacaoFaltasColumn.QualifiedName & " NOT IN (SELECT " & FaltasFuncionario.Fk_ComunicacaoFaltaColumn.QualifiedName & " FROM " & Tables.FaltasFuncionario & " WHERE (YEAR(" & FaltasFuncionario.Data_FaltaColumn.QualifiedName & ") = @AnoCivil) AND (" & FaltasFuncionario.Fk_ComunicacaoFaltaColumn.QualifiedName & " <> 0))) "
             ' This ORDER BY follows the last UNION branch, so it orders the whole combined result.
             ' The teaching branch must not get its own ORDER BY. The list is re-sorted after
             ' loading anyway.
-            sqlNaoDocentes &= "ORDER BY " & ComunicacaoFalta.Columns.DiaFalta & " DESC, " & Pessoal.NomeColumn.QualifiedName & " ASC "
+            sqlNaoDocentes &= "ORDER BY " & ComunicacaoFalta.Columns.DiaFalta & " DESC, " & DALPESSOAL.Pessoal.NomeColumn.QualifiedName & " ASC "
 
             ' Combinar os resultados das duas consultas
             Dim sqlGeral As String = sqlDocentes & " UNION " & sqlNaoDocentes
@@ -134,11 +134,11 @@ Namespace Pessoal
                 lp.Add(New DALDTOs.DTOFaltaComunicada(
                     0,
                     DataRows.Try(row, ComunicacaoFalta.Columns.Pk_ComunicacaoFaltas, 0),
-                    DataRows.Try(row, Pessoal.Columns.Pk_Pessoal, 0),
+                    DataRows.Try(row, DALPESSOAL.Pessoal.Columns.Pk_Pessoal, 0),
                     DataRows.Try(row, ComunicacaoFalta.Columns.GrupoComunicacao, 0),
-                    DataRows.Try(Of String)(row, Pessoal.Columns.Docente, "N"),
-                    DataRows.Try(row, Pessoal.Columns.Numproc, 0),
-                    DataRows.Try(Of String)(row, Pessoal.Columns.Nome, ""),
+                    DataRows.Try(Of String)(row, DALPESSOAL.Pessoal.Columns.Docente, "N"),
+                    DataRows.Try(row, DALPESSOAL.Pessoal.Columns.Numproc, 0),
+                    DataRows.Try(Of String)(row, DALPESSOAL.Pessoal.Columns.Nome, ""),
                     DataRows.Try(Of Boolean)(row, ComunicacaoFalta.Columns.EntregouPlano, False),
                     nomeTipoFalta,
                     DataRows.Try(Of String)(row, ComunicacaoFalta.Columns.Autorizacao, ""),
@@ -168,11 +168,11 @@ Namespace Pessoal
             Dim util As New TalroZo.GLOBAL_.UtilService
 
             Dim sql As String = DB.Select(ComunicacaoFalta.Pk_ComunicacaoFaltasColumn.QualifiedName,
-                                          Pessoal.Pk_PessoalColumn.QualifiedName,
+                                          DALPESSOAL.Pessoal.Pk_PessoalColumn.QualifiedName,
                                           ComunicacaoFalta.GrupoComunicacaoColumn.QualifiedName,
-                                          Pessoal.DocenteColumn.QualifiedName,
-                                          Pessoal.NumprocColumn.QualifiedName,
-                                          Pessoal.NomeColumn.QualifiedName,
+                                          DALPESSOAL.Pessoal.DocenteColumn.QualifiedName,
+                                          DALPESSOAL.Pessoal.NumprocColumn.QualifiedName,
+                                          DALPESSOAL.Pessoal.NomeColumn.QualifiedName,
                                           ComunicacaoFalta.EntregouPlanoColumn.QualifiedName,
                                           ComunicacaoFalta.TipoFaltaColumn.QualifiedName,
                                           ComunicacaoFalta.AutorizacaoColumn.QualifiedName,
@@ -186,7 +186,7 @@ Namespace Pessoal
                                           "CAST(" & ComunicacaoFalta.ObservacoesAutorizacaoColumn.QualifiedName & " AS VARCHAR(MAX)) ObservacoesAutorizacao").
                 From(ComunicacaoFalta.Schema).
                 LeftOuterJoin(Falta.Pk_FaltaColumn, ComunicacaoFalta.IDFaltaColumn).
-                InnerJoin(Pessoal.Pk_PessoalColumn, ComunicacaoFalta.Fk_FuncionarioColumn).
+                InnerJoin(DALPESSOAL.Pessoal.Pk_PessoalColumn, ComunicacaoFalta.Fk_FuncionarioColumn).
                 BuildSqlStatement()
 
             ' There is no authorization-date, year or teaching filter here. It lists every notice
@@ -203,7 +203,7 @@ Namespace Pessoal
             If Trim(docente) <> "" Then
                 ' A blank or Nothing docente adds no filter, because Trim(Nothing) returns "". In
                 ' that case both teaching and non-teaching staff are returned.
-                sql &= "AND (" & Pessoal.DocenteColumn.QualifiedName & " = @Docente) "
+                sql &= "AND (" & DALPESSOAL.Pessoal.DocenteColumn.QualifiedName & " = @Docente) "
             End If
 
             ' This SQL order does not survive; the comparer sort after loading decides the
@@ -229,11 +229,11 @@ Namespace Pessoal
                 lp.Add(New DALDTOs.DTOFaltaComunicada(
                     0,
                     DataRows.Try(row, ComunicacaoFalta.Columns.Pk_ComunicacaoFaltas, 0),
-                    DataRows.Try(row, Pessoal.Columns.Pk_Pessoal, 0),
+                    DataRows.Try(row, DALPESSOAL.Pessoal.Columns.Pk_Pessoal, 0),
                     DataRows.Try(row, ComunicacaoFalta.Columns.GrupoComunicacao, 0),
-                    DataRows.Try(Of String)(row, Pessoal.Columns.Docente, "N"),
-                    DataRows.Try(row, Pessoal.Columns.Numproc, 0),
-                    DataRows.Try(Of String)(row, Pessoal.Columns.Nome, ""),
+                    DataRows.Try(Of String)(row, DALPESSOAL.Pessoal.Columns.Docente, "N"),
+                    DataRows.Try(row, DALPESSOAL.Pessoal.Columns.Numproc, 0),
+                    DataRows.Try(Of String)(row, DALPESSOAL.Pessoal.Columns.Nome, ""),
                     DataRows.Try(Of Boolean)(row, ComunicacaoFalta.Columns.EntregouPlano, False),
                     nomeTipoFalta,
                     DataRows.Try(Of String)(row, ComunicacaoFalta.Columns.Autorizacao, ""),

@@ -237,19 +237,19 @@ Partial Public Class ImpressoesService
         dtResultado.Columns.Add("InicioFuncoes", GetType(String))
         dtResultado.AcceptChanges()
 
-        strSQL = "SELECT " & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", "
-        strSQL += Tables.Pessoal & "." & Pessoal.Columns.Nome & ", "
+        strSQL = "SELECT " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", "
+        strSQL += Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", "
         strSQL += "SUM(" & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.ConcursoAntes & ") AS AntesProf, "
         strSQL += "SUM(" & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.ConcursoDepois & ") AS DepoisProf, "
         strSQL += "SUM(" & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Antiguidade & ") AS Antiguidade, "
         strSQL += "SUM(" & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Progressao & ") AS Progressao, "
         strSQL += "SUM(" & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Aposentacao & ") "
         strSQL += "AS Aposentacao, " & Tables.Me_Acesso & "." & Me_Acesso.Columns.Abreviatura & ", "
-        strSQL += Tables.Pessoal & "." & Pessoal.Columns.Datainic & " "
+        strSQL += Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Datainic & " "
 
         strSQL += "FROM " & Tables.PessoalTempoServico & " INNER JOIN "
-        strSQL += Tables.Pessoal & " ON " & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & " INNER JOIN "
-        strSQL += Tables.Me_Acesso & " ON " & Tables.Pessoal & "." & Pessoal.Columns.Vinculo & " = " & Tables.Me_Acesso & "." & Me_Acesso.Columns.Pk_MEAcessos & " "
+        strSQL += Tables.Pessoal & " ON " & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " INNER JOIN "
+        strSQL += Tables.Me_Acesso & " ON " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Vinculo & " = " & Tables.Me_Acesso & "." & Me_Acesso.Columns.Pk_MEAcessos & " "
 
         ' Only service periods whose end date is on or before Data are summed. Data is passed with
         ' its time part removed.
@@ -257,13 +257,13 @@ Partial Public Class ImpressoesService
 
         ' Optionally, staff who entered the school after Data are excluded as well.
         If ValidarDataEntradaEscola Then
-            strSQL += "AND (" & utl.SQLDateLessOrEqual(Pessoal.DataEntradaEscolaColumn.QualifiedName, "@Data") & ") "
+            strSQL += "AND (" & utl.SQLDateLessOrEqual(DALPESSOAL.Pessoal.DataEntradaEscolaColumn.QualifiedName, "@Data") & ") "
         End If
 
         ' The grouping includes the link abbreviation and the start date along with number and
         ' name.
-        strSQL += "GROUP BY " & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " & Tables.Me_Acesso & "." & Me_Acesso.Columns.Abreviatura & ", " & Tables.Pessoal & "." & Pessoal.Columns.Datainic & " "
-        strSQL += "ORDER BY " & Tables.Pessoal & "." & Pessoal.Columns.Nome
+        strSQL += "GROUP BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " & Tables.Me_Acesso & "." & Me_Acesso.Columns.Abreviatura & ", " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Datainic & " "
+        strSQL += "ORDER BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome
 
         Dim F As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, strSQL, SQL.Parameter("Data", Data.Date))
 
@@ -317,24 +317,24 @@ Partial Public Class ImpressoesService
         dtResultado.Columns.Add("NumeroDias", GetType(Integer))
         dtResultado.AcceptChanges()
 
-        strSQL = "SELECT " & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", "
+        strSQL = "SELECT " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", "
         strSQL += Tables.CategoriaProfissional & "." & CategoriaProfissional.Columns.Categoria & ", "
         strSQL += "SUM(" & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Antiguidade & ") AS Antiguidade, "
         strSQL += "" & Tables.Me_Acesso & "." & Me_Acesso.Columns.VinculoContinente & " "
         strSQL += "FROM " & Tables.PessoalTempoServico & " INNER JOIN "
-        strSQL += Tables.Pessoal & " ON " & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & " INNER JOIN "
+        strSQL += Tables.Pessoal & " ON " & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " INNER JOIN "
         ' The link type is joined through the service record's Fk_Vinculo rather than the staff
         ' record, and it is part of the GROUP BY. One person can therefore produce several rows,
         ' one per link type.
         strSQL += Tables.Me_Acesso & " ON " & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Fk_Vinculo & " = " & Tables.Me_Acesso & "." & Me_Acesso.Columns.Pk_MEAcessos & " INNER JOIN "
-        strSQL += Tables.CategoriaProfissional & " ON " & Tables.Pessoal & "." & Pessoal.Columns.Id_Categoria & " = " & Tables.CategoriaProfissional & "." & CategoriaProfissional.Columns.Pk_CategoriaProfissional & " "
+        strSQL += Tables.CategoriaProfissional & " ON " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Id_Categoria & " = " & Tables.CategoriaProfissional & "." & CategoriaProfissional.Columns.Pk_CategoriaProfissional & " "
 
         strSQL += "WHERE (" & Tables.PessoalTempoServico & "." & PessoalTempoServico.Columns.Fk_Pessoal & " IN " & P & ") AND (" & utl.SQLDateLessOrEqual(PessoalTempoServico.DataFimColumn.QualifiedName, "@Data") & ") "
         If ValidarDataEntradaEscola Then
-            strSQL += "AND (" & utl.SQLDateLessOrEqual(Pessoal.DataEntradaEscolaColumn.QualifiedName, "@Data") & ") "
+            strSQL += "AND (" & utl.SQLDateLessOrEqual(DALPESSOAL.Pessoal.DataEntradaEscolaColumn.QualifiedName, "@Data") & ") "
         End If
-        strSQL += "GROUP BY " & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " & Tables.Me_Acesso & "." & Me_Acesso.Columns.VinculoContinente & ", " & Tables.CategoriaProfissional & "." & CategoriaProfissional.Columns.Categoria & " "
-        strSQL += "ORDER BY " & Tables.Pessoal & "." & Pessoal.Columns.Nome
+        strSQL += "GROUP BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " & Tables.Me_Acesso & "." & Me_Acesso.Columns.VinculoContinente & ", " & Tables.CategoriaProfissional & "." & CategoriaProfissional.Columns.Categoria & " "
+        strSQL += "ORDER BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome
 
         S = New DataSet
         S.Tables.Add(SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, strSQL, SQL.Parameter("Data", Data.Date)))

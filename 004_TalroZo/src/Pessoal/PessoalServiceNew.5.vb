@@ -31,10 +31,10 @@ Partial Public Class PessoalServiceNew
         If _config.Aniversario_Texto Is DBNull.Value OrElse _config.Aniversario_Texto = "" Then
             Exit Sub
         End If
-        Dim LAnexos As New List(Of TalroZo.DALDTOs.DTOAnexoEmail)
+        Dim LAnexos As New List(Of BriteRix.DALDTOs.DTOAnexoEmail)
         ' The configured attachment is added only when it has a file name, and the same list goes
         ' with every greeting and with the summary.
-        Dim Anexo As TalroZo.DALDTOs.DTOAnexoEmail = (New ConfiguracoesService).GetDadosAnexoEmail
+        Dim Anexo As BriteRix.DALDTOs.DTOAnexoEmail = (New ConfiguracoesService).GetDadosAnexoEmail
         If Anexo.Nome_Anexo <> "" Then
             LAnexos.Add(Anexo)
         End If
@@ -129,8 +129,8 @@ Partial Public Class PessoalServiceNew
         Db.ErroEnvio = Left(ErroEnvio, 5000)
         Db.Save(UtilizadorLOG)
     End Sub
-    Public Function GetEmailsEnviadosAniversarios(Ano As Int32) As List(Of TalroZo.DALDTOs.DTOEmailEnviado)
-        Dim Lista As New List(Of TalroZo.DALDTOs.DTOEmailEnviado)
+    Public Function GetEmailsEnviadosAniversarios(Ano As Int32) As List(Of BriteRix.DALDTOs.DTOEmailEnviado)
+        Dim Lista As New List(Of BriteRix.DALDTOs.DTOEmailEnviado)
         ' Year 0 returns an empty list without querying.
         If Ano = 0 Then
             Return Lista
@@ -146,7 +146,7 @@ Partial Public Class PessoalServiceNew
         Dim Dt As DataTable = SQL.Q(SubsonicProviderHelpers.Pessoal, SQLCmd, SQL.Parameter(Of Int32)("Ano", Ano))
         For Each Dr As DataRow In Dt.Rows
             ' Missing dates fall back to 1 January 1900.
-            Lista.Add(New TalroZo.DALDTOs.DTOEmailEnviado(0, Dr.Try(Of String)("Docente", ""), Dr.Try("NumProc", 0), 0, 0, Dr.Try(Of Date)("CreatedON", #1/1/1900#), Dr.Try(Of Date)("Dia", #1/1/1900#).To_ddmmyyyy_ZeroPadded, Dr.Try(Of String)("EmailCC", ""), "", "", Dr.Try(Of String)("Nome", ""), Dr.Try(Of Boolean)("EnvioComSucesso", False), Dr.Try(Of String)("ErroEnvio", ""), Nothing, 0))
+            Lista.Add(New BriteRix.DALDTOs.DTOEmailEnviado(0, Dr.Try(Of String)("Docente", ""), Dr.Try("NumProc", 0), 0, 0, Dr.Try(Of Date)("CreatedON", #1/1/1900#), Dr.Try(Of Date)("Dia", #1/1/1900#).To_ddmmyyyy_ZeroPadded, Dr.Try(Of String)("EmailCC", ""), "", "", Dr.Try(Of String)("Nome", ""), Dr.Try(Of Boolean)("EnvioComSucesso", False), Dr.Try(Of String)("ErroEnvio", ""), Nothing, 0))
         Next
         Return Lista
     End Function

@@ -101,7 +101,7 @@ Namespace Pessoal
 
             For Each Registo In ListaOG
                 Dim objp As New GalmelioDal.DALPESSOAL.Pessoal
-                objp = Extensions.FromXML(objp, Registo.Pessoal.PessoalXML)
+                objp = TalroZoExtensions.FromXML(objp, Registo.Pessoal.PessoalXML)
                 LstDefinitiva.Add(New DTOListaPessoalImportacaoGalmelio(objp.Pk_Pessoal, objp.Numproc, objp.Nome, objp.Docente, objp.NumeroIdentificacao, objp.Cf, Registo))
             Next
 
@@ -131,7 +131,7 @@ Namespace Pessoal
 
             For Each Registo In ListaOG
                 Dim objp As New GalmelioDal.DALPESSOAL.Pessoal
-                objp = Extensions.FromXML(objp, Registo.Pessoal.PessoalXML)
+                objp = TalroZoExtensions.FromXML(objp, Registo.Pessoal.PessoalXML)
                 LstDefinitiva.Add(New DTOListaPessoalImportacaoGalmelio(objp.Pk_Pessoal, objp.Numproc, objp.Nome, objp.Docente, objp.NumeroIdentificacao, objp.Cf, Registo))
             Next
 
@@ -198,7 +198,7 @@ Namespace Pessoal
 
             For Each pessoa In ListaP
                 Dim objp As New GalmelioDal.DALPESSOAL.Pessoal
-                objp = Extensions.FromXML(objp, pessoa.Pessoal.PessoalXML)
+                objp = TalroZoExtensions.FromXML(objp, pessoa.Pessoal.PessoalXML)
                 pessoalListGalmelio.Add(New DTOListaPessoalImportacaoGalmelio(objp.Pk_Pessoal, objp.Numproc, objp.Nome, objp.Docente, objp.NumeroIdentificacao, objp.Cf, pessoa))
             Next
 
@@ -1056,7 +1056,7 @@ Namespace Pessoal
                             If Not HabilitacaoDocumentoXML Is Nothing Then
                                 For Each DocHabilitacaoXML In HabilitacaoDocumentoXML
                                     Dim jiii As New GalmelioDal.DALIMAGENS.Pessoal_DocHabilitacao
-                                    jiii = Extensions.FromXML(jiii, DocHabilitacaoXML)
+                                    jiii = TalroZoExtensions.FromXML(jiii, DocHabilitacaoXML)
                                     ' Only documents whose old parent key matches are re-pointed,
                                     ' to the key the qualification holds after Save. Deletion
                                     ' marks are cleared so the document is visible again.
@@ -1127,7 +1127,7 @@ Namespace Pessoal
                             If Not AvalDesempenhoDocumentoXML Is Nothing Then
                                 For Each XMLDocumentoAvaliacaoDesempeho In AvalDesempenhoDocumentoXML
                                     Dim DocAVDes As New GalmelioDal.DALIMAGENS.Pessoal_AvaliacaoDesempenho
-                                    DocAVDes = Extensions.FromXML(DocAVDes, XMLDocumentoAvaliacaoDesempeho)
+                                    DocAVDes = TalroZoExtensions.FromXML(DocAVDes, XMLDocumentoAvaliacaoDesempeho)
                                     If DocAVDes.Fk_AvaliacaoDesempenho = KLN Then
                                         DocAVDes.Fk_AvaliacaoDesempenho = AvDes.Pk_PessoalAvalDesempenho
                                         DocAVDes.DeletedOnHasValue = False
@@ -1139,7 +1139,7 @@ Namespace Pessoal
                             If Not LAvalDesempEscMobilXML Is Nothing Then
                                 For Each XMLEscMob In LAvalDesempEscMobilXML
                                     Dim esc As New GalmelioDal.DALPESSOAL.PessoalAvalDesempenhoMobilizaEsc
-                                    esc = Extensions.FromXML(esc, XMLEscMob)
+                                    esc = TalroZoExtensions.FromXML(esc, XMLEscMob)
                                     ' The mobility record's source key is taken before Save. The
                                     ' nested document loop matches on it and then moves the
                                     ' documents to the key the record holds after saving.
@@ -1153,7 +1153,7 @@ Namespace Pessoal
                                     If Not AvalDesempEscMobDocumentoXML Is Nothing Then
                                         For Each XMLEscMobDoc In AvalDesempEscMobDocumentoXML
                                             Dim DocEscMobAV As New GalmelioDal.DALIMAGENS.Pessoal_AvaliacaoDesempenho
-                                            DocEscMobAV = Extensions.FromXML(DocEscMobAV, XMLEscMobDoc)
+                                            DocEscMobAV = TalroZoExtensions.FromXML(DocEscMobAV, XMLEscMobDoc)
                                             If DocEscMobAV.Fk_PessoalAvalDesempMobilizaEsc = PK_AvDesMobEsc Then
                                                 DocEscMobAV.Fk_PessoalAvalDesempMobilizaEsc = esc.Pk_PessoalAvalDesempenhoMobilizaEsc
                                                 DocEscMobAV.DeletedOnHasValue = False
@@ -1195,7 +1195,7 @@ Namespace Pessoal
                             If Not AulasOBSDocumentoXML Is Nothing Then
                                 For Each DocAvAuObss In AulasOBSDocumentoXML
                                     Dim AvDesem As New GalmelioDal.DALIMAGENS.Pessoal_AvaliacaoDesempAulasOB
-                                    AvDesem = Extensions.FromXML(AvDesem, DocAvAuObss)
+                                    AvDesem = TalroZoExtensions.FromXML(AvDesem, DocAvAuObss)
                                     If AvDesem.Fk_PessoalAulasObservadas = XOld Then
                                         AvDesem.Fk_PessoalAulasObservadas = AulasObvervadas.Pk_PessoalAulasObservada
                                         AvDesem.DeletedOnHasValue = False

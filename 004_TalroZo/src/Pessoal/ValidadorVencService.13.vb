@@ -37,29 +37,29 @@ Partial Public Class ValidadorVencService
         ' deductions under a situation code of type 'P' but no employer rate on their record. MIN
         ' picks one payslip per person to point the report at.
         strSql = "SELECT MIN(" & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & ") AS PK_Vencimento, " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Docente & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & ", " _
               & "SUM(DISTINCT " & Tables.VencimentosDesconto & "." & VencimentosDesconto.Columns.Valor & ") AS Total, " _
-              & Tables.Pessoal & "." & Pessoal.Columns.EntidadePatronalCGA & " "
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.EntidadePatronalCGA & " "
 
         strSql &= "FROM " & Tables.VencimentosDesconto & " INNER JOIN "
         strSql &= Tables.Vencimento & " ON " & Tables.VencimentosDesconto & "." & VencimentosDesconto.Columns.Fk_Vencimento & " = " & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & " INNER JOIN "
         strSql &= Tables.VencimentosDescontosCGA & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & " = " & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Fk_Vencimento & " INNER JOIN "
         strSql &= Tables.CodigosSituacaoCGA & " ON " & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Fk_CodigoSituacaoCGA & " = " & Tables.CodigosSituacaoCGA & "." & CodigosSituacaoCGA.Columns.Pk_CodigoSituacaoCGA & " INNER JOIN "
-        strSql &= Tables.Pessoal & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & " INNER JOIN "
+        strSql &= Tables.Pessoal & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " INNER JOIN "
         strSql &= Tables.Desconto & " ON " & Tables.VencimentosDesconto & "." & VencimentosDesconto.Columns.Fk_Desconto & " = " & Tables.Desconto & "." & Desconto.Columns.Pk_Desconto & " "
         ' Only the school, year and month change between calls, and they are sent as parameters.
         ' Table and column names come from the data layer's constants.
         strSql &= "WHERE (" & Tables.Vencimento & "." & Vencimento.Columns.Fk_Escola & " = @IDEscola) AND (" & Tables.Vencimento & "." & Vencimento.Columns.Ano & " = @Ano) AND (" & Tables.Vencimento & "." & Vencimento.Columns.Mes & " = @Mes) AND (" & Tables.Desconto & "." & Desconto.Columns.TipoDesconto & " = 4) AND (" & Tables.CodigosSituacaoCGA & "." & CodigosSituacaoCGA.Columns.Tipo & " = 'P') "
         ' EntidadePatronalCGA is grouped so that it can be selected and then filtered in memory
         ' below.
-        strSql &= "GROUP BY " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Docente & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.EntidadePatronalCGA
+        strSql &= "GROUP BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.EntidadePatronalCGA
 
 
         Dim Dt As DataTable = SQL.Q(SubsonicProviderHelpers.Pessoal, strSql,
@@ -135,31 +135,31 @@ Partial Public Class ValidadorVencService
         Dim utilVencimentoService = New UtilVencimentosService()
 
         strSql = "SELECT MIN(" & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & ") AS PK_Vencimento, " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Docente & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & ", " _
               & DALPESSOAL.VencimentosDescontosCGA.RemuneracaoColumn.QualifiedName & " AS " & "TotalRemun, " _
               & DALPESSOAL.VencimentosDescontosCGA.DataEfeitoColumn.QualifiedName & " AS " & "DataEfeito, " _
               & DALPESSOAL.VencimentosDescontosCGA.EntidadePatronalColumn.QualifiedName & " AS " & "TotalEntidade, " _
-              & Tables.Pessoal & "." & Pessoal.Columns.EntidadePatronalCGA & " "
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.EntidadePatronalCGA & " "
 
 
         strSql &= "FROM " & Tables.VencimentosDesconto & " INNER JOIN "
         strSql &= Tables.Vencimento & " ON " & Tables.VencimentosDesconto & "." & VencimentosDesconto.Columns.Fk_Vencimento & " = " & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & " INNER JOIN "
         strSql &= Tables.VencimentosDescontosCGA & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & " = " & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Fk_Vencimento & " INNER JOIN "
         strSql &= Tables.CodigosSituacaoCGA & " ON " & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Fk_CodigoSituacaoCGA & " = " & Tables.CodigosSituacaoCGA & "." & CodigosSituacaoCGA.Columns.Pk_CodigoSituacaoCGA & " INNER JOIN "
-        strSql &= Tables.Pessoal & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & " INNER JOIN "
+        strSql &= Tables.Pessoal & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " INNER JOIN "
         strSql &= Tables.Desconto & " ON " & Tables.VencimentosDesconto & "." & VencimentosDesconto.Columns.Fk_Desconto & " = " & Tables.Desconto & "." & Desconto.Columns.Pk_Desconto & " "
         strSql &= "WHERE (" & Tables.Vencimento & "." & Vencimento.Columns.Fk_Escola & " = @IDEscola) AND (" & Tables.Vencimento & "." & Vencimento.Columns.Ano & " = @Ano) AND (" & Tables.Vencimento & "." & Vencimento.Columns.Mes & " = @Mes) AND (" & Tables.Desconto & "." & Desconto.Columns.TipoDesconto & " = 4) AND (" & Tables.CodigosSituacaoCGA & "." & CodigosSituacaoCGA.Columns.Tipo & " = 'P') AND (" & DALPESSOAL.VencimentosDescontosCGA.EntidadePatronalColumn.QualifiedName & " <> 0) AND (" & DALPESSOAL.VencimentosDescontosCGA.DataEfeitoColumn.QualifiedName & " IS NOT NULL) "
 
         ' Grouping also by the CGA amount, date and remuneration gives one row per distinct
         ' combination. A person can therefore come back on several rows.
-        strSql &= "GROUP BY " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Docente & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.EntidadePatronalCGA & ", " _
+        strSql &= "GROUP BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.EntidadePatronalCGA & ", " _
                            & DALPESSOAL.VencimentosDescontosCGA.EntidadePatronalColumn.QualifiedName & ", " _
                            & DALPESSOAL.VencimentosDescontosCGA.DataEfeitoColumn.QualifiedName & ", " _
                            & DALPESSOAL.VencimentosDescontosCGA.RemuneracaoColumn.QualifiedName
@@ -249,21 +249,21 @@ Partial Public Class ValidadorVencService
         Dim strSql As String
 
         strSql = "SELECT MIN(" & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & ") AS PK_Vencimento, " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Docente & " "
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & " "
 
         ' No deduction table is joined here, so each CGA record appears only once per payslip.
         strSql &= "FROM " & Tables.Vencimento & " INNER JOIN "
         strSql &= Tables.VencimentosDescontosCGA & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & " = " & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Fk_Vencimento & " INNER JOIN "
         strSql &= Tables.CodigosSituacaoCGA & " ON " & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Fk_CodigoSituacaoCGA & " = " & Tables.CodigosSituacaoCGA & "." & CodigosSituacaoCGA.Columns.Pk_CodigoSituacaoCGA & " INNER JOIN "
-        strSql &= Tables.Pessoal & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & " "
+        strSql &= Tables.Pessoal & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " "
         strSql &= "WHERE (" & Tables.Vencimento & "." & Vencimento.Columns.Fk_Escola & " = @IDEscola) AND (" & Tables.Vencimento & "." & Vencimento.Columns.Ano & " = @Ano) AND (" & Tables.Vencimento & "." & Vencimento.Columns.Mes & " = @Mes) AND (" & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Desconto & " <> 0) AND (" & Tables.CodigosSituacaoCGA & "." & CodigosSituacaoCGA.Columns.Codigo & " = '61') "
-        strSql &= "GROUP BY " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Docente & " "
+        strSql &= "GROUP BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & " "
 
 
         Dim Dt As DataTable = SQL.Q(SubsonicProviderHelpers.Pessoal, strSql,
@@ -327,22 +327,22 @@ Partial Public Class ValidadorVencService
         Dim strSql As String
 
         strSql = "SELECT MIN(" & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & ") AS PK_Vencimento, " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " _
-              & Tables.Pessoal & "." & Pessoal.Columns.Docente & " "
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " _
+              & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & " "
 
         strSql &= "FROM " & Tables.Vencimento & " INNER JOIN "
         strSql &= Tables.VencimentosDescontosCGA & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Pk_Vencimento & " = " & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Fk_Vencimento & " INNER JOIN "
         strSql &= Tables.CodigosSituacaoCGA & " ON " & Tables.VencimentosDescontosCGA & "." & VencimentosDescontosCGA.Columns.Fk_CodigoSituacaoCGA & " = " & Tables.CodigosSituacaoCGA & "." & CodigosSituacaoCGA.Columns.Pk_CodigoSituacaoCGA & " INNER JOIN "
-        strSql &= Tables.Pessoal & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & " "
+        strSql &= Tables.Pessoal & " ON " & Tables.Vencimento & "." & Vencimento.Columns.Fk_Pessoal & " = " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " "
         ' The three amount tests are grouped in their own parentheses. This keeps the OR from
         ' escaping the school, year, month and code conditions.
         strSql &= "WHERE (" & Vencimento.Fk_EscolaColumn.QualifiedName & " = @IDEscola) AND (" & Vencimento.AnoColumn.QualifiedName & " = @Ano) AND (" & Vencimento.MesColumn.QualifiedName & " = @Mes) AND (" & VencimentosDescontosCGA.CodigoMovimentoColumn.QualifiedName & " = 9) AND ((" & VencimentosDescontosCGA.DescontoColumn.QualifiedName & " > 0) OR (" & VencimentosDescontosCGA.RemuneracaoColumn.QualifiedName & " > 0) OR (" & VencimentosDescontosCGA.EntidadePatronalColumn.QualifiedName & " > 0)) "
-        strSql &= "GROUP BY " & Tables.Pessoal & "." & Pessoal.Columns.Pk_Pessoal & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Numproc & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Nome & ", " _
-                           & Tables.Pessoal & "." & Pessoal.Columns.Docente & " "
+        strSql &= "GROUP BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " _
+                           & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & " "
 
 
         Dim Dt As DataTable = SQL.Q(SubsonicProviderHelpers.Pessoal, strSql,

@@ -345,7 +345,7 @@ Public Class SumariosService
 
     Public Function GetSummaryEventStatus(schedule As DTOHorarioDocenteConjunto, anoLectivo As Integer, Optional marcaSubstituicoes As Boolean = False) As EnsinoBasico.SumariosService.EventStatus
         Dim _profSrv As New ProfessorService
-        Dim _profPresencaSrv As New EnsinoBasico.Professor.PresencaService
+        Dim _profPresencaSrv As New EnsinoBasico.PresencasProfessor.PresencaService
 
         Dim eventStatus As New EnsinoBasico.SumariosService.EventStatus
 

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Namespace QuestionariosCommonObjects
+Namespace Global.InovarDal.QuestionariosCommonObjects
 ''' <summary>
 ''' Members without a Description attribute display their own name.
 ''' </summary>

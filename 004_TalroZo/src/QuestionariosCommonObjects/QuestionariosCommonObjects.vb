@@ -1,4 +1,4 @@
-Namespace QuestionariosCommonObjects
+Namespace Global.InovarDal.QuestionariosCommonObjects
 
 
 #Region "QRespostas"

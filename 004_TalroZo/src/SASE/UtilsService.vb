@@ -3,7 +3,7 @@ Imports InovarDal.DALSASE
 Imports TalroZo.DALDTOsSASE
 Imports SubSonic
 Imports TalroZo.DALDTOs
-Imports EnsinoBasico = InovarDal.DALENSINOBASICO
+Imports EnsinoBasicoDAL = InovarDal.DALENSINOBASICO
 
 Namespace SASE
     ''' <summary>
@@ -80,7 +80,7 @@ Namespace SASE
         ''' </summary>
         Public Shared Function GetUrlSige3() As String
             Try
-                Dim ds = EnsinoBasico.DB.Select(EnsinoBasico.Configuracao.Columns.Sige3WebServiceURL).From(EnsinoBasico.Configuracao.Schema).ExecuteDataSet()
+                Dim ds = EnsinoBasicoDAL.DB.Select(EnsinoBasicoDAL.Configuracao.Columns.Sige3WebServiceURL).From(EnsinoBasicoDAL.Configuracao.Schema).ExecuteDataSet()
                 If (ds.Tables(0).Rows.Count <> 0) Then
                     Dim utilserv As New GLOBAL_.UtilService
                     Return utilserv.TryGetValue(ds.Tables(0).Rows(0)(0), "")
@@ -99,8 +99,8 @@ Namespace SASE
             Dim servlog As New LogsService
             Try
 
-                Dim ds = EnsinoBasico.DB.Select(EnsinoBasico.Configuracao.Columns.Pk_Configuracao,
-                                   EnsinoBasico.Configuracao.Columns.Sige3WebServiceURL).From(EnsinoBasico.Configuracao.Schema).ExecuteDataSet()
+                Dim ds = EnsinoBasicoDAL.DB.Select(EnsinoBasicoDAL.Configuracao.Columns.Pk_Configuracao,
+                                   EnsinoBasicoDAL.Configuracao.Columns.Sige3WebServiceURL).From(EnsinoBasicoDAL.Configuracao.Schema).ExecuteDataSet()
                 If (ds.Tables(0).Rows.Count <> 0) Then
                     Dim utilserv As New GLOBAL_.UtilService
                     Dim idconf As Integer = ds.Tables(0).Rows(0).Try("Pk_Configuracao", 0)
@@ -110,7 +110,7 @@ Namespace SASE
                     ' neither saved nor logged. A Nothing Url throws here and ends up in the error
                     ' log.
                     If (urlanterior.ToUpper <> Url.ToUpper) Then
-                        Dim confObj As New EnsinoBasico.Configuracao(idconf)
+                        Dim confObj As New EnsinoBasicoDAL.Configuracao(idconf)
                         If confObj.IsNew Then Exit Sub ' não devia acontecer
                         confObj.Sige3WebServiceURL = Url
                         ' The "SASE-" prefix plus the user name is cut to at most 50 characters.

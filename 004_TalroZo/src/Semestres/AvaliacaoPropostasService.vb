@@ -36,7 +36,7 @@ Namespace Semestres
 
             Dim tipoAvaliacao As String = TiposDeAvaliacaoAPI.Proposta.ToString()
 
-            Dim api = New API(UtilService.BuildBySubSonic(user, ip, 255), 2)
+            Dim api = New MilaLia.Avaliacoes.V3.API(UtilService.BuildBySubSonic(user, ip, 255), 2)
 
             Dim list = New List(Of Avaliacao)
             For Each aluno In alunos
@@ -125,7 +125,7 @@ Namespace Semestres
 
                 'foi pedido para obter as notas de proposta e de avaliação para mostrar no separador proposta a nota de avaliação (caso haja) apenas para consulta
                 Dim tipos = {TiposDeAvaliacaoAPI.Proposta.ToString(), TiposDeAvaliacaoAPI.Avaliacao.ToString()}.ToList()
-                Dim api = New API(UtilService.BuildBySubSonic(user, ip, 255), 2)
+                Dim api = New MilaLia.Avaliacoes.V3.API(UtilService.BuildBySubSonic(user, ip, 255), 2)
                 Dim avaliacoes = api.ListarAvaliacoesDosAlunosDisciplinaAtividadesMomentos(pkTurma, alunos.Select(Function(x) CStr(x.FK_Aluno)), periodos.Select(Function(x) CStr(x.Id)), disciplinaObj.ToJson(), tipos)
                 ' The key joins student and moment with "#". For example, student 123 in period 4
                 ' gives "123#4". A missing key yields an empty sequence, not an error.
@@ -488,7 +488,7 @@ Namespace Semestres
 
             If disciplina Is Nothing Then Return
 
-            Dim api As New API(UtilService.BuildBySubSonic(user, ip, 255), 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API(UtilService.BuildBySubSonic(user, ip, 255), 2)
             Dim seriedisciplinas = disciplina.ToJson()
             Dim avaliacoes = api.ListarAvaliacoesDaTurmaDisciplinaMomentoActividade(idTurma, seriedisciplinas, idPeriodo, TiposDeAvaliacaoAPI.Proposta.ToString())
 
@@ -539,7 +539,7 @@ Namespace Semestres
 
             Dim idAluno = matricula.Fk_Aluno
 
-            Dim api As New API(UtilService.BuildBySubSonic(user, ip, 255), 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API(UtilService.BuildBySubSonic(user, ip, 255), 2)
             Dim avaliacoes = api.ListarAvaliacoesDoAlunoTurmaMomentoActividade(idAluno, idTurma, idPeriodo, TiposDeAvaliacaoAPI.Proposta.ToString())
 
             ' Groups by the raw discipline JSON, but matching below compares the parsed
@@ -577,7 +577,7 @@ Namespace Semestres
         ''' </summary>
         Public Shared Sub CopiaPropostasAvaliacaoParaClassificacoesDaTurma(idTurma As Integer, idPeriodo As Integer, user As String, ip As String)
 
-            Dim api As New API(UtilService.BuildBySubSonic(user, ip, 255), 2)
+            Dim api As New MilaLia.Avaliacoes.V3.API(UtilService.BuildBySubSonic(user, ip, 255), 2)
             Dim avaliacoes = api.ListarAvaliacoesDaTurmaMomentoActividade(idTurma, idPeriodo, TiposDeAvaliacaoAPI.Proposta.ToString())
 
             Dim avaliacoesPeriodoDisciplina = avaliacoes.GroupBy(Function(x) x.Disciplina)

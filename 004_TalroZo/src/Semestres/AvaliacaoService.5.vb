@@ -191,7 +191,7 @@ Partial Public Class AvaliacaoService
 
         Dim isSecundario = niveis(EnsinoBasico.NivelEnsino.Secundario)
 
-        Dim apiAvals As New API(EnsinoBasico.UtilService.BuildBySubSonic("", "", 255), MilaLia.Core.Shared.AppItem.Inovar)
+        Dim apiAvals As New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic("", "", 255), MilaLia.Core.Shared.AppItem.Inovar)
 
         ' Only the last assessment moment of the class is queried, so earlier moments never reach
         ' the result.

@@ -85,7 +85,7 @@ Namespace SemestresProfissional
             ProfessorSinteseSQL.Save(UtilizadorLOG)
 
             'Avaliações Descritivas fonte de dados V3
-            Dim ApiAvaliacoes = New API(EnsinoBasico.UtilService.BuildBySubSonic(UtilizadorLOG, "", 255), AppItem.CriterioAvaliacao)
+            Dim ApiAvaliacoes = New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic(UtilizadorLOG, "", 255), AppItem.CriterioAvaliacao)
             ' DaInformacaoSinteses builds the discipline the same way (group and type 0). Keep
             ' both in step so the JSON used for lookup matches what was stored.
             Dim Disciplina = New DTODisciplina(FK_Disciplina, 0, 0)
@@ -209,7 +209,7 @@ Namespace SemestresProfissional
             ' empty result with Id 0 and blank texts comes back.
             Dim ProfSinteseSQL = New ProfessorSintese(ProfessorSintese.Columns.Fk_LinhaMatricula, IDLinhaMatricula)
             If ProfSinteseSQL.IsNew Then Return New InformacaoSintese
-            Dim ApiAvaliacoes = New API(EnsinoBasico.UtilService.BuildBySubSonic("", "", 255), AppItem.CriterioAvaliacao)
+            Dim ApiAvaliacoes = New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic("", "", 255), AppItem.CriterioAvaliacao)
             Dim Disciplina = New DTODisciplina() With {.IdDisciplina = ProfSinteseSQL.Fk_Disciplina, .IdGrupo = 0, .IdTipo = 0}
             Dim MatriculaSQL As New Matricula(ProfSinteseSQL.Fk_Matricula)
 

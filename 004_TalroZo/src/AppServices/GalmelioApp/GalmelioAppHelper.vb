@@ -23,8 +23,8 @@ Public Class GalmelioAppHelper
 
         Dim c As New GalmelioDal.DALENSINOBASICO.Configuracao(GalmelioDal.DALENSINOBASICO.Configuracao.Columns.Fk_Escola, idEscola)
 
-        Dim configBL As New TalroZo.EnsinoBasico.Configuracao.Escola
-        Dim dtoConfig As TalroZo.EnsinoBasico.Configuracao.Escola.DTOConfiguracao = configBL.Listar(idEscola)
+        Dim configBL As New TalroZo.EnsinoBasico.ConfiguracaoEscola.Escola
+        Dim dtoConfig As TalroZo.EnsinoBasico.ConfiguracaoEscola.Escola.DTOConfiguracao = configBL.Listar(idEscola)
 
 
         result.NumeroMaximoDiasParaFazerSumarioNaoLetivo = c.NumeroMaximoDiasParaFazerSumarioNaoLetivo

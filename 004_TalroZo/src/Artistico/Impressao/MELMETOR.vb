@@ -242,7 +242,7 @@ Namespace Artistico.Impressao
                             ' columns added above. Here the second column, Avaliacao_Qualitativa,
                             ' gets the final score worked out with the exam, while the column
                             ' named NotaPeriodo gets the term grade taken from notaSintese.
-                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NotaPeriodo, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, Extensions.FillEmpty(NomeExtensoDisc, "--"), Extensions.FillEmpty(NotaExame, "--"), grau)
+                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NotaPeriodo, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), TalroZoExtensions.FillEmpty(NotaExame, "--"), grau)
                             temParametro = True
                         Next
                     Else
@@ -255,7 +255,7 @@ Namespace Artistico.Impressao
                             If Not String.IsNullOrWhiteSpace(dtoParametro.Area) AndAlso String.Equals(dtoParametro.Area, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
                                 dtoParametro.Area = ""
                             End If
-                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NotaPeriodo, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, Extensions.FillEmpty(NomeExtensoDisc, "--"), Extensions.FillEmpty(NotaExame, "--"), grau)
+                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NotaPeriodo, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), TalroZoExtensions.FillEmpty(NotaExame, "--"), grau)
                             temParametro = True
                         Next
                     End If
@@ -271,7 +271,7 @@ Namespace Artistico.Impressao
                 ' Summary row, written only when no parameter row went out for this discipline.
                 ' Dominio, Parametro and Classificacao stay blank. The column order is the same as
                 ' in the parameter rows.
-                dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NotaPeriodo, "--"), "", "", "", notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, Extensions.FillEmpty(NomeExtensoDisc, "--"), Extensions.FillEmpty(NotaExame, "--"), grau)
+                dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NotaPeriodo, "--"), "", "", "", notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), TalroZoExtensions.FillEmpty(NotaExame, "--"), grau)
 
 
             Next
@@ -461,7 +461,7 @@ Namespace Artistico.Impressao
                             ' Same positional order as in ListarEX_BasicoArtistico: the
                             ' exam-adjusted final score goes in Avaliacao_Qualitativa and the term
                             ' grade goes in the column named NotaPeriodo.
-                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NotaPeriodo, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, Extensions.FillEmpty(NomeExtensoDisc, "--"), Extensions.FillEmpty(NotaExame, "--"), grau)
+                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NotaPeriodo, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), TalroZoExtensions.FillEmpty(NotaExame, "--"), grau)
                             temParametro = True
                         Next
                     Else
@@ -474,7 +474,7 @@ Namespace Artistico.Impressao
                             If Not String.IsNullOrWhiteSpace(dtoParametro.Area) AndAlso String.Equals(dtoParametro.Area, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
                                 dtoParametro.Area = ""
                             End If
-                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NotaPeriodo, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, Extensions.FillEmpty(NomeExtensoDisc, "--"), Extensions.FillEmpty(NotaExame, "--"), grau)
+                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NotaPeriodo, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), TalroZoExtensions.FillEmpty(NotaExame, "--"), grau)
                             temParametro = True
                         Next
                     End If
@@ -485,7 +485,7 @@ Namespace Artistico.Impressao
                     End If
                 End If
 
-                dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NotaPeriodo, "--"), "", "", "", notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, Extensions.FillEmpty(NomeExtensoDisc, "--"), Extensions.FillEmpty(NotaExame, "--"), grau)
+                dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NotaPeriodo, "--"), "", "", "", notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), TalroZoExtensions.FillEmpty(NotaExame, "--"), grau)
 
             Next
 
@@ -669,7 +669,7 @@ Namespace Artistico.Impressao
                             End If
                             ' Class_Dominio receives the area grade NotaArea. The second column
                             ' gets the discipline grade, with no exam adjustment in this method.
-                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NomeExtensoDisc, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, dtoParametro.NotaArea, grau)
+                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, dtoParametro.NotaArea, grau)
                             temParametro = True
                         Next
                     Else
@@ -682,7 +682,7 @@ Namespace Artistico.Impressao
                             If Not String.IsNullOrWhiteSpace(dtoParametro.Area) AndAlso String.Equals(dtoParametro.Area, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
                                 dtoParametro.Area = ""
                             End If
-                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NomeExtensoDisc, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, dtoParametro.NotaArea, grau)
+                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, dtoParametro.NotaArea, grau)
                             temParametro = True
                         Next
                     End If
@@ -723,7 +723,7 @@ Namespace Artistico.Impressao
 
                 ' The summary row has a blank Class_Dominio. The second column holds the grade or
                 ' its AM or EF replacement.
-                dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NomeExtensoDisc, "--"), "", "", "", notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, "", grau)
+                dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), "", "", "", notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, "", grau)
 
 
             Next
@@ -880,7 +880,7 @@ Namespace Artistico.Impressao
                             If Not String.IsNullOrWhiteSpace(dtoParametro.Area) AndAlso String.Equals(dtoParametro.Area, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
                                 dtoParametro.Area = ""
                             End If
-                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NomeExtensoDisc, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, dtoParametro.NotaArea, grau)
+                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, dtoParametro.NotaArea, grau)
                             temParametro = True
                         Next
                     Else
@@ -893,7 +893,7 @@ Namespace Artistico.Impressao
                             If Not String.IsNullOrWhiteSpace(dtoParametro.Area) AndAlso String.Equals(dtoParametro.Area, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
                                 dtoParametro.Area = ""
                             End If
-                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NomeExtensoDisc, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, dtoParametro.NotaArea, grau)
+                            dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), dtoParametro.Area, dtoParametro.Parametro, dtoParametro.Nota, notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, dtoParametro.NotaArea, grau)
                             temParametro = True
                         Next
                     End If
@@ -926,7 +926,7 @@ Namespace Artistico.Impressao
                     End If
                 End If
 
-                dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, Extensions.FillEmpty(NomeExtensoDisc, "--"), "", "", "", notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, "", grau)
+                dtResultado.Rows.Add(dtoDisciplinaAluno.NomeExtenso, TalroZoExtensions.FillEmpty(NomeExtensoDisc, "--"), "", "", "", notaSintese.Sintese, apreviadas, aDadas, aAssistidas, faltasJustificadas, faltasInjustificadas, faltasTotais, "", grau)
 
             Next
 

@@ -844,7 +844,7 @@ Namespace BELVONO.V1
                 ' The county id is the first four characters of the parish code. For example,
                 ' "030405" gives parish 30405 and county 304. Rows whose parish or county code
                 ' does not parse to a positive number are skipped.
-                Dim idConc As Integer = ToInt32(Extensions.SafeSubstring(freg, 0, 4))
+                Dim idConc As Integer = ToInt32(TalroZoExtensions.SafeSubstring(freg, 0, 4))
                 If idFreg > 0 AndAlso idConc > 0 Then
                     freguesias.Add(New D_Freguesia With {
                         .Id = idFreg,

@@ -1,6 +1,6 @@
-Imports TalroZo.EnsinoBasico.Configuracao
+Imports TalroZo.EnsinoBasico.ConfiguracaoEscola
 
-Namespace EnsinoBasico.Configuracao
+Namespace EnsinoBasico.ConfiguracaoEscola
 
     ''' <summary>
     ''' Keeps each school's options as one serialized model. A save merges properties the caller did

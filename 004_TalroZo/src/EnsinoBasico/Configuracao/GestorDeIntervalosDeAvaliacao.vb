@@ -1,11 +1,11 @@
-Imports TalroZo.EnsinoBasico.Configuracao
+Imports TalroZo.EnsinoBasico.ConfiguracaoEscola
 Imports System.Collections.Generic
 Imports InovarDal
 Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core.Extensions.Collections
 Imports SubSonic
 
-Namespace EnsinoBasico.Configuracao
+Namespace EnsinoBasico.ConfiguracaoEscola
     ''' <summary>
     ''' Stores one interval list per school year under a single key. Renames and deletions are
     ''' copied into each class's ConfigTurmaAvaliacao.

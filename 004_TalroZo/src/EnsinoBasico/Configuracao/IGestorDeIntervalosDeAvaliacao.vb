@@ -1,6 +1,6 @@
 Imports InovarDal
 Imports InovarDal.DataStructRegular
-Namespace EnsinoBasico.Configuracao
+Namespace EnsinoBasico.ConfiguracaoEscola
 	''' <summary>
 	''' Intervals belong to a school year. Updates and deletes have per-class counterparts in
 	''' UpdateIntervaloNasTurmas and DeleteIntervaloNasTurmas.

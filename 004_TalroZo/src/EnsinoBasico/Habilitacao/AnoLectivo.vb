@@ -1,7 +1,7 @@
 Imports TalroZo.EnsinoBasico.Turma
 Imports InovarDal.DALIDENT
 
-Namespace EnsinoBasico.Habilitacao
+Namespace EnsinoBasico.HabilitacaoAluno
 Public Class AnoLectivo
 
     ''' <summary>

@@ -6,7 +6,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports even = SubSonic
 Imports TalroZo.EnsinoBasico.Habilitacao.DTO
 
-Namespace EnsinoBasico.Habilitacao
+Namespace EnsinoBasico.HabilitacaoAluno
 ''' <summary>
 ''' Reads and writes a student's HabilitacoesCEFTipo4eCFC record with its
 ''' HabilitacoesCEFTipo4eCFCNota grade rows, logging deletions and updates.

@@ -4,7 +4,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports even = SubSonic
 
 
-Namespace EnsinoBasico.Habilitacao
+Namespace EnsinoBasico.HabilitacaoAluno
 ''' <summary>
 ''' Reads and writes Habilitaco records, looked up by student and education level, with their
 ''' HabilitacoesNota grades.

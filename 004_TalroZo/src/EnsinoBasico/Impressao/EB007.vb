@@ -120,7 +120,7 @@ Public Class EB007
             Dim dadosMoradaNaturalidade = (New AlunoService).Get_DadosMoradaNaturalidade(matriculaAtual.Fk_Aluno)
             Dim ResultNaturalidade = dadosMoradaNaturalidade.Naturalidade
 
-            Dim foto = Extensions.TryResizeImage(imagem.ImagemX, 200)
+            Dim foto = TalroZoExtensions.TryResizeImage(imagem.ImagemX, 200)
             ' Level-of-education 1 is printed with the fixed label "Pré-Escolar"; any other uses
             ' the year's short class name.
             Dim nomeAnoAnterior = If(NomeAnoEscolar.Fk_NivelEnsino = 1, "Pré-Escolar", NomeAnoEscolar.NomeAbreviadoParaTurma)

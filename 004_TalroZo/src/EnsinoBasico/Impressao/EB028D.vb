@@ -36,7 +36,7 @@ Namespace EnsinoBasico.Impressao
             Dim anoAbrev As String = Replace(NomeAnoEscolarService.GetNomeAnoAbreviadoTurma(turmaEnt.Fk_Ano, turmaEnt.AnoLectivo), " ano", "")
             Dim designacaoTurma As String = turmaEnt.Designacao
 
-            Dim dtfaltas As TalroZo.DALDTOs.DTODirectorTurma = New TurmaService().DaDadosDirectorTurma(idTurma)
+            Dim dtfaltas As BriteRix.DALDTOs.DTODirectorTurma = New TurmaService().DaDadosDirectorTurma(idTurma)
             Dim DT_nome As String = New GLOBAL_.UtilService().ReduzNomeEColocaPriLetraMaiuscula(dtfaltas.Nome)
             Dim DT_atendimento_dia As String = dtfaltas.DiaAtendimentoTexto
             Dim DT_atendimento_hora As String = dtfaltas.HoraAtendimento

@@ -6,7 +6,7 @@ Imports System.Linq.Expressions
 Imports InovarDal.DALIDENT
 Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico.Impressao
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 Imports TalroZo.GLOBAL_
 
 Namespace EnsinoBasico.Impressao

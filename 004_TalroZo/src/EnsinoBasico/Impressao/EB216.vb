@@ -120,7 +120,7 @@ Public Class EB216
 
         Dim sumarios As DataTable = Q(BdItem.ENSINOBASICO, query, Parameter(Of Date)("dataInicio", dataInicio), {Parameter(Of Date)("dataTermo", dataTermo)})
 
-        Dim faltas As DataTable = Professor.PresencaService.ListarFaltasParaMonitorizacaoSumarios(dataInicio, dataTermo, AppItem.ENSINOBASICO, 0)
+        Dim faltas As DataTable = PresencasProfessor.PresencaService.ListarFaltasParaMonitorizacaoSumarios(dataInicio, dataTermo, AppItem.ENSINOBASICO, 0)
 
         'Foreach Turma in Horario
         '  Se o professor tiver aula em q turma,     

@@ -210,7 +210,7 @@ Namespace EnsinoBasico.Impressao
             'Request 81293 Mudança para obter fotografias diretamente da BD
             Dim img As Imagem = New Imagem(Imagem.Columns.Fk_Aluno, fkAluno)
 
-            Dim imagemRedimensionada As Byte() = Extensions.TryResizeImage(img.ImagemX, 200)
+            Dim imagemRedimensionada As Byte() = TalroZoExtensions.TryResizeImage(img.ImagemX, 200)
 
             ' No photo, or a photo that could not be resized, gives Nothing instead of an
             ' exception.

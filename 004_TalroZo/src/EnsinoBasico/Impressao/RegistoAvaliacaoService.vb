@@ -83,7 +83,7 @@ Namespace EnsinoBasico.Impressao
                     ' "Sem Domínio", in any letter case, is blanked so no domain label is printed.
                     If Not String.IsNullOrWhiteSpace(parametro.Area) AndAlso String.Equals(parametro.Area, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then parametro.Area = ""
                     ' Values must follow the column order declared above.
-                    dt.Rows.Add(x.NomeExtenso, Extensions.FillEmpty(avaliacao_qualat, "--"), parametro.Area, parametro.Parametro, parametro.Nota, oNota.Sintese, parametro.NotaArea, Extensions.FillEmpty(notaExame, "--"), Extensions.FillEmpty(natureza, "--"))
+                    dt.Rows.Add(x.NomeExtenso, TalroZoExtensions.FillEmpty(avaliacao_qualat, "--"), parametro.Area, parametro.Parametro, parametro.Nota, oNota.Sintese, parametro.NotaArea, TalroZoExtensions.FillEmpty(notaExame, "--"), TalroZoExtensions.FillEmpty(natureza, "--"))
                     adicionado = True
                 Next
                 ' The fallback row is added only when no parameter row was, so every subject
@@ -91,7 +91,7 @@ Namespace EnsinoBasico.Impressao
                 If adicionado = True Then
                     Continue For
                 End If
-                dt.Rows.Add(x.NomeExtenso, Extensions.FillEmpty(avaliacao_qualat, "--"), "", "", "", oNota.Sintese, "", Extensions.FillEmpty(notaExame, "--"), Extensions.FillEmpty(natureza, "--"))
+                dt.Rows.Add(x.NomeExtenso, TalroZoExtensions.FillEmpty(avaliacao_qualat, "--"), "", "", "", oNota.Sintese, "", TalroZoExtensions.FillEmpty(notaExame, "--"), TalroZoExtensions.FillEmpty(natureza, "--"))
             Next
             dt.AcceptChanges()
             ' An empty table is returned without the legend and attendance columns, so callers

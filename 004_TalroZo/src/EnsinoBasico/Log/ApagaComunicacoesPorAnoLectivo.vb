@@ -22,7 +22,7 @@ Namespace EnsinoBasico.Log
             Dim logService As New LogService("", "")
 
             For Each tipo In API.ListarTipos(Me.LogType)
-                For Each log In logService.GetLogWithDetails(tipo)
+                For Each log As LogService.LogItem In logService.GetLogWithDetails(tipo)
 
                     Dim dto = New DTOLog() With {
                         .CreatedBy = log.CreatedBy,

@@ -34,7 +34,7 @@ Namespace EnsinoBasico.Log
             Dim logService = New LogService("", "")
             ' Every record of this type is loaded and filtered in memory, so the cost grows with
             ' the whole log, not with the number of matches.
-            For Each log In API.ListarTipos(LogType)
+            For Each log As String In API.ListarTipos(LogType)
                 For Each logItem In logService.GetLogWithDetails(log)
 
                     ' The stored object is the JSON written by SetLog from the same DTO class.

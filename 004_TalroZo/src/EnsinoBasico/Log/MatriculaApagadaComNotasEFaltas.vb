@@ -39,7 +39,7 @@ Namespace EnsinoBasico.Log
             ' Every log type listed for ApagaMatricula is scanned, and each log's Obj is read as a
             ' DataTable.
             For Each tipo In API.ListarTipos(Me.LogType)
-                For Each log In logService.GetLogsAsDataTableWithDetails(tipo)
+                For Each log As LogService.LogItem In logService.GetLogsAsDataTableWithDetails(tipo)
                     Dim dt As DataTable = log.Obj
 
                     ' An empty table yields no entry, and Rows(0) below needs at least one row.

@@ -130,7 +130,7 @@ Friend Class NotaAlunoGravadaMatricula
         Dim logService = New LogService("", "")
 
         For Each logTipo In API.ListarTipos(Me.LogType)
-            For Each log In logService.GetLogAsSubSonicWithDetails(Of GalmelioDal.DALENSINOBASICO.LinhaMatriculaNota)(logTipo)
+            For Each log As LogService.LogItem In logService.GetLogAsSubSonicWithDetails(Of GalmelioDal.DALENSINOBASICO.LinhaMatriculaNota)(logTipo)
                 Dim parcial As New DTOLog() With {
                 .CreatedBy = log.CreatedBy,
                 .CreatedOn = log.CreatedOn,

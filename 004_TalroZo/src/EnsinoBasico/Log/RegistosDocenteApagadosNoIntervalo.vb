@@ -29,7 +29,7 @@ Friend Class RegistosDocenteApagadosNoIntervalo
         For Each LogEntity In API.ListarTipos(LogType)
             ' Only the first row of each entry's table is read. Entries with an empty table are
             ' skipped before any lookup is made.
-            For Each Log In LogService.GetLogsAsDataTableWithDetails(LogEntity)
+            For Each Log As LogService.LogItem In LogService.GetLogsAsDataTableWithDetails(LogEntity)
                 Dim data As DataTable = Log.Obj
                 If data.Rows.Count = 0 Then
                     Continue For

@@ -45,7 +45,7 @@ Namespace EnsinoBasico.Log
             Dim ls = New LogService("", "")
             For Each tipo In API.ListarTipos(LogType)
                 ' Reads entries for every type that API.ListarTipos returns for ApagaSumario.
-                For Each log In ls.GetLogAsSubSonicWithDetails(Of ProfessorSumario)(tipo)
+                For Each log As LogService.LogItem In ls.GetLogAsSubSonicWithDetails(Of ProfessorSumario)(tipo)
 
                     ' Every field below is read from the stored object, so entries without one are
                     ' skipped.

@@ -1,7 +1,7 @@
 Imports InovarDal
 Imports MilaLia.Core.[Shared]
 
-Namespace EnsinoBasico.Professor
+Namespace EnsinoBasico.PresencasProfessor
     ''' <summary>
     ''' Loads a teacher's absences once, when constructed. Each later lesson check runs against that
     ''' in-memory list, so absences recorded afterwards are not seen.

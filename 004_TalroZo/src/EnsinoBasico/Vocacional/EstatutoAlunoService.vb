@@ -1,6 +1,7 @@
 Imports System.Data.SqlClient
 Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_
+Imports MilaLia.Core
 
 Namespace EnsinoBasico.Vocacional
     Public Class EstatutoAlunoService

@@ -636,7 +636,7 @@ Public Class AulasService
             If Not dados.Turmas.TryGetValue(linha.TurmaId, turma) OrElse turma.AnoLectivo = dados.AnoLetivo Then
                 ' The lesson's end (day plus HoraTermo), not its start, decides whether it falls
                 ' in the period. Negative professor IDs are skipped; 0 passes.
-                If linha.ProfessorId >= 0 AndAlso Extensions.AddTime(linha.Dia, linha.HoraTermo).IsBetween(dados.Inicio, dados.Fim) Then
+                If linha.ProfessorId >= 0 AndAlso TalroZoExtensions.AddTime(linha.Dia, linha.HoraTermo).IsBetween(dados.Inicio, dados.Fim) Then
                     Dim key = Chave(linha.Dia, linha.HoraInicio, linha.HoraTermo, linha.TurmaId, linha.DisciplinaId, linha.GrupoOpcaoId, linha.TipoDisciplinaId, linha.Turno)
                     Dim aula As Aula = Nothing
                     ' Rows with the same key share one lesson, and each adds a teacher. This

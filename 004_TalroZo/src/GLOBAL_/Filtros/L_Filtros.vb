@@ -349,7 +349,7 @@ End Namespace
 
 Namespace GLOBAL_
 
-    Friend NotInheritable Class DB
+    Friend NotInheritable Class DBSiso
 
         Private Sub New()
         End Sub

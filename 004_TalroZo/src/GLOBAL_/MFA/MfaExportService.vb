@@ -64,7 +64,7 @@ Namespace GLOBAL_.MFA
             ' Construir DataTable para export
             Dim dt As DataTable = BuildDataTable(utilizadoresComPerfis, mfaUtilizadores, ultimoAcesso)
 
-            Return Extensions.ExportToNewByteXLSXArrayExcel(dt)
+            Return TalroZoExtensions.ExportToNewByteXLSXArrayExcel(dt)
         End Function
 
         ''' <summary>

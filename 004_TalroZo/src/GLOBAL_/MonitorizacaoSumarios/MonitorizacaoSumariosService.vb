@@ -6,7 +6,7 @@ Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.SQL
 Imports TalroZo.EnsinoBasico.Aluno
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 Imports System.Data.SqlClient
 Imports System.Runtime.CompilerServices
 Imports PROF = BriteRix.DAL

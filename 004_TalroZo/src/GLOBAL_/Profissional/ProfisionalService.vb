@@ -133,10 +133,10 @@ Namespace GLOBAL_.Profissional
       Return sumario
     End Function
 
-    Public Shared Function GetDirectorTurma(pkTurma As Integer) As DALDTOs.DTOProfessores
+    Public Shared Function GetDirectorTurma(pkTurma As Integer) As BriteRix.DALDTOs.DTOProfessores
       Dim objTurma As New BriteRix.DAL.Turma(pkTurma)
       Dim objProfessor As New InovarDal.DALIDENT.Professor(objTurma.Fk_ProfessorDirectorTurma)
-      Return New DALDTOs.DTOProfessores(objProfessor.Nome, objProfessor.NomeReduzido, "", "", -1, objProfessor.Pk_Professor, "", "", False, -1, False, 0, "")
+      Return New BriteRix.DALDTOs.DTOProfessores(objProfessor.Nome, objProfessor.NomeReduzido, "", "", -1, objProfessor.Pk_Professor, "", "", False, -1, False, 0, "")
     End Function
 
     ''' <summary>

@@ -137,7 +137,7 @@ Namespace GLOBAL_.Profissional
                 _processos = String.Join(",", lProcessos.ToArray)
             End If
 
-            If Extensions.HasItems(lNomes) Then
+            If TalroZoExtensions.HasItems(lNomes) Then
 
                 Dim list As New List(Of String)
                 Dim counter As Integer = 0

@@ -1,4 +1,4 @@
-Namespace Matricula.DTO
+Namespace MatriculaDTO
 ''' <summary>
 ''' One instance links an enrolment to a single subject; unset keys stay 0 and Disciplina stays
 ''' Nothing.

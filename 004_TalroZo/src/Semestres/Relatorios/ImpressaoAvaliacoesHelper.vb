@@ -67,7 +67,7 @@ Namespace Semestres.Relatorios
 
             'Obter TODAS  as avaliações do Periodo
 
-            Dim apiA As New API("", AppItem.Alunos)
+            Dim apiA As New MilaLia.Avaliacoes.V3.API("", AppItem.Alunos)
             Dim TiposDeAvaliacao As List(Of String) = {TiposDeAvaliacaoAPI.Avaliacao.ToString, TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString}.ToList
             Dim avsTurma As List(Of MilaLia.Avaliacoes.V3.Avaliacao) = apiA.ListarAvaliacoesDoAlunoTurmaMomentosAtividades(pkTurma.ToString, pkAluno.ToString, {periodo.Id.ToString}.ToList, TiposDeAvaliacao).ToList
             ' Evaluations without an enrolment still count, since they belong to the student.

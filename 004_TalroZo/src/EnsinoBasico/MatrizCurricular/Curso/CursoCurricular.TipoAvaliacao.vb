@@ -1,4 +1,4 @@
-Namespace EnsinoBasico.MatrizCurricular.Curso
+Namespace EnsinoBasico.MatrizCurricularCurso
 	''' <summary>
 	''' Implicit values give MesmoQueOCurso zero and Niveis to Qualitativa 1-5, the same numbers as
 	''' the other TipoAvaliacao enums.

@@ -1,6 +1,6 @@
 Imports InovarDal
 
-Namespace EnsinoBasico.MatrizCurricular.Curso
+Namespace EnsinoBasico.MatrizCurricularCurso
     Friend Class Laws
         Sub AlterarTipoAvaliacaoNaDistribuicao(ByRef distribuicao As DALENSINOBASICO.DistribuicaoCurricular, anoLectivo As Integer)
             Dim service As New CurriculosServiceNovoLayout

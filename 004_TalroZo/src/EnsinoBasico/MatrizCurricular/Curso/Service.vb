@@ -1,4 +1,4 @@
-Imports TalroZo.EnsinoBasico.MatrizCurricular.Curso.DTO
+Imports TalroZo.EnsinoBasico.MatrizCurricularCurso.DTO
 Imports TalroZo.GLOBAL_.MISI
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
@@ -8,7 +8,7 @@ Imports TalroZo.EnsinoBasico.Vocacional
 Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_
 
-Namespace EnsinoBasico.MatrizCurricular.Curso
+Namespace EnsinoBasico.MatrizCurricularCurso
     Public Class Service
 
 

@@ -1,4 +1,4 @@
-Namespace EnsinoBasico.Turma.DTO
+Namespace EnsinoBasico.TurmaDTO
 Public Class DisciplinaDaMatrizCurricularDoAno
 
     Public Property PK_DistribuicaoCurricular() As Integer

@@ -4,7 +4,7 @@ Imports TalroZo.GLOBAL_.Profissional
 Imports BriteRix.DALDTOs
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Shared
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 
 Namespace GLOBAL_.Helpers.Sumarios
     ''' <summary>

@@ -225,7 +225,7 @@ Namespace GLOBAL_.Helpers.Sumarios
                 Return validaReposicoes
             End If
 
-            Dim professorPresencaService = New TalroZo.EnsinoBasico.Professor.PresencaService
+            Dim professorPresencaService = New TalroZo.EnsinoBasico.PresencasProfessor.PresencaService
             ' Each key is the message and each value says whether it applies. BadDataResult
             ' returns only the keys set to True. Writing through the indexer replaces a repeated
             ' message instead of throwing.

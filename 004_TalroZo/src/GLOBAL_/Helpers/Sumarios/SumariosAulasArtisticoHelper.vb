@@ -124,7 +124,7 @@ Public Class SumariosAulasArtisticoHelper
         If sumarioRetorno.DataSumario = Nothing OrElse String.IsNullOrWhiteSpace(sumarioRetorno.HoraInicio) OrElse String.IsNullOrWhiteSpace(sumarioRetorno.HoraTermo) Then
             __erros("Não selecionou o tempo.") = True
         Else
-            __erros("Não é possível redigir o sumário na data e hora selecionados porque está marcado como falta.") = Not (New EnsinoBasico.Professor.PresencaService).GetIfTeacherCanDoSummary(sumarioRetorno.DataSumario, sumarioRetorno.HoraInicio, sumarioRetorno.HoraTermo, sumarioRetorno.FK_Disciplina, sumarioRetorno.NumeroTurno, sumarioRetorno.FK_Turma, sumarioRetorno.FK_GrupoOpcaoDisciplinar, sumarioRetorno.FK_TipoDisciplina, sumarioRetorno.FK_Professor, sumarioRetorno.Grupo, sumarioRetorno.FK_ActividadeNaoLectiva, sumarioRetorno.Aplicacao)
+            __erros("Não é possível redigir o sumário na data e hora selecionados porque está marcado como falta.") = Not (New EnsinoBasico.PresencasProfessor.PresencaService).GetIfTeacherCanDoSummary(sumarioRetorno.DataSumario, sumarioRetorno.HoraInicio, sumarioRetorno.HoraTermo, sumarioRetorno.FK_Disciplina, sumarioRetorno.NumeroTurno, sumarioRetorno.FK_Turma, sumarioRetorno.FK_GrupoOpcaoDisciplinar, sumarioRetorno.FK_TipoDisciplina, sumarioRetorno.FK_Professor, sumarioRetorno.Grupo, sumarioRetorno.FK_ActividadeNaoLectiva, sumarioRetorno.Aplicacao)
         End If
 
         ' Every AGSE rule message is flagged. A repeated message merges into one key.

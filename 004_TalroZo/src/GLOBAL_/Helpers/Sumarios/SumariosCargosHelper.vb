@@ -4,7 +4,7 @@ Imports MilaLia.Core.Shared
 Imports TalroZo.DALDTOs
 Imports i9.CoreServices.Common.DTOs
 Imports TalroZo.EnsinoBasico
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 
 Namespace GLOBAL_.Helpers.Sumarios
 

@@ -1,7 +1,7 @@
 Imports MilaLia.Avaliacoes.Model
 Imports MilaLia.Core.Shared
 Imports TalroZo.DALDTOs
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 
 Namespace GLOBAL_.Helpers.Sumarios
     ''' <summary>

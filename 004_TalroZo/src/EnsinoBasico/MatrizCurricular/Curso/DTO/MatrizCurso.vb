@@ -1,6 +1,6 @@
 Imports TalroZo.EnsinoBasico.MatrizCurricular.Model
 
-Namespace EnsinoBasico.MatrizCurricular.Curso.DTO
+Namespace EnsinoBasico.MatrizCurricularCurso.DTO
     Public Class MatrizCurso
         Public Property PK_Disciplina As Integer
         Public Property PK_GrupoOpcaoDisciplinar As Integer
