@@ -74,7 +74,7 @@ Namespace DAL
 
         ''' <summary>Doubles the single quotes of a text that goes between quotes in SQL.</summary>
         Public Shared Function FazTextoSQL(ByVal Texto As String) As String
-            Return Replace(Texto & "", "'", "''")
+            Return (Texto & "").Replace("'", "''")
         End Function
 
         ''' <summary>yyyyMMdd, the date form SQL Server reads the same under every language.</summary>
