@@ -1,6 +1,6 @@
 Imports TalroZo.EnsinoBasico
 Imports BriteRix.NewModelPersistence
-Imports GalmelioDal
+Imports InovarDal
 
 Public Class GrelhaTemposService
 

@@ -1,6 +1,6 @@
 Imports System.IO
-Imports i9.ExcelManager
-Imports GalmelioDal
+Imports ManageExcel
+Imports InovarDal
 Imports MilaLia.Core
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
@@ -53,7 +53,7 @@ Public Class ImportacaoAvaliacoes
         Try
 
             Using fs As FileStream = File.OpenRead(ficheiro)
-                dt = i9.ExcelManager.Extensions.ExportFirstSheetToDataTable(fs, False)
+                dt = ManageExcel.Extensions.ExportFirstSheetToDataTable(fs, False)
             End Using
 
         Catch ex As Exception

@@ -8,6 +8,9 @@ using NPOI.SS.UserModel;
 using NPOI.XSSF.UserModel;
 using Xunit;
 
+// NPOI's workbooks crashed Mono's test host once when these tests ran in parallel.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace ManageExcel.Tests
 {
     public class JobTests
@@ -62,6 +65,27 @@ namespace ManageExcel.Tests
             Assert.Equal(11, row.GetCell(2).NumericCellValue);
             Assert.Equal(BorderStyle.Thin, row.GetCell(2).CellStyle.BorderLeft);
             Assert.Equal("C1:D1", sheet.GetMergedRegion(2).FormatAsString());
+        }
+
+        [Fact]
+        public void Xlsx_RowsAtAnIndexWithBoldAndVerticalAlignment_ReadBackFromAStreamWithOrWithoutHeader()
+        {
+            var xlsx = new PretyXLS2007();
+            xlsx.CreatSingleShet("Docentes");
+            xlsx.AddRow(new[] { new PretyXLS2007.Cell("Nome", 1, 31, HorizontalAlignment.Center, VerticalAlignment.Center, 12, true) { Bold = true } }, 14);
+            xlsx.AddRow(new[] { new PretyXLS2007.Cell("Ana", hAlign: HorizontalAlignment.Left, width: 30) }, rowIndex: 2);
+
+            var rows = xlsx.AsStream().ExportToDataTables(false).Single();
+            var withHeader = xlsx.AsStream().ExportFirstSheetToDataTable(true);
+
+            Assert.Equal(new[] { "Nome", null, "Ana" }, rows.Rows.Cast<DataRow>().Select(r => r[0] as string));
+            Assert.Equal("Docentes", rows.TableName);
+            Assert.Equal("Nome", withHeader.Columns[0].ColumnName);
+            var sheet = Utils.LoadExcel(xlsx.AsStream()).GetSheet("Docentes");
+            var style = sheet.GetRow(0).GetCell(0).CellStyle;
+            Assert.True(style.GetFont(sheet.Workbook).IsBold);
+            Assert.Equal(VerticalAlignment.Center, style.VerticalAlignment);
+            Assert.Equal(30 * 256, sheet.GetColumnWidth(0));
         }
 
         [Fact]

@@ -1,12 +1,13 @@
-Imports GalmelioDal.DALIDENT
+Imports InovarDal.DALIDENT
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.ImagensOrmModel
+Imports InovarDal
+Imports InovarDal.ImagensOrmModel
 Imports ServiceStack.OrmLite
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.SQL
 
 Namespace EMAIL
 Partial Public Class EmailEnviadoService

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal
 Imports MilaLia.E360WsProxy
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections
@@ -9,6 +9,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Strings
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Types
+Imports MilaLia.Core.SQL
 
 Namespace EnsinoBasico
 Partial Public Class CurriculosServiceNovoLayout

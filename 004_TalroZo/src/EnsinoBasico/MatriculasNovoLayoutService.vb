@@ -1,14 +1,15 @@
 Imports System.Data.SqlClient
 Imports i9.Services.CredentialManager
 Imports i9.Services.SafeNet
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DataStructRegular
 Imports MilaLia.Avaliacoes
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Module
+Imports MilaLia.Core.SQL
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico.EscolasComDadosAbertos
 Imports TalroZo.EnsinoBasico.Log
@@ -24,7 +25,7 @@ Imports TalroZo.UtilService
 Imports Newtonsoft.Json
 Imports SubSonic
 Imports ICSharpCode.SharpZipLib.Zip
-Imports GalmelioDal.SubSonicHelper.ConnString
+Imports InovarDal.SubSonicHelper.ConnString
 Imports System.ComponentModel.DataAnnotations
 
 Namespace EnsinoBasico

@@ -1,9 +1,10 @@
-Imports GalmelioDal
+Imports InovarDal
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports System.Web
 
 Namespace EnsinoBasico

@@ -2,9 +2,8 @@
 
 Imports Faturacao.EnsinoSecundario.MensalidadesSecundario
 Imports Faturacao.EscalaoSocial
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALENSINOBASICO.Tables
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data

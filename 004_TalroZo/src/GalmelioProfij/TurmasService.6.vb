@@ -1,11 +1,11 @@
 Imports System.Web
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
-Imports galnevex.Services.CredentialManager
+Imports i9.Services.CredentialManager
 
 Namespace GalmelioProfij
 Partial Public Class TurmasService

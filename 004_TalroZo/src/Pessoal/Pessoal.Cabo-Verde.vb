@@ -18,8 +18,8 @@ Imports MilaLia.Core.Shared
 Imports TalroZo.DALDTOs.DadosAbertos
 Imports TalroZo.GLOBAL_.UtilService
 Imports TalroZo.Pessoal.PessoalService
-Imports GalmelioDal.DALPESSOAL
-Imports galnevex.Services.CredentialManager
+Imports InovarDal.DALPESSOAL
+Imports i9.Services.CredentialManager
 
 Namespace Pessoal
     Public Class PessoalCaboVerdeService

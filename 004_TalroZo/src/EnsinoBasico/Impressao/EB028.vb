@@ -1,12 +1,13 @@
 Imports System.Data.SqlClient
-Imports GalmelioDal
-Imports GalmelioDal.SqlQueuing
+Imports InovarDal
+Imports InovarDal.SqlQueuing
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Data.DataRows
 Imports MilaLia.Core.Extensions.StringExt
+Imports MilaLia.Core.SQL
 Imports TalroZo.DALDTOs.EnsinoBasico
 Imports TalroZo.EnsinoBasico
 

@@ -1,9 +1,10 @@
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports TalroZo.EnsinoBasico.Aluno
 Imports TalroZo.EnsinoBasico.Professor
 Imports System.Data.SqlClient

@@ -1,8 +1,9 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports GalmelioDal.SubSonicHelper
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
+Imports MilaLia.Core.SQL
+Imports InovarDal.SubSonicHelper
+Imports InovarDal
+Imports InovarDal.DALIDENT
 Imports TalroZo.GLOBAL_
 Imports BriteRix
 Imports TalroZo.Importacao.MatriculaElectronica.DTO
