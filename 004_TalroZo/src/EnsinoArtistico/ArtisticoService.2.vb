@@ -197,7 +197,7 @@ Namespace EnsinoArtistico
 
                 ' The class is loaded once for every row, using the curricular offer's class
                 ' rather than the enrolment's class.
-                Dim objTurma As DTOTurmas = (New TurmaService()).DaTurma(dr.Try(OfertaCurricular.Columns.Fk_Turma, 0))
+                Dim objTurma As DTOTurmas = (New EnsinoBasico.TurmaService()).DaTurma(dr.Try(OfertaCurricular.Columns.Fk_Turma, 0))
                 ' One class id is added per row kept, so lTurmas can hold the same class more than
                 ' once.
                 turmas.Add(objTurma.PK_Turma)

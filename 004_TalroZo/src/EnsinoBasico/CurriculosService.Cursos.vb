@@ -165,7 +165,7 @@ Namespace EnsinoBasico
         ''' <summary>
         ''' The matrix rows of the course that have a load in the year, with that load.
         ''' </summary>
-        Public Function ListarMatrizDisponivel(fkAno As Integer, pkCurso As Integer) As List(Of Turma.DTO.DisciplinaDaMatrizCurricularDoAno)
+        Public Function ListarMatrizDisponivel(fkAno As Integer, pkCurso As Integer) As List(Of TurmaDTO.DisciplinaDaMatrizCurricularDoAno)
             Dim dt = DALENSINOBASICO.DB.Select(DALENSINOBASICO.DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn.QualifiedName & " Pk_DistribuicaoCurricular",
                                                DALENSINOBASICO.MatrizCurricular.Pk_MatrizCurricularColumn.QualifiedName & " Pk_MatrizCurricular",
                                                DALENSINOBASICO.MatrizCurricular.Fk_DisciplinaColumn.QualifiedName & " Fk_Disciplina",
@@ -177,7 +177,7 @@ Namespace EnsinoBasico
                      .And(DALENSINOBASICO.DistribuicaoCurricular.Columns.Fk_Ano).IsEqualTo(fkAno) _
                      .OrderAsc(DALENSINOBASICO.MatrizCurricular.OrdemColumn.QualifiedName) _
                      .ExecuteDataSet().Tables(0)
-            Return dt.Rows.Cast(Of DataRow).Select(Function(r) New Turma.DTO.DisciplinaDaMatrizCurricularDoAno With {
+            Return dt.Rows.Cast(Of DataRow).Select(Function(r) New TurmaDTO.DisciplinaDaMatrizCurricularDoAno With {
                 .PK_DistribuicaoCurricular = r.Try("Pk_DistribuicaoCurricular", 0),
                 .PK_MatrizCurricular = r.Try("Pk_MatrizCurricular", 0),
                 .PK_Disciplina = r.Try("Fk_Disciplina", 0),

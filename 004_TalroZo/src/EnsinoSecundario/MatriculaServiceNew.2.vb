@@ -55,12 +55,12 @@ Partial Public Class MatriculaServiceNew
     .And(Curso.Columns.Codigo_Interno).IsEqualTo(c.Codigo_Interno) _
     .ExecuteSingle(Of Curso)()
 
-        Dim dtoHabilitacao As DTOHabilitacoesSecundario = New AlunoService().DaHabilitacoesSecundario(idAluno, cursoHab.Pk_Curso)
+        Dim dtoHabilitacao As DTOHabilitacoesSecundario = New GLOBAL_.AlunoService().DaHabilitacoesSecundario(idAluno, cursoHab.Pk_Curso)
         ' For the listed codes with no habilitação record, equivalent records are created and read
         ' back. If that still yields nothing, the whole result is Nothing.
         If {278, 279, 280, 281, 613, 614, 615, 616, 635, 636, 637, 638, 697, 698, 699, 700}.Contains(cursoHab.Codigo_Interno) And dtoHabilitacao Is Nothing And eTecnologico <> True Then
             CriaHabilitacoesEquivalentes(cursoHab.Pk_Curso, idAluno, cursoHab.Codigo_Interno)
-            dtoHabilitacao = New AlunoService().DaHabilitacoesSecundario(idAluno, cursoHab.Pk_Curso)
+            dtoHabilitacao = New GLOBAL_.AlunoService().DaHabilitacoesSecundario(idAluno, cursoHab.Pk_Curso)
             If dtoHabilitacao Is Nothing Then
                 Return Nothing
             End If

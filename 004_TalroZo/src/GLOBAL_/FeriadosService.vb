@@ -34,8 +34,8 @@ Namespace GLOBAL_
         Public Shared Function FeriadosNacionais(anoLetivo As Integer) As List(Of Date)
             Dim calendario = BriteRix.DAL.UtilService.Datas
             Dim res As New List(Of Date)
-            Dim dia = AnoLetivoService.DaDataMinima(anoLetivo)
-            Do While dia <= AnoLetivoService.DaDataMaxima(anoLetivo)
+            Dim dia As New Date(anoLetivo, 9, 1)
+            Do While dia <= New Date(anoLetivo + 1, 8, 31)
                 If calendario.DiaFeriado(dia) Then res.Add(dia)
                 dia = dia.AddDays(1)
             Loop
