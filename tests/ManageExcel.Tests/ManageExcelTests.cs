@@ -8,9 +8,6 @@ using NPOI.SS.UserModel;
 using NPOI.XSSF.UserModel;
 using Xunit;
 
-// NPOI's workbooks crashed Mono's test host once when these tests ran in parallel.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 namespace ManageExcel.Tests
 {
     public class JobTests

@@ -1,6 +1,3 @@
-' The reports' bitmaps go through libgdiplus, which crashes Mono's test host when used from parallel tests.
-<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>Finds a report's items by name, in all its sections and panels.</summary>
 Friend Module Itens
     Friend Function Find(Of T As ReportItemBase)(root As ReportItemBase, name As String) As T
