@@ -1,10 +1,10 @@
 Imports TalroZo.AppServices.Models
 Imports TalroZo.DALDTOs
-Imports RecorrenteService.DALDTOs
+Imports BriteRix.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports RecorrenteService
 Imports TalroZo.EducacaoFormacaoAdultos
-Imports MilaLia.Reporting.Interfaces.Sumarios
+Imports TalroZo.AppServices.InovarApp
 
 Namespace AppServices.GalmelioApp
     ''' <summary>

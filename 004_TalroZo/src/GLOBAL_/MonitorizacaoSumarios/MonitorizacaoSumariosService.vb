@@ -4,8 +4,9 @@ Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 Imports TalroZo.EnsinoBasico.Aluno
-Imports TalroZo.EnsinoBasico.Professor
+Imports TalroZo.EnsinoBasico.PresencasProfessor
 Imports System.Data.SqlClient
 Imports System.Runtime.CompilerServices
 Imports PROF = BriteRix.DAL
