@@ -1,6 +1,7 @@
 Imports Newtonsoft.Json
 Imports RestSharp
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Public Class ApiService
     Private Shared _BaseURLBackoffice As String = "https://helpdesk.example"

@@ -6,6 +6,7 @@ Imports InovarDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports ServiceStack.Text
+Imports ServiceStack
 Partial Public Class CursoArtisticoHelper
 
     ''' <summary>

@@ -6,6 +6,7 @@ Imports MilaLia.Core.Shared
 Imports BriteRix
 Imports BriteRix.DAL
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports MilaLia.Core.Extensions.Numeric
 Imports TalroZo.GLOBAL_
 Public Class DadosExtraTurmaProfissionalService

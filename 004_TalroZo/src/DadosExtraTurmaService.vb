@@ -11,6 +11,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports System.Collections.Generic
 Imports System.Linq
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Public Class DadosExtraTurmaService
 

@@ -218,7 +218,7 @@ Public Class DataWareHouseLoaderProfissional
                      " where " & Matricula.Columns.Pk_Matricula & " in " & GLOBAL_.UtilService.BuildIN(listaIds, "")
 
 
-            Dim dt = SQL.Q(MilaLia.Core.Shared.BdItem.Profissional, sql)
+            Dim dt = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.Profissional, sql)
 
             For Each r As DataRow In dt.Rows
                 Dim idMatricula As Integer = r.Try("PK_Matricula", 0)
@@ -268,7 +268,7 @@ Public Class DataWareHouseLoaderProfissional
            " AND IsNull(" & LinhaMatriculaModulo.Fk_SituacaoModuloColumn.QualifiedName & ",1) = 1 " &
            " AND DataNota is not null "
 
-            Dim dtModulos = SQL.Q(MilaLia.Core.Shared.BdItem.Profissional, sql)
+            Dim dtModulos = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.Profissional, sql)
 
             ' Term dates are fetched per batch, only for the classes that appear in that batch.
             Dim idsTurmas = dtModulos.Distinct(Of Integer)("PK_Turma")

@@ -6,6 +6,7 @@ Imports InovarDal.IdentOrmModel
 Imports InovarDal.DALIDENT
 Imports SubSonic
 Imports ServiceStack.Text
+Imports ServiceStack
 
 ''' <summary>
 ''' Builds one audit entry per qualification save. Each public method turns its own grade rows into

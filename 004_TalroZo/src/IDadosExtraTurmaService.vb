@@ -2,6 +2,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Public MustInherit Class IDadosExtraTurmaService
 

@@ -15,6 +15,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Partial Public Class InstrumentosDeAvaliacao
 

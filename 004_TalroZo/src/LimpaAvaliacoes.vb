@@ -1,6 +1,7 @@
 Imports MilaLia.Core.Shared
 Imports TalroZo.Angola
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Public Class LimpaAvaliacoes
     Public Sub Run()

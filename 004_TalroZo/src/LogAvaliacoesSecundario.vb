@@ -1,4 +1,5 @@
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports SubSonic
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO

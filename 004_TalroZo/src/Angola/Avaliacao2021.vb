@@ -4,6 +4,7 @@ Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core.Extensions
 Imports TalroZo.MatriculaDTO
 Imports subsonic = SubSonic
+Imports ServiceStack
 
 Namespace Angola
 

@@ -1,5 +1,6 @@
 Imports InovarDal
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data

@@ -8,6 +8,7 @@ Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core.Shared
 Imports TalroZo.GLOBAL_
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports TalroZo.EnsinoBasico
 
 Namespace Angola

@@ -3,6 +3,7 @@ Imports MilaLia
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace Angola
 ''' <summary>

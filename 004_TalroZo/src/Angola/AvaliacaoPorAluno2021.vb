@@ -3,6 +3,7 @@ Imports InovarDal.DALENSINOBASICO
 Imports MilaLia
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports Avaliacao2021
 
 Namespace Angola

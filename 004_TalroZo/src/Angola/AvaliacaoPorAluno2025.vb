@@ -5,6 +5,7 @@ Imports MilaLia.Core.Shared
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoSecundario
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace Angola
     ''' <summary>

@@ -42,9 +42,9 @@ Public Class MatriculasService
         Dim _utilService As New GLOBAL_.UtilService
         ' The level and year are sent as parameters, not written into the SQL text.
         Dim dt As DataTable =
-            SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
-                  SQL.Parameter("idNivelDeEnsino", idNivelDeEnsino),
-                  SQL.Parameter("anoLectivo", anoLectivo))
+            MilaLia.Core.SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
+                  MilaLia.Core.SQL.Parameter("idNivelDeEnsino", idNivelDeEnsino),
+                  MilaLia.Core.SQL.Parameter("anoLectivo", anoLectivo))
 
         For Each row As DataRow In dt.Rows
 

@@ -1958,12 +1958,12 @@ Public Class MonitorizacoesService
         ' items with MostrarNaPauta = 1 count.
         sql = sql & " WHERE " & DALENSINOBASICO.Monitorizacao.Columns.Fk_Aluno & " = " & idAluno & " AND (CONVERT(DATETIME," & DALENSINOBASICO.MonitorizacaoDium.Columns.Data & ", 105) " & " BETWEEN CONVERT(DATETIME, @dataInicio, 105)    " & " AND CONVERT(DATETIME, @dataFim, 105)) AND " & DALENSINOBASICO.ItemsAvaliacao.Columns.MostrarNaPauta & " = 1 " & " AND " & DALENSINOBASICO.Dominio.Columns.Fk_Disciplina & " " & " = " & " @idDisciplina " & " AND " & DALENSINOBASICO.Dominio.AnoLectivoColumn.QualifiedName & " " & " = " & " @anoLectivo "
 
-        Dim rData As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sql,
-                      SQL.Parameter(Of Int32)("idAluno", idAluno),
-                      SQL.Parameter(Of DateTime)("dataInicio", dataInicio),
-                      SQL.Parameter(Of DateTime)("dataFim", dataFim),
-                      SQL.Parameter(Of Int32)("idDisciplina", idDisciplina),
-                      SQL.Parameter(Of Int32)("anoLectivo", anoLectivo))
+        Dim rData As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sql,
+                      MilaLia.Core.SQL.Parameter(Of Int32)("idAluno", idAluno),
+                      MilaLia.Core.SQL.Parameter(Of DateTime)("dataInicio", dataInicio),
+                      MilaLia.Core.SQL.Parameter(Of DateTime)("dataFim", dataFim),
+                      MilaLia.Core.SQL.Parameter(Of Int32)("idDisciplina", idDisciplina),
+                      MilaLia.Core.SQL.Parameter(Of Int32)("anoLectivo", anoLectivo))
 
         For Each rdatarow As DataRow In rData.Rows
 
@@ -2026,12 +2026,12 @@ Public Class MonitorizacoesService
 
         End If
 
-        Dim rData As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sql,
-                      SQL.Parameter(Of Int32)("idAluno", idAluno),
-                      SQL.Parameter(Of DateTime)("dataInicio", dataInicio),
-                      SQL.Parameter(Of DateTime)("dataFim", dataFim),
-                      SQL.Parameter(Of Int32)("idDisciplina", idDisciplina),
-                      SQL.Parameter(Of Int32)("anoLectivo", anoLectivo))
+        Dim rData As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sql,
+                      MilaLia.Core.SQL.Parameter(Of Int32)("idAluno", idAluno),
+                      MilaLia.Core.SQL.Parameter(Of DateTime)("dataInicio", dataInicio),
+                      MilaLia.Core.SQL.Parameter(Of DateTime)("dataFim", dataFim),
+                      MilaLia.Core.SQL.Parameter(Of Int32)("idDisciplina", idDisciplina),
+                      MilaLia.Core.SQL.Parameter(Of Int32)("anoLectivo", anoLectivo))
 
         For Each rdatarow As DataRow In rData.Rows
 

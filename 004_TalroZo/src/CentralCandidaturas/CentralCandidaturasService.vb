@@ -14,6 +14,7 @@ Imports TalroZo.EnsinoBasico
 Imports TalroZo.MatriculaQuestionarios
 Imports RestSharp
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports TaskBar
 
 Namespace CentralCandidaturas

@@ -1,6 +1,7 @@
 Imports System.Collections.Generic
 Imports System.Data
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports MilaLia.Core
 Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core.Extensions.Data

@@ -4,6 +4,7 @@ Imports InovarDal.DataAcessFactorys
 Imports InovarDal.EFAOrmModel
 Imports ServiceStack.OrmLite
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports System.Data
 
 Imports MilaLia.Core.Extensions

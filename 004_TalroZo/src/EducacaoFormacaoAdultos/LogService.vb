@@ -15,8 +15,8 @@ Imports System.ComponentModel
 Namespace EducacaoFormacaoAdultos
 
     Public Class LogService
-        Private _utilizador As String
-        Private _ip As String
+        Protected _utilizador As String
+        Protected _ip As String
 
         Public Sub New(utilizador As String, ip As String)
             ' Keeps at most 44 characters and then appends the revision. For example, a
@@ -30,7 +30,7 @@ Namespace EducacaoFormacaoAdultos
             SetLog(task, "", Nothing, "")
         End Sub
 
-        Public Sub SetLog(task As String, description As String, Optional file As Byte() = Nothing, Optional fileName As String = "")
+        Public Overridable Sub SetLog(task As String, description As String, Optional file As Byte() = Nothing, Optional fileName As String = "")
             Dim l As New Log
             l.Ip = _ip
             l.Tipo = task
@@ -77,14 +77,14 @@ Namespace EducacaoFormacaoAdultos
             Next
         End Sub
 
-        Public Sub DeleteLog(task As String)
+        Public Overridable Sub DeleteLog(task As String)
             ' Both the current and the archived log are cleared, so TaskAlreadyRunned returns
             ' False afterwards.
             DALEducacaoFormacaoAdultos.Log.Delete(DALEducacaoFormacaoAdultos.Log.Columns.Tipo, task)
             DALIMAGENS.Log.Delete(DALIMAGENS.Log.Columns.Tipo, task)
         End Sub
 
-        Public Function GetLogDescription(task As String) As String
+        Public Overridable Function GetLogDescription(task As String) As String
             Dim l As New Log(Log.Columns.Tipo, task)
             Return l.Descricao
         End Function
@@ -136,7 +136,7 @@ Namespace EducacaoFormacaoAdultos
         End Function
 
 
-        Private Function GetLogAsDataTable(file As Byte(), filename As String, description As String) As DataTable
+        Protected Function GetLogAsDataTable(file As Byte(), filename As String, description As String) As DataTable
             Return GetLogAsDataTable(file, My.Computer.FileSystem.SpecialDirectories.Temp, filename, description)
         End Function
 
@@ -183,7 +183,7 @@ Namespace EducacaoFormacaoAdultos
             Return bigList
         End Function
 
-        Public Function TaskAlreadyRunned(task As String) As Boolean
+        Public Overridable Function TaskAlreadyRunned(task As String) As Boolean
             Dim l As New Log(Log.Columns.Tipo, task)
             ' An entry in either the current log or the archive marks the task as run.
             If Not l.IsNew Then Return True
@@ -195,7 +195,7 @@ Namespace EducacaoFormacaoAdultos
             Return False
         End Function
 
-        Public Function TaskLastRunned(task As String) As DateTime
+        Public Overridable Function TaskLastRunned(task As String) As DateTime
             Using dt As DataTable = DALEducacaoFormacaoAdultos.DB.Select("TOP 1 " & DALEducacaoFormacaoAdultos.Log.Columns.CreatedOn).
                            From(DALEducacaoFormacaoAdultos.Log.Schema).
                            Where(DALEducacaoFormacaoAdultos.Log.Columns.Tipo).IsEqualTo(task).

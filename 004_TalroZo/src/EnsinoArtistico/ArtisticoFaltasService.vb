@@ -11,6 +11,7 @@ Imports MilaLia.Utilizadores
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace EnsinoArtistico
 Public Class ArtisticoFaltasService

@@ -14,6 +14,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
 Imports ServiceStack.Text
+Imports ServiceStack
 
 #End Region
 
@@ -23,7 +24,7 @@ Namespace EnsinoBasico
         Public Function DaDadosEncarregadoEducacao(ByVal pkEncEdu As List(Of Integer)) As List(Of TalroZo.DALDTOs.DTOEncEducacao)
             Dim sql = DALIDENT.DB.Select().From(DALIDENT.EncarregadoEducacao.Schema).BuildSqlStatement
             sql &= " Where " & DALIDENT.EncarregadoEducacao.Columns.Pk_EncarregadoEducacao & " in " & UtilService.BuildIN(Of Integer)(pkEncEdu, "")
-            Dim dt = SQL.Q([Shared].BdItem.Ident, sql, SQL.EmptyParam)
+            Dim dt = MilaLia.Core.SQL.Q([Shared].BdItem.Ident, sql, MilaLia.Core.SQL.EmptyParam)
 
             ' Callers always receive a list, which is empty when the query returns nothing.
             If dt Is Nothing Then

@@ -11,6 +11,7 @@ Imports TalroZo.DALDTOs.DALDTOExtensions
 Imports GalmelioWS.DAO.eVALP1DAO
 Imports GalmelioWS.DTO.eVALP1DTO
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Imports InovarDal
 Imports InovarDal.DBVIEWS

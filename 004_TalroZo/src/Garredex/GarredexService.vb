@@ -4,6 +4,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.EnsinoBasico
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports System.Data.SqlClient
 
 Namespace Garredex

@@ -212,7 +212,7 @@ Namespace Pessoal
 
             ' Docente is always bound, with Nothing turned into "". When no filter clause was
             ' added, the parameter simply goes unused.
-            Dim dt = SQL.Q(SubsonicProviderHelpers.Pessoal, sql, SQL.Parameter("dataInicio", dataInicio.Date), SQL.Parameter("DataFim", dataFim.Date), SQL.Parameter("DataFimFerias", dataFimFerias.Date), SQL.Parameter("Docente", If(docente, "")))
+            Dim dt = MilaLia.Core.SQL.Q(SubsonicProviderHelpers.Pessoal, sql, MilaLia.Core.SQL.Parameter("dataInicio", dataInicio.Date), MilaLia.Core.SQL.Parameter("DataFim", dataFim.Date), MilaLia.Core.SQL.Parameter("DataFimFerias", dataFimFerias.Date), MilaLia.Core.SQL.Parameter("Docente", If(docente, "")))
 
             ' Get tipos de faltas
             Dim tiposDeFaltas = AutorizarAprovarValidarService.GetTiposDeFaltasPedidosAusencia()

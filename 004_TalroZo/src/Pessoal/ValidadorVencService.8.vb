@@ -41,7 +41,7 @@ Partial Public Class ValidadorVencService
         sQl &= "GROUP BY  " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente
 
 
-        Dim drTotal As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sQl, SQL.Parameter(Of Integer)("IDEscola", IDEscola), SQL.Parameter(Of Integer)("Ano", Ano), SQL.Parameter(Of Integer)("Mes", Mes))
+        Dim drTotal As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sQl, MilaLia.Core.SQL.Parameter(Of Integer)("IDEscola", IDEscola), MilaLia.Core.SQL.Parameter(Of Integer)("Ano", Ano), MilaLia.Core.SQL.Parameter(Of Integer)("Mes", Mes))
 
 
         ' The file is loaded once per call and searched in memory for every employee.
@@ -104,7 +104,7 @@ Partial Public Class ValidadorVencService
         sQl &= "GROUP BY " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " & Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente
 
 
-        Dim drTotal As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sQl, SQL.Parameter(Of Integer)("IDEscola", IDEscola), SQL.Parameter(Of Integer)("Ano", Ano), SQL.Parameter(Of Integer)("Mes", Mes))
+        Dim drTotal As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sQl, MilaLia.Core.SQL.Parameter(Of Integer)("IDEscola", IDEscola), MilaLia.Core.SQL.Parameter(Of Integer)("Ano", Ano), MilaLia.Core.SQL.Parameter(Of Integer)("Mes", Mes))
 
 
         ' Bank values are summed across all bank files of the school for the month. Rows for the
@@ -115,7 +115,7 @@ Partial Public Class ValidadorVencService
         sQl &= "WHERE (" & Tables.FicheiroBanco & "." & FicheiroBanco.Columns.Fk_Escola & " = @IDEscola) AND (" & Tables.FicheiroBanco & "." & FicheiroBanco.Columns.Ano & " = @Ano) AND (" & Tables.FicheiroBanco & "." & FicheiroBanco.Columns.Mes & " = @Mes) "
         sQl &= "GROUP BY " & Tables.FicheiroBancoValore & "." & FicheiroBancoValore.Columns.Fk_Pessoal & ", " & Tables.FicheiroBancoValore & "." & FicheiroBancoValore.Columns.NumeroProcesso & ", " & Tables.FicheiroBancoValore & "." & FicheiroBancoValore.Columns.NomeFuncionario
 
-        Dim drBank As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sQl, SQL.Parameter(Of Integer)("IDEscola", IDEscola), SQL.Parameter(Of Integer)("Ano", Ano), SQL.Parameter(Of Integer)("Mes", Mes))
+        Dim drBank As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sQl, MilaLia.Core.SQL.Parameter(Of Integer)("IDEscola", IDEscola), MilaLia.Core.SQL.Parameter(Of Integer)("Ano", Ano), MilaLia.Core.SQL.Parameter(Of Integer)("Mes", Mes))
 
         For Each drTot As DataRow In drTotal.Rows
             Dim Abonos As Double = 0
@@ -203,7 +203,7 @@ Partial Public Class ValidadorVencService
         ' rounding would bring it to zero.
         sQl &= "HAVING ((SUM(" & Vencimento.Columns.TotalReceber & ") < 0) OR (SUM(" & Vencimento.Columns.TotalAbonos & ") < 0) OR (SUM(" & Vencimento.Columns.TotalDescontos & ") < 0)) "
 
-        Dim drTotal As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sQl, SQL.Parameter(Of Integer)("IDEscola", IDEscola), SQL.Parameter(Of Integer)("Ano", Ano), SQL.Parameter(Of Integer)("Mes", Mes))
+        Dim drTotal As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sQl, MilaLia.Core.SQL.Parameter(Of Integer)("IDEscola", IDEscola), MilaLia.Core.SQL.Parameter(Of Integer)("Ano", Ano), MilaLia.Core.SQL.Parameter(Of Integer)("Mes", Mes))
 
 
         For Each drTot As DataRow In drTotal.Rows

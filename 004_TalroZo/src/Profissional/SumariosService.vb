@@ -566,7 +566,7 @@ Public Class SumariosService
 
         End If
 
-        Dim logSrv As New LogService(user, ip)
+        Dim logSrv As New EnsinoBasico.LogService(user, ip)
 
         logSrv.SetLog("ApagaSumariosEntreDatas::" & dataInicio.To_ddmmyyyy_ZeroPadded & "//" & dataTermo.To_ddmmyyyy_ZeroPadded, schedule)
 

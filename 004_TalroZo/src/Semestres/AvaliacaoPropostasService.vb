@@ -13,6 +13,7 @@ Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace Semestres
     ''' <summary>

@@ -13,6 +13,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
 Imports MilaLia.Reporting
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace Semestres
     ''' <summary>

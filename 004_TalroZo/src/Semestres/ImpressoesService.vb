@@ -5,6 +5,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports TalroZo.DALDTOs
 
 Namespace Semestres

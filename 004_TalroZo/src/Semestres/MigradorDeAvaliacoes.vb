@@ -6,6 +6,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace Semestres
 ''' <summary>

@@ -57,6 +57,7 @@ Namespace DALENSINOBASICO
 		Public Shared HabilitacoesProfij As String = "D_HabilitacoesProfij"
 		Public Shared HabilitacoesSecundario_Log As String = "D_HabilitacoesSecundario_Log"
 		Public Shared LigacaoExameDisciplinaENE As String = "D_LigacaoExameDisciplinaENE"
+		Public Shared Log As String = "D_Log"
 		Public Shared MonitorEmpresa As String = "D_MonitorEmpresa"
 		Public Shared MotivoNaoSujeitoAvaliacao As String = "D_MotivoNaoSujeitoAvaliacao"
 		Public Shared PlanificacaoMensal As String = "D_PlanificacaoMensal"

@@ -2,6 +2,7 @@ Imports InovarDal
 Imports MilaLia.Core.Extensions.Data
 Imports BriteRix
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports SubSonic
 
 Namespace EnsinoBasico.Auxilio

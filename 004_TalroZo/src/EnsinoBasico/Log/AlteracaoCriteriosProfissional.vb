@@ -1,5 +1,6 @@
 Imports TalroZo.EnsinoBasico.Log
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 

@@ -1,5 +1,6 @@
 Imports InovarDal.DALENSINOBASICO
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace EnsinoBasico.Log
 ''' <summary> Log que indica que foi removido um código ENEB de uma Disciplina. </summary>

@@ -15,6 +15,7 @@ Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico.Log.API
 Imports TalroZo.GLOBAL_
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace EnsinoBasico.Log
     ''' <summary>

@@ -6,6 +6,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Shared
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace EnsinoBasico.Log
 

@@ -1,5 +1,6 @@
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports ApiFiltro = TalroZo.API.Filtro
 Imports ApiTipo = TalroZo.API.Tipo
 Imports ApiData = TalroZo.API.Data

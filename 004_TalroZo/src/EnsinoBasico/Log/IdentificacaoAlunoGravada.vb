@@ -1,6 +1,7 @@
 Imports InovarDal
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace EnsinoBasico.Log
     ''' <summary>

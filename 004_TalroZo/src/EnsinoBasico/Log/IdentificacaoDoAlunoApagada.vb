@@ -9,6 +9,7 @@ Imports MilaLia.Core.Messaging.Source
 Imports MilaLia.Core.Utils
 Imports MilaLia.Utilizadores
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports SisoDb
 Imports SisoDb.Linq
 Imports SubSonic.SubStructure

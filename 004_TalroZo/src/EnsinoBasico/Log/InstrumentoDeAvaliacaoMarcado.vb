@@ -7,6 +7,7 @@ Imports MilaLia.Avaliacoes.TiposAvaliacao.BaseCem
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Avaliacoes
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace EnsinoBasico.Log
 

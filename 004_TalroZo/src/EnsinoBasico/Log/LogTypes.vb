@@ -2,6 +2,7 @@ Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace EnsinoBasico.Log
 

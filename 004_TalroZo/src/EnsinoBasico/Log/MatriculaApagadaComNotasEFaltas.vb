@@ -35,7 +35,7 @@ Namespace EnsinoBasico.Log
         Public Function GetLog(query As API.Data) As IEnumerable(Of I) Implements ILogType.GetLog
             Dim logs As New List(Of I)
 
-            Dim logService As New InovarRecorrenteDAL.Services.LogService("", "")
+            Dim logService As New LogService("", "")
             ' Every log type listed for ApagaMatricula is scanned, and each log's Obj is read as a
             ' DataTable.
             For Each tipo In API.ListarTipos(Me.LogType)

@@ -117,7 +117,7 @@ Namespace GLOBAL_.Profissional
 
         Public Shared Sub SaveCalendarioProva(ListaPKProvaCalendario As List(Of Integer), Data As String, Hora As String, Recalculou As Boolean,
                                         FKEpocaRecuperacao As Integer, OrdemModulosANQ As Boolean, EnderecoIP As String, UtilizadorLOG As String)
-            Dim logService As New LogService
+            Dim logService As New BriteRix.DAL.LogService
             ' Loaded once for the whole epoch. Every equivalence lookup below filters this same
             ' table.
             Dim DT As DataTable = New BriteRix.DAL.EscalonarCalendarioService().GetProvasParaCalendario(FKEpocaRecuperacao)

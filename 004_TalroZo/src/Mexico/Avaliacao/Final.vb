@@ -3,6 +3,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace Mexico.Avaliacao
 ''' <summary>

@@ -7,6 +7,7 @@ Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports ServiceStack.Text
+Imports ServiceStack
 
 Namespace Mexico.Avaliacao
     Public Class Proposta
