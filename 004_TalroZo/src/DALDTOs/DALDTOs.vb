@@ -65,7 +65,7 @@ Namespace DALDTOs
         Public Property AutorizaSairAcompanhado As Boolean
         Public Property AutorizaSairFuros As Boolean
         Public Property AutorizaSairIntervalos As Boolean
-        Public Property SaidasAHoraDeAlmoco As DadosMatriculaExtra
+        Public Property SaidasAHoraDeAlmoco As BriteRix.GLOBAL_.DadosMatriculaExtra
         ''' <summary>
         ''' Only the parameterless constructor keeps this empty list. The full constructor replaces
         ''' it with the argument, so passing Nothing leaves it Nothing.
@@ -80,7 +80,7 @@ Namespace DALDTOs
                        temNet As Boolean, obs As String,
                        usaTransporte As Boolean, SairLivre As Boolean, SairAlmoco As Boolean, SairTempo As Boolean,
                        SairAcompanhado As Boolean, SairFuros As Boolean, SairIntervalos As Boolean,
-                       saidasHAlmoco As DadosMatriculaExtra, acompanhantesSaida As List(Of DTOAcompanhanteSaida))
+                       saidasHAlmoco As BriteRix.GLOBAL_.DadosMatriculaExtra, acompanhantesSaida As List(Of DTOAcompanhanteSaida))
             observacoes = obs
             temInternet = temNet
             temComputador = temPC

@@ -67,6 +67,11 @@ Public Class DTOTrabalho
         _idTrabalho = idTrabalho
         _TextoTrabalho = TextoTrabalho
     End Sub
+    ''' <summary>
+    ''' Until set, the id reads 0 and the text reads Nothing.
+    ''' </summary>
+    Public Sub New()
+    End Sub
 
 End Class
 

@@ -214,6 +214,17 @@ Namespace DAL
 				colvarTipo.IsReadOnly = False
 				schema.Columns.Add(colvarTipo)
 
+				Dim colvarTelemovel As New TableSchema.TableColumn(schema)
+				colvarTelemovel.ColumnName = "Telemovel"
+				colvarTelemovel.DataType = DbType.String
+				colvarTelemovel.MaxLength = 0
+				colvarTelemovel.AutoIncrement = False
+				colvarTelemovel.IsNullable = True
+				colvarTelemovel.IsPrimaryKey = False
+				colvarTelemovel.IsForeignKey = False
+				colvarTelemovel.IsReadOnly = False
+				schema.Columns.Add(colvarTelemovel)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderInovarRecorrente").AddSchema("D_EncarregadoEducacao", schema)
 			End If
@@ -535,6 +546,16 @@ Namespace DAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Telemovel")> _
+		Public Property Telemovel() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Telemovel)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Telemovel, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -616,6 +637,12 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(13)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -634,6 +661,7 @@ Namespace DAL
 			Public Shared Nif As String = "NIF"
 			Public Shared Nome As String = "Nome"
 			Public Shared Tipo As String = "Tipo"
+			Public Shared Telemovel As String = "Telemovel"
 		End Structure
 #End Region
 	End Class

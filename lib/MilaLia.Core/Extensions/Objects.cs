@@ -9,6 +9,15 @@ namespace MilaLia.Core.Extensions
 {
     public static partial class Objects
     {
+        /// <summary>Disposes the value when it is IDisposable; an error of its Dispose is ignored.</summary>
+        public static void TryDispose(this object value)
+        {
+            var disposable = value as IDisposable;
+            if (disposable == null) return;
+            try { disposable.Dispose(); }
+            catch (Exception) { }
+        }
+
         /// <summary>
         /// Converts a value (a number, a text, a DBNull, ...) to T; default(T) when it is null,
         /// DBNull or does not convert.

@@ -16,7 +16,7 @@ Public Class DTOActas
     ''' error.
     ''' </summary>
     Public Property Constituintes As List(Of DALDTOs.DTOElemento)
-    Public Property OrdemTrabalhos() As List(Of DTOTrabalho)
+    Public Property OrdemTrabalhos() As List(Of DALDTOs.DTOTrabalho)
     Public Property idPresidente() As Integer
     Public Property idSecretario() As Integer
     Public Property NomePresidente() As String

@@ -44,7 +44,7 @@ Public Class ProfissionalAuxilioService
 
             For Each row As DataRow In dataList.Rows
 
-                Dim dadosExtra As New DadosMatriculaExtra(row.Try(Matricula.Columns.Extra, ""))
+                Dim dadosExtra As New BriteRix.GLOBAL_.DadosMatriculaExtra(row.Try(Matricula.Columns.Extra, ""))
 
                 dadosExtra.SetSaidaAlmoco(DiasSaidaAlmoco)
 

@@ -3,7 +3,6 @@ Imports MilaLia.Core.Shared
 Imports AvaliacoesDAL = MilaLia.Avaliacoes.DAL
 Imports ProfissionalDAL = BriteRix.DAL
 Imports InovarDal.DALIDENT
-Imports BriteRix = BriteRix
 Imports WhereClause = SubSonic.Where
 Imports SubSonic
 Imports InovarDal

@@ -1,5 +1,6 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoArtistico
+Imports MilaLia.Core.Extensions.Collections
 Namespace GLOBAL_.Helpers.Sumarios
 ''' <summary>
 ''' Validates and prepares lesson summaries for arts-teaching group classes. The group is identified

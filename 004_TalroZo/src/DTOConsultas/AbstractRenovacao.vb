@@ -1,0 +1,13 @@
+Namespace DTOConsultas
+''' <summary>
+''' What every enrolment-renewal form (DTORenovacaoMatricula, 9, 10, 12) holds: the enrolment, the
+''' school year and class year it renews, when it was last changed, and the remarks.
+''' </summary>
+Public MustInherit Class AbstractRenovacao
+    Public Property FK_Matricula As Integer
+    Public Property AnoLectivo As Integer
+    Public Property AnoTurma As Integer
+    Public Property DataAlteracao As DateTime
+    Public Property Obs As String
+End Class
+End Namespace
