@@ -7,6 +7,7 @@ Imports System.Data
 Imports SubSonic
 Imports ServiceStack.OrmLite
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports System.Linq.Expressions
 Imports TalroZo.ImagensService
 

@@ -10,6 +10,42 @@ Imports InovarDal.DataAcessFactorys
 ''' </summary>
 Public Class SubSistema
 
+#Region "Subsistemas"
+
+    ''' <summary>
+    ''' The applications whose timetable rows, school years and databases the services tell apart.
+    ''' </summary>
+    Public Shared ReadOnly Galmelio As New SubSistema(AppItem.Galmelio)
+    Public Shared ReadOnly Profissional As New SubSistema(AppItem.Profissional)
+    Public Shared ReadOnly Recorrente As New SubSistema(AppItem.Recorrente)
+    Public Shared ReadOnly Encomendas As New SubSistema(AppItem.Encomendas)
+
+    ''' <summary>
+    ''' The application code (AplicacaoOrigem) of the subsystem.
+    ''' </summary>
+    Public ReadOnly Property App As AppItem
+
+    Private Sub New(app As AppItem)
+        Me.App = app
+    End Sub
+
+    ''' <summary>
+    ''' The subsystem's database, for SQL.Q and the services that take a BdItem.
+    ''' </summary>
+    Public Shared Widening Operator CType(s As SubSistema) As BdItem
+        Select Case s.App
+            Case AppItem.Galmelio
+                Return BdItem.Galmelio
+            Case AppItem.Profissional
+                Return BdItem.Profissional
+            Case AppItem.Recorrente
+                Return BdItem.Recorrente
+        End Select
+        Throw New InvalidCastException("The subsystem " & s.App.ToString() & " has no database of its own.")
+    End Operator
+
+#End Region
+
 #Region "Chaves de configuração Web.config mais informação adicional"
 
     Private Const licenciaturaKey As String = "licenciatura"

@@ -13,6 +13,8 @@ namespace MilaLia.Core
         public static class BD
         {
             public const BdItem Inovar3 = BdItem.Inovar3;
+            public const BdItem Misi = BdItem.MISI;
+            public const BdItem DB_I9 = BdItem.I9;
         }
 
         public static class BDs

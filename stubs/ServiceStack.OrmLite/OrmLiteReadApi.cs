@@ -1,4 +1,4 @@
-// Stand-in for the ServiceStack.OrmLite members 004 calls beside those of the other files: typed lists from the
+// Stand-in for the ServiceStack.OrmLite members 004 calls beside those of the other files: typed lists and scalars from the
 // caller's SQL, array inserts and saves, CreateTable, TableExists by name, transactions, and the SqlExpression<T>
 // of CreateExpression.
 using System;
@@ -25,6 +25,21 @@ namespace ServiceStack.OrmLite
             using (var reader = cmd.ExecuteReader())
                 while (reader.Read()) rows.Add(modelDef.Populate<T>(reader));
             return rows;
+        }
+
+        /// <summary>The first column of the first row of the caller's SQL as T (default(T) for no row or NULL); the
+        /// properties of anonType are its @parameters.</summary>
+        public static T SqlScalar<T>(this IDbConnection db, string sql, object anonType = null)
+        {
+            var args = anonType == null
+                ? null
+                : anonType.GetType().GetProperties().Select(p => new KeyValuePair<string, object>(db.GetDialectProvider().ParamString + p.Name, p.GetValue(anonType, null)));
+            object value;
+            using (var cmd = db.CreateCommand(sql, args))
+                value = cmd.ExecuteScalar();
+            if (value == null || value is DBNull) return default(T);
+            var target = Nullable.GetUnderlyingType(typeof(T)) ?? typeof(T);
+            return (T)Convert.ChangeType(value, target);
         }
 
         /// <summary>A query on T's table to narrow (Where, And, SelectDistinct) and run with SqlList.</summary>

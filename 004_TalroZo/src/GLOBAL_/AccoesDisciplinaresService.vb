@@ -219,7 +219,7 @@ Public Class AccoesDisciplinaresService
         Dim registo As New DALIDENT.RegistoDisciplinar(pkRegistoDisciplinar)
 
         Dim relator As String = String.Empty
-        If (registo.Fk_Relator > 0) Then relator = (New ProfessorService).DaNomeProfessor(registo.Fk_Relator)
+        If (registo.Fk_Relator > 0) Then relator = (New ProfessorServiceNovoLayout).DaNomeProfessor(registo.Fk_Relator)
 
         Dim dto As New DTOAcaoDisciplinar() With {.PK_RegistoDisciplinar = registo.Pk_RegistoDisciplinar, _
                                                 .DataOcorrencia = registo.DataOcorrencia, _

@@ -331,6 +331,7 @@ Public Class TempoTipoFaltum
     Public Structure Columns
         Public Shared Pk_TempoTipoFalta As String = "PK_TempoTipoFalta"
         Public Shared Fk_LinhaMatriculaFalta As String = "FK_LinhaMatriculaFalta"
+        Public Shared Fk_MotivoJustificacaoFalta As String = "FK_MotivoJustificacaoFalta"
         ''' <summary>
         ''' These strings are the database column names, whose capitalisation differs from the
         ''' property names in places; keep them exact.

@@ -164,6 +164,17 @@ Namespace DALIDENT
 				colvarTitulo.IsReadOnly = False
 				schema.Columns.Add(colvarTitulo)
 
+				Dim colvarEstaDisponivel As New TableSchema.TableColumn(schema)
+				colvarEstaDisponivel.ColumnName = "EstaDisponivel"
+				colvarEstaDisponivel.DataType = DbType.Boolean
+				colvarEstaDisponivel.MaxLength = 0
+				colvarEstaDisponivel.AutoIncrement = False
+				colvarEstaDisponivel.IsNullable = True
+				colvarEstaDisponivel.IsPrimaryKey = False
+				colvarEstaDisponivel.IsForeignKey = False
+				colvarEstaDisponivel.IsReadOnly = False
+				schema.Columns.Add(colvarEstaDisponivel)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_ManualEscolar", schema)
 			End If
@@ -305,6 +316,36 @@ Namespace DALIDENT
 				SetColumnValue(Columns.Titulo, value)
 			End Set
 		End Property
+
+		<XmlAttribute("EstaDisponivel")> _
+		Public Property EstaDisponivel() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EstaDisponivel)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.EstaDisponivel, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EstaDisponivelHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.EstaDisponivel) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.EstaDisponivel)
+				If Not value Then
+					SetColumnValue(Columns.EstaDisponivel, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EstaDisponivel, False)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -362,6 +403,12 @@ Namespace DALIDENT
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property EstaDisponivelColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -376,6 +423,7 @@ Namespace DALIDENT
 			Public Shared Isbn As String = "Isbn"
 			Public Shared PrecoReferencia As String = "PrecoReferencia"
 			Public Shared Titulo As String = "Titulo"
+			Public Shared EstaDisponivel As String = "EstaDisponivel"
 		End Structure
 #End Region
 	End Class

@@ -133,6 +133,50 @@ Namespace DALIDENT
 				colvarPreco.IsReadOnly = False
 				schema.Columns.Add(colvarPreco)
 
+				Dim colvarProfissional As New TableSchema.TableColumn(schema)
+				colvarProfissional.ColumnName = "Profissional"
+				colvarProfissional.DataType = DbType.Boolean
+				colvarProfissional.MaxLength = 0
+				colvarProfissional.AutoIncrement = False
+				colvarProfissional.IsNullable = True
+				colvarProfissional.IsPrimaryKey = False
+				colvarProfissional.IsForeignKey = False
+				colvarProfissional.IsReadOnly = False
+				schema.Columns.Add(colvarProfissional)
+
+				Dim colvarRecorrente As New TableSchema.TableColumn(schema)
+				colvarRecorrente.ColumnName = "Recorrente"
+				colvarRecorrente.DataType = DbType.Boolean
+				colvarRecorrente.MaxLength = 0
+				colvarRecorrente.AutoIncrement = False
+				colvarRecorrente.IsNullable = True
+				colvarRecorrente.IsPrimaryKey = False
+				colvarRecorrente.IsForeignKey = False
+				colvarRecorrente.IsReadOnly = False
+				schema.Columns.Add(colvarRecorrente)
+
+				Dim colvarUnidadesIniciais As New TableSchema.TableColumn(schema)
+				colvarUnidadesIniciais.ColumnName = "UnidadesIniciais"
+				colvarUnidadesIniciais.DataType = DbType.Int32
+				colvarUnidadesIniciais.MaxLength = 0
+				colvarUnidadesIniciais.AutoIncrement = False
+				colvarUnidadesIniciais.IsNullable = True
+				colvarUnidadesIniciais.IsPrimaryKey = False
+				colvarUnidadesIniciais.IsForeignKey = False
+				colvarUnidadesIniciais.IsReadOnly = False
+				schema.Columns.Add(colvarUnidadesIniciais)
+
+				Dim colvarAtivo As New TableSchema.TableColumn(schema)
+				colvarAtivo.ColumnName = "Ativo"
+				colvarAtivo.DataType = DbType.Boolean
+				colvarAtivo.MaxLength = 0
+				colvarAtivo.AutoIncrement = False
+				colvarAtivo.IsNullable = True
+				colvarAtivo.IsPrimaryKey = False
+				colvarAtivo.IsForeignKey = False
+				colvarAtivo.IsReadOnly = False
+				schema.Columns.Add(colvarAtivo)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_ManualEscolarAnoLetivo", schema)
 			End If
@@ -304,6 +348,126 @@ Namespace DALIDENT
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Profissional")> _
+		Public Property Profissional() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Profissional)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Profissional, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ProfissionalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Profissional) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Profissional)
+				If Not value Then
+					SetColumnValue(Columns.Profissional, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Profissional, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Recorrente")> _
+		Public Property Recorrente() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Recorrente)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Recorrente, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property RecorrenteHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Recorrente) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Recorrente)
+				If Not value Then
+					SetColumnValue(Columns.Recorrente, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Recorrente, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("UnidadesIniciais")> _
+		Public Property UnidadesIniciais() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.UnidadesIniciais)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.UnidadesIniciais, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property UnidadesIniciaisHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.UnidadesIniciais) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.UnidadesIniciais)
+				If Not value Then
+					SetColumnValue(Columns.UnidadesIniciais, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.UnidadesIniciais, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Ativo")> _
+		Public Property Ativo() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Ativo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Ativo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AtivoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.Ativo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.Ativo)
+				If Not value Then
+					SetColumnValue(Columns.Ativo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Ativo, False)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -343,6 +507,30 @@ Namespace DALIDENT
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property ProfissionalColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property RecorrenteColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property UnidadesIniciaisColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AtivoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -354,6 +542,10 @@ Namespace DALIDENT
 			Public Shared Fk_EscolaAgrupamento As String = "FK_EscolaAgrupamento"
 			Public Shared Fk_ManualEscolar As String = "FK_ManualEscolar"
 			Public Shared Preco As String = "Preco"
+			Public Shared Profissional As String = "Profissional"
+			Public Shared Recorrente As String = "Recorrente"
+			Public Shared UnidadesIniciais As String = "UnidadesIniciais"
+			Public Shared Ativo As String = "Ativo"
 		End Structure
 #End Region
 	End Class

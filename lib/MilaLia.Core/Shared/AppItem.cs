@@ -126,6 +126,7 @@ namespace MilaLia.Core.Shared
         ProfIJ_ID_PCD_Area_Disciplina,
         Modular,
         FiltrosAlunosPortalAgregacao,
-        Ensino_Regular
+        Ensino_Regular,
+        Encomendas // AplicacaoOrigem of the timetable rows that never become lessons (004 GLOBAL_.AulasService)
     }
 }

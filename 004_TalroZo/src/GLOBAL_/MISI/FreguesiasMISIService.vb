@@ -1,6 +1,7 @@
 Imports InovarDal.DALMISI
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.SQL
 
 Namespace GLOBAL_.MISI
 

@@ -36,7 +36,7 @@ Public Class NivelEnsino
         Dim ano = New DALIDENT.NomeAnoEscolar(anoId)
 
         Dim niveisColl1 As DALIDENT.NomeAnoEscolarCollection = New DALIDENT.NomeAnoEscolarCollection().Where(DALIDENT.NomeAnoEscolar.Columns.Fk_NivelEnsino, ano.Fk_NivelEnsino).Load
-        Dim ultimoAno As Integer = TalroZoExtensions.GetMax(From n As DALIDENT.NomeAnoEscolar In niveisColl1 Select n.OrdemNoNivel, 0)
+        Dim ultimoAno As Integer = TalroZoExtensions.GetMax((From n As DALIDENT.NomeAnoEscolar In niveisColl1 Select n.OrdemNoNivel), 0)
         Return ultimoAno = ano.OrdemNoNivel
     End Function
 

@@ -17,6 +17,12 @@ namespace MilaLia.Core.Extensions.Data
             return table.ToDictionary<int, string>(keyColumn, valueColumn);
         }
 
+        /// <summary>The first column to the second, ids to texts.</summary>
+        public static Dictionary<int, string> ToDictionary(this DataTable table)
+        {
+            return table.ToDictionary<int, string>();
+        }
+
         /// <summary>The first column to the second.</summary>
         public static Dictionary<TKey, TValue> ToDictionary<TKey, TValue>(this DataTable table)
         {

@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALGESTREC
+	<Serializable()> _
+	Public Partial Class PessoalCollection
+		Inherits ActiveList(Of Pessoal, PessoalCollection)
+	End Class
+End Namespace
