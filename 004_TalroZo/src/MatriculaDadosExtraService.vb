@@ -72,7 +72,7 @@ Public Class MatriculaDadosExtraService
     End Sub
 
     Public Shared Sub Save(matriculaDadosExtra As MatriculaDadosExtra, user As String, ip As String)
-        Dim info = UtilService.BuildBySubSonic(user, ip, 250)
+        Dim info = EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 250)
         Using conn = DBFactory.OpenDbConnection()
             conn.Save(matriculaDadosExtra, info)
         End Using

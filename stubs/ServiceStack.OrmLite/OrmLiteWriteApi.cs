@@ -75,6 +75,10 @@ namespace ServiceStack.OrmLite
                 return cmd.ExecuteNonQuery();
         }
 
+        /// <summary>Deletes the row of this object (by its key); the number deleted.</summary>
+        public static int Delete<T>(this IDbConnection db, T obj) =>
+            db.DeleteById<T>(ModelDefinition<T>.Definition.PrimaryKey.GetValue(obj));
+
         /// <summary>Runs the caller's SQL; the number of rows changed.</summary>
         public static int ExecuteSql(this IDbConnection db, string sql)
         {

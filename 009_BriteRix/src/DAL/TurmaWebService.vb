@@ -152,5 +152,19 @@ Namespace DAL
         End Function
 #End Region
 
+        ''' <summary>
+        ''' The final-project (PAP) students the teacher supervises in every class of the school year,
+        ''' as DaListaAlunosPAP gives them; IDTurma's class is not left out (the callers skip the
+        ''' students they already have).
+        ''' </summary>
+        Public Function DaListaAlunosPAP_DoProfessor(ByVal IDTurma As Integer, ByVal AnoLectivo As Integer, ByVal IDProfessor As Integer) As List(Of DTOAlunosPAP)
+            Dim turmas As List(Of Integer) = DB.Select(MatriculaAlunoPAP.Columns.Fk_Turma).From(MatriculaAlunoPAP.Schema) _
+                .InnerJoin(Turma.Pk_TurmaColumn, MatriculaAlunoPAP.Fk_TurmaColumn) _
+                .Where(MatriculaAlunoPAP.Columns.Fk_ProfessorOrientador).IsEqualTo(IDProfessor) _
+                .And(Turma.Columns.AnoLectivo).IsEqualTo(AnoLectivo) _
+                .ExecuteDataSet().Tables(0).Distinct(Of Integer)(MatriculaAlunoPAP.Columns.Fk_Turma)
+            Return turmas.SelectMany(Function(t) DaListaAlunosPAP(t)).Where(Function(a) a.FK_Orientador = IDProfessor).ToList()
+        End Function
+
     End Class
 End Namespace

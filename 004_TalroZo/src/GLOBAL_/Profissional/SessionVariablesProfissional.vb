@@ -17,8 +17,8 @@ Public Class SessionVariablesProfissional
 
   Public Shared Sub ImplementaVariaveisPorTurma(ID_turma As Integer, ID_professor As Integer)
     
-    GuardaFlag(E_DiretorTurmaStored, New TurmaService().VerificaDirectorTumaDaTurma(ID_turma, ID_professor))
-    GuardaFlag(E_DiretorCursoStored, New TurmaService().VerificaDirectorCursoDaTurma(ID_turma, ID_professor))
+    GuardaFlag(E_DiretorTurmaStored, New BriteRix.DAL.TurmaService().VerificaDirectorTumaDaTurma(ID_turma, ID_professor))
+    GuardaFlag(E_DiretorCursoStored, New BriteRix.DAL.TurmaService().VerificaDirectorCursoDaTurma(ID_turma, ID_professor))
     
   End Sub
 
