@@ -994,7 +994,7 @@ Partial Public Module TalroZoExtensions
         If source Is Nothing Then Return ""
 
         Dim out As String
-        Using reader = Ionic.Zip.ZipFile.Read(source)
+        Using reader = Ionic.Zip.ZipFile.Read(New MemoryStream(source))
             Dim entry = reader.FirstOrDefault
             Using es = New MemoryStream
                 entry.Extract(es)

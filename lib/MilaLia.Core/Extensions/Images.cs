@@ -7,6 +7,23 @@ namespace MilaLia.Core.Extensions
 {
     public static partial class Images
     {
+        /// <summary>The formats GetImageFormat tells apart by their first bytes.</summary>
+        public enum MyImageFormat { Not_Defined, BMP, GIF, JPEG, PNG, TIFF, ICO }
+
+        /// <summary>The format of the image data, read from its signature; Not_Defined when none matches.</summary>
+        public static MyImageFormat GetImageFormat(byte[] bytes)
+        {
+            if (bytes == null || bytes.Length < 4) return MyImageFormat.Not_Defined;
+            bool Starts(params byte[] sig) { for (var i = 0; i < sig.Length; i++) if (bytes[i] != sig[i]) return false; return true; }
+            if (Starts(0x89, 0x50, 0x4E, 0x47)) return MyImageFormat.PNG;
+            if (Starts(0xFF, 0xD8, 0xFF)) return MyImageFormat.JPEG;
+            if (Starts(0x47, 0x49, 0x46, 0x38)) return MyImageFormat.GIF;
+            if (Starts(0x42, 0x4D)) return MyImageFormat.BMP;
+            if (Starts(0x49, 0x49, 0x2A, 0x00) || Starts(0x4D, 0x4D, 0x00, 0x2A)) return MyImageFormat.TIFF;
+            if (Starts(0x00, 0x00, 0x01, 0x00)) return MyImageFormat.ICO;
+            return MyImageFormat.Not_Defined;
+        }
+
         /// <summary>The image's mean luminance (0.299 R + 0.587 G + 0.114 B) as a fraction from 0 (black) to 1 (white),
         /// measured on a 64 x 64 copy.</summary>
         public static double LuminosityPercentage(this Image image)
