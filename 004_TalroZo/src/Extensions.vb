@@ -43,7 +43,7 @@ Partial Public Module TalroZoExtensions
 
         Try
             ' Any deserialization failure gives an empty list, the same result as blank input.
-            Return str.FromJson(Of List(Of T))
+            Return ServiceStack.StringExtensions.FromJson(Of List(Of T))(str)
         Catch
             Return New List(Of T)
         End Try

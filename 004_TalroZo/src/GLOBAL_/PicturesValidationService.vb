@@ -56,7 +56,7 @@ Namespace GLOBAL_
             ' more than 2000 ids.
             Dim lChunks = New UtilService().GetSplittedList(ids, 2000)
 
-            Dim tService = New TurmaService
+            Dim tService = New EnsinoBasico.TurmaService
             Dim list As New List(Of Result)
             For Each lChunk In lChunks
                 ' Distinct is needed because one student can come back once per class or app.

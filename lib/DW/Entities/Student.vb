@@ -246,6 +246,10 @@ Namespace Entities
         Public Property LevelID As Integer
         Public Property IDClasse As String
         Public Property NomeClasse As String
+        ''' <summary>
+        ''' The student's number in the class.
+        ''' </summary>
+        Public Property Ordem As Integer
         Public Property Escola As String
         Public Property NivelID As Integer
         Public Property CurriculumID As Integer
