@@ -5,6 +5,7 @@ Imports SubSonic
 Imports MilaLia.Core
 Imports InovarDal
 Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections
 
 ''' <summary>
 ''' Holds a staff member's observed lessons and their documents as XML, so Grava can save them under
@@ -60,7 +61,7 @@ Public Class ObjPessoalAulasObservadas
 
   Public Sub Grava(idPessoal As Integer, UtilizadorLOG As String)
 
-    For Each xml In AulasObservadasXML
+    For Each xml As String In AulasObservadasXML
 
       Dim f As New InovarDal.DALPESSOAL.PessoalAulasObservada()
       f = f.FromXML(xml)
