@@ -4,6 +4,7 @@ Imports InovarDal.DALIDENT
 Imports InovarDal.SubSonicHelper
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports ServiceStack.Text

@@ -68,7 +68,7 @@ Partial Public Class CursoArtisticoHelper
 
         ' This is true only when the school's NIF, after trimming, equals NIFs.NorbeTia. It is read
         ' again on every call.
-        Return Trim(EscolaService.GetNIFEscola(1, AppItem.Artistico)) = NIFs.NorbeTia
+        Return Trim(GLOBAL_.EscolaService.GetNIFEscola(1, AppItem.Artistico)) = NIFs.NorbeTia
 
     End Function
 

@@ -185,6 +185,12 @@ Public Class NIFs
     ''' </summary>
     Public Shared Property AgrupamentoDeEscolasDeRioTintoN3 As String = "600085627"
     Public Shared Property EscolaProfissionalMetropolitana As String = "502741481"
+    ''' <summary>The school whose old articulated artistic courses CursoArtisticoHelper keeps: the Metropolitana school.</summary>
+    Public Shared ReadOnly Property NorbeTia As String
+        Get
+            Return EscolaProfissionalMetropolitana
+        End Get
+    End Property
 
 
     ''' <summary>

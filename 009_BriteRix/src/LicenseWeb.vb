@@ -26,6 +26,11 @@ Public Class LicenseWeb
         Unlicensed = 2
         Licensed = 3
         Abandoned = 4
+        ' The names TalroZo's SubSistema reads the same states by: a licence with its data loaded, a trial that
+        ' ended or is about to end (both valid up to StateEndDate), an abandoned school.
+        DadosCarregados = Licensed
+        AcabouOuVaiAcabar = Demo
+        Abandonou = Abandoned
     End Enum
 
     Private mVersion As Integer

@@ -234,6 +234,13 @@ namespace SubSonic
 
         public SqlQuery From<T>() where T : RecordBase<T>, new() => From(RecordBase<T>.GetSchema());
 
+        /// <summary>A table by its name: the schema a provider registered for it, or a bare one on the query's provider.</summary>
+        public SqlQuery From(string tableName)
+        {
+            var provider = Provider ?? DataService.Providers.Find(tableName) ?? DataService.Provider;
+            return From(provider.GetTableSchema(tableName) ?? new TableSchema.Table(tableName, TableType.Table, provider));
+        }
+
         // JOIN: the first column's table is joined on first = second (unless it is already in the query).
 
         private SqlQuery AddJoin(JoinType type, TableSchema.TableColumn first, TableSchema.TableColumn second)

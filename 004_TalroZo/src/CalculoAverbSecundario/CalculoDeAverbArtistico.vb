@@ -165,7 +165,7 @@ Public Class CalculoDeAverbArtistico
         ' negatives a grade of 9 gives NaoAprovado.
         If Not numeroNegativas > 2 Then notMinima = 8
 
-        Dim notaAverb As String = dHabil.Item(anoMatricula)
+        Dim notaAverb As String = dHabil(anoMatricula)
 
         Dim nota As Integer
 

@@ -138,7 +138,7 @@ Public Class CalculoDeAverbArtisticoComum
             aproveitaMenos = 8
         End If
 
-        Dim anoFinal As String = dHabil.Item(anoMatricula)
+        Dim anoFinal As String = dHabil(anoMatricula)
 
         ' A non-numeric current-year grade counts as Transferido.
         If Not IsNumeric(anoFinal) Then

@@ -47,6 +47,19 @@ Namespace EducacaoFormacaoAdultos
         End Function
 
         ''' <summary>
+        ''' The extra data of each class given, by id; ids with no class are left out.
+        ''' </summary>
+        Public Overrides Function GetDadosExtraRaw(idsTurmas As IEnumerable(Of Integer)) As Dictionary(Of Integer, String)
+            Dim data As New Dictionary(Of Integer, String)
+            If Not idsTurmas.HasItems() Then Return data
+            For Each idTurma In idsTurmas.Distinct()
+                Dim obj = EFAFactory.GetTurmaById(idTurma)
+                If obj IsNot Nothing Then data(idTurma) = If(obj.DadosExtra, "")
+            Next
+            Return data
+        End Function
+
+        ''' <summary>
         ''' Only ConfigTurmaEFASumario has a key; any other type maps to "".
         ''' </summary>
         Protected Overrides Function GetKey(t As Type) As String

@@ -761,7 +761,7 @@ Namespace EnsinoBasico
 
             ' True only for periods 1 to 3 whose interim date is not the 1/1/1900 unset marker.
             ' Any other period gives False.
-            Return datasIntercalares.Try(Of Integer, Boolean)(periodo, False)
+            Return datasIntercalares.Try(periodo, False)
         End Function
 
         Public Function Get_AnoLectivo(pkEscola As Integer, anoLectivo As Integer) As InovarDal.DALIDENT.AnoLectivo

@@ -173,7 +173,7 @@ Namespace EnsinoBasico
             Next
 
             ' Only disciplines with a positive total are returned, with their rows for every year.
-            Return (From s In sos From t In s.g Where t.CargaHoraria > 0).ToList
+            Return (From s In sos From t In s.g Where t.CargaHoraria > 0 Select t).ToList
 
         End Function
 

@@ -340,7 +340,7 @@ Public Class MatriculasNovoLayoutService
         Dim cols = New MatriculaCollection().Where(Matricula.Columns.Fk_Aluno, pkAluno).Load
 
         Dim pksAnosVerificar As List(Of Integer) = ({19, 20, 22, 23}).ToList() 'sao os anos quando um aluno está a estudar nestes anos, então significa que está a frequentar o 3o. ciclo de ensino basico
-        Dim res0 = cols.Where(Function(x) pksAnosVerificar.Contains(x.Fk_Ano))
+        Dim res0 = cols.Where(Function(x) pksAnosVerificar.Contains(x.Fk_Nivel))
 
         If res0.Count() > 0 Then
             Dim dic = DaHabiticacoesMatriculas(res0.Select(Function(x) x.Pk_Matricula))

@@ -140,7 +140,7 @@ Namespace EnsinoBasico
                 ' The query returns one row per enrolment line and curricular distribution, so one
                 ' enrolment can come back several times. Only the first row seen for each
                 ' enrolment is kept, and its line and evaluation data are the ones reported.
-                If dto.Exists(Function(x) x.FKMatricula = _FKMatricula) Then
+                If dto.Exists(Function(x) x.FK_Matricula = _FKMatricula) Then
                     Continue For
                 End If
                 Dim iDAluno = aDic.Item(tAluno)

@@ -88,7 +88,7 @@ Partial Public Class TurmaServiceNovoLayout
 
 
         Dim escolaagrp As New EscolasAgrupamentoNivelEnsino(pkescolaagrpnivelensino)
-        Dim anoLectivo As New AnoLectivo(pkanolectivo)
+        Dim anoLectivo As New DALIDENT.AnoLectivo(pkanolectivo)
 
         'busca as turmas da escola/nivel do ano letivo
         Dim lNomeAnosEscolares As NomeAnoEscolarCollection = GalmelioDal.DALIDENT.DB.Select() _

@@ -3,6 +3,7 @@ Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.SubSonicHelper.ConnString
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports ServiceStack.Text

@@ -259,6 +259,22 @@ Namespace EnsinoBasico
             Return CalculaIdade(aluno.Nascimento, Data)
         End Function
 
+        ''' <summary>
+        ''' The age on the school year's counting day: 15 September of anoLectivo when diaContagem is 15, otherwise
+        ''' 31 December of anoLectivo. The year or level (idAno) the student is in does not move that day.
+        ''' </summary>
+        Public Overloads Shared Function CalculaIdade(DataNascimento As Date, diaContagem As Integer, anoLectivo As Integer, idAno As Integer) As Integer
+            Dim dia As Date = If(diaContagem = 15, New Date(anoLectivo, 9, 15), New Date(anoLectivo, 12, 31))
+            Return CalculaIdade(DataNascimento, dia)
+        End Function
+
+        ''' <summary>The student's age on the school year's counting day (see above); 0 when the birth date is unknown.</summary>
+        Public Overloads Shared Function CalculaIdade(IdAluno As Integer, diaContagem As Integer, anoLectivo As Integer, idAno As Integer) As Integer
+            Dim aluno As New DALIDENT.IdentAluno(IdAluno)
+            If aluno.IsNew OrElse Not EData(aluno.Nascimento) Then Return 0
+            Return CalculaIdade(aluno.Nascimento, diaContagem, anoLectivo, idAno)
+        End Function
+
         ''' <summary>The age today of each student given, by id.</summary>
         Public Shared Function GetIdadesAluno(IdsAlunos As List(Of Integer)) As Dictionary(Of Integer, Integer)
             Return DaIdentAlunos(IdsAlunos).Where(Function(x) x.Key <> 0).ToDictionary(Function(k) k.Key, Function(v) If(EData(v.Value.Nascimento), CalculaIdade(v.Value.Nascimento, Date.Today), 0))

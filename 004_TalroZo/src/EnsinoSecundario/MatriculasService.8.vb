@@ -47,7 +47,7 @@ Namespace EnsinoSecundario
                 If (ultimaSituacao <> idTransicao) Then
                     Dim tsUltimaSituacao As String = New AvaliacaoMatricula(ultimaSituacao).Avaliacao
                     Dim tsNovaSituacao As String = New AvaliacaoMatricula(idTransicao).Avaliacao
-                    Log.TrataSituacaoAluno.SaveLog("A7548434-BF42-4E26-AEC0-3CCFA437F498", idMatricula, tsUltimaSituacao, tsNovaSituacao, user, ip)
+                    EnsinoBasico.Log.TrataSituacaoAluno.SaveLog("A7548434-BF42-4E26-AEC0-3CCFA437F498", idMatricula, tsUltimaSituacao, tsNovaSituacao, user, ip)
                 End If
 
                 amt.Fk_AvaliacaoMatricula = idTransicao

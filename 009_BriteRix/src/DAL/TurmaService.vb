@@ -1876,6 +1876,23 @@ Public Class TurmaService
         Return Agrupamento.NomeEscola
     End Function
 
+    ''' <summary>
+    ''' True when the subject is split in shifts in the class: its offer there has more than one shift, or, when it
+    ''' has not, one of the class's other offers has (a subject may have no shifts of its own while its class has).
+    ''' </summary>
+    Public Function VerificaDisciplinaTemTurno(ByVal IDTurma As Integer, ByVal IDDisciplina As Integer) As Boolean
+        Dim dt = DB.Select(OfertaTurno.Fk_OfertaCurricularColumn.QualifiedName & " IDOferta", MatrizCurricular.Fk_DisciplinaColumn.QualifiedName & " IDDisciplina") _
+            .From(OfertaTurno.Schema) _
+            .InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn) _
+            .InnerJoin(DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn, OfertaCurricular.Fk_DistribuicaoCurricularColumn) _
+            .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, DistribuicaoCurricular.Fk_MatrizCurricularColumn) _
+            .Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(IDTurma).ExecuteDataSet.Tables(0)
+        Dim ofertas = dt.Rows.Cast(Of DataRow).GroupBy(Function(r) r.Try("IDOferta", 0))
+        Dim comTurnos = ofertas.Where(Function(g) g.Count > 1)
+        If comTurnos.Any(Function(g) g.Any(Function(r) r.Try("IDDisciplina", 0) = IDDisciplina)) Then Return True
+        Return comTurnos.Any
+    End Function
+
 End Class
 
 End Namespace

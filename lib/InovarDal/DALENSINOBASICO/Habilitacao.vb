@@ -108,6 +108,18 @@ Namespace DALENSINOBASICO
 				colvarDataConclusao.IsReadOnly = False
 				schema.Columns.Add(colvarDataConclusao)
 
+				Dim colvarFk_Matricula As New TableSchema.TableColumn(schema)
+				colvarFk_Matricula.ColumnName = "FK_Matricula"
+				colvarFk_Matricula.DataType = DbType.Int32
+				colvarFk_Matricula.MaxLength = 0
+				colvarFk_Matricula.AutoIncrement = False
+				colvarFk_Matricula.IsNullable = True
+				colvarFk_Matricula.IsPrimaryKey = False
+				colvarFk_Matricula.IsForeignKey = True
+				colvarFk_Matricula.IsReadOnly = False
+				colvarFk_Matricula.ForeignKeyTableName = "M_Matricula"
+				schema.Columns.Add(colvarFk_Matricula)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_Habilitacao", schema)
 			End If
@@ -179,6 +191,36 @@ Namespace DALENSINOBASICO
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_Matricula")> _
+		Public Property Fk_Matricula() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Matricula, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_MatriculaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Matricula, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Matricula, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -206,6 +248,12 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Fk_MatriculaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -215,6 +263,7 @@ Namespace DALENSINOBASICO
 			Public Shared Ect As String = "Ect"
 			Public Shared Paf As String = "Paf"
 			Public Shared DataConclusao As String = "DataConclusao"
+			Public Shared Fk_Matricula As String = "FK_Matricula"
 		End Structure
 #End Region
 	End Class

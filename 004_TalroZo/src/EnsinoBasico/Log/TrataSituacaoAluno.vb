@@ -333,7 +333,7 @@ Public Class TrataSituacaoAluno
         Dim builderPK As String = UtilService.BuildBySubSonic(preencherPK, String.Format("#{0}", [ip]), 250)
         Try
             Dim saveObj = "PKMatricula '{0}', transita extenso inicial '{1}', transita extenso final '{2}'".FormatWith(idMatricula, transitaExtensoInicial, transitaExtensoFinal)
-            DataAcessFactorys.LogPermanenteFactory.Save(builderPK, saveObj.ToJson(), [tipoLog])
+            DataAcessFactorys.LogPermanenteFactory.Save(builderPK, ServiceStack.StringExtensions.ToJson(saveObj), [tipoLog])
         Catch ex As Exception
             ' On failure, the exception text is stored under the same type, so the log still
             ' records that an attempt was made.
