@@ -12,7 +12,7 @@ Imports TalroZo.GLOBAL_.Profissional
 Imports MilaLia.Core
 Imports ServiceStack.OrmLite
 
-Namespace Basico
+Namespace Aniversarios
 
     ''' <summary>
     ''' Sends the daily birthday e-mails and logs one row per pupil attempted, whether sent or

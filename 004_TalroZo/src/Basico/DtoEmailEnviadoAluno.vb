@@ -1,4 +1,4 @@
-Namespace Basico
+Namespace Aniversarios
 ''' <summary>
 ''' Plain data holder: no property validates its value or checks another.
 ''' </summary>

@@ -141,6 +141,39 @@ Namespace CadernetaDoAluno
             ' Deletes every correspondence row that references pkNota, not a single row by key.
             DALENSINOBASICO.CorrespondenciaValorAvaliacao.Delete(DALENSINOBASICO.CorrespondenciaValorAvaliacao.Columns.Fk_TabelaAvaliacaoQuantitativaQualitativa, pkNota)
         End Sub
+        ''' <summary>
+        ''' Saves a domain of a curricular distribution (id 0 inserts one) and returns its key.
+        ''' </summary>
+        Public Function Save_DominioDistruicao(ByVal dto As DTODominioDaDistribuicao, ByVal utilizador As String) As Integer
+            Dim d As New DALENSINOBASICO.DominioMetum(dto.PK_Dominio)
+            d.Designacao = dto.Designacao
+            d.AnoLectivo = dto.AnoLectivo
+            d.Fk_DistribuicaoCurricular = dto.FK_DistribuicaoCurricular
+            d.Save(utilizador)
+            Return d.Pk_DominioMeta
+        End Function
+
+        ''' <summary>
+        ''' Saves an objective of a domain (id 0 inserts one) and returns its key.
+        ''' </summary>
+        Public Function Save_ObjectivosDominio(ByVal dto As DTOObjectivoDoDominio, ByVal utilizador As String) As Integer
+            Dim o As New DALENSINOBASICO.ObjectivoMetum(dto.PK_Objectivo)
+            o.Designacao = dto.Designacao
+            o.Fk_DominioMeta = dto.FK_Dominio
+            o.Save(utilizador)
+            Return o.Pk_ObjectivoMeta
+        End Function
+
+        ''' <summary>
+        ''' Saves a descriptor of an objective (id 0 inserts one) and returns its key.
+        ''' </summary>
+        Public Function Save_DescritoresObjectivo(ByVal dto As DTODescritorDoObjectivo, ByVal utilizador As String) As Integer
+            Dim o As New DALENSINOBASICO.DescritorMetum(dto.PK_Descritor)
+            o.Designacao = dto.Designacao
+            o.Fk_ObjectivoMeta = dto.FK_Ojectivo
+            o.Save(utilizador)
+            Return o.Pk_DescritorMeta
+        End Function
     End Class
 
 End Namespace
