@@ -374,7 +374,7 @@ Namespace Aniversarios
                 If dt.Rows.Count = 0 Then Return String.Empty
                 Return If(dt.Rows(0)("Designacao") Is DBNull.Value, String.Empty, CType(dt.Rows(0)("Designacao"), String))
             Else
-                Dim turmaSrv As New TurmaService()
+                Dim turmaSrv As New EnsinoBasico.TurmaService()
                 Return turmaSrv.DaNomeTurmaComAnoSimples(mat.FK_Turma)
             End If
         End Function

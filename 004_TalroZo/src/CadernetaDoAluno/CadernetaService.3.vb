@@ -1,5 +1,4 @@
 Imports InovarDal.SubSonicHelper.ConnString
-Imports InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers
 Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL

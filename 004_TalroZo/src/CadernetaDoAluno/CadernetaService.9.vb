@@ -288,7 +288,7 @@ Namespace CadernetaDoAluno
         End Sub
 
         Public Function GetIDNivelByIDTurma(ByVal idTurma As Integer) As Integer
-            Return (New TurmaService).DaIDNivelEnsinoPelaTurma(idTurma)
+            Return (New EnsinoBasico.TurmaService).DaIDNivelEnsinoPelaTurma(idTurma)
         End Function
 
         Public Function GetIDConfiguracao(ByVal idEscola As Integer) As Integer

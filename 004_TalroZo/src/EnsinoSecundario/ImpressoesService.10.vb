@@ -45,7 +45,7 @@ Namespace EnsinoSecundario
             ' The dates come from the class settings, which decide whether semesters or terms
             ' apply. The given lDatasPeriodo and faltasPorPeriodo are used only for this lookup.
             ' The result supplies the start date, the end date and DataMaxSituacaoEF.
-            Dim r = Impressao.Helper.GetDatasSemestresOuPeriodos(pkTurma, periodo, lDatasPeriodo, faltasPorPeriodo)
+            Dim r = EnsinoBasico.Impressao.Helper.GetDatasSemestresOuPeriodos(pkTurma, periodo, lDatasPeriodo, faltasPorPeriodo)
             ' Delegates to the overload that takes explicit dates, so both paths build the same
             ' sheet. Neither faltasPorPeriodo nor lDatasPeriodo is passed on; they matter only
             ' through the dates worked out above. The arguments are positional and many are

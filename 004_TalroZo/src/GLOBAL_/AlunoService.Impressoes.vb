@@ -150,5 +150,16 @@ Namespace GLOBAL_
             Return dt.Rows.Cast(Of DataRow).Select(Function(r) r.Try(DALENSINOBASICO.Matricula.Columns.Fk_Aluno, 0)).ToList
         End Function
 
+        ''' <summary>
+        ''' The student's enrolments of regular education, year by year (009's reading of them, in its order).
+        ''' </summary>
+        Public Function DaListaPercursoEscolarAluno(pkAluno As Integer) As List(Of DTOPercursoEscolarAluno)
+            Dim lista As New List(Of DTOPercursoEscolarAluno)
+            Dim servico As New BriteRix.DAL.AlunoService()
+            servico.DaListaPercursoEscolarAluno_InovarAlunos(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, BriteRix.DAL.UtilService.DaConnectionStringInovarMISI(), pkAluno, lista)
+            lista.Sort(New BriteRix.ComparadorDTOPercursoEscolarAluno())
+            Return lista
+        End Function
+
     End Class
 End Namespace

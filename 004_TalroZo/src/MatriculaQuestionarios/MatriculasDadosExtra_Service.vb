@@ -39,7 +39,7 @@ Partial Public Class MatriculasDadosExtra_Service
         Dim registos = GetRegistos(Function(x) x.IDQuestionario = q.ID)
         ' Students are looked up in bulk once, not per record.
         Dim dictstudent = EnsinoBasico.UtilService.DaIdentAlunos(registos.Select(Function(x) x.PK_Aluno))
-        Dim dicTurmas = TurmaService.GetTurmasDosAlunos(registos.Select(Function(x) x.PK_Aluno), q.AnoLetivo, q.NivelEnsino)
+        Dim dicTurmas = EnsinoBasico.TurmaService.GetTurmasDosAlunos(registos.Select(Function(x) x.PK_Aluno), q.AnoLetivo, q.NivelEnsino)
 
         For Each r In registos
             Dim values As New List(Of String)

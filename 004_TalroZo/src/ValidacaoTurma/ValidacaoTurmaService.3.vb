@@ -189,7 +189,7 @@ Namespace ValidacaoTurma
 
             ' Only an official course (CursoOficial <> 0) with this code is used. If several
             ' match, the first is taken.
-            Dim curso = InovarDal.DALENSINOBASICO.DB.Select().From(Curso.Schema).Where(Curso.Columns.Codigo_Interno).IsEqualTo(codCurso).And(Curso.Columns.CursoOficial).IsNotEqualTo(0).ExecuteAsCollection(Of CursoCollection)().FirstOrDefault
+            Dim curso = InovarDal.DALENSINOBASICO.DB.Select().From(InovarDal.DALENSINOBASICO.Curso.Schema).Where(InovarDal.DALENSINOBASICO.Curso.Columns.Codigo_Interno).IsEqualTo(codCurso).And(InovarDal.DALENSINOBASICO.Curso.Columns.CursoOficial).IsNotEqualTo(0).ExecuteAsCollection(Of InovarDal.DALENSINOBASICO.CursoCollection)().FirstOrDefault
 
             Dim h = New HabilitacoesSecundario()
             h.Fk_Aluno = idAluno

@@ -104,7 +104,7 @@ Public Class ProfissionalApoiosService
         Dim dtoResult As New Dictionary(Of Integer, DTOAlunoFaltasApoio)
         Dim dNomes As Dictionary(Of Integer, String) = TalroZo.EnsinoBasico.UtilService.HashNomesAlunos(idAlunos)
 
-        Dim mservice As New MatriculaService
+        Dim mservice As New BriteRix.DAL.MatriculaService
         ' Enrolment situations are keyed by enrolment ID, not by student, because one student can
         ' have several enrolments.
         Dim dSituacaoMatriculaAlunos As Dictionary(Of Integer, Integer) = mservice.GetSituacaoMatriculaAlunos(dtInfo.Distinct("pkMatricula"))

@@ -14,7 +14,10 @@ Public Module Situacoes
     End Enum
 
     Public Enum SituacaoMatricula
+        Matriculado = 1
         Tranferido = 3
+        ' Kept in the class for another year (printed without a note, like Matriculado).
+        Permanencias = 6
     End Enum
 
 End Module

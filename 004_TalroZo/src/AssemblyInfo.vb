@@ -1,0 +1,2 @@
+' The tests reach the Friend migrations of the student menu access.
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("TalroZo.Tests")>
