@@ -85,4 +85,12 @@ Public Class TextosNumerosTests
         Assert.Equal("", UtilService.FazTextoSQL(Nothing))
     End Sub
 
+    <Fact>
+    Public Sub TheCurricularYearsOfTheProfessionalCoursesAreNamedByTheirIds()
+        Assert.Equal("10º Ano", UtilService.GetDescricaoAnoCurricular(AnoCurricular.Décimo, False))
+        Assert.Equal("11º Ano", UtilService.GetDescricaoAnoCurricular(15, False))
+        Assert.Equal("3º Ano", UtilService.GetDescricaoAnoCurricular(16, True))
+        Assert.Equal("", UtilService.GetDescricaoAnoCurricular(9, True))
+    End Sub
+
 End Class

@@ -15,6 +15,11 @@ Imports MilaLia.Core.Extensions.Data
 Namespace EnsinoBasico
     Partial Public Class MatriculaService
 
+        ''' <summary>True when the school year of the enrolment belongs to the Uneca level.</summary>
+        Public Function Check_IfUneca(pkMatricula As Integer) As Boolean
+            Dim mat As New DALENSINOBASICO.Matricula(pkMatricula)
+            Return New DALIDENT.NomeAnoEscolar(mat.Fk_Nivel).Fk_NivelEnsino = CInt(NivelEnsino.Uneca)
+        End Function
 
         Partial Private Class AlterarAnosCrecheHelper
             ''' <summary>
