@@ -70,7 +70,7 @@ Namespace EnsinoBasico.Impressao
                 Dim fenMt = New FaltasENotasMTController(pkMatricula, lDatas(0).Year, pkTurma)
                 For Each disc In fenMt.GetDadosDisciplina()
                     For Each f In disc.ListaFaltas
-                        dt1.Rows.Add(f.Data, f.IdTipo, disc.Nome, f.Inicio, f.Fim)
+                        dt1.Rows.Add(f.Data, f.IdTipo, disc.Disciplina, f.Inicio, f.Fim)
                     Next
                 Next
             End If
@@ -223,7 +223,7 @@ Namespace EnsinoBasico.Impressao
                 Dim fenMt = New FaltasENotasMTController(pkMatricula, turma.AnoLectivo, pkTurma)
                 For Each disc In fenMt.GetDadosDisciplina()
                     For Each f In disc.ListaFaltas
-                        dt1.Rows.Add(f.Data, f.IdTipo, disc.Nome, f.Inicio, f.Fim)
+                        dt1.Rows.Add(f.Data, f.IdTipo, disc.Disciplina, f.Inicio, f.Fim)
                     Next
                 Next
             End If
