@@ -129,6 +129,7 @@ namespace SubSonic
         public static Aggregate Count(string columnName) => new Aggregate(columnName, null, AggregateFunction.Count);
         public static Aggregate Sum(TableSchema.TableColumn column, string alias) => new Aggregate(column, alias, AggregateFunction.Sum);
         public static Aggregate Max(string columnName, string alias) => new Aggregate(columnName, alias, AggregateFunction.Max);
+        public static Aggregate Max(TableSchema.TableColumn column, string alias) => new Aggregate(column, alias, AggregateFunction.Max);
         public static Aggregate Min(TableSchema.TableColumn column, string alias) => new Aggregate(column, alias, AggregateFunction.Min);
         public static Aggregate GroupBy(string columnName, string alias) => new Aggregate(columnName, alias, AggregateFunction.GroupBy);
         public static Aggregate GroupBy(TableSchema.TableColumn column) => new Aggregate(column, AggregateFunction.GroupBy);
