@@ -80,5 +80,26 @@ Namespace EnsinoBasico
             Return If(dt.Rows.Count = 0, 0, dt.Rows(0).Try(DALENSINOBASICO.OfertaCurricular.Columns.Pk_OfertaCurricular, 0))
         End Function
 
+        ''' <summary>
+        ''' The guardian of the enrolment (D_EncarregadoEducacao), with the postal code's parts and place and the kinship's
+        ''' name; an empty one when the enrolment has none.
+        ''' </summary>
+        Public Function DaDadosEncarregadoEducacaoPelaMatricula(pkMatricula As Integer) As DALDTOs.DTOEncEducacao
+            Dim pkEE = New DALENSINOBASICO.Matricula(pkMatricula).Fk_EncarregadoEducacao
+            Dim dto = DALIDENT.DB.Select().From(DALIDENT.EncarregadoEducacao.Schema) _
+                      .Where(DALIDENT.EncarregadoEducacao.Columns.Pk_EncarregadoEducacao).IsEqualTo(pkEE) _
+                      .ExecuteSingle(Of DALDTOs.DTOEncEducacao)()
+            If dto Is Nothing Then dto = New DALDTOs.DTOEncEducacao()
+            dto.PK_EncarregadoEducacao = pkEE
+            If dto.Fk_CodigoPostal <> 0 Then
+                Dim cp As New DALMISI.T_Codigos_Postai(dto.Fk_CodigoPostal)
+                dto.CP4 = If(cp.Codigo, "")
+                dto.CP3 = If(cp.CP3, "")
+                dto.Localidade = If(cp.Localidade, "")
+            End If
+            dto.Parentesco = New DALMISI.Parentesco_Misi(dto.Tipo).Parentesco
+            Return dto
+        End Function
+
     End Class
 End Namespace

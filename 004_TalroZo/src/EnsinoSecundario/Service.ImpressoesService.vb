@@ -142,7 +142,7 @@ Partial Public Class ImpressoesService
         Dim NotasDT As DataTable = (New MatriculasService).DaListaNotasEAlineasIntercalaresPorMatriculasEDisciplinas(pkTurma, lDisciplinasID, lMatriculas, periodo)
 
         Dim Situacoes As Dictionary(Of Integer, InovarDal.DALMISI.SituacaoMatricula) = EnsinoBasico.UtilService.HashSituacao(MatriculasDt.Distinct(Of Integer)("IDSituacao"))
-        Dim AlunosFormatados As Dictionary(Of Integer, String) = AlunoService.GetNomeAlunoFormatado(idAlunos.ToDictionary(Function(k) k.Key, Function(v) v.Value.Nome), formatoNome)
+        Dim AlunosFormatados As Dictionary(Of Integer, String) = GLOBAL_.AlunoService.GetNomeAlunoFormatado(idAlunos.ToDictionary(Function(k) k.Key, Function(v) v.Value.Nome), formatoNome)
 
         'SE FöR PARAMETRIZADO A turma para verificar repetiçăo por falta
         Dim cfg = New Configuracao(Configuracao.Columns.Fk_Escola, 1)

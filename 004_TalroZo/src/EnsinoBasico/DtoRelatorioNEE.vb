@@ -1,4 +1,4 @@
-Namespace DALDTOs
+Namespace EnsinoBasico
     ''' <summary>
     ''' A report of a special-needs (NEE) process: its text and date (dd-mm-yyyy).
     ''' </summary>
