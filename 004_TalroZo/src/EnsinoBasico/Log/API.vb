@@ -686,6 +686,12 @@ Public Class API
 
         <Description("Matrículas com faturas por pagar")>
         MatriculaComFaturasPorPagar
+
+        <Description("Registos docente apagados no intervalo")>
+        ApagaRegistoDocenteNoIntervalo
+
+        <Description("Propostas de avaliação importadas da turma")>
+        ImportacaoPropostasDaTurma
     End Enum
 
     ''' <summary>
@@ -707,7 +713,7 @@ Public Class API
     ''' appears in more than one class.
     ''' </summary>
     Public Shared Function ListarFiltrosDisponiveis(oTipo As API.Tipo) As List(Of API.Filtro)
-        Return ListarClasses(oTipo).SelectMany(Function(x) x.Filters).Distinct.ToList
+        Return ListarClasses(oTipo).SelectMany(Function(x) CType(CObj(x).Filters, IEnumerable(Of Filtro))).Distinct.ToList
     End Function
 
     ''' <summary>
@@ -731,8 +737,8 @@ Public Class API
                 ' The ones for other types are disposed straight away, so the first call for each
                 ' type pays for all of them.
                 Dim instance As ILogType = Activator.CreateInstance(t)
-                If instance.LogType <> oTipo Then
-                    instance.TryDispose()
+                If CObj(instance).LogType <> oTipo Then
+                    MilaLia.Core.Extensions.Objects.TryDispose(instance)
                     instance = Nothing
                 Else
                     list.Add(instance)

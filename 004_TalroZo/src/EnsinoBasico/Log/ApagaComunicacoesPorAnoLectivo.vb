@@ -32,9 +32,9 @@ Namespace EnsinoBasico.Log
                     ' The stored text uses the literal "\::\" as separator: summary first, details
                     ' second. Any further parts are dropped.
                     With log.Obj.ToString().Split(New String() {"\::\"}, StringSplitOptions.None)
-                        dto.Data = (If(.Length >= 1, .Item(0), "")).Trim(""""c)
+                        dto.Data = (If(.Length >= 1, .ElementAt(0), "")).Trim(""""c)
                         ' Without a separator, Details stays empty.
-                        dto.Details = If(.Length > 1, .Item(1), "")
+                        dto.Details = If(.Length > 1, .ElementAt(1), "")
                     End With
 
                     Dim match As Boolean

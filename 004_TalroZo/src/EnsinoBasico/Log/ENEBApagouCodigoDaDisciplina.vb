@@ -1,3 +1,4 @@
+Imports TalroZo.EnsinoBasico.Log.API
 Imports InovarDal.DALENSINOBASICO
 Imports ServiceStack.Text
 Imports ServiceStack

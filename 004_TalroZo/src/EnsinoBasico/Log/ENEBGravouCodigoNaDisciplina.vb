@@ -1,3 +1,4 @@
+Imports TalroZo.EnsinoBasico.Log.API
 Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Collections.Dictionaries
 Imports MilaLia.Core.Extensions.Dates

@@ -3,9 +3,9 @@ Imports InovarDal.DALIDENT
 Imports InovarDal.DALMISI
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
-Imports ApiFiltro = TalroZo.API.Filtro
-Imports ApiTipo = TalroZo.API.Tipo
-Imports ApiData = TalroZo.API.Data
+Imports ApiFiltro = TalroZo.EnsinoBasico.Log.API.Filtro
+Imports ApiTipo = TalroZo.EnsinoBasico.Log.API.Tipo
+Imports ApiData = TalroZo.EnsinoBasico.Log.API.Data
 
 Namespace EnsinoBasico.Log
 
@@ -64,7 +64,7 @@ Namespace EnsinoBasico.Log
                         .IdDisciplina = exame.Fk_Disciplina,
                         .NomeDisciplina = dis.NomeExtenso
                     }
-                    Dim nivel As NivelEnsino = New NivelEnsino(exame.Fk_NivelEnsino)
+                    Dim nivel As InovarDal.DALMISI.NivelEnsino = New InovarDal.DALMISI.NivelEnsino(exame.Fk_NivelEnsino)
                     L.Data.OExame = New DTO.Exame With {
                         .AnoLectivo = exame.AnoLectivo,
                         .DataExame = exame.DataExame,

@@ -1,7 +1,7 @@
 Imports MilaLia.Core.Extensions
-Imports ApiFiltro = TalroZo.API.Filtro
-Imports ApiTipo = TalroZo.API.Tipo
-Imports ApiData = TalroZo.API.Data
+Imports ApiFiltro = TalroZo.EnsinoBasico.Log.API.Filtro
+Imports ApiTipo = TalroZo.EnsinoBasico.Log.API.Tipo
+Imports ApiData = TalroZo.EnsinoBasico.Log.API.Data
 Namespace EnsinoBasico.Log
 
     ''' <summary>

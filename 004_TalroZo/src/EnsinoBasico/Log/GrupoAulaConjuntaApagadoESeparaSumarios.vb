@@ -1,9 +1,9 @@
 Imports MilaLia.Core.Extensions
 Imports ServiceStack.Text
 Imports ServiceStack
-Imports ApiFiltro = TalroZo.API.Filtro
-Imports ApiTipo = TalroZo.API.Tipo
-Imports ApiData = TalroZo.API.Data
+Imports ApiFiltro = TalroZo.EnsinoBasico.Log.API.Filtro
+Imports ApiTipo = TalroZo.EnsinoBasico.Log.API.Tipo
+Imports ApiData = TalroZo.EnsinoBasico.Log.API.Data
 
 Namespace EnsinoBasico.Log
 

@@ -62,14 +62,14 @@ Namespace EnsinoBasico.Log
 
 		End Function
 
-		Public ReadOnly Property Filters As API.Filtro() Implements ILogType.Filters
+		Public ReadOnly Property Filters As API.Filtro()
 			Get
 				Return New API.Filtro() {
 					API.Filtro.IntervaloDatas
 				}
 			End Get
 		End Property
-		Public ReadOnly Property LogType As API.Tipo Implements ILogType.LogType
+		Public ReadOnly Property LogType As API.Tipo
 			Get
 				Return API.Tipo.ApagaDiaHorario
 			End Get

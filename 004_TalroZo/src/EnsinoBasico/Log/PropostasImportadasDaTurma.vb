@@ -16,7 +16,7 @@ Namespace EnsinoBasico.Log
 
             Private _CreatedBy As String
 
-            Public Property CreatedBy As String
+            Public Property CreatedBy As String Implements I.CreatedBy
                 Get
                     Return _CreatedBy
                 End Get
@@ -30,7 +30,7 @@ Namespace EnsinoBasico.Log
             ''' <summary>
             ''' Data em que foi criada 
             ''' </summary>
-            Public Property CreatedOn As DateTime
+            Public Property CreatedOn As DateTime Implements I.CreatedOn
                 Get
                     Return _CreatedOn
                 End Get
@@ -54,7 +54,7 @@ Namespace EnsinoBasico.Log
             ''' <summary>
             ''' Ip de onde foi feita  a ação
             ''' </summary>
-            Public Property IP As String
+            Public Property IP As String Implements I.IP
                 Get
                     Return _IP
                 End Get
@@ -65,13 +65,13 @@ Namespace EnsinoBasico.Log
 
         End Class
 
-        Public ReadOnly Property LogType As API.Tipo Implements ILogType.LogType
+        Public ReadOnly Property LogType As API.Tipo
             Get
                 Return API.Tipo.ImportacaoPropostasDaTurma
             End Get
         End Property
 
-        Public ReadOnly Property Filters As API.Filtro() Implements ILogType.Filters
+        Public ReadOnly Property Filters As API.Filtro()
             Get
                 Return {API.Filtro.Turma}
             End Get

@@ -9,13 +9,13 @@ Namespace EnsinoBasico.Log
 Friend Class RegistosDocenteApagadosNoIntervalo
     Implements ILogType
 
-    Public ReadOnly Property LogType As API.Tipo Implements ILogType.LogType
+    Public ReadOnly Property LogType As API.Tipo
         Get
             Return API.Tipo.ApagaRegistoDocenteNoIntervalo
         End Get
     End Property
 
-    Public ReadOnly Property Filters As API.Filtro() Implements ILogType.Filters
+    Public ReadOnly Property Filters As API.Filtro()
         Get
             ' These are the filters this log type declares. GetLog reads the matching query
             ' fields: NomeProfessor, AnoTurma, Turma, Disciplina, and DataDe/DataAte.
