@@ -7,6 +7,7 @@ using System.Linq;
 using System.Linq.Expressions;
 using System.Reflection;
 using ServiceStack.DataAnnotations;
+using ServiceStack.Text;
 
 namespace ServiceStack.OrmLite
 {
@@ -29,7 +30,25 @@ namespace ServiceStack.OrmLite
         /// <summary>Reference types and Nullable&lt;T&gt; may hold NULL; the key never does.</summary>
         public bool IsNullable { get; set; }
 
-        public object GetValue(object instance) => PropertyInfo.GetValue(instance, null);
+        /// <summary>
+        /// The column's value. A complex field (a list, dictionary or class) is stored as its JSV text,
+        /// as OrmLite does.
+        /// </summary>
+        public object GetValue(object instance)
+        {
+            var value = PropertyInfo.GetValue(instance, null);
+            return value != null && IsComplex ? TypeSerializer.SerializeToString(value, FieldType) : value;
+        }
+
+        public bool IsComplex
+        {
+            get
+            {
+                var t = Nullable.GetUnderlyingType(FieldType) ?? FieldType;
+                return !(t.IsPrimitive || t.IsEnum || t == typeof(string) || t == typeof(decimal) || t == typeof(DateTime)
+                         || t == typeof(DateTimeOffset) || t == typeof(TimeSpan) || t == typeof(Guid) || t == typeof(byte[]));
+            }
+        }
 
         public void SetValue(object instance, object dbValue)
         {
@@ -41,6 +60,7 @@ namespace ServiceStack.OrmLite
             var target = Nullable.GetUnderlyingType(FieldType) ?? FieldType;
             object value;
             if (target.IsInstanceOfType(dbValue)) value = dbValue;
+            else if (IsComplex && dbValue is string text) value = TypeSerializer.DeserializeFromString(text, FieldType);
             else value = Convert.ChangeType(dbValue, target);
             PropertyInfo.SetValue(instance, value, null);
         }

@@ -27,6 +27,25 @@ namespace ServiceStack.OrmLite
             return rows;
         }
 
+        /// <summary>The rows of the caller's SQL grouped by their first column: each key with the values of the
+        /// second column.</summary>
+        public static Dictionary<K, List<V>> Lookup<K, V>(this IDbConnection db, string sql, object anonType = null)
+        {
+            var args = anonType == null
+                ? null
+                : anonType.GetType().GetProperties().Select(p => new KeyValuePair<string, object>(db.GetDialectProvider().ParamString + p.Name, p.GetValue(anonType, null)));
+            var map = new Dictionary<K, List<V>>();
+            using (var cmd = db.CreateCommand(sql, args))
+            using (var reader = cmd.ExecuteReader())
+                while (reader.Read())
+                {
+                    var key = (K)Convert.ChangeType(reader.GetValue(0), typeof(K));
+                    if (!map.TryGetValue(key, out var values)) map[key] = values = new List<V>();
+                    values.Add(reader.IsDBNull(1) ? default(V) : (V)Convert.ChangeType(reader.GetValue(1), Nullable.GetUnderlyingType(typeof(V)) ?? typeof(V)));
+                }
+            return map;
+        }
+
         /// <summary>A query on T's table to narrow (Where, And, SelectDistinct) and run with SqlList.</summary>
         public static SqlExpression<T> CreateExpression<T>(this IDbConnection db) => db.GetDialectProvider().ExpressionVisitor<T>();
     }

@@ -25,6 +25,10 @@ namespace ServiceStack.OrmLite
         public static List<T> Select<T>(this IDbConnection db, Expression<Func<T, bool>> predicate) where T : new() =>
             Select(db, db.GetDialectProvider().ExpressionVisitor<T>().Where(predicate));
 
+        /// <summary>The rows that match (the older name of Select).</summary>
+        public static List<T> Where<T>(this IDbConnection db, Expression<Func<T, bool>> predicate) where T : new() =>
+            Select(db, predicate);
+
         private static List<T> Select<T>(IDbConnection db, SqlExpression<T> q) where T : new()
         {
             var rows = new List<T>();

@@ -17,15 +17,6 @@ Namespace CEdu
         <Description("Eliminar")> Eliminar
     End Enum
 
-    Public Enum CEdu_Registo_Seccao_Estado
-        ''' <summary>
-        ''' Submetido is 0, so an unset state reads as submitted, not as Ativo.
-        ''' </summary>
-        Submetido
-        Ativo
-        Bloqueado
-    End Enum
-
     Public Enum CEdu_GrauIndisciplina
         ''' <summary>
         ''' Perturbador is 0 and is the default grade.

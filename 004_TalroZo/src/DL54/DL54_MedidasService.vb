@@ -2,6 +2,7 @@ Imports InovarDal.IdentDataConnection.DBFactory
 Imports InovarDal.OrmBaseWithStatus
 Imports InovarDal.IdentDataConnection
 Imports InovarDal.IdentOrmModel
+Imports ServiceStack.OrmLite
 
 
 Namespace DL54
@@ -55,13 +56,13 @@ Namespace DL54
 
 
         Public Shared Function Load(anoLetivo As Integer) As List(Of DL54_Medida)
-            Dim fromBD = [Select](Of InovarDal.IdentOrmModel.DL54_Medida)(Function(x) x.AnoLetivo = anoLetivo)
+            Dim fromBD = InovarDal.IdentDataConnection.Select(Of InovarDal.IdentOrmModel.DL54_Medida)(Function(x) x.AnoLetivo = anoLetivo)
 
             Return BuildMedidas(fromBD)
         End Function
 
         Public Shared Function Load(anoLetivo As Integer, ativas As Boolean) As List(Of DL54_Medida)
-            Dim fromBD = [Select](Of InovarDal.IdentOrmModel.DL54_Medida)(Function(x) x.AnoLetivo = anoLetivo AndAlso x.Ativa = ativas)
+            Dim fromBD = InovarDal.IdentDataConnection.Select(Of InovarDal.IdentOrmModel.DL54_Medida)(Function(x) x.AnoLetivo = anoLetivo AndAlso x.Ativa = ativas)
 
             Return BuildMedidas(fromBD)
         End Function
@@ -82,7 +83,7 @@ Namespace DL54
         ''' </summary>
         Public Shared Function Save(m As DL54_Medida, user As String, ip As String) As DL54_Medida
             Dim newM As New InovarDal.IdentOrmModel.DL54_Medida(m.Id, m.Categoria.Id, m.Descricao, m.Oficial, m.Ativa, m.Ordem, m.CodigoInterno, m.AnoLetivo)
-            Dim r = IdentDataConnection.Save(newM, TalroZo.EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 250))
+            Dim r = InovarDal.IdentDataConnection.Save(newM, TalroZo.EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 250))
 
             m.Id = r.Id
             Return m
@@ -104,7 +105,7 @@ Namespace DL54
         End Sub
 
         Public Shared Function IsEmUso(idMedida As Integer) As Boolean
-            Return IdentDataConnection.Any(Of DL54_ProcessoMedidas)(Function(x) x.IdMedida = idMedida)
+            Return InovarDal.IdentDataConnection.Any(Of DL54_ProcessoMedidas)(Function(x) x.IdMedida = idMedida)
         End Function
 
 

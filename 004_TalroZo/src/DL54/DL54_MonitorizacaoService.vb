@@ -2,6 +2,7 @@ Imports InovarDal.IdentDataConnection.DBFactory
 Imports InovarDal.OrmBaseWithStatus
 Imports InovarDal.IdentDataConnection
 Imports InovarDal.IdentOrmModel
+Imports ServiceStack.OrmLite
 Imports MilaLia.Core.Extensions.StringExt
 Imports MilaLia.Core.Extensions.Collections.Lists
 Imports MilaLia.Core.Extensions.Collections.Dictionaries

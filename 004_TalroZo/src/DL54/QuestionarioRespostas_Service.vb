@@ -145,6 +145,11 @@ Namespace DL54
             Return Registo
         End Function
 
+        Public Shared Function GetRegistos(idProcesso As Integer, tipos As List(Of DL54_TipoQuestionario)) As IEnumerable(Of DL54_QuestionarioRespostas)
+            Dim idsTipos = tipos.Select(Function(t) CInt(t)).ToList()
+            Return GetRegistos(Function(x) x.IdProcesso = idProcesso AndAlso idsTipos.Contains(x.Tipo))
+        End Function
+
         Public Shared Function GetRegistos(ByVal predicate As Expression(Of Func(Of DL54_QuestionarioRespostas, Boolean))) As IEnumerable(Of DL54_QuestionarioRespostas)
             Dim Rows As IEnumerable(Of DL54_QuestionarioRespostas)
 

@@ -1,4 +1,4 @@
-Namespace QuestionariosCommonObjects
+Namespace Global.InovarDal.QuestionariosCommonObjects
 ''' <summary>
 ''' The contract every question implements.
 ''' </summary>

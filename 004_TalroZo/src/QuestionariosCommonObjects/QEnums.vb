@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Namespace QuestionariosCommonObjects
+Namespace Global.InovarDal.QuestionariosCommonObjects
 ''' <summary>
 ''' Members without a Description attribute display their own name.
 ''' </summary>
@@ -34,6 +34,10 @@ Public Enum QTipoUtilizador
     AdministradorCEdu = 6
     <Description("Coordenador DT")>
     CoordenadorDT = 7
+    ProfessorTitular = 8
+    CoordenadorTurma = 9
+    Encaminhado = 10
+    EducadorCEEI = 11
 End Enum
 
 ''' <summary>
@@ -53,6 +57,12 @@ Public Enum QTipoDeResposta
     <Description("Numérico")>
     Numerico = 6
     Data = 7
+    Texto_LivreSimples = 8
+    Radio_SimNao_Outros = 9
+    ListaMultipla_Multipla_Outros = 10
+    ListaMultipla_TextoLivre_Unica = 11
+    Listagem = 12
+    Tabela_UmRegistoPorUtilizador = 13
 End Enum
 
 End Namespace

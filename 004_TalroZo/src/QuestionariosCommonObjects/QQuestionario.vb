@@ -1,5 +1,5 @@
 Imports i9.Mapping
-Namespace QuestionariosCommonObjects
+Namespace Global.InovarDal.QuestionariosCommonObjects
 Public Class QQuestionario
     Public Property ID As String
     Public Property Seccoes As New List(Of QSeccao)

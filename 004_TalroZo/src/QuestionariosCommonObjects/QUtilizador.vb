@@ -1,4 +1,4 @@
-Namespace QuestionariosCommonObjects
+Namespace Global.InovarDal.QuestionariosCommonObjects
 Public Class QUtilizador
     ''' <summary>
     ''' Not set by the constructor, so it stays 0 until assigned.

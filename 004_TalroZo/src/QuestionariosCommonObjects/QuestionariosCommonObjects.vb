@@ -1,4 +1,4 @@
-Namespace QuestionariosCommonObjects
+Namespace Global.InovarDal.QuestionariosCommonObjects
 
 
 #Region "QRespostas"
@@ -51,6 +51,10 @@ Namespace QuestionariosCommonObjects
         Public Property PodeAlterarSeccao As Boolean = True
 
         Public Property DisponivelImpressoes As Boolean = True
+        ''' <summary>
+        ''' False prints the answers without the question's text.
+        ''' </summary>
+        Public Property MostrarTextoImpressoes As Boolean = True
 
         Public Property PerfisAutorizadosEdicao As New List(Of QTipoUtilizador)
 
@@ -60,6 +64,20 @@ Namespace QuestionariosCommonObjects
             PodeSerDesativada = True
             OpcoesDeResposta = New List(Of QOpcaoResposta)
             TipoDeResposta = QTipoDeResposta.Texto
+        End Sub
+        ''' <summary>
+        ''' A free-text question with the given order and text.
+        ''' </summary>
+        Public Sub New(ByVal ordem As Integer, ByVal texto As String)
+            Me.New()
+            Me.Ordem = ordem
+            Me.Texto = texto
+            TipoDeResposta = QTipoDeResposta.Texto_LivreSimples
+        End Sub
+        Public Sub New(ByVal id As String, ByVal ordem As Integer, ByVal texto As String, ByVal seccao As String)
+            Me.New(ordem, texto)
+            Me.ID = id
+            Me.Seccao = seccao
         End Sub
         ''' <summary>
         ''' An empty Texto falls back to the section name, so section headers can be stored as
@@ -148,6 +166,47 @@ Namespace QuestionariosCommonObjects
             p.Ordem = ordem
             Perguntas.Add(p)
             Return p
+        End Function
+
+        ''' <summary>
+        ''' Adds a free-text question of this section.
+        ''' </summary>
+        Public Function AddPergunta(ByVal id As String, ByVal ordem As Integer, ByVal texto As String) As QPergunta
+            Return AddPergunta(New QPergunta(id, ordem, texto, Nome), False)
+        End Function
+
+        ''' <summary>
+        ''' A section with one free-text question (texto may be empty: the section's name asks it).
+        ''' </summary>
+        Public Shared Function BuildSeccaoComPergunta(ByVal ordem As Integer, ByVal nome As String, ByVal texto As String, ByVal id As String, ByVal idPergunta As String) As QSeccao
+            Dim s As New QSeccao With {.ID = id, .Nome = nome, .Ordem = ordem}
+            s.AddPergunta(idPergunta, 1, texto)
+            Return s
+        End Function
+
+        ''' <summary>
+        ''' A section with one yes/no question; texto says what to detail, in free text, on "Sim".
+        ''' </summary>
+        Public Shared Function BuildSeccaoComPerguntaComSimNao(ByVal ordem As Integer, ByVal nome As String, ByVal texto As String, ByVal id As String, ByVal idPergunta As String, ByVal isReadonly As Boolean) As QSeccao
+            Dim s As New QSeccao With {.ID = id, .Nome = nome, .Ordem = ordem, .IsReadonly = isReadonly}
+            Dim p = s.AddPergunta(idPergunta, 1, texto)
+            p.TipoDeResposta = QTipoDeResposta.Radio_SimNao_Outros
+            p.OpcoesDeResposta = New List(Of QOpcaoResposta) From {New QOpcaoResposta("1", "Sim", True, 1), New QOpcaoResposta("2", "Não", 2)}
+            Return s
+        End Function
+
+        Public Shared Function BuildSeccaoComPerguntaComSimNaoReadonly(ByVal ordem As Integer, ByVal nome As String, ByVal id As String, ByVal idPergunta As String, ByVal isReadonly As Boolean) As QSeccao
+            Return BuildSeccaoComPerguntaComSimNao(ordem, nome, "", id, idPergunta, isReadonly)
+        End Function
+
+        ''' <summary>
+        ''' A section with one free-text question and a second one, textoObs, for remarks (its ID is
+        ''' idPergunta followed by "_OBS").
+        ''' </summary>
+        Public Shared Function BuildSeccaoComPerguntaComObs(ByVal ordem As Integer, ByVal nome As String, ByVal texto As String, ByVal id As String, ByVal idPergunta As String, ByVal textoObs As String) As QSeccao
+            Dim s = BuildSeccaoComPergunta(ordem, nome, texto, id, idPergunta)
+            s.AddPergunta(idPergunta & "_OBS", 2, textoObs)
+            Return s
         End Function
 
         Public Sub Reorder()

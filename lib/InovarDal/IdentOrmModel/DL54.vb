@@ -90,6 +90,25 @@ Namespace IdentOrmModel
         Public Property IdTipoDisciplina As Integer
         Public Property IdProfessor As Integer
         Public Property Data As Date
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(id As Integer, idAluno As Integer, anoLetivo As Integer, idTurma As Integer, aplicacaoOrigem As Integer, idMatricula As Integer,
+                       idDisciplina As Integer, idGrupo As Integer, idTipoDisciplina As Integer, idProfessor As Integer, idAcomodacao As Integer, data As Date)
+            Me.Id = id
+            Me.IdAluno = idAluno
+            Me.AnoLetivo = anoLetivo
+            Me.IdTurma = idTurma
+            Me.AplicacaoOrigem = aplicacaoOrigem
+            Me.IdMatricula = idMatricula
+            Me.IdDisciplina = idDisciplina
+            Me.IdGrupo = idGrupo
+            Me.IdTipoDisciplina = idTipoDisciplina
+            Me.IdProfessor = idProfessor
+            Me.IdAcomodacao = idAcomodacao
+            Me.Data = data
+        End Sub
     End Class
 
     ''' <summary>A member of the multidisciplinary team (EMAEI) over a span of dates.</summary>
@@ -151,6 +170,10 @@ Namespace IdentOrmModel
         Public Property Homologacao As Date?
         Public Property RTPAprovadoPorEE As Boolean?
         Public Property RTPAprovadoPorEEData As Date?
+        Public Property RTP_ReduzTurma As Boolean
+        Public Property Fundamentacao As String
+        Public Property IneficienciaMedidas As String
+        Public Property EstrategiasDificuldades As String
 
         Public Sub New()
         End Sub

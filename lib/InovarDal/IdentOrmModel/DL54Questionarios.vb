@@ -6,17 +6,7 @@ Namespace IdentOrmModel
         PEI = 2
         PIT = 3
     End Enum
-
-    ''' <summary>The answers of one questionnaire (RTP, PEI or PIT) of a process.</summary>
-    Public Class DL54_QuestionarioRespostas
-        Inherits OrmBase
-
-        Public Property IdProcesso As Integer
-        ''' <summary>A DL54_TipoQuestionario value.</summary>
-        Public Property Tipo As Integer
-        Public Property IDQuestionario As String
-        Public Property IdAluno As Integer
-        Public Property Data As Date?
-    End Class
+    ' DL54_QuestionarioRespostas holds the answers of a QuestionariosCommonObjects questionnaire, whose
+    ' classes TalroZo compiles: it is written there (004_TalroZo/src/DL54/DL54_QuestionarioRespostas.vb).
 
 End Namespace

@@ -19,6 +19,17 @@ Public Module OrmObjectsExtensions
         Return model
     End Function
 
+    ''' <summary>Saves each model as Save does; returns how many.</summary>
+    <Extension>
+    Public Function SaveAll(Of T As OrmBase)(db As IDbConnection, models As IEnumerable(Of T), user As String) As Integer
+        Dim n = 0
+        For Each model In models
+            db.Save(model, user)
+            n += 1
+        Next
+        Return n
+    End Function
+
     ''' <summary>Marks the row deleted by user now; the row stays in the table.</summary>
     <Extension>
     Public Sub SoftDelete(Of T As OrmBaseWithStatus)(db As IDbConnection, model As T, user As String)
