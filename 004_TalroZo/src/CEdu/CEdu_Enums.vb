@@ -17,6 +17,7 @@ Namespace CEdu
         <Description("Eliminar")> Eliminar
     End Enum
 
+
     Public Enum CEdu_GrauIndisciplina
         ''' <summary>
         ''' Perturbador is 0 and is the default grade.
