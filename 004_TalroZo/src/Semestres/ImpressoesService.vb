@@ -147,7 +147,7 @@ Namespace Semestres
                         ' looked up again by parsed subject id and group, but only when that pair
                         ' occurs exactly once in the validation list.
                         If objAval Is Nothing AndAlso lDisciplinasValidacao.CountW(Function(x) x.IdDisciplina = ld.IdDisciplina And x.IdGrupo = ld.IdGrupo) = 1 Then
-                            objAval = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.Avaliacao.ToString AndAlso x.Disciplina.FromJson(Of TalroZo.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
+                            objAval = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.Avaliacao.ToString AndAlso x.Disciplina.FromJson(Of Semestres.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
                         End If
                     End If
                     If objAval IsNot Nothing Then
@@ -162,7 +162,7 @@ Namespace Semestres
                     ' happens only when the exact match failed and the pair occurs exactly once in
                     ' the validation list.
                     If m.AlunoComEnsinoArticulado OrElse (objAlinea Is Nothing AndAlso lDisciplinasValidacao.CountW(Function(x) x.IdDisciplina = ld.IdDisciplina And x.IdGrupo = ld.IdGrupo) = 1) Then
-                        objAlinea = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString AndAlso x.Disciplina.FromJson(Of TalroZo.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
+                        objAlinea = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString AndAlso x.Disciplina.FromJson(Of Semestres.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
                     End If
                     ' Only a numeric value can key TabelaAvaliacaoAlinea. Otherwise Fk_Alinea
                     ' stays 0 and the sub-grade texts stay Nothing.

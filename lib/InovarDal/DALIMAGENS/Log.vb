@@ -97,6 +97,39 @@ Namespace DALIMAGENS
 				colvarTipo.IsReadOnly = False
 				schema.Columns.Add(colvarTipo)
 
+				Dim colvarDescricao As New TableSchema.TableColumn(schema)
+				colvarDescricao.ColumnName = "Descricao"
+				colvarDescricao.DataType = DbType.String
+				colvarDescricao.MaxLength = 0
+				colvarDescricao.AutoIncrement = False
+				colvarDescricao.IsNullable = True
+				colvarDescricao.IsPrimaryKey = False
+				colvarDescricao.IsForeignKey = False
+				colvarDescricao.IsReadOnly = False
+				schema.Columns.Add(colvarDescricao)
+
+				Dim colvarFicheiro As New TableSchema.TableColumn(schema)
+				colvarFicheiro.ColumnName = "Ficheiro"
+				colvarFicheiro.DataType = DbType.Binary
+				colvarFicheiro.MaxLength = 0
+				colvarFicheiro.AutoIncrement = False
+				colvarFicheiro.IsNullable = True
+				colvarFicheiro.IsPrimaryKey = False
+				colvarFicheiro.IsForeignKey = False
+				colvarFicheiro.IsReadOnly = False
+				schema.Columns.Add(colvarFicheiro)
+
+				Dim colvarNomeFicheiro As New TableSchema.TableColumn(schema)
+				colvarNomeFicheiro.ColumnName = "NomeFicheiro"
+				colvarNomeFicheiro.DataType = DbType.String
+				colvarNomeFicheiro.MaxLength = 0
+				colvarNomeFicheiro.AutoIncrement = False
+				colvarNomeFicheiro.IsNullable = True
+				colvarNomeFicheiro.IsPrimaryKey = False
+				colvarNomeFicheiro.IsForeignKey = False
+				colvarNomeFicheiro.IsReadOnly = False
+				schema.Columns.Add(colvarNomeFicheiro)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderImagens").AddSchema("Log", schema)
 			End If
@@ -158,6 +191,36 @@ Namespace DALIMAGENS
 				SetColumnValue(Columns.Tipo, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Descricao")> _
+		Public Property Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Descricao, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Ficheiro")> _
+		Public Property Ficheiro() As Byte()
+			Get
+				Return GetColumnValue(Of Byte())(Columns.Ficheiro)
+			End Get
+			Set(ByVal value As Byte())
+				SetColumnValue(Columns.Ficheiro, value)
+			End Set
+		End Property
+
+		<XmlAttribute("NomeFicheiro")> _
+		Public Property NomeFicheiro() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NomeFicheiro)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NomeFicheiro, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -179,6 +242,24 @@ Namespace DALIMAGENS
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property DescricaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property FicheiroColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NomeFicheiroColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -187,6 +268,9 @@ Namespace DALIMAGENS
 			Public Shared Pk_Log As String = "PK_Log"
 			Public Shared CreatedOn As String = "CreatedOn"
 			Public Shared Tipo As String = "Tipo"
+			Public Shared Descricao As String = "Descricao"
+			Public Shared Ficheiro As String = "Ficheiro"
+			Public Shared NomeFicheiro As String = "NomeFicheiro"
 		End Structure
 #End Region
 	End Class

@@ -14,19 +14,19 @@ Public Class EB013
     ''' <summary>
     ''' Lists every level and applies the retention-for-absences age check.
     ''' </summary>
-    Public Shared Function Listar(ByVal pkTurma As Integer, momentoAtivo As OrganizacaoPeriodo, lDisciplinas As List(Of DTODisciplina), ordemProcesso As Boolean, ByVal anoLectivo As Integer, _
+    Public Shared Function Listar(ByVal pkTurma As Integer, momentoAtivo As OrganizacaoPeriodo, lDisciplinas As List(Of DALDTOs.DTODisciplina), ordemProcesso As Boolean, ByVal anoLectivo As Integer, _
                                   ByVal ordenarAlfa As Boolean, ByVal formatoNome As FormatoNomeAluno, _
                                    ByVal preencheAverbamento As Boolean, ByVal MostrarCFNaPauta As Boolean, ByVal comFaltasTotais As Boolean) As DataTable
         Return Listar_Implementation(pkTurma, momentoAtivo, lDisciplinas, ordemProcesso, anoLectivo, ordenarAlfa, formatoNome, preencheAverbamento, MostrarCFNaPauta, comFaltasTotais, Nothing, verificaRetidoFaltas:=True)
     End Function
-    Public Shared Function ListarB(ByVal pkTurma As Integer, momentoAtivo As OrganizacaoPeriodo, lDisciplinas As List(Of DTODisciplina), ordemProcesso As Boolean, ByVal anoLectivo As Integer, _
+    Public Shared Function ListarB(ByVal pkTurma As Integer, momentoAtivo As OrganizacaoPeriodo, lDisciplinas As List(Of DALDTOs.DTODisciplina), ordemProcesso As Boolean, ByVal anoLectivo As Integer, _
                                   ByVal ordenarAlfa As Boolean, ByVal formatoNome As FormatoNomeAluno, _
                                    ByVal preencheAverbamento As Boolean, ByVal MostrarCFNaPauta As Boolean, ByVal comFaltasTotais As Boolean) As DataTable
         ' Same sheet as Listar, but only enrolments with Fk_Nivel 8 are listed, and the
         ' retention-for-absences age check is skipped.
         Return Listar_Implementation(pkTurma, momentoAtivo, lDisciplinas, ordemProcesso, anoLectivo, ordenarAlfa, formatoNome, preencheAverbamento, MostrarCFNaPauta, comFaltasTotais, 8, verificaRetidoFaltas:=False)
     End Function
-    Private Shared Function Listar_Implementation(ByVal pkTurma As Integer, momentoAtivo As OrganizacaoPeriodo, lDisciplinas As List(Of DTODisciplina),
+    Private Shared Function Listar_Implementation(ByVal pkTurma As Integer, momentoAtivo As OrganizacaoPeriodo, lDisciplinas As List(Of DALDTOs.DTODisciplina),
                                                   ordemProcesso As Boolean, anoLectivo As Integer, ordenarAlfa As Boolean,
                                                   formatoNome As FormatoNomeAluno, preencheAverbamento As Boolean, MostrarCFNaPauta As Boolean,
                                                   comFaltasTotais As Boolean, fk_nivelMatricula As Integer?, verificaRetidoFaltas As Boolean) As DataTable
@@ -285,7 +285,7 @@ Public Class EB013
         Return GLOBAL_.UtilService.SortDT(Of Integer)(result, sortBy, True)
 
     End Function
-    Public Shared Function ListarA(pkTurma As Integer, lDisciplinas As List(Of DTODisciplina), ordemProcesso As Boolean, _
+    Public Shared Function ListarA(pkTurma As Integer, lDisciplinas As List(Of DALDTOs.DTODisciplina), ordemProcesso As Boolean, _
                                   anoLectivo As Integer, ordenarAlfa As Boolean, MostrarCFNaPauta As Boolean, momentoAtivo As OrganizacaoPeriodo, comFaltasTotais As Boolean, somaFDcomFI As Boolean) As DataTable
         Dim result As DataTable = GetDatatableStructure(lDisciplinas, comFaltasTotais)
         Dim lNotas As New List(Of String)
@@ -459,7 +459,7 @@ Public Class EB013
     ''' calls in both listings. For example, with 3 subjects the table has 4 + 6 + 4 + 2 = 16
     ''' columns, and CF/Positiva pairs follow lDisciplinas order.
     ''' </summary>
-    Private Shared Function GetDatatableStructure(lDisciplinas As List(Of DTODisciplina), comFaltasTotais As Boolean) As DataTable
+    Private Shared Function GetDatatableStructure(lDisciplinas As List(Of DALDTOs.DTODisciplina), comFaltasTotais As Boolean) As DataTable
         Dim result As New DataTable
 
         result.Columns.Add("NumOrdem", GetType(String))

@@ -101,7 +101,7 @@ Namespace Semestres.Relatorios
                 ' discipline and group only, ignoring type, and takes the last one.
                 If (alunoArticulado.AlunoComEnsinoArticulado) Then
                     'buscar a última avaliação da disciplina, pois a que interessa é do ensino articulado... que é o último (musica)
-                    av = avsTurmaDest.LastOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.Avaliacao.ToString AndAlso ServiceStack.Text.StringExtensions.FromJson(Of DTODisciplina)(x.Disciplina).IsEqual(disc.IdDisciplina, disc.IdGrupo))
+                    av = avsTurmaDest.LastOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.Avaliacao.ToString AndAlso ServiceStack.StringExtensions.FromJson(Of DTODisciplina)(x.Disciplina).IsEqual(disc.IdDisciplina, disc.IdGrupo))
                 End If
 
                 Dim avA As MilaLia.Avaliacoes.V3.Avaliacao = avsTurmaDest.FirstOrDefault(
