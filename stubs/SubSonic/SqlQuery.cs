@@ -233,6 +233,14 @@ namespace SubSonic
 
         public SqlQuery From<T>() where T : RecordBase<T>, new() => From(RecordBase<T>.GetSchema());
 
+        /// <summary>The table by name (as Tables.X gives it): the schema its record registered, else the bare
+        /// table on the query's provider.</summary>
+        public SqlQuery From(string tableName)
+        {
+            var provider = Provider ?? DataService.Providers.Find(tableName) ?? DataService.Provider;
+            return From(provider.GetTableSchema(tableName) ?? new TableSchema.Table(tableName, TableType.Table, provider));
+        }
+
         // JOIN: the first column's table is joined on first = second (unless it is already in the query).
 
         private SqlQuery AddJoin(JoinType type, TableSchema.TableColumn first, TableSchema.TableColumn second)
