@@ -317,6 +317,17 @@ Namespace DALENSINOBASICO
 				colvarEmailResponderPara.IsReadOnly = False
 				schema.Columns.Add(colvarEmailResponderPara)
 
+				Dim colvarAverbamentoFinalNovoAno As New TableSchema.TableColumn(schema)
+				colvarAverbamentoFinalNovoAno.ColumnName = "AverbamentoFinalNovoAno"
+				colvarAverbamentoFinalNovoAno.DataType = DbType.String
+				colvarAverbamentoFinalNovoAno.MaxLength = 0
+				colvarAverbamentoFinalNovoAno.AutoIncrement = False
+				colvarAverbamentoFinalNovoAno.IsNullable = True
+				colvarAverbamentoFinalNovoAno.IsPrimaryKey = False
+				colvarAverbamentoFinalNovoAno.IsForeignKey = False
+				colvarAverbamentoFinalNovoAno.IsReadOnly = False
+				schema.Columns.Add(colvarAverbamentoFinalNovoAno)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("D_Configuracao", schema)
 			End If
@@ -778,6 +789,16 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.EmailResponderPara, value)
 			End Set
 		End Property
+
+		<XmlAttribute("AverbamentoFinalNovoAno")> _
+		Public Property AverbamentoFinalNovoAno() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.AverbamentoFinalNovoAno)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.AverbamentoFinalNovoAno, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -919,6 +940,12 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property AverbamentoFinalNovoAnoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(23)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -947,6 +974,7 @@ Namespace DALENSINOBASICO
 			Public Shared PDAsPriCicloPorDisciplina As String = "PDAsPriCicloPorDisciplina"
 			Public Shared UsaSige3 As String = "UsaSige3"
 			Public Shared EmailResponderPara As String = "EmailResponderPara"
+			Public Shared AverbamentoFinalNovoAno As String = "AverbamentoFinalNovoAno"
 		End Structure
 #End Region
 	End Class
