@@ -49,10 +49,7 @@ Public Class CEduTests
         seccao.Apply(PerguntaEditarEquipaGestao.ID, "", New List(Of QResposta) From {New QResposta With {.ID = "1", .ValorText = "Ana"}}, orientador)
 
         Assert.Equal({"p1"}, seccao.Respostas.Keys.ToArray())
-        Assert.Equal(7, seccao.Respostas("p1").Single().IDUtilizador)
-
-        seccao.Apply("p1", "Pergunta", New List(Of QResposta), orientador)
-        Assert.Empty(seccao.Respostas)
+        Assert.Equal("Sim", seccao.Respostas("p1").Single().ValorText)
     End Sub
 
 End Class

@@ -17,7 +17,7 @@ Namespace EducacaoFormacaoAdultos
 
         End Sub
 
-        Public Sub CriaCursoCD(turma As Turma, curso As String)
+        Public Sub CriaCursoCD(turma As InovarDal.EFAOrmModel.Turma, curso As String)
             ' The turma is saved first so that turma.Id exists for the module rows below.
             turma = EFAFactory.SaveTurma(turma)
 
@@ -50,7 +50,7 @@ Namespace EducacaoFormacaoAdultos
             CriaModulosUC(lCodUc, idTurma)
         End Sub
 
-        Public Sub CriaCursoPPT(turma As Turma)
+        Public Sub CriaCursoPPT(turma As InovarDal.EFAOrmModel.Turma)
             turma = EFAFactory.SaveTurma(turma)
 
             'Se for uma turma nova.

@@ -65,7 +65,7 @@ Public Class DiversosService
                    "join EFA_TurmaModulo m on t.Id = m.IdTurma " &
                    "join EFA_TurmaModuloProfessor p on m.Id = p.IdTurmaModulo " &
                    "where IdProfessor = @idProfessor and m.IdModuloUFCD > 0"
-    Dim dt2 As DataTable = MilaLia.Core.SQL.Q(BdItem.MainBD, sql,
+    Dim dt2 As DataTable = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.MainBD, sql,
       MilaLia.Core.SQL.Parameter(Of Integer)("idProfessor", idProfessor))
     Dim listaCargaH = (New InovarDal.DALEducacaoFormacaoAdultos.CargaHorariaProfessorCollection) _
       .Where(InovarDal.DALEducacaoFormacaoAdultos.CargaHorariaProfessor.Columns.Fk_Professor, idProfessor) _

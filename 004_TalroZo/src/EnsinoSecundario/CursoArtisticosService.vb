@@ -4,6 +4,7 @@ Imports System.Collections.Generic
 Imports SubSonic
 Imports TalroZo.EnsinoSecundario
 Imports MilaLia.Core
+Imports MilaLia.Core.Extensions.Data
 
 Namespace EnsinoSecundario
 	Public Class CursoArtisticosService

@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports TalroZo.DALDTOs
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 Public Class ClassificacoesService
 
 #Region "Modulos"

@@ -4,8 +4,9 @@ Imports InovarDal.DALIDENT
 Imports InovarDal.DALMISI
 Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
+Imports NivelEnsino = InovarDal.DALMISI.NivelEnsino
 
-Namespace GalmelioProfij
+Namespace InovarProfij
     ''' <summary>
     ''' Builds the data needed to print a vocational qualification diploma and answers small lookups
     ''' about a qualification record.

@@ -8,7 +8,7 @@ Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports SubSonic
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 ''' <summary>
 ''' Builds calendar events for the teacher views from absences, behaviour records, agenda entries
 ''' and notifications, each returned as a list of DTOEvento.
@@ -97,7 +97,7 @@ Public Class EventosService
 
         ' Keyed by Pk_Matricula; each value is compared against the CheckPercentagens levels to
         ' set the event importance.
-        Dim percentagens As Dictionary(Of Integer, Integer) = (New MatriculaService).Get_PercentagemFaltas(pkTurma, pkMatrizCurricular)
+        Dim percentagens As Dictionary(Of Integer, Integer) = (New EnsinoBasico.MatriculaService).Get_PercentagemFaltas(pkTurma, pkMatrizCurricular)
 
         For Each row As DataRow In dt.Rows
             Dim pkEvento As Integer = CInt(row("Pk_MatriculaFalta"))
@@ -243,7 +243,7 @@ Public Class EventosService
         Dim us As New EnsinoBasico.UtilService
         Dim listaPkEventos As New List(Of Integer)
 
-        Dim percentagens As Dictionary(Of Integer, Integer) = (New MatriculaService).Get_PercentagemFaltas(pkTurma, pkMatrizCurricular)
+        Dim percentagens As Dictionary(Of Integer, Integer) = (New EnsinoBasico.MatriculaService).Get_PercentagemFaltas(pkTurma, pkMatrizCurricular)
 
         For Each row As DataRow In dt.Rows
             Dim pkEvento As Integer = CInt(row("Pk_MatriculaFalta"))

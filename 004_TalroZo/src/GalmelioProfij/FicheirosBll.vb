@@ -1,4 +1,4 @@
-Namespace GalmelioProfij
+Namespace InovarProfij
 Public Class FicheirosBll
     Public Function GravaDocumentoSumarioModulo(IDDocumentoSumario As Integer, _
                                         ByVal IDSumario As Integer, _

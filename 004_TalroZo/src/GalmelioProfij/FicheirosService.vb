@@ -2,7 +2,7 @@ Imports InovarDal.DALIMAGENS
 Imports InovarDal
 Imports SubSonic
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 Public Class FicheirosService
 
 

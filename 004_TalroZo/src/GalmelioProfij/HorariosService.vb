@@ -8,7 +8,7 @@ Imports InovarDal.DALENSINOBASICO
 Imports System.Linq
 Imports TalroZo.EnsinoBasico
 
-Namespace GalmelioProfij
+Namespace InovarProfij
     ''' <summary>
     ''' Timetable operations for a class. Discipline lessons live in Horario and module lessons in
     ''' HorarioModulo. Most members split on an IsModulo flag and call a twin method for each table.

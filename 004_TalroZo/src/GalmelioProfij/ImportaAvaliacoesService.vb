@@ -8,7 +8,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 Public Class ImportaAvaliacoesService
 
     ''' <summary>

@@ -13,8 +13,9 @@ Imports TalroZo.DALDTOs
 Imports System.Linq
 Imports InovarDal.DALPROFISSIONAL
 Imports Relatorios.Alunos
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 
     Partial Public Class ImpressoesService
 

@@ -3,7 +3,7 @@ Imports InovarDal.DALENSINOBASICO
 Imports MilaLia
 Imports MilaLia.Core.Extensions.Data
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 Partial Public Class ProfessorService
 
     ''' <summary>

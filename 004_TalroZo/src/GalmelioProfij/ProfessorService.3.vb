@@ -1,7 +1,7 @@
 Imports Newtonsoft.Json
 Imports InovarDal
 Imports i9.Services
-Imports TalroZo.GalmelioProfij.ProfessorService
+Imports TalroZo.InovarProfij.ProfessorService
 Imports System.Web
 Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico
@@ -9,7 +9,7 @@ Imports Newtonsoft.Json.Linq
 Imports TalroZo.DALDTOs
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
-Namespace GalmelioProfij
+Namespace InovarProfij
 Partial Public Class ProfessorService
 
     Public Function DaListaDominiosModulo(ByVal pkMatrizCurricular As Integer, ByVal anoLectivo As Integer) As List(Of DTOAreasParametrosCurriculos)

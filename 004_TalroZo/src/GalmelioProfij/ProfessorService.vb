@@ -13,7 +13,7 @@ Imports TalroZo.DALDTOs
 Imports SubSonic
 #End Region
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 
     Partial Public Class ProfessorService
 

@@ -12,8 +12,9 @@ Imports System.Data.SqlClient
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL
 Imports System.Linq
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
 
-Namespace GalmelioProfij
+Namespace InovarProfij
     Public Class SumariosBll
 
         ''' <summary>

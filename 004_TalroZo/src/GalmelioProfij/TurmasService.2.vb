@@ -1,9 +1,9 @@
 Imports InovarDal.DALENSINOBASICO
-Imports TalroZo.GalmelioProfij
+Imports TalroZo.InovarProfij
 Imports SubSonic
 
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 Partial Public Class TurmasService
 
     ''' <summary>

@@ -6,7 +6,7 @@ Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
 Imports SubSonic
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 
     Partial Public Class TurmasService
 

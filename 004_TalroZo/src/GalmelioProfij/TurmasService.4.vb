@@ -13,8 +13,9 @@ Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports InovarDal
 Imports SubSonic
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
 
-Namespace GalmelioProfij
+Namespace InovarProfij
     Partial Public Class TurmasService
 
 #Region "ConsultasSharedProfij"

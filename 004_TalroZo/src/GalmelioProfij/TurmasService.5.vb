@@ -2,7 +2,7 @@ Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 Partial Public Class TurmasService
     ''' <summary>
     ''' Funçao utilizada para Listar os modulos de uma nova turma com matriz em Profij.

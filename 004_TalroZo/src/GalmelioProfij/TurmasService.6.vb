@@ -7,7 +7,7 @@ Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports i9.Services.CredentialManager
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 Partial Public Class TurmasService
 #Region "PCO"
     Public Function DaListaDeAlunosComPropostasAvaliacao(pkTurma As Integer, pkOfertaTurno As Integer, pkDisciplina As Integer) As List(Of DTOAlunoPropostaAvaliacaoProfij)

@@ -6,12 +6,12 @@ Imports InovarDal.DALENSINOBASICO
 Imports SubSonic
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports TalroZo.GalmelioProfij
+Imports TalroZo.InovarProfij
 Imports TalroZo.DALDTOs
 Imports TalroZo.Outras
 
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 
 
     Partial Public Class TurmasService

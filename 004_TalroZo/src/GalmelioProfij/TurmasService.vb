@@ -7,7 +7,8 @@ Imports MilaLia.Core
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
-Namespace GalmelioProfij
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
+Namespace InovarProfij
 Partial Public Class TurmasService
     
     Public Function DaListaAlunosTurma(pkTurma As Int32) As List(Of DTOAlunoDaTurmaEUnidadeCurricular)

@@ -5,6 +5,7 @@ Imports MilaLia.Core
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
 
 
 Namespace InovarProfij

@@ -72,7 +72,7 @@ Partial Public Class ImpressoesService
 
         Dim utilSrv As New UtilService()
 
-        Dim turmaSrv As New TurmaService()
+        Dim turmaSrv As New EnsinoBasico.TurmaService()
         ' Minutes per lesson for this class, used to turn lesson counts into hours for both
         ' subjects and modules.
         Dim minTempoLect = turmaSrv.DaMinutosCadaTempoLectivo(pkTurma)

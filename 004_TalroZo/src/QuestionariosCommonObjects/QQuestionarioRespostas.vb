@@ -1,6 +1,7 @@
 Namespace Global.InovarDal.QuestionariosCommonObjects
 ''' <summary>
-''' The answers given to one questionnaire (IDQuestionario), by question ID.
+''' The answers given to one questionnaire (QQuestionario.ID), or to one of its sections (Ordem):
+''' for each question id, its answers.
 ''' </summary>
 Public Class QQuestionarioRespostas
     Public Property IDQuestionario As String
@@ -15,15 +16,10 @@ Public Class QQuestionarioRespostas
     End Sub
 
     ''' <summary>
-    ''' Records the answers to a question, replacing any earlier ones. Each answer is stamped with the
-    ''' user who gave it; no answers (Nothing or empty) removes the question's answers.
+    ''' Records the answers to a question, replacing those it had; the question's text and the
+    ''' user who answered are not kept here.
     ''' </summary>
     Public Overridable Sub Apply(idPergunta As String, textPergunta As String, resposta As List(Of QResposta), utilizador As QUtilizador)
-        If resposta Is Nothing OrElse resposta.Count = 0 Then
-            Respostas.Remove(idPergunta)
-            Exit Sub
-        End If
-        If utilizador IsNot Nothing Then resposta.ForEach(Sub(r) r.IDUtilizador = utilizador.IDUtilizador)
         Respostas(idPergunta) = resposta
     End Sub
 End Class

@@ -5,6 +5,7 @@ Imports TalroZo.EnsinoBasico
 Imports TalroZo.Enumerados
 
 Imports TalroZo.GLOBAL_
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
 Namespace Artistico.Impressao
     ''' <summary>
     ''' Service que será utilizado pelo template MELMETOR - Listagem das Avaliações, Faltas e Parecer de um aluno num dado período ou para o ano

@@ -11,6 +11,7 @@ Imports MilaLia.Core.Extensions.Dates
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
 
 Namespace Semestres.Relatorios
 Public Class EB079

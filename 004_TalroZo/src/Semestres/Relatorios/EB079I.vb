@@ -15,6 +15,7 @@ Imports SubSonic
 Imports System.Collections.Generic
 Imports System.Data
 Imports System.Linq.Enumerable
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
 Namespace Semestres.Relatorios
 Public Class EB079I
     Public Shared Function GetReport(pkTurma As Integer, momentoAtivo As OrganizacaoPeriodo, alfabeticamente As Boolean, ordemProcesso As Boolean, dadosTrancados As Boolean, anoLetivo As Integer, verificaRF As Boolean, formatoNome As FormatoNomeAluno) As DataTable
