@@ -18,7 +18,7 @@ namespace SubSonic
 
     public enum QueryType { Select, Update }
 
-    public enum AggregateFunction { Count, Sum, Avg, Min, Max, GroupBy }
+    public enum AggregateFunction { Count, Sum, Avg, Min, Max, Var, GroupBy }
 
     internal enum ConstraintType { Where, And, Or }
 

@@ -25,7 +25,7 @@ Partial Public Class ExamesSecundarioService
 
         Dim uService As New UtilService
 
-        Dim avalia As New AvaliacaoSecundarioEmMassa()
+        Dim avalia As New Semestres.AvaliacaoSecundarioEmMassa()
 
         Dim errosExames As String = ""
 

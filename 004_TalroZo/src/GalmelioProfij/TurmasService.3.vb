@@ -173,9 +173,9 @@ Namespace InovarProfij
                 ' Subjects in the LE1 or LE2 option group get the group as a suffix, so a name "X"
                 ' becomes "X (LE1)". Other groups keep the plain name.
                 Select Case CInt(dr("Fk_GrupoOpcaoDisciplinar"))
-                    Case GruposOpcaoDisciplinar.LE1
+                    Case Grupo.LE1
                         nome &= " (LE1)"
-                    Case GruposOpcaoDisciplinar.LE2
+                    Case Grupo.LE2
                         nome &= " (LE2)"
                 End Select
 

@@ -222,7 +222,7 @@ Partial Public Class TurmasService
                 If isAulaConjunta Then
                     grupo = CInt(row("Grupo"))
                     disciplinaDescricao = disciplinaDescricao & " (G" & grupo & ")"
-                    For Each e As KeyValuePair(Of String, DALDTOs.DTOIdentificadoresUnidadeLectiva) In listaUnidadesAulaPorProfessor.Where(Function(o) o.Value.Fk_Turma = f.Fk_Turma AndAlso o.Value.Fk_Disciplina = f.Fk_Disciplina AndAlso o.Value.Grupo = grupo)
+                    For Each e As KeyValuePair(Of String, DALDTOs.DTOIdentificadoresUnidadeLectiva) In listaUnidadesAulaPorProfessor.Where(Function(o) o.Value.ID_Turma = f.Fk_Turma AndAlso o.Value.ID_Disciplina = f.Fk_Disciplina AndAlso o.Value.Grupo = grupo)
                         aulaConjunta = True
                         listaUnidadesAulaPorProfessor(e.Key).Aula_Conjunta = True
                         listaUnidadesAulaPorProfessor(e.Key).ConstroiTexto(anoDesignacao, f.Designacao, disciplinaDescricao)

@@ -127,12 +127,12 @@ Namespace InovarProfij
 
 
                     Select Case fk_grupo_opcao
-                        Case EnsinoBasico.ENUM_GrupoOpcao.LE1
+                        Case Grupo.LE1
                             nomeDisciplina = nomeDisciplina & " (LE1)"
                             ' The suffix is written back into the row so the "all shifts" label
                             ' below shows the language option too.
                             r("Sigla") = r.Try(Of String)("Sigla") & " (LE1)"
-                        Case EnsinoBasico.ENUM_GrupoOpcao.LE2
+                        Case Grupo.LE2
                             nomeDisciplina = nomeDisciplina & " (LE2)"
                             r("Sigla") = r.Try(Of String)("Sigla") & " (LE2)"
                     End Select
@@ -154,7 +154,7 @@ Namespace InovarProfij
                         ' become joint lessons. This class's shift and class are merged into them.
                         ' Because rows come sorted by year and class, the merge always lands on
                         ' the entry added first.
-                        For Each keys In toRet.Where(Function(d) d.Value.Grupo = grupoGrupo AndAlso d.Value.PkDisciplina = fk_Disciplina AndAlso d.Value.PkTurma <> fk_Turma)
+                        For Each keys In toRet.Where(Function(d) d.Value.Grupo = grupoGrupo AndAlso d.Value.ID_Disciplina = fk_Disciplina AndAlso d.Value.ID_Turma <> fk_Turma)
                             adicionada = True
                             toRet(keys.Key).Aula_Conjunta = True
                             toRet(keys.Key).ConstroiTexto(designacaoAno, designacao, nomeDisciplina)

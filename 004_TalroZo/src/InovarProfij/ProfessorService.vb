@@ -151,9 +151,9 @@ Namespace InovarProfij
                         ' offer-shift and text. When any match, processadas skips the plain entry
                         ' below. A row that finds no match gets both the group entry and the plain
                         ' one.
-                        For Each itm As KeyValuePair(Of String, DTOIdentificadoresUnidadeLectivaProfij) In res.Where(Function(x1) x1.Value.Fk_Modulo = idc _
-                                AndAlso x1.Value.Fk_Turma = idt _
-                                AndAlso x1.Value.GrupoAulasConjuntas = grupoConjunto)
+                        For Each itm As KeyValuePair(Of String, DTOIdentificadoresUnidadeLectivaProfij) In res.Where(Function(x1) x1.Value.ID_Disciplina = idc _
+                                AndAlso x1.Value.ID_Turma = idt _
+                                AndAlso x1.Value.Grupo = grupoConjunto)
                             processadas = True
                             res(itm.Key).Aula_Conjunta = True
                             res(itm.Key).ConstroiTexto(designacaoAno, designacaoAux, designacaoModulo)

@@ -80,8 +80,8 @@ Namespace Profissional
             ' Teacher IDs are deduplicated so all names load in one query.
             Dim lIDSprofessor = dt.Distinct(DAL.ProfessorTurno.Columns.Fk_Professor)
 
-            Dim lProfessor = New DALIDENT.ProfessorCollection() _
-                .Where(DALIDENT.Professor.Columns.Pk_Professor, Comparison.In, lIDSprofessor) _
+            Dim lProfessor = New BriteRix.DALIDENT.ProfessorCollection() _
+                .Where(BriteRix.DALIDENT.Professor.Columns.Pk_Professor, Comparison.In, lIDSprofessor) _
                 .Load()
 
             Dim dProfessor = lProfessor.ToDictionary(Function(x) x.Pk_Professor, Function(x) x.Nome)

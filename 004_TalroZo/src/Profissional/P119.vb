@@ -63,7 +63,7 @@ Public Class P119
                 ' CRLF breaks are replaced with spaces so the address prints on one line.
                 alunoMorada = Replace(aluno.Residencia, vbCrLf, " ")
                 If aluno.Id_Codigo_PostalHasValue Then
-                    Dim cp As T_Codigos_Postai = Nothing
+                    Dim cp As InovarDal.DALMISI.T_Codigos_Postai = Nothing
                     If codigosPostais.TryGetValue(aluno.Id_Codigo_Postal, cp) Then
                         alunoCodigoPostal = cp.Codigo & " " & cp.CP3 & " " & cp.Localidade
                     End If

@@ -1170,6 +1170,19 @@ Public Class TurmaService
     ''' <summary>
     ''' Returns "" for a designation other than 10, 11 or 12.
     ''' </summary>
+    ''' <summary>
+    ''' With anoCurricular123 the name DaNomeDaTurma(IDTurma) gives ("1(10) A"); without, the school
+    ''' year and the class ("10º A").
+    ''' </summary>
+    Public Function DaNomeDaTurma(ByVal IDTurma As Integer, ByVal anoCurricular123 As Boolean) As String
+        If anoCurricular123 Then Return DaNomeDaTurma(IDTurma)
+        Dim dt = DB.Select(Tables.NomeAnoEscolar & "." & NomeAnoEscolar.Columns.Designacao & " AS Ano", Tables.Turma & "." & Turma.Columns.Designacao & " AS Turma").From(Turma.Schema) _
+                    .InnerJoin(NomeAnoEscolar.PK_NomeAnoEscolarColumn, Turma.FK_AnoColumn) _
+                    .Where(Turma.Columns.Pk_Turma).IsEqualTo(IDTurma).ExecuteDataSet.Tables(0)
+        If dt.Rows.Count = 0 Then Return ""
+        Return CStr(dt.Rows(0)("Ano")) & "º " & CStr(dt.Rows(0)("Turma"))
+    End Function
+
     Public Function DaNomeDaTurmaComposto(ByVal IDTurma As Integer) As String
         Dim NomeTurma As String = ""
 

@@ -72,6 +72,12 @@ Namespace DALDTOs
         ''' <summary>The lesson time (D_AnoLectivoTempoLectivo) in which the class director receives.</summary>
         Public Property FK_TempoLectivoAtendimento As Integer
 
+        ''' <summary>The director's short name (the teacher's NomeReduzido), else the name held here.</summary>
+        Public Function GetNomeReduzidoOuNormal() As String
+            Dim reduzido As String = If(PK_Professor > 0, New DALIDENT.Professor(PK_Professor).NomeReduzido, Nothing)
+            Return If(String.IsNullOrWhiteSpace(reduzido), Nome, reduzido)
+        End Function
+
         Public Sub New(PKProfessor As Integer, NomeDT As String, DiaSemanaInteiro As Integer, DiaSemanaTexto As String, FKTempoLectivo As Integer, HoraTexto As String)
             Me.New(PKProfessor, NomeDT, DiaSemanaInteiro, DiaSemanaTexto, HoraTexto)
             FK_TempoLectivoAtendimento = FKTempoLectivo

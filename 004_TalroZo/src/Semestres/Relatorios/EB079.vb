@@ -86,7 +86,7 @@ Public Class EB079
         Dim lAlunos = New List(Of EB79Aluno)
         Dim s As New MatriculasNovoLayoutService
         Dim sT As New TurmaServiceNovoLayout
-        Dim sT2 As New TurmaService
+        Dim sT2 As New EnsinoBasico.TurmaService
         Dim sF As New FaltasServiceNovoLayout
         Dim uService As New EnsinoBasico.UtilService
         Dim gUService As New GLOBAL_.UtilService

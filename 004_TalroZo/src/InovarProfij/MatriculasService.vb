@@ -1,0 +1,70 @@
+Imports InovarDal.DALENSINOBASICO
+Imports MilaLia.Core.Extensions.Data
+Imports SituacaoDaLinhaMatricula = TalroZo.EnsinoBasico.MatriculasNovoLayoutService.SituacaoDaLinhaMatricula
+
+Namespace InovarProfij
+
+    ''' <summary>
+    ''' The vocational enrolments' module lines (LinhaMatriculaModulo): their situation and curricular
+    ''' matrix.
+    ''' </summary>
+    Public Class MatriculasService
+
+        ''' <summary>
+        ''' The situation of each module line of the given enrolments and modules (IdDisciplina is the
+        ''' module; a line with no situation is 1, with no date 1 January 1900).
+        ''' </summary>
+        Public Function DaListaSituacoesLinhaMatriculaMoludo(pksMatriculas As IEnumerable(Of Integer), pksModulos As IEnumerable(Of Integer)) As List(Of SituacaoDaLinhaMatricula)
+            Dim lresultado As New List(Of SituacaoDaLinhaMatricula)
+            If Not pksMatriculas.Any() OrElse Not pksModulos.Any() Then Return lresultado
+
+            Using dt = DB.Select(LinhaMatriculaModulo.Columns.Fk_Matricula & " AS Fk_Matricula",
+                                 LinhaMatriculaModulo.Columns.Fk_SituacaoMatricula & " AS Fk_SituacaoMatricula",
+                                 LinhaMatriculaModulo.Columns.DataSituacao & " AS DataSituacao",
+                                 MatrizModular.Columns.Fk_Modulo & " AS Fk_Modulo",
+                                 MatrizModular.Columns.Fk_GrupoOpcaoModular & " AS Fk_GrupoOpcaoModular",
+                                 OfertaTurnoModulo.Columns.Numero & " AS Numero").From(LinhaMatriculaModulo.Schema).
+                                 InnerJoin(OfertaTurnoModulo.Pk_OfertaTurnoModuloColumn, LinhaMatriculaModulo.Fk_OfertaTurnoModuloColumn).
+                                 InnerJoin(OfertaModular.Pk_OfertaModularColumn, OfertaTurnoModulo.Fk_OfertaModularColumn).
+                                 InnerJoin(MatrizModular.Pk_MatrizModularColumn, OfertaModular.Fk_MatrizModularColumn).
+                                 Where(LinhaMatriculaModulo.Columns.Fk_Matricula).In(pksMatriculas.Distinct().ToList()).
+                                 And(MatrizModular.Columns.Fk_Modulo).In(pksModulos.Distinct().ToList()).ExecuteDataSet().Tables(0)
+
+                Dim situacoes = EnsinoBasico.UtilService.HashSituacao(dt.AsEnumerable().Select(Function(r) r.Try("Fk_SituacaoMatricula", 1)).Concat({1}).Distinct().ToList())
+                For Each r As DataRow In dt.Rows
+                    Dim idSituacao As Integer = r.Try("Fk_SituacaoMatricula", 1)
+                    lresultado.Add(New SituacaoDaLinhaMatricula With {
+                        .IdMatricula = r.Try("Fk_Matricula", 0), .IdDisciplina = r.Try("Fk_Modulo", 0),
+                        .IdGrupoOpcaoDisciplinar = r.Try("Fk_GrupoOpcaoModular", 0), .IdSituacao = idSituacao,
+                        .DataSituacao = r.Try("DataSituacao", New Date(1900, 1, 1)), .NumeroTurno = r.Try("Numero", 0),
+                        .Situacao = If(situacoes.ContainsKey(idSituacao), situacoes(idSituacao).Abreviatura, "")})
+                Next
+            End Using
+            Return lresultado
+        End Function
+
+        ''' <summary>
+        ''' The same situations by "enrolment#module": the situation id, its date and its abbreviation,
+        ''' as text.
+        ''' </summary>
+        Public Function DaListaSituacoesLinhaMatriculaModuloPorChave(pksMatriculas As IEnumerable(Of Integer), pksModulos As IEnumerable(Of Integer)) As Dictionary(Of String, List(Of String))
+            Dim porChave As New Dictionary(Of String, List(Of String))
+            For Each s In DaListaSituacoesLinhaMatriculaMoludo(pksMatriculas, pksModulos)
+                porChave(s.IdMatricula & "#" & s.IdDisciplina) = New List(Of String) From {s.IdSituacao.ToString(), s.DataSituacao.ToString("yyyy-MM-dd"), s.Situacao}
+            Next
+            Return porChave
+        End Function
+
+        ''' <summary>The curricular (modular) matrix of the enrolment's module; 0 when it has none.</summary>
+        Public Function DaIDMatrizCurricularPelaMatricula(pkMatricula As Integer, pkModulo As Integer) As Integer
+            Return DB.Select(MatrizModular.Columns.Pk_MatrizModular).From(LinhaMatriculaModulo.Schema).
+                InnerJoin(OfertaTurnoModulo.Pk_OfertaTurnoModuloColumn, LinhaMatriculaModulo.Fk_OfertaTurnoModuloColumn).
+                InnerJoin(OfertaModular.Pk_OfertaModularColumn, OfertaTurnoModulo.Fk_OfertaModularColumn).
+                InnerJoin(MatrizModular.Pk_MatrizModularColumn, OfertaModular.Fk_MatrizModularColumn).
+                Where(LinhaMatriculaModulo.Columns.Fk_Matricula).IsEqualTo(pkMatricula).
+                And(MatrizModular.Columns.Fk_Modulo).IsEqualTo(pkModulo).ExecuteDataSet().Tables(0).FirstCell(0)
+        End Function
+
+    End Class
+
+End Namespace
