@@ -608,7 +608,7 @@ Namespace Profissional
             Dim R_Revela As Integer = 3
             Dim R_NaoObservado As Integer = 4
 
-            Dim appDT As Data.DataSet = DB.Select(EquipaPedagSinteseAvalIntercalar.Pk_EquipaPedagSinteseAvalIntercalarColumn.QualifiedName,
+            Dim appDT As System.Data.DataSet = DB.Select(EquipaPedagSinteseAvalIntercalar.Pk_EquipaPedagSinteseAvalIntercalarColumn.QualifiedName,
                                                   EquipaPedagSinteseAvalIntercalar.Fk_AvaliacaoQualitativaColumn.QualifiedName,
                                                   AvaliacaoQualitativa.DescricaoColumn.QualifiedName,
                                                   EquipaPedagSinteseAvalIntercalar.Fk_TipoAvaliacaoQualitativaColumn.QualifiedName,

@@ -21,6 +21,14 @@ Namespace DAL
         End Sub
 
         ''' <summary>
+        ''' The same, for a change to one record: its key (a class, an enrolment, minutes, ...) ends the
+        ''' description as " #key", since the log has no column of its own for it.
+        ''' </summary>
+        Public Sub SaveLog(ByVal TipoRegisto As String, ByVal IP As String, ByVal Descricao As String, ByVal NomeFicheiro As String, ByVal Ficheiro As Byte(), ByVal Utilizador As String, ByVal IDRegisto As Integer)
+            SaveLog(TipoRegisto, IP, Descricao & " #" & IDRegisto, NomeFicheiro, Ficheiro, Utilizador)
+        End Sub
+
+        ''' <summary>
         ''' Logs only for rows that already exist, and only when the grade or the date changes.
         ''' </summary>
         Public Sub SaveLogAlteracaoNotas(ByVal M As LinhaMatriculaModulo, ByVal NotaGravar As Double, ByVal DataNotaGravar As String, ByVal TipoRegisto As String, ByVal IP As String, ByVal Utilizador As String)

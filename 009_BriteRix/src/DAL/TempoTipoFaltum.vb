@@ -337,6 +337,8 @@ Public Class TempoTipoFaltum
         ''' </summary>
         Public Shared Fk_TipoFalta As String = "Fk_TipoFalta"
         Public Shared Tempo As String = "Tempo"
+        Public Shared HoraInicio As String = "HoraInicio"
+        Public Shared HoraTermo As String = "HoraTermo"
         ''' <summary>
         ''' A Visual Basic Structure must declare at least one instance member, and Shared fields do
         ''' not count, so this field keeps the declaration valid.
