@@ -5,9 +5,9 @@ Namespace Semestres
     ''' (ToJson) is the Disciplina text stored with each assessment.
     ''' </summary>
     Public Class DTODisciplina
-        Public Property IdDisciplina As Integer
-        Public Property IdGrupo As Integer
-        Public Property IdTipo As Integer
+        Public Property idDisciplina As Integer
+        Public Property idGrupo As Integer
+        Public Property idTipo As Integer
 
         Public Sub New()
         End Sub
