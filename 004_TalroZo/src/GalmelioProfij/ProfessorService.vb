@@ -70,7 +70,7 @@ Namespace InovarProfij
                 End If
             End If
             QQuery += " ORDER BY " & Matricula.Columns.Fk_Aluno & " ASC"
-            Dim dt = Q(Basico, QQuery, Parameter("IDProfessor", IDProfessor), Parameter("IDDisciplina", IDDisciplina), Parameter("idOfertaTurno", idOfertaTurno))
+            Dim dt = Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, QQuery, Parameter("IDProfessor", IDProfessor), Parameter("IDDisciplina", IDDisciplina), Parameter("idOfertaTurno", idOfertaTurno))
             Dim LastIDAluno As Integer = 0
             Dim dHashAlunos As Dictionary(Of Integer, GalmelioDal.DALIDENT.IdentAluno) = TalroZo.EnsinoBasico.UtilService.DaIdentAlunos(Distinct(dt, "IDAluno"))
             ' Both situation columns feed one lookup, so both indexers in the loop can find their

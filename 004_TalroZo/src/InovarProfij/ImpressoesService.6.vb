@@ -68,7 +68,7 @@ Partial Public Class ImpressoesService
         Dim service As New EnsinoBasico.MatriculasNovoLayoutService
         Dim listSitMatDisc As List(Of EnsinoBasico.MatriculasNovoLayoutService.SituacaoDaMatricula) = service.DaListaSituacaoDaMatricula(lpkMat)
         Dim listSitMatDisciplinas As List(Of EnsinoBasico.MatriculasNovoLayoutService.SituacaoDaLinhaMatricula) = service.DaListaSituacoesLinhaMatricula(lpkMat, lpkDisc, False)
-        Dim listSitMatModulos As Dictionary(Of String, List(Of String)) = New MatriculasService().DaListaSituacoesLinhaMatriculaModuloPorChave(lpkMat, lpkMOd)
+        Dim listSitMatModulos As Dictionary(Of String, List(Of String)) = New MatriculasService().DaListaSituacoesLinhaMatriculaMoludo(lpkMat, lpkMOd)
 
         Dim serviceUtil As New GLOBAL_.UtilService
 

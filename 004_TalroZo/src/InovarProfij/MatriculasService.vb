@@ -14,7 +14,7 @@ Namespace InovarProfij
         ''' The situation of each module line of the given enrolments and modules (IdDisciplina is the
         ''' module; a line with no situation is 1, with no date 1 January 1900).
         ''' </summary>
-        Public Function DaListaSituacoesLinhaMatriculaMoludo(pksMatriculas As IEnumerable(Of Integer), pksModulos As IEnumerable(Of Integer)) As List(Of SituacaoDaLinhaMatricula)
+        Private Function DaSituacoesLinhasModulos(pksMatriculas As IEnumerable(Of Integer), pksModulos As IEnumerable(Of Integer)) As List(Of SituacaoDaLinhaMatricula)
             Dim lresultado As New List(Of SituacaoDaLinhaMatricula)
             If Not pksMatriculas.Any() OrElse Not pksModulos.Any() Then Return lresultado
 
@@ -44,12 +44,12 @@ Namespace InovarProfij
         End Function
 
         ''' <summary>
-        ''' The same situations by "enrolment#module": the situation id, its date and its abbreviation,
-        ''' as text.
+        ''' The situations of the module lines of the given enrolments and modules by "enrolment#module":
+        ''' the situation id, its date and its abbreviation, as text.
         ''' </summary>
-        Public Function DaListaSituacoesLinhaMatriculaModuloPorChave(pksMatriculas As IEnumerable(Of Integer), pksModulos As IEnumerable(Of Integer)) As Dictionary(Of String, List(Of String))
+        Public Function DaListaSituacoesLinhaMatriculaMoludo(pksMatriculas As IEnumerable(Of Integer), pksModulos As IEnumerable(Of Integer)) As Dictionary(Of String, List(Of String))
             Dim porChave As New Dictionary(Of String, List(Of String))
-            For Each s In DaListaSituacoesLinhaMatriculaMoludo(pksMatriculas, pksModulos)
+            For Each s In DaSituacoesLinhasModulos(pksMatriculas, pksModulos)
                 porChave(s.IdMatricula & "#" & s.IdDisciplina) = New List(Of String) From {s.IdSituacao.ToString(), s.DataSituacao.ToString("yyyy-MM-dd"), s.Situacao}
             Next
             Return porChave

@@ -64,7 +64,7 @@ Namespace Semestres.Relatorios
                 ' Both parameter lists stay Nothing unless comParametros is set, and they are only
                 ' read when it is.
                 listParametros = svcMatriculas.DaListaParametrosParaRelatorios(idNotaAlineaSinteseAluno, periodo.Id)
-                listParametrosSecundario = New ProfessorService().DaListaParametrosParaRelatoriosSecundario(idNotaAlineaSinteseAluno, periodo.Id)
+                listParametrosSecundario = New EnsinoSecundario.ProfessorService().DaListaParametrosParaRelatoriosSecundario(idNotaAlineaSinteseAluno, periodo.Id)
             End If
 
             Dim lstPDAsFaltasAluno = New PDAService().DaPDAsEFaltasMatricula_Comum(varPKmatricula, pkTurma, periodo, True, True, False)

@@ -73,7 +73,7 @@ Namespace Semestres.Relatorios
       Dim listaParametros As List(Of DTOParametroCurriculoDisciplinaAvaliacao) = Nothing
 
       If (comParametros) Then
-        listaParametros = (New ProfessorService).DaListaParametrosParaRelatoriosSecundario(listaIdNotas, periodo.Id)
+        listaParametros = (New EnsinoSecundario.ProfessorService).DaListaParametrosParaRelatoriosSecundario(listaIdNotas, periodo.Id)
       End If
 
       ' All lines of the enrolment are loaded once here and searched per subject, so the per-line
