@@ -43,7 +43,7 @@ Partial Public Module TalroZoExtensions
 
         Try
             ' Any deserialization failure gives an empty list, the same result as blank input.
-            Return str.FromJson(Of List(Of T))
+            Return ServiceStack.StringExtensions.FromJson(Of List(Of T))(str)
         Catch
             Return New List(Of T)
         End Try
@@ -994,7 +994,7 @@ Partial Public Module TalroZoExtensions
         If source Is Nothing Then Return ""
 
         Dim out As String
-        Using reader = Ionic.Zip.ZipFile.Read(source)
+        Using reader = Ionic.Zip.ZipFile.Read(New MemoryStream(source))
             Dim entry = reader.FirstOrDefault
             Using es = New MemoryStream
                 entry.Extract(es)

@@ -18,7 +18,7 @@ namespace SubSonic
 
     public enum QueryType { Select, Update }
 
-    public enum AggregateFunction { Count, Sum, Avg, Min, Max, GroupBy }
+    public enum AggregateFunction { Count, Sum, Avg, Min, Max, Var, GroupBy }
 
     internal enum ConstraintType { Where, And, Or }
 
@@ -234,6 +234,14 @@ namespace SubSonic
         }
 
         public SqlQuery From<T>() where T : RecordBase<T>, new() => From(RecordBase<T>.GetSchema());
+
+        /// <summary>The table by name (as Tables.X gives it): the schema its record registered, else the bare
+        /// table on the query's provider.</summary>
+        public SqlQuery From(string tableName)
+        {
+            var provider = Provider ?? DataService.Providers.Find(tableName) ?? DataService.Provider;
+            return From(provider.GetTableSchema(tableName) ?? new TableSchema.Table(tableName, TableType.Table, provider));
+        }
 
         // JOIN: the first column's table is joined on first = second (unless it is already in the query).
 

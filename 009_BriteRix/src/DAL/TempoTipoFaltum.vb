@@ -331,12 +331,15 @@ Public Class TempoTipoFaltum
     Public Structure Columns
         Public Shared Pk_TempoTipoFalta As String = "PK_TempoTipoFalta"
         Public Shared Fk_LinhaMatriculaFalta As String = "FK_LinhaMatriculaFalta"
+        Public Shared Fk_MotivoJustificacaoFalta As String = "FK_MotivoJustificacaoFalta"
         ''' <summary>
         ''' These strings are the database column names, whose capitalisation differs from the
         ''' property names in places; keep them exact.
         ''' </summary>
         Public Shared Fk_TipoFalta As String = "Fk_TipoFalta"
         Public Shared Tempo As String = "Tempo"
+        Public Shared HoraInicio As String = "HoraInicio"
+        Public Shared HoraTermo As String = "HoraTermo"
         ''' <summary>
         ''' A Visual Basic Structure must declare at least one instance member, and Shared fields do
         ''' not count, so this field keeps the declaration valid.
