@@ -25,6 +25,8 @@ namespace ServiceStack.OrmLite
         public int? FieldLength { get; set; }
         /// <summary>The SQL of the column's DEFAULT, when it has one.</summary>
         public string DefaultValue { get; set; }
+        /// <summary>The model whose table this column's key points at ([References]).</summary>
+        public Type ReferencesType { get; set; }
 
         /// <summary>Reference types and Nullable&lt;T&gt; may hold NULL; the key never does.</summary>
         public bool IsNullable { get; set; }
@@ -81,6 +83,7 @@ namespace ServiceStack.OrmLite
             foreach (var pi in type.GetProperties(BindingFlags.Public | BindingFlags.Instance))
             {
                 if (!pi.CanRead || !pi.CanWrite || pi.GetIndexParameters().Length > 0) continue;
+                if (pi.IsDefined(typeof(IgnoreAttribute), true)) continue;
                 def.FieldDefinitions.Add(new FieldDefinition
                 {
                     Name = pi.Name,
@@ -89,6 +92,7 @@ namespace ServiceStack.OrmLite
                     FieldType = pi.PropertyType,
                     IsPrimaryKey = pi.IsDefined(typeof(PrimaryKeyAttribute), true),
                     AutoIncrement = pi.IsDefined(typeof(AutoIncrementAttribute), true),
+                    ReferencesType = pi.GetCustomAttribute<ReferencesAttribute>(true)?.Type,
                 });
             }
             // Without [PrimaryKey], the [AutoIncrement] field is the key.

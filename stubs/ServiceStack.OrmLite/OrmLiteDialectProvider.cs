@@ -80,7 +80,13 @@ namespace ServiceStack.OrmLite
         public virtual string ToCreateTableStatement(Type tableType)
         {
             var modelDef = ModelDefinition.For(tableType);
-            var columns = modelDef.FieldDefinitions.Select(GetColumnDefinition);
+            var columns = modelDef.FieldDefinitions.Select(GetColumnDefinition).ToList();
+            foreach (var f in modelDef.FieldDefinitions.Where(f => f.ReferencesType != null))
+            {
+                var refDef = ModelDefinition.For(f.ReferencesType);
+                columns.Add("CONSTRAINT " + GetQuotedName("FK_" + modelDef.ModelName + "_" + refDef.ModelName + "_" + f.FieldName)
+                    + " FOREIGN KEY (" + GetQuotedName(f.FieldName) + ") REFERENCES " + GetQuotedTableName(refDef) + " (" + GetQuotedName(refDef.PrimaryKey.FieldName) + ")");
+            }
             return "CREATE TABLE " + GetQuotedTableName(modelDef) + " \n(\n  " + string.Join(", \n  ", columns) + " \n); \n";
         }
     }

@@ -1,5 +1,6 @@
 Imports i9.Services.Export
 Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.Extensions.Collections.Lists
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions
