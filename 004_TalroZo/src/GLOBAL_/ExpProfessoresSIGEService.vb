@@ -8,7 +8,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.WebServices
 Imports MilaLia.Core.WebServices.SIGE3
 Imports TalroZo.DALDTOs
-Imports TalroZo.Sige3ws36
+Imports BriteRix.Sige3ws36
 Imports TalroZo.SIGE3WebServiceConn
 
 Namespace GLOBAL_

@@ -1,5 +1,5 @@
 Imports TalroZo.DALDTOs
-Imports TalroZo.Sige3ws36
+Imports BriteRix.Sige3ws36
 Namespace GLOBAL_
 	''' <summary>
 	''' Exports students to the service at url. Each export method returns an Integer and String

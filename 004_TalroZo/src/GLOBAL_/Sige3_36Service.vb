@@ -5,7 +5,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Web
 Imports MilaLia.Core.Web.Jsons
 Imports MilaLia.Core.Graphics
-Imports TalroZo.Sige3ws36
+Imports BriteRix.Sige3ws36
 Imports TalroZo.DALDTOs
 Imports TalroZo.ValidationServices
 Imports SubSonic

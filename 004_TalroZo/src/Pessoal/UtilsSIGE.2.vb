@@ -11,7 +11,7 @@ Imports MilaLia.Core.Shared
 Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 Imports TalroZo.SIGE3WebServiceConn
-Imports TalroZo.Sige3ws36
+Imports BriteRix.Sige3ws36
 Imports SubSonic
 
 Namespace Pessoal

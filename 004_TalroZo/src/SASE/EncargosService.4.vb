@@ -276,7 +276,7 @@ Namespace SASE
 
             ' Stock movements are synced only when a service URL is given.
             If Trim(UrlSige3) <> "" Then
-                Dim Ws3 As TalroZo.Sige3ws36.SIGE3WebServiceSoapClient = Nothing
+                Dim Ws3 As BriteRix.Sige3ws36.SIGE3WebServiceSoapClient = Nothing
                 Try
                     Ws3 = New Sige3Connection().OpenConnection(UrlSige3)
                     Dim MovEncPrdSrv As New MovimentoEncargoProdutoService(True, EnderecoIP, UtilizadorLOG)

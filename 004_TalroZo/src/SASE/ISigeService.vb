@@ -1,6 +1,6 @@
 Option Strict On
 Imports MilaLia.Core
-Imports TalroZo.Sige3ws36
+Imports BriteRix.Sige3ws36
 Imports System.Web
 Imports InovarDal.DTOs
 
@@ -11,21 +11,21 @@ Namespace SASE
     ''' </summary>
     Public Interface ISigeService
 
-        Function DaListaEscaloesSige(ws3 As TalroZo.Sige3ws36.SIGE3WebServiceSoapClient) As List(Of DALDTOsSASE.DTOEscaloesSige)
+        Function DaListaEscaloesSige(ws3 As BriteRix.Sige3ws36.SIGE3WebServiceSoapClient) As List(Of DALDTOsSASE.DTOEscaloesSige)
 
-        Function VerificaEscalaoSigeExiste(IDEscalao As Integer, ws3 As TalroZo.Sige3ws36.SIGE3WebServiceSoapClient) As Boolean
+        Function VerificaEscalaoSigeExiste(IDEscalao As Integer, ws3 As BriteRix.Sige3ws36.SIGE3WebServiceSoapClient) As Boolean
 
-        Function DaNomeEscalaoSige(IDEscalao As Integer, ws3 As TalroZo.Sige3ws36.SIGE3WebServiceSoapClient) As String
+        Function DaNomeEscalaoSige(IDEscalao As Integer, ws3 As BriteRix.Sige3ws36.SIGE3WebServiceSoapClient) As String
 
         ''' <summary>
         ''' Takes both IDEscola and IDEscolaFiltro; the result maps integer keys to text.
         ''' </summary>
-        Function ActualizaEscaloesSige(IDEscola As Integer, IDEscolaFiltro As Integer, AnoLectivo As Integer, ExportaValorLivros As Boolean, ExportaValorMaterial As Boolean, EscolaContinente As Boolean, ws3 As TalroZo.Sige3ws36.SIGE3WebServiceSoapClient, PBar As MilaLia.Core.Shared.ProgressReporter, ExportaValorVisitasEstudo As Boolean, UsaE360 As Boolean) As Dictionary(Of Integer, String)
+        Function ActualizaEscaloesSige(IDEscola As Integer, IDEscolaFiltro As Integer, AnoLectivo As Integer, ExportaValorLivros As Boolean, ExportaValorMaterial As Boolean, EscolaContinente As Boolean, ws3 As BriteRix.Sige3ws36.SIGE3WebServiceSoapClient, PBar As MilaLia.Core.Shared.ProgressReporter, ExportaValorVisitasEstudo As Boolean, UsaE360 As Boolean) As Dictionary(Of Integer, String)
 
         ''' <summary>
         ''' Same export flags as ActualizaEscaloesSige, limited to one idcandidatura.
         ''' </summary>
-        Function ActualizaEscaloesSigeUmAluno(idcandidatura As Integer, IDEscola As Integer, AnoLectivo As Integer, ExportaValorLivros As Boolean, ExportaValorMaterial As Boolean, EscolaContinente As Boolean, ws3 As TalroZo.Sige3ws36.SIGE3WebServiceSoapClient, PBar As MilaLia.Core.Shared.ProgressReporter, ExportaValorVisitasEstudo As Boolean, UsaE360 As Boolean) As Dictionary(Of Integer, String)
+        Function ActualizaEscaloesSigeUmAluno(idcandidatura As Integer, IDEscola As Integer, AnoLectivo As Integer, ExportaValorLivros As Boolean, ExportaValorMaterial As Boolean, EscolaContinente As Boolean, ws3 As BriteRix.Sige3ws36.SIGE3WebServiceSoapClient, PBar As MilaLia.Core.Shared.ProgressReporter, ExportaValorVisitasEstudo As Boolean, UsaE360 As Boolean) As Dictionary(Of Integer, String)
 
     End Interface
 

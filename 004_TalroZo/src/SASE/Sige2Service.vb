@@ -7,7 +7,7 @@ Imports System.Data.SqlClient
 Imports MilaLia
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
-Imports TalroZo.Sige3ws36
+Imports BriteRix.Sige3ws36
 
 Namespace SASE
 Public Class Sige2Service

@@ -5,6 +5,7 @@ Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.Importacao.MatriculaElectronica.DTO
+Imports TalroZo.Importacao.MatriculaElectronica.MatriculasBaseBase
 
 Namespace Importacao.MatriculaElectronica
 	Public NotInheritable Class ImportadorMatriculasFicheiro

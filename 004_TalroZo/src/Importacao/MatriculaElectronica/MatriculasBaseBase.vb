@@ -1,5 +1,6 @@
 Imports TalroZo.Importacao.MatriculaElectronica.DTO
 Imports ServiceStack.Text
+Imports ServiceStack
 Imports lista = MilaLia.Core.Extensions.Collections.Lists
 
 Namespace Importacao.MatriculaElectronica

@@ -1,0 +1,7 @@
+Namespace DALDTOsSASE
+''' <summary>
+''' A student covered by a trip's insurance (DTOSeguroViagem).
+''' </summary>
+Public Class DTOAlunoSeguroViagem
+End Class
+End Namespace
