@@ -405,6 +405,9 @@ namespace SubSonic
 
     public class Select : SqlQuery
     {
+        /// <summary>SELECT *, on the provider of the table that From names.</summary>
+        public Select() { }
+
         public Select(DataProvider provider) : base(provider) { }
 
         public Select(DataProvider provider, params string[] columns) : base(provider) { SelectColumns.AddRange(columns); }

@@ -186,6 +186,12 @@ Public Class MunicipioAECService
         Public Property IdProfessor As Integer
         Public Property Professor As String
         Public Property NumAulas As Integer
+        ''' <summary>The teacher's name (Professor).</summary>
+        Public ReadOnly Property Nome As String
+            Get
+                Return Professor
+            End Get
+        End Property
     End Class
 
     Public Class ProfessorDetalhe

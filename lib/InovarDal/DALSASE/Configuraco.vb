@@ -375,7 +375,7 @@ Namespace DALSASE
 
 				Dim colvarReqSegurosPorAnoCivil As New TableSchema.TableColumn(schema)
 				colvarReqSegurosPorAnoCivil.ColumnName = "ReqSegurosPorAnoCivil"
-				colvarReqSegurosPorAnoCivil.DataType = DbType.String
+				colvarReqSegurosPorAnoCivil.DataType = DbType.Boolean
 				colvarReqSegurosPorAnoCivil.MaxLength = 0
 				colvarReqSegurosPorAnoCivil.AutoIncrement = False
 				colvarReqSegurosPorAnoCivil.IsNullable = True
@@ -901,12 +901,32 @@ Namespace DALSASE
 		End Property
 
 		<XmlAttribute("ReqSegurosPorAnoCivil")> _
-		Public Property ReqSegurosPorAnoCivil() As String
+		Public Property ReqSegurosPorAnoCivil() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.ReqSegurosPorAnoCivil)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ReqSegurosPorAnoCivil)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.ReqSegurosPorAnoCivil, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ReqSegurosPorAnoCivilHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.ReqSegurosPorAnoCivil) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.ReqSegurosPorAnoCivil)
+				If Not value Then
+					SetColumnValue(Columns.ReqSegurosPorAnoCivil, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ReqSegurosPorAnoCivil, False)
+				End If
 			End Set
 		End Property
 

@@ -3,6 +3,7 @@ Namespace DALSASE
 	Public Structure Tables
 		Public x As Integer
 		Public Shared AnoLectivo As String = "D_AnoLectivo"
+		Public Shared LicencaWeb As String = "D_LicencaWeb"
 		Public Shared Sector As String = "E_Sector"
 		Public Shared FolhaCofreMovimento As String = "F_FolhaCofreMovimento"
 		Public Shared FolhaCofrePrincipal As String = "F_FolhaCofrePrincipal"

@@ -1,6 +1,5 @@
 Imports i9.Services.Export
 Imports MilaLia.Core.Extensions.Collections
-Imports MilaLia.Core.Extensions.Collections.Lists
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions
@@ -268,7 +267,7 @@ Public Class ExportacaoGERE_Avaliacoes
 
         'PERCORRER AS TURMAS
         With warehouse
-            For Each t In .Turmas.Where(Function(x) IsIn(x.TipoEnsino, TipoEnsino.Regular, TipoEnsino.CVT)).OrderBy(Function(x) x.TipoEnsino).ThenBy(Function(x) x.AnoID)
+            For Each t In .Turmas.Where(Function(x) Lists.IsIn(x.TipoEnsino, TipoEnsino.Regular, TipoEnsino.CVT)).OrderBy(Function(x) x.TipoEnsino).ThenBy(Function(x) x.AnoID)
 
                 Dim idTurma = t.ID
                 Dim tipoTurma = t.TipoEnsino
@@ -469,7 +468,7 @@ Public Class ExportacaoGERE_Avaliacoes
                                 Dim periodoRange = datasInicioFimPeriodoRegular(novoPeriodo)
 
                                 'ir buscar as faltas da disciplina, e agrupar pelo tipo de falta e calcular o total
-                                For Each tf In disciplina.Faltas.Where(Function(x) IsIn(x.Type, AbsenceTypeEnum.Unknown, AbsenceTypeEnum.Justified, AbsenceTypeEnum.Disciplinary) AndAlso x.Day.Date.IsBetween(periodoRange.Item1.Date, periodoRange.Item2.Date)).GroupBy(Function(x) x.Type)
+                                For Each tf In disciplina.Faltas.Where(Function(x) Lists.IsIn(x.Type, AbsenceTypeEnum.Unknown, AbsenceTypeEnum.Justified, AbsenceTypeEnum.Disciplinary) AndAlso x.Day.Date.IsBetween(periodoRange.Item1.Date, periodoRange.Item2.Date)).GroupBy(Function(x) x.Type)
                                     'agrupamento pelo tipo de falta (DIMENSAO ENUPLA)
                                     Dim tipoFalta As AbsenceTypeEnum = tf.Key
                                     ' total de cada tipo de falta (FACTO)
@@ -498,13 +497,13 @@ Public Class ExportacaoGERE_Avaliacoes
     End Function
 
     Private Shared Function TrataCurso(curso As String) As String
-        If IsIn(curso, "PRE", "PRE - DL Nº 21/2010/A") Then
+        If Lists.IsIn(curso, "PRE", "PRE - DL Nº 21/2010/A") Then
             Return "Pré-Escolar"
-        ElseIf IsIn(curso, "1º Ciclo", "1º Ciclo - DL Nº 21/2010/A") Then
+        ElseIf Lists.IsIn(curso, "1º Ciclo", "1º Ciclo - DL Nº 21/2010/A") Then
             Return "1º Ciclo Ensino Básico"
-        ElseIf IsIn(curso, "2º Ciclo", "2º Ciclo - DL Nº 21/2010/A") Then
+        ElseIf Lists.IsIn(curso, "2º Ciclo", "2º Ciclo - DL Nº 21/2010/A") Then
             Return "2º Ciclo Ensino Básico"
-        ElseIf IsIn(curso, "3º Ciclo", "3º Ciclo - DL Nº 21/2010/A") Then
+        ElseIf Lists.IsIn(curso, "3º Ciclo", "3º Ciclo - DL Nº 21/2010/A") Then
             Return "3º Ciclo Ensino Básico"
         End If
 

@@ -3,6 +3,8 @@ Imports InovarDal.DALENSINOBASICO
 Imports Telerik.Reporting
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.Shared
 Imports TalroZo.Municipios.MunicipioAECService
 Imports MilaLia.Core.SQL
 Imports InovarDal.DALIDENT

@@ -267,7 +267,7 @@ Namespace Importacao.MatriculaElectronica
 
             Dim dados As New Dictionary(Of Integer, DadosAluno)
 
-            Dim consulta As String = "SELECT {0}, {1}, {2} FROM {3} WHERE {0} IN ({{0}})".FormatWith(DALIDENT.IdentAluno.Columns.Pk_IdentAluno, DALIDENT.IdentAluno.Columns.Nome, DALIDENT.IdentAluno.Columns.Nascimento, DALIDENT.IdentAluno.Schema.TableName)
+            Dim consulta As String = "SELECT {0}, {1}, {2} FROM {3} WHERE {0} IN ({{0}})".FormatWith(InovarDal.DALIDENT.IdentAluno.Columns.Pk_IdentAluno, InovarDal.DALIDENT.IdentAluno.Columns.Nome, InovarDal.DALIDENT.IdentAluno.Columns.Nascimento, InovarDal.DALIDENT.IdentAluno.Schema.TableName)
 
             LePorLotes(SQL.GetConnectionString(BdItem.Ident), consulta, pks, Sub(rd)
                                                                                   ' A null name becomes "" and a null birth date stays

@@ -6,13 +6,13 @@ namespace MilaLia.Core.Extensions.Data
     public static partial class DataTables
     {
         /// <summary>The column's different values among the rows given (a DataTable.Select result) as integers, in the order they first appear.</summary>
-        public static List<int> Distinct(IEnumerable<DataRow> rows, string column)
+        public static List<int> Distinct(this IEnumerable<DataRow> rows, string column)
         {
             return Distinct<int>(rows, column);
         }
 
         /// <summary>The column's different values among the rows given as T, in the order they first appear; null cells and values that do not convert are left out.</summary>
-        public static List<T> Distinct<T>(IEnumerable<DataRow> rows, string column)
+        public static List<T> Distinct<T>(this IEnumerable<DataRow> rows, string column)
         {
             var values = new List<T>();
             var seen = new HashSet<T>();
