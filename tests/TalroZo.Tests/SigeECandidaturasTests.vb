@@ -1,0 +1,33 @@
+Imports TalroZo.Candidaturas
+Imports TalroZo.SIGE3WebServiceConn
+
+Public Class SigeECandidaturasTests
+
+    <Fact>
+    Public Sub TheSigeClientGoesToTheSchoolsUrlAndWithoutItsTokenIsBuiltAgainEachTime()
+        Dim conn As New Sige3Connection()
+        Assert.Null(conn.OpenConnection("  "))
+
+        Dim ws = conn.OpenConnection("http://sige.escola.test/SIGE3WebService.asmx")
+        Assert.Equal("http://sige.escola.test/SIGE3WebService.asmx", ws.Endpoint.Address.Uri.ToString())
+        ' The token header cannot be made here, so the fallback client replaces the cached one on every call.
+        Dim outro = conn.OpenConnection("http://outra.escola.test/SIGE3WebService.asmx")
+        Assert.NotSame(ws, outro)
+        Assert.Equal("http://outra.escola.test/SIGE3WebService.asmx", outro.Endpoint.Address.Uri.ToString())
+        conn.CloseConnection()
+    End Sub
+
+    <Fact>
+    Public Sub ThePupilsFormAsksSexAfterTheNameAndTheDocumentsValidityAfterTheDocument()
+        Dim perguntas = PerguntasBuilder.GetPerguntasCandidato()
+        Dim uids = perguntas.Select(Function(p) p.UID).ToList()
+
+        Assert.Equal({PerguntasBuilder.PerguntasCandidato.Nome, PerguntasBuilder.PerguntasCandidato.Sexo}, uids.Take(2))
+        Assert.Equal(PerguntasBuilder.PerguntasCandidato.ValidadeDocIdent, uids(uids.IndexOf(PerguntasBuilder.PerguntasCandidato.DocIdent) + 1))
+        Assert.DoesNotContain(perguntas, Function(p) String.IsNullOrWhiteSpace(p.UID))
+        Assert.Equal(Enumerable.Range(1, perguntas.Count), perguntas.Select(Function(p) p.Ordem))
+        Assert.All(perguntas, Sub(p) Assert.Equal("Candidato", p.Seccao))
+        Assert.Equal({"Feminino", "Masculino"}, perguntas(1).Opcoes)
+    End Sub
+
+End Class
