@@ -147,7 +147,7 @@ Namespace DataWareHouseV2
 
             ' Class-level values come from the first row of each class group. Fk_Curso and Nome
             ' come from that row's curricular matrix.
-            For Each group In result.GroupBy(Function(r) r.Pk_Turma)
+            For Each group As IGrouping(Of Integer, DisciplinaTurmaRow) In result.GroupBy(Function(r) r.Pk_Turma)
                 Dim values = group.First()
 
                 Dim number = group.Key

@@ -3,6 +3,7 @@ Imports MilaLia.Core
 Imports InovarDal
 Imports InovarDal.SubSonicHelper
 Imports BriteRix
+Imports DALIDENT = InovarDal.DALIDENT
 Imports MilaLia.Avaliacoes
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
@@ -187,7 +188,7 @@ Namespace DataWareHouseV2
             ' This database is resolved from item 1, not the 14 used for the recurrent load. The
             ' query still runs on the Ident connection, so vocational columns and tables carry
             ' this name as a prefix.
-            Dim ServerNameRec As String = SQL.GetBdName(1)
+            Dim ServerNameRec As String = SQL.GetBdName(CType(1, BdItem))
             Dim DbOwnerRec As String = ServerNameRec & ".dbo"
 
             '********************************************

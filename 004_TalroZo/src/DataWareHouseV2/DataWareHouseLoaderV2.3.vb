@@ -11,7 +11,7 @@ Imports System.Linq
 Imports InovarDal
 Imports InovarDal.DALIDENT
 Imports InovarDal.DALENSINOBASICO
-Imports TalroZo.DataWareHouseV2.LoaderHelperDataStructs
+Imports TalroZo.LoaderHelperDataStructs
 
 Namespace DataWareHouseV2
 Partial Public Class DataWareHouseLoaderV2

@@ -127,7 +127,7 @@ Partial Public Class DataWareHouseLoaderV2
                 ' grade.
                 If IsNumeric(ExamesNota) AndAlso IsNumeric(RowNota.Try("NotaExameSegundaFase")) Then
 
-                    ExamesNota = Math.Max(ExamesNota, RowNota.Try("NotaExameSegundaFase", 0))
+                    ExamesNota = Math.Max(CDbl(ExamesNota), RowNota.Try("NotaExameSegundaFase", 0.0))
 
                 End If
 

@@ -6,7 +6,7 @@ Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.DataWareHouse
-Imports TalroZo.DataWareHouseV2.LoaderHelperDataStructs
+Imports TalroZo.LoaderHelperDataStructs
 Imports TalroZo.Semestres
 Imports ServiceStack.Text
 Imports UTILS = TalroZo.GLOBAL_
@@ -323,8 +323,8 @@ Namespace DataWareHouseV2
         ''' 1200, subject 45 and class 78 give "1200#45#78". Only PK_Matriculas is read, so
         ''' vocational enrolments never get absences here.
         ''' </summary>
-        Private Function DaFaltas() As Dictionary(Of String, List(Of Faltas))
-            Dim ret = New Dictionary(Of String, List(Of Faltas))
+        Private Function DaFaltas() As Dictionary(Of String, List(Of LoaderHelperDataStructs.Faltas))
+            Dim ret = New Dictionary(Of String, List(Of LoaderHelperDataStructs.Faltas))
             ' With absence loading off, an empty dictionary is returned and no database is
             ' queried.
             If Not carregaFaltas Then
@@ -365,12 +365,12 @@ Namespace DataWareHouseV2
                 Using t = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, q,
                                                         SQL.Parameter("datas", datas(0).Date),
                                                         SQL.Parameter("datas2", datas2(1).Date))
-                    Dim faltas = UTILS.UtilService.ToTypedList(Of Faltas)(t)
+                    Dim faltas = UTILS.UtilService.ToTypedList(Of LoaderHelperDataStructs.Faltas)(t)
                     For Each falta In faltas
                         Dim keyTurma As String = falta.PK_Matricula & "#" & falta.PK_Disciplina & "#" & falta.PK_Turma
                         ' Try returns a new list when the key is absent, so the list is written
                         ' back to store it in that case.
-                        Dim faltasFound = ret.Try(keyTurma, New List(Of Faltas))
+                        Dim faltasFound = ret.Try(keyTurma, New List(Of LoaderHelperDataStructs.Faltas))
                         faltasFound.Add(falta)
                         ret(keyTurma) = faltasFound
                     Next

@@ -9,7 +9,7 @@ Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DataWareHouseV2
-Imports TalroZo.DataWareHouseV2.LoaderHelperDataStructs
+Imports TalroZo.LoaderHelperDataStructs
 
 Namespace DataWareHouseV2
 Partial Public Class DataWareHouseLoaderV2
@@ -90,7 +90,7 @@ Partial Public Class DataWareHouseLoaderV2
 		End If
 
 		_phaseTimings("DaNotasProfissional") = _sw.ElapsedMilliseconds
-		Dim faltas = New Dictionary(Of String, List(Of Faltas))()
+		Dim faltas = New Dictionary(Of String, List(Of LoaderHelperDataStructs.Faltas))()
 		_sw.Restart()
 		' In module mode, faltas stays empty, so the Try at the absence step finds nothing and
 		' regular disciplines get no absences. The phase is still timed.
@@ -422,7 +422,7 @@ Partial Public Class DataWareHouseLoaderV2
 							' The absence key adds the class:
 							' "PK_Matricula#PK_Disciplina#PK_Turma". Only absence types 1 to 5 are
 							' kept.
-							For Each fal In MilaLia.Core.Extensions.Collections.Dictionaries.Try(faltas, PK_Matricula & "#" & PK_Disciplina & "#" & item.PK_Turma, New List(Of Faltas)())
+							For Each fal In MilaLia.Core.Extensions.Collections.Dictionaries.Try(faltas, PK_Matricula & "#" & PK_Disciplina & "#" & item.PK_Turma, New List(Of LoaderHelperDataStructs.Faltas)())
 								If fal.PK_TipoFalta >= 1 AndAlso fal.PK_TipoFalta <= 5 Then
 									iDisciplina.AddAbsence(fal.DataFalta, fal.HoraInicio, fal.HoraTermo, LoaderMapper.GetTipoFalta(fal.PK_TipoFalta))
 								End If

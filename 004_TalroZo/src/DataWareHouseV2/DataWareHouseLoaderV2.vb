@@ -4,7 +4,7 @@ Imports System.Web.Caching
 
 Imports ICSharpCode.SharpZipLib.Zip
 
-Imports TalroZo.DataWareHouseV2.LoaderHelperDataStructs
+Imports TalroZo.LoaderHelperDataStructs
 Imports TalroZo.DataWareHouseV2.DataWareHouseLoaderV2.ProfissionalDateExtraTermosData
 Imports TalroZo.DataWareHouseV2.LoaderHelperExcelHelper
 Imports InovarDal
