@@ -7,7 +7,7 @@ Imports System.ServiceModel
 Imports System.Threading.Tasks
 
 
-Namespace InovarLicensesWS
+Namespace GalmelioLicensesWS
 	
 	''' <summary>
 	''' Namespace must equal the service's, or request and reply elements will not bind.

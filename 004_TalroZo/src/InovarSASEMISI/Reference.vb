@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 
-Namespace InovarSASEMISI
+Namespace ISIS
     
     ''' <summary>
     ''' Sent as a SOAP header on the submission messages below, not in the body. Both elements are
@@ -174,67 +174,6 @@ Namespace InovarSASEMISI
         End Sub
     End Class
     
-    '''<remarks/>
-    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
-     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
-     System.ServiceModel.MessageContractAttribute(WrapperName:="sendPrivadas", WrapperNamespace:="urn:/schemas.edu.pt/misi/services", IsWrapped:=true)>  _
-    Public Class sendPrivadas
-        
-        '''<remarks/>
-        <System.ServiceModel.MessageHeaderAttribute([Namespace]:="urn:/schemas.edu.pt/misi/services")>  _
-        Public authenticationToken As AuthenticationToken
-        
-        '''<remarks/>
-        <System.ServiceModel.MessageBodyMemberAttribute([Namespace]:="urn:/schemas.edu.pt/misi/services", Order:=0),  _
-         System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
-        Public privadas As PrivadasInput
-        
-        '''<remarks/>
-        Public Sub New()
-            ' Wrapped contract: the body sits inside a sendPrivadas element in the service
-            ' namespace, and that wrapper name and namespace must match the operation the service
-            ' expects. The token travels in the header and privadas in the body.
-            MyBase.New
-        End Sub
-        
-        '''<remarks/>
-        Public Sub New(ByVal authenticationToken As AuthenticationToken, ByVal privadas As PrivadasInput)
-            MyBase.New
-            Me.authenticationToken = authenticationToken
-            Me.privadas = privadas
-        End Sub
-    End Class
-    
-    '''<remarks/>
-    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
-     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
-     System.ServiceModel.MessageContractAttribute(WrapperName:="sendSase", WrapperNamespace:="urn:/schemas.edu.pt/misi/services", IsWrapped:=true)>  _
-    Public Class sendSase
-        
-        '''<remarks/>
-        <System.ServiceModel.MessageHeaderAttribute([Namespace]:="urn:/schemas.edu.pt/misi/services")>  _
-        Public authenticationToken As AuthenticationToken
-        
-        '''<remarks/>
-        <System.ServiceModel.MessageBodyMemberAttribute([Namespace]:="urn:/schemas.edu.pt/misi/services", Order:=0),  _
-         System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
-        Public sase As SaseInput
-        
-        '''<remarks/>
-        Public Sub New()
-            ' Same layout as sendPrivadas, with the body wrapped in a sendSase element.
-            MyBase.New
-        End Sub
-        
-        '''<remarks/>
-        Public Sub New(ByVal authenticationToken As AuthenticationToken, ByVal sase As SaseInput)
-            MyBase.New
-            Me.authenticationToken = authenticationToken
-            Me.sase = sase
-        End Sub
-    End Class
     
 End Namespace
 

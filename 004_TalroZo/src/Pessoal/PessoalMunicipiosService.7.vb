@@ -272,7 +272,7 @@ Namespace Pessoal
                     ' Where().ToList never returns Nothing, so every person with a nonzero NIF
                     ' gets an entry, even an empty list. Dictionary.Add throws ArgumentException
                     ' if ListaPessoal holds a key equal to one already added.
-                    Dim Acessos As List(Of ApiSigeAssiduidade) = oRes.Value.Where(Function(f) f.Nif = Nif).ToList
+                    Dim Acessos As List(Of ApiSigeAssiduidade) = oRes.Value.Where(Function(f) f.UtilizadorExternalID = Nif).ToList
                     If Acessos IsNot Nothing Then oDicRes.Add(oPessoal, Acessos)
                 Next
 
