@@ -65,7 +65,7 @@ Partial Public Class GraficoAnoHabilitacoes
     WareHouse = DataWareHouseMemoryCache.GetWH(AnoLetivo, EscolaAcores, NIFEscola)
     DecAno = New DW.DataWareHouseAnoDec(WareHouse)
 
-    IntervalosNotasSecundarioDictionary = DataWareHouseLoader.GetCorrespondenciaNotasAsDictionaryGama(False)
+    IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
     ' Load runs last, after the warehouse, DecAno and grade intervals are set.
     Load()
 
@@ -81,7 +81,7 @@ Partial Public Class GraficoAnoHabilitacoes
     WareHouse = DataWareHouseMemoryCache.GetWH(AnoLetivo, EscolaAcores, NIFEscola)
     DecAno = New DW.DataWareHouseAnoDec(WareHouse)
 
-    IntervalosNotasSecundarioDictionary = DataWareHouseLoader.GetCorrespondenciaNotasAsDictionaryGama(False)
+    IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
 
   End Sub
 

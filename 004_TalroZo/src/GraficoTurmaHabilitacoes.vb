@@ -85,7 +85,7 @@ Partial Public Class GraficoTurmaHabilitacoes
         DecAno = New DataWareHouseAnoDec(WareHouse)
         DecTurma = New DataWareHouseTurmaDec(WareHouse)
 
-        IntervalosNotasSecundarioDictionary = DataWareHouseLoader.GetCorrespondenciaNotasAsDictionaryGama(False)
+        IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
 
         Load()
 
@@ -162,7 +162,7 @@ Partial Public Class GraficoTurmaHabilitacoes
         DecAno = New DataWareHouseAnoDec(WareHouse)
         DecTurma = New DataWareHouseTurmaDec(WareHouse)
 
-        IntervalosNotasSecundarioDictionary = DataWareHouseLoader.GetCorrespondenciaNotasAsDictionaryGama(False)
+        IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
 
     End Sub
 End Class

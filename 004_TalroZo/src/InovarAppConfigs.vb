@@ -2,7 +2,7 @@
 ''' Settings for regular courses. With no constructor, Emailconfig stays Nothing and the numeric
 ''' limits stay 0 until assigned.
 ''' </summary>
-Public Class InovarAppConfigsRegular
+Public Class GalmelioAppConfigsRegular
 
     Property VeSeAlunoJaTemSumario As Boolean
     Property DTPodeJustificarFaltasTodosPeriodos As Boolean
@@ -15,7 +15,7 @@ End Class
 ''' Settings for vocational courses. It has its own Emailconfig property, set independently of the
 ''' regular one.
 ''' </summary>
-Public Class InovarAppConfigsProfissional
+Public Class GalmelioAppConfigsProfissional
 
     Property NumPautaTurmaProcesso As Boolean
     Property ConfigLimiteMaximoDiasSumarios As Integer

@@ -55,7 +55,7 @@ Public Class GraficoAnoAse
         WareHouse = DataWareHouseMemoryCache.GetWH(Me.AnoLetivo, Me.EscolaAcores, Me.NIFEscola)
         ' Cria DWHAnoDec com alias de WareHouse
         DecAno = New DataWareHouseAnoDec(WareHouse)
-        IntervalosNotasSecundarioDictionary = DataWareHouseLoader.GetCorrespondenciaNotasAsDictionaryGama(False)
+        IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
 
         ' Load either restores stored data or builds it, so the warehouse fields above must
         ' already be set.
@@ -177,7 +177,7 @@ Public Class GraficoAnoAse
         WareHouse = DataWareHouseMemoryCache.GetWH(AnoLetivo, EscolaAcores, NIFEscola)
         ' Cria DWHAnoDec com alias de WareHouse
         DecAno = New DataWareHouseAnoDec(WareHouse)
-        IntervalosNotasSecundarioDictionary = DataWareHouseLoader.GetCorrespondenciaNotasAsDictionaryGama(False)
+        IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
     End Sub
 
 

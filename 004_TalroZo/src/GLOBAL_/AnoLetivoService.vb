@@ -70,6 +70,26 @@ Namespace GLOBAL_
             Next
         End Sub
 
+        ''' <summary>
+        ''' The active school year of the teaching modality (the professional one also when the
+        ''' application is a professional one); the school matters to the regular and professional years.
+        ''' </summary>
+        Public Shared Function GetAnoLectivoAtivo(idEscola As Integer, modalidade As ModalidadeDeEnsino, app As AppItem) As Integer
+            If modalidade = ModalidadeDeEnsino.Profissional OrElse IsProfissional(app) Then Return Profissional.ProfissionalAnoLectivoService.GetAnoLectivoAtivo(idEscola)
+            If modalidade = ModalidadeDeEnsino.Recorrente Then Return Recorrente.RecorrenteAnoLetivoService.GetDatasLimitesDoAnoLectivoAtivo().AnoLectivo
+            Return New EnsinoBasico.AnoLectivoService().GetAnoLectivoActivo(idEscola)
+        End Function
+
+        ''' <summary>
+        ''' The active school year of the teaching modality with its limits; for a class (idTurma other
+        ''' than 0) the regular and professional limits are the class's own.
+        ''' </summary>
+        Public Shared Function GetDatasAnoLectivoAtivo(idTurma As Integer, modalidade As ModalidadeDeEnsino, app As AppItem) As EnsinoBasico.AnoLectivoService.AnoLectivoComLimites
+            If modalidade = ModalidadeDeEnsino.Profissional OrElse IsProfissional(app) Then Return Profissional.ProfissionalAnoLectivoService.GetDatasLimitesDoAnoLectivoAtivo(idTurma)
+            If modalidade = ModalidadeDeEnsino.Recorrente Then Return Recorrente.RecorrenteAnoLetivoService.GetDatasLimitesDoAnoLectivoAtivo()
+            Return New EnsinoBasico.AnoLectivoService().GetDatasLimitesDoAnoLectivoAtivo(idTurma)
+        End Function
+
         Private Shared Function IsProfissional(app As AppItem) As Boolean
             Return app = AppItem.E_PROFISSIONAL OrElse app = AppItem.Profissional
         End Function

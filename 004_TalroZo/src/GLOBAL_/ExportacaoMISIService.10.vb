@@ -89,7 +89,7 @@ Partial Public Class ExportacaoMISIService
                     IDProfDT = CInt(t("IDDT"))
                 End If
                 If IDProfDT <> 0 Then
-                    Dim profDT = listaProfessores.Find(Function(x) x.id = IDProfDT)
+                    Dim profDT = listaProfessores.Find(Function(x) x.Pk_Professor = IDProfDT)
                     If Not profDT Is Nothing Then
                         Num_Contribuinte = profDT.NumeroContribuinte
                     End If
@@ -120,7 +120,7 @@ Partial Public Class ExportacaoMISIService
                                 If prof_IDProfessor <> 0 Then
                                     Dim prof_own As DALIDENT.Professor
 
-                                    prof_own = listaProfessores.Find(Function(x) x.id = prof_IDProfessor)
+                                    prof_own = listaProfessores.Find(Function(x) x.Pk_Professor = prof_IDProfessor)
                                     If Not prof_own Is Nothing Then
                                         num_contribuinte_prof = prof_own.NumeroContribuinte
                                         If prof_own.ProfessorExternoEscolaHasValue Then
@@ -364,7 +364,7 @@ Partial Public Class ExportacaoMISIService
                 ' A teacher missing from listaProfessores keeps an empty number and is still
                 ' listed, with an empty name.
                 If IDProfessorOferta <> 0 Then
-                    Dim Professor = listaProfessores.Find(Function(x) x.id = IDProfessorOferta)
+                    Dim Professor = listaProfessores.Find(Function(x) x.Pk_Professor = IDProfessorOferta)
                     If Not Professor Is Nothing Then
                         matrOferta = Professor.NumeroContribuinte
                         Nome = Professor.Nome

@@ -1,6 +1,7 @@
 Imports System.ServiceModel
 Imports InovarDal
 Imports BriteRix
+Imports DALIDENT = InovarDal.DALIDENT
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
 Imports MilaLia.Core.Extensions

@@ -66,8 +66,8 @@ Partial Public Class ExportacaoMISIService
             "(" + DALENSINOBASICO.Turma.Columns.Fk_Ano & " IN (5, 6, 7, 8, 9, 10, 11, 12, 13, " & stringAnosLetivos & ", " + CursosCEF + ")) " & where & " "
         sql &= "GROUP BY " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & " "
 
-        Dim dtCEF As DataTable = SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
-                                   SQL.Parameter("AnoLectivo", AnoLectivo))
+        Dim dtCEF As DataTable = MilaLia.Core.SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
+                                   MilaLia.Core.SQL.Parameter("AnoLectivo", AnoLectivo))
 
         ' Matrículas antigas e anuladas
         sql = DALENSINOBASICO.DB.Select(
@@ -83,8 +83,8 @@ Partial Public Class ExportacaoMISIService
             "(" + DALENSINOBASICO.Tables.Matricula + "." + DALENSINOBASICO.Matricula.Columns.Fk_SituacaoDaMatricula & " IN (2, 3)) "
         sql &= "GROUP BY " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & ", " + DALENSINOBASICO.Tables.Matricula + "." & DALENSINOBASICO.Matricula.Columns.DataSituacaoDaMatricula & " "
 
-        Dim dtAnulados As DataTable = SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
-                                   SQL.Parameter("AnoLectivo", AnoLectivo))
+        Dim dtAnulados As DataTable = MilaLia.Core.SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
+                                   MilaLia.Core.SQL.Parameter("AnoLectivo", AnoLectivo))
 
         For Each dr As DataRow In dtAnulados.Rows
             ' The cancelled query groups by student and situation date, so one student can appear
@@ -185,8 +185,8 @@ Partial Public Class ExportacaoMISIService
             "(" + DALENSINOBASICO.Turma.Columns.Fk_Ano & " IN (14, 15, 16)) " & where & " "
         sql &= "GROUP BY " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & " "
 
-        Dim dtCEF As DataTable = SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
-                                   SQL.Parameter("AnoLectivo", AnoLectivo))
+        Dim dtCEF As DataTable = MilaLia.Core.SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
+                                   MilaLia.Core.SQL.Parameter("AnoLectivo", AnoLectivo))
 
         ' Matrículas antigas e anuladas
         sql = DALENSINOBASICO.DB.Select(
@@ -202,8 +202,8 @@ Partial Public Class ExportacaoMISIService
             "(" + DALENSINOBASICO.Tables.Matricula + "." + DALENSINOBASICO.Matricula.Columns.Fk_SituacaoDaMatricula & " IN (2, 3)) "
         sql &= "GROUP BY " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & ", " + DALENSINOBASICO.Tables.Matricula + "." & DALENSINOBASICO.Matricula.Columns.DataSituacaoDaMatricula & " "
 
-        Dim dtAnulados As DataTable = SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
-                                   SQL.Parameter("AnoLectivo", AnoLectivo))
+        Dim dtAnulados As DataTable = MilaLia.Core.SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sql,
+                                   MilaLia.Core.SQL.Parameter("AnoLectivo", AnoLectivo))
 
         For Each dr As DataRow In dtAnulados.Rows
             ' Students already in the main list, or already added from an earlier cancelled row,
@@ -307,8 +307,8 @@ Partial Public Class ExportacaoMISIService
             "(" + sqlDate.SQLDateLessOrEqual(DALPROF.Matricula.DataMatriculaColumn.QualifiedName, UtilService.CDateMinha(DataMaxima).Date) & ") "
         sql &= "GROUP BY " & DALPROF.Matricula.Columns.Fk_Aluno & " "
 
-        Dim dt As DataTable = SQL.Q(ConnString.SubsonicProviderHelpers.Profissional, sql,
-                                   SQL.Parameter("AnoLectivo", AnoLectivo))
+        Dim dt As DataTable = MilaLia.Core.SQL.Q(ConnString.SubsonicProviderHelpers.Profissional, sql,
+                                   MilaLia.Core.SQL.Parameter("AnoLectivo", AnoLectivo))
 
         For Each r As DataRow In dt.Rows
 

@@ -225,7 +225,7 @@ Namespace GLOBAL_
                             ' field (naturalidade, nationality, education, profession, employment,
                             ' district, municipality) stays empty, because they are all read
                             ' inside the Else.
-                            If EE.Tipo Is Nothing Then
+                            If Not EE.TipoHasValue Then
                                 tee = 0
                             Else
 
@@ -243,31 +243,31 @@ Namespace GLOBAL_
                                 ' Nacio_Prog_Edu receives the guardian's naturalidade and
                                 ' Nacio_Prog_EduNumInt the nationality. Both go through the same
                                 ' country lookup.
-                                If EE.Fk_Naturalidade IsNot Nothing Then Nacio_Prog_Edu = DaAbreviaturaPaisNaturalidadeNacionalidade(EE.Fk_Naturalidade, _ListaNacionalidade)
-                                If EE.Fk_Nacionalidade IsNot Nothing Then Nacio_Prog_EduNumInt = DaAbreviaturaPaisNaturalidadeNacionalidade(EE.Fk_Nacionalidade, _ListaNacionalidade)
-                                If EE.Fk_FormacaoProfissional IsNot Nothing Then FormacaoANumInt = DaCodigoFormacaoAcademica(EE.Fk_FormacaoProfissional, _ListaFormacaoAcademica)
-                                If EE.Fk_Profissao IsNot Nothing Then ProfissaoCodNumInt = DaCodigoProfissao(EE.Fk_Profissao, _ListaProfissao)
-                                If EE.Fk_SituacaoEmprego IsNot Nothing Then SitEmprego_CodNum = DaCodigoSituacaoEmprego(EE.Fk_SituacaoEmprego, _ListaSitEmprego)
-                                If EE.Fk_Distrito IsNot Nothing Then CodDistrito = GetDistrito(EE.Fk_Distrito)
-                                If EE.Fk_Concelho IsNot Nothing Then CodConcelho = GetConcelho(EE.Fk_Concelho)
+                                If EE.Fk_NaturalidadeHasValue Then Nacio_Prog_Edu = DaAbreviaturaPaisNaturalidadeNacionalidade(EE.Fk_Naturalidade, _ListaNacionalidade)
+                                If EE.Fk_NacionalidadeHasValue Then Nacio_Prog_EduNumInt = DaAbreviaturaPaisNaturalidadeNacionalidade(EE.Fk_Nacionalidade, _ListaNacionalidade)
+                                If EE.Fk_FormacaoProfissionalHasValue Then FormacaoANumInt = DaCodigoFormacaoAcademica(EE.Fk_FormacaoProfissional, _ListaFormacaoAcademica)
+                                If EE.Fk_ProfissaoHasValue Then ProfissaoCodNumInt = DaCodigoProfissao(EE.Fk_Profissao, _ListaProfissao)
+                                If EE.Fk_SituacaoEmpregoHasValue Then SitEmprego_CodNum = DaCodigoSituacaoEmprego(EE.Fk_SituacaoEmprego, _ListaSitEmprego)
+                                If EE.Fk_DistritoHasValue Then CodDistrito = GetDistrito(EE.Fk_Distrito)
+                                If EE.Fk_ConcelhoHasValue Then CodConcelho = GetConcelho(EE.Fk_Concelho)
                             End If
 
                         End If
 
                         ' The document type and number come from the student, not the guardian,
                         ' despite the variable names.
-                        If AlunoIdent.Id_TipoDocIdent IsNot Nothing Then
+                        If AlunoIdent.Id_TipoDocIdentHasValue Then
                             NumMembro = AlunoIdent.Id_TipoDocIdent
                             DocIdentEE = AlunoIdent.OutroDocIdent
                         End If
 
-                        If AlunoIdent.Nascimento IsNot Nothing Then DataNascEE = AlunoIdent.Nascimento.To_ddmmyyyy_ZeroPadded
-                        If AlunoIdent.Id_Nacionalidade IsNot Nothing Then Nacionalidade_MISI = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Nacionalidade, _ListaNacionalidade)
-                        If AlunoIdent.Id_NaturalidadePais IsNot Nothing Then Naturalidade_MISI = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_NaturalidadePais, _ListaNacionalidade)
+                        If AlunoIdent.NascimentoHasValue Then DataNascEE = AlunoIdent.Nascimento.To_ddmmyyyy_ZeroPadded
+                        If AlunoIdent.Id_NacionalidadeHasValue Then Nacionalidade_MISI = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Nacionalidade, _ListaNacionalidade)
+                        If AlunoIdent.Id_NaturalidadePaisHasValue Then Naturalidade_MISI = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_NaturalidadePais, _ListaNacionalidade)
                         ' A missing or zero postal code, or one absent from ListaCP, leaves
                         ' CLocal_MISI empty. Otherwise it reads Codigo-CP3 Localidade, for example
                         ' "1000-001 Lisboa".
-                        If AlunoIdent.Id_Codigo_Postal IsNot Nothing Then
+                        If AlunoIdent.Id_Codigo_PostalHasValue Then
                             If AlunoIdent.Id_Codigo_Postal <> 0 Then
                                 Dim CP As DALMISI.T_Codigos_Postai = Nothing
                                 CP = ListaCP.Find(Function(fa) fa.Codigo_Postal = AlunoIdent.Id_Codigo_Postal)
@@ -290,27 +290,27 @@ Namespace GLOBAL_
                         ' ListaIdentificacoes, so the caller sees the change. FaltaEEPai is True
                         ' when the father is not marked deceased. His codes are filled only in
                         ' that case; otherwise they stay empty or 0.
-                        If AlunoIdent.Falecido_Pai Is Nothing Then AlunoIdent.Falecido_Pai = False
+                        If Not AlunoIdent.Falecido_PaiHasValue Then AlunoIdent.Falecido_Pai = False
                         If Not AlunoIdent.Falecido_Pai Then
                             FaltaEEPai = True
-                            If AlunoIdent.Id_Nacionalidade_Pai IsNot Nothing Then NacioEEPai = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Nacionalidade_Pai, _ListaNacionalidade)
-                            If AlunoIdent.Id_Naturalidade_Pai IsNot Nothing Then NatuEEPai = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Naturalidade_Pai, _ListaNacionalidade)
-                            If AlunoIdent.Codigo_Nivel_Pai IsNot Nothing Then EduEEPai = DaCodigoFormacaoAcademica(AlunoIdent.Codigo_Nivel_Pai, _ListaFormacaoAcademica)
-                            If AlunoIdent.Codigo_Socio_Pai IsNot Nothing Then ProfissaoEEPai = DaCodigoProfissao(AlunoIdent.Codigo_Socio_Pai, _ListaProfissao)
-                            If AlunoIdent.Id_SituacaoEmp_Pai IsNot Nothing Then SitEmpEEPai = DaCodigoSituacaoEmprego(AlunoIdent.Id_SituacaoEmp_Pai, _ListaSitEmprego)
+                            If AlunoIdent.Id_Nacionalidade_PaiHasValue Then NacioEEPai = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Nacionalidade_Pai, _ListaNacionalidade)
+                            If AlunoIdent.Id_Naturalidade_PaiHasValue Then NatuEEPai = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Naturalidade_Pai, _ListaNacionalidade)
+                            If AlunoIdent.Codigo_Nivel_PaiHasValue Then EduEEPai = DaCodigoFormacaoAcademica(AlunoIdent.Codigo_Nivel_Pai, _ListaFormacaoAcademica)
+                            If AlunoIdent.Codigo_Socio_PaiHasValue Then ProfissaoEEPai = DaCodigoProfissao(AlunoIdent.Codigo_Socio_Pai, _ListaProfissao)
+                            If AlunoIdent.Id_SituacaoEmp_PaiHasValue Then SitEmpEEPai = DaCodigoSituacaoEmprego(AlunoIdent.Id_SituacaoEmp_Pai, _ListaSitEmprego)
                         End If
 
                         ' This follows the same rule as the father. The null flag is normalised on
                         ' the shared object, and the mother's codes are filled only when she is
                         ' not marked deceased.
-                        If AlunoIdent.Falecido_Mae Is Nothing Then AlunoIdent.Falecido_Mae = False
+                        If Not AlunoIdent.Falecido_MaeHasValue Then AlunoIdent.Falecido_Mae = False
                         If Not AlunoIdent.Falecido_Mae Then
                             FaltaEEMae = True
-                            If AlunoIdent.Id_Nacionalidade_Mae IsNot Nothing Then NacioEEMae = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Nacionalidade_Mae, _ListaNacionalidade)
-                            If AlunoIdent.Id_Naturalidade_Mae IsNot Nothing Then NatuEEMae = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Naturalidade_Mae, _ListaNacionalidade)
-                            If AlunoIdent.Codigo_Nivel_Mae IsNot Nothing Then EduEEMae = DaCodigoFormacaoAcademica(AlunoIdent.Codigo_Nivel_Mae, _ListaFormacaoAcademica)
-                            If AlunoIdent.Codigo_Socio_Mae IsNot Nothing Then ProfissaoEEMae = DaCodigoProfissao(AlunoIdent.Codigo_Socio_Mae, _ListaProfissao)
-                            If AlunoIdent.Id_SituacaoEmp_Mae IsNot Nothing Then SitEmpEEMae = DaCodigoSituacaoEmprego(AlunoIdent.Id_SituacaoEmp_Mae, _ListaSitEmprego)
+                            If AlunoIdent.Id_Nacionalidade_MaeHasValue Then NacioEEMae = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Nacionalidade_Mae, _ListaNacionalidade)
+                            If AlunoIdent.Id_Naturalidade_MaeHasValue Then NatuEEMae = DaAbreviaturaPaisNaturalidadeNacionalidade(AlunoIdent.Id_Naturalidade_Mae, _ListaNacionalidade)
+                            If AlunoIdent.Codigo_Nivel_MaeHasValue Then EduEEMae = DaCodigoFormacaoAcademica(AlunoIdent.Codigo_Nivel_Mae, _ListaFormacaoAcademica)
+                            If AlunoIdent.Codigo_Socio_MaeHasValue Then ProfissaoEEMae = DaCodigoProfissao(AlunoIdent.Codigo_Socio_Mae, _ListaProfissao)
+                            If AlunoIdent.Id_SituacaoEmp_MaeHasValue Then SitEmpEEMae = DaCodigoSituacaoEmprego(AlunoIdent.Id_SituacaoEmp_Mae, _ListaSitEmprego)
                         End If
 
                         ' Dados das moradas
@@ -321,7 +321,7 @@ Namespace GLOBAL_
                         ' Without a residence parish all three codes stay "0". Otherwise CodAEsc0
                         ' takes the first 4 characters and CodMuni the first 2. For example,
                         ' "110601" gives "1106" and "11".
-                        If AlunoIdent.Id_Freguesia_Residencia IsNot Nothing Then
+                        If AlunoIdent.Id_Freguesia_ResidenciaHasValue Then
 
                             Cod_DGEEC = UtilServ.DaCodFreguesia(AlunoIdent.Id_Freguesia_Residencia, _ListaFreguesias)
                             CodAEsc0 = Mid(Cod_DGEEC, 1, 4)
@@ -344,7 +344,7 @@ Namespace GLOBAL_
                         Dim EntSubsidio As Integer = 0
                         Dim NumSubsidio As String = ""
 
-                        If AlunoIdent.SubsidioEntidade IsNot Nothing Then EntSubsidio = AlunoIdent.SubsidioEntidade
+                        If AlunoIdent.SubsidioEntidadeHasValue Then EntSubsidio = AlunoIdent.SubsidioEntidade
                         ' SubsidioNumero is copied as is, even when SubsidioEntidade is null.
                         NumSubsidio = AlunoIdent.SubsidioNumero
 

@@ -6,6 +6,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 Imports BriteRix
+Imports DALIDENT = InovarDal.DALIDENT
 Imports BriteRix.DAL
 Imports System.Linq
 Imports TalroZo.DALDTOs

@@ -424,7 +424,7 @@ Partial Public Class ExportacaoMISIService
                     ' against 1 to 5 and N_Benef is numeric and exactly 9 characters long.
                     Dim Ass_Social_Code As String = "999999999"
 
-                    If IsIn(identAluno.Id_Servico_Social, {1, 2, 3, 4, 5}) _
+                    If identAluno.Id_Servico_Social.IsIn({1, 2, 3, 4, 5}) _
                         AndAlso IsNumeric(identAluno.N_Benef) AndAlso identAluno.N_Benef.Length() = 9 Then
                         Ass_Social_Code = Left(identAluno.N_Benef, 9)
                     End If

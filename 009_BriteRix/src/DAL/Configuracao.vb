@@ -625,6 +625,50 @@ Namespace DAL
                 colvarProfessorPodeMudarModuloSumario.IsReadOnly = False
                 tblSchema.Columns.Add(colvarProfessorPodeMudarModuloSumario)
 
+                Dim colvarAnoCurricular123 As TableSchema.TableColumn = New TableSchema.TableColumn(tblSchema)
+                colvarAnoCurricular123.ColumnName = "AnoCurricular123"
+                colvarAnoCurricular123.DataType = DbType.Boolean
+                colvarAnoCurricular123.MaxLength = 0
+                colvarAnoCurricular123.AutoIncrement = False
+                colvarAnoCurricular123.IsNullable = True
+                colvarAnoCurricular123.IsPrimaryKey = False
+                colvarAnoCurricular123.IsForeignKey = False
+                colvarAnoCurricular123.IsReadOnly = False
+                tblSchema.Columns.Add(colvarAnoCurricular123)
+
+                Dim colvarNotificacaoLimiteFaltas As TableSchema.TableColumn = New TableSchema.TableColumn(tblSchema)
+                colvarNotificacaoLimiteFaltas.ColumnName = "NotificacaoLimiteFaltas"
+                colvarNotificacaoLimiteFaltas.DataType = DbType.Boolean
+                colvarNotificacaoLimiteFaltas.MaxLength = 0
+                colvarNotificacaoLimiteFaltas.AutoIncrement = False
+                colvarNotificacaoLimiteFaltas.IsNullable = True
+                colvarNotificacaoLimiteFaltas.IsPrimaryKey = False
+                colvarNotificacaoLimiteFaltas.IsForeignKey = False
+                colvarNotificacaoLimiteFaltas.IsReadOnly = False
+                tblSchema.Columns.Add(colvarNotificacaoLimiteFaltas)
+
+                Dim colvarUsaObjetivosDeAvaliacao As TableSchema.TableColumn = New TableSchema.TableColumn(tblSchema)
+                colvarUsaObjetivosDeAvaliacao.ColumnName = "UsaObjetivosDeAvaliacao"
+                colvarUsaObjetivosDeAvaliacao.DataType = DbType.Boolean
+                colvarUsaObjetivosDeAvaliacao.MaxLength = 0
+                colvarUsaObjetivosDeAvaliacao.AutoIncrement = False
+                colvarUsaObjetivosDeAvaliacao.IsNullable = True
+                colvarUsaObjetivosDeAvaliacao.IsPrimaryKey = False
+                colvarUsaObjetivosDeAvaliacao.IsForeignKey = False
+                colvarUsaObjetivosDeAvaliacao.IsReadOnly = False
+                tblSchema.Columns.Add(colvarUsaObjetivosDeAvaliacao)
+
+                Dim colvarTipoMXPortaria235 As TableSchema.TableColumn = New TableSchema.TableColumn(tblSchema)
+                colvarTipoMXPortaria235.ColumnName = "TipoMXPortaria235"
+                colvarTipoMXPortaria235.DataType = DbType.Int32
+                colvarTipoMXPortaria235.MaxLength = 0
+                colvarTipoMXPortaria235.AutoIncrement = False
+                colvarTipoMXPortaria235.IsNullable = True
+                colvarTipoMXPortaria235.IsPrimaryKey = False
+                colvarTipoMXPortaria235.IsForeignKey = False
+                colvarTipoMXPortaria235.IsReadOnly = False
+                tblSchema.Columns.Add(colvarTipoMXPortaria235)
+
                 ' Schema returns BaseSchema and rebuilds only when it is Nothing. The table is
                 ' registered under "D_Configuracao" so queries built from this provider can find
                 ' it by name.
@@ -1212,6 +1256,36 @@ Namespace DAL
             End Set
         End Property
 
+        <XmlAttribute("TipoMXPortaria235")> _
+        Public Property TipoMXPortaria235() As Integer
+            Get
+                Dim varResult As Integer?
+                varResult = GetColumnValue(Of Integer?)(Columns.TipoMXPortaria235)
+                Return If(varResult Is Nothing, 0, CType(varResult, Integer))
+            End Get
+            Set
+                SetColumnValue(Columns.TipoMXPortaria235, Value)
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' True writes 0 only when the column is null. False clears it to null.
+        ''' </summary>
+        <XmlIgnore()> _
+        Public Property TipoMXPortaria235HasValue() As Boolean
+            Get
+                Return If(GetColumnValue(Of Integer?)(Columns.TipoMXPortaria235).HasValue, True, False)
+            End Get
+            Set
+                Dim varResult As Integer? = GetColumnValue(Of Integer?)(Columns.TipoMXPortaria235)
+                If Value = False Then
+                    SetColumnValue(Columns.TipoMXPortaria235, Nothing)
+                ElseIf Value = True And varResult Is Nothing Then
+                    SetColumnValue(Columns.TipoMXPortaria235, CInt(0))
+                End If
+            End Set
+        End Property
+
         <XmlAttribute("SumariosPorHoraInicioFim")> _
         Public Property SumariosPorHoraInicioFim() As Boolean
             Get
@@ -1347,6 +1421,87 @@ Namespace DAL
                     SetColumnValue(Columns.UsarGamaIPs, Nothing)
                 ElseIf Value = True And varResult Is Nothing Then
                     SetColumnValue(Columns.UsarGamaIPs, False)
+                End If
+            End Set
+        End Property
+
+        <XmlAttribute("UsaObjetivosDeAvaliacao")> _
+        Public Property UsaObjetivosDeAvaliacao() As Boolean
+            Get
+                Dim varResult As Boolean?
+                varResult = GetColumnValue(Of Boolean?)(Columns.UsaObjetivosDeAvaliacao)
+                Return If(varResult Is Nothing, False, CType(varResult, Boolean))
+            End Get
+            Set
+                SetColumnValue(Columns.UsaObjetivosDeAvaliacao, Value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property UsaObjetivosDeAvaliacaoHasValue() As Boolean
+            Get
+                Return If(GetColumnValue(Of Boolean?)(Columns.UsaObjetivosDeAvaliacao).HasValue, True, False)
+            End Get
+            Set
+                Dim varResult As Boolean? = GetColumnValue(Of Boolean?)(Columns.UsaObjetivosDeAvaliacao)
+                If Value = False Then
+                    SetColumnValue(Columns.UsaObjetivosDeAvaliacao, Nothing)
+                ElseIf Value = True And varResult Is Nothing Then
+                    SetColumnValue(Columns.UsaObjetivosDeAvaliacao, False)
+                End If
+            End Set
+        End Property
+
+        <XmlAttribute("NotificacaoLimiteFaltas")> _
+        Public Property NotificacaoLimiteFaltas() As Boolean
+            Get
+                Dim varResult As Boolean?
+                varResult = GetColumnValue(Of Boolean?)(Columns.NotificacaoLimiteFaltas)
+                Return If(varResult Is Nothing, False, CType(varResult, Boolean))
+            End Get
+            Set
+                SetColumnValue(Columns.NotificacaoLimiteFaltas, Value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property NotificacaoLimiteFaltasHasValue() As Boolean
+            Get
+                Return If(GetColumnValue(Of Boolean?)(Columns.NotificacaoLimiteFaltas).HasValue, True, False)
+            End Get
+            Set
+                Dim varResult As Boolean? = GetColumnValue(Of Boolean?)(Columns.NotificacaoLimiteFaltas)
+                If Value = False Then
+                    SetColumnValue(Columns.NotificacaoLimiteFaltas, Nothing)
+                ElseIf Value = True And varResult Is Nothing Then
+                    SetColumnValue(Columns.NotificacaoLimiteFaltas, False)
+                End If
+            End Set
+        End Property
+
+        <XmlAttribute("AnoCurricular123")> _
+        Public Property AnoCurricular123() As Boolean
+            Get
+                Dim varResult As Boolean?
+                varResult = GetColumnValue(Of Boolean?)(Columns.AnoCurricular123)
+                Return If(varResult Is Nothing, False, CType(varResult, Boolean))
+            End Get
+            Set
+                SetColumnValue(Columns.AnoCurricular123, Value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property AnoCurricular123HasValue() As Boolean
+            Get
+                Return If(GetColumnValue(Of Boolean?)(Columns.AnoCurricular123).HasValue, True, False)
+            End Get
+            Set
+                Dim varResult As Boolean? = GetColumnValue(Of Boolean?)(Columns.AnoCurricular123)
+                If Value = False Then
+                    SetColumnValue(Columns.AnoCurricular123, Nothing)
+                ElseIf Value = True And varResult Is Nothing Then
+                    SetColumnValue(Columns.AnoCurricular123, False)
                 End If
             End Set
         End Property
@@ -2089,6 +2244,12 @@ Namespace DAL
             End Get
         End Property
 
+        Public Shared ReadOnly Property TipoMXPortaria235Column() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(49)
+            End Get
+        End Property
+
         Public Shared ReadOnly Property SumariosPorHoraInicioFimColumn() As TableSchema.TableColumn
             Get
                 Return Schema.Columns(24)
@@ -2116,6 +2277,24 @@ Namespace DAL
         Public Shared ReadOnly Property UsarGamaIPsColumn() As TableSchema.TableColumn
             Get
                 Return Schema.Columns(28)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property UsaObjetivosDeAvaliacaoColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(48)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property NotificacaoLimiteFaltasColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(47)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property AnoCurricular123Column() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(46)
             End Get
         End Property
 
@@ -2271,11 +2450,15 @@ Namespace DAL
             Public Shared MostraLicencaNosRelatorios As String = "MostraLicencaNosRelatorios"
             Public Shared ProfessorPodeApagarSumario As String = "ProfessorPodeApagarSumario"
             Public Shared NumMinutosUmTempo As String = "NumMinutosUmTempo"
+            Public Shared TipoMXPortaria235 As String = "TipoMXPortaria235"
             Public Shared SumariosPorHoraInicioFim As String = "SumariosPorHoraInicioFim"
             Public Shared OrdemPautasAlfabetica As String = "OrdemPautasAlfabetica"
             Public Shared NumeroMaximoDiasParaFazerSumario As String = "NumeroMaximoDiasParaFazerSumario"
             Public Shared FaltasRecupParaLimiteFaltas As String = "FaltasRecupParaLimiteFaltas"
             Public Shared UsarGamaIPs As String = "UsarGamaIPs"
+            Public Shared UsaObjetivosDeAvaliacao As String = "UsaObjetivosDeAvaliacao"
+            Public Shared NotificacaoLimiteFaltas As String = "NotificacaoLimiteFaltas"
+            Public Shared AnoCurricular123 As String = "AnoCurricular123"
             Public Shared SumariosPeloHorario As String = "SumariosPeloHorario"
             Public Shared ProfessorPodeApagarFaltas As String = "ProfessorPodeApagarFaltas"
             Public Shared PortaSMTP As String = "PortaSMTP"

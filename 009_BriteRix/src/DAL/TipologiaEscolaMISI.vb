@@ -75,6 +75,17 @@ Namespace DAL
 				colvarPk_TipologiaEscolaMISI.IsReadOnly = False
 				schema.Columns.Add(colvarPk_TipologiaEscolaMISI)
 
+				Dim colvarCodigoMISI As New TableSchema.TableColumn(schema)
+				colvarCodigoMISI.ColumnName = "CodigoMISI"
+				colvarCodigoMISI.DataType = DbType.Int32
+				colvarCodigoMISI.MaxLength = 0
+				colvarCodigoMISI.AutoIncrement = False
+				colvarCodigoMISI.IsNullable = True
+				colvarCodigoMISI.IsPrimaryKey = False
+				colvarCodigoMISI.IsForeignKey = False
+				colvarCodigoMISI.IsReadOnly = False
+				schema.Columns.Add(colvarCodigoMISI)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProvider").AddSchema("D_TipologiaEscolaMISI", schema)
 			End If
@@ -96,6 +107,36 @@ Namespace DAL
 				SetColumnValue(Columns.Pk_TipologiaEscolaMISI, value)
 			End Set
 		End Property
+
+		<XmlAttribute("CodigoMISI")> _
+		Public Property CodigoMISI() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoMISI)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.CodigoMISI, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CodigoMISIHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoMISI) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoMISI)
+				If Not value Then
+					SetColumnValue(Columns.CodigoMISI, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CodigoMISI, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -105,12 +146,19 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property CodigoMISIColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_TipologiaEscolaMISI As String = "PK_TipologiaEscolaMISI"
+			Public Shared CodigoMISI As String = "CodigoMISI"
 		End Structure
 #End Region
 	End Class

@@ -1122,6 +1122,17 @@ Namespace DALIDENT
 				colvarValidadeDocIdent.IsReadOnly = False
 				schema.Columns.Add(colvarValidadeDocIdent)
 
+				Dim colvarNumUnicoMISI As New TableSchema.TableColumn(schema)
+				colvarNumUnicoMISI.ColumnName = "NumUnicoMISI"
+				colvarNumUnicoMISI.DataType = DbType.String
+				colvarNumUnicoMISI.MaxLength = 0
+				colvarNumUnicoMISI.AutoIncrement = False
+				colvarNumUnicoMISI.IsNullable = True
+				colvarNumUnicoMISI.IsPrimaryKey = False
+				colvarNumUnicoMISI.IsForeignKey = False
+				colvarNumUnicoMISI.IsReadOnly = False
+				schema.Columns.Add(colvarNumUnicoMISI)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("I_IdentAluno", schema)
 			End If
@@ -3213,6 +3224,16 @@ Namespace DALIDENT
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("NumUnicoMISI")> _
+		Public Property NumUnicoMISI() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.NumUnicoMISI)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.NumUnicoMISI, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -3792,6 +3813,12 @@ Namespace DALIDENT
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property NumUnicoMISIColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(96)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -3893,6 +3920,7 @@ Namespace DALIDENT
 			Public Shared Telemovel_Pai As String = "Telemovel_Pai"
 			Public Shared Tempo_Percurso As String = "Tempo_Percurso"
 			Public Shared ValidadeDocIdent As String = "ValidadeDocIdent"
+			Public Shared NumUnicoMISI As String = "NumUnicoMISI"
 		End Structure
 #End Region
 	End Class

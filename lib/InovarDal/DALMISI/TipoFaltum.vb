@@ -99,7 +99,7 @@ Namespace DALMISI
 
 				Dim colvarTipoFalta As New TableSchema.TableColumn(schema)
 				colvarTipoFalta.ColumnName = "TipoFalta"
-				colvarTipoFalta.DataType = DbType.String
+				colvarTipoFalta.DataType = DbType.Int32
 				colvarTipoFalta.MaxLength = 0
 				colvarTipoFalta.AutoIncrement = False
 				colvarTipoFalta.IsNullable = True
@@ -151,12 +151,32 @@ Namespace DALMISI
 		End Property
 
 		<XmlAttribute("TipoFalta")> _
-		Public Property TipoFalta() As String
+		Public Property TipoFalta() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.TipoFalta)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoFalta)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.TipoFalta, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TipoFaltaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoFalta) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoFalta)
+				If Not value Then
+					SetColumnValue(Columns.TipoFalta, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.TipoFalta, 0)
+				End If
 			End Set
 		End Property
 #End Region

@@ -131,6 +131,28 @@ Namespace DAL
 				colvarUsarGamaIPs.IsReadOnly = False
 				schema.Columns.Add(colvarUsarGamaIPs)
 
+				Dim colvarOrdemPautasAlfabetica As New TableSchema.TableColumn(schema)
+				colvarOrdemPautasAlfabetica.ColumnName = "OrdemPautasAlfabetica"
+				colvarOrdemPautasAlfabetica.DataType = DbType.Boolean
+				colvarOrdemPautasAlfabetica.MaxLength = 0
+				colvarOrdemPautasAlfabetica.AutoIncrement = False
+				colvarOrdemPautasAlfabetica.IsNullable = True
+				colvarOrdemPautasAlfabetica.IsPrimaryKey = False
+				colvarOrdemPautasAlfabetica.IsForeignKey = False
+				colvarOrdemPautasAlfabetica.IsReadOnly = False
+				schema.Columns.Add(colvarOrdemPautasAlfabetica)
+
+				Dim colvarNumMinutosUmTempo As New TableSchema.TableColumn(schema)
+				colvarNumMinutosUmTempo.ColumnName = "NumMinutosUmTempo"
+				colvarNumMinutosUmTempo.DataType = DbType.Int32
+				colvarNumMinutosUmTempo.MaxLength = 0
+				colvarNumMinutosUmTempo.AutoIncrement = False
+				colvarNumMinutosUmTempo.IsNullable = True
+				colvarNumMinutosUmTempo.IsPrimaryKey = False
+				colvarNumMinutosUmTempo.IsForeignKey = False
+				colvarNumMinutosUmTempo.IsReadOnly = False
+				schema.Columns.Add(colvarNumMinutosUmTempo)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderInovarRecorrente").AddSchema("D_Configuracao", schema)
 			End If
@@ -302,6 +324,66 @@ Namespace DAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("OrdemPautasAlfabetica")> _
+		Public Property OrdemPautasAlfabetica() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdemPautasAlfabetica)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.OrdemPautasAlfabetica, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property OrdemPautasAlfabeticaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdemPautasAlfabetica) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.OrdemPautasAlfabetica)
+				If Not value Then
+					SetColumnValue(Columns.OrdemPautasAlfabetica, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.OrdemPautasAlfabetica, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumMinutosUmTempo")> _
+		Public Property NumMinutosUmTempo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumMinutosUmTempo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumMinutosUmTempo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumMinutosUmTempoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumMinutosUmTempo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumMinutosUmTempo)
+				If Not value Then
+					SetColumnValue(Columns.NumMinutosUmTempo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumMinutosUmTempo, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -341,6 +423,18 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property OrdemPautasAlfabeticaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumMinutosUmTempoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -352,6 +446,8 @@ Namespace DAL
 			Public Shared NumeroNaPautaProcesso As String = "NumeroNaPautaProcesso"
 			Public Shared TotalFaltasPorAnoLectivo As String = "TotalFaltasPorAnoLectivo"
 			Public Shared UsarGamaIPs As String = "UsarGamaIPs"
+			Public Shared OrdemPautasAlfabetica As String = "OrdemPautasAlfabetica"
+			Public Shared NumMinutosUmTempo As String = "NumMinutosUmTempo"
 		End Structure
 #End Region
 	End Class

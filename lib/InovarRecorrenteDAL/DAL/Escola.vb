@@ -77,7 +77,7 @@ Namespace DAL
 
 				Dim colvarCodigoEscola As New TableSchema.TableColumn(schema)
 				colvarCodigoEscola.ColumnName = "CodigoEscola"
-				colvarCodigoEscola.DataType = DbType.String
+				colvarCodigoEscola.DataType = DbType.Int32
 				colvarCodigoEscola.MaxLength = 0
 				colvarCodigoEscola.AutoIncrement = False
 				colvarCodigoEscola.IsNullable = True
@@ -120,12 +120,32 @@ Namespace DAL
 		End Property
 
 		<XmlAttribute("CodigoEscola")> _
-		Public Property CodigoEscola() As String
+		Public Property CodigoEscola() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.CodigoEscola)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoEscola)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CodigoEscola, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CodigoEscolaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoEscola) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CodigoEscola)
+				If Not value Then
+					SetColumnValue(Columns.CodigoEscola, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CodigoEscola, 0)
+				End If
 			End Set
 		End Property
 

@@ -20,4 +20,17 @@ Namespace API.SIGEWeb
         Apoios = 2
     End Enum
 
+    ''' <summary>
+    ''' The day of a timetable cell, numbered like System.DayOfWeek (Domingo = 0).
+    ''' </summary>
+    Public Enum DiaSemana
+        Domingo = 0
+        Segunda = 1
+        Terca = 2
+        Quarta = 3
+        Quinta = 4
+        Sexta = 5
+        Sabado = 6
+    End Enum
+
 End Namespace

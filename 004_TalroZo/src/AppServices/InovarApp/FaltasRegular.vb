@@ -15,7 +15,7 @@ Namespace AppServices.InovarApp
         Private Shared Function SaveFaltasSemValidacoes(faltas As List(Of TalroZo.AppServices.Models.AlunoFaltas), user As String, ip As String) As ValidationResult
             Dim dtoFaltas = AppServices.Models.AlunoFaltas.ToDTOAlunoFaltas(faltas)
 
-            Dim saveOK = FaltasSumariosNormal.SaveFaltas(dtoFaltas, user, ip, InovarAppHelper.GetConfigsRegular(1).VeSeAlunoJaTemSumario)
+            Dim saveOK = FaltasSumariosNormal.SaveFaltas(dtoFaltas, user, ip, GalmelioApp.GalmelioAppHelper.GetConfigsRegular(1).VeSeAlunoJaTemSumario)
             Dim msg = ""
             If (Not saveOK) Then
                 msg = "Não foi possível gravar as faltas."
@@ -179,7 +179,7 @@ Namespace AppServices.InovarApp
                 Dim msg = "O utilizador não tem permissões para aceder a esta funcionalidade."
                 Return ValidationResult(Of List(Of AppServices.Models.AlunoFaltas)).NotValidResult(msg, faltasModels)
             End If
-            Dim configs = InovarAppHelper.GetConfigsRegular(1)
+            Dim configs = GalmelioApp.GalmelioAppHelper.GetConfigsRegular(1)
             Dim Config_DTPodeJustificarFaltasTodosPeriodos = configs.DTPodeJustificarFaltasTodosPeriodos
 
             If (isUserDT AndAlso Not Config_DTPodeJustificarFaltasTodosPeriodos) Then
@@ -206,7 +206,7 @@ Namespace AppServices.InovarApp
             Dim isUserDT As Boolean = turmaService.VerificaDirectorTumaDaTurma(idTurma, idProf)
             Dim faltas = GetFaltasTurma(anoLetivo, idTurma, aplicacao, dataInicio, dataFim, aulas, atividades, apoios, Nothing, ip, idProf, Not isUserDT)
 
-            Dim configs = InovarAppHelper.GetConfigsRegular(1)
+            Dim configs = GalmelioApp.GalmelioAppHelper.GetConfigsRegular(1)
             Dim Config_DTPodeJustificarFaltasTodosPeriodos = configs.DTPodeJustificarFaltasTodosPeriodos
             Dim userTemPermissoes = If(isAdmin, True, isUserDT)
             For Each f In faltas

@@ -25,7 +25,7 @@ Public Class SumariosAtividadesProfessor
 
         If temProfissional Then
             AnoLetivoProfissional = GLOBAL_.AnoLetivoService.GetAnoLectivoAtivo(idEscola, ModalidadeDeEnsino.Profissional, MilaLia.Core.[Shared].AppItem.Profissional)
-            ProfissionalAnoCurricular = InovarAppHelper.GetConfigsProfissional(1).AnoCurricular123
+            ProfissionalAnoCurricular = GalmelioApp.GalmelioAppHelper.GetConfigsProfissional(1).AnoCurricular123
         End If
 
         Dim temRecorrente As Boolean = SubSistema.TemRecorrente
@@ -96,7 +96,7 @@ Public Class SumariosAtividadesProfessor
                 ' The first detail names the whole unit, while listaDetalhes keeps every class and
                 ' shift pair of a joint or grouped unit.
                 Dim detalhe = wUnitAux.Detalhes(0)
-                Dim modalidade = InovarAppHelper.GetModalidadeFromAppItem(detalhe.TipoAplicacao)
+                Dim modalidade = GalmelioApp.GalmelioAppHelper.GetModalidadeFromAppItem(detalhe.TipoAplicacao)
                 Dim turma As String = detalhe.NomeAno & detalhe.NomeTurma
                 Dim disciplina As String = wUnitAux.TextoApresentar
 

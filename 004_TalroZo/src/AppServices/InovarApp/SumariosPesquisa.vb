@@ -146,7 +146,7 @@ Public Class SumariosPesquisa
     ''' </summary>
     Friend Shared Function GetSumariosAulasProfissional(inicio As Date, fim As Date, idsOfertasTurnos As List(Of HorarioDocenteConjuntoTurmasAgrupadas), idTurma As Integer, idDiscip As Integer, idProf As Integer) As List(Of SumarioPesquisaResult)
 
-        Dim configs = InovarAppHelper.GetConfigsProfissional(MilaLia.Core.Shared.BdItem.Profissional)
+        Dim configs = GalmelioApp.GalmelioAppHelper.GetConfigsProfissional(MilaLia.Core.Shared.BdItem.Profissional)
         Dim isOrdemNaturalModulos = configs.ConfigOrdemNAturalModulos
 
         Dim profissionalDao = New BriteRix.DAL.ProfessorWebServise()

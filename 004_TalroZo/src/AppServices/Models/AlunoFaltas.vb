@@ -21,13 +21,13 @@ Namespace AppServices.Models
         Public Property DisabledMessage As String
         Public Property Transferido As Boolean
         Public Property EF_EscObrigatoria As Boolean
-        Public Property Modalidade As DTOs.ModalidadeDeEnsino
+        Public Property Modalidade As ModalidadeDeEnsino
         Public Property IdMatricula As Integer
         Public Property IdLinhaMatricula As Integer
         Public Property IdModulo As Integer
         Public Property IdTurma As Integer
         Public Property IdTempoLetivo As Integer
-        Public Property TipoAtividade As DTOs.FaltaTipoAtividade
+        Public Property TipoAtividade As FaltaTipoAtividade
         Public Property IdAtividade As Integer
         Public Property IdAtividadeProfessor As Integer
         Public Property IdMotivo As Integer?
