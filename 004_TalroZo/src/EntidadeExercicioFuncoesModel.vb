@@ -1,3 +1,4 @@
+Imports TalroZo.SIOEService
 Imports MilaLia.Core.Extensions
 
 ''' <summary>

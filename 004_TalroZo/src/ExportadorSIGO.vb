@@ -204,7 +204,7 @@ Public Class ExportadorSIGO
         ' empty Nacionalidade, which also ends up as NACIO_OUTRA.
         If Not paisesSIGO.Contains(siglaPais) Then
             sigla = NACIO_OUTRA
-            outro = pais.ayco
+            outro = pais.Nacionalidade
         End If
         Return Tuple.Create(sigla, outro)
     End Function
@@ -415,7 +415,7 @@ Public Class ExportadorSIGO
         ' With a school given, Recurrent is offered only if that school's code equals that of
         ' Escola(1). Without a school it is always offered.
         If Not (FKEscola = 0) Then
-            Dim escolaRecorrente = New Escola(1)
+            Dim escolaRecorrente = New InovarRecorrenteDAL.DAL.Escola(1)
             Dim escola As EscolasAgrupamento = New EscolasAgrupamento(FKEscola)
             If escola.CodigoEscola = escolaRecorrente.CodigoEscola Then
                 anos.Add(Tuple.Create(Of Integer, String)(ID_ANO_RECORRENTE, "Recorrente"))

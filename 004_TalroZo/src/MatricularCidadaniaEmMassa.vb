@@ -1,5 +1,6 @@
 Imports MilaLia.Core
 Imports MilaLia.Core.[Shared]
+Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.SQL
 Imports System.Data.SqlClient
 

@@ -188,7 +188,7 @@ Public Class SIOEEnvioFichasService
                     ' A missing error list becomes an empty list rather than Nothing.
                     f.ErrosSIOE = If(resposta?.Erros, New SIOEServiceError() {}).Select(Function(e) String.Format("{0} - {1}", e.Codigo, e.Mensagem)).ToList
                     ' A Nothing response is counted as an error in the register, not as sent.
-                    f.Estado = If(resposta IsNot Nothing AndAlso resposta.Sucesso, SIOEEstadoFicha.Enviada, SIOEEstadoFicha.ErroNoSIOE)
+                    f.Estado = If(resposta IsNot Nothing AndAlso resposta.Sucesso, SIOEEstadoFicha.EnviadaOK, SIOEEstadoFicha.Rejeitada)
 
                 Catch ex As Exception
                     f.Estado = SIOEEstadoFicha.Excecao
@@ -263,7 +263,7 @@ Public Class SIOEEnvioFichasService
             ' O pedido/resposta SIOE são opcionais
             If f.Pedido IsNot Nothing Then ficheiros(prefixo & "pedido.xml") = f.Pedido
             If f.Resposta IsNot Nothing Then ficheiros(prefixo & "resposta.xml") = f.Resposta
-            ficheiros(prefixo & "dados.json") = JsonConvert.SerializeObject(New With {.Erros = f.Convertida.Erros, .Avisos = f.Convertida.Avisos, .Conversoes = f.Convertida.Conversoes, .DadosExcel = f.Convertida.Origem}, Formatting.Indented)
+            ficheiros(prefixo & "dados.json") = JsonConvert.SerializeObject(New With {.Erros = f.Convertida.Erros, .Avisos = f.Convertida.Avisos, .Conversoes = f.Convertida.Conversoes, .DadosExcel = f.Convertida.Origem}, Newtonsoft.Json.Formatting.Indented)
         Next
 
         ' Nome do pacote e criação da pasta

@@ -94,7 +94,7 @@ Partial Public Class SIOEService
             ' An unknown nationality gives an empty Sigla rather than an error.
             Dim siglaNacionalidade = If(hashNacionalidade.ContainsKey(nacionalidade), hashNacionalidade.Item(nacionalidade).Sigla, "")
 
-            result.Item(idPessoal).Add(New ProtecaoSocialModel() With {
+            result.Item(idPessoal).Add(New TrabalhadorModel.ProtecaoSocialModel() With {
                 .NIF = nif,
                 .SiglaNacionalidade = siglaNacionalidade,
                 .RegimeReformaProtecaoSocialAplicado = descontoTitulo,

@@ -1,3 +1,5 @@
+Imports MilaLia.Core.Extensions.Collections
+
 Partial Public Class SIOEService
 
 #Region "inner classes"

@@ -226,4 +226,21 @@ Public Class SIOESyncProxy
         End Using
     End Function
 
+    ''' <summary>
+    ''' Closes a client's channel; a channel that faulted (or fails to close) is aborted instead.
+    ''' Nothing is ignored.
+    ''' </summary>
+    Public Shared Sub Fechar(cliente As ServiceModel.ICommunicationObject)
+        If cliente Is Nothing Then Return
+        Try
+            If cliente.State = ServiceModel.CommunicationState.Faulted Then
+                cliente.Abort()
+            ElseIf cliente.State <> ServiceModel.CommunicationState.Closed Then
+                cliente.Close()
+            End If
+        Catch ex As Exception
+            cliente.Abort()
+        End Try
+    End Sub
+
 End Class

@@ -46,7 +46,7 @@ Public Class TrabalhadorModel
         End Function
 
         Public Function GetNacionalidade() As String
-            Return Nacionalidade.Descricao
+            Return Nacionalidade.Nacionalidade
         End Function
 
         Public Function GetNIF() As String

@@ -34,7 +34,7 @@ Namespace Angola
 
         Public MustOverride Sub GravarAvaliacaoMatricula(matriculaId As Integer, periodo As Integer, professorId As Integer, notas As List(Of TAvaliacaoDisciplina), user As String, ip As String)
 
-        Public MustOverride Function GetDisciplinaAvaliar(av1 As MilaLia.Avaliacoes.V3.Avaliacao, av2 As MilaLia.Avaliacoes.V3.Avaliacao, av3 As MilaLia.Avaliacoes.V3.Avaliacao, dtFaltas1 As DataTable, dtFaltas2 As DataTable, dtFaltas3 As DataTable, idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer, disciplina As String, componente As String) As DisciplinaAvaliar
+        Public MustOverride Function GetDisciplinaAvaliar(av1 As MilaLia.Avaliacoes.V3.Avaliacao, av2 As MilaLia.Avaliacoes.V3.Avaliacao, av3 As MilaLia.Avaliacoes.V3.Avaliacao, dtFaltas1 As DataTable, dtFaltas2 As DataTable, dtFaltas3 As DataTable, idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer, disciplina As String, componente As String) As DisciplinaAvaliar Implements IAvaliacao.GetDisciplinaAvaliar
 
         ''' <summary>
         ''' The student and class are taken from the enrolment, so the enrolment must exist.

@@ -1,3 +1,4 @@
+Imports i9.Services
 Imports InovarDal.DataStructs
 
 Namespace Consulta

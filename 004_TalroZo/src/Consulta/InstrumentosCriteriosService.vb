@@ -1,3 +1,4 @@
+Imports i9.Services
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.[Shared]

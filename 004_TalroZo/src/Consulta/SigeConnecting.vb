@@ -1,3 +1,4 @@
+Imports i9.Services
 Imports InovarDal
 Imports TalroZo.GLOBAL_.UtilService
 

@@ -94,7 +94,7 @@ Partial Public Class ExportacaoMISIService
 
     Private Function VerificarAnoDaMatriculaEm2009(pkAluno As Integer) As Matricula20092010
         Dim serviceAluno As New AlunoService
-        Dim anos As List(Of DTOPercursoEscolarAluno) = serviceAluno.DaListaPercursoEscolarAluno(pkAluno)
+        Dim anos = serviceAluno.DaListaPercursoEscolarAluno(pkAluno)
 
         ' If the history holds several 2009 entries, only the first in list order is used.
         Dim anoLectivo2009 = anos.FirstOrDefault(Function(x) x.AnoLectivo_Inteiro = 2009)

@@ -477,7 +477,7 @@ Namespace GLOBAL_
                         ' truncates when the value is longer, so here it returns the value
                         ' unchanged.
                         Dim Num_Benef As String = "999999999"
-                        If IsIn(AlunoIdent.Id_Servico_Social, New Integer() {1, 2, 3, 4, 5}) AndAlso IsNumeric(AlunoIdent.N_Benef) AndAlso AlunoIdent.N_Benef.Length = 9 Then
+                        If AlunoIdent.Id_Servico_Social.IsIn(New Integer() {1, 2, 3, 4, 5}) AndAlso IsNumeric(AlunoIdent.N_Benef) AndAlso AlunoIdent.N_Benef.Length = 9 Then
                             Num_Benef = Left(AlunoIdent.N_Benef, 9)
                         End If
 

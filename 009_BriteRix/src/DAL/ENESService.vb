@@ -470,6 +470,13 @@ Public Class ENESService
     End Function
 
     Public Sub GuardaNInterno(ByVal n As NumeroInternoENE)
+        GuardaNInterno(n, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' As GuardaNInterno(n), recording user as the author of the change when one is given.
+    ''' </summary>
+    Public Sub GuardaNInterno(ByVal n As NumeroInternoENE, ByVal user As String)
         ' A new entity has key 0, so Save adds a row; otherwise the existing row is loaded and its
         ' three fields overwritten.
         Dim NInterno As New NumeroInternoENE(n.Pk_NumeroInternoEnes)
@@ -477,7 +484,7 @@ Public Class ENESService
         NInterno.Fk_Aluno = n.Fk_Aluno
         NInterno.AnoLectivo = n.AnoLectivo
 
-        NInterno.Save()
+        If user Is Nothing Then NInterno.Save() Else NInterno.Save(user)
 
     End Sub
 

@@ -75,6 +75,17 @@ Namespace DALENSINOBASICO
 				colvarPk_ParametroAvaliacao.IsReadOnly = False
 				schema.Columns.Add(colvarPk_ParametroAvaliacao)
 
+				Dim colvarParametro As New TableSchema.TableColumn(schema)
+				colvarParametro.ColumnName = "Parametro"
+				colvarParametro.DataType = DbType.String
+				colvarParametro.MaxLength = 0
+				colvarParametro.AutoIncrement = False
+				colvarParametro.IsNullable = True
+				colvarParametro.IsPrimaryKey = False
+				colvarParametro.IsForeignKey = False
+				colvarParametro.IsReadOnly = False
+				schema.Columns.Add(colvarParametro)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("C_ParametroAvaliacao", schema)
 			End If
@@ -96,6 +107,16 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.Pk_ParametroAvaliacao, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Parametro")> _
+		Public Property Parametro() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Parametro)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Parametro, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -105,12 +126,19 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property ParametroColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_ParametroAvaliacao As String = "PK_ParametroAvaliacao"
+			Public Shared Parametro As String = "Parametro"
 		End Structure
 #End Region
 	End Class

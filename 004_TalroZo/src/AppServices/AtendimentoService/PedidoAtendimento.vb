@@ -1,3 +1,4 @@
+Imports i9.Services
 Namespace AppServices.AtendimentoService
 Public Class PedidoAtendimento
 

@@ -1,4 +1,5 @@
 Imports TalroZo.AppServices.Models
+Imports Ficheiro = TalroZo.AppServices.Models.Ficheiro
 Imports TalroZo.DALDTOs
 Imports MilaLia.Core.Extensions
 Imports TalroZo.AppServices.InovarApp

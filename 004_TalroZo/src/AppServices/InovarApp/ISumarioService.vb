@@ -1,4 +1,3 @@
-Imports System.IO
 Imports TalroZo.AppServices.Models
 
 Namespace AppServices.InovarApp

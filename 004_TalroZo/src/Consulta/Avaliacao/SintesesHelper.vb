@@ -1,3 +1,4 @@
+Imports i9.Services
 Imports Newtonsoft
 Imports Newtonsoft.Json
 
@@ -24,7 +25,6 @@ Namespace Consulta.Avaliacao
         Public Function GetSintese(ByVal matriculaId As Integer, ByVal turmaId As Integer, ByVal tipoEnsino As Enumeracoes.TiposEnsino, ByVal periodo As ConsultasService.Momento, intercalar As Boolean) As Sinteses.SinteseApreciacao
 
             Dim sinteses As New Sinteses
-            Dim consultasProfissional As New AvaliacaoProfissionalService
 
             If tipoEnsino = Enumeracoes.TiposEnsino.Profissional Then
 

@@ -1,3 +1,4 @@
+Imports i9.Services
 Imports TalroZo.Consulta
 Imports TalroZo.Semestres
 Imports MilaLia.Core.Shared
