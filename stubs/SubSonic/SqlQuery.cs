@@ -18,7 +18,7 @@ namespace SubSonic
 
     public enum QueryType { Select, Update }
 
-    public enum AggregateFunction { Count, Sum, Avg, Min, Max, GroupBy }
+    public enum AggregateFunction { Count, Sum, Avg, Min, Max, Var, GroupBy }
 
     internal enum ConstraintType { Where, And, Or }
 
@@ -129,6 +129,7 @@ namespace SubSonic
         public static Aggregate Count(string columnName) => new Aggregate(columnName, null, AggregateFunction.Count);
         public static Aggregate Sum(TableSchema.TableColumn column, string alias) => new Aggregate(column, alias, AggregateFunction.Sum);
         public static Aggregate Max(string columnName, string alias) => new Aggregate(columnName, alias, AggregateFunction.Max);
+        public static Aggregate Max(TableSchema.TableColumn column, string alias) => new Aggregate(column, alias, AggregateFunction.Max);
         public static Aggregate Min(TableSchema.TableColumn column, string alias) => new Aggregate(column, alias, AggregateFunction.Min);
         public static Aggregate GroupBy(string columnName, string alias) => new Aggregate(columnName, alias, AggregateFunction.GroupBy);
         public static Aggregate GroupBy(TableSchema.TableColumn column) => new Aggregate(column, AggregateFunction.GroupBy);
@@ -234,7 +235,8 @@ namespace SubSonic
 
         public SqlQuery From<T>() where T : RecordBase<T>, new() => From(RecordBase<T>.GetSchema());
 
-        /// <summary>A table by its name: the schema a provider registered for it, or a bare one on the query's provider.</summary>
+        /// <summary>The table by name (as Tables.X gives it): the schema its record registered, else the bare
+        /// table on the query's provider.</summary>
         public SqlQuery From(string tableName)
         {
             var provider = Provider ?? DataService.Providers.Find(tableName) ?? DataService.Provider;
@@ -412,6 +414,9 @@ namespace SubSonic
 
     public class Select : SqlQuery
     {
+        /// <summary>SELECT *, on the provider of the table that From names.</summary>
+        public Select() { }
+
         public Select(DataProvider provider) : base(provider) { }
 
         public Select(DataProvider provider, params string[] columns) : base(provider) { SelectColumns.AddRange(columns); }

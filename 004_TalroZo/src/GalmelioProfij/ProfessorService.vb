@@ -13,7 +13,7 @@ Imports TalroZo.DALDTOs
 Imports SubSonic
 #End Region
 
-Namespace GalmelioProfij
+Namespace InovarProfij
 
     Partial Public Class ProfessorService
 
@@ -70,7 +70,7 @@ Namespace GalmelioProfij
                 End If
             End If
             QQuery += " ORDER BY " & Matricula.Columns.Fk_Aluno & " ASC"
-            Dim dt = Q(Basico, QQuery, Parameter("IDProfessor", IDProfessor), Parameter("IDDisciplina", IDDisciplina), Parameter("idOfertaTurno", idOfertaTurno))
+            Dim dt = Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, QQuery, Parameter("IDProfessor", IDProfessor), Parameter("IDDisciplina", IDDisciplina), Parameter("idOfertaTurno", idOfertaTurno))
             Dim LastIDAluno As Integer = 0
             Dim dHashAlunos As Dictionary(Of Integer, GalmelioDal.DALIDENT.IdentAluno) = TalroZo.EnsinoBasico.UtilService.DaIdentAlunos(Distinct(dt, "IDAluno"))
             ' Both situation columns feed one lookup, so both indexers in the loop can find their

@@ -142,6 +142,17 @@ Namespace DAL
 				colvarOrdemPautasAlfabetica.IsReadOnly = False
 				schema.Columns.Add(colvarOrdemPautasAlfabetica)
 
+				Dim colvarNumMinutosUmTempo As New TableSchema.TableColumn(schema)
+				colvarNumMinutosUmTempo.ColumnName = "NumMinutosUmTempo"
+				colvarNumMinutosUmTempo.DataType = DbType.Int32
+				colvarNumMinutosUmTempo.MaxLength = 0
+				colvarNumMinutosUmTempo.AutoIncrement = False
+				colvarNumMinutosUmTempo.IsNullable = True
+				colvarNumMinutosUmTempo.IsPrimaryKey = False
+				colvarNumMinutosUmTempo.IsForeignKey = False
+				colvarNumMinutosUmTempo.IsReadOnly = False
+				schema.Columns.Add(colvarNumMinutosUmTempo)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderInovarRecorrente").AddSchema("D_Configuracao", schema)
 			End If
@@ -343,6 +354,36 @@ Namespace DAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("NumMinutosUmTempo")> _
+		Public Property NumMinutosUmTempo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumMinutosUmTempo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumMinutosUmTempo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumMinutosUmTempoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumMinutosUmTempo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumMinutosUmTempo)
+				If Not value Then
+					SetColumnValue(Columns.NumMinutosUmTempo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumMinutosUmTempo, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -388,6 +429,12 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property NumMinutosUmTempoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -400,6 +447,7 @@ Namespace DAL
 			Public Shared TotalFaltasPorAnoLectivo As String = "TotalFaltasPorAnoLectivo"
 			Public Shared UsarGamaIPs As String = "UsarGamaIPs"
 			Public Shared OrdemPautasAlfabetica As String = "OrdemPautasAlfabetica"
+			Public Shared NumMinutosUmTempo As String = "NumMinutosUmTempo"
 		End Structure
 #End Region
 	End Class
