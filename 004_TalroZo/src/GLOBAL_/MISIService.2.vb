@@ -151,7 +151,7 @@ Namespace GLOBAL_
 
             ' Ids with no match in lcursos are the ones returned.
             For Each idt In dtIdsTurmas
-                Dim curso = lcursos.Find(Function(f) f.Pk_CursosArtisticos = idt)
+                Dim curso = lcursos.Find(Function(f) f.Fk_Turma = idt)
                 If Not curso Is Nothing Then
                 Else
                     l.Add(idt)

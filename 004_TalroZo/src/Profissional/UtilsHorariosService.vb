@@ -78,7 +78,7 @@ Namespace Profissional
          ' Clashes in the regular subsystem are added after this subsystem's messages. The call
          ' passes 0 as the offering and False for CheckRegular.
          If CheckRegular AndAlso SubSistema.TemRegular Then
-            LResultadoValidacao.AddRange(New HorariosService().CheckDocentesJaComHorarioAtribuido(LPKsDocentes, 0, Dia, HoraInicio, HoraTermo, false))
+            LResultadoValidacao.AddRange(New EnsinoBasico.HorariosService().CheckDocentesJaComHorarioAtribuido(LPKsDocentes, 0, Dia, HoraInicio, HoraTermo, false))
          End If
 
          Return LResultadoValidacao

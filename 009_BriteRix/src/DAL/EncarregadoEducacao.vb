@@ -353,6 +353,127 @@ Namespace DAL
                 Fk_SituacaoEmprego.IsReadOnly = False
                 schemaTable.Columns.Add(Fk_SituacaoEmprego)
 
+                Dim colvarDocIdent As New TableSchema.TableColumn(schemaTable)
+                colvarDocIdent.ColumnName = "DocIdent"
+                colvarDocIdent.DataType = DbType.String
+                colvarDocIdent.MaxLength = 0
+                colvarDocIdent.AutoIncrement = False
+                colvarDocIdent.IsNullable = True
+                colvarDocIdent.IsPrimaryKey = False
+                colvarDocIdent.IsForeignKey = False
+                colvarDocIdent.IsReadOnly = False
+                schemaTable.Columns.Add(colvarDocIdent)
+
+                Dim colvarTipoDocumentoIdentificacao As New TableSchema.TableColumn(schemaTable)
+                colvarTipoDocumentoIdentificacao.ColumnName = "TipoDocumentoIdentificacao"
+                colvarTipoDocumentoIdentificacao.DataType = DbType.Int32
+                colvarTipoDocumentoIdentificacao.MaxLength = 0
+                colvarTipoDocumentoIdentificacao.AutoIncrement = False
+                colvarTipoDocumentoIdentificacao.IsNullable = True
+                colvarTipoDocumentoIdentificacao.IsPrimaryKey = False
+                colvarTipoDocumentoIdentificacao.IsForeignKey = False
+                colvarTipoDocumentoIdentificacao.IsReadOnly = False
+                schemaTable.Columns.Add(colvarTipoDocumentoIdentificacao)
+
+                Dim colvarFk_PaisEmissorDoc As New TableSchema.TableColumn(schemaTable)
+                colvarFk_PaisEmissorDoc.ColumnName = "FK_PaisEmissorDoc"
+                colvarFk_PaisEmissorDoc.DataType = DbType.Int32
+                colvarFk_PaisEmissorDoc.MaxLength = 0
+                colvarFk_PaisEmissorDoc.AutoIncrement = False
+                colvarFk_PaisEmissorDoc.IsNullable = True
+                colvarFk_PaisEmissorDoc.IsPrimaryKey = False
+                colvarFk_PaisEmissorDoc.IsForeignKey = False
+                colvarFk_PaisEmissorDoc.IsReadOnly = False
+                schemaTable.Columns.Add(colvarFk_PaisEmissorDoc)
+
+                Dim colvarDataNascimento As New TableSchema.TableColumn(schemaTable)
+                colvarDataNascimento.ColumnName = "DataNascimento"
+                colvarDataNascimento.DataType = DbType.DateTime
+                colvarDataNascimento.MaxLength = 0
+                colvarDataNascimento.AutoIncrement = False
+                colvarDataNascimento.IsNullable = True
+                colvarDataNascimento.IsPrimaryKey = False
+                colvarDataNascimento.IsForeignKey = False
+                colvarDataNascimento.IsReadOnly = False
+                schemaTable.Columns.Add(colvarDataNascimento)
+
+                Dim colvarSexo As New TableSchema.TableColumn(schemaTable)
+                colvarSexo.ColumnName = "Sexo"
+                colvarSexo.DataType = DbType.String
+                colvarSexo.MaxLength = 0
+                colvarSexo.AutoIncrement = False
+                colvarSexo.IsNullable = True
+                colvarSexo.IsPrimaryKey = False
+                colvarSexo.IsForeignKey = False
+                colvarSexo.IsReadOnly = False
+                schemaTable.Columns.Add(colvarSexo)
+
+                Dim colvarEmailInstitucional As New TableSchema.TableColumn(schemaTable)
+                colvarEmailInstitucional.ColumnName = "EmailInstitucional"
+                colvarEmailInstitucional.DataType = DbType.String
+                colvarEmailInstitucional.MaxLength = 0
+                colvarEmailInstitucional.AutoIncrement = False
+                colvarEmailInstitucional.IsNullable = True
+                colvarEmailInstitucional.IsPrimaryKey = False
+                colvarEmailInstitucional.IsForeignKey = False
+                colvarEmailInstitucional.IsReadOnly = False
+                schemaTable.Columns.Add(colvarEmailInstitucional)
+
+                Dim colvarNiss As New TableSchema.TableColumn(schemaTable)
+                colvarNiss.ColumnName = "Niss"
+                colvarNiss.DataType = DbType.String
+                colvarNiss.MaxLength = 0
+                colvarNiss.AutoIncrement = False
+                colvarNiss.IsNullable = True
+                colvarNiss.IsPrimaryKey = False
+                colvarNiss.IsForeignKey = False
+                colvarNiss.IsReadOnly = False
+                schemaTable.Columns.Add(colvarNiss)
+
+                Dim colvarSns As New TableSchema.TableColumn(schemaTable)
+                colvarSns.ColumnName = "Sns"
+                colvarSns.DataType = DbType.String
+                colvarSns.MaxLength = 0
+                colvarSns.AutoIncrement = False
+                colvarSns.IsNullable = True
+                colvarSns.IsPrimaryKey = False
+                colvarSns.IsForeignKey = False
+                colvarSns.IsReadOnly = False
+                schemaTable.Columns.Add(colvarSns)
+
+                Dim colvarIgnoraSincronizacao As New TableSchema.TableColumn(schemaTable)
+                colvarIgnoraSincronizacao.ColumnName = "IgnoraSincronizacao"
+                colvarIgnoraSincronizacao.DataType = DbType.Boolean
+                colvarIgnoraSincronizacao.MaxLength = 0
+                colvarIgnoraSincronizacao.AutoIncrement = False
+                colvarIgnoraSincronizacao.IsNullable = True
+                colvarIgnoraSincronizacao.IsPrimaryKey = False
+                colvarIgnoraSincronizacao.IsForeignKey = False
+                colvarIgnoraSincronizacao.IsReadOnly = False
+                schemaTable.Columns.Add(colvarIgnoraSincronizacao)
+
+                Dim colvarCodigoEnquadramento As New TableSchema.TableColumn(schemaTable)
+                colvarCodigoEnquadramento.ColumnName = "CodigoEnquadramento"
+                colvarCodigoEnquadramento.DataType = DbType.String
+                colvarCodigoEnquadramento.MaxLength = 0
+                colvarCodigoEnquadramento.AutoIncrement = False
+                colvarCodigoEnquadramento.IsNullable = True
+                colvarCodigoEnquadramento.IsPrimaryKey = False
+                colvarCodigoEnquadramento.IsForeignKey = False
+                colvarCodigoEnquadramento.IsReadOnly = False
+                schemaTable.Columns.Add(colvarCodigoEnquadramento)
+
+                Dim colvarPlataformaConsentimento As New TableSchema.TableColumn(schemaTable)
+                colvarPlataformaConsentimento.ColumnName = "PlataformaConsentimento"
+                colvarPlataformaConsentimento.DataType = DbType.String
+                colvarPlataformaConsentimento.MaxLength = 0
+                colvarPlataformaConsentimento.AutoIncrement = False
+                colvarPlataformaConsentimento.IsNullable = True
+                colvarPlataformaConsentimento.IsPrimaryKey = False
+                colvarPlataformaConsentimento.IsForeignKey = False
+                colvarPlataformaConsentimento.IsReadOnly = False
+                schemaTable.Columns.Add(colvarPlataformaConsentimento)
+
 
                 ' BaseSchema is assigned before the provider registration. From here on, Schema no
                 ' longer calls SetSQLProps.
@@ -796,6 +917,196 @@ Namespace DAL
             End Set
         End Property
 
+        <XmlAttribute("DocIdent")> _
+        Public Property DocIdent() As String
+            Get
+                Return GetColumnValue(Of String)(Columns.DocIdent)
+            End Get
+            Set(ByVal value As String)
+                SetColumnValue(Columns.DocIdent, value)
+            End Set
+        End Property
+
+        <XmlAttribute("TipoDocumentoIdentificacao")> _
+        Public Property TipoDocumentoIdentificacao() As Integer
+            Get
+                Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoDocumentoIdentificacao)
+                If columnValue Is Nothing Then
+                    Return 0
+                Else
+                    Return columnValue.Value
+                End If
+            End Get
+            Set(ByVal value As Integer)
+                SetColumnValue(Columns.TipoDocumentoIdentificacao, value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property TipoDocumentoIdentificacaoHasValue() As Boolean
+            Get
+                Return GetColumnValue(Of Nullable(Of Integer))(Columns.TipoDocumentoIdentificacao) IsNot Nothing
+            End Get
+            Set(ByVal value As Boolean)
+                Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.TipoDocumentoIdentificacao)
+                If Not value Then
+                    SetColumnValue(Columns.TipoDocumentoIdentificacao, Nothing)
+                ElseIf columnValue Is Nothing Then
+                    SetColumnValue(Columns.TipoDocumentoIdentificacao, 0)
+                End If
+            End Set
+        End Property
+
+        <XmlAttribute("Fk_PaisEmissorDoc")> _
+        Public Property Fk_PaisEmissorDoc() As Integer
+            Get
+                Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PaisEmissorDoc)
+                If columnValue Is Nothing Then
+                    Return 0
+                Else
+                    Return columnValue.Value
+                End If
+            End Get
+            Set(ByVal value As Integer)
+                SetColumnValue(Columns.Fk_PaisEmissorDoc, value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property Fk_PaisEmissorDocHasValue() As Boolean
+            Get
+                Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PaisEmissorDoc) IsNot Nothing
+            End Get
+            Set(ByVal value As Boolean)
+                Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_PaisEmissorDoc)
+                If Not value Then
+                    SetColumnValue(Columns.Fk_PaisEmissorDoc, Nothing)
+                ElseIf columnValue Is Nothing Then
+                    SetColumnValue(Columns.Fk_PaisEmissorDoc, 0)
+                End If
+            End Set
+        End Property
+
+        <XmlAttribute("DataNascimento")> _
+        Public Property DataNascimento() As DateTime
+            Get
+                Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimento)
+                If columnValue Is Nothing Then
+                    Return New DateTime(1900, 1, 1)
+                Else
+                    Return columnValue.Value
+                End If
+            End Get
+            Set(ByVal value As DateTime)
+                SetColumnValue(Columns.DataNascimento, value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property DataNascimentoHasValue() As Boolean
+            Get
+                Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimento) IsNot Nothing
+            End Get
+            Set(ByVal value As Boolean)
+                Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataNascimento)
+                If Not value Then
+                    SetColumnValue(Columns.DataNascimento, Nothing)
+                ElseIf columnValue Is Nothing Then
+                    SetColumnValue(Columns.DataNascimento, New DateTime(1900, 1, 1))
+                End If
+            End Set
+        End Property
+
+        <XmlAttribute("Sexo")> _
+        Public Property Sexo() As String
+            Get
+                Return GetColumnValue(Of String)(Columns.Sexo)
+            End Get
+            Set(ByVal value As String)
+                SetColumnValue(Columns.Sexo, value)
+            End Set
+        End Property
+
+        <XmlAttribute("EmailInstitucional")> _
+        Public Property EmailInstitucional() As String
+            Get
+                Return GetColumnValue(Of String)(Columns.EmailInstitucional)
+            End Get
+            Set(ByVal value As String)
+                SetColumnValue(Columns.EmailInstitucional, value)
+            End Set
+        End Property
+
+        <XmlAttribute("Niss")> _
+        Public Property Niss() As String
+            Get
+                Return GetColumnValue(Of String)(Columns.Niss)
+            End Get
+            Set(ByVal value As String)
+                SetColumnValue(Columns.Niss, value)
+            End Set
+        End Property
+
+        <XmlAttribute("Sns")> _
+        Public Property Sns() As String
+            Get
+                Return GetColumnValue(Of String)(Columns.Sns)
+            End Get
+            Set(ByVal value As String)
+                SetColumnValue(Columns.Sns, value)
+            End Set
+        End Property
+
+        <XmlAttribute("IgnoraSincronizacao")> _
+        Public Property IgnoraSincronizacao() As Boolean
+            Get
+                Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.IgnoraSincronizacao)
+                If columnValue Is Nothing Then
+                    Return False
+                Else
+                    Return columnValue.Value
+                End If
+            End Get
+            Set(ByVal value As Boolean)
+                SetColumnValue(Columns.IgnoraSincronizacao, value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property IgnoraSincronizacaoHasValue() As Boolean
+            Get
+                Return GetColumnValue(Of Nullable(Of Boolean))(Columns.IgnoraSincronizacao) IsNot Nothing
+            End Get
+            Set(ByVal value As Boolean)
+                Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.IgnoraSincronizacao)
+                If Not value Then
+                    SetColumnValue(Columns.IgnoraSincronizacao, Nothing)
+                ElseIf columnValue Is Nothing Then
+                    SetColumnValue(Columns.IgnoraSincronizacao, False)
+                End If
+            End Set
+        End Property
+
+        <XmlAttribute("CodigoEnquadramento")> _
+        Public Property CodigoEnquadramento() As String
+            Get
+                Return GetColumnValue(Of String)(Columns.CodigoEnquadramento)
+            End Get
+            Set(ByVal value As String)
+                SetColumnValue(Columns.CodigoEnquadramento, value)
+            End Set
+        End Property
+
+        <XmlAttribute("PlataformaConsentimento")> _
+        Public Property PlataformaConsentimento() As String
+            Get
+                Return GetColumnValue(Of String)(Columns.PlataformaConsentimento)
+            End Get
+            Set(ByVal value As String)
+                SetColumnValue(Columns.PlataformaConsentimento, value)
+            End Set
+        End Property
+
 #End Region
 
 #Region "Typed Columns"
@@ -912,6 +1223,72 @@ Namespace DAL
             End Get
         End Property
 
+        Public Shared ReadOnly Property DocIdentColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(18)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property TipoDocumentoIdentificacaoColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(19)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property Fk_PaisEmissorDocColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(20)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property DataNascimentoColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(21)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(22)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property EmailInstitucionalColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(23)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property NissColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(24)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property SnsColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(25)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property IgnoraSincronizacaoColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(26)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property CodigoEnquadramentoColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(27)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property PlataformaConsentimentoColumn() As TableSchema.TableColumn
+            Get
+                Return Schema.Columns(28)
+            End Get
+        End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -948,6 +1325,17 @@ Namespace DAL
             Public Shared Fk_FormacaoProfissional As String = "FK_FormacaoProfissional"
             Public Shared Fk_Profissao As String = "FK_Profissao"
             Public Shared Fk_SituacaoEmprego As String = "FK_SituacaoEmprego"
+            Public Shared DocIdent As String = "DocIdent"
+            Public Shared TipoDocumentoIdentificacao As String = "TipoDocumentoIdentificacao"
+            Public Shared Fk_PaisEmissorDoc As String = "FK_PaisEmissorDoc"
+            Public Shared DataNascimento As String = "DataNascimento"
+            Public Shared Sexo As String = "Sexo"
+            Public Shared EmailInstitucional As String = "EmailInstitucional"
+            Public Shared Niss As String = "Niss"
+            Public Shared Sns As String = "Sns"
+            Public Shared IgnoraSincronizacao As String = "IgnoraSincronizacao"
+            Public Shared CodigoEnquadramento As String = "CodigoEnquadramento"
+            Public Shared PlataformaConsentimento As String = "PlataformaConsentimento"
         End Structure
 
 #End Region

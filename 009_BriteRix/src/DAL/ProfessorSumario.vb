@@ -316,6 +316,28 @@ Public Class ProfessorSumario
             colvarTipoSumario.IsReadOnly = False
             schema.Columns.Add(colvarTipoSumario)
 
+            Dim colvarSumarioNaoNumerado As New TableSchema.TableColumn(schema)
+            colvarSumarioNaoNumerado.ColumnName = "SumarioNaoNumerado"
+            colvarSumarioNaoNumerado.DataType = DbType.Boolean
+            colvarSumarioNaoNumerado.MaxLength = 0
+            colvarSumarioNaoNumerado.AutoIncrement = False
+            colvarSumarioNaoNumerado.IsNullable = True
+            colvarSumarioNaoNumerado.IsPrimaryKey = False
+            colvarSumarioNaoNumerado.IsForeignKey = False
+            colvarSumarioNaoNumerado.IsReadOnly = False
+            schema.Columns.Add(colvarSumarioNaoNumerado)
+
+            Dim colvarAulaComParteAssincrona As New TableSchema.TableColumn(schema)
+            colvarAulaComParteAssincrona.ColumnName = "AulaComParteAssincrona"
+            colvarAulaComParteAssincrona.DataType = DbType.Boolean
+            colvarAulaComParteAssincrona.MaxLength = 0
+            colvarAulaComParteAssincrona.AutoIncrement = False
+            colvarAulaComParteAssincrona.IsNullable = True
+            colvarAulaComParteAssincrona.IsPrimaryKey = False
+            colvarAulaComParteAssincrona.IsForeignKey = False
+            colvarAulaComParteAssincrona.IsReadOnly = False
+            schema.Columns.Add(colvarAulaComParteAssincrona)
+
             ' The schema is stored in BaseSchema and then registered under "P_ProfessorSumario".
             ' The registration key must equal the table name given to the Table constructor so
             ' that provider-level queries find the table by that name.
@@ -834,6 +856,66 @@ Public Class ProfessorSumario
         End Set
     End Property
 
+        <XmlAttribute("SumarioNaoNumerado")> _
+        Public Property SumarioNaoNumerado() As Boolean
+            Get
+                Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SumarioNaoNumerado)
+                If columnValue Is Nothing Then
+                    Return False
+                Else
+                    Return columnValue.Value
+                End If
+            End Get
+            Set(ByVal value As Boolean)
+                SetColumnValue(Columns.SumarioNaoNumerado, value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property SumarioNaoNumeradoHasValue() As Boolean
+            Get
+                Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SumarioNaoNumerado) IsNot Nothing
+            End Get
+            Set(ByVal value As Boolean)
+                Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SumarioNaoNumerado)
+                If Not value Then
+                    SetColumnValue(Columns.SumarioNaoNumerado, Nothing)
+                ElseIf columnValue Is Nothing Then
+                    SetColumnValue(Columns.SumarioNaoNumerado, False)
+                End If
+            End Set
+        End Property
+
+        <XmlAttribute("AulaComParteAssincrona")> _
+        Public Property AulaComParteAssincrona() As Boolean
+            Get
+                Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AulaComParteAssincrona)
+                If columnValue Is Nothing Then
+                    Return False
+                Else
+                    Return columnValue.Value
+                End If
+            End Get
+            Set(ByVal value As Boolean)
+                SetColumnValue(Columns.AulaComParteAssincrona, value)
+            End Set
+        End Property
+
+        <XmlIgnore()> _
+        Public Property AulaComParteAssincronaHasValue() As Boolean
+            Get
+                Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AulaComParteAssincrona) IsNot Nothing
+            End Get
+            Set(ByVal value As Boolean)
+                Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AulaComParteAssincrona)
+                If Not value Then
+                    SetColumnValue(Columns.AulaComParteAssincrona, Nothing)
+                ElseIf columnValue Is Nothing Then
+                    SetColumnValue(Columns.AulaComParteAssincrona, False)
+                End If
+            End Set
+        End Property
+
 #End Region
 
 #Region "Shared Methods"
@@ -1076,6 +1158,18 @@ Public Class ProfessorSumario
         End Get
     End Property
 
+    Public Shared ReadOnly Property SumarioNaoNumeradoColumn() As TableSchema.TableColumn
+        Get
+            Return Schema.Columns(19)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property AulaComParteAssincronaColumn() As TableSchema.TableColumn
+        Get
+            Return Schema.Columns(20)
+        End Get
+    End Property
+
     ''' <summary>
     ''' Each string here must equal the ColumnName given in GetTableSchema, because every property
     ''' accessor reads and writes values by these names. The casing differs from the property names,
@@ -1106,6 +1200,8 @@ Public Class ProfessorSumario
         Public Shared HoraFim As String = "HoraFim"
         Public Shared SumarioAulasConjuntas As String = "SumarioAulasConjuntas"
         Public Shared TipoSumario As String = "TipoSumario"
+            Public Shared SumarioNaoNumerado As String = "SumarioNaoNumerado"
+            Public Shared AulaComParteAssincrona As String = "AulaComParteAssincrona"
     End Structure
 
 #End Region

@@ -259,6 +259,17 @@ Namespace DAL
                 colvarModifiedBy.IsReadOnly = False
                 
                 tblSchema.Columns.Add(colvarModifiedBy)
+
+				Dim colvarSemNumeracao As New TableSchema.TableColumn(tblSchema)
+				colvarSemNumeracao.ColumnName = "SemNumeracao"
+				colvarSemNumeracao.DataType = DbType.Boolean
+				colvarSemNumeracao.MaxLength = 0
+				colvarSemNumeracao.AutoIncrement = False
+				colvarSemNumeracao.IsNullable = True
+				colvarSemNumeracao.IsPrimaryKey = False
+				colvarSemNumeracao.IsForeignKey = False
+				colvarSemNumeracao.IsReadOnly = False
+				tblSchema.Columns.Add(colvarSemNumeracao)
 				
 				' The schema is registered under the table name with the "SubSonicProvider"
 				' provider so queries can resolve it later. The same provider name is used when
@@ -611,6 +622,36 @@ Namespace DAL
 				SetColumnValue(Columns.ModifiedBy, Value)
 			End Set
 		End Property
+
+		<XmlAttribute("SemNumeracao")> _
+		Public Property SemNumeracao() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SemNumeracao)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.SemNumeracao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property SemNumeracaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.SemNumeracao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.SemNumeracao)
+				If Not value Then
+					SetColumnValue(Columns.SemNumeracao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.SemNumeracao, False)
+				End If
+			End Set
+		End Property
 		
 	#End Region
 	
@@ -763,6 +804,12 @@ Namespace DAL
 			End Get
 		End Property
 		
+		Public Shared ReadOnly Property SemNumeracaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(13)
+			End Get
+		End Property
+
 	#End Region
 	
 	#Region "Columns Struct"
@@ -786,6 +833,7 @@ Namespace DAL
 			Public Shared CreatedBy As String = "CreatedBy"
 			Public Shared ModifiedOn As String = "ModifiedOn"
 			Public Shared ModifiedBy As String = "ModifiedBy"
+			Public Shared SemNumeracao As String = "SemNumeracao"
 		End Structure
 	#End Region	
 	End Class

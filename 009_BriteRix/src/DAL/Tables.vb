@@ -143,6 +143,7 @@ Public Structure Tables
     Public Shared VersaoWeb As String = "D_VersaoWeb"
     Public Shared CorrespondenciasHorariosProfissional As String = "H_CorrespondenciasHorariosProfissional"
     Public Shared HorarioData As String = "H_HorarioDatas"
+    Public Shared HorarioProfessore As String = "H_HorarioProfessores"
     Public Shared Sala As String = "H_Sala"
     Public Shared ActasDireccaoCurso As String = "M_ActasDireccaoCurso"
     Public Shared ActasDireccaoCursoOrdemTrabalho As String = "M_ActasDireccaoCursoOrdemTrabalhos"

@@ -64,16 +64,16 @@ Namespace DALENSINOBASICO
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_AlunoFaltasNotasApagadas As New TableSchema.TableColumn(schema)
-				colvarPk_AlunoFaltasNotasApagadas.ColumnName = "PK_AlunoFaltasNotasApagadas"
-				colvarPk_AlunoFaltasNotasApagadas.DataType = DbType.Int32
-				colvarPk_AlunoFaltasNotasApagadas.MaxLength = 0
-				colvarPk_AlunoFaltasNotasApagadas.AutoIncrement = True
-				colvarPk_AlunoFaltasNotasApagadas.IsNullable = False
-				colvarPk_AlunoFaltasNotasApagadas.IsPrimaryKey = True
-				colvarPk_AlunoFaltasNotasApagadas.IsForeignKey = False
-				colvarPk_AlunoFaltasNotasApagadas.IsReadOnly = False
-				schema.Columns.Add(colvarPk_AlunoFaltasNotasApagadas)
+				Dim colvarPk_AlunosFaltasNotasApagadas As New TableSchema.TableColumn(schema)
+				colvarPk_AlunosFaltasNotasApagadas.ColumnName = "PK_AlunosFaltasNotasApagadas"
+				colvarPk_AlunosFaltasNotasApagadas.DataType = DbType.Int32
+				colvarPk_AlunosFaltasNotasApagadas.MaxLength = 0
+				colvarPk_AlunosFaltasNotasApagadas.AutoIncrement = True
+				colvarPk_AlunosFaltasNotasApagadas.IsNullable = False
+				colvarPk_AlunosFaltasNotasApagadas.IsPrimaryKey = True
+				colvarPk_AlunosFaltasNotasApagadas.IsForeignKey = False
+				colvarPk_AlunosFaltasNotasApagadas.IsReadOnly = False
+				schema.Columns.Add(colvarPk_AlunosFaltasNotasApagadas)
 
 				Dim colvarAnoLectivo As New TableSchema.TableColumn(schema)
 				colvarAnoLectivo.ColumnName = "AnoLectivo"
@@ -109,13 +109,13 @@ Namespace DALENSINOBASICO
 
 #Region "Props"
 
-		<XmlAttribute("Pk_AlunoFaltasNotasApagadas")> _
-		Public Property Pk_AlunoFaltasNotasApagadas() As Integer
+		<XmlAttribute("Pk_AlunosFaltasNotasApagadas")> _
+		Public Property Pk_AlunosFaltasNotasApagadas() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_AlunoFaltasNotasApagadas)
+				Return GetColumnValue(Of Integer)(Columns.Pk_AlunosFaltasNotasApagadas)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_AlunoFaltasNotasApagadas, value)
+				SetColumnValue(Columns.Pk_AlunosFaltasNotasApagadas, value)
 			End Set
 		End Property
 
@@ -181,7 +181,7 @@ Namespace DALENSINOBASICO
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_AlunoFaltasNotasApagadasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_AlunosFaltasNotasApagadasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -204,7 +204,7 @@ Namespace DALENSINOBASICO
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_AlunoFaltasNotasApagadas As String = "PK_AlunoFaltasNotasApagadas"
+			Public Shared Pk_AlunosFaltasNotasApagadas As String = "PK_AlunosFaltasNotasApagadas"
 			Public Shared AnoLectivo As String = "AnoLectivo"
 			Public Shared Fk_Aluno As String = "FK_Aluno"
 		End Structure

@@ -185,6 +185,17 @@ Namespace DALENSINOBASICO
 				colvarIgefe.IsReadOnly = False
 				schema.Columns.Add(colvarIgefe)
 
+				Dim colvarFk_Nivel As New TableSchema.TableColumn(schema)
+				colvarFk_Nivel.ColumnName = "FK_Nivel"
+				colvarFk_Nivel.DataType = DbType.Int32
+				colvarFk_Nivel.MaxLength = 0
+				colvarFk_Nivel.AutoIncrement = False
+				colvarFk_Nivel.IsNullable = True
+				colvarFk_Nivel.IsPrimaryKey = False
+				colvarFk_Nivel.IsForeignKey = False
+				colvarFk_Nivel.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Nivel)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("D_DisciplinaTurmaMISI", schema)
 			End If
@@ -446,6 +457,36 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.Igefe, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_Nivel")> _
+		Public Property Fk_Nivel() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Nivel)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Nivel, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_NivelHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Nivel) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Nivel)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Nivel, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Nivel, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -515,6 +556,12 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Fk_NivelColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(11)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -531,6 +578,7 @@ Namespace DALENSINOBASICO
 			Public Shared ParametroDisciplinaMISI As String = "ParametroDisciplinaMISI"
 			Public Shared PodeMexerCodMISI As String = "PodeMexerCodMISI"
 			Public Shared Igefe As String = "Igefe"
+			Public Shared Fk_Nivel As String = "FK_Nivel"
 		End Structure
 #End Region
 	End Class

@@ -88,7 +88,7 @@ Namespace DALIDENT
 
 				Dim colvarFim As New TableSchema.TableColumn(schema)
 				colvarFim.ColumnName = "Fim"
-				colvarFim.DataType = DbType.DateTime
+				colvarFim.DataType = DbType.String
 				colvarFim.MaxLength = 0
 				colvarFim.AutoIncrement = False
 				colvarFim.IsNullable = True
@@ -111,7 +111,7 @@ Namespace DALIDENT
 
 				Dim colvarInicio As New TableSchema.TableColumn(schema)
 				colvarInicio.ColumnName = "Inicio"
-				colvarInicio.DataType = DbType.DateTime
+				colvarInicio.DataType = DbType.String
 				colvarInicio.MaxLength = 0
 				colvarInicio.AutoIncrement = False
 				colvarInicio.IsNullable = True
@@ -164,32 +164,12 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("Fim")> _
-		Public Property Fim() As DateTime
+		Public Property Fim() As String
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Fim)
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Fim, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property FimHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Fim)
-				If Not value Then
-					SetColumnValue(Columns.Fim, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Fim, New DateTime(1900, 1, 1))
-				End If
 			End Set
 		End Property
 
@@ -224,32 +204,12 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("Inicio")> _
-		Public Property Inicio() As DateTime
+		Public Property Inicio() As String
 			Get
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio)
-				If columnValue Is Nothing Then
-					Return New DateTime(1900, 1, 1)
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Inicio)
 			End Get
-			Set(ByVal value As DateTime)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Inicio, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property InicioHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Inicio)
-				If Not value Then
-					SetColumnValue(Columns.Inicio, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Inicio, New DateTime(1900, 1, 1))
-				End If
 			End Set
 		End Property
 

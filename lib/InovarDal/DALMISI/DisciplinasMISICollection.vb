@@ -1,0 +1,8 @@
+Imports SubSonic
+
+Namespace DALMISI
+	<Serializable()> _
+	Public Partial Class DisciplinasMISICollection
+		Inherits ActiveList(Of DisciplinasMISI, DisciplinasMISICollection)
+	End Class
+End Namespace
