@@ -100,13 +100,13 @@ Public Class ImagensService
         Return RetornoSumario
     End Function
 
-    Public Function GravaDocumentoSumario(ByVal IDDocumentoSumario As Integer, ByVal IDSumario As Integer, ByVal NomeFicheiro As String, ByVal Descricao As String, ByVal Documento() As Byte) As Integer
+    Public Function GravaDocumentoSumario(ByVal IDDocumentoSumario As Integer, ByVal IDSumario As Integer, ByVal NomeFicheiro As String, ByVal Descricao As String, ByVal Documento() As Byte, Optional ByVal UserIP As String = "") As Integer
         Dim DocumentoSumario As New DALIMAGENS.DocumentosSumariosProfissional(IDDocumentoSumario)
         DocumentoSumario.Fk_Sumario = IDSumario
         DocumentoSumario.NomeFicheiro = NomeFicheiro
         DocumentoSumario.Descricao = Descricao
         DocumentoSumario.Documento = Documento
-        DocumentoSumario.Save()
+        DocumentoSumario.Save(UserIP)
         Return DocumentoSumario.Pk_DocumentoSumarioProfissional
     End Function
 
@@ -127,10 +127,10 @@ Public Class ImagensService
         DocumentosSumariosProfissional.Delete(IDDocumentoSumario)
     End Sub
 
-    Public Sub GravaDescricaoSumario(ByVal IDDocumentoSumario As Integer, ByVal Descricao As String)
+    Public Sub GravaDescricaoSumario(ByVal IDDocumentoSumario As Integer, ByVal Descricao As String, Optional ByVal UserIP As String = "")
         Dim DBFicheiro As New DocumentosSumariosProfissional(IDDocumentoSumario)
         DBFicheiro.Descricao = Descricao
-        DBFicheiro.Save()
+        DBFicheiro.Save(UserIP)
     End Sub
 
     ''' <summary>
