@@ -175,7 +175,7 @@ Partial Public Class AlunoService
             alunoDTO.Nome = Util.TryGetValue(aluno.Nome, "")
             alunoDTO.Processo = Util.TryGetValue(aluno.Processo, 0)
             alunoDTO.TurmaSituacao = Util.TryGetValue(aluno.Turma, "")
-            alunoDTO.TemFoto = VerificaAlunoTemFoto(pkAluno)
+            alunoDTO.TemFoto = New BriteRix.DAL.AlunoService().VerificaAlunoTemFoto(pkAluno)
         End If
 
         Return alunoDTO

@@ -9,6 +9,7 @@ Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.DALDTOAvaliacoes
 
 Imports System.Data
+Imports Strings = Microsoft.VisualBasic.Strings
 
 Namespace Pessoal
 Partial Public Class PessoalServiceNew

@@ -196,18 +196,18 @@ Partial Public Class PessoalServiceNew
                     End If
                 End If
             End If
-            For Each mE In Avaliacao._MobilizaEscalao
+            For Each mEsc In Avaliacao._MobilizaEscalao
                 ' Career steps are inserted or updated one by one. Steps missing from the list are
                 ' not removed here.
-                Dim currentEscalaoR As New InovarDal.DALPESSOAL.PessoalAvalDesempenhoMobilizaEsc(mE._PKPessoalAvalDesemEscMobi)
+                Dim currentEscalaoR As New InovarDal.DALPESSOAL.PessoalAvalDesempenhoMobilizaEsc(mEsc._PKPessoalAvalDesemEscMobi)
                 currentEscalaoR.Fk_PessoalAvalDesempenho = currentAvaliacaoR.Pk_PessoalAvalDesempenho
-                currentEscalaoR.MobilizaEscalao = mE._EscalaoMobiliza
-                currentEscalaoR.DataMobilizacao = mE._DataEscalaoMobiliza.Date
-                currentEscalaoR.Observacoes = mE.Observacoes
+                currentEscalaoR.MobilizaEscalao = mEsc._EscalaoMobiliza
+                currentEscalaoR.DataMobilizacao = mEsc._DataEscalaoMobiliza.Date
+                currentEscalaoR.Observacoes = mEsc.Observacoes
                 currentEscalaoR.Save(UtilizadorLOG)
 
 
-                Dim currentAnexoAvalDes As DTOPessoalAvalDesempAnexo = mE._Anexo
+                Dim currentAnexoAvalDes As DTOPessoalAvalDesempAnexo = mEsc._Anexo
                 If currentAnexoAvalDes IsNot Nothing Then
                     If currentAnexoAvalDes._PKAnexo >= 0 Then
                         If currentAnexoAvalDes._Anexo IsNot Nothing Then

@@ -18,6 +18,8 @@ Public Module Situacoes
         Tranferido = 3
         ' Kept in the class for another year (printed without a note, like Matriculado).
         Permanencias = 6
+        ' Moved to another class (the situation dated when the move is saved).
+        MudouTurma = 7
     End Enum
 
 End Module
