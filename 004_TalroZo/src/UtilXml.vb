@@ -78,6 +78,10 @@ Public Module UtilXml
         End With
         Return Texto
     End Function
+    ''' <summary>With the decimal separator given: the services' UtilService version.</summary>
+    Public Function ColocaZerosNasCasasDecimais(ByVal Valor As Object, ByVal Separador As String) As String
+        Return GLOBAL_.UtilService.ColocaZerosNasCasasDecimais(Valor, Separador)
+    End Function
     ''' <summary>
     ''' Strips the group separator and writes "." with two decimals. With "," as decimal and "."
     ''' as group, "1.234,5" gives "1234.50" and "7" gives "7.00". A third decimal is cut, not

@@ -2,6 +2,7 @@ Imports InovarDal.DALPESSOAL
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports TalroZo.DALDTOs
+Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 
 Imports MilaLia.Auxilio

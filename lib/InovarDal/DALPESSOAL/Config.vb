@@ -295,6 +295,17 @@ Namespace DALPESSOAL
 				colvarTrataNumDiasSSHorIncompletos.IsReadOnly = False
 				schema.Columns.Add(colvarTrataNumDiasSSHorIncompletos)
 
+				Dim colvarPostosAcessoSIGE As New TableSchema.TableColumn(schema)
+				colvarPostosAcessoSIGE.ColumnName = "PostosAcessoSIGE"
+				colvarPostosAcessoSIGE.DataType = DbType.String
+				colvarPostosAcessoSIGE.MaxLength = 0
+				colvarPostosAcessoSIGE.AutoIncrement = False
+				colvarPostosAcessoSIGE.IsNullable = True
+				colvarPostosAcessoSIGE.IsPrimaryKey = False
+				colvarPostosAcessoSIGE.IsForeignKey = False
+				colvarPostosAcessoSIGE.IsReadOnly = False
+				schema.Columns.Add(colvarPostosAcessoSIGE)
+
 				Dim colvarPk_Config As New TableSchema.TableColumn(schema)
 				colvarPk_Config.ColumnName = "PK_Config"
 				colvarPk_Config.DataType = DbType.Int32
@@ -608,6 +619,16 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("PostosAcessoSIGE")> _
+		Public Property PostosAcessoSIGE() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.PostosAcessoSIGE)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.PostosAcessoSIGE, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_Config")> _
 		Public Property Pk_Config() As Integer
 			Get
@@ -746,9 +767,15 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_ConfigColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PostosAcessoSIGEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_ConfigColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(22)
 			End Get
 		End Property
 
@@ -778,6 +805,7 @@ Namespace DALPESSOAL
 			Public Shared TemposDoHorarioCompl22Horas As String = "TemposDoHorarioCompl22Horas"
 			Public Shared EmailAniversarioConfigHora As String = "EmailAniversarioConfigHora"
 			Public Shared TrataNumDiasSSHorIncompletos As String = "TrataNumDiasSSHorIncompletos"
+			Public Shared PostosAcessoSIGE As String = "PostosAcessoSIGE"
 			Public Shared Pk_Config As String = "PK_Config"
 		End Structure
 #End Region

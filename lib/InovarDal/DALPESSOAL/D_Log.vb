@@ -108,6 +108,28 @@ Namespace DALPESSOAL
 				colvarCreatedBy.IsReadOnly = False
 				schema.Columns.Add(colvarCreatedBy)
 
+				Dim colvarAnoEconomico As New TableSchema.TableColumn(schema)
+				colvarAnoEconomico.ColumnName = "AnoEconomico"
+				colvarAnoEconomico.DataType = DbType.Int32
+				colvarAnoEconomico.MaxLength = 0
+				colvarAnoEconomico.AutoIncrement = False
+				colvarAnoEconomico.IsNullable = True
+				colvarAnoEconomico.IsPrimaryKey = False
+				colvarAnoEconomico.IsForeignKey = False
+				colvarAnoEconomico.IsReadOnly = False
+				schema.Columns.Add(colvarAnoEconomico)
+
+				Dim colvarFk_Pessoal As New TableSchema.TableColumn(schema)
+				colvarFk_Pessoal.ColumnName = "FK_Pessoal"
+				colvarFk_Pessoal.DataType = DbType.Int32
+				colvarFk_Pessoal.MaxLength = 0
+				colvarFk_Pessoal.AutoIncrement = False
+				colvarFk_Pessoal.IsNullable = True
+				colvarFk_Pessoal.IsPrimaryKey = False
+				colvarFk_Pessoal.IsForeignKey = False
+				colvarFk_Pessoal.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Pessoal)
+
 				Dim colvarPk_Log As New TableSchema.TableColumn(schema)
 				colvarPk_Log.ColumnName = "PK_Log"
 				colvarPk_Log.DataType = DbType.Int32
@@ -191,6 +213,66 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("AnoEconomico")> _
+		Public Property AnoEconomico() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoEconomico)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.AnoEconomico, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AnoEconomicoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.AnoEconomico) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.AnoEconomico)
+				If Not value Then
+					SetColumnValue(Columns.AnoEconomico, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AnoEconomico, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Pessoal")> _
+		Public Property Fk_Pessoal() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Pessoal, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_PessoalHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Pessoal)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Pessoal, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Pessoal, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_Log")> _
 		Public Property Pk_Log() As Integer
 			Get
@@ -227,9 +309,21 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_LogColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AnoEconomicoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_PessoalColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_LogColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -242,6 +336,8 @@ Namespace DALPESSOAL
 			Public Shared TipoLOG As String = "TipoLOG"
 			Public Shared CreatedOn As String = "CreatedOn"
 			Public Shared CreatedBy As String = "CreatedBy"
+			Public Shared AnoEconomico As String = "AnoEconomico"
+			Public Shared Fk_Pessoal As String = "FK_Pessoal"
 			Public Shared Pk_Log As String = "PK_Log"
 		End Structure
 #End Region
