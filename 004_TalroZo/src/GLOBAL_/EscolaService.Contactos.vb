@@ -13,17 +13,6 @@ Namespace GLOBAL_
         End Function
 
         ''' <summary>
-        ''' The SMTP settings of school 1 for the application: the professional configuration for the
-        ''' professional applications, the regular one for the others.
-        ''' </summary>
-        Public Shared Function GetConfigEmail(app As AppItem) As DALDTOs.EmailConfig
-            If app = AppItem.E_PROFISSIONAL OrElse app = AppItem.Profissional OrElse app = AppItem.EBP Then
-                Return AppServices.GalmelioApp.GalmelioAppHelper.GetConfigsProfissional(1).Emailconfig
-            End If
-            Return AppServices.GalmelioApp.GalmelioAppHelper.GetConfigsRegular(1).Emailconfig
-        End Function
-
-        ''' <summary>
         ''' The key, name and abbreviation of the cluster's schools whose keys are given.
         ''' </summary>
         Public Shared Function GetNomeSiglaEscola(pksEscolaAgrupamento As List(Of Integer)) As DataTable

@@ -257,7 +257,7 @@ Namespace Importacao.MatriculaElectronica.Api
       Return dtoOut
     End Function
 
-    Public Property Dados As System.Data.DataTable
+    Public Property Dados As System.Data.DataTable Implements TalroZo.Importacao.MatriculaElectronica.IMatriculasElectronicas.Dados
       Get
         Return Me._dados
       End Get

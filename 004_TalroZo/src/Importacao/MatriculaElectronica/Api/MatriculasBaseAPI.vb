@@ -5,6 +5,7 @@ Imports TalroZo.API.PortalMatriculas.Models
 Imports TalroZo.Base
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.Importacao.MatriculaElectronica.DTO
+Imports Aluno = TalroZo.Importacao.MatriculaElectronica.DTO.Aluno
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
