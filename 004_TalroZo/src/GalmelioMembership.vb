@@ -99,7 +99,7 @@ Public Class GalmelioMembership
     Public Shared Function GetAllUsersIdName() As Dictionary(Of Integer, String)
         Dim userIds As New List(Of Integer)
 
-        For Each x In GetAllUsers()
+        For Each x As Object In GetAllUsers()
             Dim user As MembershipUser = DirectCast(x, MembershipUser)
             If user Is Nothing Then
                 Continue For

@@ -12,7 +12,7 @@ Imports TalroZo.GLOBAL_.Profissional
 Imports MilaLia.Core
 Imports ServiceStack.OrmLite
 
-Namespace Basico
+Namespace Aniversarios
 
     ''' <summary>
     ''' Sends the daily birthday e-mails and logs one row per pupil attempted, whether sent or
@@ -374,7 +374,7 @@ Namespace Basico
                 If dt.Rows.Count = 0 Then Return String.Empty
                 Return If(dt.Rows(0)("Designacao") Is DBNull.Value, String.Empty, CType(dt.Rows(0)("Designacao"), String))
             Else
-                Dim turmaSrv As New TurmaService()
+                Dim turmaSrv As New EnsinoBasico.TurmaService()
                 Return turmaSrv.DaNomeTurmaComAnoSimples(mat.FK_Turma)
             End If
         End Function

@@ -11,6 +11,7 @@ Imports MilaLia.Core.Extensions.Dates
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
+Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
 
 Namespace Semestres.Relatorios
 Public Class EB079
@@ -85,7 +86,7 @@ Public Class EB079
         Dim lAlunos = New List(Of EB79Aluno)
         Dim s As New MatriculasNovoLayoutService
         Dim sT As New TurmaServiceNovoLayout
-        Dim sT2 As New TurmaService
+        Dim sT2 As New EnsinoBasico.TurmaService
         Dim sF As New FaltasServiceNovoLayout
         Dim uService As New EnsinoBasico.UtilService
         Dim gUService As New GLOBAL_.UtilService
