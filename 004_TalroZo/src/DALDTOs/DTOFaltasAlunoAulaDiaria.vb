@@ -26,7 +26,7 @@ Public Class DTOFaltasAlunoAulaDiaria
 
     Public Sub New(ByVal IDFaltaMatricula As Integer, ByVal IDMatricula As Integer, ByVal IDTipoFalta As Integer, ByVal Data As Date, ByVal IDDisciplina As Integer, ByVal IDLinhaMatricula As Integer,
                    ByVal NumeroOrdemTurma As Integer, ByVal FKAluno As Integer, ByVal NomeDoAluno As String, ByVal IdadeAluno As Integer, ByVal SituacaoLinhaMatricula As String, ByVal NumeroProcesso As Integer,
-                   ByVal FKTurma As Integer, ByVal fkSituacaoDaMatricula As Integer, ByVal situacaoDaMatricula As String, ByVal horainicio As String, ByVal horatermo As String, ByVal fkMatrizModuloVocacional As Integer)
+                   ByVal FKTurma As Integer, ByVal fkSituacaoDaMatricula As Integer, ByVal situacaoDaMatricula As String, Optional ByVal horainicio As String = "", Optional ByVal horatermo As String = "", Optional ByVal fkMatrizModuloVocacional As Integer = 0)
 
         Me.ID_FaltaMatriculaDiario = IDFaltaMatricula
         Me.ID_Matricula = IDMatricula
