@@ -21,4 +21,12 @@ Public Class SecundarioServiceTests
         Assert.Equal({"12", "8", "15"}, {14, 15, 16}.Select(Function(a) SecundarioService.NotaDoAno(n, a)).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub TheClassValidationsTransitionLeavesCurricularComplementsOutAndNeedsAYear()
+        ' A curricular complement below 10 never fails the year; no year asked gives no transition.
+        Dim complemento As New DALDTOs.DTOHabilitacoesSecundarioNotasComCores With {.CompCurricular = True, .Nota10_Ano = "5"}
+        Assert.True(New SecundarioService().CalculaTransicaoDeAno({complemento}.ToList(), 1, New List(Of Integer) From {14}))
+        Assert.False(New SecundarioService().CalculaTransicaoDeAno({complemento}.ToList(), 1, New List(Of Integer)))
+    End Sub
+
 End Class

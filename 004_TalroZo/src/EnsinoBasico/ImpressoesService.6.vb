@@ -6,6 +6,7 @@ Imports MilaLia.Core.Shared
 Imports System.Linq
 Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections
 Imports InovarDal.DALENSINOBASICO
 Imports System.Collections.Generic
 Imports MilaLia.Core

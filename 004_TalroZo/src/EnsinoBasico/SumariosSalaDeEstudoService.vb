@@ -115,7 +115,7 @@ Public Class SumariosSalaDeEstudoService
         ).ExecuteDataSet().Tables(0)
 
         For Each row As DataRow In tbl.Rows
-            l.Add(New DTOSalaDeEstudo(row.Try(Of Int32)(SalaDeEstudo.Columns.Pk_SalaDeEstudo, 0), row.Try(Of String)(SalaDeEstudo.Columns.Nome), New List(Of DTODisciplinaSalaDeEstudo), row.Try(Of Int32)(SalaDeEstudo.Columns.Pk_SalaDeEstudo, 0), row.Try(Of Int32)(SalaDeEstudo.Columns.Fk_Turma, 0)))
+            l.Add(New DTOSalaDeEstudo(row.Try(Of Int32)(SalaDeEstudo.Columns.Pk_SalaDeEstudo, 0), row.Try(Of String)(SalaDeEstudo.Columns.Nome), New List(Of DTODisciplinaSalaDeEstudo), anoLetivo, row.Try(Of Int32)(SalaDeEstudo.Columns.Fk_Turma, 0)))
         Next
 
         Return l

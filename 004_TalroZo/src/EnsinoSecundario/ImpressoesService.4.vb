@@ -8,6 +8,8 @@ Imports System.Runtime.CompilerServices
 Imports Telerik.Reporting
 Imports Telerik.Reporting.Processing
 Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports MilaLia.Core.Extensions.Collections
 
 Namespace EnsinoSecundario
 Partial Public Class ImpressoesService

@@ -107,6 +107,14 @@ Namespace EnsinoSecundario
             Return Transita(lNotas, pkCurso, anos, Function(n) n.Fk_TipoDisciplina = 24 OrElse n.Fk_TipoDisciplina = 26)
         End Function
 
+        ''' <summary>
+        ''' The year's transition of the regular courses (the rule of CalculaTransicaoDeAnoParaAutomatismo): the
+        ''' class validation checks the 10º with {14} and the 11º with {14, 15}, the MISI export the course with {14, 15, 16}.
+        ''' </summary>
+        Public Function CalculaTransicaoDeAno(lNotas As List(Of DALDTOs.DTOHabilitacoesSecundarioNotasComCores), pkCurso As Integer, anos As List(Of Integer)) As Boolean
+            Return Transita(lNotas, pkCurso, anos, Function(n) False)
+        End Function
+
         Private Function Transita(lNotas As List(Of DALDTOs.DTOHabilitacoesSecundarioNotasComCores), pkCurso As Integer, anos As List(Of Integer),
                                   naoAdmiteNegativa As Func(Of DALDTOs.DTOHabilitacoesSecundarioNotasComCores, Boolean)) As Boolean
             If lNotas Is Nothing OrElse anos Is Nothing OrElse anos.Count = 0 Then Return False

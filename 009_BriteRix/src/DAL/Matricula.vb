@@ -604,6 +604,50 @@ Namespace DAL
 				colvarZona.IsReadOnly = False
 				schema.Columns.Add(colvarZona)
 
+				Dim colvarAutorizaSairAcompanhado As New TableSchema.TableColumn(schema)
+				colvarAutorizaSairAcompanhado.ColumnName = "AutorizaSairAcompanhado"
+				colvarAutorizaSairAcompanhado.DataType = DbType.Boolean
+				colvarAutorizaSairAcompanhado.MaxLength = 0
+				colvarAutorizaSairAcompanhado.AutoIncrement = False
+				colvarAutorizaSairAcompanhado.IsNullable = True
+				colvarAutorizaSairAcompanhado.IsPrimaryKey = False
+				colvarAutorizaSairAcompanhado.IsForeignKey = False
+				colvarAutorizaSairAcompanhado.IsReadOnly = False
+				schema.Columns.Add(colvarAutorizaSairAcompanhado)
+
+				Dim colvarAutorizaSairFuros As New TableSchema.TableColumn(schema)
+				colvarAutorizaSairFuros.ColumnName = "AutorizaSairFuros"
+				colvarAutorizaSairFuros.DataType = DbType.Boolean
+				colvarAutorizaSairFuros.MaxLength = 0
+				colvarAutorizaSairFuros.AutoIncrement = False
+				colvarAutorizaSairFuros.IsNullable = True
+				colvarAutorizaSairFuros.IsPrimaryKey = False
+				colvarAutorizaSairFuros.IsForeignKey = False
+				colvarAutorizaSairFuros.IsReadOnly = False
+				schema.Columns.Add(colvarAutorizaSairFuros)
+
+				Dim colvarAutorizaSairIntervalo As New TableSchema.TableColumn(schema)
+				colvarAutorizaSairIntervalo.ColumnName = "AutorizaSairIntervalo"
+				colvarAutorizaSairIntervalo.DataType = DbType.Boolean
+				colvarAutorizaSairIntervalo.MaxLength = 0
+				colvarAutorizaSairIntervalo.AutoIncrement = False
+				colvarAutorizaSairIntervalo.IsNullable = True
+				colvarAutorizaSairIntervalo.IsPrimaryKey = False
+				colvarAutorizaSairIntervalo.IsForeignKey = False
+				colvarAutorizaSairIntervalo.IsReadOnly = False
+				schema.Columns.Add(colvarAutorizaSairIntervalo)
+
+				Dim colvarDataAlteracaoEscalao As New TableSchema.TableColumn(schema)
+				colvarDataAlteracaoEscalao.ColumnName = "DataAlteracaoEscalao"
+				colvarDataAlteracaoEscalao.DataType = DbType.DateTime
+				colvarDataAlteracaoEscalao.MaxLength = 0
+				colvarDataAlteracaoEscalao.AutoIncrement = False
+				colvarDataAlteracaoEscalao.IsNullable = True
+				colvarDataAlteracaoEscalao.IsPrimaryKey = False
+				colvarDataAlteracaoEscalao.IsForeignKey = False
+				colvarDataAlteracaoEscalao.IsReadOnly = False
+				schema.Columns.Add(colvarDataAlteracaoEscalao)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProvider").AddSchema("M_Matricula", schema)
 			End If
@@ -1865,6 +1909,126 @@ Namespace DAL
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("AutorizaSairAcompanhado")> _
+		Public Property AutorizaSairAcompanhado() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.AutorizaSairAcompanhado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AutorizaSairAcompanhadoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado)
+				If Not value Then
+					SetColumnValue(Columns.AutorizaSairAcompanhado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AutorizaSairAcompanhado, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AutorizaSairFuros")> _
+		Public Property AutorizaSairFuros() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairFuros)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.AutorizaSairFuros, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AutorizaSairFurosHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairFuros) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairFuros)
+				If Not value Then
+					SetColumnValue(Columns.AutorizaSairFuros, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AutorizaSairFuros, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AutorizaSairIntervalo")> _
+		Public Property AutorizaSairIntervalo() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairIntervalo)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.AutorizaSairIntervalo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AutorizaSairIntervaloHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairIntervalo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairIntervalo)
+				If Not value Then
+					SetColumnValue(Columns.AutorizaSairIntervalo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AutorizaSairIntervalo, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("DataAlteracaoEscalao")> _
+		Public Property DataAlteracaoEscalao() As DateTime
+			Get
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataAlteracaoEscalao)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As DateTime)
+				SetColumnValue(Columns.DataAlteracaoEscalao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DataAlteracaoEscalaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataAlteracaoEscalao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataAlteracaoEscalao)
+				If Not value Then
+					SetColumnValue(Columns.DataAlteracaoEscalao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.DataAlteracaoEscalao, New DateTime(1900, 1, 1))
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -2162,6 +2326,30 @@ Namespace DAL
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property AutorizaSairAcompanhadoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(49)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AutorizaSairFurosColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(50)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property AutorizaSairIntervaloColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(51)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataAlteracaoEscalaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(52)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -2216,6 +2404,10 @@ Namespace DAL
 			Public Shared TrabalhadorEstudante As String = "TrabalhadorEstudante"
 			Public Shared Validade_Cooperacao As String = "Validade_Cooperacao"
 			Public Shared Zona As String = "Zona"
+			Public Shared AutorizaSairAcompanhado As String = "AutorizaSairAcompanhado"
+			Public Shared AutorizaSairFuros As String = "AutorizaSairFuros"
+			Public Shared AutorizaSairIntervalo As String = "AutorizaSairIntervalo"
+			Public Shared DataAlteracaoEscalao As String = "DataAlteracaoEscalao"
 		End Structure
 #End Region
 	End Class

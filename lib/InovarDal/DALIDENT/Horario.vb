@@ -121,7 +121,7 @@ Namespace DALIDENT
 
 				Dim colvarDia As New TableSchema.TableColumn(schema)
 				colvarDia.ColumnName = "Dia"
-				colvarDia.DataType = DbType.String
+				colvarDia.DataType = DbType.DateTime
 				colvarDia.MaxLength = 0
 				colvarDia.AutoIncrement = False
 				colvarDia.IsNullable = True
@@ -449,12 +449,32 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("Dia")> _
-		Public Property Dia() As String
+		Public Property Dia() As DateTime
 			Get
-				Return GetColumnValue(Of String)(Columns.Dia)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.Dia, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property DiaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.Dia)
+				If Not value Then
+					SetColumnValue(Columns.Dia, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Dia, New DateTime(1900, 1, 1))
+				End If
 			End Set
 		End Property
 

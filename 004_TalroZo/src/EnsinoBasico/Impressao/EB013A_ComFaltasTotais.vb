@@ -1,5 +1,6 @@
 Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.Extensions
 Imports TalroZo.GLOBAL_
 Imports SubSonic
 

@@ -2,6 +2,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.[Shared]
 Imports InovarDal
+Imports ILog = TalroZo.EnsinoBasico.Log.I
 
 
 Namespace EnsinoBasico.Log

@@ -397,7 +397,7 @@ Namespace EnsinoBasico.Log
                 ' looked up at most once per call.
                 If Not DictTurmas.ContainsKey(CodTurma) Then
                     If Regular Then
-                        NomeTurma = New DAL.TurmaService().DaNomeTurmaComAnoSimples(CodTurma)
+                        NomeTurma = New TurmaService().DaNomeTurmaComAnoSimples(CodTurma)
                     ElseIf Profissional Then
                         NomeTurma = New BriteRix.DAL.TurmaService().DaNomeDaTurma(CodTurma, False)
                     End If
