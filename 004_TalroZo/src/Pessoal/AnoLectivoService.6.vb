@@ -10,6 +10,7 @@ Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Shared
 
 Imports InovarDal
+Imports InovarDal.DALPESSOAL
 Imports InovarDal.SubSonicHelper
 
 Imports MilaLia.Core.Extensions.Data.DataRows

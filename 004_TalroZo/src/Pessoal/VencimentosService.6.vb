@@ -9,6 +9,7 @@ Imports TalroZo.GLOBAL_
 Imports TalroZo.GLOBAL_.UtilService
 Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.DALDTOs
+Imports TalroZo.DALDTOs.DTOVencimentoAbono
 
 Imports Telerik.Reporting
 
