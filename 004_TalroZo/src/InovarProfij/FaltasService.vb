@@ -6,6 +6,7 @@ Imports TalroZo.GLOBAL_
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports NivelEnsino = TalroZo.EnsinoBasico.NivelEnsino
+Imports EnumTipoFalta = TalroZo.TipoFaltaEnum
 
 
 Namespace InovarProfij
@@ -114,7 +115,7 @@ Public Class FaltasService
         Dim utilservice = New GLOBAL_.UtilService()
         Dim Utilservice2 As New EnsinoBasico.UtilService
         Dim Estatuto As New EstatutoAlunoService()
-        Dim MatriculaService As New EnsinoBasico.MatriculaService()
+        Dim MatriculaService As New MatriculasService()
 
         Dim hashModulosCurso = New ProfessorService().DaHashModulosDoCursoPelaTurma(pkTurma)
 

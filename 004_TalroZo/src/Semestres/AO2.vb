@@ -25,9 +25,9 @@ Public Class AO2
 
         ' Key fields make these compare by value, so Distinct gives one row per subject and shift
         ' pair.
-        For Each group In pdas.Select(Function(i) New With {Key i.PK_Disciplina, Key i.PK_OfertaTurno}).Distinct()
-            Dim pkdisciplina As Int32 = group.PK_Disciplina
-            Dim pkTurno As Int32 = group.PK_OfertaTurno
+        For Each par In pdas.Select(Function(i) New With {Key i.PK_Disciplina, Key i.PK_OfertaTurno}).Distinct()
+            Dim pkdisciplina As Int32 = par.PK_Disciplina
+            Dim pkTurno As Int32 = par.PK_OfertaTurno
             Dim ptr = pdas.Where(Function(x) x.PK_OfertaTurno = pkTurno AndAlso x.PK_Disciplina = pkdisciplina)
             ' A pair can have several records; each count takes its own largest value.
             Dim aulasPrevistas = ptr.Max(Function(x) x.AulasPrevistas)
