@@ -524,7 +524,7 @@ Public Class FornecedoresService
     End Function
 
     Public Sub JuntarFornecedores_Auxilio(ByVal LFJuntar As List(Of DTOFornecedor), ByVal IDFornecedorFinal As Integer, ByVal Utilizador As String, ByVal UsaContabilidade As Boolean)
-        Dim mAuxLib As New SASE.AuxiliosInovarService
+        Dim mAuxLib As New SASE.AuxiliosGalmelioService
         Dim strConn As String = ""
         ' strConn is only filled when accounting is used, and it is only read inside the matching
         ' branch below.

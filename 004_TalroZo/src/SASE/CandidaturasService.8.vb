@@ -28,7 +28,7 @@ Partial Public Class CandidaturasService
     ''' gets deleted.
     ''' </summary>
     Public Sub ApagaCandidaturasSemMatriculasAssociadas(ByVal AnoLectivo As Integer, ByVal IDEscola As Integer, ByVal UtilizadorLOG As String)
-        Dim SrvAux As New AuxiliosInovarService
+        Dim SrvAux As New AuxiliosGalmelioService
         SrvAux.SaveLog("APAGOU CANDIDATURAS SEM MATRICULAS", 0, "", "Apagou Candidaturas do ano " & AnoLectivo & "", 0, AnoLectivo, UtilizadorLOG)
 
         ' Fk_Matricula = 0 marks an application with no enrolment; only those in this school and
