@@ -27,7 +27,7 @@ Namespace Angola
             Dim listaQualitativa As List(Of DALDTOs.DTOTipoAvaliacao) = curService.DaListaNotasAvaliacaoPeloTipo(idEscola, idMatriz, idAno, False, True)
 
             For Each av As PorAlunoEPeriodos In avaliacoes
-                Dim avaliacao As New Avaliacao
+                Dim avaliacao As New MilaLia.Avaliacoes.V3.Avaliacao
                 avaliacao.Aluno = av.AlunoId
                 avaliacao.Ano = turma.Fk_Ano
                 avaliacao.AnoLectivo = turma.AnoLectivo
@@ -39,7 +39,7 @@ Namespace Angola
                 ' one term stay set when the next term is saved; only NotaValor, NotaDescricao,
                 ' Momento and Id are replaced each time. Actividade and AplicacaoOrigem are never
                 ' set here, unlike in Gravar.
-                Dim avl As Avaliacao = avaliacao
+                Dim avl As MilaLia.Avaliacoes.V3.Avaliacao = avaliacao
 
                 ' In Visual Basic, comparing Nothing with "" yields True, so a term whose mark is
                 ' Nothing or empty is skipped rather than saved.
@@ -97,7 +97,7 @@ Namespace Angola
                 ' A single Avaliacao is reused for all three terms; Id, Momento, the marks and
                 ' Actividade are overwritten before each save. Unlike GravarQualitativo, every
                 ' term is saved even when its marks are empty.
-                Dim avaliacao As New Avaliacao
+                Dim avaliacao As New MilaLia.Avaliacoes.V3.Avaliacao
                 avaliacao.Aluno = av.AlunoId
                 avaliacao.Ano = turma.Fk_Ano
                 avaliacao.AnoLectivo = turma.AnoLectivo
@@ -155,11 +155,11 @@ Namespace Angola
             Dim toRet As New List(Of PorAlunoEPeriodos)
             Dim ms As New EnsinoBasico.MatriculaService
             Dim api As New MilaLia.Avaliacoes.V3.API("", 2)
-            Dim avaliacoes As New List(Of Avaliacao)
+            Dim avaliacoes As New List(Of MilaLia.Avaliacoes.V3.Avaliacao)
 
             ' Every evaluation of the class and subject is kept here, whatever group its activity
             ' names.
-            For Each av As Avaliacao In api.ListarAvaliacoesDaTurmaEDisciplina(turmaId, disciplinaId)
+            For Each av As MilaLia.Avaliacoes.V3.Avaliacao In api.ListarAvaliacoesDaTurmaEDisciplina(turmaId, disciplinaId)
                 avaliacoes.Add(av)
             Next
 
@@ -169,13 +169,13 @@ Namespace Angola
                 Dim newA As New PorAlunoEPeriodos
                 ' Aluno is compared as text, so the integer student id is converted before
                 ' matching.
-                Dim alunoAvaliacoes As List(Of Avaliacao) = avaliacoes.Where(Function(x) x.Aluno = CStr(aluno.FK_Aluno)).ToList()
+                Dim alunoAvaliacoes As List(Of MilaLia.Avaliacoes.V3.Avaliacao) = avaliacoes.Where(Function(x) x.Aluno = CStr(aluno.FK_Aluno)).ToList()
 
                 ' If a student has more than one record for a term, the first one returned by the
                 ' API is used.
-                Dim av1 As Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "1")
-                Dim av2 As Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "2")
-                Dim av3 As Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "3")
+                Dim av1 As MilaLia.Avaliacoes.V3.Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "1")
+                Dim av2 As MilaLia.Avaliacoes.V3.Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "2")
+                Dim av3 As MilaLia.Avaliacoes.V3.Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "3")
 
                 newA.AlunoId = aluno.FK_Aluno
                 newA.MatriculaId = aluno.PK_Matricula
@@ -251,9 +251,9 @@ Namespace Angola
             Dim toRet As New List(Of PorAlunoEPeriodos)
             Dim ms As New EnsinoBasico.MatriculaService
             Dim api As New MilaLia.Avaliacoes.V3.API("", 2)
-            Dim avaliacoes As New List(Of Avaliacao)
+            Dim avaliacoes As New List(Of MilaLia.Avaliacoes.V3.Avaliacao)
 
-            For Each av As Avaliacao In api.ListarAvaliacoesDaTurmaEDisciplina(turmaId, disciplinaId)
+            For Each av As MilaLia.Avaliacoes.V3.Avaliacao In api.ListarAvaliacoesDaTurmaEDisciplina(turmaId, disciplinaId)
                 ' Records with no activity, with unparseable activity, or with another option
                 ' group are left out. This list therefore shows only marks saved for the requested
                 ' group.
@@ -294,7 +294,7 @@ Namespace Angola
             ' record still gets a row, with empty marks.
             For Each aluno As MatriculaNaDisciplina In ms.ListarAlunosMatriculadosNaDisciplina(disciplinaId, grupoOpcaoDisciplinarId, turmaId, turno)
                 Dim newA As New PorAlunoEPeriodos
-                Dim alunoAvaliacoes As IEnumerable(Of Avaliacao) = avaliacoes.Where(Function(x) x.Aluno = CStr(aluno.FK_Aluno))
+                Dim alunoAvaliacoes As IEnumerable(Of MilaLia.Avaliacoes.V3.Avaliacao) = avaliacoes.Where(Function(x) x.Aluno = CStr(aluno.FK_Aluno))
 
                 ' Absence type 4 goes to FJ, and types 1 and 3 go to FI. Only the first matching
                 ' row's Faltas is read, with 0 as the fallback passed to DataRows.Try. FJ and FI
@@ -331,9 +331,9 @@ Namespace Angola
                     newA.FI3 = DataRows.Try(fi3.FirstOrDefault, "Faltas", 0)
                 End If
 
-                Dim av1 As Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "1")
-                Dim av2 As Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "2")
-                Dim av3 As Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "3")
+                Dim av1 As MilaLia.Avaliacoes.V3.Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "1")
+                Dim av2 As MilaLia.Avaliacoes.V3.Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "2")
+                Dim av3 As MilaLia.Avaliacoes.V3.Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "3")
 
                 newA.AlunoId = aluno.FK_Aluno
                 newA.MatriculaId = aluno.PK_Matricula
@@ -404,7 +404,7 @@ Namespace Angola
             Dim matricula As New GalmelioDal.DALENSINOBASICO.Matricula(matriculaId)
             ' The records are looked up by the enrolment's student and class, so every subject of
             ' that class comes back; the term filter is applied afterwards.
-            Dim avaliacoes As IEnumerable(Of Avaliacao) = api.ListarAvaliacoesDoAlunoETurma(matricula.Fk_Aluno, matricula.Fk_Turma)
+            Dim avaliacoes As IEnumerable(Of MilaLia.Avaliacoes.V3.Avaliacao) = api.ListarAvaliacoesDoAlunoETurma(matricula.Fk_Aluno, matricula.Fk_Turma)
             For Each av In avaliacoes.Where(Function(x) x.Momento = CStr(periodo))
                 ' Records whose activity does not parse are dropped, so a subject that has only a
                 ' bare mark does not appear in the result.
@@ -433,7 +433,7 @@ Namespace Angola
             Dim turma As New Turma(matricula.Fk_Turma)
             For Each n As AvaliacaoDisciplina In notas
 
-                Dim av As New Avaliacao
+                Dim av As New MilaLia.Avaliacoes.V3.Avaliacao
                 ' The activity JSON built here carries MAC, PP, PT and MF but not MFD, EXA or
                 ' EXAR, so a record saved through this method holds none of those three.
                 av.Actividade = New ActividadeParaAvaliacao With {.GrupoOpcaoDisciplinarId = n.GrupoOpcaoDisciplinarId,
@@ -464,7 +464,7 @@ Namespace Angola
         ''' Builds a per-subject summary for one enrolment from its three term records and the
         ''' per-term absence tables. Any of av1 to av3 may be Nothing.
         ''' </summary>
-        Public Overrides Function GetDisciplinaAvaliar(av1 As Avaliacao, av2 As Avaliacao, av3 As Avaliacao, dtFaltas1 As DataTable, dtFaltas2 As DataTable, dtFaltas3 As DataTable, idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer, disciplina As String, componente As String) As DisciplinaAvaliar
+        Public Overrides Function GetDisciplinaAvaliar(av1 As MilaLia.Avaliacoes.V3.Avaliacao, av2 As MilaLia.Avaliacoes.V3.Avaliacao, av3 As MilaLia.Avaliacoes.V3.Avaliacao, dtFaltas1 As DataTable, dtFaltas2 As DataTable, dtFaltas3 As DataTable, idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer, disciplina As String, componente As String) As DisciplinaAvaliar
             Dim da As New DisciplinaAvaliar With {.DisciplinaId = idDisciplina, .GrupoId = idGrupo, .Disciplina = disciplina, .Componente = componente}
 
             Dim fj1 As DataRow() = dtFaltas1.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 4")

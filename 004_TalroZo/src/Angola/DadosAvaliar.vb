@@ -6,14 +6,13 @@ Public Class DadosAvaliar
     ''' </summary>
     Public Property Disciplinas As New Dictionary(Of Integer, List(Of Disciplina))
 
-End Class
-
 Public Class Disciplina
     Public Property IdDisciplina As Integer
     Public Property Nota As Double
     Public Property Valido As Boolean
     Public Property Componente As String
 
+End Class
 End Class
 
 End Namespace

@@ -25,7 +25,7 @@ Namespace Angola
         ''' The three Avaliacao arguments and the three DataTable arguments each share one type, so
         ''' swapping positions within either group still compiles.
         ''' </summary>
-        Function GetDisciplinaAvaliar(av1 As Avaliacao, av2 As Avaliacao, av3 As Avaliacao,
+        Function GetDisciplinaAvaliar(av1 As MilaLia.Avaliacoes.V3.Avaliacao, av2 As MilaLia.Avaliacoes.V3.Avaliacao, av3 As MilaLia.Avaliacoes.V3.Avaliacao,
                          dtFaltas1 As DataTable, dtFaltas2 As DataTable, dtFaltas3 As DataTable,
                          idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer,
                           disciplina As String, componente As String) As DisciplinaAvaliar
