@@ -4,6 +4,7 @@ Imports InovarDal
 Imports MilaLia.Core
 Imports SubSonic
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.Extensions
 Public Class ImportacaoAvaliacoes
 
 

@@ -1,4 +1,5 @@
 Imports MilaLia.Core.Extensions.Data
+Imports InovarDal.DALENSINOBASICO
 
 Namespace Consulta
 ''' <summary>

@@ -67,6 +67,17 @@ Namespace DAL
             Return If(matrizes.Count = 0, 0, matrizes(0))
         End Function
 
+        ''' <summary>The curricular offer of a class for a subject; 0 when the class does not have it.</summary>
+        Public Function DaIDOfertaCurricularPelaTurmaDisciplina(ByVal IDTurma As Integer, ByVal IDDisciplina As Integer) As Integer
+            Dim ofertas As List(Of Integer) = DB.Select(OfertaCurricular.Columns.Pk_OfertaCurricular).From(OfertaCurricular.Schema) _
+                .InnerJoin(DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn, OfertaCurricular.Fk_DistribuicaoCurricularColumn) _
+                .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, DistribuicaoCurricular.Fk_MatrizCurricularColumn) _
+                .Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(IDTurma) _
+                .And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(IDDisciplina) _
+                .ExecuteDataSet.Tables(0).Distinct(OfertaCurricular.Columns.Pk_OfertaCurricular)
+            Return If(ofertas.Count = 0, 0, ofertas(0))
+        End Function
+
         ''' <summary>The shifts of a curricular offer.</summary>
         Public Function GetFKsOfertasTurno(ByVal IDOfertaCurricular As Integer) As List(Of Integer)
             Return DB.Select(OfertaTurno.Columns.Pk_OfertaTurno).From(OfertaTurno.Schema) _

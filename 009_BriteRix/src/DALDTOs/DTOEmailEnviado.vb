@@ -23,6 +23,14 @@ Public Class DTOEmailEnviado
     ''' Keeps the caller's list reference, or Nothing, as given.
     ''' </summary>
     Public Property Anexos_Email As List(Of DTOAnexoEmail)
+    ''' <summary>
+    ''' The send's error text ("" when it went out).
+    ''' </summary>
+    Public Property _ErroEnvio As String
+    ''' <summary>
+    ''' The enrolment the e-mail was about (0 when none).
+    ''' </summary>
+    Public Property FK_Matricula As Integer
 
     Public Sub New(ByVal PKEmailEnviado As Integer, ByVal TipoPrograma As String, ByVal FKTurma As Integer, ByVal FKProfessor As Integer, ByVal NIFProfessor As Integer, ByVal DataEnvio As String, ByVal EmailDe As String, ByVal EmailPara As String, ByVal AssuntoEmail As String, ByVal TextoEmail As String, ByVal NomeDestinatario As String, ByVal EnvioSucesso As Boolean, ByVal AnexosEmail As List(Of DTOAnexoEmail))
         PK_EmailEnviado = PKEmailEnviado
@@ -38,6 +46,12 @@ Public Class DTOEmailEnviado
         Nome_Destinatario = NomeDestinatario
         Envio_Sucesso = EnvioSucesso
         Anexos_Email = AnexosEmail
+    End Sub
+
+    Public Sub New(ByVal PKEmailEnviado As Integer, ByVal TipoPrograma As String, ByVal FKTurma As Integer, ByVal FKProfessor As Integer, ByVal NIFProfessor As Integer, ByVal DataEnvio As String, ByVal EmailDe As String, ByVal EmailPara As String, ByVal AssuntoEmail As String, ByVal TextoEmail As String, ByVal NomeDestinatario As String, ByVal EnvioSucesso As Boolean, ByVal ErroEnvio As String, ByVal AnexosEmail As List(Of DTOAnexoEmail), ByVal FKMatricula As Integer)
+        Me.New(PKEmailEnviado, TipoPrograma, FKTurma, FKProfessor, NIFProfessor, DataEnvio, EmailDe, EmailPara, AssuntoEmail, TextoEmail, NomeDestinatario, EnvioSucesso, AnexosEmail)
+        _ErroEnvio = ErroEnvio
+        FK_Matricula = FKMatricula
     End Sub
 
 End Class

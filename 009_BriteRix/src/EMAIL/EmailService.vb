@@ -33,7 +33,7 @@ Public Class EmailService
     Const _port = 587 'https://support.google.com/a/answer/176600?hl=pt-PT
     Const _ssl = True
 
-    Private Function Get_SMTP(smtp As String) As String
+    Protected Function Get_SMTP(smtp As String) As String
         ' VB string equality treats Nothing as "", so a missing setting also falls back to the
         ' default.
         If smtp = "" Then
@@ -43,7 +43,7 @@ Public Class EmailService
         Return smtp
     End Function
 
-    Private Function Get_Login(login As String) As String
+    Protected Function Get_Login(login As String) As String
         If login = "" Then
             Return _login
         End If
@@ -51,7 +51,7 @@ Public Class EmailService
         Return login
     End Function
 
-    Private Function Get_Pass(pass As String) As String
+    Protected Function Get_Pass(pass As String) As String
         If pass = "" Then
             Return _pass
         End If
@@ -59,7 +59,7 @@ Public Class EmailService
         Return pass
     End Function
 
-    Private Function Get_Port(port As String) As Integer
+    Protected Function Get_Port(port As String) As Integer
         ' Both "" and "0" mean "not set". Any other non-numeric text makes CInt throw.
         If port = "" OrElse port = "0" Then
             Return _port
@@ -68,7 +68,7 @@ Public Class EmailService
         Return CInt(port)
     End Function
 
-    Private Function Get_SSL(ssl As Boolean, login As String) As Boolean
+    Protected Function Get_SSL(ssl As Boolean, login As String) As Boolean
         ' SSL is forced on for the default account whatever the caller passes. Explicit accounts
         ' keep the caller's choice.
         If login = _login Then
