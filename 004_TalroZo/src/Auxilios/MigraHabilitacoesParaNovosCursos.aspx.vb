@@ -53,7 +53,7 @@ Public Class MigraHabilitacoesParaNovosCursos
             ' official course.
             Dim cursoH As Curso = InovarDal.DALENSINOBASICO.DB.Select().From(Curso.Schema).Where(Curso.Columns.CursoOficial).IsNotEqualTo(0).And(Curso.Columns.Codigo_Interno).IsEqualTo(curso.Codigo_Interno).ExecuteSingle(Of Curso)
 
-            Dim habSecObj = (New AlunoService).DaHabilitacoesSecundario(pkAluno, cursoH.Pk_Curso)
+            Dim habSecObj = (New GLOBAL_.AlunoService).DaHabilitacoesSecundario(pkAluno, cursoH.Pk_Curso)
 
             If New Integer() {278, 279, 280, 281}.Contains(cursoH.Codigo_Interno) = True And habSecObj Is Nothing Then
                 ms.CriaHabilitacoesEquivalentes(cursoH.Pk_Curso, pkAluno, cursoH.Codigo_Interno)

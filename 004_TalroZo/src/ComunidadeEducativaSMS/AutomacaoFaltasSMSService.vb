@@ -101,7 +101,7 @@ Public Class AutomacaoFaltasSMSService
 
     Public Function FiltraEEnvia(
             PKSumario As Integer,
-            LFaltas As List(Of DTOFaltasAlunoParaSumario),
+            LFaltas As List(Of BriteRix.DALDTOs.DTOFaltasAlunoParaSumario),
             FKProfessor As Integer,
             idUtilizador As Integer,
             nomeTipoUtilizador As String,
@@ -119,7 +119,7 @@ Public Class AutomacaoFaltasSMSService
             configAtivaSMSTurma As Boolean,
             dataEhHoje As Boolean,
             PKSumario As Integer,
-            LFaltas As List(Of DTOFaltasAlunoParaSumario),
+            LFaltas As List(Of BriteRix.DALDTOs.DTOFaltasAlunoParaSumario),
             FKProfessor As Integer,
             idUtilizador As Integer,
             nomeTipoUtilizador As String,

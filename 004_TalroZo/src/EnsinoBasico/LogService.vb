@@ -271,5 +271,17 @@ Namespace EnsinoBasico
         End Sub
 #End Region
 
+        ''' <summary>
+        ''' The abbreviation each school goes by in SIGE (its Sigla, the one the SIGE REST export
+        ''' sends too), by school; schools without one are left out, so their classes go by name
+        ''' alone. The Sigla does not change by school group or year, which the callers pass.
+        ''' </summary>
+        Public Function DaListaAbreviaturasEscolaSIGE(idEscola As Integer, anoLectivo As Integer) As Dictionary(Of Integer, String)
+            Return New DALIDENT.EscolasAgrupamentoCollection().Load().
+                Where(Function(e) Not String.IsNullOrWhiteSpace(e.Sigla)).
+                GroupBy(Function(e) e.Pk_EscolaAgrupamento).
+                ToDictionary(Function(g) g.Key, Function(g) Trim(g.First().Sigla))
+        End Function
+
     End Class
 End Namespace

@@ -207,7 +207,6 @@ Partial Public Class ExportacaoMISIService
 
     Public Function DaListaTurmasExportarMISI_EFA(ByVal LIDS As Dictionary(Of Integer, Integer)) As List(Of DTOTurmaMISI)
         Dim utilServ As New UtilService
-        Dim efaService As New EducacaoFormacaoAdultos.EFAService
 
         Dim LTMISI As New List(Of DTOTurmaMISI)
         Dim FilterTurmas As New List(Of Integer)

@@ -3,7 +3,7 @@
 Imports InovarDal
 Imports InovarDal.DALIDENT
 Imports SubSonic
-Imports TalroZo.Sige3ws
+Imports BriteRix.Sige3ws
 Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.DALEducacaoFormacaoAdultos
 Imports System.IO
@@ -212,7 +212,7 @@ Namespace GLOBAL_
 
 #Region "EFA"
 
-        Public Function CreateUsers_PelaTurmaEFA(url As String, NomeEscolaTurma As String, IDTurma As Integer, atualizaFoto As Boolean, Optional IDAluno As Integer = 0) As Tuple(Of Integer, String) Implements ISige3Service.CreateUsers_PelaTurmaEFA
+        Public Function CreateUsers_PelaTurmaEFA(url As String, NomeEscolaTurma As String, IDTurma As Integer, exportarAutorizacaoSaida As Boolean, atualizaFoto As Boolean, Utilizador As String, IP As String, PBar As MilaLia.Core.Shared.ProgressReporter, Optional IDAluno As Integer = 0) As Tuple(Of Integer, String) Implements ISige3Service.CreateUsers_PelaTurmaEFA
             Dim ws As New SIGE3WebService
             ws.Url = url
             AnosSige = DaListaAnosSige(ws)
@@ -393,6 +393,7 @@ Namespace GLOBAL_
                                               , DTOEquivEsc As DTOConfigEscalaoSIGE3 _
                                               , exportarAutorizacaoSaida As Boolean _
                                               , AtualizarFoto As Boolean _
+                                              , PBar As MilaLia.Core.Shared.ProgressReporter _
                                               ) As Tuple(Of Integer, String) Implements ISige3Service.CreateUsers_PelaTurma
 
             Dim ws As New SIGE3WebService
@@ -667,7 +668,7 @@ Namespace GLOBAL_
             Return Tuple.Create(total, "")
         End Function
 
-        Public Function CreateUser(url As String, IDMatricula As Integer, IDEscola As Integer, AnoLectivo As Integer, DTOEquivEsc As DTOConfigEscalaoSIGE3, AtualizaFoto As Boolean) As Tuple(Of Integer, String) Implements ISige3Service.CreateUser
+        Public Function CreateUser(url As String, IDMatricula As Integer, IDEscola As Integer, AnoLectivo As Integer, DTOEquivEsc As DTOConfigEscalaoSIGE3, exportarAutorizacaoSaida As Boolean, ExportarEscaloesSase As Boolean, AtualizaFoto As Boolean, PBar As MilaLia.Core.Shared.ProgressReporter) As Tuple(Of Integer, String) Implements ISige3Service.CreateUser
             Dim log As New TalroZo.EnsinoBasico.LogService("", "")
             Dim AcronimoEscola As String = ""
             Dim Turma As InovarDal.DALENSINOBASICO.Turma
@@ -922,7 +923,7 @@ Namespace GLOBAL_
         ''' <summary>
         ''' Returns the server's result for moving every student to no class.
         ''' </summary>
-        Public Function ColocaAlunosSemTurma(ByVal url As String) As Boolean Implements ISige3Service.ColocaAlunosSemTurma
+        Public Function ColocaAlunosSemTurma(ByVal url As String) As Boolean
             Dim ws As New SIGE3WebService
             ws.Url = url
             Dim ResultadoDelete As Boolean
@@ -941,7 +942,7 @@ Namespace GLOBAL_
         ''' <summary>
         ''' Any exception from a simple GetAllAno call counts as a failed connection.
         ''' </summary>
-        Public Function VerificaLigacaoWebServiceSigeOK(url As String) As Boolean Implements ISige3Service.VerificaLigacaoWebServiceSigeOK
+        Public Function VerificaLigacaoWebServiceSigeOK(url As String) As Boolean
             Dim ws As New SIGE3WebService
             Try
                 ws.Url = url
@@ -951,6 +952,30 @@ Namespace GLOBAL_
                 Return False
             End Try
 
+        End Function
+
+        ''' <summary>
+        ''' The same two calls through a client the caller has opened (the operations are the same in
+        ''' both versions of the service).
+        ''' </summary>
+        Public Function ColocaAlunosSemTurma(ByVal ws As Sige3ws36.SIGE3WebServiceSoap) As Boolean Implements ISige3Service.ColocaAlunosSemTurma
+            Return ws.PassarTodasParaSemTurma
+        End Function
+
+        Public Function VerificaLigacaoWebServiceSigeOK(ws As Sige3ws36.SIGE3WebServiceSoap) As Boolean Implements ISige3Service.VerificaLigacaoWebServiceSigeOK
+            Try
+                ws.GetAllAno()
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' This version of the service takes no parents' data (only the 3.36 one does).
+        ''' </summary>
+        Public Function UpdateFiliacaoSige(url As String, IDTurma As Integer, TurmaRegular As Boolean, TurmaProfissional As Boolean) As List(Of String) Implements ISige3Service.UpdateFiliacaoSige
+            Return {"A versão do SIGE3 não permite exportar a filiação", ""}.ToList
         End Function
 
         ''' <summary>
@@ -1264,7 +1289,7 @@ Namespace GLOBAL_
         ''' Builds the tier mapping screen data for a school and year: the saved mappings plus every
         ''' local tier in use that has none yet.
         ''' </summary>
-        Public Function DaEquivalenciaEscaloesSIGE3(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer) As DTOConfigEscalaoSIGE3 Implements ISige3Service.DaEquivalenciaEscaloesSIGE3
+        Public Function DaEquivalenciaEscaloesSIGE3(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer) As DTOConfigEscalaoSIGE3
 
             Dim lista As New List(Of DTOEquivaEscalaoSIGE3)
             Dim l_EscaloesInovar As New List(Of String)
@@ -1327,7 +1352,7 @@ Namespace GLOBAL_
         ''' Saves the normal tier and each tier mapping. Rows with PK 0 are inserted and the others
         ''' are updated.
         ''' </summary>
-        Public Sub GravaEquivalenciaEscaloesSIGE3(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer, D As DTOConfigEscalaoSIGE3) Implements ISige3Service.GravaEquivalenciaEscaloesSIGE3
+        Public Sub GravaEquivalenciaEscaloesSIGE3(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer, D As DTOConfigEscalaoSIGE3)
 
             ' The parent row is saved first, because each child row below takes
             ' conf.Pk_EquivEscalaoSIGE3 as its foreign key.

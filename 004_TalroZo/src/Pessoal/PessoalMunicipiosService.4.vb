@@ -1,6 +1,7 @@
 Imports System.Data
 Imports System.Data.SqlClient
 Imports InovarDal
+Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared

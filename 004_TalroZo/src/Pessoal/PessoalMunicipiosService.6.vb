@@ -104,7 +104,7 @@ Partial Public Class PessoalMunicipiosService
 
                 Dim ArrKey As String() = Split(key, "##")
                 ' Letters missing from the map are skipped without output.
-                Dim ThisMapELO = MT.FirstOrDefault(Function(x) x._CodFalta = ArrKey(0))
+                Dim ThisMapELO = MT.FirstOrDefault(Function(x) x._LetraFalta = ArrKey(0))
                 If ThisMapELO Is Nothing Then
                     Continue For
                 End If
@@ -129,7 +129,7 @@ Partial Public Class PessoalMunicipiosService
                 ' A half day adds 3.5 hours to any recorded hours. For example, Horas 2 with
                 ' MeioDia gives 5.5.
                 If _MeioDia = True Then _Horas += 3.5
-                Dim ThisMapELO = MT.FirstOrDefault(Function(x) x._CodFalta = _LetraFalta)
+                Dim ThisMapELO = MT.FirstOrDefault(Function(x) x._LetraFalta = _LetraFalta)
                 If ThisMapELO Is Nothing Then Continue For
                 Dim _CodFaltaELO As String = GetCodFalta_ELO(ThisMapELO, TemDescontoX)
                 If _CodFaltaELO = "" Then Continue For ' Falta sem mapeamento para correspondente CodFaltaELO

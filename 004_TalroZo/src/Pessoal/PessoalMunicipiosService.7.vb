@@ -227,7 +227,7 @@ Namespace Pessoal
 
         End Function
 
-        Public Function GetControloAcessosSIGE_PortalMunicipio(DiaDe As Date, DiaAte As Date, PBar As ProgressReporter, ListaPessoal As List(Of DTOListaPessoal)) As Dictionary(Of DTOListaPessoal, List(Of ApiSigeAssiduidade))
+        Public Function GetControloAcessosSIGE_PortalMunicipio(DiaDe As Date, DiaAte As Date, PBar As MilaLia.Core.Shared.ProgressReporter, ListaPessoal As List(Of DTOListaPessoal)) As Dictionary(Of DTOListaPessoal, List(Of ApiSigeAssiduidade))
 
             Dim oDicRes As New Dictionary(Of DTOListaPessoal, List(Of ApiSigeAssiduidade))
 

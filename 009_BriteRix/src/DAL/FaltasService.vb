@@ -224,7 +224,7 @@ Partial Public Class FaltasService
                 Next
 
                 ' When no summary matches, the module fields stay 0 and empty strings.
-                ListaDTO.Add(New DALDTOs.DTOFaltasAlunoDisciplinaDiscriminado(ListaIDAluno(i), RowAux("Pk_LinhaMatriculaFalta"), DataFaltaStr, RowAux("FK_TipoFalta"), TipoFaltaC.Letra, RowAux("Tempo"), RowAux("Tempo"), IDDisciplina, DisciplinaC.NomeExtenso, ModuloID, CodModulo, DesignacaoModulo) With {.FK_OfertaTurnoAluno = OfertaTurnoID, .FK_ModuloCicloAvaliacao = IDCompFormacao, .FK_TurmaMatriculaAluno = If(ListaIDMatricula.Count = 1, ListaIDMatricula(0), 0)})
+                ListaDTO.Add(New DALDTOs.DTOFaltasAlunoDisciplinaDiscriminado(ListaIDAluno(i), RowAux("Pk_LinhaMatriculaFalta"), DataFaltaStr, RowAux("FK_TipoFalta"), TipoFaltaC.Letra, RowAux("Tempo"), RowAux("Tempo"), IDDisciplina, DisciplinaC.NomeExtenso, ModuloID, CodModulo, DesignacaoModulo) With {.DescricaoFalta = TipoFaltaC.TipoFalta, .FK_OfertaTurnoAluno = OfertaTurnoID, .FK_ModuloCicloAvaliacao = IDCompFormacao, .FK_TurmaMatriculaAluno = If(ListaIDMatricula.Count = 1, ListaIDMatricula(0), 0)})
             Next
         Next
 

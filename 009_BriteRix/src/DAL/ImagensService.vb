@@ -100,13 +100,13 @@ Public Class ImagensService
         Return RetornoSumario
     End Function
 
-    Public Function GravaDocumentoSumario(ByVal IDDocumentoSumario As Integer, ByVal IDSumario As Integer, ByVal NomeFicheiro As String, ByVal Descricao As String, ByVal Documento() As Byte) As Integer
+    Public Function GravaDocumentoSumario(ByVal IDDocumentoSumario As Integer, ByVal IDSumario As Integer, ByVal NomeFicheiro As String, ByVal Descricao As String, ByVal Documento() As Byte, Optional ByVal Utilizador As String = "") As Integer
         Dim DocumentoSumario As New DALIMAGENS.DocumentosSumariosProfissional(IDDocumentoSumario)
         DocumentoSumario.Fk_Sumario = IDSumario
         DocumentoSumario.NomeFicheiro = NomeFicheiro
         DocumentoSumario.Descricao = Descricao
         DocumentoSumario.Documento = Documento
-        DocumentoSumario.Save()
+        DocumentoSumario.Save(Utilizador)
         Return DocumentoSumario.Pk_DocumentoSumarioProfissional
     End Function
 

@@ -188,6 +188,16 @@ Public Class DTOFaltasAlunoDisciplinaDiscriminado
             Return FK_Disciplina
         End Get
     End Property
+    ''' <summary>The enrolment under the name the app's absence details use.</summary>
+    Public ReadOnly Property PK_Matricula As Integer
+        Get
+            Return FK_TurmaMatriculaAluno
+        End Get
+    End Property
+
+    ''' <summary>The name of the absence type, where the list that builds the line knows it.</summary>
+    Public Property DescricaoFalta As String
+
 
 End Class
 End Namespace
