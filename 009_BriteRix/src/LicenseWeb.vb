@@ -26,6 +26,14 @@ Public Class LicenseWeb
         Unlicensed = 2
         Licensed = 3
         Abandoned = 4
+
+        ''' <summary>
+        ''' The same states under the names the subsystem checks use (SubSistema): a licence with its
+        ''' data loaded, one that has ended or is about to (a trial, until its end date), abandoned.
+        ''' </summary>
+        DadosCarregados = Licensed
+        AcabouOuVaiAcabar = Demo
+        Abandonou = Abandoned
     End Enum
 
     Private mVersion As Integer
