@@ -234,7 +234,7 @@ Public Class CalculoDeAverbArticulado
     ''' <returns>Lista total de disciplinas</returns>
     Private Function FundeHabilitacoesComMatricula(disciplinasHabil As List(Of DTODisciplinaDaHabilitacao)) As List(Of DTODisciplinaDaHabilitacao)
 
-        Dim hbtns = MilaLia.Core.Extensions.Extensions.Clone(disciplinasHabil)
+        Dim hbtns = MilaLia.Core.Extensions.Objects.DeepClone(disciplinasHabil)
 
         Dim uSrv As New GLOBAL_.UtilService
 

@@ -14,8 +14,8 @@ Imports SubSonic
 
 Namespace EnsinoBasico
 Partial Class MatriculaService
-    Public Function ListarAlunosMatriculadosNaDisciplina(pkDisciplina As Integer, pkGrupoOpcaoDisciplinar As Integer, pkTurma As Integer) As IEnumerable(Of TalroZo.Matricula.DTO.MatriculaNaDisciplina)
-        Dim items As New List(Of TalroZo.Matricula.DTO.MatriculaNaDisciplina)
+    Public Function ListarAlunosMatriculadosNaDisciplina(pkDisciplina As Integer, pkGrupoOpcaoDisciplinar As Integer, pkTurma As Integer) As IEnumerable(Of MatriculaDTO.MatriculaNaDisciplina)
+        Dim items As New List(Of MatriculaDTO.MatriculaNaDisciplina)
         ' The WHERE clause is appended as text after the generated SELECT, so its filters use
         ' named parameters. The inner joins keep only enrolments that have a line in an offer of
         ' this class, subject and option group.
@@ -46,7 +46,7 @@ Partial Class MatriculaService
                 ' An unknown situation falls back to an empty SituacaoMatricula, so the row is
                 ' still listed.
                 Dim situacao As SituacaoMatricula = dSituacao.Try(dr.Try("FK_SituacaoMatricula", 0), New SituacaoMatricula)
-                items.Add(New Matricula.DTO.MatriculaNaDisciplina() With {
+                items.Add(New MatriculaDTO.MatriculaNaDisciplina() With {
                           .PK_Matricula = dr.Try("PK_Matricula", 0),
                           .Aluno = aluno.Nome,
                           .FK_Aluno = aluno.Pk_IdentAluno,

@@ -40,5 +40,43 @@ Namespace EnsinoBasico
             Return result
         End Function
 
+        ''' <summary>The student's enrolment in the class; 0 when there is none.</summary>
+        Public Function DaIDMatriculaAluno(pkAluno As Integer, pkTurma As Integer) As Integer
+            Return DB.Select(Matricula.Columns.Pk_Matricula).From(Matricula.Schema) _
+                .Where(Matricula.Columns.Fk_Aluno).IsEqualTo(pkAluno) _
+                .And(Matricula.Columns.Fk_Turma).IsEqualTo(pkTurma) _
+                .ExecuteDataSet.Tables(0).FirstCell(0)
+        End Function
+
+        ''' <summary>The student of the enrolment; 0 when there is no such enrolment.</summary>
+        Public Function GetIDAlunoPelaMatricula(pkMatricula As Integer) As Integer
+            Return New Matricula(pkMatricula).Fk_Aluno
+        End Function
+
+        ''' <summary>The enrolment's line in the subject of that option group; 0 when it has none.</summary>
+        Public Function DaIDLinhaMatriculaAlunoPelaMatriculaDisciplina(pkMatricula As Integer, pkDisciplina As Integer, pkGrupoOpcaoDisciplinar As Integer) As Integer
+            Return DB.Select(New Aggregate(LinhaMatricula.Pk_LinhaMatriculaColumn, "IDLinhaMatricula", AggregateFunction.GroupBy)) _
+                .From(LinhaMatricula.Schema) _
+                .InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn) _
+                .InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn) _
+                .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, OfertaCurricular.Fk_MatrizCurricularColumn) _
+                .Where(LinhaMatricula.Columns.Fk_Matricula).IsEqualTo(pkMatricula) _
+                .And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(pkDisciplina) _
+                .And(MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).IsEqualTo(pkGrupoOpcaoDisciplinar) _
+                .ExecuteDataSet.Tables(0).FirstCell(0)
+        End Function
+
+        ''' <summary>The curricular matrix of the subject the enrolment has a line in; 0 when it has none.</summary>
+        Public Function DaIDMatrizCurricularPelaMatricula(pkMatricula As Integer, pkDisciplina As Integer) As Integer
+            Return DB.Select(New Aggregate(MatrizCurricular.Pk_MatrizCurricularColumn, "IDMatriz", AggregateFunction.GroupBy)) _
+                .From(LinhaMatricula.Schema) _
+                .InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn) _
+                .InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn) _
+                .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, OfertaCurricular.Fk_MatrizCurricularColumn) _
+                .Where(LinhaMatricula.Columns.Fk_Matricula).IsEqualTo(pkMatricula) _
+                .And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(pkDisciplina) _
+                .ExecuteDataSet.Tables(0).FirstCell(0)
+        End Function
+
     End Class
 End Namespace

@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core
+Imports MilaLia.Core.Extensions.Collections
 
 Namespace EnsinoBasico.Vocacional
     Public Class EstatutoAlunoService
