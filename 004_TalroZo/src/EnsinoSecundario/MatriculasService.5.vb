@@ -128,7 +128,7 @@ Partial Public Class MatriculasService
   ''' </summary>
   Public Function DaListaAlunosComLigacaoFCT(ByVal idTurma As Integer) As List(Of DALDTOs.DTOLinhaMatriculaRMC)
     Dim util As New GLOBAL_.UtilService
-    Dim lstAlunos As List(Of DALDTOs.DTOAlunosTurma) = (New TurmaService).DaListaAlunosTurma(idTurma)
+    Dim lstAlunos As List(Of DALDTOs.DTOAlunosTurma) = (New EnsinoBasico.TurmaService).DaListaAlunosTurma(idTurma)
 
     ' Each student appears once in the IN list even if the class list repeats them.
     Dim strIdsAlunos As IEnumerable(Of Integer) = lstAlunos.Distinct(Of Integer)("FK_Aluno")
@@ -169,7 +169,7 @@ Partial Public Class MatriculasService
   ''' </summary>
   Public Function DaListaAlunosComLigacaoRMC(ByVal idTurma As Integer) As List(Of DALDTOs.DTOLinhaMatriculaRMC)
     Dim util As New GLOBAL_.UtilService
-    Dim lstAlunos As List(Of DALDTOs.DTOAlunosTurma) = (New TurmaService).DaListaAlunosTurma(idTurma)
+    Dim lstAlunos As List(Of DALDTOs.DTOAlunosTurma) = (New EnsinoBasico.TurmaService).DaListaAlunosTurma(idTurma)
 
     Dim strIdsAlunos As IEnumerable(Of Integer) = lstAlunos.Distinct(Of Integer)("FK_Aluno")
 

@@ -20,6 +20,7 @@ Imports InovarDal.SubSonicHelper
 Imports TalroZo.Profissional
 Imports BriteRix
 Imports MilaLia.Auxilio.enums
+Imports DALIDENT = InovarDal.DALIDENT
 Namespace GLOBAL_
 Partial Public Class AlunoService
 

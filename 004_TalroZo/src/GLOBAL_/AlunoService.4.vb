@@ -14,6 +14,7 @@ Imports TalroZo.DALDTOs
 Imports EnsinoBasicoDAL = InovarDal.DALENSINOBASICO
 Imports ProfissionalDAL = BriteRix.DAL
 Imports RecorrenteDAL = InovarRecorrenteDAL
+Imports DALIDENT = InovarDal.DALIDENT
 
 Namespace GLOBAL_
     Partial Public Class AlunoService

@@ -94,7 +94,7 @@ Public Class EmailService
                     SetReplyTo(configuracao.EmailResponderPara, configuracao.EmailRemetente)
                 End If
 
-                For Each email In emailsTo
+                For Each email As String In emailsTo
                     Dim emailFixed = email.Replace(";", ",")
                     mail.To.Add(emailFixed)
                 Next

@@ -353,7 +353,7 @@ Public Class ProfissionalMatriculaService
         'Se tentar marcar ao mesmo tempo o mesmo encarrgado da matrícula em 2 matriula irmãs
         If representante Then
             'Vamos buscar as outras matriculas da mesma turma... serão irmãs
-            Dim matSrv = New TurmaService
+            Dim matSrv = New BriteRix.DAL.TurmaService
             Dim idTurma = matSrv.DaIDTurmaPelaMatricula(pkMatricula)
 
             Dim dtMatricula = DB.Select("Distinct " & Matricula.Columns.Pk_Matricula,
@@ -387,7 +387,7 @@ Public Class ProfissionalMatriculaService
             Return
         End If
 
-        Dim matSrv1 = New MatriculaService
+        Dim matSrv1 = New BriteRix.DAL.MatriculaService
         Dim idAluno = matSrv1.GetIDAlunoPelaMatricula(pkMatricula)
 
         ' Logs the pair (old value, new value) before the flag is changed.
@@ -615,7 +615,7 @@ Public Class ProfissionalMatriculaService
         Else
             Dim LogSrv As New LogService
             LogSrv.SaveAlteracaoDadosEE(EncEdu, UtilizadorLog, EnderecoIP)
-            Dim SrvMat = New MatriculaService
+            Dim SrvMat = New BriteRix.DAL.MatriculaService
             Dim IdAluno = SrvMat.GetIDAlunoPelaMatricula(IDMatricula)
             LogMatriculaService.LogEncEduProfissional(AppItem.MilaLia, IDMatricula, IdAluno, EncEdu, TipoEncEdu, Nome, Residencia,
                                                       IDCodPostal, Telefone, Telemovel, Fax, Email, NIF, IDNacionalidade,
@@ -768,7 +768,7 @@ Public Class ProfissionalMatriculaService
         Else
             Dim LogSrv As New LogService
             LogSrv.SaveAlteracaoDadosEE(EncEdu, UtilizadorLog, EnderecoIP)
-            Dim SrvMat = New MatriculaService
+            Dim SrvMat = New BriteRix.DAL.MatriculaService
             Dim IdAluno = SrvMat.GetIDAlunoPelaMatricula(IDMatricula)
             ' The log receives empty strings for institutional email, NISS and SNS, and
             ' UtilizadorLog as the user.
@@ -1001,7 +1001,7 @@ Public Class ProfissionalMatriculaService
 
         Dim Mat As New Matricula(IDMatricula)
         If Not Mat.Observacoes = Observacoes Then
-            Dim SrvMat As New MatriculaService
+            Dim SrvMat As New BriteRix.DAL.MatriculaService
             Dim IdAluno = SrvMat.GetIDAlunoPelaMatricula(IDMatricula)
             LogMatriculaService.LogMatriculaObservacao(AppItem.MilaLia, IDMatricula, IdAluno, Mat.Observacoes, Observacoes, user, ip)
         End If
@@ -1048,7 +1048,7 @@ Public Class ProfissionalMatriculaService
 
         ' The detailed change log is written only for an enrolment that exists.
         If Not Mat.IsNew Then
-            Dim SrvMat As New MatriculaService
+            Dim SrvMat As New BriteRix.DAL.MatriculaService
             Dim IdAluno = SrvMat.GetIDAlunoPelaMatricula(IDMatricula)
 
             LogMatriculaService.LogDadosMatriculaProfissional(AppItem.MilaLia, IDMatricula, IdAluno, Mat, SairLivre, SairAlmoco, SairTempo, SairAcompanhado, SairFuro,
@@ -1156,7 +1156,7 @@ Public Class ProfissionalMatriculaService
         Dim Mat As New Matricula(IDMatricula)
 
         If Not Mat.IsNew Then
-            Dim SrvMat As New MatriculaService
+            Dim SrvMat As New BriteRix.DAL.MatriculaService
             Dim IdAluno = SrvMat.GetIDAlunoPelaMatricula(IDMatricula)
 
             LogMatriculaService.LogDadosMatriculaEstatisticosProfissional(AppItem.MilaLia, IDMatricula, IdAluno,
