@@ -55,7 +55,7 @@ Public Class DTOExpPessoalMISIFuncionario
     Public Property NomeEscola_Exerce As String
     Public Property Data_Entrada As String
     Public Property Data_InicioContrato As String
-    Public Property Data_TermoContrato As String
+    Public Property Data_FimContrato As String
     Public Property Codigo_Situacao As String
     Public Property Descricao_Situacao As String
     Public Property Substituicao_Temporaria As Boolean
@@ -150,7 +150,7 @@ Public Class DTOExpPessoalMISIFuncionario
         Me.NomeEscola_Exerce = NomeEscolaExerce
         Me.Data_Entrada = DataEntrada
         Me.Data_InicioContrato = DataInicioContrato
-        Me.Data_TermoContrato = DataTermoContrato
+        Me.Data_FimContrato = DataTermoContrato
         Me.Codigo_Situacao = CodigoSituacao
         Me.Descricao_Situacao = DescricaoSituacao
         Me.Substituicao_Temporaria = SubstituicaoTemporaria

@@ -38,7 +38,7 @@ Public Class DTOFolhaVencimentosDescricao
     Public Property Numero_Folha As Integer
     Public Property Valor_Folha As Double
     Public Property Data_Pagamento As String
-    Public Property FolhaVenc_Rubricas As List(Of DTOFolhaVencDescrRubricas)
+    Public Property FolhaVencDescr_Rubricas As List(Of DTOFolhaVencDescrRubricas)
     Public Property _RegistoCriado As Boolean
 
     Public Sub New(ByVal PKFolhaVencDescricao As Integer, ByVal FKVinculo As Integer, ByVal DescricaoFolha As String, ByVal EntidadePatronalADSE As Boolean, ByVal EntidadePatronalCGA As Boolean, ByVal EntidadePatronalSS As Boolean, ByVal NumeroFolha As Integer, ByVal ValorFolha As Double, ByVal DataPagamento As String, ByVal FolhaVencRubricas As List(Of DTOFolhaVencDescrRubricas), Optional ByVal RegistoCriado As Boolean = False)
@@ -51,7 +51,7 @@ Public Class DTOFolhaVencimentosDescricao
         Me.Numero_Folha = NumeroFolha
         Me.Valor_Folha = ValorFolha
         Me.Data_Pagamento = DataPagamento
-        Me.FolhaVenc_Rubricas = FolhaVencRubricas
+        Me.FolhaVencDescr_Rubricas = FolhaVencRubricas
         Me._RegistoCriado = RegistoCriado
     End Sub
 

@@ -123,6 +123,13 @@ Namespace DALDTOs
             End Set
         End Property
 
+        ''' <summary>The NIF under the short name the IRS checks read.</summary>
+        Public ReadOnly Property NIF() As String
+            Get
+                Return _NIF_Funcionario
+            End Get
+        End Property
+
         Public Property AnosAnteriores_Valor() As Double
             Get
                 Return _AnosAnteriores_Valor

@@ -44,6 +44,21 @@ Namespace DALDTOs
         ''' looks like a private field.
         ''' </summary>
         Public Property _AlteracaoManual As Boolean
+        ' The file's reading per line (the same rules wherever the file is made): its receipt number,
+        ' the month it covers ("yyyyMM"), its kind of record (TR_TP_Sigla) and the coverage checks.
+        Public Property Numero_Recibo As String
+        Public Property AnoMes_Abrangencia As String
+        Public Property TR_TP_Sigla As String
+        Public Property FaltaAbranger As Boolean
+        Public Property Sucesso As Boolean
+        Public Property AbrangenciaFecho As Boolean
+        Public Property AbrangenciaCooperante As Boolean
+
+        Public ReadOnly Property PKPessoal As Integer
+            Get
+                Return FK_Pessoal
+            End Get
+        End Property
 
         Public Property PK_LinhaFicheiroSS() As Int32
             Get

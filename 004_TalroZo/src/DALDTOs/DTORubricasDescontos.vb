@@ -1,7 +1,7 @@
 Namespace DALDTOs
 ''' <summary>
-''' Carries one salary item with the deduction flags that apply to it. The only constructor takes
-''' every value, so an instance is never created without all of them.
+''' Carries one salary item with the deduction flags that apply to it. The full constructor takes
+''' every value; the empty one serves the allowances of an employment link (AbonosVinculosService).
 ''' </summary>
 Public Class DTORubricasDescontos
 
@@ -34,6 +34,21 @@ Public Class DTORubricasDescontos
     Public Property Desconta_SS As Boolean
     Public Property Desconta_ADSE As Boolean
     Public Property Aplica_TaxaReducaoSalarial As Boolean
+
+    ' An allowance of an employment link (AbonosVinculoDesconto with its TabelaOrcamento row).
+    Public Property Id As Integer
+    Public Property FkAbono As Integer
+    Public Property Designacao As String
+    Public Property CodigoCGA As String
+    Public Property SS10Perc As Boolean
+    Public Property Ordem As Integer
+    Public Property Abreviatura As String
+    Public Property TipoClassificacao As String
+    Public Property ClassificacaoEcon As String
+    Public Property _PorDefeitoNoVencimento As Boolean
+
+    Sub New()
+    End Sub
 
     ''' <summary>
     ''' Arguments are positional and many share the type Boolean or String, so swapping two still

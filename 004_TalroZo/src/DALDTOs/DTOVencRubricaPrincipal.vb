@@ -16,6 +16,13 @@ Public Class DTOVencRubricaPrincipal
     Public Property _LRetroativosAltPosRemun As List(Of DTOVencBaseRetroativoAltPosRemun)
     Public Property _LRetroativosAltPosRemunAA As List(Of DTOVencBaseRetroativoAltPosRemun)
     Public Property _LRetroativosVencBaseAA As List(Of DTOVencBaseRetroativoAltPosRemun)
+    ''' <summary>The pay of the changes the law imposes (taken off the standard timetable's pay).</summary>
+    Public Property Alteracoes_Obrigatorias As Double
+    ''' <summary>The pay the person has under other funding sources, counted for the IRS and the cut.</summary>
+    Public Property Rendimentos_OutraEscola As Double
+    ''' <summary>The year and month from which the back pay of a change of pay position runs.</summary>
+    Public Property _AnoInicioRetroativoAltPosRemun As Integer
+    Public Property _MesInicioRetroativoAltPosRemun As Integer
 
 End Class
 
@@ -35,6 +42,8 @@ Public Class DTOVencBaseTipoFalta
     Public Property Valor_Alteracoes As Double
     Public Property ListaFaltas_Justificadas As List(Of DTOVencimentoFaltasDescontar)
     Public Property _ListaFaltasDescontarMeses31 As List(Of DTOVencimentoFaltasDescontar)
+    Public Property ListaFaltas_Greve As List(Of DTOVencimentoFaltasDescontar)
+    Public Property ListaFaltas_Injustificadas As List(Of DTOVencimentoFaltasDescontar)
 
 End Class
 
@@ -80,6 +89,13 @@ Public Class DTOVencBaseRetroactivo
     Public Property IRS_Diferenca As Double
     Public Property _ValorAltPosicRemuneratoria As Double
     Public Property _TaxaIRSAplicadaRetroativo As Double
+
+    ''' <summary>The month the back pay is for (Mes_Retroactivo, under the name the retroactive-IRS code reads).</summary>
+    Public ReadOnly Property Mes As Integer
+        Get
+            Return Mes_Retroactivo
+        End Get
+    End Property
 
 End Class
 

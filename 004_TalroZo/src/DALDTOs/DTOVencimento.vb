@@ -89,6 +89,15 @@ Namespace DALDTOs
             _FaltasGreve_TempoNaoLetivo = FaltasGreveTempoNaoLetivo
         End Sub
 
+        ''' <summary>The name of the month of the absence ("Março"); "" when Data_Falta is no dd/MM/yyyy date.</summary>
+        Public ReadOnly Property Nome_Mes_Falta As String
+            Get
+                Dim D As Date
+                If Not Date.TryParseExact(_Data_Falta, "dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, D) Then Return ""
+                Return GLOBAL_.UtilService.DaNomeMes(D.Month)
+            End Get
+        End Property
+
     End Class
 
     ''' <summary>

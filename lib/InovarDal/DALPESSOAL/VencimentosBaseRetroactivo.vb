@@ -253,7 +253,7 @@ Namespace DALPESSOAL
 
 				Dim colvarDataDias As New TableSchema.TableColumn(schema)
 				colvarDataDias.ColumnName = "DataDias"
-				colvarDataDias.DataType = DbType.Double
+				colvarDataDias.DataType = DbType.DateTime
 				colvarDataDias.MaxLength = 0
 				colvarDataDias.AutoIncrement = False
 				colvarDataDias.IsNullable = True
@@ -983,16 +983,16 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("DataDias")> _
-		Public Property DataDias() As Double
+		Public Property DataDias() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DataDias)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDias)
 				If columnValue Is Nothing Then
-					Return 0
+					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.DataDias, value)
 			End Set
 		End Property
@@ -1000,14 +1000,14 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property DataDiasHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.DataDias) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDias) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.DataDias)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.DataDias)
 				If Not value Then
 					SetColumnValue(Columns.DataDias, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.DataDias, 0)
+					SetColumnValue(Columns.DataDias, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
