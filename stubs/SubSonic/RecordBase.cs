@@ -255,6 +255,21 @@ namespace SubSonic
             return DataService.ExecuteQuery(cmd);
         }
 
+        /// <summary>Deletes as Delete by column does; where the row is only marked deleted, its ModifiedBy takes the user.</summary>
+        public static int Delete(string columnName, object value, string userName)
+        {
+            var schema = TableSchemaOf;
+            var flag = schema.GetColumn("IsDeleted") ?? schema.GetColumn("Deleted");
+            var modifiedBy = schema.GetColumn("ModifiedBy");
+            if (flag == null || modifiedBy == null) return Delete(columnName, value);
+            var column = schema.GetColumn(columnName) ?? throw new ArgumentException("Table " + schema.Name + " has no column " + columnName + ".");
+            var cmd = new QueryCommand(null, schema.Provider.Name);
+            var filter = "[" + column.ColumnName + "] = " + cmd.AddParameter(value, column.DataType);
+            cmd.CommandSql = "UPDATE " + schema.QualifiedName + " SET [" + flag.ColumnName + "] = 1, [" + modifiedBy.ColumnName + "] = "
+                + cmd.AddParameter(userName, modifiedBy.DataType) + " WHERE " + filter;
+            return DataService.ExecuteQuery(cmd);
+        }
+
         /// <summary>Removes the row.</summary>
         public static int Destroy(object keyID)
         {

@@ -64,6 +64,28 @@ Namespace DALPESSOAL
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
+				Dim colvarCodigo As New TableSchema.TableColumn(schema)
+				colvarCodigo.ColumnName = "Codigo"
+				colvarCodigo.DataType = DbType.String
+				colvarCodigo.MaxLength = 0
+				colvarCodigo.AutoIncrement = False
+				colvarCodigo.IsNullable = True
+				colvarCodigo.IsPrimaryKey = False
+				colvarCodigo.IsForeignKey = False
+				colvarCodigo.IsReadOnly = False
+				schema.Columns.Add(colvarCodigo)
+
+				Dim colvarDesignacao As New TableSchema.TableColumn(schema)
+				colvarDesignacao.ColumnName = "Designacao"
+				colvarDesignacao.DataType = DbType.String
+				colvarDesignacao.MaxLength = 0
+				colvarDesignacao.AutoIncrement = False
+				colvarDesignacao.IsNullable = True
+				colvarDesignacao.IsPrimaryKey = False
+				colvarDesignacao.IsForeignKey = False
+				colvarDesignacao.IsReadOnly = False
+				schema.Columns.Add(colvarDesignacao)
+
 				Dim colvarPk_Banco As New TableSchema.TableColumn(schema)
 				colvarPk_Banco.ColumnName = "PK_Banco"
 				colvarPk_Banco.DataType = DbType.Int32
@@ -87,6 +109,26 @@ Namespace DALPESSOAL
 
 #Region "Props"
 
+		<XmlAttribute("Codigo")> _
+		Public Property Codigo() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Codigo)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Codigo, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Designacao")> _
+		Public Property Designacao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Designacao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Designacao, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_Banco")> _
 		Public Property Pk_Banco() As Integer
 			Get
@@ -99,9 +141,21 @@ Namespace DALPESSOAL
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_BancoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CodigoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DesignacaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_BancoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(2)
 			End Get
 		End Property
 
@@ -110,6 +164,8 @@ Namespace DALPESSOAL
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
+			Public Shared Codigo As String = "Codigo"
+			Public Shared Designacao As String = "Designacao"
 			Public Shared Pk_Banco As String = "PK_Banco"
 		End Structure
 #End Region
