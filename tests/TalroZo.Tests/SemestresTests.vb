@@ -16,4 +16,80 @@ Public Class SemestresTests
         Assert.False(lida.IsEqual(12, 2))
     End Sub
 
+    Private Shared Function NovaPauta(ParamArray avaliacoes As ImpressoesService.AvaliacaoPauta()) As ImpressoesPautasAvaliacaoHelper
+        Return New ImpressoesPautasAvaliacaoHelper(avaliacoes)
+    End Function
+
+    <Fact>
+    Public Sub AGradingSheetPrintsAStudentsGradeAndItsLegend()
+        Dim pauta = NovaPauta(New ImpressoesService.AvaliacaoPauta With {.Fk_Matricula = 5, .Fk_Disciplina = 168, .FK_TipoDisciplina = 2, .ValorNota = "B", .DescricaoNota = "Bom", .PostivaNota = True, .OrdemNotas = 3})
+        Dim cf = "--", positiva = -1
+        Dim notas As New Dictionary(Of String, Integer), alineas As New List(Of String)
+
+        pauta.Update_CF_Positiva(5, 168, 0, 2, cf, positiva, notas, alineas)
+
+        Assert.Equal("B", cf)
+        Assert.Equal(1, positiva)
+        Assert.Equal(3, notas("B » Bom"))
+        Assert.Empty(alineas)
+    End Sub
+
+    <Fact>
+    Public Sub AnAlineaStandsForAMissingGradeAndNoEntryKeepsThePlaceholder()
+        Dim pauta = NovaPauta(New ImpressoesService.AvaliacaoPauta With {.Fk_Matricula = 5, .Fk_Disciplina = 168, .Fk_Alinea = 9, .ValorAlinea = "d)", .DescricaoAlinea = "Dispensa"},
+                          New ImpressoesService.AvaliacaoPauta With {.Fk_Matricula = 5, .Fk_Disciplina = 379, .ValorNota = "2", .PostivaNota = False})
+        Dim notas As New Dictionary(Of String, Integer), alineas As New List(Of String)
+
+        Dim cf = "--", positiva = -1
+        pauta.Update_CF_Positiva(5, 168, 0, 0, cf, positiva, notas, alineas)
+        Assert.Equal("d)", cf)
+        Assert.Equal(-1, positiva)
+        Assert.Equal({"d) » Dispensa"}, alineas)
+
+        ' A numeric grade gives no legend; a negative one sets 0.
+        pauta.Update_CF_Positiva(5, 379, 0, 0, cf, positiva, notas, alineas)
+        Assert.Equal("2", cf)
+        Assert.Equal(0, positiva)
+        Assert.Empty(notas)
+
+        cf = "--" : positiva = -1
+        pauta.Update_CF_Positiva(6, 168, 0, 0, cf, positiva, notas, alineas)
+        Assert.Equal("--", cf)
+        Assert.Equal(-1, positiva)
+    End Sub
+
+    <Fact>
+    Public Sub ASubjectTypeNarrowsTheEntriesAndTypeZeroTakesThemAll()
+        Dim pauta = NovaPauta(New ImpressoesService.AvaliacaoPauta With {.Fk_Matricula = 5, .Fk_Disciplina = 168, .Fk_GrupoOpcaoDisciplinar = 1, .FK_TipoDisciplina = 2, .ValorNota = "14"},
+                          New ImpressoesService.AvaliacaoPauta With {.Fk_Matricula = 5, .Fk_Disciplina = 168, .Fk_GrupoOpcaoDisciplinar = 1, .FK_TipoDisciplina = 3, .ValorNota = "12"})
+
+        Assert.Equal(2, pauta.GetAvals(5, 168, 1, 0).Count)
+        Assert.Equal("12", pauta.GetAval(5, 168, 1, 3).ValorNota)
+        Assert.Null(pauta.GetAval(5, 168, 2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub TheLegendsGoOnEveryRowByTheGradesOrderWithoutRepeats()
+        Dim dt As New DataTable()
+        dt.Columns.Add("LegendaNotas") : dt.Columns.Add("Alineas")
+        dt.Rows.Add("", "") : dt.Rows.Add("", "")
+
+        ImpressoesPautasAvaliacaoHelper.SetLegendas(dt, New Dictionary(Of String, Integer) From {{"NF » Não Frequenta", 999}, {"MB » Muito Bom", 1}, {"B » Bom", 2}},
+                                                    New List(Of String) From {"d) » Dispensa", "d) » Dispensa"})
+
+        Assert.All(dt.Rows.Cast(Of DataRow), Sub(r)
+                                                  Assert.Equal("MB » Muito Bom; B » Bom; NF » Não Frequenta", r("LegendaNotas"))
+                                                  Assert.Equal("d) » Dispensa", r("Alineas"))
+                                              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AGradesOrderIsThatOfItsDescriptionElseTheFirstOfItsValue()
+        Dim escala = {Tuple.Create("Suficiente", 3), Tuple.Create("Satisfaz", 4)}
+
+        Assert.Equal(4, EnsinoBasico.AvaliacaoService.EscolheOrdem(escala, " satisfaz "))
+        Assert.Equal(3, EnsinoBasico.AvaliacaoService.EscolheOrdem(escala, "Outra"))
+        Assert.Equal(0, EnsinoBasico.AvaliacaoService.EscolheOrdem({}, "Satisfaz"))
+    End Sub
+
 End Class

@@ -65,6 +65,39 @@ Namespace InovarProfij
                 And(MatrizModular.Columns.Fk_Modulo).IsEqualTo(pkModulo).ExecuteDataSet().Tables(0).FirstCell(0)
         End Function
 
+        ''' <summary>
+        ''' A student's grade and alinea of a term in each module given as (module, option group), as
+        ''' MatriculasNovoLayoutService.DaNotasAlineasSinteseDoAlunoEDisciplinas gives them for the
+        ''' subjects: from the module lines' grade rows (PK_LinhaMatriculaNota holds the module's grade
+        ''' row), one entry per module in the order given; modules have no synthesis nor additions.
+        ''' </summary>
+        Public Function DaNotasAlineasSinteseDoAlunoEModulos(pkMatricula As Integer, modulos As IEnumerable(Of Tuple(Of Integer, Integer)), periodo As Integer, excluiNF As Boolean) As List(Of DALDTOs.DTONotaAlineaSinteseAlunoDisciplina)
+            Dim chaves = modulos.ToList()
+            If chaves.Count = 0 Then Return New List(Of DALDTOs.DTONotaAlineaSinteseAlunoDisciplina)
+            Dim campos As New List(Of String) From {
+                MatrizModular.Columns.Fk_Modulo & " Fk_Disciplina",
+                MatrizModular.Columns.Fk_GrupoOpcaoModular & " Fk_GrupoOpcaoDisciplinar",
+                LinhaMatriculaModulo.Columns.Fk_SituacaoMatricula & " Fk_SituacaoMatricula",
+                LinhaMatriculaNotasModulo.Columns.Pk_LinhaMatriculaNotaModulo & " Pk_LinhaMatriculaNota"}
+            If periodo >= 1 AndAlso periodo <= 3 Then
+                Dim p = Tables.LinhaMatriculaNotasModulo & ".Nota" & periodo & "P"
+                campos.AddRange({p & " Nota", p & "Descricao NotaDescricao", p & "Positiva NotaPositiva", Tables.LinhaMatriculaNotasModulo & ".FK_Alinea" & periodo & "Periodo Fk_Alinea"})
+            End If
+            Dim q = DB.Select(campos.ToArray()).From(LinhaMatriculaModulo.Schema).
+                InnerJoin(OfertaTurnoModulo.Pk_OfertaTurnoModuloColumn, LinhaMatriculaModulo.Fk_OfertaTurnoModuloColumn).
+                InnerJoin(OfertaModular.Pk_OfertaModularColumn, OfertaTurnoModulo.Fk_OfertaModularColumn).
+                InnerJoin(MatrizModular.Pk_MatrizModularColumn, OfertaModular.Fk_MatrizModularColumn).
+                LeftOuterJoin(LinhaMatriculaNotasModulo.Fk_LinhaMatriculaModuloColumn, LinhaMatriculaModulo.Pk_LinhaMatriculaModuloColumn).
+                Where(LinhaMatriculaModulo.Columns.Fk_Matricula).IsEqualTo(pkMatricula).
+                And(MatrizModular.Columns.Fk_Modulo).In(chaves.Select(Function(x) x.Item1).Distinct().ToList())
+            If excluiNF Then q = q.And(LinhaMatriculaModulo.Columns.Fk_SituacaoMatricula).IsNotEqualTo(5)
+            Dim linhas As DataTable = q.ExecuteDataSet().Tables(0)
+
+            Dim idsAlineas = linhas.Rows.Cast(Of DataRow).Select(Function(r) r.Try("Fk_Alinea", 0)).Where(Function(x) x > 0).Distinct().ToList()
+            Dim alineas = EnsinoBasico.UtilService.HashAvaliacaoAlineas(idsAlineas).ToDictionary(Function(x) x.Key, Function(x) Tuple.Create(x.Value.Valor, x.Value.Descricao))
+            Return EnsinoBasico.MatriculasNovoLayoutService.ConstroiNotasAlineasSintese(chaves, linhas, Nothing, alineas)
+        End Function
+
     End Class
 
 End Namespace
