@@ -92,4 +92,36 @@ Public Class SemestresTests
         Assert.Equal(0, EnsinoBasico.AvaliacaoService.EscolheOrdem({}, "Satisfaz"))
     End Sub
 
+    <Fact>
+    Public Sub WithSeparateAlineasTheAlineaGetsItsOwnColumnAndInternalGradesReplaceTheGrade()
+        Dim pauta = NovaPauta(New ImpressoesService.AvaliacaoPauta With {.Fk_Matricula = 5, .Fk_Disciplina = 168, .ValorNota = "3", .NotaInterna = "3,4", .PostivaNota = True,
+                                                                        .Fk_Alinea = 9, .ValorAlinea = "d)", .DescricaoAlinea = "Dispensa"})
+        Dim notas As New Dictionary(Of String, Integer), alineas As New List(Of String)
+        Dim cf = "--", positiva = -1, alinea = "--"
+
+        pauta.Update_CF_Positiva_NotasInternas(True, True, 5, 168, 0, 0, cf, positiva, alinea, notas, alineas)
+
+        Assert.Equal("3,4", cf)
+        Assert.Equal("d)", alinea)
+        Assert.Equal({"d) » Dispensa"}, alineas)
+    End Sub
+
+    <Fact>
+    Public Sub AStudentsAbsencesSplitIntoUnjustifiedJustifiedAndTotal()
+        Dim dt As New DataTable()
+        For Each c In {"Fk_Matricula", "Fk_Disciplina", "Fk_GrupoOpcaoDisciplinar", "Fk_TipoFalta", "Faltas"}
+            dt.Columns.Add(c, GetType(Integer))
+        Next
+        dt.Rows.Add(5, 168, 0, 1, 2)
+        dt.Rows.Add(5, 168, 0, 3, 1)
+        dt.Rows.Add(5, 168, 0, 4, 4)
+        dt.Rows.Add(5, 168, 0, 2, 7) ' material: not counted
+        dt.Rows.Add(5, 379, 0, 1, 9) ' another subject
+        Dim fi = 0, fj = 0, ft = 0
+
+        ImpressoesPautasAvaliacaoHelper.UpdateFaltas_EB031(fi, fj, ft, True, dt, 5, 168, 0)
+
+        Assert.Equal({3, 4, 7}, {fi, fj, ft})
+    End Sub
+
 End Class

@@ -1,3 +1,4 @@
+Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.DALDTOs
 
 Namespace Semestres
@@ -60,15 +61,52 @@ Namespace Semestres
         ''' </summary>
         Public Sub Update_CF_Positiva(idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer, idTipo As Integer, ByRef cf As String, ByRef positiva As Integer,
                                       legendasNotas As Dictionary(Of String, Integer), legendasAlineas As List(Of String))
+            Update_CF_Positiva_NotasInternas(False, False, idMatricula, idDisciplina, idGrupo, idTipo, cf, positiva, Nothing, legendasNotas, legendasAlineas)
+        End Sub
+
+        ''' <summary>
+        ''' As Update_CF_Positiva; notasInternas prints the internal grade where the entry has one, and
+        ''' alineasSeparadas puts an alinea in its own column (alinea, with its legend) instead of in cf.
+        ''' </summary>
+        Public Sub Update_CF_Positiva_NotasInternas(notasInternas As Boolean, alineasSeparadas As Boolean, idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer, idTipo As Integer,
+                                                    ByRef cf As String, ByRef positiva As Integer, ByRef alinea As String,
+                                                    legendasNotas As Dictionary(Of String, Integer), legendasAlineas As List(Of String))
             For Each ava In GetAvals(idMatricula, idDisciplina, idGrupo, idTipo)
-                If Not String.IsNullOrEmpty(ava.ValorNota) Then
-                    cf = ava.ValorNota
+                Dim valor = If(notasInternas AndAlso Not String.IsNullOrEmpty(ava.NotaInterna), ava.NotaInterna, ava.ValorNota)
+                If Not String.IsNullOrEmpty(valor) Then
+                    cf = valor
                     positiva = If(ava.PostivaNota, 1, 0)
-                    If Not IsNumeric(ava.ValorNota) Then legendasNotas(ava.ValorNota & " » " & ava.DescricaoNota) = ava.OrdemNotas
-                ElseIf ava.Fk_Alinea <> 0 Then
+                    If Not IsNumeric(valor) Then legendasNotas(valor & " » " & ava.DescricaoNota) = ava.OrdemNotas
+                ElseIf Not alineasSeparadas AndAlso ava.Fk_Alinea <> 0 Then
                     cf = ava.ValorAlinea
                     legendasAlineas.Add(ava.ValorAlinea & " » " & ava.DescricaoAlinea)
                 End If
+                If alineasSeparadas AndAlso ava.Fk_Alinea <> 0 Then
+                    alinea = ava.ValorAlinea
+                    legendasAlineas.Add(ava.ValorAlinea & " » " & ava.DescricaoAlinea)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Adds a student's absences in a subject (dtFaltas: Fk_Matricula, Fk_Disciplina,
+        ''' Fk_GrupoOpcaoDisciplinar, Fk_TipoFalta, Faltas) to the counts: unjustified (types 1 and 3) to
+        ''' faltasI, justified (type 4) to faltasJ, all three to faltasTotais; other types are not counted.
+        ''' The counts are the same with or without comFaltasTotais: the sheet picks its columns.
+        ''' </summary>
+        Public Shared Sub UpdateFaltas_EB031(ByRef faltasI As Integer, ByRef faltasJ As Integer, ByRef faltasTotais As Integer, comFaltasTotais As Boolean, dtFaltas As DataTable,
+                                             idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer)
+            Dim filtro = "Fk_Matricula = " & idMatricula & " AND Fk_Disciplina = " & idDisciplina & " AND Fk_GrupoOpcaoDisciplinar = " & idGrupo
+            For Each r As DataRow In dtFaltas.Select(filtro)
+                Dim faltas As Integer = r.Try("Faltas", 0)
+                Select Case r.Try("Fk_TipoFalta", 0)
+                    Case 1, 3
+                        faltasI += faltas
+                        faltasTotais += faltas
+                    Case 4
+                        faltasJ += faltas
+                        faltasTotais += faltas
+                End Select
             Next
         End Sub
 

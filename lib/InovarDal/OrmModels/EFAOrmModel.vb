@@ -35,6 +35,11 @@ Namespace EFAOrmModel
         Public Property DataMatricula As Date
         Public Property Fk_Situacao As Integer
         Public Property EscalaoASE As String
+        ''' <summary>The student's number in the class.</summary>
+        Public Property NumOrdem As Integer
+        ''' <summary>A working value of the initial assessment, not stored.</summary>
+        <Ignore>
+        Public Property IdMatriculaModulo_Temp As Integer
     End Class
 
     ''' <summary>A module of a class: a school module, a UFCD or a module of the school's own course.</summary>

@@ -45,6 +45,18 @@ namespace MilaLia.Core.Extensions.Collections
             return dictionary;
         }
 
+        /// <summary>Like ToDictionary, but a repeated key keeps its first item and the later ones are ignored.</summary>
+        public static Dictionary<TKey, TValue> ToDictionaryIgnoreDuplicates<T, TKey, TValue>(this IEnumerable<T> items, Func<T, TKey> key, Func<T, TValue> value)
+        {
+            var dictionary = new Dictionary<TKey, TValue>();
+            foreach (var item in items)
+            {
+                var k = key(item);
+                if (!dictionary.ContainsKey(k)) dictionary.Add(k, value(item));
+            }
+            return dictionary;
+        }
+
         /// <summary>A table with a column per public property of T (its value type, nullables unwrapped) and a row per item.</summary>
         public static DataTable ToDataTable<T>(this IEnumerable<T> items)
         {

@@ -35,6 +35,12 @@ namespace MilaLia.Core.Extensions.Collections
             return items.Count(condition);
         }
 
+        /// <summary>The items as a new list (as the records' collections give theirs).</summary>
+        public static List<T> GetList<T>(this IEnumerable<T> items)
+        {
+            return items.ToList();
+        }
+
         /// <summary>Whether the list is there and has at least one item.</summary>
         public static bool HasItems<T>(this IEnumerable<T> items)
         {
