@@ -144,7 +144,7 @@ Public Class FornecedoresService
         Return dicForn
     End Function
 
-    Public Function GetListaFornecedores(ByVal IDEscola As Integer, ByVal SoActivos As Boolean, ByVal TipoFornecedor As String) As List(Of DTOFornecedor)
+    Public Function GetListaFornecedores(ByVal IDEscola As Integer, Optional ByVal SoActivos As Boolean = True, Optional ByVal TipoFornecedor As String = "") As List(Of DTOFornecedor)
         Dim LFornecedores As New List(Of DTOFornecedor)
         Dim myDs As New DataSet
         Dim myUtilLib As New UtilService
@@ -356,8 +356,8 @@ Public Class FornecedoresService
 
     Public Function GetListaFornecedoresPorSector( _
         ByVal IDEscola As Integer, _
-        ByVal SoActivos As Boolean, _
-        ByVal lidsSectores As List(Of Integer) _
+        Optional ByVal SoActivos As Boolean = True, _
+        Optional ByVal lidsSectores As List(Of Integer) = Nothing _
     ) As Dictionary(Of Integer, String)
         Dim Dict As Dictionary(Of Integer, String)
         Dim myUtilLib As New UtilService

@@ -173,7 +173,7 @@ Public Class ArmazensService
         .Where(Armazem.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteAsCollection(Of ArmazemCollection)()
 
         For Each Arz As Armazem In ArmazemCollection
-            Dim NewDTO As New DTOArmazens()
+            Dim NewDTO As DTOArmazens
             Dim apoiova As Integer = 0
             ' A null NumeroOrdem is exposed as 0. A null grouping id is also mapped to 0 below.
             If Arz.NumeroOrdemHasValue Then

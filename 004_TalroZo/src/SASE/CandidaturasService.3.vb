@@ -43,21 +43,21 @@ Partial Public Class CandidaturasService
             Dim NivelEnsino = ""
             ' The checks run in this order and the first level that matches wins. A class matching
             ' several levels gets the earlier abbreviation.
-            If True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.OP1ciclo) = True Then
+            If True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.OportunidadeI) = True Then
                 NivelEnsino = "OP-I"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.Prescolar) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.CidadaniaSocioEducativo) = True Then
                 NivelEnsino = "P-CIDSE"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.PArtesMagicas) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.CidadaniaSubprogramaDespisteOrientacaoVocacional) = True Then
                 NivelEnsino = "P-CIDDOV"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.PProgresso) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.CidadaniaPreProfissionalizacao) = True Then
                 NivelEnsino = "P-CIDPP"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.POcupacional) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.CidadaniaOcupacional) = True Then
                 NivelEnsino = "P-CIDOCUP"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.OP2ciclo) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.OportunidadeII) = True Then
                 NivelEnsino = "OP-II"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.OP3ciclo) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.OportunidadeIII) = True Then
                 NivelEnsino = "OP-III"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.Profissionais) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.OportunidadeProfissionalizante) = True Then
                 NivelEnsino = "OP-PROF"
             End If
 
@@ -220,21 +220,21 @@ Partial Public Class CandidaturasService
         For Each dtrw As DataRow In CandidaturasDaEscolaPeloNivelEnsino.Tables(0).Rows
 
             Dim NivelEnsino = ""
-            If True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.OP1ciclo) = True Then
+            If True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.OportunidadeI) = True Then
                 NivelEnsino = "OP-I"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.Prescolar) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.CidadaniaSocioEducativo) = True Then
                 NivelEnsino = "P-CIDSE"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.PArtesMagicas) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.CidadaniaSubprogramaDespisteOrientacaoVocacional) = True Then
                 NivelEnsino = "P-CIDDOV"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.PProgresso) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.CidadaniaPreProfissionalizacao) = True Then
                 NivelEnsino = "P-CIDPP"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.POcupacional) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.CidadaniaOcupacional) = True Then
                 NivelEnsino = "P-CIDOCUP"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.OP2ciclo) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.OportunidadeII) = True Then
                 NivelEnsino = "OP-II"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.OP3ciclo) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.OportunidadeIII) = True Then
                 NivelEnsino = "OP-III"
-            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), Enumerados.NiveldeEnsino.Profissionais) = True Then
+            ElseIf True = True And TBService.VerificaTurmaDoNivelEnsino(dtrw("IDTurma"), GLOBAL_.NivelEnsino.OportunidadeProfissionalizante) = True Then
                 NivelEnsino = "OP-PROF"
             End If
 

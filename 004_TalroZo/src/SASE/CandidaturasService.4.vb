@@ -239,7 +239,7 @@ Namespace SASE
                     If listaIDs.Contains(IDAjustadoCiclo1) = False Then
                         ' The label is also checked because another class may already have added
                         ' the same level.
-                        If valoresAnosCurricular.Exists(Function(a) a.StrValue = StringAjustada11) = False Then
+                        If valoresAnosCurricular.Exists(Function(a) a.Descricao_Valor = StringAjustada11) = False Then
                             valoresAnosCurricular.Add(New DTOGenericoComboBoxListas(IDAjustadoCiclo1, StringAjustada11))
                         End If
                     End If
