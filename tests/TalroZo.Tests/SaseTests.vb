@@ -6,6 +6,10 @@ Public Class SaseTests
         Return New DTOFolhaDeCofreRecBancaria(numDoc, 0, 1, "Movimento " & numDoc, numDoc, 0, "", 0, 0, 10, 0, data, "", "", 1)
     End Function
 
+    Private Shared Function Candidatura(nomeAluno As String) As DTOCandidatura
+        Return New DTOCandidatura(0, 0, 0, 0, nomeAluno, 0, "", 0, "", 0, 0, "", 0, False, 0, "", False, 0, 0, False, False, False, False, False, False, False, "", 2024, False, 0, "", False, False, False, Date.Today)
+    End Function
+
     <Fact>
     Public Sub TheBankReconciliationListsTheMovementsBySheetDateThenByDocumentNumber()
         Dim lista As New List(Of DTOFolhaDeCofreRecBancaria) From {
@@ -14,6 +18,17 @@ Public Class SaseTests
         lista.Sort(New ComparadorDTOReconciliacaoBancaria)
 
         Assert.Equal({9, 3, 7}, lista.Select(Function(m) m.NumDoc))
+    End Sub
+
+    <Fact>
+    Public Sub TheApplicationsAreListedByPupilNameAndTheChoicesByTheirText()
+        Dim candidaturas As New List(Of DTOCandidatura) From {Candidatura("Rui"), Candidatura(Nothing), Candidatura("Ana")}
+        candidaturas.Sort(New ComparadorDTOListasCandidaturas)
+        Assert.Equal({Nothing, "Ana", "Rui"}, candidaturas.Select(Function(c) c.Nome_Aluno))
+
+        Dim escolas As New List(Of DALDTOs.DTOGenericoComboBoxListas) From {New DALDTOs.DTOGenericoComboBoxListas(2, "EB Sul"), New DALDTOs.DTOGenericoComboBoxListas(1, "EB Norte")}
+        escolas.Sort(New ComparadorDTOGenericoComboBoxListas)
+        Assert.Equal({1, 2}, escolas.Select(Function(e) e.PK_Tabela))
     End Sub
 
 End Class

@@ -160,7 +160,7 @@ Partial Public Class ImpressoesService
 
             ' First throws if a level id on a ticket has no match in the loaded NivelEnsino
             ' records.
-            Dim niveldeensinodt As NivelEnsino = NiveisdeEnsinoSubSonic.Where(Function(x) x.NivelEnsino_Id = niveldeensino).First()
+            Dim niveldeensinodt As DALMISI.NivelEnsino = NiveisdeEnsinoSubSonic.Where(Function(x) x.NivelEnsino_Id = niveldeensino).First()
             InsereSenhasAlunosDT(lsenhas, niveldeensino, niveldeensinodt.Designacao, dtsaidasenhas, AnoLetivo)
         Next
 
