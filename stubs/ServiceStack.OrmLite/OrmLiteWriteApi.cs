@@ -50,6 +50,9 @@ namespace ServiceStack.OrmLite
                 return cmd.ExecuteNonQuery();
         }
 
+        /// <summary>Updates each row by its primary key; the number of rows changed.</summary>
+        public static int Update<T>(this IDbConnection db, params T[] objs) => objs.Sum(obj => db.Update(obj));
+
         /// <summary>Inserts each row, in order.</summary>
         public static void InsertAll<T>(this IDbConnection db, IEnumerable<T> objs)
         {
