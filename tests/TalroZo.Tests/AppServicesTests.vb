@@ -35,4 +35,14 @@ Public Class AppServicesTests
         Assert.Equal({5, 1, 0, 0}, {d.Id, d.IdTipo, d.IdMatricula, d.IdModulo})
     End Sub
 
+    <Fact>
+    Public Sub WithoutTheAbsenceTypesTheAppGetsAnInvalidResultWithAnEmptyList()
+        ' No MISI database here: the lookup fails inside, and the removal of the disciplinary type still works on the empty list.
+        Dim v = TalroZo.AppServices.GalmelioApp.FaltasTipos.TryGetTiposFaltas(True, True, False, True, False)
+
+        Assert.False(v.IsValid)
+        Assert.False(String.IsNullOrEmpty(v.Message))
+        Assert.Empty(v.ResultObject)
+    End Sub
+
 End Class
