@@ -26,11 +26,8 @@ Public Class LicenseWeb
         Unlicensed = 2
         Licensed = 3
         Abandoned = 4
-
-        ''' <summary>
-        ''' The same states under the names the subsystem checks use (SubSistema): a licence with its
-        ''' data loaded, one that has ended or is about to (a trial, until its end date), abandoned.
-        ''' </summary>
+        ' The names TalroZo's SubSistema reads the same states by: a licence with its data loaded, a trial that
+        ' ended or is about to end (both valid up to StateEndDate), an abandoned school.
         DadosCarregados = Licensed
         AcabouOuVaiAcabar = Demo
         Abandonou = Abandoned
