@@ -132,7 +132,7 @@ Namespace DALPESSOAL
 
 				Dim colvarFicheiro As New TableSchema.TableColumn(schema)
 				colvarFicheiro.ColumnName = "Ficheiro"
-				colvarFicheiro.DataType = DbType.Int32
+				colvarFicheiro.DataType = DbType.Binary
 				colvarFicheiro.MaxLength = 0
 				colvarFicheiro.AutoIncrement = False
 				colvarFicheiro.IsNullable = True
@@ -316,32 +316,12 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("Ficheiro")> _
-		Public Property Ficheiro() As Integer
+		Public Property Ficheiro() As Byte()
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ficheiro)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of Byte())(Columns.Ficheiro)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As Byte())
 				SetColumnValue(Columns.Ficheiro, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property FicheiroHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Ficheiro) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Ficheiro)
-				If Not value Then
-					SetColumnValue(Columns.Ficheiro, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ficheiro, 0)
-				End If
 			End Set
 		End Property
 
