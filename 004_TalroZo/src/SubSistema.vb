@@ -21,6 +21,12 @@ Public Class SubSistema
     Public Shared ReadOnly Encomendas As New SubSistema(AppItem.Encomendas)
 
     ''' <summary>
+    ''' The author recorded for a change made on behalf of every subsystem rather than by a user (the school
+    ''' year's period set-up copied to each class).
+    ''' </summary>
+    Public Const Any As String = "Any"
+
+    ''' <summary>
     ''' The application code (AplicacaoOrigem) of the subsystem.
     ''' </summary>
     Public ReadOnly Property App As AppItem

@@ -89,7 +89,7 @@ Partial Public Class UtilzadoresService
             If Not (emailResponse.IsValid) Then
                 result = False
             Else
-                DataAcessFactorys.RequestAccessTokenFactory.Save(req)
+                GalmelioDal.DataAcessFactorys.RequestAccessTokenFactory.Save(req)
             End If
         End If
 

@@ -422,7 +422,7 @@ Namespace EnsinoBasico
             Dim prfNovoSvc As New ProfessorServiceNovoLayout
             Dim sumarioApoio = New SumarioApoioIndividual(sumarioId)
 
-            Dim fltSumarioDto = New DALDTOs.DTOSumarioFaltaApoio(0, alunoId, "", tipoFaltaId, sumarioApoio.Fk_Disciplina, sumarioApoio.DataSumario, sumarioId, 0, "", sumarioApoio.HoraInicio, sumarioApoio.HoraTermo, False)
+            Dim fltSumarioDto = New BriteRix.DALDTOs.DTOSumarioFaltaApoio(0, alunoId, "", tipoFaltaId, sumarioApoio.Fk_Disciplina, sumarioApoio.DataSumario, sumarioId, 0, "", sumarioApoio.HoraInicio, sumarioApoio.HoraTermo, False)
 
             prfNovoSvc.GravaListaAlunosEmApoioIndividualParaFalta({fltSumarioDto}.ToList, user, ip)
 

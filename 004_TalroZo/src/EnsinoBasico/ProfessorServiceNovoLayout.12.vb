@@ -155,7 +155,7 @@ Partial Public Class ProfessorServiceNovoLayout
 
         For Each dr As DataRow In dt.Rows
 
-            Dim l As New List(Of DALDTOs.DTOSumarioFaltaApoio)
+            Dim l As New List(Of BriteRix.DALDTOs.DTOSumarioFaltaApoio)
 
             ' The key, date and recording date are read with CInt or CDate, so a null value in
             ' them raises an exception instead of falling back to a default.

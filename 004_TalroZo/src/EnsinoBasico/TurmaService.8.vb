@@ -35,7 +35,7 @@ Partial Public Class TurmaService
 
         'Obter o campo da ordem para criar uma ordem
         Dim item = From t In listaTurma
-                   Let anoNivel = hashAno.Try(t.Fk_Ano, New NomeAnoEscolar), nivelAno = hashNivel.Try(anoNivel.Fk_NivelEnsino, New NivelEnsino)
+                   Let anoNivel = hashAno.Try(t.Fk_Ano, New NomeAnoEscolar), nivelAno = hashNivel.Try(anoNivel.Fk_NivelEnsino, New DALMISI.NivelEnsino)
                    Order By nivelAno.Ordem, t.Fk_Ano, t.Designacao
                    Select t
 

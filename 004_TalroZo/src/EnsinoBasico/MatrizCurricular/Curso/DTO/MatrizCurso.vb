@@ -6,6 +6,8 @@ Namespace EnsinoBasico.MatrizCurricularCurso.DTO
         Public Property PK_GrupoOpcaoDisciplinar As Integer
         Public Property NomeExtenso As String
         Public Property GrupoOpcaoDisciplinar As String
+        ''' <summary>The course plan row of the subject, when the row exists (a subject added to classes).</summary>
+        Public Property PK_MatrizCurricular As Integer
     End Class
 
     ''' <summary>
