@@ -18,5 +18,14 @@ namespace MilaLia.Core.Extensions
             DateTime date;
             return DateTime.TryParse(text, out date);
         }
+
+        /// <summary>The number the text's digits make, read left to right ("1.º ano" gives 1, "10A" 10); 0 when it has none.</summary>
+        public static int ExtractDigits(this string text)
+        {
+            if (string.IsNullOrEmpty(text)) return 0;
+            var digits = new string(text.Where(char.IsDigit).ToArray());
+            int value;
+            return int.TryParse(digits, out value) ? value : 0;
+        }
     }
 }
