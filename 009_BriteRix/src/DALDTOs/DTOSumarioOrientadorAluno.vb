@@ -20,5 +20,12 @@ Namespace DALDTOs
             Me._FKTipoSumario = _FKTipoSumario
         End Sub
 
+        ''' <summary>
+        ''' A summary read without its times or type (CEF/ECT supervisors' summaries).
+        ''' </summary>
+        Public Sub New(ByVal PK_SumarioOrientadorAluno As Integer, ByVal DataSumario As Date, ByVal Sumario As String)
+            Me.New(PK_SumarioOrientadorAluno, DataSumario, "", "", Sumario, 0)
+        End Sub
+
     End Class
 End Namespace

@@ -64,16 +64,16 @@ Namespace DALENSINOBASICO
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_ConfiguracoesMetas As New TableSchema.TableColumn(schema)
-				colvarPk_ConfiguracoesMetas.ColumnName = "PK_ConfiguracoesMetas"
-				colvarPk_ConfiguracoesMetas.DataType = DbType.Int32
-				colvarPk_ConfiguracoesMetas.MaxLength = 0
-				colvarPk_ConfiguracoesMetas.AutoIncrement = True
-				colvarPk_ConfiguracoesMetas.IsNullable = False
-				colvarPk_ConfiguracoesMetas.IsPrimaryKey = True
-				colvarPk_ConfiguracoesMetas.IsForeignKey = False
-				colvarPk_ConfiguracoesMetas.IsReadOnly = False
-				schema.Columns.Add(colvarPk_ConfiguracoesMetas)
+				Dim colvarPk_CofiguracoesMetas As New TableSchema.TableColumn(schema)
+				colvarPk_CofiguracoesMetas.ColumnName = "PK_CofiguracoesMetas"
+				colvarPk_CofiguracoesMetas.DataType = DbType.Int32
+				colvarPk_CofiguracoesMetas.MaxLength = 0
+				colvarPk_CofiguracoesMetas.AutoIncrement = True
+				colvarPk_CofiguracoesMetas.IsNullable = False
+				colvarPk_CofiguracoesMetas.IsPrimaryKey = True
+				colvarPk_CofiguracoesMetas.IsForeignKey = False
+				colvarPk_CofiguracoesMetas.IsReadOnly = False
+				schema.Columns.Add(colvarPk_CofiguracoesMetas)
 
 				Dim colvarAnoLectivo As New TableSchema.TableColumn(schema)
 				colvarAnoLectivo.ColumnName = "AnoLectivo"
@@ -120,13 +120,13 @@ Namespace DALENSINOBASICO
 
 #Region "Props"
 
-		<XmlAttribute("Pk_ConfiguracoesMetas")> _
-		Public Property Pk_ConfiguracoesMetas() As Integer
+		<XmlAttribute("Pk_CofiguracoesMetas")> _
+		Public Property Pk_CofiguracoesMetas() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_ConfiguracoesMetas)
+				Return GetColumnValue(Of Integer)(Columns.Pk_CofiguracoesMetas)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_ConfiguracoesMetas, value)
+				SetColumnValue(Columns.Pk_CofiguracoesMetas, value)
 			End Set
 		End Property
 
@@ -222,7 +222,7 @@ Namespace DALENSINOBASICO
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_ConfiguracoesMetasColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_CofiguracoesMetasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -251,7 +251,7 @@ Namespace DALENSINOBASICO
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_ConfiguracoesMetas As String = "PK_ConfiguracoesMetas"
+			Public Shared Pk_CofiguracoesMetas As String = "PK_CofiguracoesMetas"
 			Public Shared AnoLectivo As String = "AnoLectivo"
 			Public Shared Fk_NivelDeEnsino As String = "FK_NivelDeEnsino"
 			Public Shared AvaliaPorMetas As String = "AvaliaPorMetas"

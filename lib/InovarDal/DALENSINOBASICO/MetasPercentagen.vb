@@ -64,16 +64,16 @@ Namespace DALENSINOBASICO
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
-				Dim colvarPk_MetasPercentagens As New TableSchema.TableColumn(schema)
-				colvarPk_MetasPercentagens.ColumnName = "PK_MetasPercentagens"
-				colvarPk_MetasPercentagens.DataType = DbType.Int32
-				colvarPk_MetasPercentagens.MaxLength = 0
-				colvarPk_MetasPercentagens.AutoIncrement = True
-				colvarPk_MetasPercentagens.IsNullable = False
-				colvarPk_MetasPercentagens.IsPrimaryKey = True
-				colvarPk_MetasPercentagens.IsForeignKey = False
-				colvarPk_MetasPercentagens.IsReadOnly = False
-				schema.Columns.Add(colvarPk_MetasPercentagens)
+				Dim colvarPk_MetaPercentagem As New TableSchema.TableColumn(schema)
+				colvarPk_MetaPercentagem.ColumnName = "PK_MetaPercentagem"
+				colvarPk_MetaPercentagem.DataType = DbType.Int32
+				colvarPk_MetaPercentagem.MaxLength = 0
+				colvarPk_MetaPercentagem.AutoIncrement = True
+				colvarPk_MetaPercentagem.IsNullable = False
+				colvarPk_MetaPercentagem.IsPrimaryKey = True
+				colvarPk_MetaPercentagem.IsForeignKey = False
+				colvarPk_MetaPercentagem.IsReadOnly = False
+				schema.Columns.Add(colvarPk_MetaPercentagem)
 
 				Dim colvarFk_Ano As New TableSchema.TableColumn(schema)
 				colvarFk_Ano.ColumnName = "FK_Ano"
@@ -142,13 +142,13 @@ Namespace DALENSINOBASICO
 
 #Region "Props"
 
-		<XmlAttribute("Pk_MetasPercentagens")> _
-		Public Property Pk_MetasPercentagens() As Integer
+		<XmlAttribute("Pk_MetaPercentagem")> _
+		Public Property Pk_MetaPercentagem() As Integer
 			Get
-				Return GetColumnValue(Of Integer)(Columns.Pk_MetasPercentagens)
+				Return GetColumnValue(Of Integer)(Columns.Pk_MetaPercentagem)
 			End Get
 			Set(ByVal value As Integer)
-				SetColumnValue(Columns.Pk_MetasPercentagens, value)
+				SetColumnValue(Columns.Pk_MetaPercentagem, value)
 			End Set
 		End Property
 
@@ -304,7 +304,7 @@ Namespace DALENSINOBASICO
 #End Region
 
 #Region "Typed Columns"
-		Public Shared ReadOnly Property Pk_MetasPercentagensColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Pk_MetaPercentagemColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(0)
 			End Get
@@ -345,7 +345,7 @@ Namespace DALENSINOBASICO
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
-			Public Shared Pk_MetasPercentagens As String = "PK_MetasPercentagens"
+			Public Shared Pk_MetaPercentagem As String = "PK_MetaPercentagem"
 			Public Shared Fk_Ano As String = "FK_Ano"
 			Public Shared Fk_Disciplina As String = "FK_Disciplina"
 			Public Shared Fk_NivelEnsino As String = "FK_NivelEnsino"

@@ -86,6 +86,17 @@ Namespace DALENSINOBASICO
 				colvarFk_NivelEnsino.IsReadOnly = False
 				schema.Columns.Add(colvarFk_NivelEnsino)
 
+				Dim colvarFk_Disciplinas As New TableSchema.TableColumn(schema)
+				colvarFk_Disciplinas.ColumnName = "FK_Disciplinas"
+				colvarFk_Disciplinas.DataType = DbType.Int32
+				colvarFk_Disciplinas.MaxLength = 0
+				colvarFk_Disciplinas.AutoIncrement = False
+				colvarFk_Disciplinas.IsNullable = True
+				colvarFk_Disciplinas.IsPrimaryKey = False
+				colvarFk_Disciplinas.IsForeignKey = False
+				colvarFk_Disciplinas.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Disciplinas)
+
 				Dim colvarSoUsaNivelDeEnsino As New TableSchema.TableColumn(schema)
 				colvarSoUsaNivelDeEnsino.ColumnName = "SoUsaNivelDeEnsino"
 				colvarSoUsaNivelDeEnsino.DataType = DbType.Boolean
@@ -149,6 +160,36 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		<XmlAttribute("Fk_Disciplinas")> _
+		Public Property Fk_Disciplinas() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Disciplinas)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Disciplinas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_DisciplinasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Disciplinas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Disciplinas)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Disciplinas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Disciplinas, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("SoUsaNivelDeEnsino")> _
 		Public Property SoUsaNivelDeEnsino() As Boolean
 			Get
@@ -193,9 +234,15 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SoUsaNivelDeEnsinoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_DisciplinasColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property SoUsaNivelDeEnsinoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
 			End Get
 		End Property
 
@@ -206,6 +253,7 @@ Namespace DALENSINOBASICO
 			Dim x As Integer
 			Public Shared Pk_RelacionamentosResultados As String = "PK_RelacionamentosResultados"
 			Public Shared Fk_NivelEnsino As String = "FK_NivelEnsino"
+			Public Shared Fk_Disciplinas As String = "FK_Disciplinas"
 			Public Shared SoUsaNivelDeEnsino As String = "SoUsaNivelDeEnsino"
 		End Structure
 #End Region

@@ -43,4 +43,14 @@ Namespace IdentOrmModel
         Public Property CriterioRascunho As String
     End Class
 
+    ''' <summary>A student's qualification (header and subjects, as JSON) as it was saved, for its history.</summary>
+    Public Class HabilitacoesLog
+        Inherits OrmBase
+
+        Public Property IdHabilitacao As Integer
+        Public Property IdNivel As Integer
+        Public Property HabilitacaoJSON As String
+        Public Property DisciplinasJSON As String
+    End Class
+
 End Namespace

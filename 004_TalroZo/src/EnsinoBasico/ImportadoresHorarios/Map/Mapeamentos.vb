@@ -272,7 +272,7 @@ Namespace EnsinoBasico.ImportadoresHorarios.Map
             Me.anoLectivo = anoLectivo
 
             'Carregar os tempos de cada turma.
-            Dim turmas = DataTables.Distinct(DB.Select(Turma.Columns.Pk_Turma).From(Turma.Schema).Where(Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo).ExecuteDataSet.Tables(0))
+            Dim turmas = DataTables.Distinct(DB.Select(DALENSINOBASICO.Turma.Columns.Pk_Turma).From(DALENSINOBASICO.Turma.Schema).Where(DALENSINOBASICO.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo).ExecuteDataSet.Tables(0))
 
             For Each turmaId In turmas
 
