@@ -604,17 +604,6 @@ Namespace DAL
 				colvarZona.IsReadOnly = False
 				schema.Columns.Add(colvarZona)
 
-				Dim colvarAutorizaSairAcompanhado As New TableSchema.TableColumn(schema)
-				colvarAutorizaSairAcompanhado.ColumnName = "AutorizaSairAcompanhado"
-				colvarAutorizaSairAcompanhado.DataType = DbType.Boolean
-				colvarAutorizaSairAcompanhado.MaxLength = 0
-				colvarAutorizaSairAcompanhado.AutoIncrement = False
-				colvarAutorizaSairAcompanhado.IsNullable = True
-				colvarAutorizaSairAcompanhado.IsPrimaryKey = False
-				colvarAutorizaSairAcompanhado.IsForeignKey = False
-				colvarAutorizaSairAcompanhado.IsReadOnly = False
-				schema.Columns.Add(colvarAutorizaSairAcompanhado)
-
 				Dim colvarAutorizaSairFuros As New TableSchema.TableColumn(schema)
 				colvarAutorizaSairFuros.ColumnName = "AutorizaSairFuros"
 				colvarAutorizaSairFuros.DataType = DbType.Boolean
@@ -636,6 +625,39 @@ Namespace DAL
 				colvarAutorizaSairIntervalo.IsForeignKey = False
 				colvarAutorizaSairIntervalo.IsReadOnly = False
 				schema.Columns.Add(colvarAutorizaSairIntervalo)
+
+				Dim colvarAutorizaSairAcompanhado As New TableSchema.TableColumn(schema)
+				colvarAutorizaSairAcompanhado.ColumnName = "AutorizaSairAcompanhado"
+				colvarAutorizaSairAcompanhado.DataType = DbType.Boolean
+				colvarAutorizaSairAcompanhado.MaxLength = 0
+				colvarAutorizaSairAcompanhado.AutoIncrement = False
+				colvarAutorizaSairAcompanhado.IsNullable = True
+				colvarAutorizaSairAcompanhado.IsPrimaryKey = False
+				colvarAutorizaSairAcompanhado.IsForeignKey = False
+				colvarAutorizaSairAcompanhado.IsReadOnly = False
+				schema.Columns.Add(colvarAutorizaSairAcompanhado)
+
+				Dim colvarAlunoRepetente As New TableSchema.TableColumn(schema)
+				colvarAlunoRepetente.ColumnName = "AlunoRepetente"
+				colvarAlunoRepetente.DataType = DbType.Boolean
+				colvarAlunoRepetente.MaxLength = 0
+				colvarAlunoRepetente.AutoIncrement = False
+				colvarAlunoRepetente.IsNullable = True
+				colvarAlunoRepetente.IsPrimaryKey = False
+				colvarAlunoRepetente.IsForeignKey = False
+				colvarAlunoRepetente.IsReadOnly = False
+				schema.Columns.Add(colvarAlunoRepetente)
+
+				Dim colvarNumeroALPortalMatriculas As New TableSchema.TableColumn(schema)
+				colvarNumeroALPortalMatriculas.ColumnName = "NumeroALPortalMatriculas"
+				colvarNumeroALPortalMatriculas.DataType = DbType.Int32
+				colvarNumeroALPortalMatriculas.MaxLength = 0
+				colvarNumeroALPortalMatriculas.AutoIncrement = False
+				colvarNumeroALPortalMatriculas.IsNullable = True
+				colvarNumeroALPortalMatriculas.IsPrimaryKey = False
+				colvarNumeroALPortalMatriculas.IsForeignKey = False
+				colvarNumeroALPortalMatriculas.IsReadOnly = False
+				schema.Columns.Add(colvarNumeroALPortalMatriculas)
 
 				Dim colvarDataAlteracaoEscalao As New TableSchema.TableColumn(schema)
 				colvarDataAlteracaoEscalao.ColumnName = "DataAlteracaoEscalao"
@@ -1910,36 +1932,6 @@ Namespace DAL
 			End Set
 		End Property
 
-		<XmlAttribute("AutorizaSairAcompanhado")> _
-		Public Property AutorizaSairAcompanhado() As Boolean
-			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
-			End Get
-			Set(ByVal value As Boolean)
-				SetColumnValue(Columns.AutorizaSairAcompanhado, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property AutorizaSairAcompanhadoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado)
-				If Not value Then
-					SetColumnValue(Columns.AutorizaSairAcompanhado, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.AutorizaSairAcompanhado, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("AutorizaSairFuros")> _
 		Public Property AutorizaSairFuros() As Boolean
 			Get
@@ -1996,6 +1988,96 @@ Namespace DAL
 					SetColumnValue(Columns.AutorizaSairIntervalo, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.AutorizaSairIntervalo, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AutorizaSairAcompanhado")> _
+		Public Property AutorizaSairAcompanhado() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.AutorizaSairAcompanhado, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AutorizaSairAcompanhadoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AutorizaSairAcompanhado)
+				If Not value Then
+					SetColumnValue(Columns.AutorizaSairAcompanhado, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AutorizaSairAcompanhado, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("AlunoRepetente")> _
+		Public Property AlunoRepetente() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AlunoRepetente)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.AlunoRepetente, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property AlunoRepetenteHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.AlunoRepetente) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.AlunoRepetente)
+				If Not value Then
+					SetColumnValue(Columns.AlunoRepetente, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.AlunoRepetente, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("NumeroALPortalMatriculas")> _
+		Public Property NumeroALPortalMatriculas() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroALPortalMatriculas)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.NumeroALPortalMatriculas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NumeroALPortalMatriculasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroALPortalMatriculas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumeroALPortalMatriculas)
+				If Not value Then
+					SetColumnValue(Columns.NumeroALPortalMatriculas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NumeroALPortalMatriculas, 0)
 				End If
 			End Set
 		End Property
@@ -2326,27 +2408,39 @@ Namespace DAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AutorizaSairAcompanhadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AutorizaSairFurosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(49)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AutorizaSairFurosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AutorizaSairIntervaloColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(50)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property AutorizaSairIntervaloColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AutorizaSairAcompanhadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(51)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataAlteracaoEscalaoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property AlunoRepetenteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(52)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumeroALPortalMatriculasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(53)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataAlteracaoEscalaoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(54)
 			End Get
 		End Property
 
@@ -2404,9 +2498,11 @@ Namespace DAL
 			Public Shared TrabalhadorEstudante As String = "TrabalhadorEstudante"
 			Public Shared Validade_Cooperacao As String = "Validade_Cooperacao"
 			Public Shared Zona As String = "Zona"
-			Public Shared AutorizaSairAcompanhado As String = "AutorizaSairAcompanhado"
 			Public Shared AutorizaSairFuros As String = "AutorizaSairFuros"
 			Public Shared AutorizaSairIntervalo As String = "AutorizaSairIntervalo"
+			Public Shared AutorizaSairAcompanhado As String = "AutorizaSairAcompanhado"
+			Public Shared AlunoRepetente As String = "AlunoRepetente"
+			Public Shared NumeroALPortalMatriculas As String = "NumeroALPortalMatriculas"
 			Public Shared DataAlteracaoEscalao As String = "DataAlteracaoEscalao"
 		End Structure
 #End Region

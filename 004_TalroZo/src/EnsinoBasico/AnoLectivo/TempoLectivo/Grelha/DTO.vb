@@ -1,7 +1,19 @@
 Namespace EnsinoBasico.AnoLectivo.TempoLectivo.Grelha.DTO
+
     ''' <summary>
-    ''' One period of a timetable grid: its number and its start and end times (read from
-    ''' D_AnoLectivoGrelha by column name; key 0 for a period the grid does not hold yet).
+    ''' A timetable grid of a school year (the rows of D_AnoLectivoGrelha under one name): whether its lessons
+    ''' are filled in automatically and the minutes of each lesson.
+    ''' </summary>
+    Public Class Grelha
+        Public Property Grelha As String
+        Public Property AnoLectivo As Integer
+        Public Property AutomatismoActivado As Boolean
+        Public Property MinutosPorTempo As String
+    End Class
+
+    ''' <summary>
+    ''' One lesson period of a grid (a row of D_AnoLectivoGrelha): its number and its start and end times;
+    ''' key 0 for a period the grid does not store yet.
     ''' </summary>
     Public Class TempoGrelha
         Public Property PK_AnoLectivoGrelha As Integer
@@ -23,4 +35,5 @@ Namespace EnsinoBasico.AnoLectivo.TempoLectivo.Grelha.DTO
             Me.Grelha = grelha
         End Sub
     End Class
+
 End Namespace
