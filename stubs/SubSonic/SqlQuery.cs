@@ -222,6 +222,9 @@ namespace SubSonic
 
         protected SqlQuery(DataProvider provider) { Provider = provider; }
 
+        /// <summary>A new query on the provider of the given one (callers start a query from DB.Select).</summary>
+        public SqlQuery(SqlQuery query) { Provider = query?.Provider; }
+
         internal DataProvider ProviderOrDefault => Provider ?? FromTables.Select(t => t.Provider).FirstOrDefault(p => p != null) ?? DataService.Provider;
 
         // FROM

@@ -27,5 +27,28 @@ Namespace GLOBAL_
             Return DaListaEscolaAgrupamento(pkEscola, False)
         End Function
 
+        ''' <summary>
+        ''' The active schools of the cluster (D_EscolasAgrupamento; one with no Activa counts as active), by name,
+        ''' as a school picker lists them.
+        ''' </summary>
+        Public Function DaEscolasAtivasAgrpCombo() As List(Of InovarDal.DALIDENT.EscolasAgrupamento)
+            Dim lista = InovarDal.DALIDENT.DB.Select().From(InovarDal.DALIDENT.EscolasAgrupamento.Schema) _
+                        .OrderAsc(InovarDal.DALIDENT.EscolasAgrupamento.Columns.NomeEscola) _
+                        .ExecuteAsCollection(Of InovarDal.DALIDENT.EscolasAgrupamentoCollection)().ToList()
+            Return lista.FindAll(Function(x) Not x.ActivaHasValue OrElse x.Activa)
+        End Function
+
+        ''' <summary>
+        ''' The school's record (D_Escola) as Get_DadosEscola reads it, or an empty one when it cannot be read, for
+        ''' callers that only show its name or check an optional field.
+        ''' </summary>
+        Public Function TryGetDadosEscola(pkEscola As Integer) As InovarDal.DALIDENT.Escola
+            Try
+                Return Get_DadosEscola(pkEscola)
+            Catch ex As Exception
+                Return New InovarDal.DALIDENT.Escola()
+            End Try
+        End Function
+
     End Class
 End Namespace

@@ -25,7 +25,7 @@ Namespace ValidacaoTurma
 #Region "Validações a tipologias e disciplinas"
 
         Public Sub SendEmail(anoLectivo As Integer, Optional emailTarget As String = "")
-            Dim emailService As New EmailService
+            Dim emailService As New EMAIL.EmailService
             ' Fetched outside the Try so the error mail in the Catch can still use it; if this
             ' call throws, nothing is sent.
             Dim infoEmailConfig = emailService.Get_EmailNomeAmigavel_EmailRespondPara()
@@ -69,7 +69,7 @@ Namespace ValidacaoTurma
                 Dim configEmail = New Configuracao(1)
                 Dim subject = ""
 
-                Dim se As New EmailService
+                Dim se As New EMAIL.EmailService
                 se.SendEmail(configEmail.Smtp, configEmail.LoginSMTP, configEmail.PasswSMTP, "Relatorio erros secundário - " & escola.NomeEscola, subject,
                              "relatorios@mail.example", txtMail, configEmail.SMTPEnableSSL, configEmail.PortaSMTP, infoEmailConfig.Item1, infoEmailConfig.Item2, Nothing)
 
@@ -87,7 +87,7 @@ Namespace ValidacaoTurma
                 Dim escola = New Escola(1)
                 Dim subject = ""
 
-                Dim se As New EmailService
+                Dim se As New EMAIL.EmailService
                 se.SendEmail(configEmail.Smtp, configEmail.LoginSMTP, configEmail.PasswSMTP, "Relatorio erros secundário - " & escola.NomeEscola, subject,
                              "relatorios@mail.example", ex.Message, configEmail.SMTPEnableSSL, configEmail.PortaSMTP, infoEmailConfig.Item1, infoEmailConfig.Item2, Nothing)
             End Try

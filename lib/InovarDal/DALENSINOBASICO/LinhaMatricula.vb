@@ -174,17 +174,6 @@ Namespace DALENSINOBASICO
 				colvarModifiedBy.IsReadOnly = False
 				schema.Columns.Add(colvarModifiedBy)
 
-				Dim colvarEstadoLinhaEnum As New TableSchema.TableColumn(schema)
-				colvarEstadoLinhaEnum.ColumnName = "EstadoLinhaEnum"
-				colvarEstadoLinhaEnum.DataType = DbType.String
-				colvarEstadoLinhaEnum.MaxLength = 0
-				colvarEstadoLinhaEnum.AutoIncrement = False
-				colvarEstadoLinhaEnum.IsNullable = True
-				colvarEstadoLinhaEnum.IsPrimaryKey = False
-				colvarEstadoLinhaEnum.IsForeignKey = False
-				colvarEstadoLinhaEnum.IsReadOnly = False
-				schema.Columns.Add(colvarEstadoLinhaEnum)
-
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_LinhaMatricula", schema)
 			End If
@@ -456,16 +445,6 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.ModifiedBy, value)
 			End Set
 		End Property
-
-		<XmlAttribute("EstadoLinhaEnum")> _
-		Public Property EstadoLinhaEnum() As String
-			Get
-				Return GetColumnValue(Of String)(Columns.EstadoLinhaEnum)
-			End Get
-			Set(ByVal value As String)
-				SetColumnValue(Columns.EstadoLinhaEnum, value)
-			End Set
-		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -529,12 +508,6 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EstadoLinhaEnumColumn() As TableSchema.TableColumn
-			Get
-				Return Schema.Columns(10)
-			End Get
-		End Property
-
 #End Region
 
 #Region "Columns Struct"
@@ -550,7 +523,6 @@ Namespace DALENSINOBASICO
 			Public Shared TransitaAno As String = "TransitaAno"
 			Public Shared ModifiedOn As String = "ModifiedOn"
 			Public Shared ModifiedBy As String = "ModifiedBy"
-			Public Shared EstadoLinhaEnum As String = "EstadoLinhaEnum"
 		End Structure
 #End Region
 	End Class

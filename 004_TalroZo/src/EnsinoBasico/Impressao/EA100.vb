@@ -76,7 +76,7 @@ Namespace EnsinoBasico.Impressao
                         ' go through unchanged. The resize reads from ms, so it must stay inside
                         ' the Using block.
                         If fullImg.Width > 200 Then
-                            aFoto = ResizeAs(ms, ImageFormat.Jpeg, 200, 0)
+                            aFoto = Images.ResizeAs(ms, ImageFormat.Jpeg, 200, 0)
                         End If
                     End Using
                 End If
