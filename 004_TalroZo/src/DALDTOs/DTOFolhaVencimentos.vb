@@ -65,7 +65,7 @@ Public Class DTOFolhaVencDescrRubricas
     Public Property PK_FolhaVencDescrRubricas As Integer
     Public Property FK_Rubrica As Integer
     Public Property Classificacao_Economica As String
-    Public Property Designacao_Rubrica As String
+    Public Property Descricao_Rubrica As String
     Public Property Sigla_Rubrica As String
     Public Property Rubrica_Docente As Boolean
     Public Property Rubrica_Retroactivo As Boolean
@@ -83,7 +83,7 @@ Public Class DTOFolhaVencDescrRubricas
         Me.PK_FolhaVencDescrRubricas = PKFolhaVencDescrRubricas
         Me.FK_Rubrica = FKRubrica
         Me.Classificacao_Economica = ClassificacaoEconomica
-        Me.Designacao_Rubrica = DesignacaoRubrica
+        Me.Descricao_Rubrica = DesignacaoRubrica
         Me.Sigla_Rubrica = SiglaRubrica
         Me.Rubrica_Docente = RubricaDocente
         Me.Rubrica_Retroactivo = RubricaRetroactivo

@@ -9,6 +9,7 @@ Public Class DTOVencRubricaPrincipal
     Public Property FK_Vencimento As Integer
     Public Property Valor_Processar As Double
     Public Property Vencimento_Base As Double
+    Public Property Total_TipoFaltas As Double
     Public Property Total_Retroactivos As Double
     Public Property Total_DiferencaIRS As Double
     Public Property Tabela_TipoFaltas As List(Of DTOVencBaseTipoFalta)

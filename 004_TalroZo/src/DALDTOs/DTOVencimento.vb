@@ -73,10 +73,10 @@ Namespace DALDTOs
                        ByVal DataFalta As String, _
                        ByVal NomeFalta As String, _
                        ByVal NumeroTempos As Double, _
-                       ByVal DescontarFalta As Boolean, _
-                       ByVal TipoPercentagem As Integer, _
-                       ByVal PassouTemposADias As Boolean, _
-                       ByVal FaltasGreveTempoNaoLetivo As Integer)
+                       Optional ByVal DescontarFalta As Boolean = False, _
+                       Optional ByVal TipoPercentagem As Integer = 0, _
+                       Optional ByVal PassouTemposADias As Boolean = False, _
+                       Optional ByVal FaltasGreveTempoNaoLetivo As Integer = 0)
             _PK_VencimentoFaltaDescontar = PKVencimentoFaltaDescontar
             _FK_Vencimento = FKVencimento
             _FK_FaltaFuncionario = FKFaltaFuncionario

@@ -441,10 +441,10 @@ Namespace Pessoal
 
             Dim AnoMesRefRecup As String = AnoMesRef
 
-            Dim LinhaRecup = (From x In LDTO_SS Where x.AnoMesRef = AnoMesRefRecup).FirstOrDefault
+            Dim LinhaRecup = (From x In LDTO_SS Where x.AnoMes_Referencia = AnoMesRefRecup).FirstOrDefault
             If LinhaRecup Is Nothing Then Exit Sub
 
-            Dim LinhaOrigin = (From x In LDTO_SS Where x.AnoMesRef <> AnoMesRefRecup).FirstOrDefault
+            Dim LinhaOrigin = (From x In LDTO_SS Where x.AnoMes_Referencia <> AnoMesRefRecup).FirstOrDefault
             If LinhaOrigin Is Nothing Then Exit Sub
 
             LinhaOrigin.Valor_Abono -= LinhaRecup.Valor_Abono

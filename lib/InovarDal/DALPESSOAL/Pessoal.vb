@@ -1782,7 +1782,7 @@ Namespace DALPESSOAL
 
 				Dim colvarTs_Prog1T_Indice As New TableSchema.TableColumn(schema)
 				colvarTs_Prog1T_Indice.ColumnName = "Ts_Prog1T_Indice"
-				colvarTs_Prog1T_Indice.DataType = DbType.Double
+				colvarTs_Prog1T_Indice.DataType = DbType.String
 				colvarTs_Prog1T_Indice.MaxLength = 0
 				colvarTs_Prog1T_Indice.AutoIncrement = False
 				colvarTs_Prog1T_Indice.IsNullable = True
@@ -1793,7 +1793,7 @@ Namespace DALPESSOAL
 
 				Dim colvarTs_Prog2T_Indice As New TableSchema.TableColumn(schema)
 				colvarTs_Prog2T_Indice.ColumnName = "Ts_Prog2T_Indice"
-				colvarTs_Prog2T_Indice.DataType = DbType.Double
+				colvarTs_Prog2T_Indice.DataType = DbType.String
 				colvarTs_Prog2T_Indice.MaxLength = 0
 				colvarTs_Prog2T_Indice.AutoIncrement = False
 				colvarTs_Prog2T_Indice.IsNullable = True
@@ -1804,7 +1804,7 @@ Namespace DALPESSOAL
 
 				Dim colvarTs_Prog3T_Indice As New TableSchema.TableColumn(schema)
 				colvarTs_Prog3T_Indice.ColumnName = "Ts_Prog3T_Indice"
-				colvarTs_Prog3T_Indice.DataType = DbType.Double
+				colvarTs_Prog3T_Indice.DataType = DbType.String
 				colvarTs_Prog3T_Indice.MaxLength = 0
 				colvarTs_Prog3T_Indice.AutoIncrement = False
 				colvarTs_Prog3T_Indice.IsNullable = True
@@ -1815,7 +1815,7 @@ Namespace DALPESSOAL
 
 				Dim colvarTs_Prog4T_Indice As New TableSchema.TableColumn(schema)
 				colvarTs_Prog4T_Indice.ColumnName = "Ts_Prog4T_Indice"
-				colvarTs_Prog4T_Indice.DataType = DbType.Double
+				colvarTs_Prog4T_Indice.DataType = DbType.String
 				colvarTs_Prog4T_Indice.MaxLength = 0
 				colvarTs_Prog4T_Indice.AutoIncrement = False
 				colvarTs_Prog4T_Indice.IsNullable = True
@@ -5713,122 +5713,42 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("Ts_Prog1T_Indice")> _
-		Public Property Ts_Prog1T_Indice() As Double
+		Public Property Ts_Prog1T_Indice() As String
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog1T_Indice)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Ts_Prog1T_Indice)
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Ts_Prog1T_Indice, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property Ts_Prog1T_IndiceHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog1T_Indice) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog1T_Indice)
-				If Not value Then
-					SetColumnValue(Columns.Ts_Prog1T_Indice, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ts_Prog1T_Indice, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Ts_Prog2T_Indice")> _
-		Public Property Ts_Prog2T_Indice() As Double
+		Public Property Ts_Prog2T_Indice() As String
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog2T_Indice)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Ts_Prog2T_Indice)
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Ts_Prog2T_Indice, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property Ts_Prog2T_IndiceHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog2T_Indice) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog2T_Indice)
-				If Not value Then
-					SetColumnValue(Columns.Ts_Prog2T_Indice, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ts_Prog2T_Indice, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Ts_Prog3T_Indice")> _
-		Public Property Ts_Prog3T_Indice() As Double
+		Public Property Ts_Prog3T_Indice() As String
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog3T_Indice)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Ts_Prog3T_Indice)
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Ts_Prog3T_Indice, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property Ts_Prog3T_IndiceHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog3T_Indice) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog3T_Indice)
-				If Not value Then
-					SetColumnValue(Columns.Ts_Prog3T_Indice, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ts_Prog3T_Indice, 0)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("Ts_Prog4T_Indice")> _
-		Public Property Ts_Prog4T_Indice() As Double
+		Public Property Ts_Prog4T_Indice() As String
 			Get
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog4T_Indice)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Ts_Prog4T_Indice)
 			End Get
-			Set(ByVal value As Double)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Ts_Prog4T_Indice, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property Ts_Prog4T_IndiceHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog4T_Indice) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.Ts_Prog4T_Indice)
-				If Not value Then
-					SetColumnValue(Columns.Ts_Prog4T_Indice, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Ts_Prog4T_Indice, 0)
-				End If
 			End Set
 		End Property
 
