@@ -15,6 +15,7 @@ Imports TalroZo.DTOTransformers
 Imports TalroZo.WrapperServices
 Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.DALIDENT
+Imports DALIDENT = InovarDal.DALIDENT
 
 
 Namespace EnsinoSecundario
