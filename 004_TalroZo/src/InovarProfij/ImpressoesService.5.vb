@@ -116,7 +116,7 @@ Partial Public Class ImpressoesService
                     Dim pk_grupo As Integer = CInt(strIds(1))
 
                     Dim situacaoDaMatricula = situacoesDaMatricula.Find(Function(x) x.IdMatricula = aluno.FK_Matricula)
-                    Dim situacaoDaLinhaMatricula = situacoesLinhaMatricula.Find(Function(x) x.IdMatricula = aluno.FK_Matricula AndAlso x.IdDisciplina = pk_disciplina AndAlso x.IdGrupo = pk_grupo)
+                    Dim situacaoDaLinhaMatricula = situacoesLinhaMatricula.Find(Function(x) x.IdMatricula = aluno.FK_Matricula AndAlso x.IdDisciplina = pk_disciplina AndAlso x.IdGrupoOpcaoDisciplinar = pk_grupo)
 
                     ' When the enrolment has no situation, this subject adds no cell to the row.
                     If situacaoDaMatricula Is Nothing Then
@@ -133,7 +133,7 @@ Partial Public Class ImpressoesService
 
                             ' Expects notas to hold an entry for every subject shown.
                             ' ElementAtOrDefault yields Nothing when none matches.
-                            Dim notaDisc = (From x In notas Where x.IdDisciplina = pk_disciplina AndAlso x.IdGrupo = pk_grupo).ElementAtOrDefault(0)
+                            Dim notaDisc = (From x In notas Where x.PK_Disciplina = pk_disciplina AndAlso x.PK_GrupoOpcaoDisciplinar = pk_grupo).ElementAtOrDefault(0)
                             If Trim(notaDisc.Valor) = "" Then
                                 lDados.Add("--")
                             Else
@@ -212,7 +212,7 @@ Partial Public Class ImpressoesService
 
                     If objsituacaoDaLinhaMatriculaModulo.IdSituacao <> 5 AndAlso situacaoDaMatricula.IdSituacao = 1 Then
                         ' Module grades are matched on the discipline only, not on the group.
-                        Dim nota = (From x In notasModulos Where x.IdDisciplina = pk_disciplina).ElementAtOrDefault(0)
+                        Dim nota = (From x In notasModulos Where x.PK_Disciplina = pk_disciplina).ElementAtOrDefault(0)
 
                         If IsNumeric(nota.Valor) Then
                             mediaModulos.Add(CDbl(nota.Valor))

@@ -98,6 +98,55 @@ Namespace InovarProfij
             Return EnsinoBasico.MatriculasNovoLayoutService.ConstroiNotasAlineasSintese(chaves, linhas, Nothing, alineas)
         End Function
 
+        ''' <summary>
+        ''' Lessons given and absences of each enrolment in a module of the class between two dates (the
+        ''' term's; none when the term has no dates, DateTime.MinValue): the module's summaries in the
+        ''' class for the shift (or for no shift), and the absences by type, unjustified (1),
+        ''' disciplinary (3) and justified (4). One entry per enrolment given.
+        ''' </summary>
+        Public Function DaAulasEFaltasDaMatriculaModulos(pksMatriculas As List(Of Integer), pkTurma As Integer, pkModulo As Integer, pkOfertaTurno As Integer,
+                                                         dataInicio As DateTime, dataFim As DateTime, periodo As Integer) As List(Of DALDTOs.DTOAlunoESintese)
+            Dim comDatas As Boolean = dataInicio > DateTime.MinValue AndAlso pksMatriculas.Any()
+            Dim dadas As Integer = 0
+            Dim faltas As New List(Of Tuple(Of Integer, Integer))
+            If comDatas Then
+                dadas = DB.Select(ProfessorSumarioModulo.Pk_ProfessorSumarioColumn.QualifiedName).From(ProfessorSumarioModulo.Schema).
+                    Where(ProfessorSumarioModulo.Columns.Fk_Turma).IsEqualTo(pkTurma).
+                    And(ProfessorSumarioModulo.Columns.Fk_Modulo).IsEqualTo(pkModulo).
+                    And(ProfessorSumarioModulo.Columns.Fk_OfertaTurnoModulo).In(0, pkOfertaTurno).
+                    And(ProfessorSumarioModulo.Columns.DataSumario).IsBetweenAnd(dataInicio.Date, dataFim.Date).
+                    ExecuteDataSet().Tables(0).Rows.Count
+                faltas = DB.Select(MatriculaFaltaModulo.Columns.Fk_Matricula & " Fk_Matricula", MatriculaFaltaModulo.Columns.Fk_TipoFalta & " Fk_TipoFalta").
+                    From(MatriculaFaltaModulo.Schema).
+                    Where(MatriculaFaltaModulo.Columns.Fk_Matricula).In(pksMatriculas).
+                    And(MatriculaFaltaModulo.Columns.Fk_Modulo).IsEqualTo(pkModulo).
+                    And(MatriculaFaltaModulo.Columns.DataFalta).IsBetweenAnd(dataInicio.Date, dataFim.Date).
+                    ExecuteDataSet().Tables(0).Rows.Cast(Of DataRow).Select(Function(r) Tuple.Create(r.Try("Fk_Matricula", 0), r.Try("Fk_TipoFalta", 0))).ToList()
+            End If
+            Return pksMatriculas.Distinct().Select(Function(m)
+                                                        Dim conta = Function(tipo As TipoFaltaEnum) faltas.Where(Function(f) f.Item1 = m AndAlso f.Item2 = CInt(tipo)).Count()
+                                                        Return New DALDTOs.DTOAlunoESintese(m, "", 0, 0, False, 0, dadas, conta(TipoFaltaEnum.FJ), conta(TipoFaltaEnum.FI), conta(TipoFaltaEnum.FD),
+                                                                                           0, 0, 0, "", "", 0, pkOfertaTurno)
+                                                    End Function).ToList()
+        End Function
+
+        ''' <summary>
+        ''' The planned and given lessons recorded for the module lines of the enrolments in the module
+        ''' (a module line's record holds the module's totals, whatever the term).
+        ''' </summary>
+        Public Function DaAulasPrevistasEDadasAlunosProfij(pksMatriculas As List(Of Integer), pkModulo As Integer, periodo As Integer) As PrevistasDadasProfijCollection
+            If Not pksMatriculas.Any() Then Return New PrevistasDadasProfijCollection()
+            Dim linhas = DB.Select(LinhaMatriculaModulo.Pk_LinhaMatriculaModuloColumn.QualifiedName & " Pk_LinhaMatriculaModulo").From(LinhaMatriculaModulo.Schema).
+                InnerJoin(OfertaTurnoModulo.Pk_OfertaTurnoModuloColumn, LinhaMatriculaModulo.Fk_OfertaTurnoModuloColumn).
+                InnerJoin(OfertaModular.Pk_OfertaModularColumn, OfertaTurnoModulo.Fk_OfertaModularColumn).
+                InnerJoin(MatrizModular.Pk_MatrizModularColumn, OfertaModular.Fk_MatrizModularColumn).
+                Where(LinhaMatriculaModulo.Columns.Fk_Matricula).In(pksMatriculas).
+                And(MatrizModular.Columns.Fk_Modulo).IsEqualTo(pkModulo).
+                ExecuteDataSet().Tables(0).Distinct("Pk_LinhaMatriculaModulo")
+            If Not linhas.Any() Then Return New PrevistasDadasProfijCollection()
+            Return New PrevistasDadasProfijCollection().Where(PrevistasDadasProfij.Columns.FK_LinhaMatricula, SubSonic.Comparison.In, linhas).Load()
+        End Function
+
     End Class
 
 End Namespace

@@ -140,7 +140,7 @@ Namespace InovarProfij
                 Dim lCursosDoNivelEnsino As List(Of DTOCursos) = (From _
                                                                     oCurso _
                                                                     In lCursos _
-                                                                        Where oCurso.FkNivelEnsino = pkNivelEnsino) _
+                                                                        Where oCurso.FK_NivelEnsino = pkNivelEnsino) _
                                                                         .ToList
 
                 ' Levels with no matching course are left out, so every returned level has at
