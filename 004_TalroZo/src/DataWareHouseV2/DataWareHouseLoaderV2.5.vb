@@ -20,7 +20,7 @@ Namespace DataWareHouseV2
         ''' </summary>
         Private Function DaNotasSecundario() As Dictionary(Of Integer, List(Of Notas))
 
-            Dim util As New UTILS.UtilService
+            Dim util As New GLOBAL_.UtilService
             Dim notasf As New Dictionary(Of Integer, List(Of Notas))
 
 
@@ -66,7 +66,7 @@ Namespace DataWareHouseV2
                                        & " left join " & DALENSINOBASICO.Tables.LinhaMatriculaNotasSecundario _
                                        & " on " & DALENSINOBASICO.LinhaMatriculaNotasSecundario.Fk_LinhaMatriculaNotasColumn.QualifiedName _
                                        & " = " & DALENSINOBASICO.LinhaMatriculaNota.Pk_LinhaMatriculaNotaColumn.QualifiedName _
-                                       & " where " & DALENSINOBASICO.Matricula.Columns.Pk_Matricula & " in " & UTILS.UtilService.BuildIN(pkSmat, "")
+                                       & " where " & DALENSINOBASICO.Matricula.Columns.Pk_Matricula & " in " & GLOBAL_.UtilService.BuildIN(pkSmat, "")
 
                 Dim t = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, q, SQL.EmptyParam)
                 Dim turmas As List(Of Integer) = t.Distinct("PK_Matriz")
@@ -243,7 +243,7 @@ Namespace DataWareHouseV2
         ''' </summary>
         Private Function DaNotasProfissional() As Dictionary(Of Integer, List(Of Notas))
 
-            Dim util As New UTILS.UtilService
+            Dim util As New GLOBAL_.UtilService
             Dim notasf As New Dictionary(Of Integer, List(Of Notas))
             ' A missing batch list and haveProfissional = False both give an empty dictionary, so
             ' callers never receive Nothing.
@@ -277,7 +277,7 @@ Namespace DataWareHouseV2
                                     & " inner join " & DAL.Tables.MatrizCurricular _
                                     & " on " & DAL.DistribuicaoCurricular.Fk_MatrizCurricularColumn.QualifiedName _
                                     & " = " & DAL.MatrizCurricular.Pk_MatrizCurricularColumn.QualifiedName _
-                                    & " where " & DAL.Matricula.Columns.Pk_Matricula & " in " & UTILS.UtilService.BuildIN(pkSmat, "")
+                                    & " where " & DAL.Matricula.Columns.Pk_Matricula & " in " & GLOBAL_.UtilService.BuildIN(pkSmat, "")
                                     )
                 Dim t = SQL.Q(BdItem.Profissional, str_q, SQL.EmptyParam)
 
@@ -335,8 +335,8 @@ Namespace DataWareHouseV2
             ' The range runs from the first date of the first semester to the second date of the
             ' second semester. It therefore covers the whole school year even for schools without
             ' semesters.
-            Dim datas = AnoLectivoService.DaDatasPeriodoAnoLectivo(UTILS.TipoPeriodoLetivo.PrimeiroSemestre, Me.Year, False)
-            Dim datas2 = AnoLectivoService.DaDatasPeriodoAnoLectivo(UTILS.TipoPeriodoLetivo.SegundoSemestre, Me.Year, False)
+            Dim datas = AnoLectivoService.DaDatasPeriodoAnoLectivo(GLOBAL_.TipoPeriodoLetivo.PrimeiroSemestre, Me.Year, False)
+            Dim datas2 = AnoLectivoService.DaDatasPeriodoAnoLectivo(GLOBAL_.TipoPeriodoLetivo.SegundoSemestre, Me.Year, False)
 
             For Each pkSmat In Me.PK_Matriculas
 
@@ -356,7 +356,7 @@ Namespace DataWareHouseV2
                             , DALENSINOBASICO.OfertaCurricular.Fk_MatrizCurricularColumn).InnerJoin(
                             DALENSINOBASICO.MatriculaFaltum.Fk_LinhaMatriculaColumn,
                             DALENSINOBASICO.LinhaMatricula.Pk_LinhaMatriculaColumn).BuildSqlStatement) _
-                      & " WHERE " & DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " IN " & UTILS.UtilService.BuildIN(pkSmat, "") _
+                      & " WHERE " & DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " IN " & GLOBAL_.UtilService.BuildIN(pkSmat, "") _
                       & " AND " & DALENSINOBASICO.MatriculaFaltum.Columns.DataFalta & " BETWEEN @datas and @datas2"
 
                 ' .Date drops the time part, and BETWEEN includes both ends, so absences on the
@@ -365,7 +365,7 @@ Namespace DataWareHouseV2
                 Using t = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, q,
                                                         SQL.Parameter("datas", datas(0).Date),
                                                         SQL.Parameter("datas2", datas2(1).Date))
-                    Dim faltas = UTILS.UtilService.ToTypedList(Of LoaderHelperDataStructs.Faltas)(t)
+                    Dim faltas = GLOBAL_.UtilService.ToTypedList(Of LoaderHelperDataStructs.Faltas)(t)
                     For Each falta In faltas
                         Dim keyTurma As String = falta.PK_Matricula & "#" & falta.PK_Disciplina & "#" & falta.PK_Turma
                         ' Try returns a new list when the key is absent, so the list is written
