@@ -114,6 +114,8 @@ namespace SubSonic
             Alias = alias ?? (aggregateType == AggregateFunction.GroupBy ? columnName : aggregateType + "Of" + columnName);
         }
 
+        public Aggregate(string columnName, AggregateFunction aggregateType) : this(columnName, null, aggregateType) { }
+
         public Aggregate(TableSchema.TableColumn column, AggregateFunction aggregateType) : this(column, null, aggregateType) { }
 
         public Aggregate(TableSchema.TableColumn column, string alias, AggregateFunction aggregateType) : this(column.ColumnName, alias, aggregateType)
