@@ -10,6 +10,13 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.SQL
 Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections.Dictionaries
+Imports DALIDENT = InovarDal.DALIDENT
+Imports DALIMAGENS = InovarDal.DALIMAGENS
+Imports ProfessorService = BriteRix.DAL.ProfessorService
+Imports AnoLectivoService = BriteRix.DAL.AnoLectivoService
+Imports TurmaService = BriteRix.DAL.TurmaService
+Imports HorariosService = TalroZo.EnsinoBasico.HorariosService
 
 Namespace Profissional
 Public Class SumariosService
