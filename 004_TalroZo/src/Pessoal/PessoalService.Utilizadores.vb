@@ -35,6 +35,16 @@ Namespace Pessoal
             Return Lista
         End Function
 
+        ''' <summary>The staff record (not deleted) linked to this user; 0 when there is none.</summary>
+        Public Shared Function DaIDPessoalPeloIDUtilizador(IDUtilizador As Integer) As Integer
+            If IDUtilizador = 0 Then Return 0
+            Return InovarDal.DALPESSOAL.DB.Select(InovarDal.DALPESSOAL.Pessoal.Columns.Pk_Pessoal).
+                From(InovarDal.DALPESSOAL.Pessoal.Schema).
+                Where(InovarDal.DALPESSOAL.Pessoal.Columns.Fk_TabelaUtilizadores).IsEqualTo(IDUtilizador).
+                And(InovarDal.DALPESSOAL.Pessoal.Columns.Deleted).IsEqualTo(0).
+                ExecuteScalar(Of Integer)()
+        End Function
+
         ''' <summary>
         ''' True when the user is already linked to another staff record (not deleted) than PKPessoal; the
         ''' conflict is kept in _ConflitosUtilizador for the caller to show.

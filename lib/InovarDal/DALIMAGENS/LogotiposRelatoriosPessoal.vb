@@ -100,7 +100,7 @@ Namespace DALIMAGENS
 
 				Dim colvarLogotipoEscolaDireita As New TableSchema.TableColumn(schema)
 				colvarLogotipoEscolaDireita.ColumnName = "LogotipoEscolaDireita"
-				colvarLogotipoEscolaDireita.DataType = DbType.Binary
+				colvarLogotipoEscolaDireita.DataType = DbType.Boolean
 				colvarLogotipoEscolaDireita.MaxLength = 0
 				colvarLogotipoEscolaDireita.AutoIncrement = False
 				colvarLogotipoEscolaDireita.IsNullable = True
@@ -183,12 +183,32 @@ Namespace DALIMAGENS
 		End Property
 
 		<XmlAttribute("LogotipoEscolaDireita")> _
-		Public Property LogotipoEscolaDireita() As Byte()
+		Public Property LogotipoEscolaDireita() As Boolean
 			Get
-				Return GetColumnValue(Of Byte())(Columns.LogotipoEscolaDireita)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.LogotipoEscolaDireita)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As Byte())
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.LogotipoEscolaDireita, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property LogotipoEscolaDireitaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.LogotipoEscolaDireita) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.LogotipoEscolaDireita)
+				If Not value Then
+					SetColumnValue(Columns.LogotipoEscolaDireita, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.LogotipoEscolaDireita, False)
+				End If
 			End Set
 		End Property
 
