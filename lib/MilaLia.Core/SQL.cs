@@ -31,7 +31,8 @@ namespace MilaLia.Core
             return new SqlParameter(ParameterName(name), value ?? DBNull.Value);
         }
 
-        public static DataTable Q(string connectionString, string sql, params SqlParameter[] parameters)
+        /// <summary>Runs the query on the connection string; also callable on the string itself (connectionString.Q(sql, ...)).</summary>
+        public static DataTable Q(this string connectionString, string sql, params SqlParameter[] parameters)
         {
             var table = new DataTable();
             Run(connectionString, sql, parameters, command =>

@@ -84,7 +84,7 @@ Public Class NotificaAtualizacoesDuplicadas
     Public Shared Sub Send(subject As String, body As String, emailTo As String)
 
         Dim mensagem As String
-        Dim dadosEscola As DTODadosEscolaGalmelioPessoal
+        Dim dadosEscola As DTODadosEscolaInovarPessoal
         Dim escolaService As New DadosEscolaService
         dadosEscola = escolaService.DaDadosEscola(1)
 
