@@ -233,14 +233,14 @@ Public Class DTOHorarioDocenteConjunto
         If Me.EApoio Then
             ' Reads _Grupos directly, so a group repeated in two slots appears twice. For example,
             ' "Mat", groups G1 and G2, and room "S1" give "Mat (G1) / (G2) - S1".
-            Return x.FormatWith(Disciplina, " / ".Join(_Grupos.Select(Function(y)
+            Return x.FormatWith(Disciplina, String.Join(" / ", _Grupos.Select(Function(y)
                                                                           Return "({0})".FormatWith(y.Value)
                                                                       End Function)), Sala)
         ElseIf ModalidadeDeEnsino = ModalidadeDeEnsino.EFA Then
             ' EFA shows only the base slot's class, not the classes added later.
             Return "{0} - {1} - {2}".FormatWith(Me.Disciplina, Me.Turma, Sala)
         Else
-            Return "{0} - {1} - {2}".FormatWith(Me.Disciplina, " / ".Join(GetTextoTurmasETurnos), Sala)
+            Return "{0} - {1} - {2}".FormatWith(Me.Disciplina, String.Join(" / ", GetTextoTurmasETurnos), Sala)
         End If
     End Function
 
@@ -253,7 +253,7 @@ Public Class DTOHorarioDocenteConjunto
         End If
 
         Dim x As String = "{0}, aula de {1} (T{2}), aos {3}, na sala '{4}', das {5} às {6}"
-        Return x.FormatWith(Professor, DisciplinaExtenso, NumeroTurno, " / ".Join(GetTextoTurmasETurnos), Sala, HoraInicio, HoraTermo)
+        Return x.FormatWith(Professor, DisciplinaExtenso, NumeroTurno, String.Join(" / ", GetTextoTurmasETurnos), Sala, HoraInicio, HoraTermo)
     End Function
 
     Public Function EConjunto() As Boolean

@@ -78,5 +78,30 @@ Namespace EnsinoBasico
                 .ExecuteDataSet.Tables(0).FirstCell(0)
         End Function
 
+        ''' <summary>The enrolment the line belongs to; 0 when there is no such line.</summary>
+        Public Function DaIDMatriculaAlunoPelaLinhaMatricula(pkLinhaMatricula As Integer) As Integer
+            Return New LinhaMatricula(pkLinhaMatricula).Fk_Matricula
+        End Function
+
+        ''' <summary>The class of the enrolment; 0 when there is no such enrolment.</summary>
+        Public Function Get_PKTurma(pkMatricula As Integer) As Integer
+            Return New Matricula(pkMatricula).Fk_Turma
+        End Function
+
+        ''' <summary>The subject and option group of the enrolment line (through its shift's plan row); (0, 0) when it has none.</summary>
+        Public Function DaIDDisciplinaEIDGrupoOpcaoDisciplinarDaLinhaMatricula(pkLinhaMatricula As Integer) As Tuple(Of Integer, Integer)
+            Using dt = DB.Select(MatrizCurricular.Fk_DisciplinaColumn.QualifiedName & " Fk_Disciplina",
+                                 MatrizCurricular.Fk_GrupoOpcaoDisciplinarColumn.QualifiedName & " Fk_GrupoOpcaoDisciplinar") _
+                    .From(LinhaMatricula.Schema) _
+                    .InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn) _
+                    .InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn) _
+                    .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, OfertaCurricular.Fk_MatrizCurricularColumn) _
+                    .Where(LinhaMatricula.Columns.Pk_LinhaMatricula).IsEqualTo(pkLinhaMatricula) _
+                    .ExecuteDataSet().Tables(0)
+                If dt.Rows.Count = 0 Then Return Tuple.Create(0, 0)
+                Return Tuple.Create(dt.Rows(0).Try("Fk_Disciplina", 0), dt.Rows(0).Try("Fk_GrupoOpcaoDisciplinar", 0))
+            End Using
+        End Function
+
     End Class
 End Namespace
