@@ -73,10 +73,10 @@ Namespace DALDTOs
                        ByVal DataFalta As String, _
                        ByVal NomeFalta As String, _
                        ByVal NumeroTempos As Double, _
-                       ByVal DescontarFalta As Boolean, _
-                       ByVal TipoPercentagem As Integer, _
-                       ByVal PassouTemposADias As Boolean, _
-                       ByVal FaltasGreveTempoNaoLetivo As Integer)
+                       Optional ByVal DescontarFalta As Boolean = False, _
+                       Optional ByVal TipoPercentagem As Integer = 0, _
+                       Optional ByVal PassouTemposADias As Boolean = False, _
+                       Optional ByVal FaltasGreveTempoNaoLetivo As Integer = 0)
             _PK_VencimentoFaltaDescontar = PKVencimentoFaltaDescontar
             _FK_Vencimento = FKVencimento
             _FK_FaltaFuncionario = FKFaltaFuncionario
@@ -88,6 +88,15 @@ Namespace DALDTOs
             _PassouTempos_ADias = PassouTemposADias
             _FaltasGreve_TempoNaoLetivo = FaltasGreveTempoNaoLetivo
         End Sub
+
+        ''' <summary>The name of the month of the absence ("Março"); "" when Data_Falta is no dd/MM/yyyy date.</summary>
+        Public ReadOnly Property Nome_Mes_Falta As String
+            Get
+                Dim D As Date
+                If Not Date.TryParseExact(_Data_Falta, "dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, D) Then Return ""
+                Return GLOBAL_.UtilService.DaNomeMes(D.Month)
+            End Get
+        End Property
 
     End Class
 
