@@ -71,7 +71,7 @@ Public Class EA12AR
         Dim srvCurriculos As New CurriculosService
         Dim srvImpressoes As New ImpressoesService
         Dim srvUtils As New UtilService
-        Dim srvAlunos = New AlunoService
+        Dim srvAlunos = New GLOBAL_.AlunoService
         ' The course is read once, because every enrolment in the collection belongs to
         ' data.TurmaId.
         Dim turmaCurso As DTOCursoTurma = srvCurriculos.DaCursoDaTurma(data.TurmaId)
@@ -156,8 +156,8 @@ Public Class EA12AR
             Dim rpt As New Relatorios.Alunos.EA12AR
             Dim par As New Relatorios.Alunos.EA12AR.Formula
             ' A school year starting in year N prints as "N/N+1", and the next one as "N+1/N+2".
-            par.Anoletivo = String.Join("/", {turmaAluno.AnoLectivo, turmaAluno.AnoLectivo + 1})
-            par.AnoLetivoSeguinte = String.Join("/", {turmaAluno.AnoLectivo + 1, turmaAluno.AnoLectivo + 2})
+            par.Anoletivo = String.Join(Of Integer)("/", {turmaAluno.AnoLectivo, turmaAluno.AnoLectivo + 1})
+            par.AnoLetivoSeguinte = String.Join(Of Integer)("/", {turmaAluno.AnoLectivo + 1, turmaAluno.AnoLectivo + 2})
 
             par.NumProcesso = ident.NumeroProcesso.ToString()
             par.Foto = pic
