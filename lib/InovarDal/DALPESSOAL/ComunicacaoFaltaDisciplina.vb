@@ -86,6 +86,50 @@ Namespace DALPESSOAL
 				colvarTurma_Disciplina.IsReadOnly = False
 				schema.Columns.Add(colvarTurma_Disciplina)
 
+				Dim colvarTurma_Ano As New TableSchema.TableColumn(schema)
+				colvarTurma_Ano.ColumnName = "Turma_Ano"
+				colvarTurma_Ano.DataType = DbType.String
+				colvarTurma_Ano.MaxLength = 0
+				colvarTurma_Ano.AutoIncrement = False
+				colvarTurma_Ano.IsNullable = True
+				colvarTurma_Ano.IsPrimaryKey = False
+				colvarTurma_Ano.IsForeignKey = False
+				colvarTurma_Ano.IsReadOnly = False
+				schema.Columns.Add(colvarTurma_Ano)
+
+				Dim colvarTurma_Nome As New TableSchema.TableColumn(schema)
+				colvarTurma_Nome.ColumnName = "Turma_Nome"
+				colvarTurma_Nome.DataType = DbType.String
+				colvarTurma_Nome.MaxLength = 0
+				colvarTurma_Nome.AutoIncrement = False
+				colvarTurma_Nome.IsNullable = True
+				colvarTurma_Nome.IsPrimaryKey = False
+				colvarTurma_Nome.IsForeignKey = False
+				colvarTurma_Nome.IsReadOnly = False
+				schema.Columns.Add(colvarTurma_Nome)
+
+				Dim colvarHoraInicio As New TableSchema.TableColumn(schema)
+				colvarHoraInicio.ColumnName = "HoraInicio"
+				colvarHoraInicio.DataType = DbType.String
+				colvarHoraInicio.MaxLength = 0
+				colvarHoraInicio.AutoIncrement = False
+				colvarHoraInicio.IsNullable = True
+				colvarHoraInicio.IsPrimaryKey = False
+				colvarHoraInicio.IsForeignKey = False
+				colvarHoraInicio.IsReadOnly = False
+				schema.Columns.Add(colvarHoraInicio)
+
+				Dim colvarHoraFim As New TableSchema.TableColumn(schema)
+				colvarHoraFim.ColumnName = "HoraFim"
+				colvarHoraFim.DataType = DbType.String
+				colvarHoraFim.MaxLength = 0
+				colvarHoraFim.AutoIncrement = False
+				colvarHoraFim.IsNullable = True
+				colvarHoraFim.IsPrimaryKey = False
+				colvarHoraFim.IsForeignKey = False
+				colvarHoraFim.IsReadOnly = False
+				schema.Columns.Add(colvarHoraFim)
+
 				Dim colvarPk_ComunicacaoFaltaDisciplina As New TableSchema.TableColumn(schema)
 				colvarPk_ComunicacaoFaltaDisciplina.ColumnName = "PK_ComunicacaoFaltaDisciplina"
 				colvarPk_ComunicacaoFaltaDisciplina.DataType = DbType.Int32
@@ -149,6 +193,46 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("Turma_Ano")> _
+		Public Property Turma_Ano() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Turma_Ano)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Turma_Ano, value)
+			End Set
+		End Property
+
+		<XmlAttribute("Turma_Nome")> _
+		Public Property Turma_Nome() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Turma_Nome)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Turma_Nome, value)
+			End Set
+		End Property
+
+		<XmlAttribute("HoraInicio")> _
+		Public Property HoraInicio() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.HoraInicio)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.HoraInicio, value)
+			End Set
+		End Property
+
+		<XmlAttribute("HoraFim")> _
+		Public Property HoraFim() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.HoraFim)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.HoraFim, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Pk_ComunicacaoFaltaDisciplina")> _
 		Public Property Pk_ComunicacaoFaltaDisciplina() As Integer
 			Get
@@ -173,9 +257,33 @@ Namespace DALPESSOAL
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Pk_ComunicacaoFaltaDisciplinaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Turma_AnoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Turma_NomeColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property HoraInicioColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property HoraFimColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Pk_ComunicacaoFaltaDisciplinaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -186,6 +294,10 @@ Namespace DALPESSOAL
 			Dim x As Integer
 			Public Shared Fk_ComunicacaoFalta As String = "FK_ComunicacaoFalta"
 			Public Shared Turma_Disciplina As String = "Turma_Disciplina"
+			Public Shared Turma_Ano As String = "Turma_Ano"
+			Public Shared Turma_Nome As String = "Turma_Nome"
+			Public Shared HoraInicio As String = "HoraInicio"
+			Public Shared HoraFim As String = "HoraFim"
 			Public Shared Pk_ComunicacaoFaltaDisciplina As String = "PK_ComunicacaoFaltaDisciplina"
 		End Structure
 #End Region
