@@ -114,6 +114,8 @@ namespace SubSonic
             Alias = alias ?? (aggregateType == AggregateFunction.GroupBy ? columnName : aggregateType + "Of" + columnName);
         }
 
+        public Aggregate(string columnName, AggregateFunction aggregateType) : this(columnName, null, aggregateType) { }
+
         public Aggregate(TableSchema.TableColumn column, AggregateFunction aggregateType) : this(column, null, aggregateType) { }
 
         public Aggregate(TableSchema.TableColumn column, string alias, AggregateFunction aggregateType) : this(column.ColumnName, alias, aggregateType)
@@ -221,6 +223,9 @@ namespace SubSonic
         public SqlQuery() { }
 
         protected SqlQuery(DataProvider provider) { Provider = provider; }
+
+        /// <summary>A new query on the provider of the given one (callers start a query from DB.Select).</summary>
+        public SqlQuery(SqlQuery query) { Provider = query?.Provider; }
 
         internal DataProvider ProviderOrDefault => Provider ?? FromTables.Select(t => t.Provider).FirstOrDefault(p => p != null) ?? DataService.Provider;
 
