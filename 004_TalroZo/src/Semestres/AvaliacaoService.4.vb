@@ -63,7 +63,7 @@ Partial Public Class AvaliacaoService
 
         ' Only the student's active prior-qualification record is read. When there is none, every
         ' HabilNota field stays an empty string for both regular subjects and additions.
-        Dim HabilitacaoSecundario As InovarDal.DALIDENT.HabilitacoesSecundario = DALIDENT.DB.Select().From(DALIDENT.HabilitacoesSecundario.Schema).Where(DALIDENT.HabilitacoesSecundario.Columns.Activo).IsNotEqualTo(0).And(DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(fkAluno).ExecuteSingle(Of InovarDal.DALIDENT.HabilitacoesSecundario)
+        Dim HabilitacaoSecundario As InovarDal.DALIDENT.HabilitacoesSecundario = InovarDal.DALIDENT.DB.Select().From(DALIDENT.HabilitacoesSecundario.Schema).Where(DALIDENT.HabilitacoesSecundario.Columns.Activo).IsNotEqualTo(0).And(DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(fkAluno).ExecuteSingle(Of InovarDal.DALIDENT.HabilitacoesSecundario)
 
         ' All status ids are gathered first: from enrolment lines, from curriculum additions and
         ' from the enrolment itself. One lookup then serves every GetAbreviaturaEDescricaoSituacao
