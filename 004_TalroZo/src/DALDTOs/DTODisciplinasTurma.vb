@@ -177,7 +177,7 @@ Public Class DTODisciplinasTurma
     ''' All arguments are positional and many are Integer, so swapped keys compile without error.
     ''' FKDistribuicao comes before FKGrupoOpcaoDisciplinar here, unlike the field declarations.
     ''' </summary>
-    Public Sub New(ByVal PKDisciplina As Integer, ByVal FKOfertaCurricular As Integer, ByVal FKMatrizCurricular As Integer, ByVal FKDistribuicao As Integer, ByVal FKGrupoOpcaoDisciplinar As Integer, ByVal NomeDisciplina As String, ByVal DiscAbrev As String, ByVal OrdemDisciplina As Integer, ByVal NomeProfessor As String, ByVal NumeroTurno As Integer, ByVal NumTurnoInicial As Integer, ByVal HorasSemanais As Double, ByVal AulasApoio As Boolean, CartegoriaMatriz As String, maxfaltas As Integer, ensinoarticulado As Boolean, semestre As Integer, ects As Double)
+    Public Sub New(ByVal PKDisciplina As Integer, ByVal FKOfertaCurricular As Integer, ByVal FKMatrizCurricular As Integer, ByVal FKDistribuicao As Integer, ByVal FKGrupoOpcaoDisciplinar As Integer, ByVal NomeDisciplina As String, ByVal DiscAbrev As String, ByVal OrdemDisciplina As Integer, ByVal NomeProfessor As String, ByVal NumeroTurno As Integer, ByVal NumTurnoInicial As Integer, ByVal HorasSemanais As Double, ByVal AulasApoio As Boolean, CartegoriaMatriz As String, maxfaltas As Integer, Optional ensinoarticulado As Boolean = False, Optional semestre As Integer = 0, Optional ects As Double = 0)
         TDisciplinas = New List(Of Tuple(Of Integer, String, String))()
         _Categoria = CartegoriaMatriz
         _PK_Disciplina = PKDisciplina

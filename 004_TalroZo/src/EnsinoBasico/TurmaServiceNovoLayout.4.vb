@@ -6,6 +6,8 @@ Imports TalroZo.EnsinoBasico.Vocacional.DTO
 Imports TalroZo.GLOBAL_
 Imports System.Collections.Generic
 Imports System.Runtime.CompilerServices
+Imports LinhaMatricula = InovarDal.DALENSINOBASICO.LinhaMatricula
+Imports GrupoOpcaoDisciplinar = TalroZo.Grupo
 Namespace EnsinoBasico
     Partial Public Class TurmaServiceNovoLayout
 

@@ -105,7 +105,7 @@ Partial Public Class TurmaServiceNovoLayout
 
                         JuntoAulasNasTurmasTxt = " ("
 
-                        JuntoAulasNasTurmasTxt += String.Join(" + ", dtTurnosDaOferta.Distinct("Numero").Select(Function(x) "T{0}".FormatWith(x)))
+                        JuntoAulasNasTurmasTxt += String.Join(" + ", dtTurnosDaOferta.Distinct("Numero").Select(Function(x) StringExt.FormatWith("T{0}", x)))
                         Dim parTurno As Boolean = professorService.ListarSeHaProfessoresADarAulasAosTurnosDisponiveis(pkOfertaCurricular)
                         If parTurno Then
                             JuntoAulasNasTurmasTxt += " + TT"
@@ -193,7 +193,7 @@ Partial Public Class TurmaServiceNovoLayout
                     Dim JuntoAulasNasTurmasTxt As String = ""
                     If dtTurnosDaOferta.Length > 1 Then
                         JuntoAulasNasTurmasTxt = " ("
-                        JuntoAulasNasTurmasTxt += String.Join(" + ", dtTurnosDaOferta.Distinct("Numero").Select(Function(x) "T{0}".FormatWith(x)))
+                        JuntoAulasNasTurmasTxt += String.Join(" + ", dtTurnosDaOferta.Distinct("Numero").Select(Function(x) StringExt.FormatWith("T{0}", x)))
                         JuntoAulasNasTurmasTxt += ")"
                     End If
 

@@ -20,6 +20,8 @@ Public Module Situacoes
         Permanencias = 6
         ' Moved to another class (the situation dated when the move is saved).
         MudouTurma = 7
+        ' A line the student no longer attends (the queries leave out lines in situation 5).
+        Invalida = 5
     End Enum
 
 End Module
