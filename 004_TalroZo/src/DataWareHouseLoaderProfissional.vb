@@ -96,6 +96,12 @@ Public Class DataWareHouseLoaderProfissional
     End Sub
 
 
+    ''' <summary>The module grades LoadNotasModulos read, by enrolment (none before it ran).</summary>
+    Friend Function GetNotasModulosPorMatricula() As Dictionary(Of Integer, List(Of LoaderHelperDataStructs.NotaDW))
+        If _notasLookUp Is Nothing Then Return New Dictionary(Of Integer, List(Of LoaderHelperDataStructs.NotaDW))
+        Return _notasLookUp.SelectMany(Function(x) x).GroupBy(Function(x) x.PK_Matricula).ToDictionary(Function(x) x.Key, Function(x) x.ToList())
+    End Function
+
     Friend Sub SetDados(idMatricula As Integer, idDisciplina As Integer, idTurma As Integer, aluno As Student, disciplina As DW.Entities.MatriculaDisciplina)
         SetNotas(idTurma, idMatricula, aluno, idDisciplina, disciplina)
         If _comFaltas Then

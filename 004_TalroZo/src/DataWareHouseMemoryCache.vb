@@ -1,7 +1,7 @@
 Imports System.Runtime.Caching
 
 ''' <summary>
-''' The data warehouse of a school year, built once by DataWareHouseLoader and kept in memory for
+''' The data warehouse of a school year, built once by DataWareHouseLoaderV2 and kept in memory for
 ''' the charts that read it (for an hour after its last use).
 ''' </summary>
 Public NotInheritable Class DataWareHouseMemoryCache
@@ -21,7 +21,7 @@ Public NotInheritable Class DataWareHouseMemoryCache
         SyncLock Bloqueio
             Dim wh = TryCast(Cache.Get(chave), DW.WareHouse)
             If wh Is Nothing Then
-                wh = New DataWareHouseLoader(anoLetivo, escolaAcores, nifEscola).GetWareHouse()
+                wh = New DataWareHouseV2.DataWareHouseLoaderV2(anoLetivo, escolaAcores, nifEscola).GetWareHouse()
                 Cache.Set(chave, wh, New CacheItemPolicy With {.SlidingExpiration = TimeSpan.FromHours(1)})
             End If
             Return wh

@@ -80,11 +80,11 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
     ''' selected student.
     ''' </summary>
     Public Shared Function GetCSV(anoLetivo As Integer, isAzores As Boolean, nifEscola As String, codEscola As String, equivalenciasNotas As Dictionary(Of String, String)) As String
-        Dim dataLoader As DataWareHouseLoader
+        Dim dataLoader As DataWareHouseV2.DataWareHouseLoaderV2
         Dim wh As WareHouse
         Dim ret As String
 
-        dataLoader = New DataWareHouseLoader(anoLetivo, isAzores, nifEscola, Nothing)
+        dataLoader = New DataWareHouseV2.DataWareHouseLoaderV2(anoLetivo, isAzores, nifEscola, Nothing)
         wh = dataLoader.GetWareHouse(True, False, False, False, False, False)
         ' With no warehouse there is nothing to export, and Nothing is returned.
         If wh Is Nothing Then

@@ -88,7 +88,7 @@ Partial Public Class ExportacaoGERE_Avaliacoes
 
   Public Shared Function GetAsDataTable(ByVal anoLetivo As Integer, ByVal isAzores As Boolean, ByVal nifEscola As String, ByVal codEscola As String, ByVal apenasInscricoes As Boolean) As DataTable
 
-    Dim wh = New DataWareHouseLoader(anoLetivo, isAzores, nifEscola, Nothing).GetWareHouse(True, False, False, False, False, False)
+    Dim wh = New DataWareHouseV2.DataWareHouseLoaderV2(anoLetivo, isAzores, nifEscola, Nothing).GetWareHouse(True, False, False, False, False, False)
 
     If wh Is Nothing Then
       Return Nothing

@@ -15,7 +15,7 @@ Public Class GraficosBasico
                                  .OrderBy(Function(n) Double.Parse(n.Replace(",", "."), Globalization.CultureInfo.InvariantCulture)).ToList()
         Dim outras = distintas.Except(numericas).ToList()
         If outras.Any() Then
-            Dim ordem As Dictionary(Of String, Integer) = DataWareHouseLoader.GetOrdemAvaliacaoQualitativa()
+            Dim ordem As Dictionary(Of String, Integer) = DataWareHouseV2.DataWareHouseLoaderV2.GetOrdemAvaliacaoQualitativa()
             outras = outras.OrderBy(Function(n) If(ordem.ContainsKey(n), ordem(n), Integer.MaxValue)).ThenBy(Function(n) n).ToList()
         End If
         Return numericas.Concat(outras).ToDictionary(Function(n) n, Function(n) New List(Of String) From {n})

@@ -104,4 +104,13 @@ Public Class WareHouseTests
         Assert.Equal(NivelDeEnsino.Secundario, LevelEnum.Y11.NivelDeEnsino)
     End Sub
 
+    <Fact>
+    Public Sub AModuleGradeReplacesOnlyThatModulesGrade()
+        Dim d As New MatriculaDisciplina("Programação", "PRG", RegistrationSituationEnum.Matriculado, "", Date.Today, 1, False, 1)
+        d.SetRate(PeriodsEnum.P1, PeriodsOrgEnum.P1, "8", False, "", "Módulo 1", "M1", 1)
+        d.SetRate(PeriodsEnum.P1, PeriodsOrgEnum.P1, "14", True, "", "Módulo 2", "M2", 2)
+        d.SetRate(PeriodsEnum.P1, PeriodsOrgEnum.P1, "12", True, "", "Módulo 1", "M1", 1)
+        Assert.Equal({"M2:14", "M1:12"}, d.Evaluations.Select(Function(n) n.ModuloCodigo & ":" & n.Classification).ToArray())
+    End Sub
+
 End Class

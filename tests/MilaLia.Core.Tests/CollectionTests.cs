@@ -59,6 +59,8 @@ namespace MilaLia.Core.Tests
             Assert.Equal("Ana B", d[2].Nome);
             var byName = Alunos().ToDictionaryKeepLast(a => a.Nome.Substring(0, 1), a => a.Pk_Aluno);
             Assert.Equal(2, byName["A"]);
+            // A collection that names its item type (VB: coll.ToDictionary(Of Aluno)("Pk_Aluno")).
+            Assert.Equal(d.Keys, ((System.Collections.IEnumerable)Alunos()).ToDictionary<Aluno>("Pk_Aluno").Keys);
         }
 
         [Fact]

@@ -435,6 +435,11 @@ Namespace EnsinoBasico
             Return Enumerable.Range(X, Math.Max(0, Y - X + 1)).ToList()
         End Function
 
+        ''' <summary>The whole numbers from X to Y, both included, as text.</summary>
+        Public Shared Function ForXtoY_String(X As Integer, Y As Integer) As List(Of String)
+            Return ForXtoY(X, Y).ConvertAll(Function(n) CStr(n))
+        End Function
+
         ''' <summary>
         ''' A copy of the table with its rows ordered by Coluna: as T where every value of the column
         ''' converts to T (so "10" comes after "9" with T Integer), else as Portuguese text ignoring

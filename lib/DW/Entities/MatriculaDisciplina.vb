@@ -45,6 +45,16 @@ Namespace Entities
             Evaluations.Add(New Nota(period, periodOrg, rate, positive, alinea))
         End Sub
 
+        ''' <summary>
+        ''' Sets the grade of a module (its name, code and order) given in the moment; a later grade of the
+        ''' same module, moment and period replaces the earlier one, the other modules' grades stay.
+        ''' </summary>
+        Public Sub SetRate(period As PeriodsEnum, periodOrg As PeriodsOrgEnum, rate As String, positive As Boolean, alinea As String,
+                           modulo As String, moduloCodigo As String, ordem As Integer)
+            Evaluations.RemoveAll(Function(x) x.Period = period AndAlso x.PeriodOrg = periodOrg AndAlso x.ModuloCodigo = moduloCodigo)
+            Evaluations.Add(New Nota(period, periodOrg, rate, positive, alinea) With {.Modulo = modulo, .ModuloCodigo = moduloCodigo, .Ordem = ordem})
+        End Sub
+
         ''' <summary>The first grade of the moment that is not empty, or Nothing.</summary>
         Public Function GetEvaluation(period As PeriodsEnum) As Nota
             Return Evaluations.FirstOrDefault(Function(x) x.Period = period AndAlso Not x.IsEmpty)
@@ -58,6 +68,13 @@ Namespace Entities
 
         Public Sub AddAbsence(day As Date, horaInicio As String, horaTermo As String, type As AbsenceTypeEnum)
             Faltas.Add(New Falta With {.Day = day, .HoraInicio = horaInicio, .HoraTermo = horaTermo, .Type = type})
+        End Sub
+
+        ''' <summary>An absence of a vocational module: its record's id and the module's code and name.</summary>
+        Public Sub AddAbsence(id As Integer, day As Date, horaInicio As String, horaTermo As String, type As AbsenceTypeEnum,
+                              moduloCodigo As String, modulo As String)
+            Faltas.Add(New Falta With {.Id = id, .Day = day, .HoraInicio = horaInicio, .HoraTermo = horaTermo, .Type = type,
+                                       .ModuloCodigo = moduloCodigo, .Modulo = modulo})
         End Sub
 
         Public Sub AddComportamento(data As Date, positivo As Boolean)
@@ -78,6 +95,10 @@ Public Class Nota
     Public Property Classification As String
     Public Property Positive As Boolean
     Public Property Alinea As String
+    ''' <summary>The module of a vocational grade (name, code, order); Nothing and 0 otherwise.</summary>
+    Public Property Modulo As String
+    Public Property ModuloCodigo As String
+    Public Property Ordem As Integer
 
     Public Sub New(period As PeriodsEnum, periodOrg As PeriodsOrgEnum, classification As String, positive As Boolean, alinea As String)
         Me.Period = period
@@ -100,6 +121,10 @@ Public Class Falta
     Public Property HoraInicio As String
     Public Property HoraTermo As String
     Public Property Type As AbsenceTypeEnum
+    ''' <summary>The absence record's id and the vocational module's code and name (0 and Nothing otherwise).</summary>
+    Public Property Id As Integer
+    Public Property ModuloCodigo As String
+    Public Property Modulo As String
 End Class
 
 Public Class Comportamento

@@ -99,7 +99,7 @@ Namespace BELVONO.V1
 
         Private Function GetRegistos(anoLetivo As Integer, isAzores As Boolean, nifEscola As String, codEscola As Integer, nomeAgrupamentoOuEscola As String, apenasInscricoes As Boolean) As List(Of F_Inscricao)
             Dim inscricoes As New List(Of F_Inscricao)
-            Dim wareHouse = (New DataWareHouseLoader(anoLetivo, isAzores, nifEscola, Nothing)).GetWareHouse(SubSistema.TemProfissional(False), False, False, False, False, False)
+            Dim wareHouse = (New DataWareHouseV2.DataWareHouseLoaderV2(anoLetivo, isAzores, nifEscola, Nothing)).GetWareHouse(SubSistema.TemProfissional(False), False, False, False, False, False)
             If wareHouse Is Nothing Then
                 Return inscricoes
             End If

@@ -232,7 +232,7 @@ Public Class ExportacaoGERE_Avaliacoes
 #Region "Auxiliar"
 
     Public Shared Function GetAsDataTable(anoLetivo As Integer, isAzores As Boolean, nifEscola As String, codEscola As String, apenasInscricoes As Boolean) As DataTable
-        Dim warehouse As WareHouse = New DataWareHouseLoader(anoLetivo, isAzores, nifEscola, Nothing).GetWareHouse(True, False, False, False, False, False)
+        Dim warehouse As WareHouse = New DataWareHouseV2.DataWareHouseLoaderV2(anoLetivo, isAzores, nifEscola, Nothing).GetWareHouse(True, False, False, False, False, False)
         If warehouse Is Nothing Then Return Nothing
 
         'obter a estrutura de saída

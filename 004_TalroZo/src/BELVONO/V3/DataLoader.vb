@@ -65,7 +65,7 @@ Public Class DataLoader
     Private Function GetRegistos(anoLetivo As Integer, isAzores As Boolean, nifEscola As String, codEscola As Integer, nomeAgrupamentoOuEscola As String, apenasInscricoes As Boolean) As List(Of F_Inscricao)
 
         Dim inscricoes As New List(Of F_Inscricao)
-        Dim wh = (New DataWareHouseLoader(anoLetivo, isAzores, nifEscola, Nothing)).GetWareHouse(SubSistema.TemProfissional(False), False, False, False, False, False)
+        Dim wh = (New DataWareHouseV2.DataWareHouseLoaderV2(anoLetivo, isAzores, nifEscola, Nothing)).GetWareHouse(SubSistema.TemProfissional(False), False, False, False, False, False)
 
         ' With no warehouse no registrations are returned, though teachers are still loaded by the
         ' caller.

@@ -37,6 +37,12 @@ namespace MilaLia.Core.Extensions.Collections
             return items.ToDictionaryKeepLast(i => read(i).As<int>(), i => i);
         }
 
+        /// <summary>The items of a collection that names its item type (coll.ToDictionary(Of Turma)("Pk_Turma")) by the integer value of their member; a repeated id keeps its last item.</summary>
+        public static Dictionary<int, T> ToDictionary<T>(this System.Collections.IEnumerable items, string member)
+        {
+            return ToDictionary(items.Cast<T>(), member);
+        }
+
         /// <summary>Like ToDictionary, but a repeated key keeps its last item instead of failing.</summary>
         public static Dictionary<TKey, TValue> ToDictionaryKeepLast<T, TKey, TValue>(this IEnumerable<T> items, Func<T, TKey> key, Func<T, TValue> value)
         {
