@@ -201,7 +201,7 @@ Namespace DALIDENT
 
 				Dim colvarNif As New TableSchema.TableColumn(schema)
 				colvarNif.ColumnName = "Nif"
-				colvarNif.DataType = DbType.Int32
+				colvarNif.DataType = DbType.String
 				colvarNif.MaxLength = 0
 				colvarNif.AutoIncrement = False
 				colvarNif.IsNullable = True
@@ -522,32 +522,12 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("Nif")> _
-		Public Property Nif() As Integer
+		Public Property Nif() As String
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Nif)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.Nif)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Nif, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property NifHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Nif) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Nif)
-				If Not value Then
-					SetColumnValue(Columns.Nif, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Nif, 0)
-				End If
 			End Set
 		End Property
 

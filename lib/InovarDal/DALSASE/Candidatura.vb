@@ -121,7 +121,7 @@ Namespace DALSASE
 
 				Dim colvarEscAbonoFamilia As New TableSchema.TableColumn(schema)
 				colvarEscAbonoFamilia.ColumnName = "EscAbonoFamilia"
-				colvarEscAbonoFamilia.DataType = DbType.String
+				colvarEscAbonoFamilia.DataType = DbType.Int32
 				colvarEscAbonoFamilia.MaxLength = 0
 				colvarEscAbonoFamilia.AutoIncrement = False
 				colvarEscAbonoFamilia.IsNullable = True
@@ -226,7 +226,7 @@ Namespace DALSASE
 
 				Dim colvarMatriculaGalmelioAlunos As New TableSchema.TableColumn(schema)
 				colvarMatriculaGalmelioAlunos.ColumnName = "MatriculaGalmelioAlunos"
-				colvarMatriculaGalmelioAlunos.DataType = DbType.String
+				colvarMatriculaGalmelioAlunos.DataType = DbType.Boolean
 				colvarMatriculaGalmelioAlunos.MaxLength = 0
 				colvarMatriculaGalmelioAlunos.AutoIncrement = False
 				colvarMatriculaGalmelioAlunos.IsNullable = True
@@ -237,7 +237,7 @@ Namespace DALSASE
 
 				Dim colvarMatriculaGalmelioEFA As New TableSchema.TableColumn(schema)
 				colvarMatriculaGalmelioEFA.ColumnName = "MatriculaGalmelioEFA"
-				colvarMatriculaGalmelioEFA.DataType = DbType.String
+				colvarMatriculaGalmelioEFA.DataType = DbType.Boolean
 				colvarMatriculaGalmelioEFA.MaxLength = 0
 				colvarMatriculaGalmelioEFA.AutoIncrement = False
 				colvarMatriculaGalmelioEFA.IsNullable = True
@@ -554,12 +554,32 @@ Namespace DALSASE
 		End Property
 
 		<XmlAttribute("EscAbonoFamilia")> _
-		Public Property EscAbonoFamilia() As String
+		Public Property EscAbonoFamilia() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.EscAbonoFamilia)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscAbonoFamilia)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.EscAbonoFamilia, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property EscAbonoFamiliaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.EscAbonoFamilia) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.EscAbonoFamilia)
+				If Not value Then
+					SetColumnValue(Columns.EscAbonoFamilia, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.EscAbonoFamilia, 0)
+				End If
 			End Set
 		End Property
 
@@ -804,22 +824,62 @@ Namespace DALSASE
 		End Property
 
 		<XmlAttribute("MatriculaGalmelioAlunos")> _
-		Public Property MatriculaGalmelioAlunos() As String
+		Public Property MatriculaGalmelioAlunos() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.MatriculaGalmelioAlunos)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MatriculaGalmelioAlunos)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.MatriculaGalmelioAlunos, value)
 			End Set
 		End Property
 
-		<XmlAttribute("MatriculaGalmelioEFA")> _
-		Public Property MatriculaGalmelioEFA() As String
+		<XmlIgnore()> _
+		Public Property MatriculaGalmelioAlunosHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.MatriculaGalmelioEFA)
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MatriculaGalmelioAlunos) IsNot Nothing
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MatriculaGalmelioAlunos)
+				If Not value Then
+					SetColumnValue(Columns.MatriculaGalmelioAlunos, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MatriculaGalmelioAlunos, False)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("MatriculaGalmelioEFA")> _
+		Public Property MatriculaGalmelioEFA() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MatriculaGalmelioEFA)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.MatriculaGalmelioEFA, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MatriculaGalmelioEFAHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MatriculaGalmelioEFA) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MatriculaGalmelioEFA)
+				If Not value Then
+					SetColumnValue(Columns.MatriculaGalmelioEFA, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MatriculaGalmelioEFA, False)
+				End If
 			End Set
 		End Property
 

@@ -88,7 +88,7 @@ Namespace DALSASE
 
 				Dim colvarCodTransporteME As New TableSchema.TableColumn(schema)
 				colvarCodTransporteME.ColumnName = "CodTransporteME"
-				colvarCodTransporteME.DataType = DbType.String
+				colvarCodTransporteME.DataType = DbType.Int32
 				colvarCodTransporteME.MaxLength = 0
 				colvarCodTransporteME.AutoIncrement = False
 				colvarCodTransporteME.IsNullable = True
@@ -195,12 +195,32 @@ Namespace DALSASE
 		End Property
 
 		<XmlAttribute("CodTransporteME")> _
-		Public Property CodTransporteME() As String
+		Public Property CodTransporteME() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.CodTransporteME)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CodTransporteME)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.CodTransporteME, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property CodTransporteMEHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.CodTransporteME) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.CodTransporteME)
+				If Not value Then
+					SetColumnValue(Columns.CodTransporteME, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.CodTransporteME, 0)
+				End If
 			End Set
 		End Property
 
