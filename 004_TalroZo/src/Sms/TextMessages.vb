@@ -45,6 +45,8 @@ Namespace Sms
 
     Public Interface ISendSms
 
+        ReadOnly Property ServiceName As String
+
         Sub SaveConfiguration(datahash As Dictionary(Of String, String))
 
         Function LoadConfiguration() As Dictionary(Of String, String)

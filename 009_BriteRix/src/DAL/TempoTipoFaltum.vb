@@ -104,6 +104,12 @@ Public Class TempoTipoFaltum
             colvarFk_LinhaMatriculaFalta.ForeignKeyTableName = "M_LinhaMatriculaFalta"
             schema.Columns.Add(colvarFk_LinhaMatriculaFalta)
 
+            Dim colvarFk_MotivoJustificacaoFalta As TableSchema.TableColumn = New TableSchema.TableColumn(schema)
+            colvarFk_MotivoJustificacaoFalta.ColumnName = "FK_MotivoJustificacaoFalta"
+            colvarFk_MotivoJustificacaoFalta.DataType = DbType.Int32
+            colvarFk_MotivoJustificacaoFalta.IsNullable = True
+            schema.Columns.Add(colvarFk_MotivoJustificacaoFalta)
+
             Dim colvarFk_TipoFalta As TableSchema.TableColumn = New TableSchema.TableColumn(schema)
             colvarFk_TipoFalta.ColumnName = "Fk_TipoFalta"
             colvarFk_TipoFalta.DataType = DbType.Int32
@@ -188,6 +194,18 @@ Public Class TempoTipoFaltum
             ElseIf value And (Not val.HasValue) Then
                 SetColumnValue(Columns.Fk_LinhaMatriculaFalta, 0)
             End If
+        End Set
+    End Property
+
+    <XmlAttribute("Fk_MotivoJustificacaoFalta")> _
+    Public Property Fk_MotivoJustificacaoFalta() As Integer
+        Get
+            ' The justification reason of a justified absence; NULL reads as 0.
+            Dim result As Integer? = GetColumnValue(Of Integer?)(Columns.Fk_MotivoJustificacaoFalta)
+            Return result.GetValueOrDefault()
+        End Get
+        Set(ByVal value As Integer)
+            SetColumnValue(Columns.Fk_MotivoJustificacaoFalta, value)
         End Set
     End Property
 
