@@ -2194,5 +2194,26 @@ Public Class ProfessorWebServise
         Return lista
     End Function
 
+    ''' <summary>
+    ''' The teachers (not deleted) with a shift in a class of the school in the school year, by name.
+    ''' </summary>
+    Public Function GetDocentesDaEscola(anoLectivo As Integer, pkEscolaAgrupamento As Integer) As List(Of Professor)
+        Dim dt As DataTable = DB.Select(New SubSonic.Aggregate(ProfessorTurno.Fk_ProfessorColumn, "FK_Professor", SubSonic.AggregateFunction.GroupBy)) _
+            .From(ProfessorTurno.Schema) _
+            .InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, ProfessorTurno.Fk_OfertaTurnoColumn) _
+            .InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn) _
+            .InnerJoin(Turma.Pk_TurmaColumn, OfertaCurricular.Fk_TurmaColumn) _
+            .Where(Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
+            .And(Turma.Columns.Fk_EscolaAgrupamento).IsEqualTo(pkEscolaAgrupamento) _
+            .ExecuteDataSet().Tables(0)
+
+        Dim professores As New List(Of Professor)
+        For Each row As DataRow In dt.Rows
+            Dim professor As New Professor(row.Try("FK_Professor", 0))
+            If Not professor.IsNew AndAlso Not professor.Apagado Then professores.Add(professor)
+        Next
+        Return professores.OrderBy(Function(p) p.Nome).ToList()
+    End Function
+
 End Class
 End Namespace
