@@ -67,6 +67,16 @@ Public Class EscolaService
         Return escola
     End Function
 
+    ''' <summary>The MISI code of a school (of its D_EscolasMISI entry; "" when it has none).</summary>
+    Public Function GetCodigoEscolaMISI(ByVal IDEscola As Integer) As String
+        Dim dsEscola As DataSet = DB.Select(EscolasMISI.Cod_EscolaColumn.QualifiedName) _
+               .From(EscolasMISI.Schema) _
+               .InnerJoin(Escola.Fk_EscolaMISIColumn, EscolasMISI.Pk_EscolaMISIColumn) _
+               .Where(Escola.Pk_EscolaColumn).IsEqualTo(IDEscola).ExecuteDataSet
+        If dsEscola.Tables(0).Rows.Count = 0 OrElse dsEscola.Tables(0).Rows(0).Item(0) Is DBNull.Value Then Return ""
+        Return CStr(dsEscola.Tables(0).Rows(0).Item(0))
+    End Function
+
     Public Function DaNomeEscolaPrivadaMISI(ByVal Codigo As String) As String
         Dim NomeEscola As String = ""
         Dim dsEscola As New DataSet

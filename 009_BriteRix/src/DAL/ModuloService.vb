@@ -200,6 +200,84 @@ Namespace DAL
         End Function
 #End Region
 
+#Region "Cronograma"
+        ''' <summary>
+        ''' The modules of each subject of a class (in the order of the curricular offer), with their
+        ''' lesson times, the times given in the class's summaries from DataInicio (dd/mm/yyyy; ""
+        ''' counts from the start of the school year of the school, or all when it has none) and the
+        ''' times left. A summary is one lesson time, or with SumariosPorHoraInicioFim its hours
+        ''' divided by ValorFormulaParaMinutosTempoLectivo (the hours of a lesson time). A module's
+        ''' times are CargaHorariaTempos, or its hours in lesson times when that is unset.
+        ''' OrdemNaturalModulos orders the modules by number instead of their distribution order.
+        ''' </summary>
+        Public Function DaCronogramaDisciplinas(ByVal IDTurma As Integer, ByVal IDEscola As Integer, ByVal AnoLectivo As Integer, ByVal ValorFormulaParaMinutosTempoLectivo As Double,
+                                                ByVal DataInicio As String, ByVal SumariosPorHoraInicioFim As Boolean, ByVal OrdemNaturalModulos As Boolean) As List(Of DTOCronogramaDisciplina)
+            Dim inicio As Date = UtilService.CDateMinha(DataInicio)
+            If inicio = Date.MinValue Then
+                inicio = MilaLia.Core.SQL.S(Of Date)(Cnn, "SELECT TOP 1 P1DataInicio FROM D_AnoLectivo WHERE FK_Escola = @Escola AND Ano = @Ano AND P1DataInicio IS NOT NULL",
+                                                     MilaLia.Core.SQL.Parameter("@Escola", IDEscola), MilaLia.Core.SQL.Parameter("@Ano", AnoLectivo)).Date
+            End If
+
+            Dim dadosPorDistribuicao As New Dictionary(Of Integer, List(Of DataRow))
+            For Each r As DataRow In MilaLia.Core.SQL.Q(Cnn,
+                "SELECT FK_DistribuicaoModulo, DataSumario, HoraInicio, HoraFim FROM P_ProfessorSumario WHERE FK_Turma = @Turma AND FK_DistribuicaoModulo IS NOT NULL AND DataSumario >= @Inicio ORDER BY DataSumario, HoraInicio",
+                MilaLia.Core.SQL.Parameter("@Turma", IDTurma), MilaLia.Core.SQL.Parameter("@Inicio", If(inicio = Date.MinValue, New Date(1900, 1, 1), inicio))).Rows
+                Dim idDistribuicao As Integer = r.Try(Of Integer)("FK_DistribuicaoModulo", 0)
+                If Not dadosPorDistribuicao.ContainsKey(idDistribuicao) Then dadosPorDistribuicao.Add(idDistribuicao, New List(Of DataRow))
+                dadosPorDistribuicao(idDistribuicao).Add(r)
+            Next
+
+            Dim disciplinas As New List(Of DTOCronogramaDisciplina)
+            Dim porOferta As New Dictionary(Of Integer, DTOCronogramaDisciplina)
+            Dim dt As DataTable = MilaLia.Core.SQL.Q(Cnn,
+                "SELECT M_OfertaCurricular.PK_OfertaCurricular, C_Disciplina.PK_Disciplina, C_Disciplina.NomeExtenso, M_DistribuicaoModulo.PK_DistribuicaoModulo, M_DistribuicaoModulo.CargaHoraria, " &
+                "M_DistribuicaoModulo.CargaHorariaTempos, C_ModuloCurricular.PK_ModuloCurricular, C_ModuloCurricular.Codigo, C_ModuloCurricular.Designacao FROM M_DistribuicaoModulo " &
+                "INNER JOIN C_ModuloCurricular ON M_DistribuicaoModulo.FK_ModuloCurricular = C_ModuloCurricular.PK_ModuloCurricular " &
+                "INNER JOIN M_OfertaCurricular ON M_DistribuicaoModulo.FK_OfertaCurricular = M_OfertaCurricular.PK_OfertaCurricular " &
+                "INNER JOIN C_DistribuicaoCurricular ON M_OfertaCurricular.FK_DistribuicaoCurricular = C_DistribuicaoCurricular.PK_DistribuicaoCurricular " &
+                "INNER JOIN C_MatrizCurricular ON C_DistribuicaoCurricular.FK_MatrizCurricular = C_MatrizCurricular.PK_MatrizCurricular " &
+                "INNER JOIN C_Disciplina ON C_MatrizCurricular.FK_Disciplina = C_Disciplina.PK_Disciplina " &
+                "WHERE M_OfertaCurricular.FK_Turma = @Turma ORDER BY M_OfertaCurricular.Ordem, M_OfertaCurricular.PK_OfertaCurricular, " &
+                If(OrdemNaturalModulos, "C_ModuloCurricular.Numero", "M_DistribuicaoModulo.Ordem"), MilaLia.Core.SQL.Parameter("@Turma", IDTurma))
+            For Each r As DataRow In dt.Rows
+                Dim idOferta As Integer = r.Try(Of Integer)("PK_OfertaCurricular", 0)
+                Dim disciplina As DTOCronogramaDisciplina = Nothing
+                If Not porOferta.TryGetValue(idOferta, disciplina) Then
+                    disciplina = New DTOCronogramaDisciplina With {.PK_Disiciplina = r.Try(Of Integer)("PK_Disciplina", 0), .Nome_Disciplina = r.Try(Of String)("NomeExtenso", ""), .FK_OfertaCurricular = idOferta}
+                    porOferta.Add(idOferta, disciplina)
+                    disciplinas.Add(disciplina)
+                End If
+                Dim tempos As Double = r.Try(Of Double)("CargaHorariaTempos", 0)
+                If tempos = 0 Then tempos = r.Try(Of Double)("CargaHoraria", 0) / If(ValorFormulaParaMinutosTempoLectivo > 0, ValorFormulaParaMinutosTempoLectivo, 1)
+                Dim modulo As New DTOCronogramaModulo With {.PK_ModuloCurricular = r.Try(Of Integer)("PK_ModuloCurricular", 0), .Codigo_Modulo = r.Try(Of String)("Codigo", ""),
+                                                            .Nome_Modulo = r.Try(Of String)("Designacao", ""), .Tempos_Curriculares = Math.Round(tempos, 2)}
+                Dim sumarios As List(Of DataRow) = Nothing
+                If dadosPorDistribuicao.TryGetValue(r.Try(Of Integer)("PK_DistribuicaoModulo", 0), sumarios) Then
+                    For Each s As DataRow In sumarios
+                        modulo.Tempos_Leccionados = Math.Round(modulo.Tempos_Leccionados + TemposDoSumario(s, SumariosPorHoraInicioFim, ValorFormulaParaMinutosTempoLectivo), 2)
+                        If modulo.Data_Conclusao = "" AndAlso modulo.Tempos_Curriculares > 0 AndAlso modulo.Tempos_Leccionados >= modulo.Tempos_Curriculares Then
+                            modulo.Data_Conclusao = s.Try(Of Date)("DataSumario", Date.MinValue).ToString("dd/MM/yyyy")
+                        End If
+                    Next
+                End If
+                modulo.Tempos_Faltam = Math.Max(0, Math.Round(modulo.Tempos_Curriculares - modulo.Tempos_Leccionados, 2))
+                disciplina.Lista_Modulos.Add(modulo)
+                disciplina.Tempos_Faltam = Math.Round(disciplina.Tempos_Faltam + modulo.Tempos_Faltam, 2)
+            Next
+            Return disciplinas
+        End Function
+
+        ''' <summary>The lesson times of a summary: 1, or by its start and end time (when both are read) its hours in lesson times.</summary>
+        Private Shared Function TemposDoSumario(ByVal Sumario As DataRow, ByVal SumariosPorHoraInicioFim As Boolean, ByVal ValorFormulaParaMinutosTempoLectivo As Double) As Double
+            Dim horaInicio, horaFim As TimeSpan
+            If Not SumariosPorHoraInicioFim OrElse Not TimeSpan.TryParse(Sumario.Try(Of String)("HoraInicio", ""), horaInicio) OrElse
+               Not TimeSpan.TryParse(Sumario.Try(Of String)("HoraFim", ""), horaFim) OrElse horaFim <= horaInicio Then
+                Return 1
+            End If
+            Return (horaFim - horaInicio).TotalHours / If(ValorFormulaParaMinutosTempoLectivo > 0, ValorFormulaParaMinutosTempoLectivo, 1)
+        End Function
+#End Region
+
 #Region "Classificações e assiduidade"
         ''' <summary>
         ''' The students of the first table of Alunos (IDLinhaMatricula, FK_Aluno, NumOrdem,

@@ -104,12 +104,6 @@ Public Class TempoTipoFaltum
             colvarFk_LinhaMatriculaFalta.ForeignKeyTableName = "M_LinhaMatriculaFalta"
             schema.Columns.Add(colvarFk_LinhaMatriculaFalta)
 
-            Dim colvarFk_MotivoJustificacaoFalta As TableSchema.TableColumn = New TableSchema.TableColumn(schema)
-            colvarFk_MotivoJustificacaoFalta.ColumnName = "FK_MotivoJustificacaoFalta"
-            colvarFk_MotivoJustificacaoFalta.DataType = DbType.Int32
-            colvarFk_MotivoJustificacaoFalta.IsNullable = True
-            schema.Columns.Add(colvarFk_MotivoJustificacaoFalta)
-
             Dim colvarFk_TipoFalta As TableSchema.TableColumn = New TableSchema.TableColumn(schema)
             colvarFk_TipoFalta.ColumnName = "Fk_TipoFalta"
             colvarFk_TipoFalta.DataType = DbType.Int32
@@ -133,6 +127,34 @@ Public Class TempoTipoFaltum
             colvarTempo.IsForeignKey = False
             colvarTempo.IsReadOnly = False
             schema.Columns.Add(colvarTempo)
+
+            Dim colvarFk_MotivoJustificacaoFalta As TableSchema.TableColumn = New TableSchema.TableColumn(schema)
+            colvarFk_MotivoJustificacaoFalta.ColumnName = "FK_MotivoJustificacaoFalta"
+            colvarFk_MotivoJustificacaoFalta.DataType = DbType.Int32
+            colvarFk_MotivoJustificacaoFalta.IsNullable = True
+            schema.Columns.Add(colvarFk_MotivoJustificacaoFalta)
+
+            Dim colvarHoraInicio As TableSchema.TableColumn = New TableSchema.TableColumn(schema)
+            colvarHoraInicio.ColumnName = "HoraInicio"
+            colvarHoraInicio.DataType = DbType.AnsiString
+            colvarHoraInicio.MaxLength = 50
+            colvarHoraInicio.IsNullable = True
+            schema.Columns.Add(colvarHoraInicio)
+
+            Dim colvarHoraTermo As TableSchema.TableColumn = New TableSchema.TableColumn(schema)
+            colvarHoraTermo.ColumnName = "HoraTermo"
+            colvarHoraTermo.DataType = DbType.AnsiString
+            colvarHoraTermo.MaxLength = 50
+            colvarHoraTermo.IsNullable = True
+            schema.Columns.Add(colvarHoraTermo)
+
+            Dim colvarFk_ProfessorSumario As TableSchema.TableColumn = New TableSchema.TableColumn(schema)
+            colvarFk_ProfessorSumario.ColumnName = "FK_ProfessorSumario"
+            colvarFk_ProfessorSumario.DataType = DbType.Int32
+            colvarFk_ProfessorSumario.IsNullable = True
+            colvarFk_ProfessorSumario.IsForeignKey = True
+            colvarFk_ProfessorSumario.ForeignKeyTableName = "P_ProfessorSumario"
+            schema.Columns.Add(colvarFk_ProfessorSumario)
 
 
             BaseSchema = schema
@@ -278,6 +300,38 @@ Public Class TempoTipoFaltum
         End Set
     End Property
 
+    <XmlAttribute("HoraInicio")> _
+    Public Property HoraInicio() As String
+        Get
+            Return GetColumnValue(Of String)(Columns.HoraInicio)
+        End Get
+        Set(ByVal value As String)
+            SetColumnValue(Columns.HoraInicio, value)
+        End Set
+    End Property
+
+    <XmlAttribute("HoraTermo")> _
+    Public Property HoraTermo() As String
+        Get
+            Return GetColumnValue(Of String)(Columns.HoraTermo)
+        End Get
+        Set(ByVal value As String)
+            SetColumnValue(Columns.HoraTermo, value)
+        End Set
+    End Property
+
+    <XmlAttribute("Fk_ProfessorSumario")> _
+    Public Property Fk_ProfessorSumario() As Integer
+        Get
+            ' The summary of the lesson the absence was marked in; NULL reads as 0.
+            Dim result As Integer? = GetColumnValue(Of Integer?)(Columns.Fk_ProfessorSumario)
+            Return result.GetValueOrDefault()
+        End Get
+        Set(ByVal value As Integer)
+            SetColumnValue(Columns.Fk_ProfessorSumario, value)
+        End Set
+    End Property
+
 #End Region
 
 
@@ -343,6 +397,24 @@ Public Class TempoTipoFaltum
         End Get
     End Property
 
+    Public Shared ReadOnly Property HoraInicioColumn() As TableSchema.TableColumn
+        Get
+            Return Schema.Columns(5)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property HoraTermoColumn() As TableSchema.TableColumn
+        Get
+            Return Schema.Columns(6)
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Fk_ProfessorSumarioColumn() As TableSchema.TableColumn
+        Get
+            Return Schema.Columns(7)
+        End Get
+    End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -358,6 +430,7 @@ Public Class TempoTipoFaltum
         Public Shared Tempo As String = "Tempo"
         Public Shared HoraInicio As String = "HoraInicio"
         Public Shared HoraTermo As String = "HoraTermo"
+        Public Shared Fk_ProfessorSumario As String = "FK_ProfessorSumario"
         ''' <summary>
         ''' A Visual Basic Structure must declare at least one instance member, and Shared fields do
         ''' not count, so this field keeps the declaration valid.

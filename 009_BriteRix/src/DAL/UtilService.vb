@@ -446,6 +446,18 @@ Namespace DAL
             Return valores
         End Function
 
+        ''' <summary>
+        ''' The same for the school of the agrupamento whose MISI code is CodigoEscolaMISI (the
+        ''' D_Escola of that D_EscolasMISI entry); IDEscola when the code is "" or names none.
+        ''' </summary>
+        Public Shared Function ConstroiValorFormulaParaMinutosTempoLectivo(ByVal IDEscola As Integer, ByVal CodigoEscolaMISI As String) As Dictionary(Of Integer, Double)
+            If String.IsNullOrWhiteSpace(CodigoEscolaMISI) Then Return ConstroiValorFormulaParaMinutosTempoLectivo(IDEscola)
+            Dim idEscolaMISI As Integer = MilaLia.Core.SQL.S(Of Integer)(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString,
+                "SELECT TOP 1 D_Escola.PK_Escola FROM D_Escola INNER JOIN D_EscolasMISI ON D_Escola.FK_EscolaMISI = D_EscolasMISI.PK_EscolaMISI WHERE D_EscolasMISI.Cod_Escola = @Codigo ORDER BY D_Escola.PK_Escola",
+                MilaLia.Core.SQL.Parameter("@Codigo", CodigoEscolaMISI.Trim()))
+            Return ConstroiValorFormulaParaMinutosTempoLectivo(If(idEscolaMISI = 0, IDEscola, idEscolaMISI))
+        End Function
+
         ''' <summary>True when the school counts the summaries by their start and end time (D_Configuracao.SumariosPorHoraInicioFim).</summary>
         Public Shared Function GetSumariosPorHoraInicioFim() As Boolean
             Dim ds As DataSet = GetDataSet(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString, "SELECT DISTINCT SumariosPorHoraInicioFim FROM D_Configuracao")
