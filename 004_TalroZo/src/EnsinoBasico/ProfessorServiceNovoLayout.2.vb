@@ -155,7 +155,7 @@ Partial Public Class ProfessorServiceNovoLayout
             ElseIf numeroturnos = qtturnos Then
                 ' An assignment that already has a group is skipped. A later row for the same
                 ' assignment is also skipped, because its group was added below on the first pass.
-                If hashGrupoConjuntas.Count(Function(stt) stt.Fk_OfertaProfessor = firstotOfertaProfessor) > 0 Then
+                If hashGrupoConjuntas.Where(Function(stt) stt.Fk_OfertaProfessor = firstotOfertaProfessor).Count() > 0 Then
                     Continue For
                 End If
                 If Not grupoTurma.ContainsKey(pk_ofcurr) Then
