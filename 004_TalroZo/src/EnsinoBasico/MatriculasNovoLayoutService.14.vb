@@ -345,7 +345,7 @@ Partial Public Class MatriculasNovoLayoutService
             If pkAlinea > 0 Then
                 strAlineaDestino = DB.Select(DALENSINOBASICO.TabelaAvaliacaoAlinea.Columns.Descricao).From(DALENSINOBASICO.TabelaAvaliacaoAlinea.Schema).Where(DALENSINOBASICO.TabelaAvaliacaoAlinea.Columns.Pk_TabelaAvaliacaoAlinea).IsEqualTo(pkAlinea).ExecuteScalar(Of String)
             End If
-            TrataSituacaoAluno.SaveLog("ABCDA443-E927-49D8-9C69-1738B04235E3", mt.Pk_Matricula, strAlineaOrigem, strAlineaDestino, user, ip)
+            Log.TrataSituacaoAluno.SaveLog("ABCDA443-E927-49D8-9C69-1738B04235E3", mt.Pk_Matricula, strAlineaOrigem, strAlineaDestino, user, ip)
         End If
 
         mt.Fk_AlineaAverbamento = pkAlinea
