@@ -14,4 +14,13 @@ Public Class CalculadorDePrevistas
         Return horarios.Count(Function(h) h.FK_OfertaTurno = idOfertaTurno)
     End Function
 
+    ''' <summary>
+    ''' The planned lessons of each term of the enrolment line's offer (its Previstas1P to 3P); an unknown
+    ''' line gives an empty offer (no figures).
+    ''' </summary>
+    Public Shared Function GetPrevistaPorIdLinhaMatricula(pkLinhaMatricula As Integer) As InovarDal.DALENSINOBASICO.OfertaTurno
+        Dim linha As New InovarDal.DALENSINOBASICO.LinhaMatricula(pkLinhaMatricula)
+        Return New InovarDal.DALENSINOBASICO.OfertaTurno(linha.Fk_OfertaTurno)
+    End Function
+
 End Class

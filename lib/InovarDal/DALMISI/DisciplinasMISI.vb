@@ -207,6 +207,17 @@ Namespace DALMISI
 				colvarCodDisc.IsReadOnly = False
 				schema.Columns.Add(colvarCodDisc)
 
+				Dim colvarDisciplina As New TableSchema.TableColumn(schema)
+				colvarDisciplina.ColumnName = "Disciplina"
+				colvarDisciplina.DataType = DbType.String
+				colvarDisciplina.MaxLength = 0
+				colvarDisciplina.AutoIncrement = False
+				colvarDisciplina.IsNullable = True
+				colvarDisciplina.IsPrimaryKey = False
+				colvarDisciplina.IsForeignKey = False
+				colvarDisciplina.IsReadOnly = False
+				schema.Columns.Add(colvarDisciplina)
+
 				Dim colvarEfa As New TableSchema.TableColumn(schema)
 				colvarEfa.ColumnName = "Efa"
 				colvarEfa.DataType = DbType.String
@@ -547,6 +558,16 @@ Namespace DALMISI
 			End Set
 		End Property
 
+		<XmlAttribute("Disciplina")> _
+		Public Property Disciplina() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Disciplina)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Disciplina, value)
+			End Set
+		End Property
+
 		<XmlAttribute("Efa")> _
 		Public Property Efa() As String
 			Get
@@ -807,111 +828,117 @@ Namespace DALMISI
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property EfaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property DisciplinaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeDiscColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property EfaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeExtensoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeDiscColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(15)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PreEscolarColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeExtensoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(16)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Artistico_ArtesVisuaisEAudioVisuaisColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PreEscolarColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(17)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Artistico_DancaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Artistico_ArtesVisuaisEAudioVisuaisColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(18)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Artistico_MusicaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Artistico_DancaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(19)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_PlanosPropriosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Artistico_MusicaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(20)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_ProfissionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_PlanosPropriosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(21)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Recorrente_ArtesVisuaisEAudioVisuaisColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_ProfissionalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(22)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Recorrente_ArtisticoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Recorrente_ArtesVisuaisEAudioVisuaisColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(23)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Recorrente_CursosCHColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Recorrente_ArtisticoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(24)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Recorrente_CursosTecnologicosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Recorrente_CursosCHColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(25)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Regular_ArtisticoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Recorrente_CursosTecnologicosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(26)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Regular_CursosCHColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Regular_ArtisticoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(27)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Regular_CursosGeralColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Regular_CursosCHColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(28)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_Regular_CursosTecnologicosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Regular_CursosGeralColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(29)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Sec_VocacionalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Sec_Regular_CursosTecnologicosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(30)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Sec_VocacionalColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(31)
 			End Get
 		End Property
 
@@ -933,6 +960,7 @@ Namespace DALMISI
 			Public Shared Cef As String = "Cef"
 			Public Shared Cet As String = "Cet"
 			Public Shared CodDisc As String = "CodDisc"
+			Public Shared Disciplina As String = "Disciplina"
 			Public Shared Efa As String = "Efa"
 			Public Shared NomeDisc As String = "NomeDisc"
 			Public Shared NomeExtenso As String = "NomeExtenso"
