@@ -21,7 +21,7 @@ Public Class MonitorizacaoApoiosService
 
         ' The application filter keeps out support rows that belong to the vocational side, which
         ' the second function reads instead.
-        Dim _sqlNS = DALIDENT.DB.Select().From(Horario.Schema).BuildSqlStatement() + " WHERE " +
+        Dim _sqlNS = InovarDal.DALIDENT.DB.Select().From(Horario.Schema).BuildSqlStatement() + " WHERE " +
                         _Util.SQLIsBetweenParam(Horario.Columns.Dia, "dataInicio", "dataTermoMinima") +
                         " AND ISNULL(" + Horario.Columns.GrupoApoio + ", '') <> '' AND " + Horario.Columns.AplicacaoOrigem + " = " & CInt(AppItem.Ensino_Basico)
 
@@ -160,7 +160,7 @@ Public Class MonitorizacaoApoiosService
             ' An id missing from either lookup gets a new empty object, so reading the name still
             ' works and yields the object's default.
             Dim disciplina = hashDisciplinasIdent.Try(disciplinaId, New DALENSINOBASICO.Disciplina)
-            Dim professor = hashProfessoresIdent.Try(professorId, New DALIDENT.Professor)
+            Dim professor = hashProfessoresIdent.Try(professorId, New InovarDal.DALIDENT.Professor)
             Dim professorNome = professor.Nome
 
             ' Support lessons are not tied to a class, school or year, so those fields are
@@ -203,7 +203,7 @@ Public Class MonitorizacaoApoiosService
         Dim _Util As New GLOBAL_.UtilService
 
         '#### Todos os horários dos apoios de um professor
-        Dim _sqlNS = DALIDENT.DB.Select().From(Horario.Schema).BuildSqlStatement() + " WHERE " +
+        Dim _sqlNS = InovarDal.DALIDENT.DB.Select().From(Horario.Schema).BuildSqlStatement() + " WHERE " +
                          _Util.SQLIsBetweenParam(Horario.Columns.Dia, "dataInicio", "dataTermoMinima") +
                          " AND ISNULL(" + Horario.Columns.GrupoApoio + ", '') <> '' AND " + Horario.Columns.AplicacaoOrigem + " = @App "
 
@@ -237,7 +237,7 @@ Public Class MonitorizacaoApoiosService
         Dim lookupSumarios As LookupSumariosApoios = LookupSumariosApoios.InitProfissional(dataInicio, dataTermoMinima, pkProfessor)
 
         '### DECLARAÇÕES NECESSÁRIAS PARA O SISTEMA
-        Dim disciplinasIds As List(Of String) = dataTable.Distinct(Horario.Columns.Fk_Disciplina)
+        Dim disciplinasIds As List(Of Integer) = dataTable.Distinct(Horario.Columns.Fk_Disciplina)
         Dim hashDisciplinasProfissional = UtilService.HashDisciplinasProfissional(disciplinasIds)
         Dim hashProfessoresIdent = UtilService.DaIdentProfs(dataTable.Distinct(Horario.Columns.Fk_Professor))
 
@@ -326,7 +326,7 @@ Public Class MonitorizacaoApoiosService
             eHistorico = CDate(dataHoraFimAula) < dataTermoMinima
             If Not eHistorico Then Continue For
             Dim disciplina = hashDisciplinasProfissional.Try(disciplinaId, New DAL.Disciplina)
-            Dim professor = hashProfessoresIdent.Try(professorId, New DALIDENT.Professor)
+            Dim professor = hashProfessoresIdent.Try(professorId, New InovarDal.DALIDENT.Professor)
             Dim professorNome = professor.Nome
 
             evento.Ano = ""

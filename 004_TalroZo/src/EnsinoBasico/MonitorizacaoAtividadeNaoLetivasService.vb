@@ -4,6 +4,7 @@ Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core
+Imports MilaLia.Core.[Shared]
 Imports InovarDal.DALIDENT
 
 

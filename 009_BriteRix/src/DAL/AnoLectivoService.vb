@@ -4,7 +4,7 @@ Imports SubSonic
 Namespace DAL
 
 
-  Public Class AnoLectivoService
+  Partial Public Class AnoLectivoService
 
 
     Public Function DaDataMinimaMaximaPeriodos(ByVal periodos As List(Of Integer), ByVal anoLectivo As Integer) As List(Of DateTime)

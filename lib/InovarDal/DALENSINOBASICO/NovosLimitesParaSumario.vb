@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarModalidadeEnsino As New TableSchema.TableColumn(schema)
 				colvarModalidadeEnsino.ColumnName = "ModalidadeEnsino"
-				colvarModalidadeEnsino.DataType = DbType.String
+				colvarModalidadeEnsino.DataType = DbType.Int32
 				colvarModalidadeEnsino.MaxLength = 0
 				colvarModalidadeEnsino.AutoIncrement = False
 				colvarModalidadeEnsino.IsNullable = True
@@ -121,7 +121,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarNovoLimite As New TableSchema.TableColumn(schema)
 				colvarNovoLimite.ColumnName = "NovoLimite"
-				colvarNovoLimite.DataType = DbType.String
+				colvarNovoLimite.DataType = DbType.DateTime
 				colvarNovoLimite.MaxLength = 0
 				colvarNovoLimite.AutoIncrement = False
 				colvarNovoLimite.IsNullable = True
@@ -140,6 +140,61 @@ Namespace DALENSINOBASICO
 				colvarFk_ProfessorSumario.IsForeignKey = False
 				colvarFk_ProfessorSumario.IsReadOnly = False
 				schema.Columns.Add(colvarFk_ProfessorSumario)
+
+				Dim colvarFk_Turma As New TableSchema.TableColumn(schema)
+				colvarFk_Turma.ColumnName = "FK_Turma"
+				colvarFk_Turma.DataType = DbType.Int32
+				colvarFk_Turma.MaxLength = 0
+				colvarFk_Turma.AutoIncrement = False
+				colvarFk_Turma.IsNullable = True
+				colvarFk_Turma.IsPrimaryKey = False
+				colvarFk_Turma.IsForeignKey = False
+				colvarFk_Turma.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Turma)
+
+				Dim colvarTurno As New TableSchema.TableColumn(schema)
+				colvarTurno.ColumnName = "Turno"
+				colvarTurno.DataType = DbType.Int32
+				colvarTurno.MaxLength = 0
+				colvarTurno.AutoIncrement = False
+				colvarTurno.IsNullable = True
+				colvarTurno.IsPrimaryKey = False
+				colvarTurno.IsForeignKey = False
+				colvarTurno.IsReadOnly = False
+				schema.Columns.Add(colvarTurno)
+
+				Dim colvarFk_Professor As New TableSchema.TableColumn(schema)
+				colvarFk_Professor.ColumnName = "FK_Professor"
+				colvarFk_Professor.DataType = DbType.Int32
+				colvarFk_Professor.MaxLength = 0
+				colvarFk_Professor.AutoIncrement = False
+				colvarFk_Professor.IsNullable = True
+				colvarFk_Professor.IsPrimaryKey = False
+				colvarFk_Professor.IsForeignKey = False
+				colvarFk_Professor.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Professor)
+
+				Dim colvarFk_Tipo As New TableSchema.TableColumn(schema)
+				colvarFk_Tipo.ColumnName = "FK_Tipo"
+				colvarFk_Tipo.DataType = DbType.Int32
+				colvarFk_Tipo.MaxLength = 0
+				colvarFk_Tipo.AutoIncrement = False
+				colvarFk_Tipo.IsNullable = True
+				colvarFk_Tipo.IsPrimaryKey = False
+				colvarFk_Tipo.IsForeignKey = False
+				colvarFk_Tipo.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Tipo)
+
+				Dim colvarPodeMarcarFaltas As New TableSchema.TableColumn(schema)
+				colvarPodeMarcarFaltas.ColumnName = "PodeMarcarFaltas"
+				colvarPodeMarcarFaltas.DataType = DbType.Boolean
+				colvarPodeMarcarFaltas.MaxLength = 0
+				colvarPodeMarcarFaltas.AutoIncrement = False
+				colvarPodeMarcarFaltas.IsNullable = True
+				colvarPodeMarcarFaltas.IsPrimaryKey = False
+				colvarPodeMarcarFaltas.IsForeignKey = False
+				colvarPodeMarcarFaltas.IsReadOnly = False
+				schema.Columns.Add(colvarPodeMarcarFaltas)
 
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_NovosLimitesParaSumarios", schema)
@@ -194,12 +249,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("ModalidadeEnsino")> _
-		Public Property ModalidadeEnsino() As String
+		Public Property ModalidadeEnsino() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.ModalidadeEnsino)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ModalidadeEnsino)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.ModalidadeEnsino, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property ModalidadeEnsinoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.ModalidadeEnsino) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.ModalidadeEnsino)
+				If Not value Then
+					SetColumnValue(Columns.ModalidadeEnsino, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.ModalidadeEnsino, 0)
+				End If
 			End Set
 		End Property
 
@@ -264,12 +339,32 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("NovoLimite")> _
-		Public Property NovoLimite() As String
+		Public Property NovoLimite() As DateTime
 			Get
-				Return GetColumnValue(Of String)(Columns.NovoLimite)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.NovoLimite)
+				If columnValue Is Nothing Then
+					Return New DateTime(1900, 1, 1)
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.NovoLimite, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property NovoLimiteHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.NovoLimite) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.NovoLimite)
+				If Not value Then
+					SetColumnValue(Columns.NovoLimite, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.NovoLimite, New DateTime(1900, 1, 1))
+				End If
 			End Set
 		End Property
 
@@ -299,6 +394,156 @@ Namespace DALENSINOBASICO
 					SetColumnValue(Columns.Fk_ProfessorSumario, Nothing)
 				ElseIf columnValue Is Nothing Then
 					SetColumnValue(Columns.Fk_ProfessorSumario, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Turma")> _
+		Public Property Fk_Turma() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Turma)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Turma, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_TurmaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Turma) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Turma)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Turma, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Turma, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Turno")> _
+		Public Property Turno() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Turno)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Turno, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property TurnoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Turno) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Turno)
+				If Not value Then
+					SetColumnValue(Columns.Turno, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Turno, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Professor")> _
+		Public Property Fk_Professor() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Professor)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Professor, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_ProfessorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Professor) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Professor)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Professor, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Professor, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Fk_Tipo")> _
+		Public Property Fk_Tipo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Tipo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Tipo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_TipoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Tipo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Tipo)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Tipo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Tipo, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("PodeMarcarFaltas")> _
+		Public Property PodeMarcarFaltas() As Boolean
+			Get
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PodeMarcarFaltas)
+				If columnValue Is Nothing Then
+					Return False
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.PodeMarcarFaltas, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PodeMarcarFaltasHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.PodeMarcarFaltas) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.PodeMarcarFaltas)
+				If Not value Then
+					SetColumnValue(Columns.PodeMarcarFaltas, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.PodeMarcarFaltas, False)
 				End If
 			End Set
 		End Property
@@ -347,6 +592,36 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Fk_TurmaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property TurnoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(8)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_ProfessorColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(9)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property Fk_TipoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(10)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property PodeMarcarFaltasColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(11)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -359,6 +634,11 @@ Namespace DALENSINOBASICO
 			Public Shared Termo As String = "Termo"
 			Public Shared NovoLimite As String = "NovoLimite"
 			Public Shared Fk_ProfessorSumario As String = "FK_ProfessorSumario"
+			Public Shared Fk_Turma As String = "FK_Turma"
+			Public Shared Turno As String = "Turno"
+			Public Shared Fk_Professor As String = "FK_Professor"
+			Public Shared Fk_Tipo As String = "FK_Tipo"
+			Public Shared PodeMarcarFaltas As String = "PodeMarcarFaltas"
 		End Structure
 #End Region
 	End Class

@@ -89,8 +89,8 @@ Namespace DALIDENT
 
 				Dim colvarIdEnumGrupo As New TableSchema.TableColumn(schema)
 				colvarIdEnumGrupo.ColumnName = "IdEnumGrupo"
-				colvarIdEnumGrupo.DataType = DbType.Int32
-				colvarIdEnumGrupo.MaxLength = 0
+				colvarIdEnumGrupo.DataType = DbType.String
+				colvarIdEnumGrupo.MaxLength = 50
 				colvarIdEnumGrupo.AutoIncrement = False
 				colvarIdEnumGrupo.IsNullable = True
 				colvarIdEnumGrupo.IsPrimaryKey = False
@@ -151,32 +151,12 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("IdEnumGrupo")> _
-		Public Property IdEnumGrupo() As Integer
+		Public Property IdEnumGrupo() As String
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdEnumGrupo)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.IdEnumGrupo)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.IdEnumGrupo, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property IdEnumGrupoHasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.IdEnumGrupo) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.IdEnumGrupo)
-				If Not value Then
-					SetColumnValue(Columns.IdEnumGrupo, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.IdEnumGrupo, 0)
-				End If
 			End Set
 		End Property
 #End Region
