@@ -3,6 +3,8 @@ Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.Extensions.StringExt
+Imports BD = MilaLia.Core.Shared.BdItem
 Imports TalroZo.GLOBAL_
 
 Namespace EnsinoBasico
