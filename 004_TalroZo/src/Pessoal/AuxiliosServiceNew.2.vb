@@ -16,7 +16,7 @@ Namespace Pessoal
         ''' <returns>Retorna lista de objetos (DTORecalculoVencimento) com os dados do recálculo</returns>
         Public Function Recalcula_Vencimentos(IDEscola As Integer, Ano As Integer, MesInico As Integer, MesFim As Integer, MesParaCorrecao As Integer,
                                               TipoDocenteNDocente As String, VerificaDiferencaPeloTotalAbonos As Boolean, CorrigirSubRef As Boolean,
-                                              TipoLog As String, PBar As ProgressReporter, LTiposAbonosAplicaPercentagem As List(Of Integer),
+                                              TipoLog As String, PBar As MilaLia.Core.[Shared].ProgressReporter, LTiposAbonosAplicaPercentagem As List(Of Integer),
                                               PercentagemAumento As Double, VerificarApenasVencJaCorrigidos As Boolean, PKPessoalParaCalculo As Integer, NIFEscola As String, ValorFixoAumentoSR As Double) As List(Of DTORecalculoVencimento)
             Dim ResultadoFinal As New List(Of DTORecalculoVencimento)()
             Dim VencimentosService As New VencimentosService

@@ -29,7 +29,7 @@ Namespace Pessoal
 
 Partial Public Class AuxiliosServiceNew
 
-    Public Function CheckIRSRetroativosSetOut2024(ByVal PBar As ProgressReporter, ByVal PathFicheiroXML As String, ByVal CaminhoFicheiroXSD As String, ByVal User As String, DiferencaBase As Double) As Tuple(Of DataTable, Byte(), String)
+    Public Function CheckIRSRetroativosSetOut2024(ByVal PBar As MilaLia.Core.[Shared].ProgressReporter, ByVal PathFicheiroXML As String, ByVal CaminhoFicheiroXSD As String, ByVal User As String, DiferencaBase As Double) As Tuple(Of DataTable, Byte(), String)
         Dim Esc As New Escola(1)
         Dim B() As Byte = Nothing
         Dim DT As New DataTable
@@ -249,7 +249,7 @@ Partial Public Class AuxiliosServiceNew
     ''' first. The refund is based on the recalculated effective rate instead of the recalculated
     ''' annual discount alone.
     ''' </summary>
-    Public Function CheckIRSRetroativosSetOut2024_V2(ByVal PBar As ProgressReporter, ByVal PathFicheiroXML As String, ByVal CaminhoFicheiroXSD As String, ByVal User As String, DiferencaBase As Double) As Tuple(Of DataTable, Byte(), String)
+    Public Function CheckIRSRetroativosSetOut2024_V2(ByVal PBar As MilaLia.Core.[Shared].ProgressReporter, ByVal PathFicheiroXML As String, ByVal CaminhoFicheiroXSD As String, ByVal User As String, DiferencaBase As Double) As Tuple(Of DataTable, Byte(), String)
         Dim Esc As New Escola(1)
         Dim B() As Byte = Nothing
         Dim DT As New DataTable

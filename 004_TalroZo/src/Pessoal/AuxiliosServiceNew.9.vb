@@ -97,7 +97,7 @@ Namespace Pessoal
         ''' may be Nothing. With EnviarEmail, a spreadsheet is built only when at least one
         ''' difference was found.
         ''' </summary>
-        Public Function GetVencimentosComApoioDeslocacao_Recalculo(ByVal Ano As Integer, ByVal Mes As Integer, ByVal PBar As ProgressReporter, ByVal EnviarEmail As Boolean) As DataTable
+        Public Function GetVencimentosComApoioDeslocacao_Recalculo(ByVal Ano As Integer, ByVal Mes As Integer, ByVal PBar As MilaLia.Core.[Shared].ProgressReporter, ByVal EnviarEmail As Boolean) As DataTable
 
             Dim DtRes As New DataTable
             Dim UtilService As New VencimentosService

@@ -21,7 +21,7 @@ Namespace Pessoal
 
         Public Function Recalcula_IRS_JaneiroParaFevereiro(IDEscola As Integer, Ano As Integer, MesJaneiro As Integer, _
                                         MesFevereiro As Integer, ListaFKPessoal As List(Of Integer), LogUtilizadorIP As String, _
-                                        PBar As ProgressReporter, NIFEscola As String) As List(Of DTOValidadorDadosFunc)
+                                        PBar As MilaLia.Core.[Shared].ProgressReporter, NIFEscola As String) As List(Of DTOValidadorDadosFunc)
             Dim ListaDebug As New List(Of DTOValidadorDadosFunc)
             Dim TabelasService As New TabelasGeraisService
             Dim VencimentosService As New VencimentosService

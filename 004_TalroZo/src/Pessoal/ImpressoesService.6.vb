@@ -25,7 +25,7 @@ Imports Telerik.Reporting.DataSources
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports System.Dynamic
-Imports subSONIC = SubSonic
+Imports InovarDal
 Imports TalroZo.RELATORIOS.Common
 Imports TalroZo.RELATORIOS.Profissional.DeclaracoesReport
 Imports TalroZo.RELATORIOS.Profissional.ListagensReport
