@@ -425,8 +425,7 @@ Namespace InovarProfij
             Dim nextMonday As Date = sourceSaturday.AddDays(2)
 
             Dim sAnoLetivo As New EnsinoBasico.AnoLectivoService
-            Dim dictAnosLetivos = AnoLetivoProfijService.Get()
-            Dim rAnoLectivo = dictAnosLetivos.AnoAtivo()
+            Dim rAnoLectivo = New DALIDENT.AnoLectivo(sAnoLetivo.DaPKAnoLectivoActivo(1))
             Dim p1 As Date() = {rAnoLectivo.P1DataInicio, rAnoLectivo.P1DataFim}
             Dim p2 As Date() = {rAnoLectivo.P2DataInicio, rAnoLectivo.P2DataFim}
             Dim p3 As Date() = {rAnoLectivo.P3DataInicio, rAnoLectivo.P3DataFim}

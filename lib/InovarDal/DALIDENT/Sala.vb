@@ -86,6 +86,17 @@ Namespace DALIDENT
 				colvarAbreviatura.IsReadOnly = False
 				schema.Columns.Add(colvarAbreviatura)
 
+				Dim colvarSalaX As New TableSchema.TableColumn(schema)
+				colvarSalaX.ColumnName = "Sala"
+				colvarSalaX.DataType = DbType.String
+				colvarSalaX.MaxLength = 0
+				colvarSalaX.AutoIncrement = False
+				colvarSalaX.IsNullable = True
+				colvarSalaX.IsPrimaryKey = False
+				colvarSalaX.IsForeignKey = False
+				colvarSalaX.IsReadOnly = False
+				schema.Columns.Add(colvarSalaX)
+
 				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
 				colvarModifiedOn.ColumnName = "ModifiedOn"
 				colvarModifiedOn.DataType = DbType.DateTime
@@ -126,6 +137,16 @@ Namespace DALIDENT
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Abreviatura, value)
+			End Set
+		End Property
+
+		<XmlAttribute("SalaX")> _
+		Public Property SalaX() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.SalaX)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.SalaX, value)
 			End Set
 		End Property
 
@@ -173,9 +194,15 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SalaXColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(2)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
 			End Get
 		End Property
 
@@ -186,6 +213,7 @@ Namespace DALIDENT
 			Dim x As Integer
 			Public Shared Pk_Sala As String = "PK_Sala"
 			Public Shared Abreviatura As String = "Abreviatura"
+			Public Shared SalaX As String = "Sala"
 			Public Shared ModifiedOn As String = "ModifiedOn"
 		End Structure
 #End Region
