@@ -3,7 +3,7 @@ Imports InovarDal.DALIDENT
 Imports MilaLia.Avaliacoes.V3
 Imports MilaLia.Core.Extensions
 Imports TalroZo.MatriculaDTO
-Imports subsonic = SubSonic
+Imports MilaLia.Core.Extensions.Collections
 Imports ServiceStack
 
 Namespace Angola
@@ -273,7 +273,6 @@ Namespace Angola
                 avaliacoes.Add(av)
             Next
 
-            Dim mr As New MapasService
             Dim turma As New Turma(turmaId)
             ' Term start and end dates come from the AnoLectivo row whose Ano equals the class's
             ' school year. The three absence queries below use them.
