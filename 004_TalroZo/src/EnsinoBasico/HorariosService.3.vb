@@ -329,7 +329,7 @@ DB.Select(Horario.Columns.Pk_Horario & " Pk_Horario",
 
                 ' Matches on date and on the start hour as text, so both sides must use the same
                 ' hour format for a slot to be skipped.
-                If mlistSumariados.Any(Function(x) x.Dia = mDia AndAlso x.SomenteHoraInicio = mHoraInicio) Then
+                If mlistSumariados.Any(Function(x) x.Dia = mDia AndAlso x.HoraInicio = mHoraInicio) Then
                     Continue For
                 End If
 

@@ -270,7 +270,7 @@ Partial Public Class HorariosService
             ' A timetable entry counts as summarised when any summary of the class that day has
             ' the same hour as its start time. Summaries are matched on the hour alone, not on
             ' discipline or professor.
-            Dim sumExistentes = sums.Exists(Function(x) x.Hora = item.HoraInicio)
+            Dim sumExistentes = sums.Exists(Function(x) x.HoraInicio = item.HoraInicio)
 
             If sumExistentes Then
                 ' Do Nothing

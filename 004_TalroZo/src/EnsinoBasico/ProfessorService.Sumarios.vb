@@ -220,7 +220,7 @@ Partial Public Class ProfessorService
         ' Dictionary.Values has no defined order, so this sort fixes the output order. The SQL
         ' ORDER BY only decides which row of a joint group becomes the base entry.
         Dim lstFinaSumariosSub = (From sumario In dictSumariosSubs.Values
-                                  Order By sumario.Data Descending, sumario.Hora Descending
+                                  Order By sumario.DataSumario Descending, sumario.HoraInicio Descending
                                   Select sumario).ToList()
 
         ' Numbers count down from the total: with 3 merged entries, the newest is 3 and the oldest
