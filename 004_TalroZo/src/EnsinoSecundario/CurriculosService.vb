@@ -15,5 +15,13 @@ Namespace EnsinoSecundario
             Return CodigosCursoSecundario.IsCientificoHumanistico(curso.Codigo_Interno) OrElse CodigosCursoSecundario.IsTecnologico(curso.Codigo_Interno)
         End Function
 
+        ''' <summary>
+        ''' The parameters of a secondary curricular matrix in a school year: they are stored with the basic ones
+        ''' (ParametroCurriculoDisciplina of the basic-education database), so they are read the same way.
+        ''' </summary>
+        Public Function DaListaParametrosDisciplinaCurriculo(pkMatrizCurricular As Integer, anoLectivo As Integer) As List(Of DALDTOs.DTOParametroCurriculoDisciplina)
+            Return New EnsinoBasico.CurriculosService().DaListaParametrosDisciplinaCurriculo(pkMatrizCurricular, anoLectivo)
+        End Function
+
     End Class
 End Namespace
