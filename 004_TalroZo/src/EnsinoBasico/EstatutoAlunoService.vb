@@ -6,7 +6,7 @@ Namespace EnsinoBasico
     ''' Absences recovered under the student statute in the regular (non-vocational) courses: the
     ''' corrective measures and recovery tests of an enrolment in one subject.
     ''' </summary>
-    Public Class EstatutoAlunoService
+    Partial Public Class EstatutoAlunoService
 
         ''' <summary>Unjustified absences recovered by the enrolment in the subject.</summary>
         Public Function DaTotalFaltasRecuperaInjustificadas(pkMatricula As Integer, pkMatrizCurricular As Integer, minutosTempoLectivo As Integer) As Integer

@@ -77,7 +77,7 @@ Namespace InovarProfij
             ' key. Any ID absent from a lookup makes the Dictionary indexer throw
             ' KeyNotFoundException.
             Dim dHashSituacao As Dictionary(Of Integer, GalmelioDal.DALMISI.SituacaoMatricula) = TalroZo.EnsinoBasico.UtilService.HashSituacao(Distinct(dt, "IDSituacao").Concat(Distinct(dt, "IDSituacaoDaMatricula")).ToList)
-            Dim _sml As New SumariosService
+            Dim _sml As New EnsinoBasico.SumariosService
             For Each dr As DataRow In dt.Rows
                 ' Rows arrive ordered by Fk_Aluno, so skipping equal consecutive IDs keeps only
                 ' the first row per student. This needs the ORDER BY above. The starting value 0

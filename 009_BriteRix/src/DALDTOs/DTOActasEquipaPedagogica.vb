@@ -56,5 +56,16 @@ Public Class DTOActasEquipaPedagogica
     
     End Sub
 
+    ''' <summary>
+    ''' The minute's number as the list reads it (text).
+    ''' </summary>
+    Public Property Numero As String
+
+    Public Sub New(PKEquipaPedagogicaActas As Integer, DataActa As String, HoraActa As String, FKPresidente As Integer, PresidenteActa As String,
+                   FKSecretario As Integer, SecretarioActa As String, Bloqueada As Boolean, TemAnexos As Boolean, Numero As String)
+        Me.New(PKEquipaPedagogicaActas, DataActa, HoraActa, FKPresidente, PresidenteActa, FKSecretario, SecretarioActa, Bloqueada, TemAnexos)
+        Me.Numero = Numero
+    End Sub
+
 End Class 
 End Namespace
