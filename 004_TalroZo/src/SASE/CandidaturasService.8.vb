@@ -306,7 +306,7 @@ Partial Public Class CandidaturasService
         Dim ServiceEsc As New EscaloesService
         Dim DicAlunosEscaloes As Dictionary(Of Integer, Tuple(Of Integer, Integer, String, Double, Boolean, Boolean, String)) = New Dictionary(Of Integer, Tuple(Of Integer, Integer, String, Double, Boolean, Boolean, String))
         Dim NumRegistosAdicionados As Integer = 0
-        Dim dicAnos As Dictionary(Of String, Integer) = New TalroZo.GLOBAL_.UtilService().DaDicionarioAnosEscolares(EscolaContinente)
+        Dim dicAnos As Dictionary(Of String, Integer) = TalroZo.EnsinoBasico.UtilService.DaDicionarioAnosEscolares(EscolaContinente)
 
         While File.Peek <> -1
             Dim sline As String = File.ReadLine

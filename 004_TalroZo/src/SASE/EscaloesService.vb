@@ -1,0 +1,42 @@
+Imports InovarDal
+
+Namespace SASE
+    ''' <summary>
+    ''' The SASE tiers (DALSASE.Escalo) of a school and year, found by abbreviation and level, and the
+    ''' POPH tier codes, which read POCH from 2018 on (as DiversosService.GetListaEscaloesParaMatricula lists them).
+    ''' </summary>
+    Public Class EscaloesService
+
+        ''' <summary>
+        ''' "POPHA" gives "POCHA" from 2018 on; earlier years keep the POPH code.
+        ''' </summary>
+        Public Function GetConversionTipoEscalaoPOPH(ByVal AnoLectivo As Integer, ByVal Escalao As String) As String
+            If Escalao Is Nothing OrElse AnoLectivo < 2018 Then Return Escalao
+            Return Escalao.Replace("POPH", "POCH")
+        End Function
+
+        ''' <summary>
+        ''' The tier of that school, year, abbreviation and level; a tier that the year lacks is created
+        ''' first (so a year's tiers can be carried over to the next).
+        ''' </summary>
+        Public Function DaIdEscalaoPeloTipo_Nivel(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer, ByVal Abreviatura As String, ByVal IDNivelEnsino As Integer) As Integer
+            Dim dt As DataTable = DALSASE.DB.Select(DALSASE.Escalo.Columns.Pk_Escalao).From(DALSASE.Escalo.Schema) _
+                .Where(DALSASE.Escalo.Columns.Fk_Escola).IsEqualTo(IDEscola) _
+                .And(DALSASE.Escalo.Columns.AnoLectivo).IsEqualTo(AnoLectivo) _
+                .And(DALSASE.Escalo.Columns.Abreviatura).IsEqualTo(Abreviatura) _
+                .And(DALSASE.Escalo.Columns.Fk_NivelEnsino).IsEqualTo(IDNivelEnsino) _
+                .ExecuteDataSet().Tables(0)
+            If dt.Rows.Count > 0 Then Return CInt(dt.Rows(0)(0))
+
+            Dim novo As New DALSASE.Escalo()
+            novo.Fk_Escola = IDEscola
+            novo.AnoLectivo = AnoLectivo
+            novo.Abreviatura = Abreviatura
+            novo.Fk_NivelEnsino = IDNivelEnsino
+            novo.Disponivel = True
+            novo.Save()
+            Return novo.Pk_Escalao
+        End Function
+
+    End Class
+End Namespace
