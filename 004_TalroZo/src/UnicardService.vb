@@ -155,7 +155,7 @@ Public Class UnicardService
                 ' Id_Turma comes as "REG_<id>" for regular classes. Stripping the prefix gives the
                 ' numeric class ID, or 0 if what remains is not a number.
                 Dim idTurmaNumero As Integer = utilService.CInteger(idTurma.Replace("REG_", ""), 0)
-                Dim sqlMatricula As New MatriculaService
+                Dim sqlMatricula As New EnsinoBasico.MatriculaService
                 Dim idMatricula As Integer = sqlMatricula.DaIDMatriculaAluno(idAluno, idTurmaNumero)
                 Dim disciplinas As List(Of String) = GetDisciplinasAECDoAluno(idMatricula)
                 row("DisciplinasAEC") = JsonConvert.SerializeObject(disciplinas)

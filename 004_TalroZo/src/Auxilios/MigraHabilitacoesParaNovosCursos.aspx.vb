@@ -34,7 +34,7 @@ Public Class MigraHabilitacoesParaNovosCursos
             Dim pkCurriculo As Integer = If(habSec Is Nothing, 0, habSec.Fk_Curriculo)
 
             If pkCurriculo <> 0 Then
-                Dim curriculosService As New CurriculosService()
+                Dim curriculosService As New EnsinoBasico.CurriculosService()
                 Dim cursoTurma = curriculosService.DaCursoDaTurma(pkTurma)
 
                 Dim cursoCurriculoHab = New Curso(cursoTurma.PK_Curso)
