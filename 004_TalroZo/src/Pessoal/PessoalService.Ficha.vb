@@ -12,8 +12,8 @@ Namespace Pessoal
         ''' </summary>
         Public Function DaListaPessoal(ByVal Activo As Boolean, ByVal Tipo As Integer) As List(Of DTOListaPessoal)
             Dim Q = DALPESSOAL.DB.Select(DALPESSOAL.Pessoal.Columns.Pk_Pessoal, DALPESSOAL.Pessoal.Columns.Numproc, DALPESSOAL.Pessoal.Columns.Nome,
-                                         DALPESSOAL.Pessoal.Columns.Docente, DALPESSOAL.Pessoal.Columns.Cf, DALPESSOAL.Pessoal.Columns.Activo,
-                                         DALPESSOAL.Pessoal.Columns.ExportarParaIGEFE) _
+                                         DALPESSOAL.Pessoal.Columns.Docente, DALPESSOAL.Pessoal.Columns.Cf, DALPESSOAL.Pessoal.Columns.Email, DALPESSOAL.Pessoal.Columns.Activo,
+                                         DALPESSOAL.Pessoal.Columns.ExportarParaIGEFE, DALPESSOAL.Pessoal.EmailInstitucionalColumn.QualifiedName) _
                 .From(DALPESSOAL.Pessoal.Schema) _
                 .Where(DALPESSOAL.Pessoal.Columns.Activo).IsEqualTo(If(Activo, 1, 0)) _
                 .And(DALPESSOAL.Pessoal.Columns.Deleted).IsEqualTo(0)
@@ -23,7 +23,7 @@ Namespace Pessoal
             Dim Lista As New List(Of DTOListaPessoal)
             For Each r As DataRow In Q.OrderAsc(DALPESSOAL.Pessoal.Columns.Nome).ExecuteDataSet().Tables(0).Rows
                 Lista.Add(New DTOListaPessoal(r("Pk_Pessoal"), r("NumProc"), r("Nome"), Trim(r.Try(Of String)("Docente", "")),
-                                              r.Try(Of String)("Cf", "0"), "", "", r.Try(Of Boolean)("Activo", False), "",
+                                              r.Try(Of String)("Cf", "0"), r.Try(Of String)("Email", ""), "", r.Try(Of Boolean)("Activo", False), r.Try(Of String)("EmailInstitucional", ""),
                                               r.Try(Of Boolean)("ExportarParaIGEFE", False)))
             Next
             Return Lista
