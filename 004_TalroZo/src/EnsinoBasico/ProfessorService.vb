@@ -7,6 +7,9 @@ Imports InovarDal.DALIDENT
 Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core
 Imports MilaLia.Core.SQL
+Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections
+Imports BdItem = MilaLia.Core.Shared.BdItem
 Imports InovarDal.DALMISI
 Imports InovarDal.DALALUNO
 Imports InovarDal.DALNEE

@@ -5,6 +5,7 @@ Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Shared.BdItem
+Imports DB = InovarDal.DALENSINOBASICO.DB
 Imports MilaLia.Core
 Imports MilaLia.Auxilio
 Imports MilaLia.Core.Services

@@ -20,6 +20,7 @@ Imports MilaLia.Utilizadores
 Imports SubSonic
 Imports i9.Services.CredentialManager
 Imports MilaLia.Core.Classes
+Imports TalroZo.DALDTOs
 
 Namespace EnsinoBasico
 

@@ -56,9 +56,9 @@ Namespace EnsinoBasico
                     ' Without the professional subsystem an Inovar9 support session is always
                     ' reported as not filled.
                     If SubSistema.TemProfissional(False) Then
-                        Dim s = New Profissional.ProfissionalApoiosService()
+                        Dim s = New GLOBAL_.Profissional.ProfissionalApoiosService()
 
-                        Dim anoLectivo = Profissional.ProfissionalAnoLectivoService.DaAnoLectivoEntreDatas(schedule.Dia, schedule.Dia)
+                        Dim anoLectivo = GLOBAL_.Profissional.ProfissionalAnoLectivoService.DaAnoLectivoEntreDatas(schedule.Dia, schedule.Dia)
 
                         ' Groups are checked until one has a record, so Id ends up as the filled
                         ' group's key. When none is filled, Id is that of the last group that
