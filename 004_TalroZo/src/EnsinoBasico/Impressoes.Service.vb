@@ -68,7 +68,7 @@ Partial Public Class ImpressoesService
                                    " WHERE " & us.SQLDateEqual(SumariosActividadesNaoLectiva.Columns.DataSumario, "@data") & _
                                    " AND " & SumariosActividadesNaoLectiva.Columns.Fk_Professor & " IN " & GLOBAL_.UtilService.BuildIN(lstProfs, "")
 
-        Dim dtSums = Q(, sumSql, Parameter("data", data.Date))
+        Dim dtSums = Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sumSql, Parameter("data", data.Date))
 
         Dim dicAnoEscolar = HashNomeAnoEscolar(DataTables.Distinct(dt, "Fk_Ano"))
         Dim dicProf = DaIdentProfs(lstProfs)
@@ -174,7 +174,7 @@ Partial Public Class ImpressoesService
         ' added below.
         If lPkTurma.HasItems AndAlso lPKOfertaCurricular.HasItems Then ' Bug 22967: Impresso Mapa111 - Nao existiam docentes no colegio
 
-            Dim dt_disc_prof_SUB As DataTable = Q(, sel, Parameter("ataData", ata.Data.Date))
+            Dim dt_disc_prof_SUB As DataTable = Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sel, Parameter("ataData", ata.Data.Date))
 
             lstProfs = DataTables.Distinct(dt_disc_prof_SUB, "Fk_Professor")
 
