@@ -286,7 +286,7 @@ Partial Public Class UtilVencimentosFolhas
                         ' Each amount goes through Arredonda with 2 places. Because one row fills
                         ' one bucket, the rounded total and its teaching and non-teaching split
                         ' always match.
-                        L.Add(New DALDTOs.DTOGuiaDescontoVencimento(0, IFKDesconto, ITipoDesconto, "", "", 0, UtilService.Arredonda(dValor, 2), "", False, UtilService.Arredonda(dValorFF111TOT, 2), UtilService.Arredonda(dValorFF131TOT, 2), UtilService.Arredonda(dValorFF242TOT, 2), 0, sNumProcesso, sDescontoLongo, iOrdem, UtilService.Arredonda(dValorFF111DOC, 2), UtilService.Arredonda(dValorFF131DOC, 2), UtilService.Arredonda(dValorFF242DOC, 2), 0, UtilService.Arredonda(dValorFF111NDOC, 2), UtilService.Arredonda(dValorFF131NDOC, 2), UtilService.Arredonda(dValorFF242NDOC, 2), 0, 0, "", "", IPKPessoalDesconto))
+                        L.Add(New DALDTOs.DTOGuiaDescontoVencimento(0, IFKDesconto, ITipoDesconto, "", "", 0, UtilService.Arredonda(dValor, 2), "", False, UtilService.Arredonda(dValorFF111TOT, 2), UtilService.Arredonda(dValorFF131TOT, 2), UtilService.Arredonda(dValorFF242TOT, 2), 0, sNumProcesso, sDescontoLongo, iOrdem, UtilService.Arredonda(dValorFF111DOC, 2), UtilService.Arredonda(dValorFF131DOC, 2), UtilService.Arredonda(dValorFF242DOC, 2), 0, UtilService.Arredonda(dValorFF111NDOC, 2), UtilService.Arredonda(dValorFF131NDOC, 2), UtilService.Arredonda(dValorFF242NDOC, 2), 0, 0, "", "", IPKPessoalDesconto, Nothing))
 
                     End If
 
