@@ -1,6 +1,7 @@
 Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.GLOBAL_
 Imports MilaLia.Core
+Imports MilaLia.Core.Extensions
 
 Namespace Pessoal
 Public Class SIOENewService
