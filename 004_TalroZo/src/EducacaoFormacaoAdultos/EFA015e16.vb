@@ -1,4 +1,3 @@
-Imports InovarDal.DALEducacaoFormacaoAdultos
 Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions.Collections

@@ -37,6 +37,9 @@ Namespace EFAOrmModel
         Public Property EscalaoASE As String
         ''' <summary>The student's number in the class.</summary>
         Public Property NumOrdem As Integer
+        ''' <summary>When the enrolment's situation was set, and when the student finished the course (unset: Nothing or a 1900 date).</summary>
+        Public Property DataSituacao As Date?
+        Public Property DataFinalizacaoCurso As Date?
         ''' <summary>A working value of the initial assessment, not stored.</summary>
         <Ignore>
         Public Property IdMatriculaModulo_Temp As Integer
