@@ -31,4 +31,11 @@ Public Class SaseTests
         Assert.Equal({1, 2}, escolas.Select(Function(e) e.PK_Tabela))
     End Sub
 
+    <Fact>
+    Public Sub ThePophTierCodesReadPochFrom2018On()
+        Dim escaloes As New SASE.EscaloesService
+        Assert.Equal("POPHA", escaloes.GetConversionTipoEscalaoPOPH(2017, "POPHA"))
+        Assert.Equal("POCHA", escaloes.GetConversionTipoEscalaoPOPH(2018, "POPHA"))
+    End Sub
+
 End Class

@@ -30,4 +30,20 @@ Public Class SigeECandidaturasTests
         Assert.Equal({"Feminino", "Masculino"}, perguntas(1).Opcoes)
     End Sub
 
+    <Fact>
+    Public Sub AStudentsSaseTierGoesToTheSavedSigeTierThenToTheSigeTierOfThatLetterElseToTheNormalOne()
+        Dim sige As New List(Of BriteRix.Sige3ws36.WSEscalao)
+        For Each e In {(7L, "Escalão A"), (8L, "Escalão B"), (9L, "Normal"), (10L, "Ordinário")}
+            sige.Add(New BriteRix.Sige3ws36.WSEscalao With {.ID = e.Item1, .Nome = e.Item2})
+        Next
+        Dim equiv As New BriteRix.DALDTOs.DTOConfigEscalaoSIGE3(1, 10, "Ordinário", 0, "", 0, "",
+            New List(Of BriteRix.DALDTOs.DTOEquivaEscalaoSIGE3) From {New BriteRix.DALDTOs.DTOEquivaEscalaoSIGE3(1, 8, "Escalão B", "NEEA")})
+
+        Assert.Equal(8L, GLOBAL_.Sige3_UserHelper.DaEscalaoSige("NEEA", equiv, sige).ID)
+        Assert.Equal(7L, GLOBAL_.Sige3_UserHelper.DaEscalaoSige("a", equiv, sige).ID)
+        ' Any other tier is the school's normal one, not the first tier called normal.
+        Assert.Equal(10L, GLOBAL_.Sige3_UserHelper.DaEscalaoSige("I", equiv, sige).ID)
+        Assert.Equal("ESX 7A", GLOBAL_.Sige3_UserHelper.BuildNomeTurma("7A", "ESX"))
+    End Sub
+
 End Class

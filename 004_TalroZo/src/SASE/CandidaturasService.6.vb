@@ -60,9 +60,9 @@ Namespace SASE
             Cand.Observacoes = D.Observacoes_Candidatura
             Cand.NaoAtribuirAse = D.NaoAtribuir_Ase
             Cand.EscAbonoFamilia = D.Escalao_AbonoFamilia
-            Cand.MatriculaInovarAlunos = D.Matricula_InovarAlunos
-            Cand.MatriculaInovarProfissional = D.Matricula_InovarProfissional
-            Cand.MatriculaInovarEFA = D.Matricula_InovarEFA
+            Cand.MatriculaInovarAlunos = D.Matricula_GalmelioAlunos
+            Cand.MatriculaInovarProfissional = D.Matricula_GalmelioProfissional
+            Cand.MatriculaInovarEFA = D.Matricula_GalmelioEFA
 
             'Observações ao Escalão
             If Obs.DataUltimaAlteracao = "" Then
@@ -139,9 +139,9 @@ Namespace SASE
             Cand.Observacoes = D.Observacoes_Candidatura
             Cand.NaoAtribuirAse = D.NaoAtribuir_Ase
             Cand.EscAbonoFamilia = D.Escalao_AbonoFamilia
-            Cand.MatriculaInovarAlunos = D.Matricula_InovarAlunos
-            Cand.MatriculaInovarProfissional = D.Matricula_InovarProfissional
-            Cand.MatriculaInovarEFA = D.Matricula_InovarEFA
+            Cand.MatriculaInovarAlunos = D.Matricula_GalmelioAlunos
+            Cand.MatriculaInovarProfissional = D.Matricula_GalmelioProfissional
+            Cand.MatriculaInovarEFA = D.Matricula_GalmelioEFA
             ' The candidatura is saved first so a new one has its Pk_Candidatura before the
             ' members and items point to it.
             Cand.Save(UtilizadorLog)

@@ -255,9 +255,9 @@ Partial Public Class CandidaturasService
                 candidarura_dto.Nome_Turma = _Turma.Designacao
                 candidarura_dto.FK_Turma = idTurmaCandidatura
                 candidarura_dto.FK_Matricula = idMatriculaCandidatura
-                candidarura_dto.Matricula_InovarProfissional = False
-                candidarura_dto.Matricula_InovarEFA = False
-                candidarura_dto.Matricula_InovarAlunos = True
+                candidarura_dto.Matricula_GalmelioProfissional = False
+                candidarura_dto.Matricula_GalmelioEFA = False
+                candidarura_dto.Matricula_GalmelioAlunos = True
 
             ElseIf IDTurmaProf <> 0 And UsaInovarProfissional Then
                 Dim _MatriculaProf As BriteRix.DAL.Matricula
@@ -342,9 +342,9 @@ Partial Public Class CandidaturasService
                 candidarura_dto.FK_Matricula = idMatriculaCandidatura
                 candidarura_dto.FK_Turma = idTurmaCandidatura
                 candidarura_dto.Nome_Turma = _Turma.Designacao
-                candidarura_dto.Matricula_InovarProfissional = True
-                candidarura_dto.Matricula_InovarEFA = False
-                candidarura_dto.Matricula_InovarAlunos = False
+                candidarura_dto.Matricula_GalmelioProfissional = True
+                candidarura_dto.Matricula_GalmelioEFA = False
+                candidarura_dto.Matricula_GalmelioAlunos = False
 
                 RecalculaEscoloesContinente = True
 
@@ -413,9 +413,9 @@ Partial Public Class CandidaturasService
                 candidarura_dto.FK_Matricula = idMatriculaCandidatura
                 candidarura_dto.FK_Turma = idTurmaCandidatura
                 candidarura_dto.Nome_Turma = aa.Designacao
-                candidarura_dto.Matricula_InovarProfissional = False
-                candidarura_dto.Matricula_InovarEFA = False
-                candidarura_dto.Matricula_InovarAlunos = False
+                candidarura_dto.Matricula_GalmelioProfissional = False
+                candidarura_dto.Matricula_GalmelioEFA = False
+                candidarura_dto.Matricula_GalmelioAlunos = False
 
                 RecalculaEscoloesContinente = True
             Else
@@ -427,8 +427,8 @@ Partial Public Class CandidaturasService
                 _Candidatura.MatriculaInovarProfissional = False
                 candidarura_dto.FK_Matricula = 0
                 candidarura_dto.FK_Turma = 0
-                candidarura_dto.Matricula_InovarAlunos = False
-                candidarura_dto.Matricula_InovarProfissional = False
+                candidarura_dto.Matricula_GalmelioAlunos = False
+                candidarura_dto.Matricula_GalmelioProfissional = False
             End If
             Dim observacoesCandidaturaDto As New DTOObservacoesCandidatura(IDCandidaturaLinha _
                  , If(_Candidatura.DataUltimaAlteracaoHasValue, _Candidatura.DataUltimaAlteracao.ToShortDateString(), "") _

@@ -113,9 +113,9 @@ Namespace SASE
             ' skipped in the loop.
             Dim Lalunos = rows.Distinct(Of Integer)("idaluno").ToList
 
-            Dim dtidents = DALIDENT.DB.Select( _
-                   DALIDENT.IdentAluno.Columns.Pk_IdentAluno & " id", DALIDENT.IdentAluno.Columns.NumeroProcesso & " nproc", DALIDENT.IdentAluno.Columns.Nome & " nome", DALIDENT.IdentAluno.Columns.NElementosAgregado & " nelementosag", DALIDENT.IdentAluno.Columns.NFiscal & " nif").From(DALIDENT.IdentAluno.Schema) _
-                   .Where(DALIDENT.IdentAluno.Columns.Pk_IdentAluno).In(Lalunos).ExecuteDataSet().Tables(0)
+            Dim dtidents = InovarDal.DALIDENT.DB.Select( _
+                   InovarDal.DALIDENT.IdentAluno.Columns.Pk_IdentAluno & " id", InovarDal.DALIDENT.IdentAluno.Columns.NumeroProcesso & " nproc", InovarDal.DALIDENT.IdentAluno.Columns.Nome & " nome", InovarDal.DALIDENT.IdentAluno.Columns.NElementosAgregado & " nelementosag", InovarDal.DALIDENT.IdentAluno.Columns.NFiscal & " nif").From(InovarDal.DALIDENT.IdentAluno.Schema) _
+                   .Where(InovarDal.DALIDENT.IdentAluno.Columns.Pk_IdentAluno).In(Lalunos).ExecuteDataSet().Tables(0)
 
             ' Years missing from these dictionaries give an empty name and level 0, and then no
             ' tier matches.

@@ -781,6 +781,17 @@ Namespace DALIDENT
 				colvarMae.IsReadOnly = False
 				schema.Columns.Add(colvarMae)
 
+				Dim colvarMoradaMae As New TableSchema.TableColumn(schema)
+				colvarMoradaMae.ColumnName = "MoradaMae"
+				colvarMoradaMae.DataType = DbType.String
+				colvarMoradaMae.MaxLength = 0
+				colvarMoradaMae.AutoIncrement = False
+				colvarMoradaMae.IsNullable = True
+				colvarMoradaMae.IsPrimaryKey = False
+				colvarMoradaMae.IsForeignKey = False
+				colvarMoradaMae.IsReadOnly = False
+				schema.Columns.Add(colvarMoradaMae)
+
 				Dim colvarModifiedOn As New TableSchema.TableColumn(schema)
 				colvarModifiedOn.ColumnName = "ModifiedOn"
 				colvarModifiedOn.DataType = DbType.DateTime
@@ -945,6 +956,17 @@ Namespace DALIDENT
 				colvarPai.IsForeignKey = False
 				colvarPai.IsReadOnly = False
 				schema.Columns.Add(colvarPai)
+
+				Dim colvarMoradaPai As New TableSchema.TableColumn(schema)
+				colvarMoradaPai.ColumnName = "MoradaPai"
+				colvarMoradaPai.DataType = DbType.String
+				colvarMoradaPai.MaxLength = 0
+				colvarMoradaPai.AutoIncrement = False
+				colvarMoradaPai.IsNullable = True
+				colvarMoradaPai.IsPrimaryKey = False
+				colvarMoradaPai.IsForeignKey = False
+				colvarMoradaPai.IsReadOnly = False
+				schema.Columns.Add(colvarMoradaPai)
 
 				Dim colvarPassaporte As New TableSchema.TableColumn(schema)
 				colvarPassaporte.ColumnName = "Passaporte"
@@ -2695,6 +2717,16 @@ Namespace DALIDENT
 			End Set
 		End Property
 
+		<XmlAttribute("MoradaMae")> _
+		Public Property MoradaMae() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.MoradaMae)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.MoradaMae, value)
+			End Set
+		End Property
+
 		<XmlAttribute("ModifiedOn")> _
 		Public Property ModifiedOn() As DateTime
 			Get
@@ -3002,6 +3034,16 @@ Namespace DALIDENT
 			End Get
 			Set(ByVal value As String)
 				SetColumnValue(Columns.Pai, value)
+			End Set
+		End Property
+
+		<XmlAttribute("MoradaPai")> _
+		Public Property MoradaPai() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.MoradaPai)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.MoradaPai, value)
 			End Set
 		End Property
 
@@ -3627,195 +3669,207 @@ Namespace DALIDENT
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MoradaMaeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(65)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property N_BenefColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ModifiedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(66)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NArquivoMortoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property N_BenefColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(67)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NascimentoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NArquivoMortoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(68)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NElementosAgregadoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NascimentoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(69)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NFiscalColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NElementosAgregadoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(70)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NFiscalMAEColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NFiscalColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(71)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NFiscalPAIColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NFiscalMAEColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(72)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NibColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NFiscalPAIColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(73)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NibColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(74)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroProcessoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NomeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(75)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumSigoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroProcessoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(76)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ObservColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumSigoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(77)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property OutroDocIdentColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ObservColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(78)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PaiColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property OutroDocIdentColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(79)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PassaporteColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PaiColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(80)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ResidenciaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MoradaPaiColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(81)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PassaporteColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(82)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SexoMaeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property ResidenciaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(83)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SexoPaiColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SexoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(84)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SubsidioEntidadeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SexoMaeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(85)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property SubsidioNumeroColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SexoPaiColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(86)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Swift_BicColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SubsidioEntidadeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(87)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TELEFONE1Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property SubsidioNumeroColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(88)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TELEFONE2Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Swift_BicColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(89)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TELEFONE3Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TELEFONE1Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(90)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TELEFONE2Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(91)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Telemovel_MaeColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TELEFONE3Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(92)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Telemovel_PaiColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property TelemovelColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(93)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Tempo_PercursoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Telemovel_MaeColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(94)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property ValidadeDocIdentColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Telemovel_PaiColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(95)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumUnicoMISIColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Tempo_PercursoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(96)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property ValidadeDocIdentColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(97)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property NumUnicoMISIColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(98)
 			End Get
 		End Property
 
@@ -3889,6 +3943,7 @@ Namespace DALIDENT
 			Public Shared IdTipoDocMae As String = "IdTipoDocMae"
 			Public Shared IdTipoDocPai As String = "IdTipoDocPai"
 			Public Shared Mae As String = "Mae"
+			Public Shared MoradaMae As String = "MoradaMae"
 			Public Shared ModifiedOn As String = "ModifiedOn"
 			Public Shared N_Benef As String = "N_Benef"
 			Public Shared NArquivoMorto As String = "NArquivoMorto"
@@ -3904,6 +3959,7 @@ Namespace DALIDENT
 			Public Shared Observ As String = "Observ"
 			Public Shared OutroDocIdent As String = "OutroDocIdent"
 			Public Shared Pai As String = "Pai"
+			Public Shared MoradaPai As String = "MoradaPai"
 			Public Shared Passaporte As String = "Passaporte"
 			Public Shared Residencia As String = "Residencia"
 			Public Shared Sexo As String = "Sexo"
