@@ -123,25 +123,25 @@ Public Class F_Inscricao
 #End Region
 
 #Region "Referencias"
-    <References(GetType(F_Mae))>
+    <References(GetType(V1.F_Mae))>
     Public Property IdMae As Integer
 
-    <References(GetType(F_Pai))>
+    <References(GetType(V1.F_Pai))>
     Public Property IdPai As Integer
 
-    <References(GetType(F_EncarregadoEducacao))>
+    <References(GetType(V1.F_EncarregadoEducacao))>
     Public Property IdEncarregadoEducacao As Integer
 #End Region
 
 #Region "Related Objects"
     <Ignore>
-    Public Property Mae As F_Mae
+    Public Property Mae As V1.F_Mae
 
     <Ignore>
-    Public Property Pai As F_Pai
+    Public Property Pai As V1.F_Pai
 
     <Ignore>
-    Public Property EE As F_EncarregadoEducacao
+    Public Property EE As V1.F_EncarregadoEducacao
 
     <Ignore>
     Public Property Avaliacoes As List(Of F_Avaliacao)
