@@ -3,7 +3,7 @@ Imports System.Collections.Generic
 Imports System.Linq
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.[Shared]
-Imports DTODominiosEParametros
+Imports TalroZo.DTODominiosEParametros
 Imports InovarDal
 Imports TalroZo.Profissional
 
