@@ -103,7 +103,7 @@ Namespace EnsinoBasico
                         ' A lesson is dropped only when an occupied cell has exactly the same
                         ' start date-time and the same pk_OfertaTurno. A cell of another
                         ' OfertaTurno at that time does not drop it.
-                        Dim teste = tempos.Where(Function(tempo) tempo.Data = dataCompleta AndAlso tempo.Fk_OfertaTurno = pk_OfertaTurno)
+                        Dim teste = tempos.Where(Function(tempo) tempo.Data = dataCompleta AndAlso tempo.PK_OfertaTurno = pk_OfertaTurno)
                         If teste.Count > 0 Then
                             Continue For
                         End If

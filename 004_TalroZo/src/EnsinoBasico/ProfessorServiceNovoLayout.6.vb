@@ -254,7 +254,7 @@ Namespace EnsinoBasico
             Dim colpp As New ProfessorPresenteSumarioCollection
             ' The summary keys are sent in chunks of at most 2000 per IN list. For example, 4500
             ' summaries take three queries of 2000, 2000 and 500.
-            For Each lp In (New UtilService).GetSplittedList(Of Integer)(From x In sums Select x.PK_ProfessorSumario, 2000)
+            For Each lp In (New UtilService).GetSplittedList(Of Integer)((From x In sums Select x.PK_ProfessorSumario), 2000)
                 colpp.AddRange(DB.Select() _
                         .From(ProfessorPresenteSumario.Schema) _
                         .Where(ProfessorPresenteSumario.Columns.Fk_ProfessorSumario) _
