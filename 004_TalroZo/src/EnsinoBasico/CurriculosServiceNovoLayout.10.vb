@@ -63,7 +63,7 @@ Namespace EnsinoBasico
             ' No ORDER BY is given, so "last" is the last row the database returns. A course with
             ' no end year is open-ended; a course matches when its start year is at or before the
             ' given year and its end year, if any, is at or after it.
-            Dim lastCurso = lista.LastOrDefault(Function(c) c.AnoLectivoInicio <= anoLectivo AndAlso (c.AnoLectivoFim Is Nothing OrElse c.AnoLectivoFim >= anoLectivo))
+            Dim lastCurso = lista.LastOrDefault(Function(c) c.AnoLectivoInicio <= anoLectivo AndAlso (Not c.AnoLectivoFimHasValue OrElse c.AnoLectivoFim >= anoLectivo))
             If lastCurso IsNot Nothing Then
                 Return lastCurso.Pk_Curso
             End If

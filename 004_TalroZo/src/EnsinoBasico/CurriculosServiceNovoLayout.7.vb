@@ -70,7 +70,7 @@ Namespace EnsinoBasico
                 Dim idTurma = turma.Pk_Turma
 
                 'segundo o id da turma vai perceber que disciplinas - as que o gabinete atribuiu -, podemos juntar a cada turma
-                Dim lIdsDisciplinasAdicionaveisNaTurma As List(Of Integer) = MilaLia.Core.CursoArtisticoHelper.IdsDisciplinasInstrumentoDoCurso(CurriculosService.GetCodigoInternoCursoDaTurma(idTurma))
+                Dim lIdsDisciplinasAdicionaveisNaTurma As List(Of Integer) = TalroZo.CursoArtisticoHelper.IdsDisciplinasInstrumentoDoCurso(CurriculosService.GetCodigoInternoCursoDaTurma(idTurma))
 
                 For Each iMC In lpksMatrizCurricular
                     'Se o aluno ja tiver esta disciplina, nao vamos adicionar o que ele tem dentro da linha de matricula

@@ -118,6 +118,8 @@ Namespace DataStructRegular
         Public Property NumMinutosFazerSumarioPontualidade As Integer
         Public Property NumMinutosFazerSumarioAntesDoTempo As Integer
         Public Property ValidaIpsExternos As Boolean
+        ''' <summary>The guardians get an e-mail about their child's unexcused absences.</summary>
+        Public Property PermitirEnvioEmailComFaltas As Boolean
     End Class
 
     ''' <summary>The class's kind (financed, PIEF).</summary>
@@ -130,6 +132,8 @@ Namespace DataStructRegular
     Public Class ConfigTurmaAluno
         Public Property DTEditaFaltas As Boolean
         Public Property CriarHorarioAtendimentoDT As Boolean
+        ''' <summary>The class director's own address is shown to the guardians (and sends the absence e-mails).</summary>
+        Public Property EmailDTDisponivel As Boolean
     End Class
 
     ''' <summary>The questionnaire that characterises the class.</summary>
