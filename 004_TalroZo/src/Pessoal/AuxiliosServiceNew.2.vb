@@ -252,32 +252,32 @@ Namespace Pessoal
                                 With vencimentoFunc_SD.Vencimento_HorasExtra
 
                                     If .Coef1_D > 0 AndAlso .Hora1_D > 0 AndAlso .Valor1_D > 0 Then
-                                        TempValor += GetValorHorasExtras(ValorHoraExtra, .Coef1_D, .Hora1_D)
+                                        TempValor += DTOVencHoraExtraordinaria.CalculaValor(ValorHoraExtra, .Coef1_D, .Hora1_D)
                                     End If
                                     If .Coef2_D > 0 AndAlso .Hora2_D > 0 AndAlso .Valor2_D > 0 Then
-                                        TempValor += GetValorHorasExtras(ValorHoraExtra, .Coef2_D, .Hora2_D)
+                                        TempValor += DTOVencHoraExtraordinaria.CalculaValor(ValorHoraExtra, .Coef2_D, .Hora2_D)
                                     End If
 
                                     If .Coef1_N > 0 AndAlso .Hora1_N > 0 AndAlso .Valor1_N > 0 Then
-                                        TempValor += GetValorHorasExtras(ValorHoraExtra, .Coef1_N, .Hora1_N)
+                                        TempValor += DTOVencHoraExtraordinaria.CalculaValor(ValorHoraExtra, .Coef1_N, .Hora1_N)
                                     End If
                                     If .Coef2_N > 0 AndAlso .Hora2_N > 0 AndAlso .Valor2_N > 0 Then
-                                        TempValor += GetValorHorasExtras(ValorHoraExtra, .Coef2_N, .Hora2_N)
+                                        TempValor += DTOVencHoraExtraordinaria.CalculaValor(ValorHoraExtra, .Coef2_N, .Hora2_N)
                                     End If
 
                                     'Horas Extras 1 DL/2018 - horário Nocturno passamos a ter Horário Nocturno
                                     If .Coef1_D > 0 AndAlso ._Horas1DL > 0 AndAlso ._Valor1DL > 0 Then
-                                        TempValor += GetValorHorasExtras(ValorHoraExtra, .Coef1_D, ._Horas1DL)
+                                        TempValor += DTOVencHoraExtraordinaria.CalculaValor(ValorHoraExtra, .Coef1_D, ._Horas1DL)
                                     End If
                                     If .Coef2_D > 0 AndAlso ._Horas2DL > 0 AndAlso ._Valor2DL > 0 Then
-                                        TempValor += GetValorHorasExtras(ValorHoraExtra, .Coef2_D, ._Horas2DL)
+                                        TempValor += DTOVencHoraExtraordinaria.CalculaValor(ValorHoraExtra, .Coef2_D, ._Horas2DL)
                                     End If
 
                                     If .Coef1_N > 0 AndAlso ._Horas1NL > 0 AndAlso ._Valor1NL > 0 Then
-                                        TempValor += GetValorHorasExtras(ValorHoraExtra, .Coef1_N, ._Horas1NL)
+                                        TempValor += DTOVencHoraExtraordinaria.CalculaValor(ValorHoraExtra, .Coef1_N, ._Horas1NL)
                                     End If
                                     If .Coef2_N > 0 AndAlso ._Horas2NL > 0 AndAlso ._Valor2NL > 0 Then
-                                        TempValor += GetValorHorasExtras(ValorHoraExtra, .Coef2_N, ._Horas2NL)
+                                        TempValor += DTOVencHoraExtraordinaria.CalculaValor(ValorHoraExtra, .Coef2_N, ._Horas2NL)
                                     End If
                                 End With
 
