@@ -38,5 +38,32 @@ Namespace SASE
             Return novo.Pk_Escalao
         End Function
 
+        ''' <summary>
+        ''' The tier of that year, level and abbreviation (a tier for special needs first when NEE, else one
+        ''' that is not); 0 when the year has none.
+        ''' </summary>
+        Public Function GetFKEscalao(ByVal AnoLectivo As Integer, ByVal IDNivelEnsino As Integer, ByVal Abreviatura As String, ByVal NEE As Boolean) As Integer
+            Dim dt As DataTable = DALSASE.DB.Select(DALSASE.Escalo.Columns.Pk_Escalao, DALSASE.Escalo.Columns.EscalaoParaDeficientes).From(DALSASE.Escalo.Schema) _
+                .Where(DALSASE.Escalo.Columns.AnoLectivo).IsEqualTo(AnoLectivo) _
+                .And(DALSASE.Escalo.Columns.Fk_NivelEnsino).IsEqualTo(IDNivelEnsino) _
+                .And(DALSASE.Escalo.Columns.Abreviatura).IsEqualTo(Abreviatura) _
+                .ExecuteDataSet().Tables(0)
+            If dt.Rows.Count = 0 Then Return 0
+            Dim paraNEE = Function(r As DataRow) Not IsDBNull(r(1)) AndAlso Trim(CStr(r(1))) <> "" AndAlso Trim(CStr(r(1))) <> "0" AndAlso Not String.Equals(Trim(CStr(r(1))), "False", StringComparison.OrdinalIgnoreCase)
+            Dim escolhida As DataRow = dt.Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) paraNEE(r) = NEE)
+            Return CInt(If(escolhida, dt.Rows(0))(0))
+        End Function
+
+        ''' <summary>
+        ''' Writes the SASE tier's text on a regular enrolment, dated today.
+        ''' </summary>
+        Public Sub GravaEscalaoMatriculaAluno(ByVal IDMatricula As Integer, ByVal Escalao As String, ByVal Utilizador As String, ByVal EnderecoIP As String)
+            Dim mat As New DALENSINOBASICO.Matricula(IDMatricula)
+            If mat.IsNew Then Exit Sub
+            mat.EscalaoAse = Escalao
+            mat.DataAlteracaoEscalao = Date.Now.Date
+            mat.Save(Mid(Utilizador, 1, 50))
+        End Sub
+
     End Class
 End Namespace

@@ -61,6 +61,20 @@ Namespace DAL
                 SaveLog(TipoRegisto, IP, Descricao, "", Nothing, Utilizador)
             End If
         End Sub
+
+        ''' <summary>
+        ''' Logs a change of the enrolment's SASE tier or family allowance tier, like SaveLogAlteracaoNotas
+        ''' only when one of them changes; Sempre logs also an unchanged pair (the tier about to be removed).
+        ''' </summary>
+        Public Sub SaveLogAlteracaoEscalaoAse(ByVal EscalaoAseGravado As String, ByVal AbonoFamiliaGravado As Integer, ByVal EscalaoAseGravar As String, ByVal AbonoFamiliaGravar As Integer, ByVal M As Matricula, ByVal IP As String, ByVal Utilizador As String, ByVal TipoRegisto As String, ByVal Sempre As Boolean)
+            If Not Sempre AndAlso (EscalaoAseGravado & "") = (EscalaoAseGravar & "") AndAlso AbonoFamiliaGravado = AbonoFamiliaGravar Then Exit Sub
+            Dim Descricao As String = "Alterou PK:" & M.Pk_Matricula & "; "
+            Descricao = Descricao & "EscalaoAseGravado:" & EscalaoAseGravado & "; "
+            Descricao = Descricao & "AbonoFamiliaGravado:" & AbonoFamiliaGravado & "; "
+            Descricao = Descricao & "EscalaoAseParaGravar:" & EscalaoAseGravar & "; "
+            Descricao = Descricao & "AbonoFamiliaParaGravar:" & AbonoFamiliaGravar & " "
+            SaveLog(TipoRegisto, IP, Descricao, "", Nothing, Utilizador)
+        End Sub
 #End Region
 
 #Region "Verifica Se Existe Log"

@@ -99,7 +99,7 @@ Namespace DALIDENT
 
 				Dim colvarFicheiro As New TableSchema.TableColumn(schema)
 				colvarFicheiro.ColumnName = "Ficheiro"
-				colvarFicheiro.DataType = DbType.Binary
+				colvarFicheiro.DataType = DbType.String
 				colvarFicheiro.MaxLength = 0
 				colvarFicheiro.AutoIncrement = False
 				colvarFicheiro.IsNullable = True
@@ -193,11 +193,11 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("Ficheiro")> _
-		Public Property Ficheiro() As Byte()
+		Public Property Ficheiro() As String
 			Get
-				Return GetColumnValue(Of Byte())(Columns.Ficheiro)
+				Return GetColumnValue(Of String)(Columns.Ficheiro)
 			End Get
-			Set(ByVal value As Byte())
+			Set(ByVal value As String)
 				SetColumnValue(Columns.Ficheiro, value)
 			End Set
 		End Property
