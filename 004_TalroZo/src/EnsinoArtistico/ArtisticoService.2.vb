@@ -81,7 +81,7 @@ Namespace EnsinoArtistico
         ''' </summary>
         Public Function DaListaAlunosTurmaEDisciplina(ByVal pk_Professor As Int32, ByVal pkDisciplina As Int32, ByVal anoLetivo As Integer, ByVal excluiNF As Boolean, ByVal art As Boolean, grau As Int32, pkTurma As Integer) As DTOAlunosOfertaTurnoTurmas
             Dim result = New DTOAlunosOfertaTurnoTurmas()
-            Dim idsAlunos = GetIdsAlunosDoProfessorDisciplinaOUDisciplina(pk_Professor, pkDisciplina, anoLetivo)
+            Dim idsAlunos = ArtisticoServiceNew.GetIdsAlunosDoProfessorDisciplinaOUDisciplina(pk_Professor, pkDisciplina, anoLetivo)
             ' With no students for this teacher, subject and year, an empty result is returned
             ' before any query runs. Its lists are left as the constructor set them.
             If Not idsAlunos.Any Then
