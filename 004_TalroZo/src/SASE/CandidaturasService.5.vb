@@ -25,7 +25,7 @@ Partial Public Class CandidaturasService
         'midificado o load destas instancias para a procura das candidaturas (2016/2017)
         DADOS = DALSASE.DB.Select.From(Candidatura.Schema).Where(Candidatura.Columns.Pk_Candidatura).IsEqualTo(IDCandidatura).ExecuteDataSet()
         'Carregar o anoescolar por meio da classe NomeAnoEscolar para poder converter abraido turma infet,basico1ciclo
-        Dim D As Dictionary(Of Integer, NomeAnoEscolar) = servicoUtil.DaListaNomeAnoEscolar(Data.DataTables.Distinct(Of Integer)(DADOS.Tables(0), Candidatura.Columns.Fk_Ano))
+        Dim D As Dictionary(Of Integer, DALIDENT.NomeAnoEscolar) = servicoUtil.DaListaNomeAnoEscolar(Data.DataTables.Distinct(Of Integer)(DADOS.Tables(0), Candidatura.Columns.Fk_Ano))
         For Each row As DataRow In DADOS.Tables(0).Rows
             Dim FKEscola As Integer = 0
             Dim NomeEscola As String = ""
@@ -85,7 +85,7 @@ Partial Public Class CandidaturasService
                 NomeTurma = Data.DataRows.Try(Of String)(row, "NomeTurma", "")
             End If
             'Carregar o anoescolar por meio da classe NomeAnoEscolar para poder converter abraido turma infet,basico1ciclo
-            Dim MyA As NomeAnoEscolar = D(Data.DataRows.Try(row, Candidatura.Columns.Fk_Ano, 0))
+            Dim MyA As DALIDENT.NomeAnoEscolar = D(Data.DataRows.Try(row, Candidatura.Columns.Fk_Ano, 0))
             If Not MyA Is Nothing Then
                 Dim fknivel_ano As Integer = MyA.Fk_NivelEnsino
                 FKNivel = fknivel_ano
@@ -241,7 +241,7 @@ Partial Public Class CandidaturasService
             Dim AEAtual As String = ""
 
             If dicAE.ContainsKey(AnoInicial) Then
-                Dim nomeAno As NomeAnoEscolar = dicAE(AnoInicial)
+                Dim nomeAno As DALIDENT.NomeAnoEscolar = dicAE(AnoInicial)
                 Select Case nomeAno.Fk_NivelEnsino
                     Case 1, 2, 3, 4, 5
                         AEInicial = nomeAno.Designacao
@@ -251,7 +251,7 @@ Partial Public Class CandidaturasService
 
             End If
             If dicAE.ContainsKey(AnoAtual) Then
-                Dim nomeAno As NomeAnoEscolar = dicAE(AnoAtual)
+                Dim nomeAno As DALIDENT.NomeAnoEscolar = dicAE(AnoAtual)
                 Select Case nomeAno.Fk_NivelEnsino
                     Case 1, 2, 3, 4, 5
                         AEAtual = nomeAno.Designacao
