@@ -68,7 +68,7 @@ Public Class EA12AR
         Dim colMatriculas = matriculas.ExecuteAsCollection(Of MatriculaCollection)()
 
         Dim book As New Telerik.Reporting.ReportBook
-        Dim srvCurriculos As New CurriculosService
+        Dim srvCurriculos As New EnsinoBasico.CurriculosService
         Dim srvImpressoes As New ImpressoesService
         Dim srvUtils As New UtilService
         Dim srvAlunos = New GLOBAL_.AlunoService

@@ -22,7 +22,7 @@ Namespace EnsinoSecundario.Impressao
                                        mostraTurnos As Boolean,
                                        nomeAbreviado As Boolean) As DataTable
 
-            Dim ts As New TurmaService
+            Dim ts As New EnsinoBasico.TurmaService
             Dim tns As New EnsinoBasico.TurmaServiceNovoLayout
             Dim ms As New MatriculasService
             Dim mns As New EnsinoBasico.MatriculasNovoLayoutService
