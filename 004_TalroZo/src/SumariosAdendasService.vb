@@ -29,4 +29,18 @@ Public Class SumariosAdendasService
         log.SetLog("Adendas apagadas", "Aplicacao: '{0}' Sumarios: '{1}' Adendas: '{2}'".FormatWith(aplicacao, ids.ToCsv(), idsAdendas.ToCsv()), "")
     End Sub
 
+    ''' <summary>
+    ''' Records that the student read the addendum now: the student's read row gets the current
+    ''' time, and is created when the student has none. A read row without a time is one still
+    ''' unread (AdendaConsultaService.AlunoJaConsultou). The enrolment names no column of the row.
+    ''' </summary>
+    Public Shared Sub MarcaAdendaComoConsultada(idAdenda As Integer, idAluno As Integer, idMatricula As Integer)
+        Using db = IdentDataConnection.DBFactory.OpenDbConnection()
+            Dim consulta = db.Select(Of SumarioAdendaConsulta)(Function(x) x.IdSumarioAdenda = idAdenda AndAlso x.IdAluno = idAluno).FirstOrDefault()
+            If consulta Is Nothing Then consulta = New SumarioAdendaConsulta With {.IdSumarioAdenda = idAdenda, .IdAluno = idAluno}
+            consulta.DataConsulta = Now
+            db.Save(consulta)
+        End Using
+    End Sub
+
 End Class
