@@ -92,6 +92,14 @@ Partial Public Class EB231
             Public Property FilhoAntigoAluno_Nao As Boolean
             Public Property ReligiaoMoral_Sim As Boolean
             Public Property ReligiaoMoral_Nao As Boolean
+            Public Property TransportePrivado_1 As Boolean
+            Public Property TransportePrivado_2 As Boolean
+            Public Property TransportePrivado_Nao As Boolean
+            Public Property InscritoComoAluno_SemiInterno As Boolean
+            Public Property InscritoComoAluno_Externo As Boolean
+            Public Property OpcaoPagamento_Mensal As Boolean
+            Public Property OpcaoPagamento_Trimestral As Boolean
+            Public Property OpcaoPagamento_Anual As Boolean
         End Class
     End Class
 

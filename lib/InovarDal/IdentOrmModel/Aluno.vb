@@ -26,6 +26,8 @@ Namespace IdentOrmModel
         Public Property OpcaoPagamento As Integer?
         Public Property TipoInscricaoAluno As Integer?
         Public Property ViveComPais As Boolean?
+        Public Property EscolaFrequentouAnoAnterior As String
+        Public Property NivelAnterior As String
     End Class
 
     ''' <summary>A resource (a digital school kit, ...) lent to a student.</summary>

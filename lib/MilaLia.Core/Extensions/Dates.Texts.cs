@@ -23,8 +23,8 @@ namespace MilaLia.Core.Extensions
             return date.ToString("dd-MM-yyyy HH:mm:ss", CultureInfo.InvariantCulture);
         }
 
-        /// <summary>"dd-MM-yyyy", or whenNull when there is no date.</summary>
-        public static string To_ddmmyyyy_ZeroPadded(this DateTime? date, string whenNull)
+        /// <summary>"dd-MM-yyyy", or whenNull ("" unless given) when there is no date.</summary>
+        public static string To_ddmmyyyy_ZeroPadded(this DateTime? date, string whenNull = "")
         {
             return date.HasValue ? date.Value.To_ddmmyyyy_ZeroPadded() : whenNull;
         }
