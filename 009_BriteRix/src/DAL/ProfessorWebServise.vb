@@ -6,7 +6,7 @@ Namespace DAL
 ''' <summary>
 ''' Data-access operations for professors' summaries, absences, actas, roles and joint classes.
 ''' </summary>
-Public Class ProfessorWebServise
+Partial Public Class ProfessorWebServise
 
     ''' <summary>
     ''' Shared per instance. DaAulasConjuntasIDProfessor uses its own local copies instead.

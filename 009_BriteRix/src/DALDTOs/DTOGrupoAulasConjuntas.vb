@@ -3,7 +3,7 @@ Namespace DALDTOs
     ''' A class and subject taking part in joint lessons under one teacher offer, with the optional
     ''' groups involved.
     ''' </summary>
-    Public Class DTOGrupoAulasConjuntas
+    Partial Public Class DTOGrupoAulasConjuntas
         Private _FK_OfertaProfessor As Integer
         Private _PK_Turma As Integer
         Private _Designacao As String

@@ -288,7 +288,7 @@ Namespace GLOBAL_.Profissional
         Dim iuAC = New DALDTOs.DTOIdentificadorUnidadeLectiva
         If kp.Value.Any Then iuAC.Grupo = kp.Value.First.PK_GrupoAulasConjuntas
         Dim lstAC = kp.Value.Select(Function(aula) New DALDTOs.DTOIdentificadoresDetalhadosUnidadeLectiva(aula.Fk_Ano, UtilService.GetAnoSecundario(aula.Fk_Ano),
-                                                                                                           aula.PK_Turma, aula.Designacao, aula.FK_Disciplina,
+                                                                                                           aula.PK_Turma, aula.Designacao, aula.PK_Disciplina,
                                                                                                            aula.FK_OfertaTurno, 0, 0, 1, aula.NomeExtenso,
                                                                                                            aula.PK_OfertaCurricular, aula.FK_OfertaProfessor, False, "", 0,
                                                                                                            MilaLia.Core.Shared.AppItem.Alunos))
@@ -488,7 +488,7 @@ Namespace GLOBAL_.Profissional
 
       Dim obj As New InovarDal.DALIDENT.IdentAluno(idaluno)
       Dim AnoTurma As List(Of String)
-      AnoTurma = ObjAlunoService.GetAnoTurmaSituacaoAluno(idaluno, AnoLetivo, Nothing)
+      AnoTurma = ObjAlunoService.GetAnoTurmaSituacaoAluno(idaluno, AnoLetivo)
       ' Even when no class is found, one row is returned with the student's name and process
       ' number.
       If AnoTurma.Count = 0 Then
@@ -526,7 +526,7 @@ Namespace GLOBAL_.Profissional
         If Not professoresPorOfertaCurricular.ContainsKey(horario.FK_OfertaCurricular) Then
 
           ListaProfessoresDaDisciplinaTurma = ProfessorService.DaListaProfessoresTurmaDisciplina(horario.FK_OfertaCurricular)
-          professoresPorOfertaCurricular(horario.FK_OfertaCurricular) = ListaProfessoresDaDisciplinaTurma.Select(Function(x) Tuple.Create(x.FK_Professor, x.Nome_Professor))
+          professoresPorOfertaCurricular(horario.FK_OfertaCurricular) = ListaProfessoresDaDisciplinaTurma.Select(Function(x) Tuple.Create(x.FK_Professor, x.Professor))
 
         End If
 
