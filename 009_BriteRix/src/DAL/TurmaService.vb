@@ -11,7 +11,7 @@ Namespace DAL
 ''' Reads and saves classes, their subject offers and shifts, enrolled students, FCT and PAP
 ''' details, grade averages and trainer hour tables.
 ''' </summary>
-Public Class TurmaService
+Partial Public Class TurmaService
 
     Private ServicoUtil As UtilService
     Private ServicoMatricula As MatriculaService

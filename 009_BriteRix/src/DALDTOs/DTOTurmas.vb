@@ -4,7 +4,7 @@ Namespace DALDTOs
     ''' class director receives, its school year, and a last key (the school of the group, or the
     ''' enrolment when a student's classes are listed).
     ''' </summary>
-    Public Class DTOTurmas
+    Partial Public Class DTOTurmas
 
         Public Property PK_Turma As Integer
         Public Property Ano_Turma As String

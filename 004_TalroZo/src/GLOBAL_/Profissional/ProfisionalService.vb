@@ -391,8 +391,8 @@ Namespace GLOBAL_.Profissional
 
         Dim DTOT As New TalroZo.DALDTOs.DTOTurmas(item.PK_Turma, codAnoProfissional, item.FK_EscolaAgrupamento, item.Nome_Turma, item.Ano_Turma, _
                                                      "Prof - " & item.Ano_Turma, NomeEscola, True, item._FKCurso, item.Nome_Curso, _
-                                                     If(item.FK_ProfessorDirectorTurma.HasValue, item.FK_ProfessorDirectorTurma.Value, 0), item.DiaSemanaAtendeDT, _
-                                                     0, "", "", item.Ano_Lectivo, ModalidadeDeEnsino.Profissional)
+                                                     item.FK_ProfessorDirectorTurma, item.DiaSemanaAtendeDT, _
+                                                     0, "", "", item.AnoLectivo, ModalidadeDeEnsino.Profissional)
 
         ' Classes missing from the lookup get FK_SubDirectorTurma 0.
         DTOT.FK_SubDirectorTurma = MilaLia.Core.Extensions.Collections.Dictionaries.Try(Of Integer, Integer)(dirTurmaHash, item.PK_Turma, 0)
