@@ -23,6 +23,13 @@ Namespace DAL
       Return ListaTemposLectivos
     End Function
 
+    ''' <summary>The time slots of class FK_Turma in the school year AnoLectivo (e.g. 2024): its own where it has any, else the year's.</summary>
+    Public Function DaListaTemposLectivosByAnoLectivo(ByVal AnoLectivo As Integer, ByVal FK_Turma As Integer) As List(Of DALDTOs.DTOTemposLectivos)
+      Dim IDAnoLectivo As Integer = New Briterix.DAL.AnoLectivo(Briterix.DAL.AnoLectivo.Columns.Ano, AnoLectivo).Pk_AnoLectivo()
+      Dim temposTurma = DaListaTemposLectivos(IDAnoLectivo, FK_Turma, "DaListaTemposLectivosByAnoLectivo")
+      Return If(temposTurma.Count > 0, temposTurma, DaListaTemposLectivos(IDAnoLectivo))
+    End Function
+
     ''' <summary>Saves the class's own time slots, as GravaTemposLectivos does for the year's (key 0 inserts).</summary>
     Public Sub GravaTemposLectivos(ByVal PKAnoLectivo As Integer, ByVal Lista As List(Of BriteRix.DALDTOs.DTOTemposLectivos), ByVal IDTurma As Integer, ByVal UtilizadorLOG As String)
       For Each row As BriteRix.DALDTOs.DTOTemposLectivos In Lista

@@ -8,7 +8,7 @@ Namespace DAL
 ''' Timetable data for turmas: weekly grid, copying a week forward, timetable deletions (each logged
 ''' before deleting) and missing-summary reports.
 ''' </summary>
-Public Class HorariosService
+Partial Public Class HorariosService
 
     ''' <summary>
     ''' Lists, per professor, the timetable slots of a turma between two dates that have no matching

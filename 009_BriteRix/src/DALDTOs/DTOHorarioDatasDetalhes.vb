@@ -2,7 +2,7 @@ Namespace DALDTOs
     ''' <summary>
     ''' One lesson of a timetable slot: the subject (and shift) and the room.
     ''' </summary>
-    Public Class DTOHorarioDatasDetalhes
+    Partial Public Class DTOHorarioDatasDetalhes
 
         Public Property PK_HorarioDatas As Integer
         Public Property Fk_OfertaTurno As Integer

@@ -4,7 +4,7 @@ Namespace GLOBAL_.Profissional
     ''' <summary>
     ''' Timetable rules of the professional classes.
     ''' </summary>
-    Public Class ProfissionalHorariosService
+    Partial Public Class ProfissionalHorariosService
 
         ''' <summary>
         ''' The window in which a summary of the lesson at data may be written in a professional class, as the regular

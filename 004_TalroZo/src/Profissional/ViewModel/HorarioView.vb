@@ -1,4 +1,7 @@
 Imports Utils.Horario
+Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Shared.Enums
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.Pessoal
