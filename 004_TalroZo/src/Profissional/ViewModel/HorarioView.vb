@@ -90,7 +90,7 @@ Namespace Profissional.ViewModel
                 Dim nomeTurma = dicNomeTurmas.Try(h.FK_Turma, "")
                 Dim nomeProf = nomesP.Try(h.FK_Professor, "")
 
-                Dim ActividadeAula = New DALDTOs.DTOHorario(h.PKHorario, h.Dia, h.HoraInicio, h.HoraTermo, h.NumeroTurno, "", h.FK_Professor, h.FK_Turma, h.FK_Disciplina, h.FK_GrupoOpcaoDisciplinar, 0, h.FK_Sala, h.Disciplina, h.Sala, h.FK_Turno, h.FK_OfertaCurricular, nomeProf, "", h.Disciplina, 0, h.Ano, nomeTurma, AppItem.FiltrosAlunosPortalAgregacao, False, ModalidadeDeEnsino:=ModalidadeDeEnsino.Profissional)
+                Dim ActividadeAula = New DALDTOs.DTOHorario(h.PKHorario, h.Dia, h.HoraInicio, h.HoraTermo, h.NumeroTurno, "", h.FK_Professor, h.FK_Turma, h.FK_Disciplina, h.FK_GrupoOpcaoDisciplinar, 0, h.FK_Sala, h.Disciplina, h.Sala, h.FK_Turno, h.FK_OfertaCurricular, nomeProf, "", h.Disciplina, 0, h.Ano, nomeTurma, AppItem.FiltrosAlunosPortalAgregacao, False, 0, False, modalidadeEnsino:=ModalidadeDeEnsino.Profissional)
                 ActividadeAula.IDTempoLetivo = h.FK_TempoLetivo
 
                 ' The key is made of day, start, end, subject, shift number, option group and
@@ -104,7 +104,7 @@ Namespace Profissional.ViewModel
 
                 ' This runs for the first row too, so Agrupado lists every teacher, including the
                 ' one stored on the cell itself.
-                retorno(kRetorno).Agrupado.Add(New DALDTOs.DTOHorarioAgrupado(PK_Horario:=ActividadeAula.PK_Horario, FK_Professor:=ActividadeAula.FK_Professor, FK_ProfessorTurno:=0, Nome:=nomeProf, FK_HorarioTurmaDisciplina:=0))
+                retorno(kRetorno).Agrupado.Add(New DALDTOs.DTOHorarioAgrupado(ActividadeAula.PK_Horario, ActividadeAula.FK_Professor, 0, nomeProf))
 
             Next
 
