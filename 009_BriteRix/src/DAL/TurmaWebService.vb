@@ -7,7 +7,7 @@ Namespace DAL
     ''' teacher's place in it, its shifts and their students, its summaries by month, and the
     ''' FCT (work placement) lists and marks.
     ''' </summary>
-    Public Class TurmaWebService
+    Partial Public Class TurmaWebService
         Inherits TurmaService
 
         Private Shared ReadOnly Property Cnn As String
