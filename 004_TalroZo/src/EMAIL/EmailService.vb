@@ -18,6 +18,40 @@ Public Class EmailService
         Return Tuple.Create(If(configuracao.EmailRemetente, ""), If(configuracao.EmailResponderPara, ""))
     End Function
 
+    ''' <summary>
+    ''' As the shared GravaEmailEnviado, also keeping the error text, the enrolment (as given) and the
+    ''' user that saves it; returns the saved record's id.
+    ''' </summary>
+    Public Overloads Function GravaEmailEnviado(email As DTOEmailEnviado, pkUtilizador As Integer, tipoUtilizador As String, ip As String, user As String) As Integer
+        Dim e As New InovarDal.DALIDENT.EmailEnviado
+        e.Programa = email.Tipo_Programa
+        e.Fk_Turma = email.FK_Turma
+        e.Fk_Professor = email.FK_Professor
+        e.NIFProfessor = email.NIF_Professor
+        e.DataEnvio = Now
+        e.EmailDe = email.Email_De
+        e.EmailPara = email.Email_Para
+        e.Assunto = email.Assunto_Email
+        e.TextoEmail = email.Texto_Email
+        e.NomeDestinatario = email.Nome_Destinatario
+        e.EnvioComSucesso = email.Envio_Sucesso
+        e.Fk_Utilizador = pkUtilizador
+        e.TipoUtilizador = tipoUtilizador
+        e.EnderecoIP = ip
+        e.ErroEnvio = email._ErroEnvio
+        e.Fk_Matricula = email.FK_Matricula
+        Dim u As String = BriteRix.DAL.UtilService.BuildBy(user, ip, 50)
+        e.Save(u)
+        For Each anexo In email.Anexos_Email
+            Dim a As New BriteRix.DALIMAGENS.EmailEnviadoAnexo(0)
+            a.Fk_EmailEnviado = e.Pk_EmailEnviado
+            a.NomeAnexo = anexo.Nome_Anexo
+            a.FicheiroAnexo = anexo.Ficheiro_Anexo
+            a.Save(u)
+        Next
+        Return e.Pk_EmailEnviado
+    End Function
+
     Public Function GetSchoolEmail(pkEscola As Integer) As String
         Return New InovarDal.DALIDENT.Escola(pkEscola).Email
     End Function

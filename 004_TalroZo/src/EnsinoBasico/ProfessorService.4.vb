@@ -350,7 +350,7 @@ Partial Public Class ProfessorService
     Private Function DaListaDocentesSemAtividades(ByVal Professores As List(Of DTOProfessores), ByVal PksProfessorSemAtividade As List(Of Integer)) As List(Of DTOProfessores)
 
         Dim ProfessoresSemAtividadeNestaEscola = (From professor In Professores
-                                                  Where PksProfessorSemAtividade.Contains(professor.pkProfessor)).ToList()
+                                                  Where PksProfessorSemAtividade.Contains(professor.PK_Professor)).ToList()
 
         Return ProfessoresSemAtividadeNestaEscola
     End Function
@@ -435,7 +435,7 @@ Partial Public Class ProfessorService
 
         ' The command is only used to build text. It is never executed here.
         Dim sqlQueryParaTemps As New SubSonic.QueryCommand("",
-                                                DB.BDs(DB.bd_Ident_Default).Provider)
+                                                DALIDENT.DB.Provider.Name)
 
 
         ' pktemp is appended verbatim after EXCEPT. It must be a complete SELECT returning one

@@ -154,7 +154,7 @@ Partial Public Class ProfessorServiceNovoLayout
         query &= " Where " & DALENSINOBASICO.ProfessorSumario.Columns.Fk_Disciplina & " = @pkdisciplina " _
         & " And " & DALENSINOBASICO.ProfessorSumario.Columns.Fk_OfertaTurno & " = @pkofertaturno " _
         & " And " & DALENSINOBASICO.ProfessorSumario.Columns.Fk_Professor & " = @pkprofessor " _
-        & " And isnull(" & DALENSINOBASICO.ProfessorSumario.Columns.SemNumeracao & ", 0) = " & TipoSumario.Normal _
+        & " And isnull(" & DALENSINOBASICO.ProfessorSumario.Columns.SemNumeracao & ", 0) = " & DALDTOs.TipoSumario.Normal _
         & "order by " & DALENSINOBASICO.ProfessorSumario.Columns.DataSumario & " desc, " & DALENSINOBASICO.ProfessorSumario.Columns.HoraInicio & " desc"
 
         Dim p As System.Data.SqlClient.SqlParameter = SQL.Parameter("pkdisciplina", pkdisciplina)

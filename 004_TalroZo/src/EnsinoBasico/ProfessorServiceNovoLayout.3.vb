@@ -251,12 +251,13 @@ Partial Public Class ProfessorServiceNovoLayout
 
         Dim srv = New FaltasServiceNovoLayout
 
-        ' Every absence gets the same horainicio and horatermo. The query is lazy, and ToList
-        ' below materialises it once before saving.
-        Dim lAjust = From f As DALDTOs.DTOFaltasAlunoAula In faltas
-             Select New DALDTOs.DTOFalta(f.Pk_MapaFaltas, f.Fk_AulaDada, f.Alertas, f.FaltaJustificada, f.Oportunidades, f.Outros, horainicio, horatermo)
+        ' Every absence gets the same horainicio and horatermo, set on the given items before saving.
+        For Each f In faltas
+            f.HoraInicio = horainicio
+            f.HoraTermo = horatermo
+        Next
 
-        srv.GravaFaltas(lAjust.ToList, user, ip, VeSeAlunoJaTemSumario)
+        srv.GravaFaltaAluno(faltas, user, ip, VeSeAlunoJaTemSumario)
 
     End Sub
 

@@ -165,7 +165,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarAnexo As New TableSchema.TableColumn(schema)
 				colvarAnexo.ColumnName = "Anexo"
-				colvarAnexo.DataType = DbType.String
+				colvarAnexo.DataType = DbType.Binary
 				colvarAnexo.MaxLength = 0
 				colvarAnexo.AutoIncrement = False
 				colvarAnexo.IsNullable = True
@@ -408,11 +408,11 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("Anexo")> _
-		Public Property Anexo() As String
+		Public Property Anexo() As Byte()
 			Get
-				Return GetColumnValue(Of String)(Columns.Anexo)
+				Return GetColumnValue(Of Byte())(Columns.Anexo)
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Byte())
 				SetColumnValue(Columns.Anexo, value)
 			End Set
 		End Property

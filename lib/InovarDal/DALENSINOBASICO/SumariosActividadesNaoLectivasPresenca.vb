@@ -97,6 +97,17 @@ Namespace DALENSINOBASICO
 				colvarFk_ActividadeNaoLectiva.IsReadOnly = False
 				schema.Columns.Add(colvarFk_ActividadeNaoLectiva)
 
+				Dim colvarFk_Aluno As New TableSchema.TableColumn(schema)
+				colvarFk_Aluno.ColumnName = "FK_Aluno"
+				colvarFk_Aluno.DataType = DbType.Int32
+				colvarFk_Aluno.MaxLength = 0
+				colvarFk_Aluno.AutoIncrement = False
+				colvarFk_Aluno.IsNullable = True
+				colvarFk_Aluno.IsPrimaryKey = False
+				colvarFk_Aluno.IsForeignKey = False
+				colvarFk_Aluno.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Aluno)
+
 				Dim colvarFk_SumarioActividadeNaoLectiva As New TableSchema.TableColumn(schema)
 				colvarFk_SumarioActividadeNaoLectiva.ColumnName = "FK_SumarioActividadeNaoLectiva"
 				colvarFk_SumarioActividadeNaoLectiva.DataType = DbType.Int32
@@ -212,6 +223,36 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		<XmlAttribute("Fk_Aluno")> _
+		Public Property Fk_Aluno() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Aluno, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_AlunoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Aluno)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Aluno, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Aluno, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("Fk_SumarioActividadeNaoLectiva")> _
 		Public Property Fk_SumarioActividadeNaoLectiva() As Integer
 			Get
@@ -282,21 +323,27 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Fk_SumarioActividadeNaoLectivaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_AlunoColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(3)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HoraInicioColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Fk_SumarioActividadeNaoLectivaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(4)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property HoraTermoColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property HoraInicioColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(5)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property HoraTermoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(6)
 			End Get
 		End Property
 
@@ -308,6 +355,7 @@ Namespace DALENSINOBASICO
 			Public Shared Pk_SumariosActividadesNaoLectivasPresencas As String = "PK_SumariosActividadesNaoLectivasPresencas"
 			Public Shared Data As String = "Data"
 			Public Shared Fk_ActividadeNaoLectiva As String = "FK_ActividadeNaoLectiva"
+			Public Shared Fk_Aluno As String = "FK_Aluno"
 			Public Shared Fk_SumarioActividadeNaoLectiva As String = "FK_SumarioActividadeNaoLectiva"
 			Public Shared HoraInicio As String = "HoraInicio"
 			Public Shared HoraTermo As String = "HoraTermo"
