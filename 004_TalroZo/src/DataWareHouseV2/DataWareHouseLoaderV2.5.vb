@@ -9,7 +9,6 @@ Imports MilaLia.DataWareHouse
 Imports TalroZo.LoaderHelperDataStructs
 Imports TalroZo.Semestres
 Imports ServiceStack.Text
-Imports UTILS = TalroZo.GLOBAL_
 
 Namespace DataWareHouseV2
     Partial Public Class DataWareHouseLoaderV2
