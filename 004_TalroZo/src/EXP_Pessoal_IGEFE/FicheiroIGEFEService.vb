@@ -8,7 +8,6 @@ Imports MilaLia.Core.Shared
 Imports MilaLia.Core.SQL
 Imports TalroZo.GLOBAL_
 Imports TalroZo.Pessoal
-Imports ServiceStack
 Imports Dal = InovarDal.DALPESSOAL
 Imports Dto = TalroZo.DALDTOsPESSOAL
 

@@ -296,7 +296,7 @@ Partial Public Class FaltasService
             ' Without a joined absence description, the description is taken from the request
             ' types by matching the trimmed Letra code. If no type matches, it stays empty.
             If String.IsNullOrWhiteSpace(pDescrFalta) Then
-                Dim FaltaEncontrada = tipoAusencia.FirstOrDefault(Function(x) x._Codigo.Trim() = DataRows.Try(Of String)(row, "Letra", "").Trim())
+                Dim FaltaEncontrada = tipoAusencia.FirstOrDefault(Function(x) x._PK.Trim() = DataRows.Try(Of String)(row, "Letra", "").Trim())
                 If FaltaEncontrada IsNot Nothing Then
                     pDescrFalta = FaltaEncontrada._Descricao
                 End If

@@ -267,7 +267,7 @@ Partial Public Class PessoalService
         rec.ObsDesconto = r._ObservacoesDesconto
         rec.Save(LogUtilizadorIP)
 
-        If r.Tipo_Desconto = TipoDesconto.Penhoras Then
+        If r.Tipo_Desconto = DTOVencimentoDesconto.eTipoDesconto.Penhora Then
             If r._DescontoPenhoraDetalhes IsNot Nothing Then
                 Dim penhsrv As New PenhorasService()
                 ' This must run after Save, so a newly inserted deduction already has its
@@ -323,7 +323,7 @@ Partial Public Class PessoalService
             Dim tp As Integer = DataRows.Try(Of Integer)(r, "TipoDesconto", 0)
 
             Dim PenhoraDadosDetalhe As DTOPessoalPenhora = Nothing
-            If tp = TipoDesconto.Penhoras Then
+            If tp = DTOVencimentoDesconto.eTipoDesconto.Penhora Then
                 Dim penhsrv As New PenhorasService()
                 ' One extra query per garnishment deduction.
                 PenhoraDadosDetalhe = penhsrv.GetPessoalPenhoras(pk)
