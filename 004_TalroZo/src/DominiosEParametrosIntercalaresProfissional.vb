@@ -60,7 +60,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
         Dim expression = listaAlunos.Select(Function(x) x.IDAluno).ToList()
         Dim listaIdsLinhas As List(Of Integer) = listaAlunos.Select(Function(x) x.IDLinhaMatriculaNota).ToList()
 
-        Dim parametrosMatricula As List(Of ProfessorSintesesAvaliacaoIntercalar) = DominiosEParametrosIntercalares.GetParametrosMatricula(listaIdsLinhas, periodo, 1)
+        Dim parametrosMatricula As List(Of ProfessorSintesesAvaliacaoIntercalar) = DominiosEParametros.GetParametrosMatriculaIntercalar(listaIdsLinhas, periodo, 1)
         Dim dictAlunos = UtilService.DaIdentAlunos(expression)
         ' The list is shared with the caller, so students with no identity entry are removed from
         ' the caller's list too. The loop and the output skip them.
@@ -117,7 +117,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
         ' The school year is passed as 0 here, unlike the class-wide load, which passes anoLetivo.
         Dim dominiosParametros As DTODominiosEParametros.ParametrosDominiosMatriz = DominiosEParametrosProfissional.GetDominiosEParametros(idMatrizCurricular, numeroOferta, 0, idAno)
         Dim dominiosMatricula As List(Of ProfessorSintesesDominiosAvaliacaoIntercalar) = DominiosEParametrosIntercalares.GetDominiosMatricula(New List(Of Integer) From {idLinhaMatricula}, idMomentoAvaliacao, 1)
-        Dim parametrosMatricula As List(Of ProfessorSintesesAvaliacaoIntercalar) = DominiosEParametrosIntercalares.GetParametrosMatricula(New List(Of Integer) From {idLinhaMatricula}, idMomentoAvaliacao, 1)
+        Dim parametrosMatricula As List(Of ProfessorSintesesAvaliacaoIntercalar) = DominiosEParametros.GetParametrosMatriculaIntercalar(New List(Of Integer) From {idLinhaMatricula}, idMomentoAvaliacao, 1)
         Dim dominiosAluno As List(Of DTODominiosEParametros.Dominio) = DominiosEParametrosIntercalares.BuildDominiosAluno(idLinhaMatricula, parametrosMatricula, dominiosMatricula, dominiosParametros, mostraSemDominiosNoInicio)
 
         Return DominiosEParametrosProfissional.GetListaAvaliacao(dominiosParametros, dominiosAluno, mostraDescricaoSemDominio)

@@ -493,7 +493,7 @@ Public Class DominiosEParametrosProfissional
 
         For Each dominio In dominios
 
-            Dim isTitulo As Boolean = Not String.IsNullOrWhiteSpace(dominio.Descricao)
+            Dim isTitulo As Boolean = Not String.IsNullOrWhiteSpace(dominio.Dominio)
 
             'Se vier Sem Domínio e não tiver descrição(deve ser um dominio  de testes DI - não está parametrizado), ignorar
             Dim semDominioSemDescricao = isTitulo AndAlso String.IsNullOrWhiteSpace(dominio.NotaDescritiva) AndAlso Not dominio.Parametros?.Any(Function(x) Not String.IsNullOrWhiteSpace(x.NotaDescritiva))
@@ -502,8 +502,8 @@ Public Class DominiosEParametrosProfissional
             If isTitulo Then
                 ' This blanks the title on the domain object itself, and the header row is
                 ' still added with an empty title.
-                If Not mostraDescricaoSemDominio AndAlso String.Equals(dominio.Descricao, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then dominio.Descricao = ""
-                listaAvaliacao.Add(New NotaDominioParametro(dominio.ID, dominio.Descricao, dominio.Nota, dominio.NotaDescritiva, dominio.NotaPositiva, True, 0))
+                If Not mostraDescricaoSemDominio AndAlso String.Equals(dominio.Dominio, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then dominio.Dominio = ""
+                listaAvaliacao.Add(New NotaDominioParametro(dominio.ID, dominio.Dominio, dominio.Nota, dominio.NotaDescritiva, dominio.NotaPositiva, True, 0))
             End If
 
 
@@ -514,7 +514,7 @@ Public Class DominiosEParametrosProfissional
 
                 ' Child rows carry dominio.IDDominio as their parent, while the header row
                 ' above is built from dominio.ID.
-                listaAvaliacao.Add(New NotaDominioParametro(p.IDParametro, p.Descricao, p.Nota, p.NotaDescritiva, p.NotaPositiva, False, dominio.IDDominio))
+                listaAvaliacao.Add(New NotaDominioParametro(p.IDParametro, p.Parametro, p.Nota, p.NotaDescritiva, p.NotaPositiva, False, dominio.IDDominio))
             Next
 
         Next

@@ -484,8 +484,8 @@ Public Class P051
                         Else
                             ' "Sem Domínio" is blanked case-insensitively. The change stays on d,
                             ' so the remaining parameters of that domain also see "".
-                            If Not String.IsNullOrWhiteSpace(d.Class_Dominio) AndAlso String.Equals(d.Class_Dominio, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
-                                d.Class_Dominio = ""
+                            If Not String.IsNullOrWhiteSpace(d.Dominio) AndAlso String.Equals(d.Dominio, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
+                                d.Dominio = ""
                             End If
                             ' The base row is copied so that each parameter row starts from the
                             ' same 62 values and lista1 itself never grows between parameters.
@@ -493,7 +493,7 @@ Public Class P051
                             ' These values land by position in Dominio, Class_Dominio, Parametro
                             ' and Classificacao. Dominio gets the domain's Class_Dominio, and the
                             ' Class_Dominio column gets the domain's descriptive grade.
-                            lR.AddRange({d.Class_Dominio, d.NotaDescritiva, p.Class_Parametro, p.NotaDescritiva})
+                            lR.AddRange({d.Dominio, d.NotaDescritiva, p.Parametro, p.NotaDescritiva})
                             Dt.Rows.Add(lR.ToArray())
                         End If
                     Next
@@ -561,7 +561,7 @@ Public Class P051
         End If
 
         For Each param In params
-            lista.Add(New Relatorios.Profissional.ParametroAvaliacao.Formula() With {.Nota = param.NotaDescritiva, .Parametro = param.Class_Parametro})
+            lista.Add(New Relatorios.Profissional.ParametroAvaliacao.Formula() With {.Nota = param.NotaDescritiva, .Parametro = param.Parametro})
         Next
 
 

@@ -353,7 +353,7 @@ Public Class P051I
             numeroOferta = New GLOBAL_.Profissional.ProfissionalCursoService().GetNumeroOfertaCurso(IDTurma)
 
             ld = DominiosEParametrosIntercalares.GetDominiosMatricula(DadosLM, idMomentoAvaliacao, AppItem.Profissional)
-            lp = DominiosEParametrosIntercalares.GetParametrosMatricula(DadosLM, idMomentoAvaliacao, AppItem.Profissional)
+            lp = DominiosEParametros.GetParametrosMatriculaIntercalar(DadosLM, idMomentoAvaliacao, AppItem.Profissional)
 
             Dim idsOfertasDistintas = CType(MilaLia.Core.Extensions.Data.DataTables.Distinct(ds.Tables(0), "PK_OfertaCurricular"), IEnumerable(Of Integer)).ToList()
             IdsMatrizesCurr = ProfissionalCursoService.GetIdsMatrizesCurricularesByIdsOfertasCurriculares(idsOfertasDistintas)
@@ -588,8 +588,8 @@ Public Class P051I
                             ' A domain named "Sem Domínio", compared ignoring case, is shown with
                             ' a blank heading. The name is changed on the object itself.
                             If Not String.IsNullOrWhiteSpace(dominAluno.Nome) Then
-                                If String.Equals(dominAluno.Nome, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
-                                    dominAluno.Nome = ""
+                                If String.Equals(dominAluno.Dominio, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
+                                    dominAluno.Dominio = ""
                                 End If
                             End If
 
@@ -597,7 +597,7 @@ Public Class P051I
                             ' exactly four domain values instead of the values from all earlier
                             ' parameters.
                             Dim tmp = MilaLia.Core.Extensions.Objects.DeepClone(TempLista)
-                            tmp.AddRange(New String() {dominAluno.Nome, dominAluno.NotaDescritiva, paraAluno.Nome, paraAluno.NotaDescritiva})
+                            tmp.AddRange(New String() {dominAluno.Dominio, dominAluno.NotaDescritiva, paraAluno.Parametro, paraAluno.NotaDescritiva})
                             dt.Rows.Add(tmp.ToArray)
                         End If
                         '----------------------------------------------------------------

@@ -401,14 +401,14 @@ Namespace SemestresProfissional
                             End If
                             ' Blanks the "Sem Domínio" name in any letter case, so that label
                             ' never appears in the report.
-                            If Not String.IsNullOrWhiteSpace(d.Nome) AndAlso String.Equals(d.Nome, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
-                                d.Nome = ""
+                            If Not String.IsNullOrWhiteSpace(d.Dominio) AndAlso String.Equals(d.Dominio, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
+                                d.Dominio = ""
                             End If
                             ' Each parameter row gets its own copy of the subject values plus four
                             ' domain/parameter values. This fills all 66 columns, while the shared
                             ' dados list stays at 62.
                             Dim arrDados = dados.DeepClone()
-                            arrDados.AddRange(New String() {d.Nome, d.NotaDescritiva, par.Nome, par.NotaDescritiva})
+                            arrDados.AddRange(New String() {d.Dominio, d.NotaDescritiva, par.Parametro, par.NotaDescritiva})
                             dt.Rows.Add(arrDados.ToArray)
                         Next
                     Next
@@ -611,11 +611,11 @@ Namespace SemestresProfissional
                             If par.NotaDescritiva = "" AndAlso d.NotaDescritiva = "" Then
                                 Continue For
                             End If
-                            If Not String.IsNullOrWhiteSpace(d.Nome) AndAlso String.Equals(d.Nome, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
-                                d.Nome = ""
+                            If Not String.IsNullOrWhiteSpace(d.Dominio) AndAlso String.Equals(d.Dominio, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
+                                d.Dominio = ""
                             End If
                             Dim arrDados = dados.DeepClone()
-                            arrDados.AddRange(New String() {d.Nome, d.NotaDescritiva, par.Nome, par.NotaDescritiva})
+                            arrDados.AddRange(New String() {d.Dominio, d.NotaDescritiva, par.Parametro, par.NotaDescritiva})
                             dt.Rows.Add(arrDados.ToArray)
                         Next
                     Next
