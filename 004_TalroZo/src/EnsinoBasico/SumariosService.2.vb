@@ -119,7 +119,7 @@ Namespace EnsinoBasico
 
             '' Obter todos os eventos do horário para o período indicado para o docente a que não foram associados um sumário.
 
-            Dim qU = SQL.Q(9, DALIDENT.DB.Select(DALIDENT.Horario.Columns.Dia, DALIDENT.Horario.Columns.HoraInicio, DALIDENT.Horario.Columns.HoraTermo,
+            Dim qU = SQL.Q(CType(9, BdItem), DALIDENT.DB.Select(DALIDENT.Horario.Columns.Dia, DALIDENT.Horario.Columns.HoraInicio, DALIDENT.Horario.Columns.HoraTermo,
                             DALIDENT.Horario.Columns.Fk_Turma, DALIDENT.Horario.Columns.Fk_Disciplina, DALIDENT.Horario.Columns.Fk_GrupoOpcaoDisciplinar,
                               DALIDENT.Horario.Columns.Fk_Professor, DALIDENT.Horario.Columns.NumeroTurno, DALIDENT.Horario.Columns.Fk_TipoDisciplina, DALIDENT.Horario.Columns.AplicacaoOrigem).From(DALIDENT.Horario.Schema).BuildSqlStatement() _
                               & " WHERE " & u.SQLIsBetweenParam(DALIDENT.Horario.Columns.Dia, "dataInicio", "dataTermoMinima") _

@@ -35,7 +35,7 @@ Public Class MatriculaService
             Case TIPOS_APLICACAO.PROFISSIONAL
                 ' Without the vocational subsystem the empty DTO is returned instead of querying
                 ' its database.
-                If Not Sistema.SubSistema.TemProfissional(False) Then Exit Select
+                If Not SubSistema.TemProfissional(False) Then Exit Select
                 Dim sv As New Profissional.ProfissionalMatriculaService
                 dadosEnc = sv.DaDadosEncarregadoEducacaoPelaMatricula(pkMatricula)
         End Select
@@ -47,11 +47,11 @@ Public Class MatriculaService
     ''' both exist.
     ''' </summary>
     Public Sub GravarDadosDaFiliacaoOuProprioParaEncEdc(ByVal pkAluno As Integer, ByVal anoLectivo As Integer, user As String, ip As String)
-        If Sistema.SubSistema.TemRegular Then
+        If SubSistema.TemRegular Then
             Dim sv As New EnsinoBasico.MatriculaService
             sv.GravarDadosDaFiliacaoOuProprioParaEncEdc(pkAluno, anoLectivo, user, ip)
         End If
-        If Sistema.SubSistema.TemProfissional(False) Then
+        If SubSistema.TemProfissional(False) Then
             Dim sv As New Profissional.ProfissionalMatriculaService
             sv.GravarDadosDaFiliacaoOuProprioParaEncEdc(pkAluno, anoLectivo, user, ip)
         End If

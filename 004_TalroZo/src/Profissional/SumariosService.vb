@@ -374,7 +374,7 @@ Public Class SumariosService
 
         ElseIf schedule.EApoio Then
 
-            Dim apoioSrv As New ApoiosService
+            Dim apoioSrv As New DAL.ApoiosService
 
             For Each grp In schedule.Grupos
 
@@ -511,7 +511,7 @@ Public Class SumariosService
 
         ElseIf schedule.EApoio Then
 
-            Dim apoioSrv As New ApoiosService
+            Dim apoioSrv As New DAL.ApoiosService
 
             For Each grp In schedule.Agrupado
 

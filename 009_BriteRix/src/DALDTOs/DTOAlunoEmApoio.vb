@@ -34,6 +34,10 @@ Public Class DTOAlunoEmApoio
 
     Public Property NumMatricula() As Integer
 
+    Public Property FK_TipoApoio() As Integer
+
+    Public Property DataDeTermo() As Date?
+
     ''' <summary>
     ''' Sixteen positional arguments, many sharing a type. Two swapped Integer or String arguments
     ''' compile without error.
@@ -77,6 +81,20 @@ Public Class DTOAlunoEmApoio
         Me.DataEntrada = dataEntrada
         Me.NumMatricula = numMatricula
     
+    End Sub
+
+    ''' <summary>
+    ''' As the constructor above, with the support's start as a date (DataEntrada as "dd-MM-yyyy", "" when not
+    ''' given), its type and its end.
+    ''' </summary>
+    Public Sub New(PKAlunoEmApoio As Integer, Processo As Integer, FKAluno As Integer, NomeAluno As String, FKProfessor As Integer,
+                   FKDisciplina As Integer, Disciplina As String, Grupo As String, Frequenta As Boolean, Escola As String,
+                   FKTurma As Integer, Turma As String, FKMatricula As Integer, FKLinhaMatricula As Integer, dataEntrada As Date?,
+                   numMatricula As Integer, fkTipoApoio As Integer, dataDeTermo As Date?)
+        Me.New(PKAlunoEmApoio, Processo, FKAluno, NomeAluno, FKProfessor, FKDisciplina, Disciplina, Grupo, Frequenta, Escola, FKTurma, Turma,
+               FKMatricula, FKLinhaMatricula, If(dataEntrada.HasValue, dataEntrada.Value.ToString("dd-MM-yyyy"), ""), numMatricula)
+        Me.FK_TipoApoio = fkTipoApoio
+        Me.DataDeTermo = dataDeTermo
     End Sub
 
 End Class 
