@@ -123,7 +123,7 @@ Namespace EnsinoBasico.MatrizCurricularCurso
             ElseIf (niveis(NivelEnsino.Voc_Basico)) Then
                 ' The category is the vocational component's description. The subcategory is its
                 ' first sub-component, or empty when there is none.
-                Dim componente = Enums.GetComponenteVocacional(curso.CurriculoAcores, anoLectivo, curso.Fk_NivelEnsino)
+                Dim componente = Vocacional.Enums.GetComponenteVocacional(curso.CurriculoAcores, anoLectivo, curso.Fk_NivelEnsino)
                 Dim primeiroSubComponente = componente.Subs.FirstOrDefault
                 Dim desc As String = ""
                 If (primeiroSubComponente IsNot Nothing) Then
@@ -131,7 +131,7 @@ Namespace EnsinoBasico.MatrizCurricularCurso
                 End If
                 GravarNovasDisciplinasNoCurso(disciplinas, pkCurso, TipoAvaliacao.Valores, componente.Description, desc)
             ElseIf (niveis(NivelEnsino.Voc_Sec)) Then
-                Dim componente = Enums.GetComponenteVocacional(curso.CurriculoAcores, anoLectivo, curso.Fk_NivelEnsino)
+                Dim componente = Vocacional.Enums.GetComponenteVocacional(curso.CurriculoAcores, anoLectivo, curso.Fk_NivelEnsino)
                 GravarNovasDisciplinasNoCurso(disciplinas, pkCurso, TipoAvaliacao.Valores, componente.Description, "")
             ElseIf (niveis(NivelEnsino.Profij)) Then
                 GravarNovasDisciplinasNoCurso(disciplinas, pkCurso, TipoAvaliacao.Valores, "", "")
@@ -194,9 +194,9 @@ Namespace EnsinoBasico.MatrizCurricularCurso
                     ' The matrix row is saved first so that its key exists for the year rows and
                     ' the ENEB code.
                     distCurriculo.Fk_MatrizCurricular = matriz.Pk_MatrizCurricular
-                    ' CursoAno means "use the course's own assessment type", so each year takes
+                    ' MesmoQueOCurso means "use the course's own assessment type", so each year takes
                     ' curso.Fk_TipoAvaliacao instead of the type passed in.
-                    distCurriculo.Fk_TipoAvaliacao = If(tipoAvaliacao = TipoAvaliacao.CursoAno, CType(curso.Fk_TipoAvaliacao, TipoAvaliacao), tipoAvaliacao)
+                    distCurriculo.Fk_TipoAvaliacao = If(tipoAvaliacao = TipoAvaliacao.MesmoQueOCurso, CType(curso.Fk_TipoAvaliacao, TipoAvaliacao), tipoAvaliacao)
                     ' Years are numbered 1, 2, 3… in the order DaListaAnosNivelEnsino returns
                     ' them, restarting for each subject.
                     distCurriculo.Ordem = ordem

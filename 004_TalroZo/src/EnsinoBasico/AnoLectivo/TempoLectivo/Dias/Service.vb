@@ -55,26 +55,30 @@ Namespace EnsinoBasico.AnoLectivo.TempoLectivo.Dias
         End Function
 
         Protected Friend Function ListarDatasLectivasCommon(inicio1 As Date, fim1 As Date, inicio2 As Date, fim2 As Date, inicio3 As Date, fim3 As Date) As List(Of Date)
-            Return DiasUteis({Tuple.Create(inicio1, fim1), Tuple.Create(inicio2, fim2), Tuple.Create(inicio3, fim3)})
+            Return DiasUteis({Tuple.Create(inicio1, fim1), Tuple.Create(inicio2, fim2), Tuple.Create(inicio3, fim3)}, Feriados())
         End Function
 
         ''' <summary>
         ''' The working days of the periods of a class's organisation (semesters); a period with no end adds none.
         ''' </summary>
         Protected Friend Function ListarDatasLectivasCommon(periodos As IEnumerable(Of OrganizacaoPeriodo)) As List(Of Date)
-            Return DiasUteis(periodos.Where(Function(p) p.TemDataFim).Select(Function(p) Tuple.Create(p.Inicio, p.Fim)))
+            Return DiasUteis(periodos.Where(Function(p) p.TemDataFim).Select(Function(p) Tuple.Create(p.Inicio, p.Fim)), Feriados())
+        End Function
+
+        Private Function Feriados() As Dictionary(Of DateTime, String)
+            If _Feriados Is Nothing Then _Feriados = GLOBAL_.FeriadosService.DaFeriadosAnoLetivoGuardadosAsDictionary(_AnoLectivo)
+            Return _Feriados
         End Function
 
         ''' <summary>
-        ''' The dates from each start to its end, both included, that are working days and not holidays of the year.
+        ''' The dates from each start to its end, both included, that are working days (Monday to Friday) and not holidays.
         ''' </summary>
-        Private Function DiasUteis(intervalos As IEnumerable(Of Tuple(Of Date, Date))) As List(Of Date)
-            If _Feriados Is Nothing Then _Feriados = GLOBAL_.FeriadosService.DaFeriadosAnoLetivoGuardadosAsDictionary(_AnoLectivo)
+        Friend Shared Function DiasUteis(intervalos As IEnumerable(Of Tuple(Of Date, Date)), feriados As Dictionary(Of DateTime, String)) As List(Of Date)
             Dim datas As New List(Of Date)
             For Each intervalo In intervalos
                 Dim dia = intervalo.Item1.Date
                 While dia <= intervalo.Item2.Date
-                    If dia.IsWorkday(_Feriados) Then datas.Add(dia)
+                    If dia.IsWorkday(feriados) Then datas.Add(dia)
                     dia = dia.AddDays(1)
                 End While
             Next
