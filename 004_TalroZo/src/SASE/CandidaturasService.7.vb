@@ -179,7 +179,7 @@ Partial Public Class CandidaturasService
                     If ajao.EscalaoAse IsNot DBNull.Value Then
                         If Not ajao.EscalaoAse = "" Then
                             'pode ser dupla inclusao, foi deixado enviar o escalao vazio
-                            If EscaloesExtra.Exists(Function(o) o.Tipo_NivelEnsino = ajao.EscalaoAse) Then
+                            If EscaloesExtra.Exists(Function(o) o._Escalao = ajao.EscalaoAse) Then
                                 ' Continue For skips the whole application: nothing is logged or
                                 ' saved, so the class and enrollment reset above stay in memory
                                 ' only and the stored application keeps its previous link.
@@ -263,7 +263,7 @@ Partial Public Class CandidaturasService
                 Dim _MatriculaProf As BriteRix.DAL.Matricula
                 idTurmaCandidatura = IDTurmaProf
                 Dim _Turma As New BriteRix.DAL.Turma(idTurmaCandidatura)
-                idMatriculaCandidatura = _MatriculasAlunosProfService.DaIDMatriculaAluno(_Candidatura.Fk_Aluno, idTurmaCandidatura, "")
+                idMatriculaCandidatura = _MatriculasAlunosProfService.DaIDMatriculaAluno(_Candidatura.Fk_Aluno, idTurmaCandidatura)
                 ' MatriculasRep still holds the list loaded above for this student, because this
                 ' branch runs only when that same lookup set IDTurmaProf in this pass.
                 Dim repetenteProf As Boolean = VerificaAlunoRepetenteProfissional(_Candidatura.Fk_Aluno, idTurmaCandidatura, AnoLectivo, MatriculasRep)
@@ -282,7 +282,7 @@ Partial Public Class CandidaturasService
                 If _MatriculaProf.EscalaoAse IsNot DBNull.Value Then
                     If Not _MatriculaProf.EscalaoAse = "" Then
                         'pode ser dupla inclusao, foi deixado enviar o escalao vazio
-                        If EscaloesExtra.Exists(Function(o) o.Tipo_NivelEnsino = _MatriculaProf.EscalaoAse) Then
+                        If EscaloesExtra.Exists(Function(o) o._Escalao = _MatriculaProf.EscalaoAse) Then
                             Continue For
                         End If
                     End If

@@ -65,5 +65,22 @@ Namespace SASE
             mat.Save(Mid(Utilizador, 1, 50))
         End Sub
 
+        ''' <summary>The tier's abbreviation (DALSASE.Escalo); "" for an unknown tier.</summary>
+        Public Function DaAbreviaturaEscalao(ByVal IDEscalao As Integer) As String
+            Dim escalao As New DALSASE.Escalo(IDEscalao)
+            Return If(escalao.IsNew, "", escalao.Abreviatura)
+        End Function
+
+        ''' <summary>
+        ''' The POPH tier codes that the school year offers (POPHC from 2017 on, as
+        ''' DiversosService.GetListaEscaloesParaMatricula lists them), each with the code the year shows.
+        ''' </summary>
+        Public Function GetDicionarioEscaloesPOPH(ByVal AnoLectivo As Integer) As Dictionary(Of String, String)
+            Dim codigos As New List(Of String) From {"POPH", "POPHA", "POPHB"}
+            If AnoLectivo >= 2017 Then codigos.Add("POPHC")
+            codigos.Add("POPHS")
+            Return codigos.ToDictionary(Function(x) x, Function(x) GetConversionTipoEscalaoPOPH(AnoLectivo, x))
+        End Function
+
     End Class
 End Namespace

@@ -30,6 +30,17 @@ Namespace DAL
             Return DaIDMatrizCurricularPelaOfertaCurricular(ot.Fk_OfertaCurricular)
         End Function
 
+        ''' <summary>The name of the course of the class's curricular offers ("" when it has none).</summary>
+        Public Function DaNomeCursoPelaTurma(ByVal IDTurma As Integer) As String
+            Dim ds As DataSet = DB.Select(Curso.NomeColumn.QualifiedName).From(OfertaCurricular.Schema) _
+                .InnerJoin(DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn, OfertaCurricular.Fk_DistribuicaoCurricularColumn) _
+                .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, DistribuicaoCurricular.Fk_MatrizCurricularColumn) _
+                .InnerJoin(Curso.Pk_CursoColumn, MatrizCurricular.Fk_CursoColumn) _
+                .Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(IDTurma).ExecuteDataSet
+            If ds.Tables(0).Rows.Count = 0 Then Return ""
+            Return ds.Tables(0).Rows(0).Try(Of String)(Curso.Columns.Nome, "")
+        End Function
+
         Public Function DaIDDisciplinaPelaOfertaCurricular(ByVal IDOfertaCurricular As Integer) As Integer
             Dim m As New MatrizCurricular(DaIDMatrizCurricularPelaOfertaCurricular(IDOfertaCurricular))
             Return If(m.IsNew, 0, m.Fk_Disciplina)
