@@ -93,7 +93,7 @@ Public Class RegistoBiograficoService
         res.ArquivoIdentificacao = nomeArquivo
         res.DataNascimento = Dates.To_ddmmyyyy_ZeroPadded(dadosAluno.Nascimento)
         res.Curso = curso.Nome
-        res.Nivel = New NivelEnsino(curso.Fk_NivelEnsino).Abreviatura
+        res.Nivel = New InovarDal.DALMISI.NivelEnsino(curso.Fk_NivelEnsino).Abreviatura
         res.Telefone = dadosAluno.TELEFONE1
         res.MediaCurso = habilitacoes.Media.ToString()
         res.PAV = habilitacoes.Paf.ToString()
@@ -267,7 +267,7 @@ Public Class RegistoBiograficoService
                 Disciplina.Pk_DisciplinaColumn, MatrizCurricular.Fk_DisciplinaColumn
             ).Where(Matricula.Columns.Fk_Aluno).IsEqualTo(idAluno
             ).And(MatrizCurricular.Columns.Fk_Curso).IsEqualTo(idCurso
-            ).And(LinhaMatricula.Columns.Fk_SituacaoMatricula).IsEqualTo(SituacaoMatricula.Confirmada
+            ).And(LinhaMatricula.Columns.Fk_SituacaoMatricula).IsEqualTo(InovarDal.DALENSINOBASICO.SituacaoMatricula.Matriculado
             ).And(Disciplina.Columns.Pk_Disciplina).In(idsDisciplinasq)
 
 

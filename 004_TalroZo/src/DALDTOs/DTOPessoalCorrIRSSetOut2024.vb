@@ -5,9 +5,9 @@ Namespace DALDTOs
 ''' </summary>
 Public Class DTOPessoalCorrIRSSetOut2024
 
-    Public Property _PKTemp As Integer
+    Public Property _PKTabelaTMP As Integer
     Public Property _PKVencimento As Integer
-    Public Property _NumProcesso As Integer
+    Public Property _NumeroProcesso As Integer
     Public Property _Nome As String
     Public Property _DiferencaTotal As Double
     Public Property _ValorSepa As Double
@@ -20,9 +20,9 @@ Public Class DTOPessoalCorrIRSSetOut2024
     Public Property _JaCorrigido As Boolean
 
     Public Sub New(ByVal PKTemp As Integer, ByVal PKVencimento As Integer, ByVal NumProcesso As Integer, ByVal Nome As String, ByVal DiferencaTotal As Double, ByVal ValorSepa As Double, ByVal DiferencaGuardar As Double, ByVal TotalDescontos As Double, ByVal TotalGuardar As Double, ByVal TotalReceber As Double, ByVal TotalReceberGuardar As Double, ByVal DataAlteracao As String, ByVal JaCorrigido As Boolean)
-        Me._PKTemp = PKTemp
+        Me._PKTabelaTMP = PKTemp
         Me._PKVencimento = PKVencimento
-        Me._NumProcesso = NumProcesso
+        Me._NumeroProcesso = NumProcesso
         Me._Nome = Nome
         Me._DiferencaTotal = DiferencaTotal
         Me._ValorSepa = ValorSepa

@@ -3,6 +3,7 @@ Imports i9.Services
 Imports System.Collections.Generic
 Imports System.Data.SqlClient
 Imports TalroZo.GLOBAL_
+Imports TalroZo.DALDTOs
 Imports InovarDal
 Imports InovarDal.Entities
 Imports SubSonic
@@ -142,12 +143,12 @@ Namespace Pessoal
 
             ' Built before the loop, so the log lists every slip passed in, including ones skipped
             ' below.
-            Dim Msg As String = "Correu o auxilio PKVencs:" + ToCsv(listPKVencimentos)
+            Dim Msg As String = "Correu o auxilio PKVencs:" + listPKVencimentos.ToCsv()
 
             Dim ExecutouAlgoNoVenc As Boolean = False
             'Corrige valores nos descontos, vencimentos, guias resumo
 
-            For Each x In L
+            For Each x As DTOPessoalCorrIRSSetOut2024 In L
 
                 If PBar IsNot Nothing Then
                     PBar.ReportProgress(i, x._NumeroProcesso & " - " & x._Nome & " (" & i & " de " & TotalVencs & ")")
@@ -376,7 +377,7 @@ Namespace Pessoal
             SQL = "SELECT PK_VencimentoDescontoIRS, FK_Vencimento, ValorTributavelCorrenteAno, DescontoCorrenteAno FROM VencimentosDescontosIRS WHERE (FK_Vencimento in " + UtilService.BuildIN(listVencs) + ")"
             Dim dtVDis As DataTable = Q(BdItem.GalmelioPessoal, SQL)
 
-            For Each x In listVencs
+            For Each x As Integer In listVencs
 
                 Dim drVDi() As DataRow = dtVDis.Select("FK_Vencimento = " & x)
                 If drVDi IsNot Nothing AndAlso drVDi.Count > 0 Then

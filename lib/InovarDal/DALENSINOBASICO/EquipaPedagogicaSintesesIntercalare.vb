@@ -97,6 +97,28 @@ Namespace DALENSINOBASICO
 				colvarMedidasApoio.IsReadOnly = False
 				schema.Columns.Add(colvarMedidasApoio)
 
+				Dim colvarFk_Matricula As New TableSchema.TableColumn(schema)
+				colvarFk_Matricula.ColumnName = "FK_Matricula"
+				colvarFk_Matricula.DataType = DbType.Int32
+				colvarFk_Matricula.MaxLength = 0
+				colvarFk_Matricula.AutoIncrement = False
+				colvarFk_Matricula.IsNullable = True
+				colvarFk_Matricula.IsPrimaryKey = False
+				colvarFk_Matricula.IsForeignKey = False
+				colvarFk_Matricula.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Matricula)
+
+				Dim colvarPeriodo As New TableSchema.TableColumn(schema)
+				colvarPeriodo.ColumnName = "Periodo"
+				colvarPeriodo.DataType = DbType.Int32
+				colvarPeriodo.MaxLength = 0
+				colvarPeriodo.AutoIncrement = False
+				colvarPeriodo.IsNullable = True
+				colvarPeriodo.IsPrimaryKey = False
+				colvarPeriodo.IsForeignKey = False
+				colvarPeriodo.IsReadOnly = False
+				schema.Columns.Add(colvarPeriodo)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("M_EquipaPedagogicaSintesesIntercalares", schema)
 			End If
@@ -138,6 +160,66 @@ Namespace DALENSINOBASICO
 				SetColumnValue(Columns.MedidasApoio, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Fk_Matricula")> _
+		Public Property Fk_Matricula() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Fk_Matricula, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property Fk_MatriculaHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Fk_Matricula)
+				If Not value Then
+					SetColumnValue(Columns.Fk_Matricula, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Fk_Matricula, 0)
+				End If
+			End Set
+		End Property
+
+		<XmlAttribute("Periodo")> _
+		Public Property Periodo() As Integer
+			Get
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Integer)
+				SetColumnValue(Columns.Periodo, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property PeriodoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Periodo)
+				If Not value Then
+					SetColumnValue(Columns.Periodo, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.Periodo, 0)
+				End If
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -159,6 +241,18 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property Fk_MatriculaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(3)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property PeriodoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(4)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -167,6 +261,8 @@ Namespace DALENSINOBASICO
 			Public Shared Pk_EquipaPedagogicaSintesesIntercalares As String = "PK_EquipaPedagogicaSintesesIntercalares"
 			Public Shared ApreciacaoGlobal As String = "ApreciacaoGlobal"
 			Public Shared MedidasApoio As String = "MedidasApoio"
+			Public Shared Fk_Matricula As String = "FK_Matricula"
+			Public Shared Periodo As String = "Periodo"
 		End Structure
 #End Region
 	End Class

@@ -152,6 +152,17 @@ Namespace DALENSINOBASICO
 				colvarMediaAno2.IsReadOnly = False
 				schema.Columns.Add(colvarMediaAno2)
 
+				Dim colvarMediaAno3 As New TableSchema.TableColumn(schema)
+				colvarMediaAno3.ColumnName = "MediaAno3"
+				colvarMediaAno3.DataType = DbType.Decimal
+				colvarMediaAno3.MaxLength = 0
+				colvarMediaAno3.AutoIncrement = False
+				colvarMediaAno3.IsNullable = True
+				colvarMediaAno3.IsPrimaryKey = False
+				colvarMediaAno3.IsForeignKey = False
+				colvarMediaAno3.IsReadOnly = False
+				schema.Columns.Add(colvarMediaAno3)
+
 				Dim colvarNumeroAnos As New TableSchema.TableColumn(schema)
 				colvarNumeroAnos.ColumnName = "NumeroAnos"
 				colvarNumeroAnos.DataType = DbType.Int32
@@ -441,6 +452,36 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		<XmlAttribute("MediaAno3")> _
+		Public Property MediaAno3() As Decimal
+			Get
+				Dim columnValue As Nullable(Of Decimal) = GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaAno3)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Decimal)
+				SetColumnValue(Columns.MediaAno3, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property MediaAno3HasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaAno3) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Decimal) = GetColumnValue(Of Nullable(Of Decimal))(Columns.MediaAno3)
+				If Not value Then
+					SetColumnValue(Columns.MediaAno3, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.MediaAno3, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("NumeroAnos")> _
 		Public Property NumeroAnos() As Integer
 			Get
@@ -641,45 +682,51 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroAnosColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property MediaAno3Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(8)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property NumeroDiplomaColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroAnosColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(9)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property PafColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property NumeroDiplomaColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(10)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Serie1Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property PafColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(11)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property Serie2Column() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Serie1Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(12)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property Serie2Column() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(13)
 			End Get
 		End Property
 
-		Public Shared ReadOnly Property DataPAFColumn() As TableSchema.TableColumn
+		Public Shared ReadOnly Property CreatedOnColumn() As TableSchema.TableColumn
 			Get
 				Return Schema.Columns(14)
+			End Get
+		End Property
+
+		Public Shared ReadOnly Property DataPAFColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(15)
 			End Get
 		End Property
 
@@ -696,6 +743,7 @@ Namespace DALENSINOBASICO
 			Public Shared Media As String = "Media"
 			Public Shared MediaAno1 As String = "MediaAno1"
 			Public Shared MediaAno2 As String = "MediaAno2"
+			Public Shared MediaAno3 As String = "MediaAno3"
 			Public Shared NumeroAnos As String = "NumeroAnos"
 			Public Shared NumeroDiploma As String = "NumeroDiploma"
 			Public Shared Paf As String = "Paf"
