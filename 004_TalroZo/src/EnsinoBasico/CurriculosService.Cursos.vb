@@ -47,6 +47,11 @@ Namespace EnsinoBasico
             Return New DALENSINOBASICO.Curso(idCurso).Codigo_Interno
         End Function
 
+        ''' <summary>The level of education (FK_NivelEnsino) of the course; 0 for an unknown course.</summary>
+        Public Function DaIDNivelEnsinoPeloCurso(pkCurso As Integer) As Integer
+            Return New DALENSINOBASICO.Curso(pkCurso).Fk_NivelEnsino
+        End Function
+
         Public Function DaIDNivelEnsinoPelaTurma(pkTurma As Integer) As Integer
             Return New TurmaService().DaIDNivelEnsinoPelaTurma(pkTurma)
         End Function

@@ -26,6 +26,8 @@ Partial Public Class HorariosService
         Public Property FK_OfertaCurricular As Integer
         Public Property Ano As String
         Public Property FK_TempoLetivo As Integer
+        ''' <summary>The name of the teacher (P_Professor.Nome); empty without one.</summary>
+        Public Property Professor As String
     End Class
 
     ''' <summary>
@@ -86,6 +88,29 @@ Partial Public Class HorariosService
         Next
     End Sub
 
+    ''' <summary>
+    ''' Swaps two slots of the timetable: the source cells take the target's date, lesson period, times and room,
+    ''' then the target cells take the source's. A cell in both lists ends in the source slot (saved last).
+    ''' </summary>
+    Public Sub ChangeEvents(sourceIDs As IEnumerable(Of Integer), sourceData As Date, sourceTempo As Integer, sourceInicio As String, sourceTermo As String, sourceSala As Integer,
+                            targetIDs As IEnumerable(Of Integer), targetData As Date, targetTempo As Integer, targetInicio As String, targetTermo As String, targetSala As Integer, UtilizadorLOG As String)
+        MudaCelulas(sourceIDs, targetData, targetTempo, targetInicio, targetTermo, targetSala, UtilizadorLOG)
+        MudaCelulas(targetIDs, sourceData, sourceTempo, sourceInicio, sourceTermo, sourceSala, UtilizadorLOG)
+    End Sub
+
+    Private Shared Sub MudaCelulas(ids As IEnumerable(Of Integer), data As Date, tempo As Integer, inicio As String, termo As String, sala As Integer, UtilizadorLOG As String)
+        For Each id In ids
+            Dim celula As New HorarioData(id)
+            If celula.IsNew Then Continue For
+            celula.Data = data.Date
+            celula.TempoLectivo = tempo
+            celula.HoraInicio = inicio
+            celula.HoraTermo = termo
+            celula.Fk_Sala = sala
+            celula.Save(Left(UtilizadorLOG, 50))
+        Next
+    End Sub
+
     Private Shared Function ComandoHorario(filtro As String, anoLetivo As String, soComProfessor As Boolean) As QueryCommand
         Dim sql = "SELECT hd." & HorarioData.Columns.Pk_HorarioDatas & " AS PKHorario, hd." & HorarioData.Columns.Data & " AS Dia, " &
             "hd." & HorarioData.Columns.HoraInicio & " AS HoraCelulaInicio, hd." & HorarioData.Columns.HoraTermo & " AS HoraCelulaTermo, " &
@@ -95,10 +120,11 @@ Partial Public Class HorariosService
             "hd." & HorarioData.Columns.Fk_Turma & " AS FK_Turma, ISNULL(mc." & MatrizCurricular.Columns.Fk_Disciplina & ", 0) AS FK_Disciplina, " &
             "ISNULL(mc." & MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar & ", 0) AS FK_GrupoOpcaoDisciplinar, ISNULL(hd." & HorarioData.Columns.Fk_Sala & ", 0) AS FK_Sala, " &
             "d." & Disciplina.Columns.Sigla & " AS Disciplina, s." & Sala.Columns.Abreviatura & " AS Sala, ISNULL(hd." & HorarioData.Columns.Fk_OfertaTurno & ", 0) AS FK_Turno, " &
-            "ISNULL(hd." & HorarioData.Columns.Fk_OfertaCurricular & ", 0) AS FK_OfertaCurricular, dc." & DistribuicaoCurricular.Columns.Ano & " AS Ano " &
+            "ISNULL(hd." & HorarioData.Columns.Fk_OfertaCurricular & ", 0) AS FK_OfertaCurricular, dc." & DistribuicaoCurricular.Columns.Ano & " AS Ano, p." & Professor.Columns.Nome & " AS Professor " &
             "FROM " & Tables.HorarioData & " hd " &
             "INNER JOIN " & Tables.Turma & " t ON t." & Turma.Columns.Pk_Turma & " = hd." & HorarioData.Columns.Fk_Turma & " " &
             If(soComProfessor, "INNER", "LEFT") & " JOIN " & Tables.HorarioProfessore & " hp ON hp." & HorarioProfessore.Columns.Fk_HorarioDatas & " = hd." & HorarioData.Columns.Pk_HorarioDatas & " " &
+            "LEFT JOIN " & Tables.Professor & " p ON p." & Professor.Columns.Pk_Professor & " = hp." & HorarioProfessore.Columns.Fk_Professor & " " &
             "LEFT JOIN " & Tables.OfertaTurno & " ot ON ot." & OfertaTurno.Columns.Pk_OfertaTurno & " = hd." & HorarioData.Columns.Fk_OfertaTurno & " " &
             "LEFT JOIN " & Tables.OfertaCurricular & " oc ON oc." & OfertaCurricular.Columns.Pk_OfertaCurricular & " = hd." & HorarioData.Columns.Fk_OfertaCurricular & " " &
             "LEFT JOIN " & Tables.DistribuicaoCurricular & " dc ON dc." & DistribuicaoCurricular.Columns.Pk_DistribuicaoCurricular & " = oc." & OfertaCurricular.Columns.Fk_DistribuicaoCurricular & " " &
@@ -121,7 +147,8 @@ Partial Public Class HorariosService
                 .FK_GrupoOpcaoDisciplinar = CInt(r("FK_GrupoOpcaoDisciplinar")), .FK_Sala = CInt(r("FK_Sala")),
                 .Disciplina = If(IsDBNull(r("Disciplina")), "", CStr(r("Disciplina"))), .Sala = If(IsDBNull(r("Sala")), "", CStr(r("Sala"))),
                 .FK_Turno = CInt(r("FK_Turno")), .FK_OfertaCurricular = CInt(r("FK_OfertaCurricular")),
-                .Ano = If(IsDBNull(r("Ano")), "", CStr(r("Ano"))), .FK_TempoLetivo = CInt(r("FK_TempoLetivo"))}
+                .Ano = If(IsDBNull(r("Ano")), "", CStr(r("Ano"))), .FK_TempoLetivo = CInt(r("FK_TempoLetivo")),
+                .Professor = If(IsDBNull(r("Professor")), "", CStr(r("Professor")))}
             Dim inicio = If(SumariosPorHoraInicioFim, r("HoraCelulaInicio"), r("HoraTempoInicio"))
             Dim termo = If(SumariosPorHoraInicioFim, r("HoraCelulaTermo"), r("HoraTempoTermo"))
             h.HoraInicio = If(IsDBNull(inicio), "", CStr(inicio))

@@ -193,7 +193,7 @@ Namespace EnsinoBasico.Impressao
                 ' When no schedule entry matches, the room shows the placeholder and the subject
                 ' gets no shift suffix.
                 If pk_Horario > 0 Then
-                    Dim horario As BriteRix.DAL.HorariosService.HorarioGalmelioAlunos = BriteRix.DAL.HorariosService.DaHorarioPeloPK(pk_Horario, SumariosPorHoraInicioFim)
+                    Dim horario As BriteRix.DAL.HorariosService.HorarioInovarAlunos = BriteRix.DAL.HorariosService.DaHorarioPeloPK(pk_Horario, SumariosPorHoraInicioFim)
                     Numero_Sala = horario.Sala
                     ' Unlike the basic path, shift 1 also gets "(T1)" when the subject is split
                     ' into shifts.
