@@ -51,8 +51,8 @@ Namespace EnsinoBasico
             Dim coordenadores As CoordenadorEscolaAgrupamentoCollection = New CoordenadorEscolaAgrupamentoCollection().Load
             Dim utilService As New UtilService
             ' Years are processed oldest first.
-            anos.Sort(AnoLectivo.Columns.Ano, True)
-            For Each Anolectivo As AnoLectivo In anos
+            anos.Sort(InovarDal.DALIDENT.AnoLectivo.Columns.Ano, True)
+            For Each Anolectivo As InovarDal.DALIDENT.AnoLectivo In anos
                 ' The selected school is passed through so the year's data can be limited to it.
                 Dim dt As DataTable = DadosAno(Anolectivo.Ano, Fk_EscolaSelecionaParaGraficos)
 

@@ -31,6 +31,21 @@ Namespace EnsinoBasico
         End Function
 
         ''' <summary>
+        ''' A copy of the exams' table with the column colunaNivel added: the level of each row's exam
+        ''' (GetScoreByCallsAndDiscipline of its two calls, -1 when it has none).
+        ''' </summary>
+        Public Function GetScoreToDT(exames As DataTable, colunaFase1 As String, colunaFase2 As String, colunaNivel As String, nivelEnsino As Integer, anoLectivo As Integer,
+                                     colunaDisciplina As String, colunaExterno As String) As DataTable
+            Dim res As DataTable = exames.Copy()
+            res.Columns.Add(colunaNivel, GetType(Integer))
+            For Each row As DataRow In res.Rows
+                row(colunaNivel) = GetScoreByCallsAndDiscipline(row.Try(Of String)(colunaFase1, ""), row.Try(Of String)(colunaFase2, ""), nivelEnsino, anoLectivo,
+                                                                row.Try(colunaDisciplina, 0), row.Try(colunaExterno, False))
+            Next
+            Return res
+        End Function
+
+        ''' <summary>
         ''' The final mark of the subject. A student exempt from exams (CEI, alternative curriculum, PIEF, or with special
         ''' needs and not admitted to exams) keeps the third-term mark; an external student takes the exam's level; the
         ''' others round 0.7 CI + 0.3 CE, or keep CI when they have no exam. -1 when there is no mark to give.
