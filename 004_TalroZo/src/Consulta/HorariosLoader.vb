@@ -22,7 +22,7 @@ Public Class HorariosLoader
 
         Dim lsHorarios = BriteRix.DAL.HorariosService.DaHorarioTurmaEntreDatas(idTurma, datasMin, datasMax, New BriteRix.DAL.TurmaWebService().GetAnoLetivoTurma(idTurma), BriteRix.DAL.UtilService.GetSumariosPorHoraInicioFim())
 
-        For Each d As BriteRix.DAL.HorariosService.HorarioGalmelioAlunos In lsHorarios
+        For Each d As BriteRix.DAL.HorariosService.HorarioInovarAlunos In lsHorarios
             'String do Title
             Dim title As String = d.Disciplina & "(" & d.Sala & ")" & vbNewLine & d.Professor
 

@@ -307,7 +307,7 @@ Partial Public Class PessoalMunicipiosService
         'Todos os ID que identificam as faltas de ferias
         Dim faltasStr As String = "(56, 44, 62, " & idFaltaF94 & ")"
 
-        Dim tabelasGerais As New TalroZo.TabelasGeraisService
+        Dim tabelasGerais As New TalroZo.Pessoal.TabelasGeraisService
         Dim feriados = tabelasGerais.GetListaFeriados(AnoCivil)
 
         Dim strSql As String = DB.Select(GalmelioDal.DALPESSOAL.Pessoal.Columns.Pk_Pessoal, "CAST(" & GalmelioDal.DALPESSOAL.Pessoal.Columns.Cf & " AS INT) AS CF ", GalmelioDal.DALPESSOAL.Pessoal.Columns.Nome, FaltasFuncionario.Columns.Data_Falta, "MONTH(" & FaltasFuncionario.Columns.Data_Falta & ") AS Mes", "DAY(" & FaltasFuncionario.Columns.Data_Falta & ") AS Dia", FaltasFuncionario.Columns.MeioDia, FaltasFuncionario.Columns.Horas, GalmelioDal.DALPESSOAL.Pessoal.Columns.NumeroFuncionarioMunicipio).From(FaltasFuncionario.Schema).InnerJoin(GalmelioDal.DALPESSOAL.Pessoal.Pk_PessoalColumn, FaltasFuncionario.Id_FuncionarioColumn).BuildSqlStatement
@@ -354,7 +354,7 @@ Partial Public Class PessoalMunicipiosService
 
                     'Antes de ver se as faltas são seguidas, verificar se não existem Sábados e Domingos 
                     'Caso seja um feriado também não será contabilizado como falta
-                    If feriados.Where(Function(x) x.Ano = dataAuxiliar.Year And x.Mes = dataAuxiliar.Month And x.Dia = dataAuxiliar.Day).Count > 0 Then
+                    If feriados.Where(Function(x) x._DataFeriadoDate = dataAuxiliar).Count > 0 Then
                         'Feriados não vão ser considerados como falta
                     Else
 

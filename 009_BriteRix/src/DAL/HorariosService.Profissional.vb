@@ -26,6 +26,8 @@ Partial Public Class HorariosService
         Public Property FK_OfertaCurricular As Integer
         Public Property Ano As String
         Public Property FK_TempoLetivo As Integer
+        ''' <summary>The teacher's short name (P_Professor.NomeReduzido), "" without a teacher.</summary>
+        Public Property Professor As String
     End Class
 
     ''' <summary>
@@ -91,7 +93,7 @@ Partial Public Class HorariosService
             "hd." & HorarioData.Columns.HoraInicio & " AS HoraCelulaInicio, hd." & HorarioData.Columns.HoraTermo & " AS HoraCelulaTermo, " &
             "tl." & AnoLectivoTempoLectivo.Columns.HoraInicio & " AS HoraTempoInicio, tl." & AnoLectivoTempoLectivo.Columns.HoraTermo & " AS HoraTempoTermo, " &
             "ISNULL(tl." & AnoLectivoTempoLectivo.Columns.Pk_AnoLectivoTempoLectivo & ", 0) AS FK_TempoLetivo, " &
-            "ISNULL(ot." & OfertaTurno.Columns.Numero & ", 0) AS NumeroTurno, ISNULL(hp." & HorarioProfessore.Columns.Fk_Professor & ", 0) AS FK_Professor, " &
+            "ISNULL(ot." & OfertaTurno.Columns.Numero & ", 0) AS NumeroTurno, ISNULL(hp." & HorarioProfessore.Columns.Fk_Professor & ", 0) AS FK_Professor, p." & Professor.Columns.NomeReduzido & " AS Professor, " &
             "hd." & HorarioData.Columns.Fk_Turma & " AS FK_Turma, ISNULL(mc." & MatrizCurricular.Columns.Fk_Disciplina & ", 0) AS FK_Disciplina, " &
             "ISNULL(mc." & MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar & ", 0) AS FK_GrupoOpcaoDisciplinar, ISNULL(hd." & HorarioData.Columns.Fk_Sala & ", 0) AS FK_Sala, " &
             "d." & Disciplina.Columns.Sigla & " AS Disciplina, s." & Sala.Columns.Abreviatura & " AS Sala, ISNULL(hd." & HorarioData.Columns.Fk_OfertaTurno & ", 0) AS FK_Turno, " &
@@ -99,6 +101,7 @@ Partial Public Class HorariosService
             "FROM " & Tables.HorarioData & " hd " &
             "INNER JOIN " & Tables.Turma & " t ON t." & Turma.Columns.Pk_Turma & " = hd." & HorarioData.Columns.Fk_Turma & " " &
             If(soComProfessor, "INNER", "LEFT") & " JOIN " & Tables.HorarioProfessore & " hp ON hp." & HorarioProfessore.Columns.Fk_HorarioDatas & " = hd." & HorarioData.Columns.Pk_HorarioDatas & " " &
+            "LEFT JOIN " & Tables.Professor & " p ON p." & Professor.Columns.Pk_Professor & " = hp." & HorarioProfessore.Columns.Fk_Professor & " " &
             "LEFT JOIN " & Tables.OfertaTurno & " ot ON ot." & OfertaTurno.Columns.Pk_OfertaTurno & " = hd." & HorarioData.Columns.Fk_OfertaTurno & " " &
             "LEFT JOIN " & Tables.OfertaCurricular & " oc ON oc." & OfertaCurricular.Columns.Pk_OfertaCurricular & " = hd." & HorarioData.Columns.Fk_OfertaCurricular & " " &
             "LEFT JOIN " & Tables.DistribuicaoCurricular & " dc ON dc." & DistribuicaoCurricular.Columns.Pk_DistribuicaoCurricular & " = oc." & OfertaCurricular.Columns.Fk_DistribuicaoCurricular & " " &
@@ -119,7 +122,7 @@ Partial Public Class HorariosService
                 .PKHorario = CInt(r("PKHorario")), .Dia = CDate(r("Dia")), .NumeroTurno = CInt(r("NumeroTurno")),
                 .FK_Professor = CInt(r("FK_Professor")), .FK_Turma = CInt(r("FK_Turma")), .FK_Disciplina = CInt(r("FK_Disciplina")),
                 .FK_GrupoOpcaoDisciplinar = CInt(r("FK_GrupoOpcaoDisciplinar")), .FK_Sala = CInt(r("FK_Sala")),
-                .Disciplina = If(IsDBNull(r("Disciplina")), "", CStr(r("Disciplina"))), .Sala = If(IsDBNull(r("Sala")), "", CStr(r("Sala"))),
+                .Disciplina = If(IsDBNull(r("Disciplina")), "", CStr(r("Disciplina"))), .Sala = If(IsDBNull(r("Sala")), "", CStr(r("Sala"))), .Professor = If(IsDBNull(r("Professor")), "", CStr(r("Professor"))),
                 .FK_Turno = CInt(r("FK_Turno")), .FK_OfertaCurricular = CInt(r("FK_OfertaCurricular")),
                 .Ano = If(IsDBNull(r("Ano")), "", CStr(r("Ano"))), .FK_TempoLetivo = CInt(r("FK_TempoLetivo"))}
             Dim inicio = If(SumariosPorHoraInicioFim, r("HoraCelulaInicio"), r("HoraTempoInicio"))
