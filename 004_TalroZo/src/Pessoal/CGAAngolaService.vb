@@ -32,7 +32,7 @@ Public Class CGAAngolaService
 
         'BUSCAR A TODOS OS VENCIMENTOS COM DESCONTOS E SUBSIDIOS DE CGA PARA A FF111
         Dim SqlPessoal111 As String
-        SqlPessoal111 = GalmelioDal.DALGESTREC.DB.Select(
+        SqlPessoal111 = DALGESTREC.DB.Select(
                         GalmelioDal.DALPESSOAL.Vencimento.Columns.Pk_Vencimento, GalmelioDal.DALPESSOAL.Vencimento.Columns.Fk_Pessoal, GalmelioDal.DALPESSOAL.Vencimento.Columns.FonteFinanciamento, GalmelioDal.DALPESSOAL.Pessoal.Columns.Numproc,
                         GalmelioDal.DALPESSOAL.Pessoal.NomeColumn.QualifiedName,
                         GalmelioDal.DALPESSOAL.VencimentosDesconto.Taxa_PtColumn.QualifiedName & " As EntidadePatronalCGA ",
@@ -54,7 +54,7 @@ Public Class CGAAngolaService
 
         'BUSCAR A TODOS OS VENCIMENTOS COM DESCONTOS E SUBSIDIOS DE CGA PARA A FF242
         Dim SqlPessoal242 As String
-        SqlPessoal242 = GalmelioDal.DALGESTREC.DB.Select(
+        SqlPessoal242 = DALGESTREC.DB.Select(
                         GalmelioDal.DALPESSOAL.Vencimento.Columns.Pk_Vencimento, GalmelioDal.DALPESSOAL.Vencimento.Columns.Fk_Pessoal, GalmelioDal.DALPESSOAL.Vencimento.Columns.FonteFinanciamento, GalmelioDal.DALPESSOAL.Pessoal.Columns.Numproc,
                         GalmelioDal.DALPESSOAL.Pessoal.NomeColumn.QualifiedName,
                         GalmelioDal.DALPESSOAL.VencimentosDesconto.Taxa_PtColumn.QualifiedName & " As EntidadePatronalCGA ",
@@ -71,7 +71,7 @@ Public Class CGAAngolaService
 
         'BUSCAR A TODOS OS VENCIMENTOS COM DESCONTOS E SUBSIDIOS DE CGA PARA A FF123
         Dim SqlPessoal123 As String
-        SqlPessoal123 = GalmelioDal.DALGESTREC.DB.Select( _
+        SqlPessoal123 = DALGESTREC.DB.Select( _
                         GalmelioDal.DALPESSOAL.Vencimento.Columns.Pk_Vencimento, GalmelioDal.DALPESSOAL.Vencimento.Columns.Fk_Pessoal, GalmelioDal.DALPESSOAL.Vencimento.Columns.FonteFinanciamento, GalmelioDal.DALPESSOAL.Pessoal.Columns.Numproc, _
                         GalmelioDal.DALPESSOAL.Pessoal.NomeColumn.QualifiedName, _
                         GalmelioDal.DALPESSOAL.VencimentosDesconto.Taxa_PtColumn.QualifiedName & " As EntidadePatronalCGA ", _
