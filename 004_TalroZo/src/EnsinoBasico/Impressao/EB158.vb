@@ -3,9 +3,10 @@ Imports InovarDal
 Namespace EnsinoBasico.Impressao
     ''' <summary>
     ''' The attendance of a pre-school or 1st-cycle class over a span of days: per pupil the days of
-    ''' presence (the class's summary days less the pupil's absence days), justified and unjustified
-    ''' absence days (disciplinary ones count as unjustified), and the class totals of the last
-    ''' listing in TotaisPresencas (Tpresencas, T_FJ, T_FI).
+    ''' presence (the class's summary days less the pupil's absence days, never below 0, as
+    ''' DTOPDAFaltasAluno.AulasAssistidas counts them), justified and unjustified absence days
+    ''' (disciplinary ones count as unjustified), and the class totals of the last listing in
+    ''' TotaisPresencas (Tpresencas, T_FJ, T_FI).
     ''' </summary>
     Public Class EB158
 
