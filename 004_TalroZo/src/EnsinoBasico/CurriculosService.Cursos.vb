@@ -47,6 +47,22 @@ Namespace EnsinoBasico
             Return New DALENSINOBASICO.Curso(idCurso).Codigo_Interno
         End Function
 
+        ''' <summary>
+        ''' The key and name of the course with this internal code, the official one (the template a school's copy is made
+        ''' from) or the school's own; (0, "") when there is none.
+        ''' </summary>
+        Public Function Get_PKCursoENomeFromCodigoInterno(codigoInterno As Integer, oficial As Boolean) As Tuple(Of Integer, String)
+            Dim dt = DALENSINOBASICO.DB.Select("TOP 1 " & DALENSINOBASICO.Curso.Pk_CursoColumn.QualifiedName & " Pk_Curso",
+                                               DALENSINOBASICO.Curso.NomeColumn.QualifiedName & " Nome") _
+                     .From(DALENSINOBASICO.Curso.Schema) _
+                     .Where(DALENSINOBASICO.Curso.Columns.Codigo_Interno).IsEqualTo(codigoInterno) _
+                     .And(DALENSINOBASICO.Curso.Columns.CursoOficial).IsEqualTo(oficial) _
+                     .OrderAsc(DALENSINOBASICO.Curso.Pk_CursoColumn.QualifiedName) _
+                     .ExecuteDataSet().Tables(0)
+            If dt.Rows.Count = 0 Then Return Tuple.Create(0, "")
+            Return Tuple.Create(dt.Rows(0).Try("Pk_Curso", 0), dt.Rows(0).Try("Nome", ""))
+        End Function
+
         ''' <summary>The level of education (FK_NivelEnsino) of the course; 0 for an unknown course.</summary>
         Public Function DaIDNivelEnsinoPeloCurso(pkCurso As Integer) As Integer
             Return New DALENSINOBASICO.Curso(pkCurso).Fk_NivelEnsino

@@ -9,6 +9,9 @@ Namespace EnsinoBasico
     ''' </summary>
     Public Class ExamesService
 
+        ''' <summary>The marks the pautas print as an empty cell: -1, no mark.</summary>
+        Public Shared ReadOnly EMPTY As String() = {"-1"}
+
         ''' <summary>
         ''' The level (1 to 5) of an exam percentage: below 20 gives 1, below 50 gives 2, below 70 gives 3, below 90
         ''' gives 4, else 5.
@@ -28,6 +31,22 @@ Namespace EnsinoBasico
             Dim melhor = {Percentagem(notaExame1Fase), Percentagem(notaExame2Fase)}.Max()
             If melhor < 0 Then Return -1
             Return NivelDaPercentagem(melhor)
+        End Function
+
+        ''' <summary>
+        ''' A copy of the exams' table with a column colunaNivel: each row's exam level (GetScoreByCallsAndDiscipline of its
+        ''' two calls, subject and external flag; -1 without an exam).
+        ''' </summary>
+        Public Function GetScoreToDT(exames As DataTable, colunaExame1Fase As String, colunaExame2Fase As String, colunaNivel As String, nivelEnsino As Integer,
+                                     anoLectivo As Integer, colunaDisciplina As String, colunaExterno As String) As DataTable
+            Dim dt = exames.Copy()
+            dt.Columns.Add(colunaNivel, GetType(Integer))
+            For Each r As DataRow In dt.Rows
+                r(colunaNivel) = GetScoreByCallsAndDiscipline(Convert.ToString(r(colunaExame1Fase), Globalization.CultureInfo.InvariantCulture),
+                                                              Convert.ToString(r(colunaExame2Fase), Globalization.CultureInfo.InvariantCulture), nivelEnsino, anoLectivo,
+                                                              r.Try(colunaDisciplina, 0), r.Try(colunaExterno, False))
+            Next
+            Return dt
         End Function
 
         ''' <summary>
@@ -68,6 +87,27 @@ Namespace EnsinoBasico
                          .ExecuteScalar(Of String)()
             Return GetFinalScoreParaEncerramento(nota3P, notaExame1Fase, notaExame2Fase, acores, nivelEnsino, externo, anoLectivo, matricula.Cei, matricula.AlunoPIEF,
                                                  matricula.AlunoComNEE, matricula.CurriculoAlternativo, matricula.AdmitidoExameCasosEspeciais, fkDisciplina, matricula.Fk_Aluno)
+        End Function
+
+        ''' <summary>
+        ''' GetFinalScoreByMatricula for the enrolment line: its enrolment, the school year of the enrolment's class, and
+        ''' the subject and option group of the line's curricular offer.
+        ''' </summary>
+        Public Shared Function GetFinalScoreByLinhaMatricula(notaExame1Fase As String, notaExame2Fase As String, acores As Boolean, nivelEnsino As Integer, externo As Boolean,
+                                                             pkLinhaMatricula As Integer) As String
+            Dim linha As New DALENSINOBASICO.LinhaMatricula(pkLinhaMatricula)
+            Dim matriz = DALENSINOBASICO.DB.Select(DALENSINOBASICO.MatrizCurricular.Fk_DisciplinaColumn.QualifiedName & " Fk_Disciplina",
+                                                   DALENSINOBASICO.MatrizCurricular.Fk_GrupoOpcaoDisciplinarColumn.QualifiedName & " Fk_GrupoOpcaoDisciplinar") _
+                         .From(DALENSINOBASICO.OfertaTurno.Schema) _
+                         .InnerJoin(DALENSINOBASICO.OfertaCurricular.Pk_OfertaCurricularColumn, DALENSINOBASICO.OfertaTurno.Fk_OfertaCurricularColumn) _
+                         .InnerJoin(DALENSINOBASICO.MatrizCurricular.Pk_MatrizCurricularColumn, DALENSINOBASICO.OfertaCurricular.Fk_MatrizCurricularColumn) _
+                         .Where(DALENSINOBASICO.OfertaTurno.Columns.Pk_OfertaTurno).IsEqualTo(linha.Fk_OfertaTurno) _
+                         .ExecuteDataSet().Tables(0)
+            If matriz.Rows.Count = 0 Then Return "-1"
+            Dim matricula As New DALENSINOBASICO.Matricula(linha.Fk_Matricula)
+            Dim anoLectivo = New DALENSINOBASICO.Turma(matricula.Fk_Turma).AnoLectivo
+            Return GetFinalScoreByMatricula(notaExame1Fase, notaExame2Fase, acores, nivelEnsino, externo, anoLectivo, linha.Fk_Matricula,
+                                            matriz.Rows(0).Try("Fk_Disciplina", 0), matriz.Rows(0).Try("Fk_GrupoOpcaoDisciplinar", 0))
         End Function
 
         ''' <summary>

@@ -28,5 +28,30 @@ Public Class MatriculaService
         modulos.BatchSave(UtilService.BuildBySubSonic(user, ip, 50))
     End Sub
 
+    ''' <summary>
+    ''' Copies the module lines of one enrolment line to another, as the other grade copies do: each module the
+    ''' origin line has (and has not deleted) gets its status and status date in the target line, on the target's
+    ''' line of that module when there is one, else on a new line. Target modules with no origin stay as they are.
+    ''' </summary>
+    Public Sub GravarNotasDosModulosNoutraMatricula(fromPKLinhaMatricula As Integer, toPKLinhaMatricula As Integer)
+        Dim origem = New LinhaMatriculaModuloVocacionalCollection().Where(LinhaMatriculaModuloVocacional.Columns.Fk_LinhaMatricula, fromPKLinhaMatricula).Load()
+        Dim destino = New LinhaMatriculaModuloVocacionalCollection().Where(LinhaMatriculaModuloVocacional.Columns.Fk_LinhaMatricula, toPKLinhaMatricula).Load()
+        Dim gravar As New LinhaMatriculaModuloVocacionalCollection()
+        For Each modulo As LinhaMatriculaModuloVocacional In origem
+            If modulo.DeletedOnHasValue Then Continue For
+            Dim idModulo = modulo.Fk_MatrizModuloVocacional
+            Dim alvo = destino.FirstOrDefault(Function(x) x.Fk_MatrizModuloVocacional = idModulo AndAlso Not x.DeletedOnHasValue)
+            If alvo Is Nothing Then alvo = New LinhaMatriculaModuloVocacional() With {.Fk_LinhaMatricula = toPKLinhaMatricula, .Fk_MatrizModuloVocacional = idModulo}
+            alvo.Fk_Situacao = modulo.Fk_Situacao
+            If modulo.DataSituacaoHasValue Then
+                alvo.DataSituacao = modulo.DataSituacao
+            Else
+                alvo.DataSituacaoHasValue = False
+            End If
+            gravar.Add(alvo)
+        Next
+        gravar.BatchSave()
+    End Sub
+
 End Class
 End Namespace
