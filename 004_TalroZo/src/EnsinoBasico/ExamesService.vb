@@ -34,19 +34,18 @@ Namespace EnsinoBasico
         End Function
 
         ''' <summary>
-        ''' A copy of the exams' table with a column colunaNivel: each row's exam level (GetScoreByCallsAndDiscipline of its
-        ''' two calls, subject and external flag; -1 without an exam).
+        ''' A copy of the exams' table with the column colunaNivel added: the level of each row's exam
+        ''' (GetScoreByCallsAndDiscipline of its two calls, -1 when it has none).
         ''' </summary>
-        Public Function GetScoreToDT(exames As DataTable, colunaExame1Fase As String, colunaExame2Fase As String, colunaNivel As String, nivelEnsino As Integer,
-                                     anoLectivo As Integer, colunaDisciplina As String, colunaExterno As String) As DataTable
-            Dim dt = exames.Copy()
-            dt.Columns.Add(colunaNivel, GetType(Integer))
-            For Each r As DataRow In dt.Rows
-                r(colunaNivel) = GetScoreByCallsAndDiscipline(Convert.ToString(r(colunaExame1Fase), Globalization.CultureInfo.InvariantCulture),
-                                                              Convert.ToString(r(colunaExame2Fase), Globalization.CultureInfo.InvariantCulture), nivelEnsino, anoLectivo,
-                                                              r.Try(colunaDisciplina, 0), r.Try(colunaExterno, False))
+        Public Function GetScoreToDT(exames As DataTable, colunaFase1 As String, colunaFase2 As String, colunaNivel As String, nivelEnsino As Integer, anoLectivo As Integer,
+                                     colunaDisciplina As String, colunaExterno As String) As DataTable
+            Dim res As DataTable = exames.Copy()
+            res.Columns.Add(colunaNivel, GetType(Integer))
+            For Each row As DataRow In res.Rows
+                row(colunaNivel) = GetScoreByCallsAndDiscipline(row.Try(Of String)(colunaFase1, ""), row.Try(Of String)(colunaFase2, ""), nivelEnsino, anoLectivo,
+                                                                row.Try(colunaDisciplina, 0), row.Try(colunaExterno, False))
             Next
-            Return dt
+            Return res
         End Function
 
         ''' <summary>

@@ -26,7 +26,7 @@ Partial Public Class HorariosService
         Public Property FK_OfertaCurricular As Integer
         Public Property Ano As String
         Public Property FK_TempoLetivo As Integer
-        ''' <summary>The name of the teacher (P_Professor.Nome); empty without one.</summary>
+        ''' <summary>The teacher's short name (P_Professor.NomeReduzido), "" without a teacher.</summary>
         Public Property Professor As String
     End Class
 
@@ -116,11 +116,11 @@ Partial Public Class HorariosService
             "hd." & HorarioData.Columns.HoraInicio & " AS HoraCelulaInicio, hd." & HorarioData.Columns.HoraTermo & " AS HoraCelulaTermo, " &
             "tl." & AnoLectivoTempoLectivo.Columns.HoraInicio & " AS HoraTempoInicio, tl." & AnoLectivoTempoLectivo.Columns.HoraTermo & " AS HoraTempoTermo, " &
             "ISNULL(tl." & AnoLectivoTempoLectivo.Columns.Pk_AnoLectivoTempoLectivo & ", 0) AS FK_TempoLetivo, " &
-            "ISNULL(ot." & OfertaTurno.Columns.Numero & ", 0) AS NumeroTurno, ISNULL(hp." & HorarioProfessore.Columns.Fk_Professor & ", 0) AS FK_Professor, " &
+            "ISNULL(ot." & OfertaTurno.Columns.Numero & ", 0) AS NumeroTurno, ISNULL(hp." & HorarioProfessore.Columns.Fk_Professor & ", 0) AS FK_Professor, p." & Professor.Columns.NomeReduzido & " AS Professor, " &
             "hd." & HorarioData.Columns.Fk_Turma & " AS FK_Turma, ISNULL(mc." & MatrizCurricular.Columns.Fk_Disciplina & ", 0) AS FK_Disciplina, " &
             "ISNULL(mc." & MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar & ", 0) AS FK_GrupoOpcaoDisciplinar, ISNULL(hd." & HorarioData.Columns.Fk_Sala & ", 0) AS FK_Sala, " &
             "d." & Disciplina.Columns.Sigla & " AS Disciplina, s." & Sala.Columns.Abreviatura & " AS Sala, ISNULL(hd." & HorarioData.Columns.Fk_OfertaTurno & ", 0) AS FK_Turno, " &
-            "ISNULL(hd." & HorarioData.Columns.Fk_OfertaCurricular & ", 0) AS FK_OfertaCurricular, dc." & DistribuicaoCurricular.Columns.Ano & " AS Ano, p." & Professor.Columns.Nome & " AS Professor " &
+            "ISNULL(hd." & HorarioData.Columns.Fk_OfertaCurricular & ", 0) AS FK_OfertaCurricular, dc." & DistribuicaoCurricular.Columns.Ano & " AS Ano " &
             "FROM " & Tables.HorarioData & " hd " &
             "INNER JOIN " & Tables.Turma & " t ON t." & Turma.Columns.Pk_Turma & " = hd." & HorarioData.Columns.Fk_Turma & " " &
             If(soComProfessor, "INNER", "LEFT") & " JOIN " & Tables.HorarioProfessore & " hp ON hp." & HorarioProfessore.Columns.Fk_HorarioDatas & " = hd." & HorarioData.Columns.Pk_HorarioDatas & " " &
@@ -145,10 +145,9 @@ Partial Public Class HorariosService
                 .PKHorario = CInt(r("PKHorario")), .Dia = CDate(r("Dia")), .NumeroTurno = CInt(r("NumeroTurno")),
                 .FK_Professor = CInt(r("FK_Professor")), .FK_Turma = CInt(r("FK_Turma")), .FK_Disciplina = CInt(r("FK_Disciplina")),
                 .FK_GrupoOpcaoDisciplinar = CInt(r("FK_GrupoOpcaoDisciplinar")), .FK_Sala = CInt(r("FK_Sala")),
-                .Disciplina = If(IsDBNull(r("Disciplina")), "", CStr(r("Disciplina"))), .Sala = If(IsDBNull(r("Sala")), "", CStr(r("Sala"))),
+                .Disciplina = If(IsDBNull(r("Disciplina")), "", CStr(r("Disciplina"))), .Sala = If(IsDBNull(r("Sala")), "", CStr(r("Sala"))), .Professor = If(IsDBNull(r("Professor")), "", CStr(r("Professor"))),
                 .FK_Turno = CInt(r("FK_Turno")), .FK_OfertaCurricular = CInt(r("FK_OfertaCurricular")),
-                .Ano = If(IsDBNull(r("Ano")), "", CStr(r("Ano"))), .FK_TempoLetivo = CInt(r("FK_TempoLetivo")),
-                .Professor = If(IsDBNull(r("Professor")), "", CStr(r("Professor")))}
+                .Ano = If(IsDBNull(r("Ano")), "", CStr(r("Ano"))), .FK_TempoLetivo = CInt(r("FK_TempoLetivo"))}
             Dim inicio = If(SumariosPorHoraInicioFim, r("HoraCelulaInicio"), r("HoraTempoInicio"))
             Dim termo = If(SumariosPorHoraInicioFim, r("HoraCelulaTermo"), r("HoraTempoTermo"))
             h.HoraInicio = If(IsDBNull(inicio), "", CStr(inicio))
