@@ -28,6 +28,9 @@ Partial Public Class HorariosService
         Public Property FK_TempoLetivo As Integer
         ''' <summary>The teacher's short name (P_Professor.NomeReduzido), "" without a teacher.</summary>
         Public Property Professor As String
+        ''' <summary>The class's designation and the subject's full name.</summary>
+        Public Property Turma As String
+        Public Property DisciplinaExtenso As String
     End Class
 
     ''' <summary>
@@ -38,6 +41,20 @@ Partial Public Class HorariosService
         Dim filtro = "hd." & HorarioData.Columns.Fk_Turma & " = @Turma AND hd." & HorarioData.Columns.Data & " BETWEEN @Inicio AND @Termo"
         Dim qc = ComandoHorario(filtro, "@AnoLetivo", False)
         qc.AddParameter("@Turma", pkTurma, DbType.Int32)
+        qc.AddParameter("@Inicio", dataInicio.Date, DbType.DateTime)
+        qc.AddParameter("@Termo", dataTermo.Date, DbType.DateTime)
+        qc.AddParameter("@AnoLetivo", anoLetivo, DbType.Int32)
+        Return LeHorario(qc, SumariosPorHoraInicioFim)
+    End Function
+
+    ''' <summary>
+    ''' The cells a teacher gives (H_HorarioProfessores) between two dates (both included), with the times as
+    ''' DaHorarioTurmaEntreDatas gives them.
+    ''' </summary>
+    Public Shared Function DaHorarioProfessorEntreDatas(pkProfessor As Integer, dataInicio As Date, dataTermo As Date, anoLetivo As Integer, SumariosPorHoraInicioFim As Boolean) As List(Of HorarioInovarAlunos)
+        Dim filtro = "hp." & HorarioProfessore.Columns.Fk_Professor & " = @Professor AND hd." & HorarioData.Columns.Data & " BETWEEN @Inicio AND @Termo"
+        Dim qc = ComandoHorario(filtro, "@AnoLetivo", True)
+        qc.AddParameter("@Professor", pkProfessor, DbType.Int32)
         qc.AddParameter("@Inicio", dataInicio.Date, DbType.DateTime)
         qc.AddParameter("@Termo", dataTermo.Date, DbType.DateTime)
         qc.AddParameter("@AnoLetivo", anoLetivo, DbType.Int32)
@@ -120,7 +137,8 @@ Partial Public Class HorariosService
             "hd." & HorarioData.Columns.Fk_Turma & " AS FK_Turma, ISNULL(mc." & MatrizCurricular.Columns.Fk_Disciplina & ", 0) AS FK_Disciplina, " &
             "ISNULL(mc." & MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar & ", 0) AS FK_GrupoOpcaoDisciplinar, ISNULL(hd." & HorarioData.Columns.Fk_Sala & ", 0) AS FK_Sala, " &
             "d." & Disciplina.Columns.Sigla & " AS Disciplina, s." & Sala.Columns.Abreviatura & " AS Sala, ISNULL(hd." & HorarioData.Columns.Fk_OfertaTurno & ", 0) AS FK_Turno, " &
-            "ISNULL(hd." & HorarioData.Columns.Fk_OfertaCurricular & ", 0) AS FK_OfertaCurricular, dc." & DistribuicaoCurricular.Columns.Ano & " AS Ano " &
+            "ISNULL(hd." & HorarioData.Columns.Fk_OfertaCurricular & ", 0) AS FK_OfertaCurricular, dc." & DistribuicaoCurricular.Columns.Ano & " AS Ano, " &
+            "t." & Turma.Columns.Designacao & " AS Turma, d." & Disciplina.Columns.NomeExtenso & " AS DisciplinaExtenso " &
             "FROM " & Tables.HorarioData & " hd " &
             "INNER JOIN " & Tables.Turma & " t ON t." & Turma.Columns.Pk_Turma & " = hd." & HorarioData.Columns.Fk_Turma & " " &
             If(soComProfessor, "INNER", "LEFT") & " JOIN " & Tables.HorarioProfessore & " hp ON hp." & HorarioProfessore.Columns.Fk_HorarioDatas & " = hd." & HorarioData.Columns.Pk_HorarioDatas & " " &
@@ -147,7 +165,9 @@ Partial Public Class HorariosService
                 .FK_GrupoOpcaoDisciplinar = CInt(r("FK_GrupoOpcaoDisciplinar")), .FK_Sala = CInt(r("FK_Sala")),
                 .Disciplina = If(IsDBNull(r("Disciplina")), "", CStr(r("Disciplina"))), .Sala = If(IsDBNull(r("Sala")), "", CStr(r("Sala"))), .Professor = If(IsDBNull(r("Professor")), "", CStr(r("Professor"))),
                 .FK_Turno = CInt(r("FK_Turno")), .FK_OfertaCurricular = CInt(r("FK_OfertaCurricular")),
-                .Ano = If(IsDBNull(r("Ano")), "", CStr(r("Ano"))), .FK_TempoLetivo = CInt(r("FK_TempoLetivo"))}
+                .Ano = If(IsDBNull(r("Ano")), "", CStr(r("Ano"))), .FK_TempoLetivo = CInt(r("FK_TempoLetivo")),
+                .Turma = If(IsDBNull(r("Turma")), "", CStr(r("Turma"))),
+                .DisciplinaExtenso = If(IsDBNull(r("DisciplinaExtenso")), "", CStr(r("DisciplinaExtenso")))}
             Dim inicio = If(SumariosPorHoraInicioFim, r("HoraCelulaInicio"), r("HoraTempoInicio"))
             Dim termo = If(SumariosPorHoraInicioFim, r("HoraCelulaTermo"), r("HoraTempoTermo"))
             h.HoraInicio = If(IsDBNull(inicio), "", CStr(inicio))
