@@ -38,6 +38,15 @@ Namespace GLOBAL_
             Return res
         End Function
 
+        ''' <summary>
+        ''' The class director of the class: of the professional data for AppItem.Profissional, else of the regular
+        ''' data; 0 when the class has none or is not found.
+        ''' </summary>
+        Public Shared Function GetIdDirectorTurma(aplicacao As MilaLia.Core.Shared.AppItem, idTurma As Integer) As Integer
+            Dim dto = GetProfessoresDTSecretariosByIdsTurmas(aplicacao = MilaLia.Core.Shared.AppItem.Profissional, {idTurma}).FirstOrDefault()
+            Return If(dto Is Nothing, 0, dto.diretorTurmaId)
+        End Function
+
         Private Shared Function NomesProfessoresProfissional(pks As List(Of Integer)) As Dictionary(Of Integer, String)
             Dim res As New Dictionary(Of Integer, String)
             If pks.Count = 0 Then Return res
