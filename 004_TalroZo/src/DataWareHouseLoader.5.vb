@@ -10,6 +10,8 @@ Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.DALDTOs
 Imports System.Threading.Tasks.Parallel
 Imports TalroZo.DataWareHouseV2
+Imports PrevistasDadasHelper = TalroZo.DataWareHouseV2.DataWareHouseLoaderV2.PrevistasDadasHelper
+Imports TurmaMomentoSlot = TalroZo.DataWareHouseV2.DataWareHouseLoaderV2.TurmaMomentoSlot
 Partial Public Class DataWareHouseLoader
 
     ''' <summary>

@@ -1,4 +1,5 @@
 Imports TalroZo.DataWareHouseV2
+Imports DisciplinaTurmaRow = TalroZo.DataWareHouseV2.DataWareHouseLoaderV2.DisciplinaTurmaRow
 Imports DW
 Imports DW.Entities
 Imports MilaLia.Core.Extensions.Collections

@@ -5,6 +5,10 @@ Imports ServiceStack.OrmLite
 Imports ServiceStack.OrmLite.SqlServer
 Imports MilaLia.Core.Extensions
 Imports InovarDal.DALIDENT
+Imports MilaLia.Core.Extensions.Collections
+Imports F_Mae = TalroZo.BELVONO.V1.F_Mae
+Imports F_Pai = TalroZo.BELVONO.V1.F_Pai
+Imports F_EncarregadoEducacao = TalroZo.BELVONO.V1.F_EncarregadoEducacao
 
 Imports InovarDal.DALIDENT.DB.QueryExtensions
 Imports InovarDal.DALELEITOR.DB.QueryExtensions

@@ -1093,17 +1093,17 @@ Public Class CentralCandidaturasService
 		End If
 
 		''adiciona as disciplinas
-		Dim temEMR = New MatriculaService().VerificarMatriculaTemMoral(pkMAtricula)
+		Dim temEMR = New EnsinoBasico.MatriculaService().VerificarMatriculaTemMoral(pkMAtricula)
 		If temEMR Then
 			linhaCandidatura.DisciplinasDesejadas.Add("Educação Moral e Religiosa")
 		End If
 
 		' adiciona lingua estrangeira
-		Dim dLinguasEstrageiras As Dictionary(Of String, MatriculaService.LinguaEstrangeira) = New MatriculaService().GetLinguasEstrangeiras(pkMAtricula)
+		Dim dLinguasEstrageiras As Dictionary(Of String, EnsinoBasico.MatriculaService.LinguaEstrangeira) = New EnsinoBasico.MatriculaService().GetLinguasEstrangeiras(pkMAtricula)
 		' The second foreign language is added only when more than one language is returned. In
 		' that case the "LEII" key must exist, or the indexer throws.
 		If dLinguasEstrageiras.Count > 1 Then
-			Dim leII As MatriculaService.LinguaEstrangeira = dLinguasEstrageiras("LEII")
+			Dim leII As EnsinoBasico.MatriculaService.LinguaEstrangeira = dLinguasEstrageiras("LEII")
 			linhaCandidatura.DisciplinasDesejadas.Add(leII.Disciplina)
 		End If
 
@@ -1602,7 +1602,7 @@ Public Class CentralCandidaturasService
         apagaCandidatura.AnoLetivo = anoLetivo
         apagaCandidatura.CodigoAgrupamento = codigoAgrupamento
         apagaCandidatura.Processo = numeroProcesso
-        apagaCandidatura.LoginInovar = loginInovar
+        apagaCandidatura.LoginGalmelio = loginInovar
 		Dim client As RestClient = New RestClient(SharedFunctions.GetUrlCentral() & "/api/candidaturas/ApagaCandidaturaDaEscola")
         Dim request As RestRequest = New RestRequest(Method.POST)
         Dim requestJSON = apagaCandidatura.ToJson()

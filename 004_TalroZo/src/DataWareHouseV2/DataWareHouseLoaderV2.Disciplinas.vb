@@ -270,7 +270,7 @@ or (t.Inicio < @P1DataInicio and t.Fim > @P3DataFim)", DALEducacaoFormacaoAdulto
 
 #End Region
 
-    Private Class DisciplinaTurmaRow
+    Friend Class DisciplinaTurmaRow
         Public Property Pk_Turma As Integer
         Public Property Pk_Disciplina As Integer
         Public Property NomeExtenso As String
@@ -285,7 +285,7 @@ or (t.Inicio < @P1DataInicio and t.Fim > @P3DataFim)", DALEducacaoFormacaoAdulto
         Public Property Nome As String
     End Class
 
-    Private Class TurmaMomentoSlot
+    Friend Class TurmaMomentoSlot
         Public Property IdTurma As Integer
         Public Property PeriodoKey As Integer
         Public Property PeriodoEnum As PeriodsEnum
@@ -303,7 +303,7 @@ or (t.Inicio < @P1DataInicio and t.Fim > @P3DataFim)", DALEducacaoFormacaoAdulto
         End Property
     End Class
 
-    Private Class PrevistasDadasHelper
+    Friend Class PrevistasDadasHelper
         Public Property Fk_Disciplina As Integer
         Public Property NomeExtenso As String
         Public Property Pk_Turma As Integer

@@ -68,9 +68,9 @@ Namespace ExportacaoEstatisticas
                 ' came from. A level with no students has no key, which is why every lookup below
                 ' falls back to 0.
                 Dim CEIsPorCurso = (From curNum In alunos.Values
-                                    Select curNum).SelectMany(Function(x) x).GroupBy(Function(x) x.Nivel).ToDictionary(Function(x) x.Key, Function(y) y.Count(Function(t) t.Matricula.CEI))
+                                    Select curNum).SelectMany(Function(x) x).GroupBy(Function(x) x.Nivel).ToDictionary(Function(x) x.Key, Function(y) y.Count(Function(a) a.Matricula.CEI))
                 Dim RedutoresPorCurso = (From curNum In alunos.Values
-                                            Select curNum).SelectMany(Function(x) x).GroupBy(Function(x) x.Nivel).ToDictionary(Function(x) x.Key, Function(y) y.Count(Function(t) t.Matricula.ReduzTurma))
+                                            Select curNum).SelectMany(Function(x) x).GroupBy(Function(x) x.Nivel).ToDictionary(Function(x) x.Key, Function(y) y.Count(Function(a) a.Matricula.ReduzTurma))
 
                 ' Distinct on ID counts a teacher who teaches classes of several levels only once.
                 Dim totalProfessores = (From curNum In professores.Values
