@@ -16,24 +16,24 @@ Public Class DataLoader
     ''' Greedy patterns: each removes from the first opening mark to the last matching closing mark.
     ''' </summary>
     Private Const REGEX_PARENTESES As String = "(\[.*\])|("".*"")|('.*')|(\(.*\))"
-    Private _cursoOutrasOfertas As New D_Curso() With {.IdCurso = 0, .Curso = "Outras ofertas", .Ordem = 0}
+    Private _cursoOutrasOfertas As New V2.Entidades.D_Curso() With {.IdCurso = 0, .Curso = "Outras ofertas", .Ordem = 0}
 
-    Private _escolas As Dictionary(Of String, D_Escola)
-    Private _cursos As New Dictionary(Of String, D_Curso)
-    Private _paises As Dictionary(Of String, D_Nacionalidade)
-    Private _freguesias As Dictionary(Of Integer, D_Freguesia)
-    Private _profissoes As Dictionary(Of String, D_ClasseProfissao)
+    Private _escolas As Dictionary(Of String, V2.Entidades.D_Escola)
+    Private _cursos As New Dictionary(Of String, V2.Entidades.D_Curso)
+    Private _paises As Dictionary(Of String, V2.Entidades.D_Nacionalidade)
+    Private _freguesias As Dictionary(Of Integer, V2.Entidades.D_Freguesia)
+    Private _profissoes As Dictionary(Of String, V2.Entidades.D_ClasseProfissao)
     Private _parentescos As Dictionary(Of String, Integer)
     Private _escaloesASE As Dictionary(Of String, Integer)
     Private _situacoes As Dictionary(Of DW.RegistrationSituationEnum, Integer)
-    Private _disciplinas As New Dictionary(Of String, D_Disciplina)
-    Private _avaliacoesQualitativas As New Dictionary(Of String, D_Avaliacao)
+    Private _disciplinas As New Dictionary(Of String, V2.Entidades.D_Disciplina)
+    Private _avaliacoesQualitativas As New Dictionary(Of String, V2.Entidades.D_Avaliacao)
 
-    Private _escolasGravar As New Dictionary(Of Integer, D_Escola)
-    Private _freguesiasGravar As New Dictionary(Of Integer, D_Freguesia)
-    Private _concelhosGravar As Dictionary(Of Integer, D_Concelho)
-    Private _disciplinasGravar As New List(Of D_Disciplina)
-    Private _cursosGravar As New List(Of D_Curso)
+    Private _escolasGravar As New Dictionary(Of Integer, V2.Entidades.D_Escola)
+    Private _freguesiasGravar As New Dictionary(Of Integer, V2.Entidades.D_Freguesia)
+    Private _concelhosGravar As Dictionary(Of Integer, V2.Entidades.D_Concelho)
+    Private _disciplinasGravar As New List(Of V2.Entidades.D_Disciplina)
+    Private _cursosGravar As New List(Of V2.Entidades.D_Curso)
 
     Private _docentesLoader As V2.DocentesLoader
 
@@ -62,9 +62,9 @@ Public Class DataLoader
         Return GetFinalData(anoLetivo, escola, nomeAgrupamento, inscricoes)
     End Function
 
-    Private Function GetRegistos(anoLetivo As Integer, isAzores As Boolean, nifEscola As String, codEscola As Integer, nomeAgrupamentoOuEscola As String, apenasInscricoes As Boolean) As List(Of F_Inscricao)
+    Private Function GetRegistos(anoLetivo As Integer, isAzores As Boolean, nifEscola As String, codEscola As Integer, nomeAgrupamentoOuEscola As String, apenasInscricoes As Boolean) As List(Of V2.Entidades.F_Inscricao)
 
-        Dim inscricoes As New List(Of F_Inscricao)
+        Dim inscricoes As New List(Of V2.Entidades.F_Inscricao)
         Dim wh = (New DataWareHouseV2.DataWareHouseLoaderV2(anoLetivo, isAzores, nifEscola, Nothing)).GetWareHouse(SubSistema.TemProfissional(False), False, False, False, False, False)
 
         ' With no warehouse no registrations are returned, though teachers are still loaded by the
@@ -110,7 +110,7 @@ Public Class DataLoader
                 For Each aluno In membros
                     contadorAlunosEsteTipoEnsino = contadorAlunosEsteTipoEnsino + 1
 
-                    Dim row As New F_Inscricao
+                    Dim row As New V2.Entidades.F_Inscricao
                     row.AnoLetivo = anoLetivo
                     row.Idade15Set = _utils.CalculaIdade(aluno.Nascimento, date1Set)
                     row.Idade31Dez = _utils.CalculaIdade(aluno.Nascimento, date31Dez)
@@ -191,8 +191,8 @@ Public Class DataLoader
                     row.EE.NIF = aluno.EncEdu.Nif
                     row.EE.DocIdent = aluno.EncEdu.DocIdent
 
-                    row.Avaliacoes = New List(Of F_Avaliacao)
-                    row.Ausencias = New List(Of F_Ausencia)
+                    row.Avaliacoes = New List(Of V2.Entidades.F_Avaliacao)
+                    row.Ausencias = New List(Of V2.Entidades.F_Ausencia)
 
                     ' Pre-school students, or any run limited to registrations, get empty grade
                     ' and absence lists.
@@ -219,7 +219,7 @@ Public Class DataLoader
                                     Dim aval = ToInt32(av.Classification)
                                     If IsAvaliacaoValid(av.Classification, aval, row.IdNivelNaTurma) Then
 
-                                        Dim rowAval = New F_Avaliacao
+                                        Dim rowAval = New V2.Entidades.F_Avaliacao
                                         rowAval.IdDisciplina = idDisc
                                         rowAval.IdMomento = idMomento
                                         rowAval.IdAvaliacao = GetIdAvaliacao(av.Classification, aval, row.IdNivelNaTurma)
@@ -231,7 +231,7 @@ Public Class DataLoader
                                 ' An absence row is added for each mapped period even when no
                                 ' absence falls inside it.
                                 If mapaMomentoAv.ContainsKey(momentoAval) Then
-                                    Dim rowAusencia = New F_Ausencia
+                                    Dim rowAusencia = New V2.Entidades.F_Ausencia
                                     rowAusencia.IdDisciplina = idDisc
                                     rowAusencia.IdMomento = idMomento
 
@@ -270,7 +270,7 @@ Public Class DataLoader
 
     End Function
 
-    Private Function GetFinalData(anoLetivo As Integer, codAgrup As Integer, nomeAgrup As String, inscricoes As IEnumerable(Of F_Inscricao)) As V2.Entidades.MainDados
+    Private Function GetFinalData(anoLetivo As Integer, codAgrup As Integer, nomeAgrup As String, inscricoes As IEnumerable(Of V2.Entidades.F_Inscricao)) As V2.Entidades.MainDados
 
         'resolver os idAgrupamento
         If (_escolasGravar.Any()) Then
@@ -283,7 +283,7 @@ Public Class DataLoader
 
         Dim m As New V2.Entidades.MainDados
         m.AnoLetivo = anoLetivo
-        m.Agrupamento = New D_Agrupamento With {.IdAgrupamento = codAgrup, .Agrupamento = nomeAgrup, .Ordem = codAgrup}
+        m.Agrupamento = New V2.Entidades.D_Agrupamento With {.IdAgrupamento = codAgrup, .Agrupamento = nomeAgrup, .Ordem = codAgrup}
         m.Inscricoes = inscricoes.ToList()
         m.Escolas = _escolasGravar.Values.ToList()
         m.Freguesias = _freguesiasGravar.Values.ToList()
@@ -420,12 +420,12 @@ Public Class DataLoader
     Private Function GetIdDisciplina(tipoEnsino As Integer, nome As String, sigla As String) As Integer
         ' The key is built from the name alone, so subjects sharing a name share one id whatever
         ' their sigla or teaching type. The sigla stored is the one from the first occurrence.
-        Dim key = D_Disciplina.BuildKey(nome)
+        Dim key = V2.Entidades.D_Disciplina.BuildKey(nome)
         If Not _disciplinas.ContainsKey(key) Then
             ' New ids are the current maximum plus one, starting at 1. For example, with ids 1 and
             ' 2 present, the next subject gets 3.
             Dim id = If(Not _disciplinas.Any(), 1, _disciplinas.Values.Max(Function(x) x.IdDisciplina) + 1)
-            Dim d = New D_Disciplina With {.IdDisciplina = id, .Disciplina = nome, .Sigla = sigla, .Ordem = id}
+            Dim d = New V2.Entidades.D_Disciplina With {.IdDisciplina = id, .Disciplina = nome, .Sigla = sigla, .Ordem = id}
             _disciplinas(key) = d
             _disciplinasGravar.Add(d)
         End If
@@ -450,7 +450,7 @@ Public Class DataLoader
             ' Same max+1 numbering as subjects. "Outras ofertas" keeps id 0 and is never stored in
             ' _cursos, so the two never collide, and it never appears in the output course list.
             Dim id = If(Not _cursos.Any(), 1, _cursos.Values.Max(Function(x) x.IdCurso) + 1)
-            Dim c = New D_Curso With {.IdCurso = id, .Curso = key, .Ordem = id}
+            Dim c = New V2.Entidades.D_Curso With {.IdCurso = id, .Curso = key, .Ordem = id}
             _cursos(key) = c
             _cursosGravar.Add(c)
             Return id
@@ -564,9 +564,9 @@ Public Class DataLoader
 
         _freguesias = DataMapper.GetFreguesias().GroupBy(Function(x) x.IdFreguesia).ToDictionary(Function(x) x.Key, Function(z) z.First())
 
-        _parentescos = D_Parentesco.GetDefaults().GroupBy(Function(x) Trim(x.Parentesco)).ToDictionary(Function(x) x.Key, Function(z) z.First().IdParentesco)
+        _parentescos = V2.Entidades.D_Parentesco.GetDefaults().GroupBy(Function(x) Trim(x.Parentesco)).ToDictionary(Function(x) x.Key, Function(z) z.First().IdParentesco)
 
-        _escaloesASE = D_ASE.GetDefaults().GroupBy(Function(x) x.ASE).ToDictionary(Function(x) x.Key, Function(z) z.First().IdASE)
+        _escaloesASE = V2.Entidades.D_ASE.GetDefaults().GroupBy(Function(x) x.ASE).ToDictionary(Function(x) x.Key, Function(z) z.First().IdASE)
 
         _profissoes = DataMapper.GetClassesProfissao()
         _situacoes = DataMapper.GetSituacoesDic()
@@ -576,8 +576,8 @@ Public Class DataLoader
         _avaliacoesQualitativas = DataMapper.GetTipoAvaliacoes().Where(Function(x) x.IdAvaliacao >= 200).GroupBy(Function(x) x.Avaliacao).ToDictionary(Function(x) x.Key, Function(z) z.First())
 
         ' Rebuilt on every GetData call, so course and subject ids restart at 1 for each run.
-        _cursos = New Dictionary(Of String, D_Curso)
-        _disciplinas = New Dictionary(Of String, D_Disciplina)
+        _cursos = New Dictionary(Of String, V2.Entidades.D_Curso)
+        _disciplinas = New Dictionary(Of String, V2.Entidades.D_Disciplina)
     End Sub
 
 #End Region

@@ -16,11 +16,11 @@ Namespace BELVONO.V2.Entidades
     Public Property Freguesias As List(Of D_Freguesia)
 
     'Docencia
-    Public Property Docentes As List(Of F_Docencia)
+    Public Property Docentes As List(Of V2.F_Docencia)
     ''' <summary>
     ''' Dimension rows referenced by Docentes through IdConcelho.
     ''' </summary>
-    Public Property ConcelhosDocencia As List(Of D_ConcelhoDocencia)
+    Public Property ConcelhosDocencia As List(Of V2.D_ConcelhoDocencia)
 
     Public Property Logger As LogManager
 
