@@ -34,7 +34,7 @@ Namespace API.SIGEWeb
                 If TipoUser = TipodeUtilizador.Aluno Then
                     ' For pupils ExternalID must be an integer. A non-numeric value makes CInt
                     ' throw, and the call then fails with Response False.
-                    Dim alunoVb As Byte() = (New AlunoService).DaFoto(CInt(ExternalID))
+                    Dim alunoVb As Byte() = (New EnsinoBasico.ImagensService).GetFotoAluno(CInt(ExternalID))
 
                     If alunoVb IsNot Nothing Then
                         Foto = New objFoto(alunoVb)
@@ -47,7 +47,7 @@ Namespace API.SIGEWeb
                         Dim FkPessoal = (New PessoalService()).GetPKPessoalPeloNIF(ExternalID, "")
                         ' A key of 0 means no staff member has that NIF.
                         If FkPessoal <> 0 Then
-                            Dim pessoalFoto As Byte() = (New ImagensService).GetFotoPessoal(FkPessoal)
+                            Dim pessoalFoto As Byte() = (New Pessoal.ImagensService).GetFotoPessoal(FkPessoal)
                             If pessoalFoto IsNot Nothing Then
                                 Foto = New objFoto(pessoalFoto)
                             End If
@@ -196,7 +196,7 @@ Namespace API.SIGEWeb
             Return TryGetTurmas(externalIDs, Function(x) TryGetTurmaRecorrente(x, AnoLetivo, DictProfessores))
         End Function
 
-        Public Function TryGetTurmasRegular(pksTurmas As List(Of Integer), AnoLetivo As Integer, EscolasFinder As EscolasFinder, LAnos As List(Of NomeAnoEscolar), LNiveis As List(Of NivelEnsino), DictProfessores As Dictionary(Of Integer, String)) As List(Of objTurma)
+        Public Function TryGetTurmasRegular(pksTurmas As List(Of Integer), AnoLetivo As Integer, EscolasFinder As EscolasFinder, LAnos As List(Of NomeAnoEscolar), LNiveis As List(Of DALMISI.NivelEnsino), DictProfessores As Dictionary(Of Integer, String)) As List(Of objTurma)
             If pksTurmas Is Nothing OrElse Not pksTurmas.Any() Then Return New List(Of objTurma)()
             Dim externalIDs = pksTurmas.Select(Function(x) Turmas.PrefixoRegular & x.ToString()).Distinct().ToList()
 
@@ -234,7 +234,7 @@ Namespace API.SIGEWeb
             Return tur
         End Function
 
-        Public Function TryGetTurmaRegular(externalId As String, AnoLetivo As Integer, EscolasFinder As EscolasFinder, LAnos As List(Of NomeAnoEscolar), LNiveis As List(Of NivelEnsino), DictProfessores As Dictionary(Of Integer, String)) As objTurma
+        Public Function TryGetTurmaRegular(externalId As String, AnoLetivo As Integer, EscolasFinder As EscolasFinder, LAnos As List(Of NomeAnoEscolar), LNiveis As List(Of DALMISI.NivelEnsino), DictProfessores As Dictionary(Of Integer, String)) As objTurma
             Dim T As New Turmas()
             Dim TurmasObj As New List(Of objTurma)
 

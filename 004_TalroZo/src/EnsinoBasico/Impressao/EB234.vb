@@ -168,7 +168,7 @@ Namespace EnsinoBasico.Impressao
                     .Turma = New TurmaService().DaDesignacaoTurma(pkTurma),
                     .AnoLetivo = anoLetivoTexto,
                     .Periodo = nomePeriodo,
-                    .NomeAluno = New AlunoService().ListarNomeAluno(matricula.Fk_Aluno),
+                    .NomeAluno = AlunoService.GetNomeAluno(matricula.Fk_Aluno),
                     .NumeroAluno = CStr(matricula.NumeroOrdemTurma),
                     .FotoAluno = fotoAluno,
                     .ObservacoesGlobais = If(incluirSinteses, obsGlobal, ""),
