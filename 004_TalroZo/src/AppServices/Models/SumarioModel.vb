@@ -377,11 +377,11 @@ Public Class SumarioModel
             Next
         ElseIf Me.ModalidadeDeEnsino = TalroZo.ModalidadeDeEnsino.Regular Then
             Dim turmaService As New TurmaServiceNovoLayout
-            Dim anos As Dictionary(Of NivelEnsino, Boolean) = turmaService.VerificaAnoTurmaPelaTurma(FK_Turma)
-            Dim turmaDisciplinaUsaModulos As Boolean = anos(NivelEnsino.Vocacional)
+            Dim anos As Dictionary(Of EnsinoBasico.NivelEnsino, Boolean) = turmaService.VerificaAnoTurmaPelaTurma(FK_Turma)
+            Dim turmaDisciplinaUsaModulos As Boolean = anos(EnsinoBasico.NivelEnsino.Vocacional)
             ' The CEF setting replaces the vocational result instead of adding to it. The
             ' dictionary indexer throws KeyNotFoundException if the service omits either level.
-            If anos(NivelEnsino.CEF) Then turmaDisciplinaUsaModulos = ServiceCEF.GetTurmaDisciplinaUsaUFCDs(FK_Turma, FK_Disciplina)  'Se tem cef, carrega a segunda linha
+            If anos(EnsinoBasico.NivelEnsino.CEF) Then turmaDisciplinaUsaModulos = ServiceCEF.GetTurmaDisciplinaUsaUFCDs(FK_Turma, FK_Disciplina)  'Se tem cef, carrega a segunda linha
             If Not turmaDisciplinaUsaModulos Then Return     'Se nao tem professional nem vocacional sai
 
             Dim service As New CursoService
