@@ -279,7 +279,7 @@ Namespace DALIDENT
 
 				Dim colvarRecebidaEm As New TableSchema.TableColumn(schema)
 				colvarRecebidaEm.ColumnName = "RecebidaEm"
-				colvarRecebidaEm.DataType = DbType.Int32
+				colvarRecebidaEm.DataType = DbType.DateTime
 				colvarRecebidaEm.MaxLength = 0
 				colvarRecebidaEm.AutoIncrement = False
 				colvarRecebidaEm.IsNullable = True
@@ -704,16 +704,16 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("RecebidaEm")> _
-		Public Property RecebidaEm() As Integer
+		Public Property RecebidaEm() As DateTime
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.RecebidaEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RecebidaEm)
 				If columnValue Is Nothing Then
-					Return 0
+					Return New DateTime(1900, 1, 1)
 				Else
 					Return columnValue.Value
 				End If
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As DateTime)
 				SetColumnValue(Columns.RecebidaEm, value)
 			End Set
 		End Property
@@ -721,14 +721,14 @@ Namespace DALIDENT
 		<XmlIgnore()> _
 		Public Property RecebidaEmHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.RecebidaEm) IsNot Nothing
+				Return GetColumnValue(Of Nullable(Of DateTime))(Columns.RecebidaEm) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.RecebidaEm)
+				Dim columnValue As Nullable(Of DateTime) = GetColumnValue(Of Nullable(Of DateTime))(Columns.RecebidaEm)
 				If Not value Then
 					SetColumnValue(Columns.RecebidaEm, Nothing)
 				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.RecebidaEm, 0)
+					SetColumnValue(Columns.RecebidaEm, New DateTime(1900, 1, 1))
 				End If
 			End Set
 		End Property
