@@ -6,6 +6,19 @@ Namespace GLOBAL_
 Partial Public Class ExportacaoMISIService
 
     ''' <summary>
+    ''' Lookup lists that the loop searches by id. A miss leaves the matching export field empty or
+    ''' at 0.
+    ''' </summary>
+    Private _ListaAgrupamentos As List(Of EscolasAgrupamento)
+    Private _ListaContratosME As List(Of TipoContratoME_Misi)
+    Private _ListaTipoParentescoME As List(Of Parentesco_Misi)
+    Private _ListaNacionalidade As List(Of Nacionalidade_Misi)
+    Private _ListaFormacaoAcademica As List(Of FormacaoAcademica_Misi)
+    Private _ListaProfissao As List(Of Profissao_Misi)
+    Private _ListaSitEmprego As List(Of SituacaoEmprego_Misi)
+    Private _ListaFreguesias As List(Of Freguesias_Misi)
+
+    ''' <summary>
     ''' Loads the MISI lookup lists (schools, contracts, kinships, nationalities, qualifications,
     ''' professions, employment situations, parishes) that the student exports search by id.
     ''' </summary>

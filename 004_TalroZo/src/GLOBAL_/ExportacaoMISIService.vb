@@ -20,14 +20,6 @@ Namespace GLOBAL_
 Partial Public Class ExportacaoMISIService
 
     ''' <summary>
-    ''' Lookup lists that the loop searches by id. A miss leaves the matching export field empty or
-    ''' at 0.
-    ''' </summary>
-    Private _ListaAgrupamentos As List(Of EscolasAgrupamento)
-    Private _ListaContratosME As List(Of TipoContratoME_Misi)
-    Private _ListaTipoParentescoME As List(Of Parentesco_Misi)
-
-    ''' <summary>
     ''' Returns one export record per pupil-enrolment pair in the selected classes, enrolled between
     ''' 1 June of AnoLectivo and DataMaxima. Rows whose pupil id is 0 or missing from
     ''' ListaIdentificacoes are skipped without any record. A guardian, postal code, school or

@@ -6,11 +6,6 @@ Namespace GLOBAL_
 
 #Region "Dados Aluno"
 
-        Dim _ListaNacionalidade As List(Of InovarDal.DALMISI.Nacionalidade_Misi)
-        Dim _ListaFormacaoAcademica As List(Of InovarDal.DALMISI.FormacaoAcademica_Misi)
-        Dim _ListaProfissao As List(Of InovarDal.DALMISI.Profissao_Misi)
-        Dim _ListaSitEmprego As List(Of InovarDal.DALMISI.SituacaoEmprego_Misi)
-        Dim _ListaFreguesias As List(Of InovarDal.DALMISI.Freguesias_Misi)
 
         ''' <summary>
         ''' Builds one export record per student for the adult-education classes of a school and
