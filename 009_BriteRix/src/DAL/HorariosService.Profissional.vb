@@ -88,6 +88,29 @@ Partial Public Class HorariosService
         Next
     End Sub
 
+    ''' <summary>
+    ''' Swaps two slots of the timetable: the source cells take the target's date, lesson period, times and room,
+    ''' then the target cells take the source's. A cell in both lists ends in the source slot (saved last).
+    ''' </summary>
+    Public Sub ChangeEvents(sourceIDs As IEnumerable(Of Integer), sourceData As Date, sourceTempo As Integer, sourceInicio As String, sourceTermo As String, sourceSala As Integer,
+                            targetIDs As IEnumerable(Of Integer), targetData As Date, targetTempo As Integer, targetInicio As String, targetTermo As String, targetSala As Integer, UtilizadorLOG As String)
+        MudaCelulas(sourceIDs, targetData, targetTempo, targetInicio, targetTermo, targetSala, UtilizadorLOG)
+        MudaCelulas(targetIDs, sourceData, sourceTempo, sourceInicio, sourceTermo, sourceSala, UtilizadorLOG)
+    End Sub
+
+    Private Shared Sub MudaCelulas(ids As IEnumerable(Of Integer), data As Date, tempo As Integer, inicio As String, termo As String, sala As Integer, UtilizadorLOG As String)
+        For Each id In ids
+            Dim celula As New HorarioData(id)
+            If celula.IsNew Then Continue For
+            celula.Data = data.Date
+            celula.TempoLectivo = tempo
+            celula.HoraInicio = inicio
+            celula.HoraTermo = termo
+            celula.Fk_Sala = sala
+            celula.Save(Left(UtilizadorLOG, 50))
+        Next
+    End Sub
+
     Private Shared Function ComandoHorario(filtro As String, anoLetivo As String, soComProfessor As Boolean) As QueryCommand
         Dim sql = "SELECT hd." & HorarioData.Columns.Pk_HorarioDatas & " AS PKHorario, hd." & HorarioData.Columns.Data & " AS Dia, " &
             "hd." & HorarioData.Columns.HoraInicio & " AS HoraCelulaInicio, hd." & HorarioData.Columns.HoraTermo & " AS HoraCelulaTermo, " &
