@@ -101,7 +101,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
     ''' </summary>
     Public Shared Function GetAvaliacoesDominiosParametros(idMomentoAvaliacao As Integer, idTurma As Integer, idAluno As Integer, idMatricula As Integer, idDisciplina As Integer, mostraDescricaoSemDominio As Boolean, mostraSemDominiosNoInicio As Boolean) As List(Of DTODominiosEParametros.NotaDominioParametro)
         Dim l As New List(Of DTODominiosEParametros.NotaDominioParametro)
-        Dim serviceDAL As New MatriculaService
+        Dim serviceDAL As New BriteRix.DAL.MatriculaService
         Dim idLinhaMatricula = serviceDAL.DaIDLinhaMatriculaPelaMatriculaDisciplina(idMatricula, idDisciplina)
         Dim idOfertaCurricular = serviceDAL.DaIdOfertaCurricularPelaLinhaMatricula(idLinhaMatricula)
 
@@ -187,7 +187,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
                     ' Find this student's existing row for the parameter, term and app item 1, so
                     ' that saving again updates that row instead of adding a duplicate. If several
                     ' rows match, only the first one is updated.
-                    Dim pa As ProfessorSintesesAvaliacaoIntercalar = DB.Select().From(ProfessorSintesesAvaliacaoIntercalar.Schema).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_ParametroCurriculoDisciplina).IsEqualTo(param.IDParametro).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesAvaliacaoIntercalarCollection)().FirstOrDefault
+                    Dim pa As ProfessorSintesesAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesAvaliacaoIntercalar.Schema).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_ParametroCurriculoDisciplina).IsEqualTo(param.IDParametro).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesAvaliacaoIntercalarCollection)().FirstOrDefault
 
                     If pa Is Nothing Then
                         pa = New ProfessorSintesesAvaliacaoIntercalar
@@ -206,7 +206,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
                     ' A classic term of 0 means no copy. Any other value writes the same grade a
                     ' second time, under that term.
                     If periodoClassico <> 0 Then
-                        Dim pa2 As ProfessorSintesesAvaliacaoIntercalar = DB.Select().From(ProfessorSintesesAvaliacaoIntercalar.Schema).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_ParametroCurriculoDisciplina).IsEqualTo(param.IDParametro).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesAvaliacaoIntercalarCollection)().FirstOrDefault
+                        Dim pa2 As ProfessorSintesesAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesAvaliacaoIntercalar.Schema).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_ParametroCurriculoDisciplina).IsEqualTo(param.IDParametro).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesAvaliacaoIntercalarCollection)().FirstOrDefault
 
                         If pa2 Is Nothing Then
                             pa2 = New ProfessorSintesesAvaliacaoIntercalar
@@ -226,7 +226,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
 
                 Next
 
-                Dim probleca As ProfessorSintesesDominiosAvaliacaoIntercalar = DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
+                Dim probleca As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
                 If probleca Is Nothing Then
                     probleca = New ProfessorSintesesDominiosAvaliacaoIntercalar
                 End If
@@ -244,7 +244,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
                 ' Nothing for an Integer is 0, so this is the same test as the parameter copy
                 ' above.
                 If (Not periodoClassico = Nothing) Then
-                    Dim probleca2 As ProfessorSintesesDominiosAvaliacaoIntercalar = DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
+                    Dim probleca2 As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
                     If probleca2 Is Nothing Then
                         probleca2 = New ProfessorSintesesDominiosAvaliacaoIntercalar
                     End If

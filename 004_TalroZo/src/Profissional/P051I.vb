@@ -587,7 +587,7 @@ Public Class P051I
 
                             ' A domain named "Sem Domínio", compared ignoring case, is shown with
                             ' a blank heading. The name is changed on the object itself.
-                            If Not String.IsNullOrWhiteSpace(dominAluno.Nome) Then
+                            If Not String.IsNullOrWhiteSpace(dominAluno.Dominio) Then
                                 If String.Equals(dominAluno.Dominio, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then
                                     dominAluno.Dominio = ""
                                 End If
