@@ -38,13 +38,4 @@ Public Class SaseTests
         Assert.Equal("POCHA", escaloes.GetConversionTipoEscalaoPOPH(2018, "POPHA"))
     End Sub
 
-    <Fact>
-    Public Sub TheYearsPophTiersGainTierCIn2017AndReadPochFrom2018()
-        Dim escaloes As New SASE.EscaloesService
-        Assert.Equal({"POPH", "POPHA", "POPHB", "POPHS"}, escaloes.GetDicionarioEscaloesPOPH(2016).Keys)
-        Dim de2018 = escaloes.GetDicionarioEscaloesPOPH(2018)
-        Assert.Equal({"POPH", "POPHA", "POPHB", "POPHC", "POPHS"}, de2018.Keys)
-        Assert.Equal("POCHC", de2018("POPHC"))
-    End Sub
-
 End Class

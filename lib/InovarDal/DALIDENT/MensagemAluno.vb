@@ -60,7 +60,7 @@ Namespace DALIDENT
 
 		Private Shared Sub GetTableSchema()
 			If Not IsSchemaInitialized Then
-				Dim schema As New TableSchema.Table("D_MensagemAluno", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
+				Dim schema As New TableSchema.Table("M_MensagemAluno", TableType.Table, DataService.GetInstance("SubSonicProviderIdentificacao"))
 				schema.Columns = New TableSchema.TableColumnCollection()
 				schema.SchemaName = "dbo"
 
@@ -268,10 +268,10 @@ Namespace DALIDENT
 
 				Dim colvarRecebida As New TableSchema.TableColumn(schema)
 				colvarRecebida.ColumnName = "Recebida"
-				colvarRecebida.DataType = DbType.String
+				colvarRecebida.DataType = DbType.Boolean
 				colvarRecebida.MaxLength = 0
 				colvarRecebida.AutoIncrement = False
-				colvarRecebida.IsNullable = True
+				colvarRecebida.IsNullable = False
 				colvarRecebida.IsPrimaryKey = False
 				colvarRecebida.IsForeignKey = False
 				colvarRecebida.IsReadOnly = False
@@ -322,7 +322,7 @@ Namespace DALIDENT
 				schema.Columns.Add(colvarTitulo)
 
 				BaseSchema = schema
-				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_MensagemAluno", schema)
+				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("M_MensagemAluno", schema)
 			End If
 		End Sub
 
@@ -694,11 +694,11 @@ Namespace DALIDENT
 		End Property
 
 		<XmlAttribute("Recebida")> _
-		Public Property Recebida() As String
+		Public Property Recebida() As Boolean
 			Get
-				Return GetColumnValue(Of String)(Columns.Recebida)
+				Return GetColumnValue(Of Boolean)(Columns.Recebida)
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Boolean)
 				SetColumnValue(Columns.Recebida, value)
 			End Set
 		End Property

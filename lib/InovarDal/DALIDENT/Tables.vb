@@ -61,7 +61,7 @@ Namespace DALIDENT
 		Public Shared LogUpdateEscalaoPeloSIGA As String = "D_LogUpdateEscalaoPeloSIGA"
 		Public Shared ManualEscolar As String = "D_ManualEscolar"
 		Public Shared ManualEscolarAnoLetivo As String = "D_ManualEscolarAnoLetivo"
-		Public Shared MensagemAluno As String = "D_MensagemAluno"
+		Public Shared MensagemAluno As String = "M_MensagemAluno"
 		Public Shared MotivoDisciplinar As String = "D_MotivoDisciplinar"
 		Public Shared MotivoJustificacaoFaltum As String = "D_MotivoJustificacaoFalta"
 		Public Shared MotivosSumarioNaoNumerado As String = "D_MotivosSumarioNaoNumerado"
