@@ -18,6 +18,7 @@ namespace SisoDb
         ISession Insert<T>(T item) where T : class;
         ISession Update<T>(T item) where T : class;
         ISession DeleteByQuery<T>(Expression<Func<T, bool>> predicate) where T : class;
+        ISession DeleteById<T>(object id) where T : class;
     }
 
     internal class Session : ISession
@@ -56,6 +57,12 @@ namespace SisoDb
             var table = StructureTable.For(typeof(T));
             foreach (var item in new SisoQueryable<T>(ReadAll<T>).Where(predicate).ToList())
                 table.Delete(Connection, table.GetId(item));
+            return this;
+        }
+
+        public ISession DeleteById<T>(object id) where T : class
+        {
+            StructureTable.For(typeof(T)).Delete(Connection, Convert.ToInt32(id));
             return this;
         }
 

@@ -10,6 +10,7 @@ namespace SisoDb
         ISisoQueryable<T> Where(Expression<Func<T, bool>> predicate);
         ISisoQueryable<T> OrderBy<TKey>(Expression<Func<T, TKey>> key);
         List<T> ToList();
+        IEnumerable<T> ToEnumerable();
         int Count();
         bool Any(Expression<Func<T, bool>> predicate);
         T FirstOrDefault();

@@ -3,7 +3,7 @@ Imports MilaLia.Core.Extensions.Data
 
 Namespace DAL
     ''' <summary>The absences of a student in the individual support lessons (A_SumarioApoioIndividual).</summary>
-    Public Class ApoiosService
+    Partial Public Class ApoiosService
 
         ''' <summary>A student's support absences in one subject and group, counted by kind (D, I, J, M).</summary>
         Public Class TotaisFaltasApoio

@@ -30,6 +30,8 @@ namespace SisoDb.Linq
 
         public List<T> ToList() => _order(_read().Where(x => _predicates.All(p => Matches(p, x)))).ToList();
 
+        public IEnumerable<T> ToEnumerable() => ToList();
+
         public int Count() => ToList().Count;
 
         public bool Any(Expression<Func<T, bool>> predicate) => Where(predicate).Count() > 0;

@@ -11,5 +11,12 @@ namespace SisoDb.Sql2005
     public class Sql2005DbFactory
     {
         public ISisoDatabase CreateDatabase(Sql2005ConnectionInfo connectionInfo) => new SisoDatabase(connectionInfo.ConnectionString);
+
+        /// <summary>storageProviderFactory: only SisoDb's default (null) storage provider is stood in for.</summary>
+        public ISisoDatabase CreateDatabase(Sql2005ConnectionInfo connectionInfo, object storageProviderFactory)
+        {
+            if (storageProviderFactory != null) throw new System.NotSupportedException("Only the default storage provider is stood in for.");
+            return CreateDatabase(connectionInfo);
+        }
     }
 }
