@@ -228,8 +228,8 @@ Namespace GLOBAL_.Profissional
         End Function
 
 
-        Public Function DaListaDisciplinas(processos As IEnumerable(Of Integer), anoLetivo As Integer, idEscola As Integer) As IEnumerable(Of Disciplina)
-            Dim ret As New List(Of Disciplina)
+        Public Function DaListaDisciplinas(processos As IEnumerable(Of Integer), anoLetivo As Integer, idEscola As Integer) As IEnumerable(Of DAL.Disciplina)
+            Dim ret As New List(Of DAL.Disciplina)
 
             ' An empty input returns an empty list before any student lookup or query is built.
             If processos.Count = 0 Then
@@ -263,7 +263,7 @@ Namespace GLOBAL_.Profissional
 
             Dim dt = SQL.Q(1, query, SQL.Parameter("anoLetivo", anoLetivo))
             For Each row As DataRow In dt.Rows
-                ret.Add(New Disciplina With {
+                ret.Add(New DAL.Disciplina With {
                         .Pk_Disciplina = row.Try(DAL.Disciplina.Columns.Pk_Disciplina, 0),
                         .NomeExtenso = row.Try(DAL.Disciplina.Columns.NomeExtenso)
                         })
