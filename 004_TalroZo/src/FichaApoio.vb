@@ -603,7 +603,7 @@ Public Class FichaApoioAluno
         & " And( " & DALENSINOBASICO.LinhasApoio.Columns.EncerradoEm & " is null )"
         Dim dtResult As DataTable = SQL.Q(BdItem.EnsinoBasico, qr1, SQL.Parameter("idFichaApoio", _idFichaApoio))
         For Each dr As DataRow In dtResult.Rows
-            Dim fichaApoio As New FichaApoio(_idFichaApoio)
+            Dim fichaApoio As New FichaApoioAluno(_idFichaApoio)
             If Not VerificaRelatorioDificuldadeExiste(idRelatorio, dr.Try(DALENSINOBASICO.LinhasApoio.Columns.Fk_Dificuldade, 0)) Then fichaApoio.CriaRelatoriosParaDificuldades(idRelatorio, dr.Try(DALENSINOBASICO.LinhasApoio.Columns.Fk_Dificuldade, 0), user, ip)
 
         Next

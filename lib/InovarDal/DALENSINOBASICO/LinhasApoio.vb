@@ -141,6 +141,17 @@ Namespace DALENSINOBASICO
 				colvarEstado.IsReadOnly = False
 				schema.Columns.Add(colvarEstado)
 
+				Dim colvarEstrategia As New TableSchema.TableColumn(schema)
+				colvarEstrategia.ColumnName = "Estrategia"
+				colvarEstrategia.DataType = DbType.String
+				colvarEstrategia.MaxLength = 0
+				colvarEstrategia.AutoIncrement = False
+				colvarEstrategia.IsNullable = True
+				colvarEstrategia.IsPrimaryKey = False
+				colvarEstrategia.IsForeignKey = False
+				colvarEstrategia.IsReadOnly = False
+				schema.Columns.Add(colvarEstrategia)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEnsinoBasico").AddSchema("A_LinhasApoio", schema)
 			End If
@@ -322,6 +333,16 @@ Namespace DALENSINOBASICO
 				End If
 			End Set
 		End Property
+
+		<XmlAttribute("Estrategia")> _
+		Public Property Estrategia() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Estrategia)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Estrategia, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -367,6 +388,12 @@ Namespace DALENSINOBASICO
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property EstrategiaColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(7)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
@@ -379,6 +406,7 @@ Namespace DALENSINOBASICO
 			Public Shared Observacoes As String = "Observacoes"
 			Public Shared PropostoEm As String = "PropostoEm"
 			Public Shared Estado As String = "Estado"
+			Public Shared Estrategia As String = "Estrategia"
 		End Structure
 #End Region
 	End Class
