@@ -128,8 +128,9 @@ Module Program
         Return text.Split(","c).Select(Function(s) s.Trim()).Where(Function(s) s <> "")
     End Function
 
-    ''' <summary>The result as indented JSON; data sets and tables as their rows (column name to value).</summary>
+    ''' <summary>The result as indented JSON; data sets and tables as their rows (column name to value); Nothing as null.</summary>
     Function ToJson(result As Object) As String
+        If result Is Nothing Then Return "null"
         Return JsonSerializer.SerializeToString(Plain(result)).IndentJson()
     End Function
 

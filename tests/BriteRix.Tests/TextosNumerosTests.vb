@@ -16,9 +16,19 @@ Public Class TextosNumerosTests
         Assert.Equal("cento e vinte e um", UtilService.PorExtenso2(121))
         Assert.Equal("duzentos", UtilService.PorExtenso2(200))
         Assert.Equal("novecentos e noventa e nove", UtilService.PorExtenso2(999))
-        ' Outside 0 to 999 the digits are kept.
-        Assert.Equal("1000", UtilService.PorExtenso2(1000))
+        ' Outside 0 to 999 999 the digits are kept.
+        Assert.Equal("1000000", UtilService.PorExtenso2(1000000))
         Assert.Equal("-3", UtilService.PorExtenso2(-3))
+    End Sub
+
+    <Fact>
+    Public Sub AYearIsWrittenWithItsThousands()
+        Assert.Equal("mil", UtilService.PorExtenso2(1000))
+        Assert.Equal("mil novecentos e noventa e nove", UtilService.PorExtenso2(1999))
+        Assert.Equal("dois mil", UtilService.PorExtenso2(2000))
+        Assert.Equal("dois mil e vinte e quatro", UtilService.PorExtenso2(2024))
+        Assert.Equal("mil e cem", UtilService.PorExtenso2(1100))
+        Assert.Equal("vinte e um mil cento e um", UtilService.PorExtenso2(21101))
     End Sub
 
     <Fact>
@@ -47,6 +57,11 @@ Public Class TextosNumerosTests
         Dim by = UtilService.BuildBy(New String("x"c, 60), "192.168.100.200", 50)
         Assert.Equal(49, by.Length)
         Assert.EndsWith(" 192.168.100.200", by)
+    End Sub
+
+    <Fact>
+    Public Sub TheAuthorOfAChangeNeverPassesTheColumnWhenTheIpIsLonger()
+        Assert.Equal(" 192.168.1", UtilService.BuildBy("ana", "192.168.100.200", 10))
     End Sub
 
     <Fact>

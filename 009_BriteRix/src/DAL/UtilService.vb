@@ -287,9 +287,16 @@ Namespace DAL
         Private Shared ReadOnly Dezenas() As String = {"", "", "vinte", "trinta", "quarenta", "cinquenta", "sessenta", "setenta", "oitenta", "noventa"}
         Private Shared ReadOnly Centenas() As String = {"", "cento", "duzentos", "trezentos", "quatrocentos", "quinhentos", "seiscentos", "setecentos", "oitocentos", "novecentos"}
 
-        ''' <summary>A whole number from 0 to 999 in Portuguese words: 14 gives "catorze", 121 "cento e vinte e um".</summary>
+        ''' <summary>A whole number from 0 to 999 999 in Portuguese words: 14 gives "catorze", 121 "cento e vinte e um", 1999 "mil novecentos e noventa e nove".</summary>
         Public Shared Function PorExtenso2(ByVal Numero As Integer) As String
-            If Numero < 0 OrElse Numero > 999 Then Return CStr(Numero)
+            If Numero < 0 OrElse Numero > 999999 Then Return CStr(Numero)
+            If Numero >= 1000 Then
+                Dim milhares As String = If(Numero \ 1000 = 1, "mil", PorExtenso2(Numero \ 1000) & " mil")
+                Dim resto As Integer = Numero Mod 1000
+                If resto = 0 Then Return milhares
+                ' "e" before a last group under a hundred or of whole hundreds: "dois mil e vinte e quatro", "mil e cem", "mil cento e um".
+                Return milhares & If(resto < 100 OrElse resto Mod 100 = 0, " e ", " ") & PorExtenso2(resto)
+            End If
             If Numero < 20 Then Return Unidades(Numero)
             If Numero = 100 Then Return "cem"
             If Numero >= 100 Then
@@ -320,7 +327,7 @@ Namespace DAL
         ''' <summary>The author of a change as SubSonic keeps it: "user ip", at most Tamanho characters.</summary>
         Public Shared Function BuildBy(ByVal Utilizador As String, ByVal IP As String, ByVal Tamanho As Integer) As String
             Dim nome As String = Left(Utilizador & "", Math.Max(0, Tamanho - (IP & "").Length - 2))
-            Return nome & " " & Left(IP & "", Tamanho)
+            Return Left(nome & " " & IP, Tamanho)
         End Function
 
         Public Shared Function EmailValido(ByVal Email As String) As Boolean
