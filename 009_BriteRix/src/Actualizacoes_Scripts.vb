@@ -1,7 +1,7 @@
 Imports MilaLia.Core.Actualizacoes_Scripts
 Imports MilaLia.Core.Actualizacoes_Bases
 Imports System.Data.SqlClient
-Imports MilaLia.Core.Actualizacoes_Funcoes
+Imports BriteRix.Actualizacoes_Funcoes
 Imports SubSonic
 
 Partial Public Class Actualizacoes_Scripts
