@@ -41,10 +41,9 @@ Partial Public Class Actualizacoes_Funcoes2
     ''' under its name (Actualizacoes_Funcoes.ColocaPlanoDoFicheiro); none there: it stays as it is.
     ''' </summary>
     Public Shared Sub VerificaCursoSemMatrizCurricular(ByVal IDCurso As Integer, ByVal IDEscola As Integer)
-        Dim ds As DataSet = Actualizacoes_Funcoes.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString,
-                                                             "SELECT Nome, Duracao FROM C_Curso WHERE PK_Curso = " & CInt(IDCurso))
-        If ds.Tables(0).Rows.Count = 0 Then Exit Sub
-        Dim curso As DataRow = ds.Tables(0).Rows(0)
+        Dim t As DataTable = DadosActualizacao.Consulta("SubSonicProvider", "SELECT Nome, Duracao FROM C_Curso WHERE PK_Curso = @Curso", "@Curso", IDCurso)
+        If t.Rows.Count = 0 Then Exit Sub
+        Dim curso As DataRow = t.Rows(0)
         Actualizacoes_Funcoes.ColocaPlanoDoFicheiro("SubSonicProvider", IDCurso, curso("Nome").ToString(), If(IsDBNull(curso("Duracao")), 3, CInt(curso("Duracao"))), IDEscola)
     End Sub
 

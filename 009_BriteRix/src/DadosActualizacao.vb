@@ -113,4 +113,18 @@ Public NotInheritable Class DadosActualizacao
         End Using
     End Function
 
+    ''' <summary>The rows a query with parameters (name, value pairs) returns from the provider's database.</summary>
+    Friend Shared Function Consulta(ByVal NomeProvider As String, ByVal Sql As String, ByVal ParamArray NomesValores() As Object) As DataTable
+        Using conn As New SqlConnection(DataService.GetInstance(NomeProvider).DefaultConnectionString), cmd As New SqlCommand(Sql, conn)
+            For i As Integer = 0 To NomesValores.Length - 2 Step 2
+                cmd.Parameters.AddWithValue(CStr(NomesValores(i)), If(NomesValores(i + 1), DBNull.Value))
+            Next
+            Dim t As New DataTable()
+            Using da As New SqlDataAdapter(cmd)
+                da.Fill(t)
+            End Using
+            Return t
+        End Using
+    End Function
+
 End Class
