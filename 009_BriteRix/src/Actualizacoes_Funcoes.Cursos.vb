@@ -38,26 +38,47 @@ Partial Public Class Actualizacoes_Funcoes
             Dim IDDisciplina As Integer = If(CStr(d("FK_Disciplina")) <> "", CInt(d("FK_Disciplina")), CriaNovaDisciplina(CStr(d("NomeDisciplina")), CStr(d("Abreviatura"))))
             Dim Ordem As Integer = CInt(d("Ordem"))
             Dim Horas As Double = Val(d("CargaHoraria"))
-            Dim IDMatriz As Integer = CInt(DadosActualizacao.Executa(NomeProvider,
-                "INSERT INTO C_MatrizCurricular (FK_Curso, Ordem, CargaHorariaTotal, FK_Disciplina, FK_GrupoOpcaoDisciplinar, FK_ComponenteFormacao, TemAvaliacaoExterna, FK_TipoAvaliacao, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) " &
-                "VALUES (@Curso, @Ordem, @Horas, @Disciplina, @Grupo, @Componente, 0, 1, GETDATE(), 'INOVAR', GETDATE(), 'INOVAR'); SELECT CAST(SCOPE_IDENTITY() AS INT)",
-                "@Curso", IDCurso, "@Ordem", Ordem, "@Horas", Horas, "@Disciplina", IDDisciplina,
-                "@Grupo", If(CStr(d("FK_GrupoOpcaoDisciplinar")) <> "", CObj(CInt(d("FK_GrupoOpcaoDisciplinar"))), -1),
-                "@Componente", If(CStr(d("FK_ComponenteFormacao")) <> "", CObj(CInt(d("FK_ComponenteFormacao"))), 0)))
-            For Ano As Integer = 1 To Math.Max(Duracao, 1)
-                DadosActualizacao.Executa(NomeProvider,
-                    "INSERT INTO C_DistribuicaoCurricular (FK_MatrizCurricular, Ano, Ordem, CargaHorariaMaxima, FK_Escola, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) " &
-                    "VALUES (@Matriz, @Ano, @Ordem, @Horas, @Escola, GETDATE(), 'INOVAR', GETDATE(), 'INOVAR')",
-                    "@Matriz", IDMatriz, "@Ano", Ano, "@Ordem", Ordem, "@Horas", Horas, "@Escola", IDEscola)
-            Next
+            Dim IDMatriz As Integer = InsereDisciplinaNoPlano(NomeProvider, IDCurso, IDDisciplina, Ordem, Horas,
+                If(CStr(d("FK_GrupoOpcaoDisciplinar")) <> "", CInt(d("FK_GrupoOpcaoDisciplinar")), -1),
+                If(CStr(d("FK_ComponenteFormacao")) <> "", CInt(d("FK_ComponenteFormacao")), 0), Duracao, IDEscola)
             For Each m As DataRow In modulos.Where(Function(x) CStr(x("Ordem")) = CStr(d("Ordem")))
                 Dim Interno As Integer = CInt(m("CodigoInterno"))
                 CriaNovoModuloCurricular(CInt(m("Numero")), CStr(m("Codigo")), CStr(m("Designacao")), Val(m("CargaHoraria")), Interno)
-                DadosActualizacao.Executa(NomeProvider,
-                    "INSERT INTO C_ModuloDisciplina (FK_ModuloCurricular, FK_MatrizCurricular, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) VALUES (@Modulo, @Matriz, GETDATE(), 'INOVAR', GETDATE(), 'INOVAR')",
-                    "@Modulo", Actualizacoes_Funcoes2.DaIDModuloPeloCodigoInterno(Interno), "@Matriz", IDMatriz)
+                LigaModuloAoPlano(NomeProvider, IDMatriz, Actualizacoes_Funcoes2.DaIDModuloPeloCodigoInterno(Interno))
             Next
         Next
+    End Sub
+
+    ''' <summary>
+    ''' The course's matrix row of that subject and order, added when missing as ColocaDisciplinaNoCurso
+    ''' adds one (no option group for -1, no external assessment, assessment type 2) with one
+    ''' distribution row per year of the course carrying the subject's hours; its key.
+    ''' </summary>
+    Public Shared Function InsereDisciplinaNoPlano(ByVal NomeProvider As String, ByVal IDCurso As Integer, ByVal IDDisciplina As Integer, ByVal Ordem As Integer, ByVal Horas As Double,
+                                                   ByVal IDGrupoOpcaoDisciplinar As Integer, ByVal IDCompFormacao As Integer, ByVal Duracao As Integer, ByVal IDEscola As Integer) As Integer
+        Dim IDMatriz As Integer = Actualizacoes_Funcoes3.DaIDMatrizPeloCursoDisciplina(NomeProvider, IDCurso, IDDisciplina, Ordem)
+        If IDMatriz <> 0 Then Return IDMatriz
+        IDMatriz = CInt(DadosActualizacao.Executa(NomeProvider,
+            "INSERT INTO C_MatrizCurricular (FK_Curso, Ordem, CargaHorariaTotal, FK_Disciplina, FK_GrupoOpcaoDisciplinar, FK_ComponenteFormacao, TemAvaliacaoExterna, FK_TipoAvaliacao, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) " &
+            "VALUES (@Curso, @Ordem, @Horas, @Disciplina, @Grupo, @Componente, 0, 2, GETDATE(), 'INOVAR', GETDATE(), 'INOVAR'); SELECT CAST(SCOPE_IDENTITY() AS INT)",
+            "@Curso", IDCurso, "@Ordem", Ordem, "@Horas", Horas, "@Disciplina", IDDisciplina,
+            "@Grupo", If(IDGrupoOpcaoDisciplinar = -1, CObj(DBNull.Value), CObj(IDGrupoOpcaoDisciplinar)), "@Componente", IDCompFormacao))
+        For Ano As Integer = 1 To Math.Max(Duracao, 1)
+            DadosActualizacao.Executa(NomeProvider,
+                "INSERT INTO C_DistribuicaoCurricular (FK_MatrizCurricular, Ano, Ordem, CargaHorariaMaxima, FK_Escola, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) " &
+                "VALUES (@Matriz, @Ano, @Ordem, @Horas, @Escola, GETDATE(), 'INOVAR', GETDATE(), 'INOVAR')",
+                "@Matriz", IDMatriz, "@Ano", Ano, "@Ordem", Ordem, "@Horas", Horas, "@Escola", IDEscola)
+        Next
+        Return IDMatriz
+    End Function
+
+    ''' <summary>Links the module to the matrix row (C_ModuloDisciplina) unless it is linked already or is 0 (not found).</summary>
+    Public Shared Sub LigaModuloAoPlano(ByVal NomeProvider As String, ByVal IDMatriz As Integer, ByVal IDModulo As Integer)
+        If IDMatriz = 0 OrElse IDModulo = 0 Then Exit Sub
+        DadosActualizacao.Executa(NomeProvider,
+            "IF NOT EXISTS (SELECT 1 FROM C_ModuloDisciplina WHERE FK_MatrizCurricular = @Matriz AND FK_ModuloCurricular = @Modulo) " &
+            "INSERT INTO C_ModuloDisciplina (FK_ModuloCurricular, FK_MatrizCurricular, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) VALUES (@Modulo, @Matriz, GETDATE(), 'INOVAR', GETDATE(), 'INOVAR')",
+            "@Matriz", IDMatriz, "@Modulo", IDModulo)
     End Sub
 
     ''' <summary>

@@ -51,7 +51,7 @@ Partial Public Class Actualizacoes_Funcoes
     ''' The course of that name, initial year, length, system and level (its key), created when
     ''' there is none with its plan: each entry "subject#order#hours#option group#training
     ''' component" (an empty option group for none) goes into the course's matrix and yearly
-    ''' distribution (Actualizacoes_Funcoes3.ColocaDisciplinaNoCurso), and the modules listed for
+    ''' distribution (InsereDisciplinaNoPlano), and the modules listed for
     ''' the subject in ModulosPorDisciplina (their keys) are attached to its matrix.
     ''' </summary>
     Public Shared Function CriaNovoCurso(ByVal NomeProvider As String, ByVal IDEscola As Integer, ByVal Nome As String, ByVal AnoInicial As Integer, ByVal Duracao As Integer,
@@ -75,15 +75,12 @@ Partial Public Class Actualizacoes_Funcoes
             Dim Horas As Double = Val(campos(2))
             Dim Grupo As Integer = If(campos.Length > 3 AndAlso Trim(campos(3)) <> "", CInt(campos(3)), -1)
             Dim Componente As Integer = If(campos.Length > 4 AndAlso Trim(campos(4)) <> "", CInt(campos(4)), 0)
-            Actualizacoes_Funcoes3.ColocaDisciplinaNoCurso(NomeProvider, IDCurso, IDDisciplina, Horas, Ordem, Grupo, Componente)
-            Dim IDMatriz As Integer = Actualizacoes_Funcoes3.DaIDMatrizPeloCursoDisciplina(NomeProvider, IDCurso, IDDisciplina, Ordem)
+            ' ColocaDisciplinaNoCurso places subjects only in the three courses it lists, so a new course's rows are added here
+            Dim IDMatriz As Integer = InsereDisciplinaNoPlano(NomeProvider, IDCurso, IDDisciplina, Ordem, Horas, Grupo, Componente, Duracao, IDEscola)
             Dim modulos As List(Of Integer) = Nothing
             If IDMatriz = 0 OrElse ModulosPorDisciplina Is Nothing OrElse Not ModulosPorDisciplina.TryGetValue(IDDisciplina, modulos) Then Continue For
-            For Each IDModulo In modulos.Where(Function(m) m <> 0)
-                Escalar(NomeProvider,
-                    "IF NOT EXISTS (SELECT 1 FROM C_ModuloDisciplina WHERE FK_MatrizCurricular = @Matriz AND FK_ModuloCurricular = @Modulo) " &
-                    "INSERT INTO C_ModuloDisciplina (FK_ModuloCurricular, FK_MatrizCurricular, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) VALUES (@Modulo, @Matriz, GETDATE(), 'GALMELIO-MIRETEC', GETDATE(), 'GALMELIO-MIRETEC')",
-                    New SqlParameter("@Matriz", IDMatriz), New SqlParameter("@Modulo", IDModulo))
+            For Each IDModulo In modulos
+                LigaModuloAoPlano(NomeProvider, IDMatriz, IDModulo)
             Next
         Next
         Return IDCurso
