@@ -144,7 +144,7 @@ Namespace EnsinoBasico
         ''' </summary>
         Public Function DaListaDisciplinasECargaHoraria3Ciclo(ByVal idCurso As Integer) As List(Of DTODisciplinasTurmas3Ciclo)
             Dim resultado As New List(Of DTODisciplinasTurmas3Ciclo)
-            Dim dtPrincipal = DB.
+            Dim dtPrincipal = DALENSINOBASICO.DB.
                 Select(DALENSINOBASICO.MatrizCurricular.Columns.Fk_Curso,
                     DALENSINOBASICO.MatrizCurricular.Columns.Fk_Disciplina,
                     DALENSINOBASICO.Disciplina.Columns.NomeExtenso,
@@ -160,7 +160,7 @@ Namespace EnsinoBasico
                 OrderAsc(DALENSINOBASICO.MatrizCurricular.Columns.Ordem).
                 ExecuteDataSet().Tables(0)
             Dim pksMatrizCurricular = Data.DataTables.Distinct(Of Integer)(dtPrincipal, DALENSINOBASICO.MatrizCurricular.Columns.Pk_MatrizCurricular)
-            Dim ds As DataSet = DB.Select().
+            Dim ds As DataSet = DALENSINOBASICO.DB.Select().
                 From(DALENSINOBASICO.DistribuicaoCurricular.Schema).
                 Where(DALENSINOBASICO.DistribuicaoCurricular.Columns.Fk_MatrizCurricular).In(pksMatrizCurricular).
                 OrderAsc(DALENSINOBASICO.DistribuicaoCurricular.Columns.Ordem).
@@ -227,7 +227,7 @@ Namespace EnsinoBasico
         ''' </summary>
         Public Function DaListaDisciplinasECargaHorariaPriCicloSecAngola(ByVal idCurso As Integer) As List(Of DTODisciplinasTurmasPriCicloSecAngola)
             Dim resultado As New List(Of DTODisciplinasTurmasPriCicloSecAngola)
-            Dim dtPrincipal = DB.
+            Dim dtPrincipal = DALENSINOBASICO.DB.
                 Select(DALENSINOBASICO.MatrizCurricular.Columns.Fk_Curso,
                     DALENSINOBASICO.MatrizCurricular.Columns.Fk_Disciplina,
                     DALENSINOBASICO.Disciplina.Columns.NomeExtenso,
@@ -242,7 +242,7 @@ Namespace EnsinoBasico
                 OrderAsc(DALENSINOBASICO.MatrizCurricular.Columns.Ordem).
                 ExecuteDataSet().Tables(0)
             Dim pksMatrizCurricular = Data.DataTables.Distinct(Of Integer)(dtPrincipal, DALENSINOBASICO.MatrizCurricular.Columns.Pk_MatrizCurricular)
-            Dim ds As DataSet = DB.Select().
+            Dim ds As DataSet = DALENSINOBASICO.DB.Select().
                 From(DALENSINOBASICO.DistribuicaoCurricular.Schema).
                 Where(DALENSINOBASICO.DistribuicaoCurricular.Columns.Fk_MatrizCurricular).In(pksMatrizCurricular).
                 OrderAsc(DALENSINOBASICO.DistribuicaoCurricular.Columns.Ordem).
@@ -299,7 +299,7 @@ Namespace EnsinoBasico
         ''' </summary>
         Public Function DaListaDisciplinasECargaHorariaSegCicloSecAngola(ByVal idCurso As Integer) As List(Of DTODisciplinasTurmasSegCicloSecAngola)
             Dim resultado As New List(Of DTODisciplinasTurmasSegCicloSecAngola)
-            Dim dtPrincipal = DB.
+            Dim dtPrincipal = DALENSINOBASICO.DB.
                 Select(DALENSINOBASICO.MatrizCurricular.Columns.Fk_Curso,
                     DALENSINOBASICO.MatrizCurricular.Columns.Fk_Disciplina,
                     DALENSINOBASICO.Disciplina.Columns.NomeExtenso,
@@ -314,7 +314,7 @@ Namespace EnsinoBasico
                 OrderAsc(DALENSINOBASICO.MatrizCurricular.Columns.Ordem).
                 ExecuteDataSet().Tables(0)
             Dim pksMatrizCurricular = Data.DataTables.Distinct(Of Integer)(dtPrincipal, DALENSINOBASICO.MatrizCurricular.Columns.Pk_MatrizCurricular)
-            Dim ds As DataSet = DB.Select().
+            Dim ds As DataSet = DALENSINOBASICO.DB.Select().
                 From(DALENSINOBASICO.DistribuicaoCurricular.Schema).
                 Where(DALENSINOBASICO.DistribuicaoCurricular.Columns.Fk_MatrizCurricular).In(pksMatrizCurricular).
                 OrderAsc(DALENSINOBASICO.DistribuicaoCurricular.Columns.Ordem).
@@ -369,7 +369,7 @@ Namespace EnsinoBasico
         ''' the other listings.
         ''' </summary>
         Public Function DaListaDisciplinasECargaHorariaLicenciatura(cursoId As Integer) As List(Of MatrizCurricularLicenciatura)
-            Dim resultado = DB _
+            Dim resultado = DALENSINOBASICO.DB _
             .Select(DALENSINOBASICO.MatrizCurricular.Pk_MatrizCurricularColumn.QualifiedName & " MatrizCurricularId",
                     DALENSINOBASICO.MatrizCurricular.Fk_DisciplinaColumn.QualifiedName & " DisciplinaId",
                     DALENSINOBASICO.DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn.QualifiedName & " DistribuicaoCurricularId",
@@ -392,7 +392,7 @@ Namespace EnsinoBasico
             ' Year names are not part of the query. They are looked up once for all AnoId values
             ' and then copied onto each row.
             Dim resultadoAgrupado = UtilService.HashNomeAnoEscolar(resultado.Select(Function(x) x.AnoId))
-            resultado.ForEach(Sub(x) x.Ano = resultadoAgrupado(x.AnoId))
+            resultado.ForEach(Sub(x) x.Ano = resultadoAgrupado(x.AnoId).Designacao)
 
             Return resultado
         End Function

@@ -2,7 +2,7 @@ Namespace EnsinoSecundario
     ''' <summary>
     ''' The curricula of the secondary courses.
     ''' </summary>
-    Public Class CurriculosService
+    Partial Public Class CurriculosService
 
         ''' <summary>
         ''' True for the regular secondary courses, those of the scientific-humanistic and the

@@ -128,6 +128,7 @@ Namespace GLOBAL_
                 n.Pk_HabilitacoesSecundarioNotas, n.Fk_HabilitacoesSecundario, n.Fk_Disciplina, n.NomeDisciplina, n.Nota10Ano, n.Nota11Ano, n.Nota12Ano, n.NotaExame,
                 n.Fk_GrupoOpcaoDisciplinar, n.Conclusao, n.NotaFinal, If(n.DataConclusaoHasValue, n.DataConclusao, New Date(1900, 1, 1)), n.Fk_TipoDisciplina, "", "", "",
                 n.Cif, CBool(If(String.IsNullOrEmpty(n.CompCurricular), "False", n.CompCurricular)), ok, ok, ok, ok, ok, ok, n.Exame10Ano, n.Exame11Ano, n.Exame12Ano, n.ExameExterno)).ToList()
+            PreencheAnosDasNotas(idAluno, lista)
             Return New DALDTOs.DTOHabilitacoesSecundario(hab.Pk_HabilitacoesSecundario, hab.Fk_Aluno, hab.Fk_NivelEscolar, hab.Fk_Curriculo, hab.NomeCurriculo,
                 hab.AnoLect10Ano, hab.AnoLect10AnoTexto, hab.AnoLect11Ano, hab.AnoLect11AnoTexto, hab.AnoLect12Ano, hab.AnoLect12AnoTexto,
                 CDbl(hab.Media), If(hab.DataDiplomaHasValue AndAlso hab.DataDiploma.Year > 1900, hab.DataDiploma.ToString("dd/MM/yyyy"), ""), lista,
