@@ -48,11 +48,11 @@ Public Class CalculoDeAverbamentosV2
 
 
             ''''''''''''''''''''''' caso ja exista uma disciplina com o mesmo Id , temos que considerar: ID, e Grupo 
-            If dh Is Nothing And dm.Disciplina.IDGrupo <> 0 And IsIn(dm.Disciplina.IDTipo, New Integer() {5, 6}) Then
+            If dh Is Nothing And dm.Disciplina.IDGrupo <> 0 And MilaLia.Core.Extensions.Collections.Lists.IsIn(dm.Disciplina.IDTipo, New Integer() {5, 6}) Then
                 ' For grouped subjects of type 5 or 6, the fallback needs the same ID, the same
                 ' group, and a type of 5 or 6 on both sides.
                 dh = disciplinas.Find(Function(x) x.Disciplina.ID = dm.Disciplina.ID _
-                   And x.Disciplina.IDGrupo = dm.Disciplina.IDGrupo And IsIn(x.Disciplina.IDTipo, New Integer() {5, 6}))
+                   And x.Disciplina.IDGrupo = dm.Disciplina.IDGrupo And MilaLia.Core.Extensions.Collections.Lists.IsIn(x.Disciplina.IDTipo, New Integer() {5, 6}))
 
             End If
             If Not dh Is Nothing Then
@@ -123,7 +123,7 @@ Public Class CalculoDeAverbamentosV2
 
                     '''''''''''  periodo de teste CFD
                     If (dh.SujeitaExameObrigatorio11 Or dh.SujeitaExameObrigatorio12) _
-                        AndAlso Not IsIn(anoLetivo, New Integer() {2019, 2020, 2021, 2022}) _
+                        AndAlso Not MilaLia.Core.Extensions.Collections.Lists.IsIn(anoLetivo, New Integer() {2019, 2020, 2021, 2022}) _
                         AndAlso Not (anoLetivo = 2023 And anoMatricula = 16) Then
                         ' An exam-bound subject with no exam mark keeps its earlier NotaFinal, but
                         ' the new CIF is already stored.
