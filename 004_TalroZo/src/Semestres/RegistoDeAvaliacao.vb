@@ -11,5 +11,14 @@ Namespace Semestres
                 ByVal IDTipo As Integer, ByVal DisciplinaSujeitaExame As Boolean, ByVal IDHabDisciplina As Integer)
             MyBase.New(Formacao, Disciplina, GrupoDisciplina, Hab10Ano, Hab11Ano, Hab12Ano, HabCIF, HabExame, HabNotaFinal, IDHabilitacao, IDDisciplina, IDGrupo, IDTipo, DisciplinaSujeitaExame, IDHabDisciplina)
         End Sub
+
+        ''' <summary>The record of a subject graded by moments (its grades go in Avaliacoes).</summary>
+        Sub New(ByVal Formacao As String, ByVal Disciplina As String, ByVal GrupoDisciplina As String, ByVal CIF As String, ByVal Exame As String, ByVal Final As String,
+                ByVal Averbamento As Integer, ByVal IDHabilitacao As Integer, ByVal IDDisciplina As Integer, ByVal IDGrupo As Integer, ByVal IDTipo As Integer,
+                ByVal IDLinhaMatricula As Integer, ByVal IDLinhaMatriculaNota As Integer, ByVal IDSituacao As Integer, ByVal NotaExameInterna As Integer,
+                ByVal NotaExameExterna As Integer, ByVal DisciplinaSujeitaExame As Boolean, ByVal DisciplinaEnsArticulado As Boolean)
+            MyBase.New(Formacao, Disciplina, GrupoDisciplina, CIF, Exame, Final, Averbamento, IDHabilitacao, IDDisciplina, IDGrupo, IDTipo, IDLinhaMatricula,
+                       IDLinhaMatriculaNota, IDSituacao, NotaExameInterna, NotaExameExterna, DisciplinaSujeitaExame, DisciplinaEnsArticulado)
+        End Sub
     End Class
 End Namespace
