@@ -13,18 +13,18 @@ Partial Public Class CursoArtisticoHelper
     ''' lines with Grau above zero. Name, group, order and matrix come from the first row seen
     ''' for that discipline. Later rows for the same discipline only add session ids.
     ''' </summary>
-    Public Shared Function DaDisciplinasProfessorAnoLetivo(anoLetivo As Integer, pk_professor As Integer) As List(Of Avaliacoes.InstrumentosDeAvaliacao.OfertasDaTurma)
+    Public Shared Function DaDisciplinasProfessorAnoLetivo(anoLetivo As Integer, pk_professor As Integer) As List(Of InstrumentosDeAvaliacao.OfertasDaTurma)
 
-        Dim resultado As New List(Of Avaliacoes.InstrumentosDeAvaliacao.OfertasDaTurma)
+        Dim resultado As New List(Of InstrumentosDeAvaliacao.OfertasDaTurma)
 
         'FILTRO POR PK_PROFESSOR E ANOLETIVO
-        Dim dt As DataTable = DALMISI.DB.Select(
-                " Distinct " + DALMISI.Disciplina.Columns.Pk_Disciplina,
-                DALMISI.Disciplina.Columns.NomeExtenso,
-                DALMISI.OfertaCurricular.Columns.Pk_OfertaCurricular,
-                 DALMISI.MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar,
-                 DALMISI.MatrizCurricular.Columns.Ordem,
-                 DALMISI.MatrizCurricular.Columns.Pk_MatrizCurricular
+        Dim dt As DataTable = DALENSINOBASICO.DB.Select(
+                " Distinct " + DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina,
+                DALENSINOBASICO.Disciplina.Columns.NomeExtenso,
+                DALENSINOBASICO.OfertaCurricular.Columns.Pk_OfertaCurricular,
+                 DALENSINOBASICO.MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar,
+                 DALENSINOBASICO.MatrizCurricular.Columns.Ordem,
+                 DALENSINOBASICO.MatrizCurricular.Columns.Pk_MatrizCurricular
                 ).From(DALENSINOBASICO.Matricula.Schema).
                     InnerJoin(DALENSINOBASICO.LinhaMatricula.Fk_MatriculaColumn, DALENSINOBASICO.Matricula.Pk_MatriculaColumn).
                     InnerJoin(DALENSINOBASICO.OfertaTurno.Pk_OfertaTurnoColumn, DALENSINOBASICO.LinhaMatricula.Fk_OfertaTurnoColumn).
@@ -58,7 +58,7 @@ Partial Public Class CursoArtisticoHelper
 
             ' Entries are keyed by discipline id alone. Two curricular offers of the same
             ' discipline, for example in two classes, merge into one entry.
-            Dim disciplinaEncontrada As Avaliacoes.InstrumentosDeAvaliacao.OfertasDaTurma = resultado.Find(Function(d) d.IDDisciplina = IDDisciplinaTabela)
+            Dim disciplinaEncontrada As InstrumentosDeAvaliacao.OfertasDaTurma = resultado.Find(Function(d) d.IDDisciplina = IDDisciplinaTabela)
             If disciplinaEncontrada IsNot Nothing Then
                 Dim _ofertas As List(Of DALENSINOBASICO.OfertaTurno) = ofertas.FindAll(
                     Function(ofe) ofe.Fk_OfertaCurricular = idOfertaDisciplina)
@@ -81,7 +81,7 @@ Partial Public Class CursoArtisticoHelper
                     NomeDisciplina = NomeDisciplina & " (" & grupodisc.Abreviatura & ")"
                 End If
 
-                disciplinaEncontrada = New Avaliacoes.InstrumentosDeAvaliacao.OfertasDaTurma With {
+                disciplinaEncontrada = New InstrumentosDeAvaliacao.OfertasDaTurma With {
                     .Abreviatura = NomeDisciplina,
                     .Disciplina = NomeDisciplina,
                     .IDGrupoOpcaoDisciplinar = IDGrupoOpcao,
