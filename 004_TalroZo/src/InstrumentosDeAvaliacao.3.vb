@@ -19,7 +19,7 @@ Partial Public Class InstrumentosDeAvaliacao
         Dim periodosComNota As New List(Of Periodos)
         Dim al As New AnoLectivo(AnoLectivo.Columns.Ano, anoLetivo)
 
-        Dim instrumentoNota As New Instrumento With {
+        Dim instrumentoNota As New ModelosDeInstrumentosDeAvaliacao.Instrumento With {
             .Nome = "Nota",
             .CodigoInstrumento = 0
         }
@@ -38,31 +38,31 @@ Partial Public Class InstrumentosDeAvaliacao
         ' rows if its module lines differ in grade, date, situation or shift number. The shift
         ' number column is aliased to its bare name.
         Dim sqlDistinct =
-            DB.Select("DISTINCT " & Matricula.Columns.Pk_Matricula,
-            OfertaCurricular.Columns.Fk_Turma,
-            Matricula.Columns.Fk_Aluno,
-            Matricula.Columns.NumeroOrdemTurma,
-            LinhaMatricula.Columns.Fk_SituacaoMatricula,
-            LinhaMatriculaModulo.Columns.Nota,
-            LinhaMatriculaModulo.Columns.NotaPorEquivalencia,
-            LinhaMatriculaModulo.Columns.DataNota,
-            LinhaMatriculaModulo.Columns.Fk_SituacaoModulo,
-            BriteRix.DAL.OfertaTurno.NumeroColumn.QualifiedName + " " + BriteRix.DAL.OfertaTurno.Columns.Numero).From(Matricula.Schema).
-        InnerJoin(LinhaMatricula.Fk_MatriculaColumn, Matricula.Pk_MatriculaColumn).
-        InnerJoin(LinhaMatriculaModulo.Fk_LinhaMatriculaColumn, LinhaMatricula.Pk_LinhaMatriculaColumn).
-        InnerJoin(BriteRix.DAL.OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn).
-        InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, BriteRix.DAL.OfertaTurno.Fk_OfertaCurricularColumn).
-        InnerJoin(DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn, OfertaCurricular.Fk_DistribuicaoCurricularColumn).
-        InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, DistribuicaoCurricular.Fk_MatrizCurricularColumn).
-        InnerJoin(DistribuicaoModulo.Pk_DistribuicaoModuloColumn, LinhaMatriculaModulo.Fk_DistribuicaoModuloColumn).
-        Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(pkTurma).
-        And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(pkDisciplina).
+            BriteRix.DAL.DB.Select("DISTINCT " & BriteRix.DAL.Matricula.Columns.Pk_Matricula,
+            BriteRix.DAL.OfertaCurricular.Columns.Fk_Turma,
+            BriteRix.DAL.Matricula.Columns.Fk_Aluno,
+            BriteRix.DAL.Matricula.Columns.NumeroOrdemTurma,
+            BriteRix.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula,
+            BriteRix.DAL.LinhaMatriculaModulo.Columns.Nota,
+            BriteRix.DAL.LinhaMatriculaModulo.Columns.NotaPorEquivalencia,
+            BriteRix.DAL.LinhaMatriculaModulo.Columns.DataNota,
+            BriteRix.DAL.LinhaMatriculaModulo.Columns.Fk_SituacaoModulo,
+            BriteRix.DAL.OfertaTurno.NumeroColumn.QualifiedName + " " + BriteRix.DAL.OfertaTurno.Columns.Numero).From(BriteRix.DAL.Matricula.Schema).
+        InnerJoin(BriteRix.DAL.LinhaMatricula.Fk_MatriculaColumn, BriteRix.DAL.Matricula.Pk_MatriculaColumn).
+        InnerJoin(BriteRix.DAL.LinhaMatriculaModulo.Fk_LinhaMatriculaColumn, BriteRix.DAL.LinhaMatricula.Pk_LinhaMatriculaColumn).
+        InnerJoin(BriteRix.DAL.OfertaTurno.Pk_OfertaTurnoColumn, BriteRix.DAL.LinhaMatricula.Fk_OfertaTurnoColumn).
+        InnerJoin(BriteRix.DAL.OfertaCurricular.Pk_OfertaCurricularColumn, BriteRix.DAL.OfertaTurno.Fk_OfertaCurricularColumn).
+        InnerJoin(BriteRix.DAL.DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn, BriteRix.DAL.OfertaCurricular.Fk_DistribuicaoCurricularColumn).
+        InnerJoin(BriteRix.DAL.MatrizCurricular.Pk_MatrizCurricularColumn, BriteRix.DAL.DistribuicaoCurricular.Fk_MatrizCurricularColumn).
+        InnerJoin(DistribuicaoModulo.Pk_DistribuicaoModuloColumn, BriteRix.DAL.LinhaMatriculaModulo.Fk_DistribuicaoModuloColumn).
+        Where(BriteRix.DAL.OfertaCurricular.Columns.Fk_Turma).IsEqualTo(pkTurma).
+        And(BriteRix.DAL.MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(pkDisciplina).
         And(DistribuicaoModulo.Columns.Fk_ModuloCurricular).IsEqualTo(pkModulo).
         And(DistribuicaoModulo.Columns.CargaHorariaTempos).IsGreaterThan(0)
 
         ' Zero means no filter on the disciplinary option group.
         If pkGrupoOpcaoDisciplinar <> 0 Then
-            sqlDistinct = sqlDistinct.And(MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).IsEqualTo(pkGrupoOpcaoDisciplinar)
+            sqlDistinct = sqlDistinct.And(BriteRix.DAL.MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).IsEqualTo(pkGrupoOpcaoDisciplinar)
         End If
 
         ' A leading 0 in pksOfertaTurno disables the shift filter for the whole list, even when
@@ -78,24 +78,24 @@ Partial Public Class InstrumentosDeAvaliacao
             Return New Periodos() {periodo}.ToList()
         End If
 
-        Dim alunos = EnsinoBasico.UtilService.DaIdentAlunos(table.Distinct(Matricula.Columns.Fk_Aluno))
-        Dim situacoesMatricula = New MatriculaService().DaListaValoresSituacaoMatricula(2).ToDictionary(Of Integer, String)("ID", "Situacao")
+        Dim alunos = EnsinoBasico.UtilService.DaIdentAlunos(table.Distinct(BriteRix.DAL.Matricula.Columns.Fk_Aluno))
+        Dim situacoesMatricula = New BriteRix.DAL.MatriculaService().DaListaValoresSituacaoMatricula(2).ToDictionary(Of Integer, String)("ID", "Situacao")
         ' Key 0 maps to an empty label so rows without a module situation (defaulted to 0 below)
         ' resolve; any other id must exist in the dictionary or the indexer throws.
         situacoesMatricula(0) = ""
 
         ' avaliações 
         For Each row As DataRow In table.Rows
-            Dim aluno As GalmelioDal.DALIDENT.IdentAluno = alunos(DataRows.Try(row, Matricula.Columns.Fk_Aluno, 0))
+            Dim aluno As GalmelioDal.DALIDENT.IdentAluno = alunos(DataRows.Try(row, BriteRix.DAL.Matricula.Columns.Fk_Aluno, 0))
             ' A null enrollment situation falls back to id 5.
-            Dim idsituacaomatricula = DataRows.Try(row, LinhaMatricula.Columns.Fk_SituacaoMatricula, 5)
-            Dim idsituacaomodulo = DataRows.Try(row, LinhaMatriculaModulo.Columns.Fk_SituacaoModulo, 0)
+            Dim idsituacaomatricula = DataRows.Try(row, BriteRix.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula, 5)
+            Dim idsituacaomodulo = DataRows.Try(row, BriteRix.DAL.LinhaMatriculaModulo.Columns.Fk_SituacaoModulo, 0)
 
             Dim situacao = situacoesMatricula(idsituacaomatricula)
             Dim situacaoModulo = situacoesMatricula(idsituacaomodulo)
-            Dim ordemMatricula = DataRows.Try(row, Matricula.Columns.NumeroOrdemTurma, 0)
-            Dim nota = DataRows.Try(Of Double)(row, LinhaMatriculaModulo.Columns.Nota, 0.0)
-            Dim dataNota = DataRows.Try(Of DateTime)(row, LinhaMatriculaModulo.Columns.DataNota, DateTime.MinValue)
+            Dim ordemMatricula = DataRows.Try(row, BriteRix.DAL.Matricula.Columns.NumeroOrdemTurma, 0)
+            Dim nota = DataRows.Try(Of Double)(row, BriteRix.DAL.LinhaMatriculaModulo.Columns.Nota, 0.0)
+            Dim dataNota = DataRows.Try(Of DateTime)(row, BriteRix.DAL.LinhaMatriculaModulo.Columns.DataNota, DateTime.MinValue)
 
             ' When the enrollment situation id is 1 and the module has its own situation, the
             ' module's situation is shown instead. Both ids are looked up in the same
@@ -131,7 +131,7 @@ Partial Public Class InstrumentosDeAvaliacao
         Dim sqlTable As SubSonic.SqlQuery
         ' Only scales of evaluation type 5 for the given school and teaching level are read.
         ' oficiais selects rows with Oficial nonzero, otherwise rows with Oficial equal to zero.
-        sqlTable = DB.Select(TabelaAvaliacaoQuantitativaQualitativa.Columns.Pk_TabelaAvaliacaoQuantitativaQualitativa & " PK_TipoAvaliacao",
+        sqlTable = InovarDal.DALENSINOBASICO.DB.Select(TabelaAvaliacaoQuantitativaQualitativa.Columns.Pk_TabelaAvaliacaoQuantitativaQualitativa & " PK_TipoAvaliacao",
                                TabelaAvaliacaoQuantitativaQualitativa.Columns.Valor & " Valor",
                                TabelaAvaliacaoQuantitativaQualitativa.Columns.Descricao & " Descricao",
                                TabelaAvaliacaoQuantitativaQualitativa.Columns.NotaPositiva & " NotaPositiva",
@@ -150,7 +150,7 @@ Partial Public Class InstrumentosDeAvaliacao
             sqlTable.And(TabelaAvaliacaoQuantitativaQualitativa.Columns.Oficial).IsEqualTo(0)
         End If
 
-        Dim sql As String = DB.Select(TabelaAvaliacaoQuantitativaQualitativa.Columns.Pk_TabelaAvaliacaoQuantitativaQualitativa & " PK_TipoAvaliacao",
+        Dim sql As String = InovarDal.DALENSINOBASICO.DB.Select(TabelaAvaliacaoQuantitativaQualitativa.Columns.Pk_TabelaAvaliacaoQuantitativaQualitativa & " PK_TipoAvaliacao",
                                TabelaAvaliacaoQuantitativaQualitativa.Columns.Valor & " Valor",
                                TabelaAvaliacaoQuantitativaQualitativa.Columns.Descricao & " Descricao",
                                TabelaAvaliacaoQuantitativaQualitativa.Columns.NotaPositiva & " NotaPositiva",
@@ -247,7 +247,7 @@ Partial Public Class InstrumentosDeAvaliacao
         Else
             ' Level, school and school year must all match. This query resolves the level and
             ' school with two further loads.
-            grupos = DB.Select().
+            grupos = InovarDal.DALENSINOBASICO.DB.Select().
                         From(AreaParametroCurriculoDisciplina.Schema).
                         Where(AreaParametroCurriculoDisciplina.Columns.Fk_NivelEnsino).IsEqualTo(GetIDNivelEnsinoTurma(idTurma, AplicacaoOrigem)).
                         And(AreaParametroCurriculoDisciplina.Columns.Fk_Escola).IsEqualTo(GetIDEscolaTurma(idTurma, AplicacaoOrigem)).

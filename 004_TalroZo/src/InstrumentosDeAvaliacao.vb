@@ -178,7 +178,7 @@ Partial Public Class InstrumentosDeAvaliacao
                                                   idsOfertaTurno As IEnumerable(Of Integer), anoLetivo As Integer, AplicacaoOrigem As AppItem) As List(Of InstrumentoResultado)
 
 
-        Dim marcacoes = Marcacoes(idTurma, idDisciplina, idModulo, idGrupoOpcaoDisciplinar, idTipoDisciplina, idsOfertaTurno, anoLetivo, AplicacaoOrigem)
+        Dim marcacoes = InstrumentosDeAvaliacao.Marcacoes(idTurma, idDisciplina, idModulo, idGrupoOpcaoDisciplinar, idTipoDisciplina, idsOfertaTurno, anoLetivo, AplicacaoOrigem)
         Return InstrumentosResultados(idTurma, marcacoes, AplicacaoOrigem)
     End Function
 
@@ -204,7 +204,7 @@ Partial Public Class InstrumentosDeAvaliacao
         Dim usaZeroVinte As Boolean = ModelosDeInstrumentosDeAvaliacao.NivelDeEnsino.NiveisQueUsamNotasZeroVinte.Any(Function(x) x = nivelEns)
         Dim div As Integer = If(usaZeroVinte, 20, 100)
 
-        For Each marcacao In instrumentosSemMencao
+        For Each marcacao As InstrumentoParaAvaliar In instrumentosSemMencao
             ' Instruments without a model have no code to report and are skipped.
             If marcacao.Modelo Is Nothing Then Continue For
 
@@ -318,7 +318,7 @@ Partial Public Class InstrumentosDeAvaliacao
             Dim GrupoOpcaoDisciplinar As New DALMISI.GrupoOpcaoDisciplinar(professorTeste.Fk_GrupoOpcaoDisciplinar)
 
             logDTO.ADisciplina.IdDisciplina = professorTeste.Fk_Disciplina
-            logDTO.ADisciplina.NomeDisciplina = disciplinaNome
+            logDTO.ADisciplina.Disciplina = disciplinaNome
             logDTO.ADisciplina.TipoDisciplina = tipoDisciplina
             logDTO.ADisciplina.GrupoOpcaoDisciplinar = GrupoOpcaoDisciplinar.Abreviatura
             logDTO.ADisciplina.IdModulo = idModulo

@@ -41,6 +41,16 @@ Namespace DataAcessFactorys
             End Using
         End Function
 
+        ''' <summary>The criteria of one discipline (with its group and type) of a year, whatever their module.</summary>
+        Public Shared Function GetCriterios(idCurriculo As Integer, anoLetivo As Integer, idDisciplina As Integer, idGrupo As Integer, idTipo As Integer,
+                                            idAno As Integer, idOrganizacao As Integer, app As Integer) As List(Of CriteriosAvalV2)
+            Using db = IdentDataConnection.DBFactory.OpenDbConnection()
+                Return db.SelectParam(Of CriteriosAvalV2)(Function(x) x.IDCurriculo = idCurriculo AndAlso x.AnoLetivo = anoLetivo AndAlso x.IDDisciplina = idDisciplina AndAlso
+                                                         x.IDGrupoOpcaoDisciplinar = idGrupo AndAlso x.IDTipoDisciplina = idTipo AndAlso x.IDAno = idAno AndAlso
+                                                         x.IDOrganizacao = idOrganizacao AndAlso x.AplicacaoOrigem = app)
+            End Using
+        End Function
+
         Public Shared Sub Save(criterios As List(Of CriteriosAvalV2))
             Using db = IdentDataConnection.DBFactory.OpenDbConnection()
                 For Each c In criterios
