@@ -6,7 +6,7 @@ Namespace EMAIL
 ''' The e-mail sending of the school applications: the shared sending with, on top, the sender's
 ''' display name and the reply-to address of the school's configuration.
 ''' </summary>
-Public Class EmailService
+Partial Public Class EmailService
     Inherits BriteRix.EMAIL.EmailService
 
     ''' <summary>
