@@ -1,6 +1,7 @@
 Option Strict On
 Imports System.Linq
 Imports InovarDal
+Imports DALIDENT = InovarDal.DALIDENT
 Imports InovarDal.DALENSINOBASICO
 Imports BriteRix
 Imports MilaLia.Core

@@ -88,7 +88,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarOpcao As New TableSchema.TableColumn(schema)
 				colvarOpcao.ColumnName = "Opcao"
-				colvarOpcao.DataType = DbType.String
+				colvarOpcao.DataType = DbType.Int32
 				colvarOpcao.MaxLength = 0
 				colvarOpcao.AutoIncrement = False
 				colvarOpcao.IsNullable = True
@@ -149,12 +149,13 @@ Namespace DALENSINOBASICO
 			End Set
 		End Property
 
+		' The calendar option number: an Integer, as EscalonarReunioesService writes, compares and reads it.
 		<XmlAttribute("Opcao")> _
-		Public Property Opcao() As String
+		Public Property Opcao() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.Opcao)
+				Return GetColumnValue(Of Integer)(Columns.Opcao)
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.Opcao, value)
 			End Set
 		End Property
