@@ -299,7 +299,7 @@ Namespace EnsinoBasico
             If Not ComProfissional Then Return d
             Dim lAno = DAL.DB.Select() _
            .From(DAL.NomeAnoEscolar.Schema) _
-            .ExecuteAsCollection(Of DAL.NomeAnoEscolarCollection)
+            .ExecuteTypedList(Of DAL.NomeAnoEscolar)()
 
             Dim dicAno As New Dictionary(Of Integer, String)
             For Each ano As DAL.NomeAnoEscolar In lAno
@@ -380,7 +380,7 @@ Namespace EnsinoBasico
 
             Dim lAno = DAL.DB.Select() _
                  .From(DAL.NomeAnoEscolar.Schema) _
-                  .ExecuteAsCollection(Of DAL.NomeAnoEscolarCollection)
+                  .ExecuteTypedList(Of DAL.NomeAnoEscolar)()
 
             Dim dicAno As New Dictionary(Of Integer, String)
             For Each ano As DAL.NomeAnoEscolar In lAno
