@@ -1,6 +1,6 @@
 Namespace DALDTOs
 
-        Public Class DTOPDAFaltasAluno
+        Partial Public Class DTOPDAFaltasAluno
 
             Public Property PK_Matricula As Integer
             Public Property AulasPrevistas As Integer

@@ -4,7 +4,7 @@ Namespace GLOBAL_
     ''' <summary>
     ''' What the regular and the professional classes share.
     ''' </summary>
-    Public Class TurmaService
+    Partial Public Class TurmaService
 
         ''' <summary>
         ''' The class director and the secretary of each class, with their names: professional classes
