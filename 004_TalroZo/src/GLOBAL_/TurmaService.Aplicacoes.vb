@@ -4,12 +4,9 @@ Imports MilaLia.Core.Shared
 Namespace GLOBAL_
     ''' <summary>
     ''' The class lookups by application (AppItem.Profissional: the vocational data, any other:
-    ''' the regular data). The vocational class service's own lookups (DaDadosDirectorTurma,
-    ''' DaIDTurmaPelaMatricula, DaListaTurmasDisponiveis, ...) come with it: the GLOBAL_ services
-    ''' that name TurmaService mean them.
+    ''' the regular data).
     ''' </summary>
     Partial Public Class TurmaService
-        Inherits BriteRix.DAL.TurmaService
 
         Private Shared Function Profissional(aplicacao As AppItem) As Boolean
             Return aplicacao = AppItem.Profissional
@@ -47,6 +44,16 @@ Namespace GLOBAL_
         Public Shared Function GetIdAlunoRegularProfissional(aplicacao As AppItem, idMatricula As Integer) As Integer
             If Profissional(aplicacao) Then Return New BriteRix.DAL.Matricula(idMatricula).Fk_Aluno
             Return New InovarDal.DALENSINOBASICO.Matricula(idMatricula).Fk_Aluno
+        End Function
+
+        ''' <summary>The class director's data of a vocational class, as the vocational class service gives it (the GLOBAL_ vocational services call it here).</summary>
+        Public Function DaDadosDirectorTurma(idTurma As Integer) As List(Of BriteRix.DALDTOs.DTODirectorTurma)
+            Return New BriteRix.DAL.TurmaService().DaDadosDirectorTurma(idTurma)
+        End Function
+
+        ''' <summary>The vocational class of the enrolment (0 when none), as the vocational class service finds it.</summary>
+        Public Function DaIDTurmaPelaMatricula(idMatricula As Integer) As Integer
+            Return New BriteRix.DAL.TurmaService().DaIDTurmaPelaMatricula(idMatricula)
         End Function
 
     End Class
