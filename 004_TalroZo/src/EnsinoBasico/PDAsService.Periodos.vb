@@ -93,6 +93,14 @@ Namespace EnsinoBasico
             Return res
         End Function
 
+        ''' <summary>
+        ''' The enrolment's lines in the class between two dates (a period of the class's own
+        ''' calendar), periodo naming the stored counts to read; lessons given by the summaries.
+        ''' </summary>
+        Friend Function DaPDAsMatriculaEntreDatas(pkTurma As Integer, pkMatricula As Integer, periodo As Integer, inicio As Date, fim As Date) As List(Of DTOPDAFaltasAluno)
+            Return Calcula(pkTurma, pkMatricula, 0, 0, {periodo}, Tuple.Create(inicio.Date, fim.Date), True, True, False, True).Select(Function(x) x.Pda).ToList()
+        End Function
+
 #Region "Contagem"
 
         Private Class LinhaPDA

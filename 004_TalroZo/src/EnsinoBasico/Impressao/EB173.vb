@@ -1,6 +1,7 @@
 Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.DataStructRegular
 Imports MilaLia.Core
+Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Extensions.Data
