@@ -487,8 +487,8 @@ Namespace DAL
             Return ano & "º Ano"
         End Function
 
-        ''' <summary>The value of the class's school year in Valores, or Defeito.</summary>
-        Public Shared Function DaValorFormulaParaMinutosTempoLectivo(ByVal IDTurma As Integer, ByVal Valores As Dictionary(Of Integer, Double), ByVal Defeito As Double) As Double
+        ''' <summary>The value of the class's school year in Valores, or Defeito (0 unless given, as every caller passes it).</summary>
+        Public Shared Function DaValorFormulaParaMinutosTempoLectivo(ByVal IDTurma As Integer, ByVal Valores As Dictionary(Of Integer, Double), Optional ByVal Defeito As Double = 0) As Double
             Dim t As New Turma(IDTurma)
             Dim v As Double
             If Not t.IsNew AndAlso Valores IsNot Nothing AndAlso Valores.TryGetValue(t.AnoLectivo, v) Then Return v

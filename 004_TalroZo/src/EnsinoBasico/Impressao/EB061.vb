@@ -254,7 +254,7 @@ Public Class EB061
 
         ' Levels 1 to 4 take their label from the student's age rather than idAnoNaTurma.
         ' dataNascimento must have a value here, because .Value throws when it is Nothing.
-        If {1, 2, 3, 4}.IsIn(idNivelMatricula) Then
+        If idNivelMatricula.IsIn(1, 2, 3, 4) Then
             ' Age is measured at 31 December of anoLectivoTurma. A child who turns 4 during that
             ' year has age 4 and gets reference 2.
             Dim idade As Integer = New GLOBAL_.UtilService().CalculaIdade(dataNascimento.Value.Date, _

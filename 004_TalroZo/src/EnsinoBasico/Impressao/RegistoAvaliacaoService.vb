@@ -51,7 +51,7 @@ Namespace EnsinoBasico.Impressao
                 Dim adicionado As Boolean = False
                 ' Exam and final scores are looked up only for non-empty values flagged as grades.
                 If oNota.Valor <> "" AndAlso oNota.IsNota Then
-                    Dim oMatriculas As Tuple(Of List(Of Integer), List(Of Integer), Boolean) = oExameService.GetScores(oMatricula.Fk_Aluno, x.Pk_Disciplina, oTurma.AnoLectivo, 1)
+                    Dim oMatriculas As Tuple(Of String, String, Boolean) = oExameService.GetScores(oMatricula.Fk_Aluno, x.Pk_Disciplina, oTurma.AnoLectivo, 1)
                     notaExame = oExameService.GetScoreByCallsAndDiscipline(
                         oMatriculas.Item1,
                         oMatriculas.Item2,
