@@ -1,5 +1,6 @@
 Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.EnsinoBasico.Vocacional.DTO
+Imports LinhaMatricula = InovarDal.DALENSINOBASICO.LinhaMatricula
 
 Namespace EnsinoBasico
     Partial Public Class MatriculaService
@@ -69,6 +70,24 @@ Namespace EnsinoBasico
                 res.Add(item)
             Next
             Return res.OrderBy(Function(x) x.OrdemModulo).ThenBy(Function(x) x.NumeroModuloVocacional).ToList()
+        End Function
+
+
+        ''' <summary>
+        ''' The absence limit of a vocational subject for the enrolment: a tenth of the hours of the
+        ''' subject's modules (of its curricular matrix) that the enrolment's line attends (module
+        ''' lines not deleted), rounded down, as the CEF limit is a tenth of the subject's hours.
+        ''' </summary>
+        Public Function ListarMaximoFaltasAoModulosFrequentados(pkMatrizCurricular As Integer, pkMatricula As Integer) As Double
+            Dim pkLinha = DB.Select(LinhaMatricula.Pk_LinhaMatriculaColumn.QualifiedName & " Pk_LinhaMatricula").From(LinhaMatricula.Schema).
+                InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn).
+                InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn).
+                Where(LinhaMatricula.Fk_MatriculaColumn).IsEqualTo(pkMatricula).
+                And(OfertaCurricular.Fk_MatrizCurricularColumn).IsEqualTo(pkMatrizCurricular).
+                ExecuteScalar(Of Integer)()
+            If pkLinha = 0 Then Return 0
+            Dim horas = ListarModulosENotasDoAlunoEDisciplina(pkLinha, False).Where(Function(x) x.Pk_MatrizCurricular = pkMatrizCurricular).Sum(Function(x) x.CargaHorariaModulo)
+            Return Math.Floor(horas * 0.1)
         End Function
 
     End Class
