@@ -219,5 +219,24 @@ Namespace EnsinoBasico
             Return nova.Pk_Matricula
         End Function
 
+
+        ''' <summary>
+        ''' The enrolment's averbamento at the period (the final one is the third): its averbamento
+        ''' alinea (value and description) when it has one, else its transition in words
+        ''' (TransitaExtenso, else GetTextoTransita), with the enrolment's situation date when set;
+        ''' Nothing for an unknown enrolment or a period before the third.
+        ''' </summary>
+        Public Function ListarAverbamentoDoAluno(pkMatricula As Integer, periodo As Integer) As Tuple(Of String, String, DateTime?)
+            Dim m As New Matricula(pkMatricula)
+            If m.IsNew OrElse periodo < 3 Then Return Nothing
+            Dim data As DateTime? = If(m.DataSituacaoDaMatriculaHasValue, m.DataSituacaoDaMatricula, CType(Nothing, DateTime?))
+            If m.Fk_AlineaAverbamentoHasValue AndAlso m.Fk_AlineaAverbamento <> 0 Then
+                Dim alinea As New TabelaAvaliacaoAlinea(m.Fk_AlineaAverbamento)
+                If Not alinea.IsNew Then Return Tuple.Create(If(alinea.Valor, ""), If(alinea.Descricao, ""), data)
+            End If
+            If Not String.IsNullOrWhiteSpace(m.TransitaExtenso) Then Return Tuple.Create("", m.TransitaExtenso.Trim(), data)
+            Return Tuple.Create("", GetTextoTransita(pkMatricula, m.Fk_Turma), data)
+        End Function
+
     End Class
 End Namespace
