@@ -46,7 +46,7 @@ Namespace DAL
         ''' <summary>The subjects a student of the class takes (his enrolment lines), in the order of the offers.</summary>
         Public Function DaListaDisciplinasAlunoTurmaFrequenta(ByVal IDTurma As Integer, ByVal IDAluno As Integer) As List(Of DTODisciplinaTurmaAluno)
             Dim dt As DataTable = MilaLia.Core.SQL.Q(Cnn,
-                "SELECT M_Matricula.PK_Matricula, M_LinhaMatricula.PK_LinhaMatricula, C_Disciplina.PK_Disciplina, C_Disciplina.NomeExtenso, M_OfertaCurricular.Ordem, M_OfertaTurno.Numero, " &
+                "SELECT M_Matricula.PK_Matricula, M_LinhaMatricula.PK_LinhaMatricula, C_Disciplina.PK_Disciplina, C_Disciplina.NomeExtenso, M_OfertaCurricular.Ordem, M_OfertaTurno.Numero, M_OfertaTurno.PK_OfertaTurno, " &
                 "M_OfertaCurricular.PK_OfertaCurricular, C_MatrizCurricular.FK_ComponenteFormacao, M_LinhaMatricula.FK_SituacaoMatricula, M_LinhaMatricula.DataSituacao " &
                 "FROM M_LinhaMatricula INNER JOIN M_Matricula ON M_LinhaMatricula.FK_Matricula = M_Matricula.PK_Matricula " &
                 "INNER JOIN M_OfertaTurno ON M_LinhaMatricula.FK_OfertaTurno = M_OfertaTurno.PK_OfertaTurno " &
@@ -59,7 +59,7 @@ Namespace DAL
             Return dt.Rows.Cast(Of DataRow).Select(Function(r) New DTODisciplinaTurmaAluno(r.Try(Of Integer)("PK_Matricula", 0), r.Try(Of Integer)("PK_LinhaMatricula", 0),
                 r.Try(Of Integer)("PK_Disciplina", 0), r.Try(Of String)("NomeExtenso", ""), r.Try(Of Integer)("Ordem", 0), r.Try(Of Integer)("Numero", 0),
                 r.Try(Of Integer)("PK_OfertaCurricular", 0), r.Try(Of Integer)("FK_ComponenteFormacao", 0), CStr(r.Try(Of Integer)("FK_SituacaoMatricula", 0)),
-                If(r("DataSituacao") Is DBNull.Value, "", CDate(r("DataSituacao")).ToShortDateString()))).ToList
+                If(r("DataSituacao") Is DBNull.Value, "", CDate(r("DataSituacao")).ToShortDateString())) With {.PK_OfertaTurno = r.Try(Of Integer)("PK_OfertaTurno", 0)}).ToList
         End Function
 
 #Region "Sumários por mês"

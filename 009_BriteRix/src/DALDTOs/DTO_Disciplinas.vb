@@ -125,6 +125,8 @@ Namespace DALDTOs
         Property ID_ComponenteFormacao As Integer
         Property Situacao_Matricula As String
         Property Data_Situacao As String
+        ''' <summary>The shift offer of the enrolment line (the app's subject lists read it).</summary>
+        Property PK_OfertaTurno As Integer
 
         ''' <summary>
         ''' OrdemDisciplina and TurnoDisciplina are both Integer and Ordem comes first, so swapping
