@@ -1,6 +1,7 @@
 Option Strict On
 Imports System.Linq
 Imports InovarDal
+Imports DALIDENT = InovarDal.DALIDENT
 Imports InovarDal.DALENSINOBASICO
 Imports BriteRix
 Imports MilaLia.Core
@@ -298,7 +299,7 @@ Namespace EnsinoBasico
             If Not ComProfissional Then Return d
             Dim lAno = DAL.DB.Select() _
            .From(DAL.NomeAnoEscolar.Schema) _
-            .ExecuteAsCollection(Of DAL.NomeAnoEscolarCollection)
+            .ExecuteTypedList(Of DAL.NomeAnoEscolar)()
 
             Dim dicAno As New Dictionary(Of Integer, String)
             For Each ano As DAL.NomeAnoEscolar In lAno
@@ -379,7 +380,7 @@ Namespace EnsinoBasico
 
             Dim lAno = DAL.DB.Select() _
                  .From(DAL.NomeAnoEscolar.Schema) _
-                  .ExecuteAsCollection(Of DAL.NomeAnoEscolarCollection)
+                  .ExecuteTypedList(Of DAL.NomeAnoEscolar)()
 
             Dim dicAno As New Dictionary(Of Integer, String)
             For Each ano As DAL.NomeAnoEscolar In lAno
