@@ -112,7 +112,7 @@ Public Class MatriculaArtisticoServiceNew
             matriculaAluno.NaoSujeitoAvaliacao = False
             matriculaAluno.Fk_MotivoNaoSujeitoAvaliacao = 0
             matriculaAluno.RepresentanteDosPais = False
-            matriculaAluno.Fk_SituacaoDaMatricula = EnsinoBasico.SituacaoMatricula.Matriculado
+            matriculaAluno.Fk_SituacaoDaMatricula = DALENSINOBASICO.SituacaoMatricula.Matriculado
             matriculaAluno.DataMatricula = Now.Date
             matriculaAluno.AlunoPIEF = False
             matriculaAluno.TransitaExtenso = ""
@@ -692,7 +692,7 @@ Public Class MatriculaArtisticoServiceNew
                                          .InnerJoin(DALENSINOBASICO.OfertaCurricular.Pk_OfertaCurricularColumn, DALENSINOBASICO.OfertaTurno.Fk_OfertaCurricularColumn) _
                                          .InnerJoin(DALENSINOBASICO.MatrizCurricular.Pk_MatrizCurricularColumn, DALENSINOBASICO.OfertaCurricular.Fk_MatrizCurricularColumn) _
                                          .Where(DALENSINOBASICO.Matricula.Columns.Pk_Matricula).IsEqualTo(matriculaAluno.Pk_Matricula) _
-                                         .And(DALENSINOBASICO.LinhaMatricula.Columns.Fk_SituacaoMatricula).IsEqualTo(EnsinoBasico.SituacaoMatricula.Matriculado) _
+                                         .And(DALENSINOBASICO.LinhaMatricula.Columns.Fk_SituacaoMatricula).IsEqualTo(DALENSINOBASICO.SituacaoMatricula.Matriculado) _
                                          .ExecuteDataSet().Tables(0)
             Return dtLinhas
         Else
@@ -1183,7 +1183,7 @@ Public Class MatriculaArtisticoServiceNew
             matriculaAluno.NaoSujeitoAvaliacao = False
             matriculaAluno.Fk_MotivoNaoSujeitoAvaliacao = 0
             matriculaAluno.RepresentanteDosPais = False
-            matriculaAluno.Fk_SituacaoDaMatricula = EnsinoBasico.SituacaoMatricula.Matriculado
+            matriculaAluno.Fk_SituacaoDaMatricula = DALENSINOBASICO.SituacaoMatricula.Matriculado
             matriculaAluno.DataMatricula = Now.Date
             matriculaAluno.AlunoPIEF = False
             matriculaAluno.TransitaExtenso = ""
@@ -1286,7 +1286,7 @@ Public Class MatriculaArtisticoServiceNew
         If pkOfertaTurno <> 0 Then
             Dim l As New LinhaMatricula()
             l.Fk_Matricula = pk_matricula
-            l.Fk_SituacaoMatricula = EnsinoBasico.SituacaoMatricula.Matriculado
+            l.Fk_SituacaoMatricula = DALENSINOBASICO.SituacaoMatricula.Matriculado
             l.DataSituacaoHasValue = False
             l.Fk_OfertaTurno = pkOfertaTurno
             l.TransitaAno = False
@@ -1903,7 +1903,7 @@ Public Class MatriculaArtisticoServiceNew
                                .ExecuteDataSet().Tables(0)
 
         Dim SitMat As Integer = dt.FirstCell(Of Integer)(0)
-        If SitMat = EnsinoBasico.SituacaoMatricula.Transferido Then
+        If SitMat = DALENSINOBASICO.SituacaoMatricula.Transferido Then
             Return "Transferido (" & If(IsDate(dt(0)(DALENSINOBASICO.Matricula.Columns.DataSituacaoDaMatricula)), CDate(dt(0)(DALENSINOBASICO.Matricula.Columns.DataSituacaoDaMatricula)).To_ddmmyyyy_ZeroPadded, "") & ")"
         End If
         Return ""

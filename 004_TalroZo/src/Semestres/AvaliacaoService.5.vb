@@ -153,7 +153,7 @@ Partial Public Class AvaliacaoService
         End Sub
     End Class
 
-    Private Class TotaisFaltas
+    Partial Private Class TotaisFaltas
 
         Public Property IdMatricula As Integer
         Public Property IdDisciplina As Integer

@@ -31,7 +31,7 @@ Partial Public Class AvaliacaoService
         Dim turma As New Turma(pkTurma)
         Dim niveisEnsino = turmaService.VerificaNivelPeloAno(turma.Fk_Ano)
 
-        Dim configuracao = New Configuracao(Configuracao.Columns.Fk_Escola, 1)
+        Dim configuracao = New DALENSINOBASICO.Configuracao(DALENSINOBASICO.Configuracao.Columns.Fk_Escola, 1)
 
         ' Totals accumulate only when the caller asks for it and the school configuration's
         ' TotalAulasFaltasPorPeriodo is off.

@@ -49,6 +49,22 @@ Namespace Semestres
         Public Property HabilNotaExame As String
         Public Property HabilNotaFinal As String
 
+        ''' <summary>The grades of the subject at each assessment moment asked for, in the moments' order.</summary>
+        Public Property Avaliacoes As New List(Of DTONotasFaltasMomento)
+
+        ''' <summary>The subject and its option group under the names the loaders read.</summary>
+        Public ReadOnly Property IdDisciplina As Integer
+            Get
+                Return PK_Disciplina
+            End Get
+        End Property
+
+        Public ReadOnly Property IdGrupoOpcaoDisciplinar As Integer
+            Get
+                Return FK_GrupoOpcaoDisciplinar
+            End Get
+        End Property
+
         ''' <summary>
         ''' The situation arguments come as id, description, abbreviation: first of the enrolment
         ''' line, then of the enrolment.

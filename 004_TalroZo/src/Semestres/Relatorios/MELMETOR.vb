@@ -11,6 +11,7 @@ Imports TalroZo.GLOBAL_
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core
+Imports MilaLia.Core.Shared
 
 Namespace Semestres.Relatorios
   Public Class MELMETOR
