@@ -4,7 +4,7 @@ Namespace EnsinoSecundario
     ''' <summary>
     ''' The absences that the secondary mark sheets count; the rest is basic education's service.
     ''' </summary>
-    Public Class FaltasService
+    Partial Public Class FaltasService
         Inherits EnsinoBasico.FaltasService
 
         ''' <summary>

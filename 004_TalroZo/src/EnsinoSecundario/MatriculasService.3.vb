@@ -7,7 +7,6 @@ Imports System.Runtime.CompilerServices
 Imports TalroZo.EnsinoBasico
 Imports System.Linq
 Imports MilaLia.Core
-Imports MilaLia = MilaLia.Core.Utilities
 Imports InovarDal
 Imports MilaLia.Core.Validos
 Imports Acesso = InovarDal.UserProfileManager
@@ -55,7 +54,7 @@ Namespace EnsinoSecundario
                 DB.Delete().From(LinhaMatriculaNota.Schema).Where(LinhaMatriculaNota.Columns.Fk_LinhaMatricula).In(listaLinhas).Execute()
                 DB.Delete().From(MatriculaFaltum.Schema).Where(MatriculaFaltum.Columns.Fk_LinhaMatricula).In(listaLinhas).Execute()
 
-                Matriculas.MatriculaDadosExtraService.DeleteMatriculaDadosExtra(mat.Pk_Matricula, MilaLia.Core.Shared.AppItem.EnsinoSecundario)
+                MatriculaDadosExtraService.DeleteMatriculaDadosExtra(mat.Pk_Matricula, MilaLia.Core.Shared.AppItem.EnsinoSecundario)
 
                 'apaga da matricula na linha primeiro
                 LinhaMatricula.Delete(LinhaMatricula.Columns.Fk_Matricula, mat.Pk_Matricula)
@@ -87,7 +86,7 @@ Namespace EnsinoSecundario
 
 
                 ' Elimina dados extra matricula
-                Matriculas.MatriculaDadosExtraService.DeleteMatriculaDadosExtra(mat.Pk_Matricula, MilaLia.Core.Shared.AppItem.EnsinoSecundario)
+                MatriculaDadosExtraService.DeleteMatriculaDadosExtra(mat.Pk_Matricula, MilaLia.Core.Shared.AppItem.EnsinoSecundario)
 
                 'apaga todas as dependencias da matricula
                 DB.Delete().From(LinhaMatriculaNota.Schema).Where(LinhaMatriculaNota.Columns.Fk_LinhaMatricula).In(lstLinhas).Execute()

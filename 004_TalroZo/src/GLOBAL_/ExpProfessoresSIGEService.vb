@@ -556,7 +556,7 @@ Namespace GLOBAL_
             p &= "WHERE (" & D_Log.TipoLOGColumn.QualifiedName & " = 'ENVIO FUNCIONARIO PARA SIGE - ALT EXTERNAL_ID') AND ((" & D_Log.RegistoLOGColumn.QualifiedName & " LIKE '%; ExternalID_Atual:" & NIFSql & ";%') OR (" & D_Log.RegistoLOGColumn.QualifiedName & " LIKE '%; Novo_ExternalID:" & NIFSql & "')) "
             p &= "ORDER BY " & D_Log.CreatedOnColumn.QualifiedName & " DESC "
 
-            Dim t = SQL.Q(Bd.Pessoal, p, SQL.EmptyParam)
+            Dim t = SQL.Q(MilaLia.Core.Shared.BdItem.Pessoal, p, SQL.EmptyParam)
 
             For Each row As DataRow In t.Rows
                 Dim txt = " » " & row.Try(Of Date)("CreatedON", New Date(1900, 1, 1, 0, 0, 0)).To_ddmmyyyyhhmmss() & " (" & row.Try(Of String)("CreatedBY", "") & ")"

@@ -550,7 +550,7 @@ Namespace Semestres
             Dim disciplinasAluno As List(Of DTODisciplina) = GetIdsDisciplinaComSituacaoMatriculado(idMatricula)
 
             Dim avls = New List(Of Avaliacao)
-            For Each group In avaliacoesPeriodoDisciplina
+            For Each group As IGrouping(Of String, Avaliacao) In avaliacoesPeriodoDisciplina
                 Dim disciplina As DTODisciplina = group.First().Disciplina.FromJson(Of DTODisciplina)()
                 Dim existeDisciplina = disciplinasAluno.Any(Function(x) x.IdDisciplina = disciplina.IdDisciplina AndAlso x.IdGrupo = disciplina.IdGrupo AndAlso x.IdTipo = disciplina.IdTipo)
                 If existeDisciplina = False Then Continue For
