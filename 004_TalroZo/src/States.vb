@@ -1,4 +1,4 @@
-Public Class Periodos
+Partial Public Class Periodos
     ''' <summary>
     ''' A term counts as started on its own start date, because the test is &lt;= rather than
     ''' &lt;. Each flag is tested on its own, so no order between the terms is enforced.

@@ -7,7 +7,7 @@ Namespace GLOBAL_
     ''' when set, otherwise those of the school year. Professional classes live in the professional data,
     ''' the others in the regular one.
     ''' </summary>
-    Public Class AnoLetivoService
+    Partial Public Class AnoLetivoService
 
         ''' <summary>
         ''' The first day a school year may hold: 1 September of its first year.

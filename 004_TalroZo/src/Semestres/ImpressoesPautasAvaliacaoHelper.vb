@@ -8,7 +8,7 @@ Namespace Semestres
     ''' loaded once (ImpressoesService.DaListaNotasEAlineasPorMatriculasEDisciplinas) and then read per
     ''' student and subject; and the legends the sheets print under the grades.
     ''' </summary>
-    Public Class ImpressoesPautasAvaliacaoHelper
+    Partial Public Class ImpressoesPautasAvaliacaoHelper
 
         Private ReadOnly _avaliacoes As ILookup(Of String, ImpressoesService.AvaliacaoPauta)
 

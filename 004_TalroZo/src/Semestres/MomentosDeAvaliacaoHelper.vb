@@ -372,7 +372,7 @@ Namespace Semestres
             Dim anoLetivo As Integer = 0
             ' The school year comes from a different service depending on app.
             If app = AppItem.EnsinoRegular Then
-                anoLetivo = New TurmaService().Get_AnoLectivo(myIdTurma).Ano
+                anoLetivo = New EnsinoBasico.TurmaService().Get_AnoLectivo(myIdTurma).Ano
             Else
                 anoLetivo = New BriteRix.DAL.TurmaWebService().GetAnoLetivoTurma(myIdTurma)
             End If

@@ -82,7 +82,7 @@ Public Class EB079I
         Dim ls As New MatriculasNovoLayoutService
         Dim us As New GLOBAL_.UtilService
         Dim ts As New TurmaServiceNovoLayout
-        Dim turmaService As New TurmaService
+        Dim turmaService As New EnsinoBasico.TurmaService
         Dim eUtilServices As New EnsinoBasico.UtilService
 
         Dim alunosDaTurma As List(Of DTOAlunoDaTurmaEDisciplina) = ts.DaListaAlunosTurma(pkTurma, False)
@@ -111,7 +111,7 @@ Public Class EB079I
         ' Grouping by student gives one formatted name even when a student has several enrolments
         ' in the class.
         Dim matriculasListaAgrupadas = alunosDaTurma.GroupBy(Function(x) x.PK_Aluno).ToDictionary(Function(k) k.Key, Function(v) v.First.NomeAluno)
-        Dim nomesProcessados = AlunoService.GetNomeAlunoFormatado(matriculasListaAgrupadas, formatoNome)
+        Dim nomesProcessados = GLOBAL_.AlunoService.GetNomeAlunoFormatado(matriculasListaAgrupadas, formatoNome)
         Dim nivelEnsino = ts.VerificaNivelPeloAno(anoTurma)
         Dim isFirst = turmaService.VerificaSeTurmaEPrimeiroDeVariosAnosCEF(pkTurma)
 
@@ -209,7 +209,7 @@ Public Class EB079I
                 Dim totalTurmaItens As Integer = listaClassificacoes.Count
                 ' For CEF_2Ciclo the Pratica component gets one extra counted item, so it can pass
                 ' the completeness check with one non-numeric cell.
-                If nivelEnsino(NivelEnsino.CEF_2Ciclo) AndAlso componente = ComponenteCEF.Pratica Then totalTurmaItens += 1
+                If nivelEnsino(EnsinoBasico.NivelEnsino.CEF_2Ciclo) AndAlso componente = ComponenteCEF.Pratica Then totalTurmaItens += 1
                 Dim total = totalTurmaItens + totalFaltas
                 ' An average is allowed only when every discipline placed in the slots has either
                 ' a numeric grade or an NF. For example, 3 disciplines with 2 numeric grades and 1
@@ -221,7 +221,7 @@ Public Class EB079I
 
                     Dim savePratica As String = ""
                     If componente = ComponenteCEF.Pratica Then
-                        If nivelEnsino(NivelEnsino.CEF_2Ciclo) Then
+                        If nivelEnsino(EnsinoBasico.NivelEnsino.CEF_2Ciclo) Then
                             If Not habilitacao.IsNew Then savePratica = habilitacao.Ect
                         Else
                             ' Outside CEF_2Ciclo the Pratica value combines Ect and Paf.
