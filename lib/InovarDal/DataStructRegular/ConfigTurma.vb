@@ -22,6 +22,9 @@ Namespace DataStructRegular
         Public Property Bloquear1P As Boolean
         Public Property Bloquear2P As Boolean
         Public Property Bloquear3P As Boolean
+        Public Property Bloquear1PIntercalar As Boolean
+        Public Property Bloquear2PIntercalar As Boolean
+        Public Property Bloquear3PIntercalar As Boolean
         Public Property BloquearSinteses1P As Boolean
         Public Property BloquearSinteses2P As Boolean
         Public Property BloquearSinteses3P As Boolean
