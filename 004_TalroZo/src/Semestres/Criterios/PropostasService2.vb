@@ -135,7 +135,7 @@ Namespace Semestres.Criterios
                 ' 70. Levels with no start never match.
                 For Each vc In config.Niveis.OrderByDescending(Function(x) x.Inicio)
                     If vc.Inicio <= Convert.ToDouble(notaNaBaseCem5casas) Then
-                        equivalencia = vc.zal.ToString()
+                        equivalencia = vc.Nivel.ToString()
                         Exit For
                     End If
                 Next
@@ -182,7 +182,7 @@ Namespace Semestres.Criterios
             If inicios <> 0 Then
                 For Each vc In config.Niveis.OrderByDescending(Function(x) x.Inicio)
                     If vc.Inicio <= Convert.ToDouble(notaNaBaseCem5casas) Then
-                        Return vc.zal.ToString()
+                        Return vc.Nivel.ToString()
                     End If
                 Next
             End If
