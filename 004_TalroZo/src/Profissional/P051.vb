@@ -231,7 +231,7 @@ Public Class P051
 
         ' Syntheses for the whole class are loaded once and then filtered in memory for each
         ' subject below. The aliases D1 to O3 and P are the names read later.
-        Dim dadosSinteses As DataSet = DB.Select(ProfessorSintese.Columns.Fk_Disciplina, ProfessorSintese.Columns.Fk_Matricula, ProfessorSintese.Columns.Dificuldade1Periodo & " AS D1",
+        Dim dadosSinteses As DataSet = Global.BriteRix.DAL.DB.Select(ProfessorSintese.Columns.Fk_Disciplina, ProfessorSintese.Columns.Fk_Matricula, ProfessorSintese.Columns.Dificuldade1Periodo & " AS D1",
                                      ProfessorSintese.Columns.Dificuldade2Periodo & " AS D2", ProfessorSintese.Columns.Dificuldade3Periodo & " AS D3",
                                      ProfessorSintese.Columns.Estrategia1Periodo & " AS E1", ProfessorSintese.Columns.Estrategia2Periodo & " AS E2",
                                      ProfessorSintese.Columns.Estrategia3Periodo & " AS E3", ProfessorSintese.Columns.Pk_ProfessorSintese & " AS P",
@@ -239,9 +239,9 @@ Public Class P051
                                      ProfessorSintese.Columns.Observacoes3Periodo & " AS O3").From(ProfessorSintese.Schema).Where(ProfessorSintese.Columns.Fk_Turma).IsEqualTo(IDTurma).ExecuteDataSet()
 
         ' Only absences for the requested Periodo are loaded, limited to syntheses of this class.
-        Dim faltas As DataSet = DB.Select(ProfessorSintesesFalta.Columns.Fk_ProfessorSintese, TipoFaltum.Columns.TipoFalta, ProfessorSintesesFalta.Columns.TotalDias).
+        Dim faltas As DataSet = Global.BriteRix.DAL.DB.Select(ProfessorSintesesFalta.Columns.Fk_ProfessorSintese, TipoFaltum.Columns.TipoFalta, ProfessorSintesesFalta.Columns.TotalDias).
                                 From(ProfessorSintesesFalta.Schema).InnerJoin(TipoFaltum.Pk_TipoFaltaColumn, ProfessorSintesesFalta.Fk_TipoFaltaColumn).
-                                Where(ProfessorSintesesFalta.Columns.Fk_ProfessorSintese).In(DB.Select(ProfessorSintese.Columns.Pk_ProfessorSintese).From(ProfessorSintese.Schema).Where(ProfessorSintese.Columns.Fk_Turma).IsEqualTo(IDTurma)).And(ProfessorSintesesFalta.Columns.Periodo).IsEqualTo(Periodo).ExecuteDataSet()
+                                Where(ProfessorSintesesFalta.Columns.Fk_ProfessorSintese).In(Global.BriteRix.DAL.DB.Select(ProfessorSintese.Columns.Pk_ProfessorSintese).From(ProfessorSintese.Schema).Where(ProfessorSintese.Columns.Fk_Turma).IsEqualTo(IDTurma)).And(ProfessorSintesesFalta.Columns.Periodo).IsEqualTo(Periodo).ExecuteDataSet()
 
         Dim listaDominiosMat As New List(Of ProfessorSintesesAvaliacao)
         Dim listaDominiosClasse As New List(Of ProfessorSintesesDominiosAvaliacao)

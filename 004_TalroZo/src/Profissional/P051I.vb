@@ -326,15 +326,15 @@ Public Class P051I
 
         'DADOS DE AVALIAÇÃO
         'DADOS PARA O TEXTO ESPECIFICO DOS MODULOS INDIVIDUALIZADOS
-        Dim dtMods As DataSet = DB.Select().From(ProfessorSinteseIntercalar.Schema).Where(ProfessorSinteseIntercalar.Columns.Fk_SinteseIntercalarMomento).IsEqualTo(FKSinteseIntercalarMomento). _
-             And(ProfessorSinteseIntercalar.Columns.DeletedOn).IsNull.ExecuteDataSet
+        Dim dtMods As DataSet = Global.BriteRix.DAL.DB.Select().From(Global.BriteRix.DAL.ProfessorSinteseIntercalar.Schema).Where(Global.BriteRix.DAL.ProfessorSinteseIntercalar.Columns.Fk_SinteseIntercalarMomento).IsEqualTo(FKSinteseIntercalarMomento). _
+             And(Global.BriteRix.DAL.ProfessorSinteseIntercalar.Columns.DeletedOn).IsNull.ExecuteDataSet
 
         ' Both tables are read once for the whole evaluation moment and then filtered in memory
         ' for each discipline row, with deleted absence records excluded.
-        Dim dtFaltas As DataSet = DB.Select(ProfessorSinteseFaltaIntercalar.Columns.Fk_ProfessorSinteseIntercalar, TipoFaltum.Columns.TipoFalta, ProfessorSinteseFaltaIntercalar.Columns.TotalDias).From(ProfessorSinteseFaltaIntercalar.Schema) _
-               .InnerJoin(TipoFaltum.Pk_TipoFaltaColumn, ProfessorSinteseFaltaIntercalar.Fk_TipoFaltaColumn) _
-               .Where(ProfessorSinteseFaltaIntercalar.Columns.Fk_ProfessorSinteseIntercalar).In(DB.Select(ProfessorSinteseIntercalar.Columns.Pk_ProfessorSinteseIntercalar).From(ProfessorSinteseIntercalar.Schema).Where(ProfessorSinteseIntercalar.Columns.Fk_SinteseIntercalarMomento).IsEqualTo(FKSinteseIntercalarMomento)).
-           And(ProfessorSinteseFaltaIntercalar.Columns.DeletedOn).IsNull.ExecuteDataSet
+        Dim dtFaltas As DataSet = Global.BriteRix.DAL.DB.Select(Global.BriteRix.DAL.ProfessorSinteseFaltaIntercalar.Columns.Fk_ProfessorSinteseIntercalar, TipoFaltum.Columns.TipoFalta, Global.BriteRix.DAL.ProfessorSinteseFaltaIntercalar.Columns.TotalDias).From(Global.BriteRix.DAL.ProfessorSinteseFaltaIntercalar.Schema) _
+               .InnerJoin(TipoFaltum.Pk_TipoFaltaColumn, Global.BriteRix.DAL.ProfessorSinteseFaltaIntercalar.Fk_TipoFaltaColumn) _
+               .Where(Global.BriteRix.DAL.ProfessorSinteseFaltaIntercalar.Columns.Fk_ProfessorSinteseIntercalar).In(Global.BriteRix.DAL.DB.Select(Global.BriteRix.DAL.ProfessorSinteseIntercalar.Columns.Pk_ProfessorSinteseIntercalar).From(Global.BriteRix.DAL.ProfessorSinteseIntercalar.Schema).Where(Global.BriteRix.DAL.ProfessorSinteseIntercalar.Columns.Fk_SinteseIntercalarMomento).IsEqualTo(FKSinteseIntercalarMomento)).
+           And(Global.BriteRix.DAL.ProfessorSinteseFaltaIntercalar.Columns.DeletedOn).IsNull.ExecuteDataSet
 
         Dim lp As New List(Of ProfessorSintesesAvaliacaoIntercalar) 'parametros
         Dim ld As New List(Of ProfessorSintesesDominiosAvaliacaoIntercalar) '2015.01.20 - LISTA DOMINIOS

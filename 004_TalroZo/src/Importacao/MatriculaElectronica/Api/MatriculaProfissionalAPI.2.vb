@@ -46,7 +46,7 @@ Namespace Importacao.MatriculaElectronica.Api
 
             Dim _dadosAluno As New TalroZo.Importacao.MatriculaElectronica.DTO.Aluno
 
-            Using dt As DataTable = Q(ConnString.SubsonicProviderHelpers.Ident, (DALIDENT.DB.Select(IdentAluno.Columns.NumeroProcesso & " Processo", IdentAluno.Columns.Pk_IdentAluno & " PK_Aluno", IdentAluno.Columns.Nome & " Nome").From(IdentAluno.Schema)).BuildSqlStatement() & condicao, EmptyParam)
+            Using dt As DataTable = Q(ConnString.SubsonicProviderHelpers.Ident, (InovarDal.DALIDENT.DB.Select(IdentAluno.Columns.NumeroProcesso & " Processo", IdentAluno.Columns.Pk_IdentAluno & " PK_Aluno", IdentAluno.Columns.Nome & " Nome").From(IdentAluno.Schema)).BuildSqlStatement() & condicao, EmptyParam)
 
                 If dt.Rows.Count > 0 Then
                     _dadosAluno.Processo = utilService.TryGetValue(Of Integer)(dt.Rows(0).Item("Processo"), 0)
@@ -77,7 +77,7 @@ Namespace Importacao.MatriculaElectronica.Api
             Dim utilService As New TalroZo.GLOBAL_.UtilService
             Dim dadosAlunos As New List(Of TalroZo.Importacao.MatriculaElectronica.DTO.Aluno)
 
-            Dim dtAlunos As DataTable = Q(ConnString.SubsonicProviderHelpers.Ident, (DALIDENT.DB.Select("TOP 2000 " & IdentAluno.Columns.NumeroProcesso & " Processo", IdentAluno.Columns.Pk_IdentAluno & " PK_Aluno", IdentAluno.Columns.Nome & " Nome").From(IdentAluno.Schema)).BuildSqlStatement() & condicao, EmptyParam)
+            Dim dtAlunos As DataTable = Q(ConnString.SubsonicProviderHelpers.Ident, (InovarDal.DALIDENT.DB.Select("TOP 2000 " & IdentAluno.Columns.NumeroProcesso & " Processo", IdentAluno.Columns.Pk_IdentAluno & " PK_Aluno", IdentAluno.Columns.Nome & " Nome").From(IdentAluno.Schema)).BuildSqlStatement() & condicao, EmptyParam)
             Dim dtMatriculas As DataTable = DAL.DB.Select("Distinct " & DAL.Matricula.Columns.Fk_Aluno, DAL.Turma.Columns.Fk_Ano, DAL.Turma.Columns.Fk_EscolaAgrupamento & " Fk_Escola", DAL.Turma.Columns.Designacao, DAL.Matricula.Columns.Pk_Matricula & " Pk_Matricula", DAL.Turma.Columns.Pk_Turma & " Pk_Turma").
                 From(DAL.Matricula.Schema).InnerJoin(DAL.LinhaMatricula.Fk_MatriculaColumn, DAL.Matricula.Pk_MatriculaColumn).InnerJoin(DAL.OfertaTurno.Pk_OfertaTurnoColumn, DAL.LinhaMatricula.Fk_OfertaTurnoColumn).InnerJoin(DAL.OfertaCurricular.Pk_OfertaCurricularColumn, DAL.OfertaTurno.Fk_OfertaCurricularColumn).InnerJoin(DAL.Turma.Pk_TurmaColumn, DAL.OfertaCurricular.Fk_TurmaColumn).
                 Where(DAL.Matricula.Columns.Fk_Aluno).In(dtAlunos.Distinct("PK_Aluno")).ExecuteDataSet().Tables(0)

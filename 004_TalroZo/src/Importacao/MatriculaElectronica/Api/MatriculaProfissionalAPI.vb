@@ -26,7 +26,7 @@ Namespace Importacao.MatriculaElectronica.Api
       Dim dto As New Aluno
       Dim dtoMatricula As DTOMatriculaTurma
 
-      Using dt = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Ident, DALIDENT.DB.Select($"{IdentAluno.Columns.NumeroProcesso} Processo",
+      Using dt = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Ident, InovarDal.DALIDENT.DB.Select($"{IdentAluno.Columns.NumeroProcesso} Processo",
                                  $"{IdentAluno.Columns.Pk_IdentAluno} PK_Aluno",
                                  $"{IdentAluno.Columns.Nome} Nome").
                                  From(IdentAluno.Schema).BuildSqlStatement & "" & condicao, [SQL].EmptyParam)
@@ -58,7 +58,7 @@ Namespace Importacao.MatriculaElectronica.Api
       Dim util As New UtilService
       Dim ldto As New List(Of Aluno)
 
-      Dim dtAlunos As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Ident, DALIDENT.DB.Select($"TOP 2000 {IdentAluno.Columns.NumeroProcesso} Processo",
+      Dim dtAlunos As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Ident, InovarDal.DALIDENT.DB.Select($"TOP 2000 {IdentAluno.Columns.NumeroProcesso} Processo",
                                  $"{IdentAluno.Columns.Pk_IdentAluno} PK_Aluno",
                                  $"{IdentAluno.Columns.Nome} Nome").
                                  From(IdentAluno.Schema).BuildSqlStatement & "" & condicao, [SQL].EmptyParam)
