@@ -60,7 +60,7 @@ End Class
 ''' <summary>
 ''' User record that carries identity, documents, classes, family and exit permissions.
 ''' </summary>
-Public Class objUtilizador
+Partial Public Class objUtilizador
     Public Property ExternalID As String
     Public Property TipoUtilizador As TipodeUtilizador
     Public Property Nome As String
