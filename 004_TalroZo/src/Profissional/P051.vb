@@ -23,7 +23,7 @@ Public Class P051
     Public Function GetDados(ByVal idTurma As Integer, ByVal idEscola As Integer, ByVal idAluno As Integer, ByVal idMatricula As Integer,
                              ByVal periodo As Integer, ByVal dataInicio As Date, ByVal dataFim As Date,
                              ByVal ordemNaturalModulos As Boolean,
-                             ByVal notasDoAnoLectivo As Boolean, ByVal listaDisc As List(Of DTODisciplinasTurma),
+                             ByVal notasDoAnoLectivo As Boolean, ByVal listaDisc As List(Of Global.BriteRix.DALDTOs.DTODisciplinasTurma),
                              ByVal valorFormulaParaMinutosTempoLectivo As Double, ByVal mostrarModulosSoComNotas As Boolean,
                              ByVal anoCurricular123 As Boolean, ByVal mostraObservacoesDocente As Boolean,
                              ByVal mostraFCTPAP As Boolean, ByVal mostraEstrategias As Boolean, ByVal mostraDificuldades As Boolean, ByVal codigoEscolaMISI As String) As P051_Dados
@@ -37,7 +37,7 @@ Public Class P051
     Public Function GetDados(ByVal idTurma As Integer, ByVal idEscola As Integer, ByVal idAluno As Integer, ByVal idMatricula As Integer,
                              ByVal periodo As Integer, ByVal dataInicio As Date, ByVal dataFim As Date,
                              ByVal ordemNaturalModulos As Boolean,
-                             ByVal notasDoAnoLectivo As Boolean, ByVal listaDisc As List(Of DTODisciplinasTurma),
+                             ByVal notasDoAnoLectivo As Boolean, ByVal listaDisc As List(Of Global.BriteRix.DALDTOs.DTODisciplinasTurma),
                              ByVal valorFormulaParaMinutosTempoLectivo As Double, ByVal mostrarModulosSoComNotas As Boolean,
                              ByVal anoCurricular123 As Boolean, ByVal mostraObservacoesDocente As Boolean,
                              ByVal mostraFCTPAP As Boolean, ByVal mostraEstrategias As Boolean, ByVal mostraDificuldades As Boolean, ByVal codigoEscolaMISI As String, ByVal mostraDominiosParametros As Boolean, ByVal idAno As Integer) As P051_Dados
@@ -52,7 +52,7 @@ Public Class P051
         ' The same pedagogical team key feeds both the observations and the qualitative assessment
         ' table.
         Dim equipaPedagogica = ServicoProfessor.DaPKEquipaPedagogicaSinteses(idAluno, idTurma, periodo)
-        Dim equipaService = New EquipaPedagogicaSintese(equipaPedagogica)
+        Dim equipaService = New Global.BriteRix.DAL.EquipaPedagogicaSintese(equipaPedagogica)
 
         resultado.Parametros = ImprimirSintesesAlunoAvaliacaoPedagogica(equipaPedagogica, idEscola)
         resultado.Observacoes = equipaService.Observacoes
@@ -137,7 +137,7 @@ Public Class P051
     Public Shared Function ImprimirSintesesAluno(ByVal IDTurma As Integer, ByVal IDEscola As Integer, ByVal IDAluno As Integer, ByVal IDMatricula As Integer,
                              ByVal Periodo As Integer, ByVal DataInicio As Date, ByVal DataFim As Date,
                              ByVal OrdemNaturalModulos As Boolean,
-                             ByVal NotasDoAnoLectivo As Boolean, ByVal ListaDisc As List(Of DTODisciplinasTurma),
+                             ByVal NotasDoAnoLectivo As Boolean, ByVal ListaDisc As List(Of Global.BriteRix.DALDTOs.DTODisciplinasTurma),
                              ByVal ValorFormulaParaMinutosTempoLectivo As Double, ByVal MostrarModulosSoComNotas As Boolean,
                              ByVal AnoCurricular123 As Boolean, ByVal MostraObservacoesDocente As Boolean,
                              ByVal MostraFCTPAP As Boolean, ByVal MostraEstrategias As Boolean, ByVal MostraDificuldades As Boolean, ByVal CodigoEscolaMISI As String, ByVal mostraDominiosParametros As Boolean, ByVal idAno As Integer) As DataTable
@@ -200,7 +200,7 @@ Public Class P051
         'Apagar disciplinas que não sejão pedidas
         For Each row As DataRow In ds.Tables(0).Rows
             Dim membro As Boolean = True
-            For Each r As DTODisciplinasTurma In ListaDisc
+            For Each r As Global.BriteRix.DALDTOs.DTODisciplinasTurma In ListaDisc
                 If r.Pk_Disciplina = CInt(row("PK_Disciplina")) Then
                     membro = False
                     Exit For
