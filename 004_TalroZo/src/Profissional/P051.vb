@@ -23,7 +23,7 @@ Public Class P051
     Public Function GetDados(ByVal idTurma As Integer, ByVal idEscola As Integer, ByVal idAluno As Integer, ByVal idMatricula As Integer,
                              ByVal periodo As Integer, ByVal dataInicio As Date, ByVal dataFim As Date,
                              ByVal ordemNaturalModulos As Boolean,
-                             ByVal notasDoAnoLectivo As Boolean, ByVal listaDisc As List(Of DTODisciplinasTurma),
+                             ByVal notasDoAnoLectivo As Boolean, ByVal listaDisc As List(Of Global.BriteRix.DALDTOs.DTODisciplinasTurma),
                              ByVal valorFormulaParaMinutosTempoLectivo As Double, ByVal mostrarModulosSoComNotas As Boolean,
                              ByVal anoCurricular123 As Boolean, ByVal mostraObservacoesDocente As Boolean,
                              ByVal mostraFCTPAP As Boolean, ByVal mostraEstrategias As Boolean, ByVal mostraDificuldades As Boolean, ByVal codigoEscolaMISI As String) As P051_Dados
@@ -37,7 +37,7 @@ Public Class P051
     Public Function GetDados(ByVal idTurma As Integer, ByVal idEscola As Integer, ByVal idAluno As Integer, ByVal idMatricula As Integer,
                              ByVal periodo As Integer, ByVal dataInicio As Date, ByVal dataFim As Date,
                              ByVal ordemNaturalModulos As Boolean,
-                             ByVal notasDoAnoLectivo As Boolean, ByVal listaDisc As List(Of DTODisciplinasTurma),
+                             ByVal notasDoAnoLectivo As Boolean, ByVal listaDisc As List(Of Global.BriteRix.DALDTOs.DTODisciplinasTurma),
                              ByVal valorFormulaParaMinutosTempoLectivo As Double, ByVal mostrarModulosSoComNotas As Boolean,
                              ByVal anoCurricular123 As Boolean, ByVal mostraObservacoesDocente As Boolean,
                              ByVal mostraFCTPAP As Boolean, ByVal mostraEstrategias As Boolean, ByVal mostraDificuldades As Boolean, ByVal codigoEscolaMISI As String, ByVal mostraDominiosParametros As Boolean, ByVal idAno As Integer) As P051_Dados
@@ -52,7 +52,7 @@ Public Class P051
         ' The same pedagogical team key feeds both the observations and the qualitative assessment
         ' table.
         Dim equipaPedagogica = ServicoProfessor.DaPKEquipaPedagogicaSinteses(idAluno, idTurma, periodo)
-        Dim equipaService = New EquipaPedagogicaSintese(equipaPedagogica)
+        Dim equipaService = New Global.BriteRix.DAL.EquipaPedagogicaSintese(equipaPedagogica)
 
         resultado.Parametros = ImprimirSintesesAlunoAvaliacaoPedagogica(equipaPedagogica, idEscola)
         resultado.Observacoes = equipaService.Observacoes
@@ -137,7 +137,7 @@ Public Class P051
     Public Shared Function ImprimirSintesesAluno(ByVal IDTurma As Integer, ByVal IDEscola As Integer, ByVal IDAluno As Integer, ByVal IDMatricula As Integer,
                              ByVal Periodo As Integer, ByVal DataInicio As Date, ByVal DataFim As Date,
                              ByVal OrdemNaturalModulos As Boolean,
-                             ByVal NotasDoAnoLectivo As Boolean, ByVal ListaDisc As List(Of DTODisciplinasTurma),
+                             ByVal NotasDoAnoLectivo As Boolean, ByVal ListaDisc As List(Of Global.BriteRix.DALDTOs.DTODisciplinasTurma),
                              ByVal ValorFormulaParaMinutosTempoLectivo As Double, ByVal MostrarModulosSoComNotas As Boolean,
                              ByVal AnoCurricular123 As Boolean, ByVal MostraObservacoesDocente As Boolean,
                              ByVal MostraFCTPAP As Boolean, ByVal MostraEstrategias As Boolean, ByVal MostraDificuldades As Boolean, ByVal CodigoEscolaMISI As String, ByVal mostraDominiosParametros As Boolean, ByVal idAno As Integer) As DataTable
@@ -200,7 +200,7 @@ Public Class P051
         'Apagar disciplinas que não sejão pedidas
         For Each row As DataRow In ds.Tables(0).Rows
             Dim membro As Boolean = True
-            For Each r As DTODisciplinasTurma In ListaDisc
+            For Each r As Global.BriteRix.DALDTOs.DTODisciplinasTurma In ListaDisc
                 If r.Pk_Disciplina = CInt(row("PK_Disciplina")) Then
                     membro = False
                     Exit For
@@ -231,7 +231,7 @@ Public Class P051
 
         ' Syntheses for the whole class are loaded once and then filtered in memory for each
         ' subject below. The aliases D1 to O3 and P are the names read later.
-        Dim dadosSinteses As DataSet = DB.Select(ProfessorSintese.Columns.Fk_Disciplina, ProfessorSintese.Columns.Fk_Matricula, ProfessorSintese.Columns.Dificuldade1Periodo & " AS D1",
+        Dim dadosSinteses As DataSet = Global.BriteRix.DAL.DB.Select(ProfessorSintese.Columns.Fk_Disciplina, ProfessorSintese.Columns.Fk_Matricula, ProfessorSintese.Columns.Dificuldade1Periodo & " AS D1",
                                      ProfessorSintese.Columns.Dificuldade2Periodo & " AS D2", ProfessorSintese.Columns.Dificuldade3Periodo & " AS D3",
                                      ProfessorSintese.Columns.Estrategia1Periodo & " AS E1", ProfessorSintese.Columns.Estrategia2Periodo & " AS E2",
                                      ProfessorSintese.Columns.Estrategia3Periodo & " AS E3", ProfessorSintese.Columns.Pk_ProfessorSintese & " AS P",
@@ -239,9 +239,9 @@ Public Class P051
                                      ProfessorSintese.Columns.Observacoes3Periodo & " AS O3").From(ProfessorSintese.Schema).Where(ProfessorSintese.Columns.Fk_Turma).IsEqualTo(IDTurma).ExecuteDataSet()
 
         ' Only absences for the requested Periodo are loaded, limited to syntheses of this class.
-        Dim faltas As DataSet = DB.Select(ProfessorSintesesFalta.Columns.Fk_ProfessorSintese, TipoFaltum.Columns.TipoFalta, ProfessorSintesesFalta.Columns.TotalDias).
+        Dim faltas As DataSet = Global.BriteRix.DAL.DB.Select(ProfessorSintesesFalta.Columns.Fk_ProfessorSintese, TipoFaltum.Columns.TipoFalta, ProfessorSintesesFalta.Columns.TotalDias).
                                 From(ProfessorSintesesFalta.Schema).InnerJoin(TipoFaltum.Pk_TipoFaltaColumn, ProfessorSintesesFalta.Fk_TipoFaltaColumn).
-                                Where(ProfessorSintesesFalta.Columns.Fk_ProfessorSintese).In(DB.Select(ProfessorSintese.Columns.Pk_ProfessorSintese).From(ProfessorSintese.Schema).Where(ProfessorSintese.Columns.Fk_Turma).IsEqualTo(IDTurma)).And(ProfessorSintesesFalta.Columns.Periodo).IsEqualTo(Periodo).ExecuteDataSet()
+                                Where(ProfessorSintesesFalta.Columns.Fk_ProfessorSintese).In(Global.BriteRix.DAL.DB.Select(ProfessorSintese.Columns.Pk_ProfessorSintese).From(ProfessorSintese.Schema).Where(ProfessorSintese.Columns.Fk_Turma).IsEqualTo(IDTurma)).And(ProfessorSintesesFalta.Columns.Periodo).IsEqualTo(Periodo).ExecuteDataSet()
 
         Dim listaDominiosMat As New List(Of ProfessorSintesesAvaliacao)
         Dim listaDominiosClasse As New List(Of ProfessorSintesesDominiosAvaliacao)
