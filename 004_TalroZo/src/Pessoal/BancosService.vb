@@ -9,7 +9,7 @@ Namespace Pessoal
 ''' The banks the staff are paid through (Bp_Bancoes), the checks on their account codes, and the
 ''' school's monthly bank transfer file (FicheiroBancoes with its FicheiroBancoValores lines).
 ''' </summary>
-Public Class BancosService
+Partial Public Class BancosService
 
     ''' <summary>The banks by their code ("0035"): code and name.</summary>
     Public Function DaListaBancos() As Dictionary(Of String, String)

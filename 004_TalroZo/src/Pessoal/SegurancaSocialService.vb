@@ -9,7 +9,7 @@ Namespace Pessoal
 ''' The school's monthly Social Security file (FicheiroSS with its FicheiroSSValores lines) and the
 ''' Social Security deductions of the month's payslips.
 ''' </summary>
-Public Class SegurancaSocialService
+Partial Public Class SegurancaSocialService
 
     ''' <summary>The school's Social Security file of the month; 0 when it was not made.</summary>
     Public Function DaIDFicheiroSS(ByVal IDEscola As Integer, ByVal Ano As Integer, ByVal Mes As Integer) As Integer
