@@ -103,7 +103,7 @@ End Class
 ''' <summary>
 ''' An unpaid pay sheet with the deductions it carries.
 ''' </summary>
-Public Class DTOFolhaVencimentosDescontos
+Partial Public Class DTOFolhaVencimentosDescontos
 
     Public Property PK_FolhaVencDescricao As Integer
     Public Property Mes_Folha As Integer

@@ -15,7 +15,7 @@ End Class
 ''' <summary>
 ''' One rubric of a funds request and its value.
 ''' </summary>
-Public Class DTORequisicaoFundosRubrica
+Partial Public Class DTORequisicaoFundosRubrica
 
     Public Property PK_RequisicaoFundosRubrica As Integer
     Public Property FK_Rubrica As Integer

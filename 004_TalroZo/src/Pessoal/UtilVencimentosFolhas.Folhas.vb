@@ -91,7 +91,7 @@ Partial Public Class UtilVencimentosFolhas
         Dim Grupos = T.Rows.Cast(Of DataRow).GroupBy(Function(r) If(Unica, 0, r.Try("IDVinculo", 0)))
         For Each G In Grupos
             Dim Linhas As New List(Of DTOFolhaVencDescrRubricas)
-            For Each R In G.GroupBy(Function(r) Tuple.Create(r.Try("IDAbono", 0), Trim(r.Try("Docente", "")) = "S"))
+            For Each R In G.GroupBy(Function(x) Tuple.Create(x.Try("IDAbono", 0), Trim(x.Try("Docente", "")) = "S"))
                 Dim Valores(7) As Double
                 For Each L As DataRow In R
                     Dim C As Integer = ColunaActividade(L.Try("Actividade", 0), Ano, NIFEscola)
