@@ -145,7 +145,7 @@ Namespace DALIMAGENS
 
 				Dim colvarGrupoComunicacao As New TableSchema.TableColumn(schema)
 				colvarGrupoComunicacao.ColumnName = "GrupoComunicacao"
-				colvarGrupoComunicacao.DataType = DbType.String
+				colvarGrupoComunicacao.DataType = DbType.Int32
 				colvarGrupoComunicacao.MaxLength = 0
 				colvarGrupoComunicacao.AutoIncrement = False
 				colvarGrupoComunicacao.IsNullable = True
@@ -339,12 +339,32 @@ Namespace DALIMAGENS
 		End Property
 
 		<XmlAttribute("GrupoComunicacao")> _
-		Public Property GrupoComunicacao() As String
+		Public Property GrupoComunicacao() As Integer
 			Get
-				Return GetColumnValue(Of String)(Columns.GrupoComunicacao)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoComunicacao)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
 			End Get
-			Set(ByVal value As String)
+			Set(ByVal value As Integer)
 				SetColumnValue(Columns.GrupoComunicacao, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property GrupoComunicacaoHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoComunicacao) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.GrupoComunicacao)
+				If Not value Then
+					SetColumnValue(Columns.GrupoComunicacao, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.GrupoComunicacao, 0)
+				End If
 			End Set
 		End Property
 
