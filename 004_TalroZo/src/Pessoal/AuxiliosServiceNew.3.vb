@@ -75,7 +75,7 @@ Namespace Pessoal
                     ' Only retro lines for months 1, 2 and 3 get here; each is paired with the
                     ' entry's row for the same month.
                     Dim MesRetroActivo As Int32 = RetroLinha.Mes_Retroactivo
-                    Dim LinhaDT = VencIndiv._ListaMeses.FirstOrDefault(Function(v) v._Mes = MesRetroActivo)
+                    Dim LinhaDT = VencIndiv._ListaMeses.FirstOrDefault(Function(v) v._NumeroMes = MesRetroActivo)
 
                     'Só interessam as linhas com Diferença Positiva
                     If LinhaDT Is Nothing OrElse LinhaDT._ValorDiferenca <= 0 Then Continue For

@@ -196,3 +196,19 @@ Partial Public Class FaltasService
 
 End Class
 End Namespace
+
+Namespace Pessoal
+Partial Public Class FaltasService
+
+    ''' <summary>
+    ''' The absence types that take the day's meal allowance away (FaltasDescontaVencimentos: in the convergent
+    ''' regime, Rc_SubRef, or in the general one, Rss_SubRef).
+    ''' </summary>
+    Public Function DaListaIdsFaltasDescontaSubRef() As List(Of Integer)
+        Dim T As DataTable = SQL.Q(CnFaltas, "SELECT DISTINCT " & FaltasDescontaVencimento.Columns.Fk_Falta & " AS FK FROM " & Tables.FaltasDescontaVencimento & " WHERE (" &
+                                   FaltasDescontaVencimento.Columns.Rc_SubRef & " = 1) OR (" & FaltasDescontaVencimento.Columns.Rss_SubRef & " = 1)")
+        Return T.Rows.Cast(Of DataRow).Select(Function(r) r.Try("FK", 0)).ToList()
+    End Function
+
+End Class
+End Namespace
