@@ -33,7 +33,7 @@ Namespace Pessoal
         Return ret '02112017 CODIGO PASSA A SER '210' varias alteracoes
       End If
 
-      Dim listaRubrTaxaCGAReducao As List(Of String) = VencService.GetListaRubricasAplicarTaxaReducao(IDEscola)
+      Dim listaRubrTaxaCGAReducao As List(Of Integer) = VencService.GetListaRubricasAplicarTaxaReducao(IDEscola)
       ' With no rubrics configured for the school there is nothing to check, so the query is
       ' skipped.
       If listaRubrTaxaCGAReducao.Count = 0 Then Return ret
