@@ -8,7 +8,7 @@ Namespace Pessoal
 ''' The pay of schools that pay part of it in a second currency: whether the school does, and the
 ''' exchange rate it set for a month (VencimentoOutraMoedaConfig).
 ''' </summary>
-Public Class VencimentoMultiMoedaService
+Partial Public Class VencimentoMultiMoedaService
 
     ''' <summary>True when the school set an exchange rate for some month, that is, pays in a second currency.</summary>
     Public Shared Function checkEscolaMultiMoeda() As Boolean
