@@ -232,7 +232,7 @@ Namespace Pessoal
             End If
 
             Dim tabelaDescontosIRSRetro As DataTable
-            tabelaDescontosIRSRetro = SQL.Q(ServerConfig.BD.Pessoal, QueryStringIRSRetro, SQL.Parameter("IDEscola", IDEscola),
+            tabelaDescontosIRSRetro = SQL.Q(BdItem.Pessoal, QueryStringIRSRetro, SQL.Parameter("IDEscola", IDEscola),
             New SqlParameter() {SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes), SQL.Parameter("FF", FF), SQL.Parameter("PKPessoal", PKPessoal)})
 
 
