@@ -75,5 +75,70 @@ Public Class ImpressoesServiceNew
         Return dt
     End Function
 
+    ''' <summary>
+    ''' The Mapa 025-B from 2018, by the same rule as the earlier one: per payslip of the month and funding source (of the
+    ''' teaching group, else of the bonds given) its allowances summed by kind, up to twelve kinds (the employer's CGA and
+    ''' ADSE charges' rubrics under their own kinds, -3 and -33), each named by its print abbreviation, and the total.
+    ''' </summary>
+    Public Function ImprimirMapa025_B_V2(ByVal IDEscola As Integer, ByVal Ano As Integer, ByVal Mes As Integer, ByVal FF As Integer, ByVal ListaIDVinculo As List(Of Integer), ByVal GrupoDocencia As String) As Dictionary(Of Dictionary(Of Integer, String), DataTable)
+        Dim V As String = Tables.Vencimento, P As String = Tables.Pessoal, VA As String = Tables.VencimentosAbono, TR As String = Tables.TabelaRubrica
+        Dim S As String = "SELECT " & V & "." & Vencimento.Columns.Pk_Vencimento & " AS PK_Vencimento, " & P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Numproc & " AS NumProc, " & V & "." & Vencimento.Columns.Nome & " AS Nome, " &
+                          VA & "." & VencimentosAbono.Columns.Valor & " AS Valor, " & TR & "." & TabelaRubrica.Columns.TipoAbono & " AS TipoAbono, " & TR & "." & TabelaRubrica.Columns.CodigoInterno & " AS CodigoInterno, " &
+                          TR & "." & TabelaRubrica.Columns.Abreviatura & " AS Abreviatura FROM " & V & " INNER JOIN " & VA & " ON " & VA & "." & VencimentosAbono.Columns.Fk_Vencimento & " = " & V & "." & Vencimento.Columns.Pk_Vencimento &
+                          " INNER JOIN " & TR & " ON " & TR & "." & TabelaRubrica.Columns.Pk_TabelaRubrica & " = " & VA & "." & VencimentosAbono.Columns.Fk_Abono &
+                          " INNER JOIN " & P & " ON " & P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " = " & V & "." & Vencimento.Columns.Fk_Pessoal &
+                          " WHERE (" & V & "." & Vencimento.Columns.Fk_Escola & " = @IDEscola) AND (" & V & "." & Vencimento.Columns.Ano & " = @Ano) AND (" & V & "." & Vencimento.Columns.Mes & " = @Mes) AND (" &
+                          V & "." & Vencimento.Columns.FonteFinanciamento & " = @FF) AND (" & VA & "." & VencimentosAbono.Columns.Valor & " <> 0)"
+        Dim Vinculos As List(Of Integer) = If(ListaIDVinculo, New List(Of Integer))
+        If Trim(GrupoDocencia) <> "" Then
+            S &= " AND (" & P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Gr & " = @Grupo)"
+        Else
+            S &= " AND (" & V & "." & Vencimento.Columns.Fk_Vinculo & " IN (" & If(Vinculos.Count = 0, "0", String.Join(",", Vinculos.Select(Function(x) CInt(x)))) & "))"
+        End If
+        S &= " ORDER BY " & TR & "." & TabelaRubrica.Columns.TipoAbono
+        Dim T As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, S, MilaLia.Core.SQL.Parameter("IDEscola", IDEscola), MilaLia.Core.SQL.Parameter("Ano", Ano),
+                                                MilaLia.Core.SQL.Parameter("Mes", Mes), MilaLia.Core.SQL.Parameter("FF", FF), MilaLia.Core.SQL.Parameter("Grupo", If(GrupoDocencia, "")))
+        Dim Rubricas As New RubricasVencimentosService
+        Dim Tipos As New Dictionary(Of Integer, String)
+        Dim Linhas As New List(Of Tuple(Of Integer, String, String, Integer, Double))
+        For Each R As DataRow In T.Rows
+            Dim Tipo As Integer = CInt(MilaLia.Core.Extensions.Data.DataRows.Try(Of Double)(R, "TipoAbono", 0))
+            Select Case Trim(MilaLia.Core.Extensions.Data.DataRows.Try(R, "CodigoInterno", ""))
+                Case "ND230", "ND240", "ND620", "ND630", "D890", "ND1010" : Tipo = -3
+                Case "D900", "ND1020" : Tipo = -33
+            End Select
+            If Not Tipos.ContainsKey(Tipo) AndAlso Tipos.Count < 12 Then Tipos.Add(Tipo, Rubricas.GetSiglaAbonoParaImpressaoFolhas(Tipo, MilaLia.Core.Extensions.Data.DataRows.Try(R, "Abreviatura", "")))
+            Linhas.Add(Tuple.Create(MilaLia.Core.Extensions.Data.DataRows.Try(R, "PK_Vencimento", 0), CStr(MilaLia.Core.Extensions.Data.DataRows.Try(R, "NumProc", 0)),
+                                    MilaLia.Core.Extensions.Data.DataRows.Try(R, "Nome", ""), Tipo, MilaLia.Core.Extensions.Data.DataRows.Try(Of Double)(R, "Valor", 0)))
+        Next
+        Dim i As Integer = Tipos.Count
+        Do While i <= 11
+            Tipos.Add(i + 1000, "")
+            i += 1
+        Loop
+        Dim DT As New DataTable
+        DT.Columns.Add("Numero", GetType(String))
+        DT.Columns.Add("Nome", GetType(String))
+        For n As Integer = 1 To 12
+            DT.Columns.Add("EntidadeDescontos" & n, GetType(Double))
+        Next
+        DT.Columns.Add("Total", GetType(Double))
+        For Each G In Linhas.GroupBy(Function(l) Tuple.Create(l.Item1, l.Item2, l.Item3))
+            Dim Linha As New List(Of Object) From {G.Key.Item2, G.Key.Item3}
+            Dim Total As Double = 0
+            For Each K As Integer In Tipos.Keys
+                Dim Valor As Double = G.Where(Function(l) l.Item4 = K).Sum(Function(l) l.Item5)
+                Linha.Add(GLOBAL_.UtilService.Arredonda(Valor, 2))
+                Total += Valor
+            Next
+            Linha.Add(GLOBAL_.UtilService.Arredonda(Total, 2))
+            DT.Rows.Add(Linha.ToArray())
+        Next
+        Dim dv As DataView = DT.DefaultView
+        dv.Sort = "Nome"
+        Return New Dictionary(Of Dictionary(Of Integer, String), DataTable) From {{Tipos, dv.ToTable()}}
+    End Function
+
 End Class
+
 End Namespace
