@@ -116,7 +116,7 @@ Namespace Pessoal
             Dim LstDefinitiva As New List(Of DTOListaPessoalImportacaoGalmelio)
             Dim ListaOG As New List(Of RegistoPessoal)
 
-            Using zip As ZipFile = ZipFile.Read(Fich)
+            Using zip As ZipFile = ZipFile.Read(New IO.MemoryStream(Fich))
                 Dim cred As i9.Services.CredentialManager.Credential = i9.Services.CredentialManager.Service.GetLogin(i9.Services.CredentialManager.LoginKeys.PESSOAL_ZIP_EXPORT.Id)
                 zip.Password = cred?.Password
                 ValidaEntradasZip(zip, CaminhoDescomp)

@@ -209,7 +209,7 @@ Namespace DALPESSOAL
 
 				Dim colvarDados As New TableSchema.TableColumn(schema)
 				colvarDados.ColumnName = "Dados"
-				colvarDados.DataType = DbType.Int32
+				colvarDados.DataType = DbType.Binary
 				colvarDados.MaxLength = 0
 				colvarDados.AutoIncrement = False
 				colvarDados.IsNullable = True
@@ -492,16 +492,11 @@ Namespace DALPESSOAL
 		End Property
 
 		<XmlAttribute("Dados")> _
-		Public Property Dados() As Integer
+		Public Property Dados() As Byte()
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Dados)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of Byte())(Columns.Dados)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As Byte())
 				SetColumnValue(Columns.Dados, value)
 			End Set
 		End Property
@@ -509,15 +504,10 @@ Namespace DALPESSOAL
 		<XmlIgnore()> _
 		Public Property DadosHasValue() As Boolean
 			Get
-				Return GetColumnValue(Of Nullable(Of Integer))(Columns.Dados) IsNot Nothing
+				Return GetColumnValue(Of Byte())(Columns.Dados) IsNot Nothing
 			End Get
 			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.Dados)
-				If Not value Then
-					SetColumnValue(Columns.Dados, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.Dados, 0)
-				End If
+				If Not value Then SetColumnValue(Columns.Dados, Nothing)
 			End Set
 		End Property
 
