@@ -59,7 +59,7 @@ Namespace Cursos
         ''' The technical courses of the 2nd cycle of secondary education (Nivel 39).
         ''' </summary>
         Public Function ListaCursosTecnicos() As List(Of Curso)
-            Return New List(Of Curso) From {
+            Dim l As New List(Of Curso) From {
                 CursoTecnicoContabilidadeAdministracaoServicos.Instance, CursoTecnicoAdministracaoPublicaAdministracaoServicos.Instance,
                 CursoTecnicoEstatisticaPlaneamentodministracaoServicos.Instance, CursoTecnicoContabilidadeGestaoAdministracaoServicos.Instance,
                 CursoTecnicoSecretariadoAdministracaoServicos.Instance, CursoTecnicoTopografoConstrucaoCivil.Instance,
@@ -73,6 +73,8 @@ Namespace Cursos
                 CursoTecnicoFrioClimatizacaoMecanica.Instance, CursoTecnicoManutencaoIndustrialMecanicaInstitutoNacionalPetroleos.Instance,
                 CursoTecnicoMaquinasMotoresMecanica.Instance, CursoTecnicoMetalomecanicaMecanica.Instance,
                 CursoTecnicoAmbienteControloQualidadeQuimica.Instance, CursoTecnicoQuimicaIndustrialQuimica.Instance}
+            AcrescentaCursosTecnicos(l)
+            Return l
         End Function
 
         ''' <summary>
