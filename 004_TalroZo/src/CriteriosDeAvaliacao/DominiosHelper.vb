@@ -13,7 +13,7 @@ Namespace CriteriosDeAvaliacao
         Public Shared Function GetNomeDominio(idDominio As Integer, app As MilaLia.Core.Shared.AppItem) As String
             '## Prof
             If app = MilaLia.Core.Shared.AppItem.Profissional Then
-                Return New Profissional.DominiosParaCriteriosProfissional(idDominio).Descricao
+                Return New DominiosParaCriteriosProfissional(idDominio).Descricao
             End If
 
             '## Bas & Sec
