@@ -15,15 +15,15 @@ Namespace Semestres.Criterios
         End Class
 
         ''' <summary>
-        ''' The curriculum of the class as the criteria key it (CriteriosAvalV2.IDCurriculo): for the professional
-        ''' application the course offer number (NumeroOfertaCurso), as its domains are kept; else the course of the
-        ''' class's curricular offers. A class not found gives zeros.
+        ''' The curriculum of the class as the criteria key it, as CriteriosV2.Service.GetCursoEAnoDaTurma reads it: for the
+        ''' professional application the course offer number (NumeroOfertaCurso) with year and school year 0 (the
+        ''' professional criteria are stored so); else the course of the class's curricular offers. A class not found gives zeros.
         ''' </summary>
         Public Shared Function GetCursoEAnoDaTurma(idTurma As Integer, app As AppItem) As TurmaCursoAnoHelper
-            If app = AppItem.Profissional OrElse app = AppItem.Profissional_EnsinoContinua Then
+            If app = AppItem.Profissional OrElse app = AppItem.Inovar_Profissional Then
                 Dim turmaProf As New BriteRix.DAL.Turma(idTurma)
                 If turmaProf.IsNew Then Return New TurmaCursoAnoHelper
-                Return New TurmaCursoAnoHelper With {.idCurriculo = turmaProf.NumeroOfertaCurso, .idAno = turmaProf.Fk_Ano, .anoLetivo = turmaProf.AnoLectivo}
+                Return New TurmaCursoAnoHelper With {.idCurriculo = turmaProf.NumeroOfertaCurso, .idAno = 0, .anoLetivo = 0}
             End If
 
             Dim turma As New InovarDal.DALENSINOBASICO.Turma(idTurma)
