@@ -31,7 +31,7 @@ Namespace GLOBAL_.Mensagens
 
             Dim parametros = ids.Select(Function(id, i) SQL.Parameter("id" & i, id)).ToList()
             Dim strSql As String = "SELECT PK_Utilizador, Email FROM Utilizador WHERE PK_Utilizador IN (" &
-                                   String.Join(", ", parametros.Select(Function(p) "@" & p.ParameterName)) & ")"
+                                   String.Join(", ", parametros.Select(Function(p) p.ParameterName)) & ")"
 
             For Each row As DataRow In SQL.Q(BdItem.UTILIZADORES_GALMELIO, strSql, parametros.First(), parametros.Skip(1).ToArray()).Rows
                 res(DataRows.Try(row, "PK_Utilizador", 0)) = DataRows.Try(row, "Email", "")
