@@ -95,8 +95,8 @@ Partial Public Class MatriculasDadosExtra_Service
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function GetNiveisEnsinoDisponiveis() As List(Of NivelEnsino)
-        Return {NivelEnsino.Pre, NivelEnsino.PriCiclo, NivelEnsino.SegCiclo, NivelEnsino.TerCiclo, NivelEnsino.Secundario, NivelEnsino.Profissional}.ToList
+    Public Shared Function GetNiveisEnsinoDisponiveis() As List(Of EnsinoBasico.NivelEnsino)
+        Return {EnsinoBasico.NivelEnsino.Pre, EnsinoBasico.NivelEnsino.PriCiclo, EnsinoBasico.NivelEnsino.SegCiclo, EnsinoBasico.NivelEnsino.TerCiclo, EnsinoBasico.NivelEnsino.Secundario, EnsinoBasico.NivelEnsino.Profissional}.ToList
     End Function
 
     ''' <summary>
@@ -106,7 +106,7 @@ Partial Public Class MatriculasDadosExtra_Service
     ''' <param name="nivel">The NivelEnsino to check</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function UsaDadosExtra(municipalizada As Boolean, nivel As NivelEnsino) As Boolean
+    Public Shared Function UsaDadosExtra(municipalizada As Boolean, nivel As EnsinoBasico.NivelEnsino) As Boolean
 
         'Valida se o nivel de ensino dada esta' disponivel para dados extra
         If Not GetNiveisEnsinoDisponiveis.Any(Function(x) x = nivel) Then Return False
@@ -123,7 +123,7 @@ Partial Public Class MatriculasDadosExtra_Service
     ''' <param name="nivel">The NivelEnsino to check</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function UsaDadosExtra(nivel As NivelEnsino) As Boolean
+    Public Shared Function UsaDadosExtra(nivel As EnsinoBasico.NivelEnsino) As Boolean
 
         'Valida se o nivel de ensino dada esta' disponivel para dados extra
         If Not GetNiveisEnsinoDisponiveis.Any(Function(x) x = nivel) Then Return False
