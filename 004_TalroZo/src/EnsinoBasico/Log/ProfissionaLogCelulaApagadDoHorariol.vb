@@ -107,7 +107,7 @@ Public Class ProfissionaLogCelulaApagadDoHorariol
         Return result
     End Function
 
-    Private Function VerificaSeAdicionaLog(log As DALDTOs.Logs.LogHorarioItem, query As API.Data) As Boolean
+    Private Function VerificaSeAdicionaLog(log As BriteRix.DALDTOs.Logs.LogHorarioItem, query As API.Data) As Boolean
 
         Dim temData = log.DataInicio.HasValue OrElse log.DataTermo.HasValue
 

@@ -65,7 +65,7 @@ Public Class ProfissionalLogHorarioApagado
             Dim turmas = UtilService.HashTurmaProfissional(horarios.Select(Function(x) x.FK_Turma))
             Dim opcoes = UtilService.HashGrupoOpcaoDisciplinar(horarios.Select(Function(x) x.FK_GrupoOpcaoDisciplinar))
 
-            For Each data In horarios
+            For Each data As BriteRix.DAL.HorariosService.HorarioInovarAlunosParaLogs In horarios
                 Dim item As New DTOLog With {
                     .CreatedBy = theLog.CreatedBy,
                     .CreatedOn = theLog.CreatedOn,

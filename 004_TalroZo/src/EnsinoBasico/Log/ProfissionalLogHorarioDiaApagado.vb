@@ -155,7 +155,7 @@ Public Class ProfissionalLogHorarioDiaApagado
     ''' <summary>
     ''' Entries with neither a start nor an end date always pass.
     ''' </summary>
-    Private Function VerificaSeAdicionaLog(log As DALDTOs.Logs.LogHorarioItem, query As API.Data) As Boolean
+    Private Function VerificaSeAdicionaLog(log As BriteRix.DALDTOs.Logs.LogHorarioItem, query As API.Data) As Boolean
 
         Dim temData = log.DataInicio.HasValue OrElse log.DataTermo.HasValue
 
