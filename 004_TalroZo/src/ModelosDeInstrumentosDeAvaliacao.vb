@@ -34,26 +34,6 @@ Public Class ModelosDeInstrumentosDeAvaliacao
     ''' </summary>
     Public Class Instrumento
         ''' <summary>The number of the term or moment a grade column stands for, where one does.</summary>
-Imports ServiceStack.OrmLite
-''' The school year's models of assessment instruments (a code, a name and the teaching levels each applies to), from
-''' which the teachers' instruments of CriteriosV2 are imported and the marked tests take their name; and the teaching
-''' levels they are kept for.
-    Private ReadOnly anoLetivo As Integer
-        Me.anoLetivo = anoLetivo
-    ''' <summary>The year's models, in the order they were stored.</summary>
-        Dim ano = anoLetivo
-        Using db = InovarDal.IdentDataConnection.DBFactory.OpenDbConnection()
-            CriaTabelaSeNaoExiste(db)
-            Return db.SelectParam(Of ModeloInstrumentoAvaliacao)(Function(x) x.AnoLetivo = ano) _
-                     .OrderBy(Function(x) x.Id) _
-                     .Select(Function(x) New Instrumento With {.Id = x.Id, .CodigoInstrumento = x.CodigoInstrumento, .Nome = x.Nome,
-                                                               .Aplicavel = NivelDeEnsino.CodigosDoTexto(x.Aplicavel)}).ToList()
-        End Using
-    ' The models are kept in the Identificacao database beside CriteriosV2's teachers' instruments (CriteriosAvalV2Instrumentos);
-    ' the table is created when missing, as ExportacaoBELVONO does its own (004-rulings ruling 2).
-    Private Shared Sub CriaTabelaSeNaoExiste(db As IDbConnection)
-        If Not db.TableExists(GetType(ModeloInstrumentoAvaliacao).Name) Then db.CreateTable(Of ModeloInstrumentoAvaliacao)()
-    ''' <summary>A model of instrument: its code (ProfessorTeste.CodigoInstrumento), name and the codes of the levels it applies to.</summary>
         Public Property Id As Integer
         Public Property CodigoInstrumento As Integer
         Public Property Nome As String
@@ -86,21 +66,6 @@ Imports ServiceStack.OrmLite
         Public Shared ReadOnly TerceiroCiclo As New NivelDeEnsino(4, "3.º Ciclo", 4, 16, 17)
         Public Shared ReadOnly Secundario As New NivelDeEnsino(5, "Secundário", 5, 27, 23, 24)
         Public Shared ReadOnly Profissional As New NivelDeEnsino(46, "Ensino Profissional", 46)
-    ''' A teaching level the models are kept for. Codigo is the level's id (NivelEnsino's value); the teaching-level ids
-    ''' (Curso.Fk_NivelEnsino) that fall in it are NiveisMisicorrespondentes.
-        Public Property Designacao As String
-        Public Shared ReadOnly PreEscolar As New NivelDeEnsino With {.Codigo = EnsinoBasico.NivelEnsino.Pre, .Designacao = "Pré-Escolar",
-            .NiveisMisicorrespondentes = New List(Of Integer) From {EnsinoBasico.NivelEnsino.Pre, EnsinoBasico.NivelEnsino.Creche}}
-        Public Shared ReadOnly PrimeiroCiclo As New NivelDeEnsino With {.Codigo = EnsinoBasico.NivelEnsino.PriCiclo, .Designacao = "1º Ciclo",
-            .NiveisMisicorrespondentes = New List(Of Integer) From {EnsinoBasico.NivelEnsino.PriCiclo}}
-        Public Shared ReadOnly SegundoCiclo As New NivelDeEnsino With {.Codigo = EnsinoBasico.NivelEnsino.SegCiclo, .Designacao = "2º Ciclo",
-            .NiveisMisicorrespondentes = New List(Of Integer) From {EnsinoBasico.NivelEnsino.SegCiclo}}
-        Public Shared ReadOnly TerceiroCiclo As New NivelDeEnsino With {.Codigo = EnsinoBasico.NivelEnsino.TerCiclo, .Designacao = "3º Ciclo",
-            .NiveisMisicorrespondentes = New List(Of Integer) From {EnsinoBasico.NivelEnsino.TerCiclo}}
-        Public Shared ReadOnly Secundario As New NivelDeEnsino With {.Codigo = EnsinoBasico.NivelEnsino.Secundario, .Designacao = "Ensino Secundário",
-            .NiveisMisicorrespondentes = New List(Of Integer) From {EnsinoBasico.NivelEnsino.Secundario}}
-        Public Shared ReadOnly Profissional As New NivelDeEnsino With {.Codigo = EnsinoBasico.NivelEnsino.Profissional, .Designacao = "Ensino Profissional",
-            .NiveisMisicorrespondentes = New List(Of Integer) From {EnsinoBasico.NivelEnsino.Profissional}}
 
         Public Shared ReadOnly Property Todos As List(Of NivelDeEnsino)
             Get
@@ -109,7 +74,6 @@ Imports ServiceStack.OrmLite
         End Property
 
         ''' <summary>The levels graded 0 to 20: the secondary ones.</summary>
-        ' The levels graded 0-20 are the secondary ones (004-rulings); the others are graded 0-100 (or by mentions).
         Public Shared ReadOnly Property NiveisQueUsamNotasZeroVinte As List(Of NivelDeEnsino)
             Get
                 Return New List(Of NivelDeEnsino) From {Secundario, Profissional}
@@ -128,32 +92,6 @@ Imports ServiceStack.OrmLite
             End If
             Dim idNivel = New EnsinoBasico.TurmaService().DaIDNivelEnsinoPelaTurma(idTurma)
             Return Todos.Where(Function(n) n.NiveisMisicorrespondentes.Contains(idNivel)).ToList()
-        ''' The levels of the class: the professional level for a class of the professional application that exists,
-        ''' else the levels of the courses of the class's curricular offers (none when it has no offers or they fall
-        ''' in no level).
-        Public Shared Function GetNivelEnsinoTurma(idTurma As Integer, app As AppItem) As IEnumerable(Of NivelDeEnsino)
-            If app = AppItem.Profissional OrElse app = AppItem.Profissional_EnsinoContinua Then
-                If New BriteRix.DAL.Turma(idTurma).IsNew Then Return New List(Of NivelDeEnsino)
-                Return New List(Of NivelDeEnsino) From {Profissional}
-            Dim dt As DataTable = InovarDal.DALENSINOBASICO.DB.Select("DISTINCT " & InovarDal.DALENSINOBASICO.Curso.Fk_NivelEnsinoColumn.QualifiedName & " Fk_NivelEnsino") _
-                .From(InovarDal.DALENSINOBASICO.Curso.Schema) _
-                .InnerJoin(InovarDal.DALENSINOBASICO.MatrizCurricular.Fk_CursoColumn, InovarDal.DALENSINOBASICO.Curso.Pk_CursoColumn) _
-                .InnerJoin(InovarDal.DALENSINOBASICO.OfertaCurricular.Fk_MatrizCurricularColumn, InovarDal.DALENSINOBASICO.MatrizCurricular.Pk_MatrizCurricularColumn) _
-                .Where(InovarDal.DALENSINOBASICO.OfertaCurricular.Columns.Fk_Turma).IsEqualTo(idTurma) _
-                .ExecuteDataSet().Tables(0)
-            Dim ids = dt.Rows.Cast(Of DataRow)().Select(Function(r) r.Try("Fk_NivelEnsino", 0)).ToList()
-            Return Todos.Where(Function(n) n.NiveisMisicorrespondentes.Any(Function(id) ids.Contains(id))).ToList()
-        End Function
-
-        ''' <summary>The level codes stored as text ("5;46").</summary>
-        Friend Shared Function CodigosDoTexto(texto As String) As List(Of Integer)
-            Dim codigos As New List(Of Integer)
-            If String.IsNullOrWhiteSpace(texto) Then Return codigos
-            For Each parte In texto.Split({";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
-                Dim codigo As Integer
-                If Integer.TryParse(parte.Trim(), codigo) Then codigos.Add(codigo)
-            Next
-            Return codigos
         End Function
 
         Public Shared Operator =(a As NivelDeEnsino, b As NivelDeEnsino) As Boolean
@@ -168,8 +106,6 @@ Imports ServiceStack.OrmLite
         Public Overrides Function Equals(obj As Object) As Boolean
             Dim n = TryCast(obj, NivelDeEnsino)
             Return n IsNot Nothing AndAlso n.Codigo = Codigo
-            Dim outro = TryCast(obj, NivelDeEnsino)
-            Return outro IsNot Nothing AndAlso outro.Codigo = Codigo
         End Function
 
         Public Overrides Function GetHashCode() As Integer
@@ -206,11 +142,4 @@ Public Class MencoesInstrumentosDeAvaliacao
         Public Property Fim As String
         Public Property Deleted As Boolean
     End Class
-''' <summary>A stored model of instrument of a school year; Aplicavel holds the level codes separated by ";".</summary>
-Public Class ModeloInstrumentoAvaliacao
-    Inherits InovarDal.OrmBase
-    Public Property AnoLetivo As Integer
-    Public Property CodigoInstrumento As Integer
-    Public Property Nome As String
-    Public Property Aplicavel As String
 End Class

@@ -37,20 +37,6 @@ Namespace Semestres.Criterios
             Return New TurmaCursoAnoHelper With {.idCurriculo = idCurso, .idAno = turma.Fk_Ano, .anoLetivo = turma.AnoLectivo}
         End Function
 
-        ''' <summary>
-        ''' The criteria of one subject (group, type, module) of the class: its curriculum's criteria for its year, school
-        ''' year and organisation (CriteriosFactory.GetCriteriosByAno), of the application; the professional classes' criteria
-        ''' are stored with year and school year 0.
-        ''' </summary>
-        Public Shared Function GetCriteriosDaTurmaDisciplina(idTurma As Integer, idDisciplina As Integer, idTipoDisciplina As Integer, idGrupoOpcaoDisciplinar As Integer,
-                                                             anoLetivo As Integer, idOrganizacao As Integer, idModulo As Integer, app As AppItem) As List(Of InovarDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres)
-            Dim dados = GetCursoEAnoDaTurma(idTurma, app)
-            Dim ano = If(app = AppItem.Profissional OrElse app = AppItem.Inovar_Profissional, dados.anoLetivo, anoLetivo)
-            Return InovarDal.DataAcessFactorys.CriteriosFactory.GetCriteriosByAno(dados.idCurriculo, dados.idAno, ano, idOrganizacao, CInt(app)) _
-                .FindAll(Function(c) c.IDDisciplina = idDisciplina AndAlso c.IDGrupoOpcaoDisciplinar = idGrupoOpcaoDisciplinar AndAlso
-                                     c.IDTipoDisciplina = idTipoDisciplina AndAlso c.IDModulo = idModulo)
-        End Function
-
     End Class
 
 End Namespace
