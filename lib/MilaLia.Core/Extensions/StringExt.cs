@@ -64,6 +64,12 @@ namespace MilaLia.Core.Extensions
             return text.As(0);
         }
 
+        /// <summary>The text as an Integer; the default given when it is blank or no whole number.</summary>
+        public static int CInteger(this string text, int defaultValue)
+        {
+            return text.As(defaultValue);
+        }
+
         /// <summary>The text as a Boolean ("True", "1", "0", ...); False when it reads as neither.</summary>
         public static bool CBoolean(this string text)
         {

@@ -4,7 +4,7 @@ Imports ServiceStack
 Imports lista = MilaLia.Core.Extensions.Collections.Lists
 
 Namespace Importacao.MatriculaElectronica
-    Public Class MatriculasBaseBase
+    Partial Public Class MatriculasBaseBase
         Friend AnoLetivo As Integer
         Friend PK_AnoLetivo As Integer
 

@@ -3,7 +3,7 @@ Namespace Importacao.MatriculaElectronica.DTO
 ''' One application of the electronic enrolment portal, as read from its file or service: the student, the guardian,
 ''' the school and course applied for, and what the import decides about it.
 ''' </summary>
-Public Class Matricula
+Partial Public Class Matricula
 
     ' The student (Aluno_*): portal id, identification, documents, address, contacts and support.
     Public Property Aluno_ID_Matricula_Str As String
