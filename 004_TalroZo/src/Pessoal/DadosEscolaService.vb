@@ -3,7 +3,7 @@ Imports TalroZo.DALDTOs
 
 Namespace Pessoal
 ''' <summary>The school as the staff application keeps it (DALPESSOAL.Escola).</summary>
-Public Class DadosEscolaService
+Partial Public Class DadosEscolaService
 
     ''' <summary>
     ''' The school's key, NIF, names and e-mail. The payroll references (CGA, Social Security, the
