@@ -21,7 +21,7 @@ Namespace SASE
             ' afterwards.
             If LPKs.Count = 0 Then LPKs.Add(-1)
 
-            Dim Fservice As New FornecedoresService()
+            Dim Fservice As New GLOBAL_.FornecedoresService()
             Dim DicFornecedores As Dictionary(Of Integer, DALDTOs.DTOFornecedor) = Fservice.GetDicionarioFornecedores(IDEscola, True)
 
             Dim StrSQL As String = DALSASE.DB.Select(DALSASE.Encargo.Columns.Pk_Encargo,
@@ -162,7 +162,7 @@ Namespace SASE
         Public Function GetEncargos(IDEscola As Integer, AnoEconomico As Integer) As List(Of DTOEncargo)
             Dim Ret As New List(Of DTOEncargo)
 
-            Dim Fservice As New FornecedoresService()
+            Dim Fservice As New GLOBAL_.FornecedoresService()
             ' The second argument is False here and True in GetEncargo and
             ' GetEncargosDoNumeroRDF_Auxilio, so the supplier dictionary may hold a different set
             ' of suppliers.
@@ -311,7 +311,7 @@ Namespace SASE
         Public Function GetEncargosDoNumeroRDF_Auxilio(IDEscola As Integer, AnoEconomico As Integer, NumeroRDF As Integer) As List(Of DTOEncargo)
             Dim ret As New List(Of DTOEncargo)
 
-            Dim ServFornecedores As New FornecedoresService
+            Dim ServFornecedores As New GLOBAL_.FornecedoresService
             Dim DicFornecedores As Dictionary(Of Integer, DALDTOs.DTOFornecedor) = ServFornecedores.GetDicionarioFornecedores(IDEscola, True)
 
             Dim UtilServ As New UtilService
