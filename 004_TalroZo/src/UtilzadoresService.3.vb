@@ -1,4 +1,5 @@
 Imports InovarDal
+Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
 Imports RestSharp
