@@ -7,7 +7,7 @@ Namespace GLOBAL_.Mensagens
     ''' <summary>
     ''' The messages the programs send to their users' e-mail addresses.
     ''' </summary>
-    Public Class MensagensService
+    Partial Public Class MensagensService
 
         ''' <summary>
         ''' Addresses that reach nobody: the placeholder that the user records get when a user has no
