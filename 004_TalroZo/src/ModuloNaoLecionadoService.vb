@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The modules a teacher's shift does not teach, kept as JSON in ProfessorTurno.ModulosNaoLecionados.
 ''' </summary>
-Public Class ModuloNaoLecionadoService
+Partial Public Class ModuloNaoLecionadoService
 
     ''' <summary>
     ''' One module of the shift's list and whether it is not taught.
