@@ -6,7 +6,7 @@ Namespace DALDTOs
 ''' One timetable entry for a teacher. It can be a class lesson, a non-teaching duty (cargo), a
 ''' support group or a lesson for a student list.
 ''' </summary>
-Public Class DTOHorarioDocente
+Partial Public Class DTOHorarioDocente
 
 
     ''' <summary>

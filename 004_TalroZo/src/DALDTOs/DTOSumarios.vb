@@ -4,7 +4,7 @@ Imports TalroZo.Enumerados.TimetableEnums
 Imports TalroZo.EnsinoBasico
 
 Namespace DALDTOs
-Public Class DTOSumarios
+Partial Public Class DTOSumarios
     Public Property PK_ProfessorSumario As Integer
     Public Property FK_Professor As Integer
     Public Property DataSumario As Date

@@ -10,6 +10,7 @@ Imports MilaLia.Auxilio
 Imports MilaLia.Core
 Imports MilaLia.E360WsProxy
 Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Shared.Settings
 Imports MilaLia.Core.Web
@@ -142,7 +143,7 @@ Namespace EnsinoBasico
             Dim hashOfertasTurnoPorOfertaTurno = UtilService.HashOfertaTurno(todosPksOfertaTurnoMenosEstaTurma)
             Dim listaSumAulasConjuntas As New List(Of String)
 
-            For Each sum In result
+            For Each sum As DALENSINOBASICO.ProfessorSumario In result
 
                 Dim sumAulasConj = utils.TryGetValue(sum.SumarioAulasConjuntas, "")
 
@@ -259,11 +260,11 @@ Namespace EnsinoBasico
                                                            Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_Disciplina, 0),
                                                            utils.ReplaceBadChars(Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.DescricaoSumario)),
                                                            CDate(sum.Item(DALENSINOBASICO.ProfessorSumario.Columns.DataGravacao)),
-                                                           pkOfertaTurno:=pkOfertaTurnoDestaTurma,
+                                                           fkOfertaTurno:=pkOfertaTurnoDestaTurma,
                                                            materiaDaDisciplina:=Extensions.Data.DataRows.Try(Of Boolean)(sum, DALENSINOBASICO.ProfessorSumario.Columns.MateriaDaDisciplina, False),
-                                                           profQueFoiSubstituido:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_ProfessorQueFoiSubstituido, 0),
-                                                           disciplinaQueFoiSubstituida:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_DisciplinaQueFoiSubstituida, 0),
-                                                           ofertaTurnoDisciplinaSubstituida:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_OfertaTurnoDiscSubstituida, 0),
+                                                           fkProfessorQueFoiSubstituido:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_ProfessorQueFoiSubstituido, 0),
+                                                           fkDisciplinaQueFoiSubstituida:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_DisciplinaQueFoiSubstituida, 0),
+                                                           fkOfertaTurnoDiscSubstituida:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_OfertaTurnoDiscSubstituida, 0),
                                                              Extensions.Data.DataRows.Try(Of String)(sum, DALENSINOBASICO.ProfessorSumario.Columns.SumarioAulasConjuntas, ""),
                                                              inicio, termo, _
                                                              numeracaoAnoLetivoTurno,
@@ -370,10 +371,10 @@ Namespace EnsinoBasico
                                                    Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.DescricaoSumario),
                                                    Extensions.Data.DataRows.Try(Of Date)(sum, DALENSINOBASICO.ProfessorSumario.Columns.DataGravacao, New Date(1900, 1, 1)),
                                                    0, materiaDaDisciplina:=Extensions.Data.DataRows.Try(Of Boolean)(sum, DALENSINOBASICO.ProfessorSumario.Columns.MateriaDaDisciplina, True),
-                                                   profQueFoiSubstituido:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_ProfessorQueFoiSubstituido, 0),
-                                                   disciplinaQueFoiSubstituida:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_DisciplinaQueFoiSubstituida, 0),
-                                                   ofertaTurnoDisciplinaSubstituida:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_OfertaTurnoDiscSubstituida, 0),
-                                                   pkSumarioAulasConjuntas:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.SumarioAulasConjuntas),
+                                                   fkProfessorQueFoiSubstituido:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_ProfessorQueFoiSubstituido, 0),
+                                                   fkDisciplinaQueFoiSubstituida:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_DisciplinaQueFoiSubstituida, 0),
+                                                   fkOfertaTurnoDiscSubstituida:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.Fk_OfertaTurnoDiscSubstituida, 0),
+                                                   sumarioAulasConjuntas:=Extensions.Data.DataRows.Try(sum, DALENSINOBASICO.ProfessorSumario.Columns.SumarioAulasConjuntas),
                                                    horaInicio:=Extensions.Data.DataRows.Try(Of String)(sum, DALENSINOBASICO.ProfessorSumario.Columns.HoraInicio, "00:00"),
                                                    horaTermo:=Extensions.Data.DataRows.Try(Of String)(sum, DALENSINOBASICO.ProfessorSumario.Columns.HoraTermo, "00:00"),
                                                    0,

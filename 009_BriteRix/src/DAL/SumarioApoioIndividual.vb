@@ -14,7 +14,7 @@ Namespace DAL
 	''' ActiveRecord class which wraps the A_SumarioApoioIndividual table.
 	''' </summary>
 	<Serializable()> _
-	Public Class SumarioApoioIndividual
+	Partial Public Class SumarioApoioIndividual
 		Inherits ActiveRecord(Of SumarioApoioIndividual)
 	
 	#Region ".ctors and Default Settings"
@@ -270,6 +270,17 @@ Namespace DAL
 				colvarSemNumeracao.IsForeignKey = False
 				colvarSemNumeracao.IsReadOnly = False
 				tblSchema.Columns.Add(colvarSemNumeracao)
+
+				Dim colvarNumeracaoCanceladaPelaGestao As New TableSchema.TableColumn(tblSchema)
+				colvarNumeracaoCanceladaPelaGestao.ColumnName = "NumeracaoCanceladaPelaGestao"
+				colvarNumeracaoCanceladaPelaGestao.DataType = DbType.Boolean
+				colvarNumeracaoCanceladaPelaGestao.MaxLength = 0
+				colvarNumeracaoCanceladaPelaGestao.AutoIncrement = False
+				colvarNumeracaoCanceladaPelaGestao.IsNullable = True
+				colvarNumeracaoCanceladaPelaGestao.IsPrimaryKey = False
+				colvarNumeracaoCanceladaPelaGestao.IsForeignKey = False
+				colvarNumeracaoCanceladaPelaGestao.IsReadOnly = False
+				tblSchema.Columns.Add(colvarNumeracaoCanceladaPelaGestao)
 				
 				' The schema is registered under the table name with the "SubSonicProvider"
 				' provider so queries can resolve it later. The same provider name is used when
@@ -834,6 +845,7 @@ Namespace DAL
 			Public Shared ModifiedOn As String = "ModifiedOn"
 			Public Shared ModifiedBy As String = "ModifiedBy"
 			Public Shared SemNumeracao As String = "SemNumeracao"
+			Public Shared NumeracaoCanceladaPelaGestao As String = "NumeracaoCanceladaPelaGestao"
 		End Structure
 	#End Region	
 	End Class

@@ -86,6 +86,17 @@ Namespace DAL
 				colvarFk_Sumario.IsReadOnly = False
 				schema.Columns.Add(colvarFk_Sumario)
 
+				Dim colvarFk_Motivo As New TableSchema.TableColumn(schema)
+				colvarFk_Motivo.ColumnName = "FK_Motivo"
+				colvarFk_Motivo.DataType = DbType.Int32
+				colvarFk_Motivo.MaxLength = 0
+				colvarFk_Motivo.AutoIncrement = False
+				colvarFk_Motivo.IsNullable = True
+				colvarFk_Motivo.IsPrimaryKey = False
+				colvarFk_Motivo.IsForeignKey = False
+				colvarFk_Motivo.IsReadOnly = False
+				schema.Columns.Add(colvarFk_Motivo)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProvider").AddSchema("A_SumarioApoioIndividualMotivoNaoNumerado", schema)
 			End If
@@ -159,6 +170,7 @@ Namespace DAL
 			Dim x As Integer
 			Public Shared Pk_SumarioApoioIndividualMotivoNaoNumerado As String = "PK_SumarioApoioIndividualMotivoNaoNumerado"
 			Public Shared Fk_Sumario As String = "FK_Sumario"
+			Public Shared Fk_Motivo As String = "FK_Motivo"
 		End Structure
 #End Region
 	End Class

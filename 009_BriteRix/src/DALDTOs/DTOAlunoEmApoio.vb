@@ -1,6 +1,6 @@
 Option Strict On
 Namespace DALDTOs
-Public Class DTOAlunoEmApoio
+Partial Public Class DTOAlunoEmApoio
 
     Public Property PK_Aluno_Em_Apoio() As Integer
 

@@ -6,7 +6,7 @@ Namespace EnsinoBasico.Vocacional
     ''' The summaries of the modules of the vocational courses (ProfessorSumario.Fk_MatrizModuloVocacional): those of a
     ''' module in a class, on one shift (its number; 0 for every shift), numbered ones only (SemNumeracao unset or 0).
     ''' </summary>
-    Public Class SumarioService
+    Partial Public Class SumarioService
 
         ''' <summary>How many numbered summaries a module has in a class between two dates (both days included).</summary>
         Public Class ContagemEventos
