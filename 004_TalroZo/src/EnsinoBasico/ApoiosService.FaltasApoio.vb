@@ -14,6 +14,16 @@ Namespace EnsinoBasico
             Public Property NomeDisciplina As String = ""
             Public Property GrupoApoio As String = ""
             Public Property lFaltas As New List(Of AtividadesNaoLetivas.Falta)
+            ''' <summary>The justification reason given for the summary's justified absences; 0 when none is.</summary>
+            Public Property IdMotivoJustificacaoFalta As Integer
+
+            Public Function HasMotive() As Boolean
+                Return IdMotivoJustificacaoFalta > 0
+            End Function
+
+            Public Function GetMotiveId() As Integer
+                Return IdMotivoJustificacaoFalta
+            End Function
         End Class
 
         ''' <summary>A student's support in a subject with its absences.</summary>

@@ -8,7 +8,7 @@ Imports Newtonsoft.Json
 Namespace EnsinoBasico
 Partial Public Class FaltasService
 
-    Public Class DTOTipoFalta
+    Partial Public Class DTOTipoFalta
         Public Property PK_MatriculaFalta As Integer
         Public Property FK_TipoFalta As Integer
         Public Property FK_MatrizModuloVocacional As Integer

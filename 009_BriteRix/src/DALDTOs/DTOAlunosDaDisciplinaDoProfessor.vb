@@ -5,7 +5,7 @@ Namespace DALDTOs
 ''' Public fields, not properties. Reflection or binding code that reads only properties will not
 ''' see these values.
 ''' </summary>
-Public Class DTOAlunosDaDisciplinaDoProfessor
+Partial Public Class DTOAlunosDaDisciplinaDoProfessor
     Public NumOrdem, FK_Aluno As Integer
     Public NomeAluno As String
     Public Idade As Integer

@@ -75,6 +75,18 @@ Namespace DALIDENT
 				colvarPk_TipoRegisto.IsReadOnly = False
 				schema.Columns.Add(colvarPk_TipoRegisto)
 
+				' The type's name, as the other type tables (TipoFaltum, ActividadesNaoLectiva) name theirs.
+				Dim colvarDescricao As New TableSchema.TableColumn(schema)
+				colvarDescricao.ColumnName = "Descricao"
+				colvarDescricao.DataType = DbType.String
+				colvarDescricao.MaxLength = 255
+				colvarDescricao.AutoIncrement = False
+				colvarDescricao.IsNullable = True
+				colvarDescricao.IsPrimaryKey = False
+				colvarDescricao.IsForeignKey = False
+				colvarDescricao.IsReadOnly = False
+				schema.Columns.Add(colvarDescricao)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderIdentificacao").AddSchema("D_TipoRegisto", schema)
 			End If
@@ -96,6 +108,16 @@ Namespace DALIDENT
 				SetColumnValue(Columns.Pk_TipoRegisto, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Descricao")> _
+		Public Property Descricao() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.Descricao)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.Descricao, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -111,6 +133,7 @@ Namespace DALIDENT
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_TipoRegisto As String = "PK_TipoRegisto"
+			Public Shared Descricao As String = "Descricao"
 		End Structure
 #End Region
 	End Class

@@ -8,7 +8,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports MilaLia.Core.Extensions.Collections
 
 Namespace GLOBAL_.Profissional
-Public Class ProfissionalApoiosService
+Partial Public Class ProfissionalApoiosService
 
     ''' <summary>
     ''' Absences are matched on their own date within the range and on the teacher of the session.
