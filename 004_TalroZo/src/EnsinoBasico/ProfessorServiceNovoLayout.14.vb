@@ -9,6 +9,7 @@ Imports InovarDal.DALIDENT
 Imports InovarDal.DALInfraEstruturas
 Imports MilaLia.Core
 Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Web
 Imports MilaLia.E360WsProxy
@@ -39,7 +40,7 @@ Namespace EnsinoBasico
             End If
 
             Dim dtMinMax As DataTable =
-                    DB.Select(aggregates:={
+                    DB.Select({
                         New Aggregate(SumarioApoioIndividual.Columns.DataSumario, "DataInicio", AggregateFunction.Min),
                         New Aggregate(SumarioApoioIndividual.Columns.DataSumario, "DataTermo", AggregateFunction.Max)
                     }).From(SumarioApoioIndividual.Schema).
@@ -77,7 +78,7 @@ Namespace EnsinoBasico
 
             ' Only the date part of data is compared, so its time of day is ignored. horaInicio
             ' must match the stored text exactly.
-            Dim count As Integer = DB.Select(aggregates:=
+            Dim count As Integer = DB.Select(
                     {New Aggregate(SumarioApoioIndividual.Columns.Pk_SumarioApoioIndividual, SumarioApoioIndividual.Columns.Pk_SumarioApoioIndividual, AggregateFunction.Count)}
                                              ).From(SumarioApoioIndividual.Schema
                                                     ).Where(SumarioApoioIndividual.Columns.DataSumario).IsEqualTo(data.Date
