@@ -124,6 +124,18 @@ namespace ServiceStack.OrmLite
         }
 
         /// <summary>Fills a new instance from the current row, matching columns to fields by name.</summary>
+        /// <summary>A new row of the given type filled from the record's columns matched by name.</summary>
+        public object PopulateObject(Type type, IDataRecord record)
+        {
+            var row = Activator.CreateInstance(type);
+            for (var i = 0; i < record.FieldCount; i++)
+            {
+                var field = FieldDefinitions.FirstOrDefault(f => string.Equals(f.FieldName, record.GetName(i), StringComparison.OrdinalIgnoreCase));
+                field?.SetValue(row, record.GetValue(i));
+            }
+            return row;
+        }
+
         public T Populate<T>(IDataRecord record) where T : new()
         {
             var row = new T();

@@ -14,16 +14,27 @@ namespace ServiceStack.OrmLite
     {
         /// <summary>The rows of the caller's SQL, columns matched to T's fields by name; the properties of anonType
         /// are its @parameters.</summary>
-        public static List<T> SqlList<T>(this IDbConnection db, string sql, object anonType = null) where T : new()
+        public static List<T> SqlList<T>(this IDbConnection db, string sql, object anonType = null)
         {
             var args = anonType == null
                 ? null
                 : anonType.GetType().GetProperties().Select(p => new KeyValuePair<string, object>(db.GetDialectProvider().ParamString + p.Name, p.GetValue(anonType, null)));
-            var modelDef = ModelDefinition<T>.Definition;
+            // A list of plain values (numbers, text, dates) takes each row's first column, as OrmLite does.
+            var target = Nullable.GetUnderlyingType(typeof(T)) ?? typeof(T);
+            var scalar = target.IsPrimitive || target.IsEnum || target == typeof(string) || target == typeof(decimal) || target == typeof(DateTime) || target == typeof(Guid) || target == typeof(byte[]);
+            var modelDef = scalar ? null : ModelDefinition<T>.Definition;
             var rows = new List<T>();
             using (var cmd = db.CreateCommand(sql, args))
             using (var reader = cmd.ExecuteReader())
-                while (reader.Read()) rows.Add(modelDef.Populate<T>(reader));
+                while (reader.Read())
+                {
+                    if (!scalar) { rows.Add((T)modelDef.PopulateObject(typeof(T), reader)); continue; }
+                    var value = reader.GetValue(0);
+                    if (value == null || value is DBNull) rows.Add(default(T));
+                    else if (target.IsEnum) rows.Add((T)Enum.ToObject(target, value));
+                    else if (target == typeof(Guid) || target == typeof(byte[])) rows.Add((T)value);
+                    else rows.Add((T)Convert.ChangeType(value, target));
+                }
             return rows;
         }
 
@@ -40,6 +51,24 @@ namespace ServiceStack.OrmLite
             if (value == null || value is DBNull) return default(T);
             var target = Nullable.GetUnderlyingType(typeof(T)) ?? typeof(T);
             return (T)Convert.ChangeType(value, target);
+        }
+
+        /// <summary>The rows of the caller's SQL as a map from their first column to their second (a later row with the
+        /// same key replaces an earlier one).</summary>
+        public static Dictionary<K, V> Dictionary<K, V>(this IDbConnection db, string sql, object anonType = null)
+        {
+            var args = anonType == null
+                ? null
+                : anonType.GetType().GetProperties().Select(p => new KeyValuePair<string, object>(db.GetDialectProvider().ParamString + p.Name, p.GetValue(anonType, null)));
+            var map = new Dictionary<K, V>();
+            using (var cmd = db.CreateCommand(sql, args))
+            using (var reader = cmd.ExecuteReader())
+                while (reader.Read())
+                {
+                    var key = (K)Convert.ChangeType(reader.GetValue(0), Nullable.GetUnderlyingType(typeof(K)) ?? typeof(K));
+                    map[key] = reader.IsDBNull(1) ? default(V) : (V)Convert.ChangeType(reader.GetValue(1), Nullable.GetUnderlyingType(typeof(V)) ?? typeof(V));
+                }
+            return map;
         }
 
         /// <summary>The rows of the caller's SQL grouped by their first column: each key with the values of the

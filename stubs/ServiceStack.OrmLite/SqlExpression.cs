@@ -46,6 +46,14 @@ namespace ServiceStack.OrmLite
             return this;
         }
 
+        /// <summary>Reads only the fields named (row =&gt; row.A, or row =&gt; new { row.A, row.B }).</summary>
+        public SqlExpression<T> Select(Expression<Func<T, object>> fields)
+        {
+            SelectDistinct(fields);
+            _select = _select.Substring("DISTINCT ".Length);
+            return this;
+        }
+
         /// <summary>The WHERE clause, empty when no predicate was given.</summary>
         public string ToWhereSql() => WhereExpression == null ? "" : " WHERE " + WhereExpression;
 

@@ -25,4 +25,16 @@ Namespace ImagensOrmModel
         Public Property dados As String
     End Class
 
+    ''' <summary>An attachment of a sent e-mail: its name and the stored file (FK_FileRelation, FileManagerService's id), or,
+    ''' for older ones, the shared attachment row (FK_EmailEnviadoAnexo) of EmailEnviadoAnexosComuns.</summary>
+    <ServiceStack.DataAnnotations.Alias("EmailEnviadoAnexoPorEmail")>
+    Public Class EmailEnviadoAnexoPorEmail
+        <ServiceStack.DataAnnotations.PrimaryKey, ServiceStack.DataAnnotations.AutoIncrement, ServiceStack.DataAnnotations.Alias("Pk_EmailEnviadoAnexoPorEmail")>
+        Public Property Id As Integer
+        Public Property FK_EmailEnviado As Integer
+        Public Property FK_EmailEnviadoAnexo As Integer
+        Public Property NomeAnexo As String
+        Public Property FK_FileRelation As Integer?
+    End Class
+
 End Namespace
