@@ -187,7 +187,7 @@ Namespace Aniversarios
             Dim dtJaEnviados As DataTable = SQL.Q(BdItem.EnsinoBasico, sqlJaEnviados, SQL.Parameter("hoje", DateTime.Now.Date))
             Dim fkAlunosJaEnviados As List(Of Integer) = dtJaEnviados.Distinct("FK_Aluno")
 
-            Dim emailService As New EmailService()
+            Dim emailService As New EMAIL.EmailService()
 
             For Each aluno As DtoAluno In listAlunos
 
@@ -419,7 +419,7 @@ Namespace Aniversarios
             ' The error text is cut to 5000 characters before saving.
             log.ErroEnvio = If(Left(erro, 5000), String.Empty)
 
-            Save(log, utilizadorLOG)
+            InovarDal.AlunosDataConnection.Save(log, utilizadorLOG)
         End Sub
 
 #End Region

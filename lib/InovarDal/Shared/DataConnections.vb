@@ -138,6 +138,13 @@ End Class
 Public Class AlunosDataConnection
     Private Shared ReadOnly Connection As New OrmConnection(BdItem.Alunos)
 
+    ''' <summary>Inserts or updates the model as user; the model, with its Id once inserted.</summary>
+    Public Shared Function Save(Of T As OrmBase)(model As T, user As String) As T
+        Using db = DBFactory.OpenDbConnection()
+            Return OrmObjectsExtensions.Save(db, model, user)
+        End Using
+    End Function
+
     ''' <summary>Opens connections to the database (Using db = DBFactory.OpenDbConnection()).</summary>
     Public Class DBFactory
         Public Shared Function OpenDbConnection() As IDbConnection
