@@ -77,4 +77,17 @@ Public Class CursoTests
         End Function
     End Class
 
+    <Fact>
+    Public Sub TheTenTechnicalCoursesNamedBySubjectJoinTheTechnicalListWithTheirFixedSubjects()
+        Dim tecnicos = (New Curso()).ListaCursosTecnicos()
+        Assert.Contains(CursoTecnicoGestaoEmpresarialAdministracaoServicos.Instance, tecnicos)
+        Assert.Contains(CursoTecnicoProducaoVegetalAgricultura.Instance, tecnicos)
+        Assert.Equal(tecnicos.Count, tecnicos.Select(Function(c) c.ID).Distinct().Count())
+        Dim gestao = CursoTecnicoGestaoEmpresarialAdministracaoServicos.Instance
+        Assert.Equal({Curso.Disciplina.Portugues, Curso.Disciplina.LnguaEstrangeiraI, Curso.Disciplina.LnguaEstrangeiraII},
+                     gestao.Disciplinas.Take(3).Select(Function(d) d.IDDisciplina).ToArray())
+        Assert.Equal(Curso.Disciplina.FormacaoEmContexoTrabalho, gestao.Disciplinas.Last().IDDisciplina)
+    End Sub
+
+
 End Class

@@ -34,4 +34,14 @@ Public Class ProgressaoCarreiraServiceTests
         Assert.False(Func.Ts_Prog2T_DataHasValue)
     End Sub
 
+    <Fact>
+    Public Sub ATeachersIndexIsTakenToTheCareersEchelonAtOrAboveIt()
+        Dim S As New ProgressaoCarreiraService
+        Assert.Equal(167, S.Get_IndiceSuperiorDocente(167, 2024))
+        Assert.Equal(188, S.Get_IndiceSuperiorDocente(170, 2024))
+        Assert.Equal(340, S.Get_IndiceSuperiorDocente(300, 2024))
+        Assert.Equal(370, S.Get_IndiceSuperiorDocente(400, 2024))
+    End Sub
+
+
 End Class

@@ -184,4 +184,13 @@ Public Class UtilServiceTests
         Assert.Null(UtilService.JuntarVariosPDFsNumSo(New List(Of IO.Stream), False, False))
     End Sub
 
+    <Fact>
+    Public Sub RoundingIsHalfAwayFromZeroAndRoundingUpTakesAnyRemainderUp()
+        Assert.Equal(2.35, UtilService.Arredonda(2.345, 2, False))
+        Assert.Equal(-2.5, UtilService.Arredonda(-2.45, 1, False))
+        Assert.Equal(2.01, UtilService.Arredonda(2.001, 2, True))
+        Assert.Equal(2.0, UtilService.Arredonda(2.0, 2, True))
+    End Sub
+
+
 End Class

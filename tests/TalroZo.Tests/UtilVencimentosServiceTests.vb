@@ -33,4 +33,11 @@ Public Class UtilVencimentosServiceTests
         Assert.Equal(500.0, UtilVencimentosService.AplicaTaxaAValor(1000, 0.5))
     End Sub
 
+    <Fact>
+    Public Sub TheEmployerPaysTwoAndAHalfPerCentToAdseAndTheGeneralSocialSecurityRateForCgaSubscribers()
+        Assert.Equal(0.025, UtilVencimentosService.DaTaxaADSEEntidadePatronal(False, 2024, 3))
+        Assert.Equal(23.75, UtilVencimentosService.DaTaxaEntidadeSS_FuncDescontamCGA(2024, True, 1, 3))
+    End Sub
+
+
 End Class
