@@ -24,8 +24,8 @@ Partial Public Class ExportacoesService
 #Region "Globals"
     Dim Reader As XmlTextReader
     Dim CaminhoFicheiroXML As String
-    Dim ListaErros As List(Of String)
-    Dim ListaErrosComXml As List(Of String)
+    Dim ListaErros As New List(Of String)
+    Dim ListaErrosComXml As New List(Of String)
     Dim NumeroLinhasParaErrosXML As Integer
 
 #End Region

@@ -11,7 +11,6 @@ Partial Public Class ExportacoesService
                                            ByVal CodigoDGT As String, ByVal NumeroFicheiro As String, ByVal FileNumber As Integer, ByVal IDFicheiro As String) As Byte()
         Dim Tx As List(Of DALDTOsPESSOAL.DTOLinhaFicheiroBancoMultiMoeda) = Linhas.Select(Function(l) New DALDTOsPESSOAL.DTOLinhaFicheiroBancoMultiMoeda(
             l.PK_LinhaFicheiro, l.FK_FicheiroBanco, l.FK_Pessoal, l.Numero_Processo, l.Nome_Funcionario, "", l._IBANFuncionario, l._BICSWIFTFuncionario, "", "", "EUR", l.Valor_Receber, False, l.Valor_Receber)).ToList()
-        ListaErros = New List(Of String) : ListaErrosComXml = New List(Of String) ' the builder clears and fills them; nothing else makes them
         Dim Erros As String = BuildXml_SEPA_DGT_Angola(AnoVencimento, MesVencimento, nomeEmissor, ibanEmissor, bicEmissor, DataTransferencia, Tx, CaminhoFicheiro, CaminhoFicheiroXSD, CodigoDGT, NumeroFicheiro, FileNumber, IDFicheiro)
         If Erros = "-99999999999999999" OrElse Trim(Erros) <> "" OrElse Not System.IO.File.Exists(CaminhoFicheiro) Then Return Nothing
         Return System.IO.File.ReadAllBytes(CaminhoFicheiro)
