@@ -35,10 +35,16 @@ Partial Public Class MatriculasNovoLayoutService
             And(ProfessorSintesesDominiosAvaliacao.Columns.Periodo).IsEqualTo(periodo).And(ProfessorSintesesDominiosAvaliacao.Columns.AppItem).IsEqualTo(AppItem.EnsinoBasico).
             ExecuteDataSet.Tables(0)
 
+        Return ListaParametrosAvaliacao(pks, tabelaNotas, tabelaDominiosNotas)
+    End Function
+
+    ''' <summary>One row per parameter of each enrolment grade line (the first in area and parameter order), with its
+    ''' assessment (the description, else the value) and its area's domain mark; "--" reads as none.</summary>
+    Private Shared Function ListaParametrosAvaliacao(pks As IEnumerable(Of Integer), tabelaNotas As DataTable, tabelaDominiosNotas As DataTable) As List(Of DTOParametroCurriculoDisciplinaAvaliacao)
+        Dim listaRet As New List(Of DTOParametroCurriculoDisciplinaAvaliacao)
         For Each pk As Integer In pks.Distinct()
             Dim parametrosVistos As New HashSet(Of Integer)
             For Each row As DataRow In tabelaNotas.Select("Fk_LinhaMatriculaNota = " & pk)
-                ' One row per parameter: the first in area and parameter order.
                 If Not parametrosVistos.Add(CInt(row("Pk_ParametroCurriculoDisciplina"))) Then Continue For
 
                 Dim descricao = DataRows.Try(Of String)(row, "Descricao", "")

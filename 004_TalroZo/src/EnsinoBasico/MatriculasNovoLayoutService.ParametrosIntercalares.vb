@@ -37,24 +37,7 @@ Partial Public Class MatriculasNovoLayoutService
             And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodo).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(AppItem.EnsinoBasico).
             ExecuteDataSet.Tables(0)
 
-        For Each pk As Integer In pksLinhasMatriculaNotas.Distinct()
-            Dim parametrosVistos As New HashSet(Of Integer)
-            For Each row As DataRow In tabelaNotas.Select("Fk_LinhaMatriculaNota = " & pk)
-                If Not parametrosVistos.Add(CInt(row("Pk_ParametroCurriculoDisciplina"))) Then Continue For
-
-                Dim descricao = DataRows.Try(Of String)(row, "Descricao", "")
-                Dim avaliacao As String = If(Trim(descricao) = "", DataRows.Try(Of String)(row, "Valor", ""), descricao)
-                Dim dominio As String = ""
-                Dim filtroDominio = tabelaDominiosNotas.Select("FK_Area = " & DataRows.Try(row, "PK_Area", 0) & " AND FK_LinhaMatriculaNota = " & pk)
-                If filtroDominio.Length > 0 Then dominio = DataRows.Try(Of String)(filtroDominio(0), "Nota", "")
-                If dominio.Trim = "--" Then dominio = ""
-                If avaliacao.Trim = "--" Then avaliacao = ""
-
-                listaRet.Add(New DTOParametroCurriculoDisciplinaAvaliacao(pk, DataRows.Try(Of String)(row, "DescricaoArea", ""),
-                                                                          DataRows.Try(Of String)(row, "Parametro", ""), avaliacao, dominio))
-            Next
-        Next
-        Return listaRet
+        Return ListaParametrosAvaliacao(pksLinhasMatriculaNotas, tabelaNotas, tabelaDominiosNotas)
     End Function
 
 End Class
