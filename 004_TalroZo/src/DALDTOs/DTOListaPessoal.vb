@@ -3,7 +3,7 @@ Namespace DALDTOs
     ''' Staff row for import and export. Docente is text rather than Boolean, and Campo_Extra is
     ''' text while _CampoExtra2 is Boolean. None of these is converted here.
     ''' </summary>
-    Public Class DTOListaPessoal
+    Partial Public Class DTOListaPessoal
 
         Private _PK_Pessoal As Int32
         Private _NumProcesso As Int32

@@ -1,5 +1,5 @@
 Namespace Pessoal
-Public Class DtoUtilizadorSIGE 
+Partial Public Class DtoUtilizadorSIGE 
     Public Property _ID As Long
     Public Property _ExternalID As String
     Public Property _Processo As String

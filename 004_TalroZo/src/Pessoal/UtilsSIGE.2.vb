@@ -21,7 +21,7 @@ Namespace Pessoal
     ''' access records, and compares them with staff timetables. Staff are matched to SIGE users by
     ''' NIF, which is used as the SIGE ExternalID.
     ''' </summary>
-    Public Class UtilsSIGE
+    Partial Public Class UtilsSIGE
 
 #Region "Enum"
 

@@ -10,34 +10,7 @@ Imports SubsonicHelpers = InovarDal.SubSonicHelper.ConnString.SubsonicProviderHe
 Namespace Pessoal
 
 
-  Public Class UtilsSige
-
-    Private Enum TipoUtilizadoresSIGE
-      visitante = -2
-      professor = -3
-      funcionario = -4
-      aluno = -5
-      motorista = -6
-      fornecedor = -7
-      outro = -8
-    End Enum
-
-    ''' <summary>
-    ''' One schedule block of a day, possibly merged from adjacent ones. _DiaCompleto orders the
-    ''' blocks, and _HoraFim grows when a following block is merged in.
-    ''' </summary>
-    Private Class HorasInicioFim
-      Public Property _DiaCompleto As Date
-      Public Property _HoraInicio As String
-      Public Property _HoraFim As String
-      Public Property _dtoH As DTOHorarioDocenteConjunto
-      Public Sub New(DiaCompleto As Date, HoraInicio As String, HoraFim As String, dtoH As DTOHorarioDocenteConjunto)
-        Me._DiaCompleto = DiaCompleto
-        Me._HoraInicio = HoraInicio
-        Me._HoraFim = HoraFim
-        Me._dtoH = dtoH
-      End Sub
-    End Class
+  Partial Public Class UtilsSige
 
 
     ''' <summary>
@@ -199,40 +172,6 @@ Namespace Pessoal
       Next
 
     End Sub
-
-    ''' <summary>
-    ''' Records a flag as handled. Horario must equal the block's "HH:MM - HH:MM" text, and Entrada
-    ''' and Saida the two halves of its GrupoApoio, or the flag keeps appearing.
-    ''' </summary>
-    Public Sub SaveRegistosTratadosLogControloAcessos(FKPessoal As Integer, Dia As Date, Horario As String, Entrada As String, Saida As String, UtilizadorLOG As String)
-      Dim r As New DALPESSOAL.D_LogCtrAcessoSIGETratado(0)
-      r.Fk_Pessoal = FKPessoal
-      r.Dia = Dia.Date
-      r.Horario = Horario
-      r.Entrada = Entrada
-      r.Saida = Saida
-      r.Save(UtilizadorLOG)
-    End Sub
-
-    ''' <summary>
-    ''' Reads from the SIGE database. Dia is compared for equality with a date-only value, which
-    ''' matches what the save stores.
-    ''' </summary>
-    Private Function GetRegistosTratadosLogControloAcessos(Dia As Date) As List(Of Tuple(Of Integer, Date, String, String, String))
-      Dim L As New List(Of Tuple(Of Integer, Date, String, String, String))
-
-      Dim SQL As String = "SELECT * "
-      SQL &= "FROM " & DALPESSOAL.Tables.D_LogCtrAcessoSIGETratado & " "
-      SQL &= "WHERE (" & DALPESSOAL.D_LogCtrAcessoSIGETratado.DiaColumn.QualifiedName & " = @Dia) "
-
-      Dim DT As DataTable = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.SIGE, SQL, MilaLia.Core.SQL.Parameter("Dia", Dia.Date))
-
-      For Each r As DataRow In DT.Rows
-        L.Add(Tuple.Create(r.Try("FK_Pessoal", 0), r.Try("Dia", New Date(1900, 1, 1)).Date, r.Try("Horario", ""), r.Try("Entrada", ""), r.Try("Saida", "")))
-      Next
-
-      Return L
-    End Function
 
     ''' <summary>
     ''' Returns, per staff member, the schedule blocks with a missing or out-of-tolerance entry or
@@ -897,31 +836,6 @@ Namespace Pessoal
       Return New List(Of Long)
     End Function
 
-    ''' <summary>
-    ''' Pads to two digits; for example, 7 gives "07" and 12 gives "12".
-    ''' </summary>
-    Private Function FormatCamposHoras(Valor As Integer) As String
-      If Valor < 10 Then
-        Return "0" & Valor
-      Else
-        Return Valor
-      End If
-    End Function
-
-    ''' <summary>
-    ''' Deduplicates by day and start time, so the first block added for a slot wins.
-    ''' </summary>
-    Private Sub AddRegistoFalhou(LDatasFalhou As List(Of DTOHorarioDocenteConjunto), DtoH As DTOHorarioDocenteConjunto)
-      If LDatasFalhou.Count = 0 Then
-        LDatasFalhou.Add(DtoH)
-      Else
-        Dim DiaCheck As Date = DtoH.Dia
-        Dim TimeCheck As String = DtoH.HoraInicio
-        If Not LDatasFalhou.Exists(Function(x) x.Dia = DiaCheck AndAlso x.HoraInicio = TimeCheck) Then
-          LDatasFalhou.Add(DtoH)
-        End If
-      End If
-    End Sub
 
   End Class
 
