@@ -509,10 +509,10 @@ Public Class Sige2Service
                 PkProcessoIdent = U.TryGetValue(Of Integer)(RwPK("Pk_IdentAluno"), 0)
                 Exit For
             Next
-            For Each RW As DataRow In DSCandidaturas.Tables(0).Select("FK_Aluno = " & PkProcessoIdent & "")
-                PkCandidatura = U.TryGetValue(Of Integer)(RW("Pk_Candidatura"), 0)
-                FKEscalaoAgrup = U.TryGetValue(Of Integer)(RW("Fk_Escalao"), 0)
-                FKAno = U.TryGetValue(Of Integer)(RW("Fk_Ano"), 0)
+            For Each RwCand As DataRow In DSCandidaturas.Tables(0).Select("FK_Aluno = " & PkProcessoIdent & "")
+                PkCandidatura = U.TryGetValue(Of Integer)(RwCand("Pk_Candidatura"), 0)
+                FKEscalaoAgrup = U.TryGetValue(Of Integer)(RwCand("Fk_Escalao"), 0)
+                FKAno = U.TryGetValue(Of Integer)(RwCand("Fk_Ano"), 0)
                 Exit For
             Next
             ObjectSenha = New DALSASE.RefeicaoSenhasSige(0)
@@ -762,7 +762,7 @@ Public Class Sige2Service
 
                 End If
             End If
-        Next row
+        Next rw
 
     End Sub
     ''' <summary>
