@@ -4,6 +4,7 @@ Imports System.Xml.Serialization
 Imports System.Xml.Schema
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_.UtilService
+Imports TalroZo.Zip
 Imports i9.Services.CredentialManager
 
 Public Module FicheiroPessoal
