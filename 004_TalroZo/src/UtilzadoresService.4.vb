@@ -186,8 +186,8 @@ Partial Public Class UtilzadoresService
                                                Dim CursoTurma = (From a In ListaOrig Where a.FK_Aluno = processo AndAlso a.FK_Ano = AnoTurmaCurso Select a).ToList.LastOrDefault
 
                                                Dim permissoes = (From l In listaPermissoes Where l.NumeroProcesso = CursoTurma.FK_Aluno Select l).ToList
-                                               Dim turmaCursoDao = CursoTurma.Turma
-                                               Dim CursoDao = Cursos.GetFromEnsinoBasicoCursoID(CursoTurma.Curso)
+                                               Dim turmaCursoDao = CursoTurma.NomeTurmaExtenso
+                                               Dim CursoDao = Cursos.GetFromEnsinoBasicoCursoID(CursoTurma.FK_Curso)
 
                                                Dim UTg As Gestor_Invoices = Nothing
                                                Dim UPDPs As Gestor_Invoices = Nothing
@@ -209,9 +209,9 @@ Partial Public Class UtilzadoresService
                                                                                                    .GestorInvoicesUPDPS = UPDPs,
                                                                                                    .GestorInvoicesUTg = UTg,
                                                                                                    .AnoEscolaridade = AnoEscolar(AnoTurmaCurso),
-                                                                                                   .Apelido = Alunos(processo).Apelido,
+                                                                                                   .Apelido = EnsinoBasico.UtilService.GetPrimeiroUltimoNome(Alunos(processo).Nome).Item2,
                                                                                                    .Curso = CursoDao,
-                                                                                                   .DataNascimento = Alunos(processo).DataNascimento,
+                                                                                                   .DataNascimento = Alunos(processo).Nascimento,
                                                                                                    .Email = l.Email,
                                                                                                    .Fk_Aluno = processo,
                                                                                                    .Nome = Alunos(processo).nome,

@@ -80,10 +80,10 @@ Partial Public Class UtilzadoresService
     End Class
 
     ''' <summary>
-    ''' Private to UtilzadoresService. Pairs one enrolment with the guardian's contact and tax
+    ''' Friend, as UtilService.DaListaAlunosMatriculadosECurso returns it. Pairs one enrolment with the guardian's contact and tax
     ''' details.
     ''' </summary>
-    Private Class MatriculaTurmaCursoEE
+    Friend Class MatriculaTurmaCursoEE
 
         Public Property FK_Matricula As Integer
         Public Property FK_Aluno As Integer

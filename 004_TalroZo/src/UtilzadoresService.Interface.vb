@@ -11,6 +11,9 @@ Partial Public Class UtilzadoresService
         LoginJaInesistente = 2
         LoginCriadoComSucesso = 3
         PasswordAlteradaComSucesso = 4
+        ' LoginIn's two outcomes, valued after the others in the order LoginIn names them.
+        LoginEfetuadoComSucesso = 5
+        CredenciaisIncorretas = 6
     End Enum
 
 #End Region 'Enumerações
