@@ -19,6 +19,10 @@ namespace SisoDb
         ISession Update<T>(T item) where T : class;
         ISession DeleteByQuery<T>(Expression<Func<T, bool>> predicate) where T : class;
         ISession DeleteById<T>(object id) where T : class;
+        /// <summary>The client the session runs its commands through (its driver sets their timeout).</summary>
+        IDbClient DbClient { get; }
+        /// <summary>The database the session belongs to.</summary>
+        ISisoDatabase Db { get; }
     }
 
     internal class Session : ISession
@@ -26,9 +30,25 @@ namespace SisoDb
         private readonly SisoDatabase _db;
         private SqlConnection _cn;
 
-        public Session(SisoDatabase db) { _db = db; }
+        private readonly AdoDriver _driver = new AdoDriver();
 
-        private SqlConnection Connection => _cn ?? (_cn = _db.Open());
+        public Session(SisoDatabase db) { _db = db; DbClient = new DbClient(_driver); }
+
+        public IDbClient DbClient { get; }
+        public ISisoDatabase Db => _db;
+
+        private SqlConnection Connection
+        {
+            get
+            {
+                if (_cn == null)
+                {
+                    _cn = _db.Open();
+                    _driver.Attach(_cn);
+                }
+                return _cn;
+            }
+        }
 
         internal List<T> ReadAll<T>() where T : class =>
             StructureTable.For(typeof(T)).Read(Connection).Cast<T>().ToList();

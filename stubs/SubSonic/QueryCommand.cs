@@ -96,6 +96,10 @@ namespace SubSonic
             list.LoadAndCloseReader(DataService.GetReader(GetCommand(sql, values)));
             return list;
         }
+
+        /// <summary>The rows as T: a record or object filled by column name, or the first column for a simple type.</summary>
+        public List<T> ExecuteTypedList<T>(string sql, params object[] values) where T : new() =>
+            Mapping.ToTypedList<T>(DataService.GetReader(GetCommand(sql, values)));
     }
 
     public class StoredProcedure

@@ -1,4 +1,5 @@
 Imports MilaLia.Core.Extensions
+Imports InovarDal
 
 Namespace DWH
 Partial Public Class ExamesService

@@ -2,7 +2,7 @@ Namespace EnsinoBasico
     ''' <summary>
     ''' Helpers for copying assessment domains and parameters between curricula.
     ''' </summary>
-    Public Class ReplicaDominiosEParametrosServices
+    Partial Public Class ReplicaDominiosEParametrosServices
 
         ''' <summary>
         ''' The school years a curricular matrix is given in (its curricular distributions), each once.

@@ -31,7 +31,7 @@ Namespace GLOBAL_
 
 		Function GuardaAluno(ficheiro As MilaLiaWS.TransferenciaNaNuvem.DTOTransactions, tempUrl As String, codMisiEscola As Integer, user As String, ip As String) As String
 
-		Function GetHabilitacoesToShow(ficheiro As MilaLiaWS.TransferenciaNaNuvem.DTOTransactions, tempUrl As String) As IOStudentInovar.Habilitation
+		Function GetHabilitacoesToShow(ficheiro As MilaLiaWS.TransferenciaNaNuvem.DTOTransactions, tempUrl As String) As IOStudentGalmelio.Habilitation
 
 		Function VerificaErrosLogsRecepcoes() As String
 

@@ -69,6 +69,7 @@ namespace SisoDb.Dynamic
             if (ids != null && ids.Count == 0) return result;
             using (var cmd = new SqlCommand("SELECT StructureId, Json FROM " + Quoted, cn))
             {
+                cmd.CommandTimeout = AdoDriver.TimeoutFor(cn);
                 if (ids != null)
                 {
                     cmd.CommandText += " WHERE StructureId IN (" + string.Join(", ", ids.Select((id, i) => "@id" + i)) + ")";
@@ -87,6 +88,7 @@ namespace SisoDb.Dynamic
             Ensure(cn);
             using (var cmd = new SqlCommand("INSERT INTO " + Quoted + " (Json) VALUES (@json); SELECT CAST(SCOPE_IDENTITY() AS INT)", cn))
             {
+                cmd.CommandTimeout = AdoDriver.TimeoutFor(cn);
                 cmd.Parameters.AddWithValue("@json", Serialize(item));
                 IdProperty.SetValue(item, (int)cmd.ExecuteScalar(), null);
             }
@@ -109,6 +111,7 @@ namespace SisoDb.Dynamic
         {
             using (var cmd = new SqlCommand(sql, cn))
             {
+                cmd.CommandTimeout = AdoDriver.TimeoutFor(cn);
                 cmd.Parameters.AddRange(args);
                 cmd.ExecuteNonQuery();
             }

@@ -21,6 +21,8 @@ namespace SisoDb.Maintenance
     {
         void Reset();
         void Migrate<TFrom, TTo>(Func<TFrom, TTo, MigrationStatuses> migrate) where TFrom : class where TTo : class;
+        /// <summary>Rewrites every stored T document from its JSON through the type (the stand-in's queries read the documents themselves, so these are the indexes).</summary>
+        void RegenerateQueryIndexesFor<T>() where T : class;
     }
 
     internal class SisoDatabaseMaintenance : ISisoDatabaseMaintenance
@@ -46,6 +48,14 @@ namespace SisoDb.Maintenance
                         cmd.ExecuteNonQuery();
                 StructureTable.Forget(cn.ConnectionString);
             }
+        }
+
+        public void RegenerateQueryIndexesFor<T>() where T : class
+        {
+            var table = StructureTable.For(typeof(T));
+            using (var cn = _db.Open())
+                foreach (var item in table.Read(cn))
+                    table.Update(cn, item);
         }
 
         /// <summary>Reads each TFrom document also as a TTo (the same JSON) and applies the status migrate gives.</summary>

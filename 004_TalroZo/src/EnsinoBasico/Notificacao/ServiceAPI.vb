@@ -6,7 +6,7 @@ Namespace EnsinoBasico.Notificacao
         ''' Runs during base construction, so SYSTEM_NAME overrides must not read derived-class
         ''' fields.
         ''' </summary>
-        Friend API As New API(SYSTEM_NAME)
+        Friend API As New MilaLia.Notificacoes.API(SYSTEM_NAME)
 
         Protected MustOverride ReadOnly Property SYSTEM_NAME As String
     End Class

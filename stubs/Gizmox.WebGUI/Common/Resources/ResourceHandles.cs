@@ -80,3 +80,24 @@ namespace Gizmox.WebGUI.Common
         protected internal override Stream OpenStream() => data == null ? null : new MemoryStream(data, false);
     }
 }
+
+namespace Gizmox.WebGUI.Common.Resources
+{
+    using Gizmox.WebGUI.Common.Gateways;
+
+    /// <summary>
+    /// A resource that a gateway serves: the host sends the request to the reference's component, which
+    /// writes the response itself, so the handle has no content of its own.
+    /// </summary>
+    public class GatewayResourceHandle : ResourceHandle
+    {
+        public GatewayResourceHandle(GatewayReference reference)
+        {
+            Reference = reference;
+        }
+
+        public GatewayReference Reference { get; }
+
+        protected internal override Stream OpenStream() => null;
+    }
+}
