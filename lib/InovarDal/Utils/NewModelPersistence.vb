@@ -38,6 +38,18 @@ Namespace Utils
             If dt.Rows.Count = 0 Then Return Nothing
             Return ServiceStack.StringExtensions.FromJson(Of T)(dt.FirstCell(Of String)(""))
         End Function
+
+        ''' <summary>Every model stored under a key that starts with prefix, by key.</summary>
+        Public Shared Function DeSerializeModelsByPrefix(Of T)(ByVal prefix As String) As Dictionary(Of String, T)
+            CriaTabela()
+            Dim dt = SQL.Q(BdItem.Identificacao, "select Pk_NewModelPersistence, Model from " & Tabela & " where LEFT(Pk_NewModelPersistence, LEN(@prefix)) = @prefix",
+                           SQL.Parameter("prefix", prefix))
+            Dim result As New Dictionary(Of String, T)
+            For Each r As DataRow In dt.Rows
+                result(r.Try("Pk_NewModelPersistence", "")) = ServiceStack.StringExtensions.FromJson(Of T)(r.Try("Model", ""))
+            Next
+            Return result
+        End Function
     End Class
 
     ''' <summary>The data layer's text helpers.</summary>
