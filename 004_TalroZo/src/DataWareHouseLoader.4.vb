@@ -355,7 +355,7 @@ Partial Public Class DataWareHouseLoader
                         calculo.SetDados(idmatricula, IDDisciplina, dadosQuant.PK_Turma, student, disc)
                     ElseIf (disciplina.TipoEnsino = DW.TipoEnsino.Basico) Then
                         'Vai por cada nota desta disciplina
-                        For Each nota In notas.Where(Function(x) x.PK_Turma = turmaProcessada AndAlso x.PK_Disciplina = IDDisciplina)
+                        For Each nota In notas.Where(Function(x) x.Turma = turmaProcessada AndAlso x.PK_Disciplina = IDDisciplina)
 
                             ' A grade counts as positive only when strictly above passagem. A Cif
                             ' equal to passagem is not positive.

@@ -3,7 +3,7 @@ Imports MilaLia.Core
 Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.EnsinoBasico.V2
 Imports TalroZo.GLOBAL_
-Imports TalroZo.LoaderHelperDataStructs
+Imports LoaderHelperDataStructs
 Imports TalroZo.Semestres
 Imports ServiceStack.Text
 Imports SubSonic
@@ -107,7 +107,7 @@ Partial Public Class DataWareHouseLoader
                 ' "4". Otherwise the first-phase text stands as is, including the 'empty'
                 ' marker the query substitutes when there is no first-phase exam.
                 If IsNumeric(NotaExame) AndAlso IsNumeric(rw.Try("NotaExameSegundaFase")) Then
-                    NotaExame = Math.Max(CDbl(NotaExame), rw.Try("NotaExameSegundaFase", 0))
+                    NotaExame = Math.Max(NotaExame, rw.Try("NotaExameSegundaFase", 0))
                 End If
 
                 ' This branch keys on the enrolment's class (FK_Turma), while the stored-grade

@@ -124,7 +124,7 @@ Partial Public Class ExportacaoBELVONO
 #End Region
     Private Function GetRegistos(anoLetivo As Integer, isAzores As Boolean, nifEscola As String, codEscola As Integer, nomeAgrupamentoOuEscola As String, apenasInscricoes As Boolean) As List(Of F_Inscricao)
         Dim inscricoes As New List(Of F_Inscricao)
-        Dim wh As WareHouse = New DataWareHouseLoader(anoLetivo, isAzores, nifEscola, Nothing).GetWareHouse(SubSistema.TemProfissional(False), False, False, False, False, False)
+        Dim wh As WareHouse = New DataWareHouseV2.DataWareHouseLoaderV2(anoLetivo, isAzores, nifEscola, Nothing).GetWareHouse(SubSistema.TemProfissional(False), False, False, False, False, False)
 
         ' No warehouse means an empty list, and nothing is exported.
         If wh Is Nothing Then Return inscricoes
