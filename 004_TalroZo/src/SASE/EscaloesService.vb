@@ -5,7 +5,7 @@ Namespace SASE
     ''' The SASE tiers (DALSASE.Escalo) of a school and year, found by abbreviation and level, and the
     ''' POPH tier codes, which read POCH from 2018 on (as DiversosService.GetListaEscaloesParaMatricula lists them).
     ''' </summary>
-    Public Class EscaloesService
+    Partial Public Class EscaloesService
 
         ''' <summary>
         ''' "POPHA" gives "POCHA" from 2018 on; earlier years keep the POPH code.

@@ -14,6 +14,7 @@ Imports InovarDal.Utils
 Imports MilaLia.Core
 Imports MilaLia.Core.Dates
 Imports MilaLia.Core.Extensions.Data
+Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Utils
 Imports MilaLia.Core.Web
 Imports MilaLia.Reporting
