@@ -4,7 +4,7 @@ Namespace SASE
     ''' <summary>
     ''' The merit grants (DALSASE.BolsaMerito) of the SASE applications.
     ''' </summary>
-    Public Class BolsaMeritoService
+    Partial Public Class BolsaMeritoService
 
         ''' <summary>
         ''' Whether the student's application in that school and school year has a merit grant

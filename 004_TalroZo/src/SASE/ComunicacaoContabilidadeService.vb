@@ -4,7 +4,7 @@ Namespace SASE
     ''' whose tables are not in the first commit): it refuses. The social services call it only when the school
     ''' uses that program.
     ''' </summary>
-    Public Class ComunicacaoContabilidadeService
+    Partial Public Class ComunicacaoContabilidadeService
 
         Public Function GetUltimoNumeroDocumentoFolhaCofreContab(ByVal data As Date) As Integer
             Throw Recusa()

@@ -4,7 +4,7 @@ Namespace SASE
     ''' <summary>
     ''' The social services' sectors (E_Sector), as the cash sheet and charges read them.
     ''' </summary>
-    Public Class SetoresService
+    Partial Public Class SetoresService
 
         ''' <summary>
         ''' The keys of the sectors of one group (GrupoSector), in key order; empty when none.
