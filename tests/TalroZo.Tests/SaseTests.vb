@@ -1,41 +1,71 @@
-Imports TalroZo.DALDTOsSASE
+Imports System.Data
+Imports TalroZo.SASE
 
 Public Class SaseTests
 
-    Private Shared Function Movimento(numDoc As Integer, data As Date) As DTOFolhaDeCofreRecBancaria
-        Return New DTOFolhaDeCofreRecBancaria(numDoc, 0, 1, "Movimento " & numDoc, numDoc, 0, "", 0, 0, 10, 0, data, "", "", 1)
+    Private Shared Function Candidaturas(ParamArray linhas As Object()()) As DataRow()
+        Dim dt As New DataTable
+        dt.Columns.Add("Fk_Escalao", GetType(Integer))
+        dt.Columns.Add("Fk_Ano", GetType(Integer))
+        dt.Columns.Add("AlunoNEE", GetType(Boolean))
+        dt.Columns.Add("Repetente", GetType(Boolean))
+        dt.Columns.Add("EmprestimoLivros", GetType(Boolean))
+        dt.Columns.Add("N_BolsasMerito", GetType(Integer))
+        For Each l In linhas
+            dt.Rows.Add(l)
+        Next
+        Return dt.Select()
     End Function
 
-    Private Shared Function Candidatura(nomeAluno As String) As DTOCandidatura
-        Return New DTOCandidatura(0, 0, 0, 0, nomeAluno, 0, "", 0, "", 0, 0, "", 0, False, 0, "", False, 0, 0, False, False, False, False, False, False, False, "", 2024, False, 0, "", False, False, False, Date.Today)
+    Private Shared Function Bonificacoes(ParamArray linhas As Object()()) As DataRow()
+        Dim dt As New DataTable
+        dt.Columns.Add("Fk_Escalao", GetType(Integer))
+        dt.Columns.Add("Fk_Ano", GetType(Integer))
+        dt.Columns.Add("Fk_Bonificacao", GetType(Integer))
+        For Each l In linhas
+            dt.Rows.Add(l)
+        Next
+        Return dt.Select()
     End Function
+
+    Private Shared ReadOnly Escaloes As New Dictionary(Of Integer, List(Of Integer)) From {
+        {1, New List(Of Integer) From {10}}, {2, New List(Of Integer) From {20}}, {3, New List(Of Integer) From {30}}}
 
     <Fact>
-    Public Sub TheBankReconciliationListsTheMovementsBySheetDateThenByDocumentNumber()
-        Dim lista As New List(Of DTOFolhaDeCofreRecBancaria) From {
-            Movimento(7, New Date(2024, 3, 2)), Movimento(3, New Date(2024, 3, 2)), Movimento(9, New Date(2024, 2, 28))}
+    Public Sub TheSS10RowCountsRepeatersBracketsAndSpecialNeedsInTheirColumns()
+        Dim t = New ImpressoesService().CalculaTotaisAlunosABonificareBolsasMerito(
+            Candidaturas({10, 5, False, False, False, 0}, {10, 5, True, True, False, 0}, {20, 5, False, False, False, 0}, {30, 5, False, True, False, 0}, {99, 5, False, False, False, 0}),
+            Bonificacoes(), New List(Of Integer), Escaloes)
 
-        lista.Sort(New ComparadorDTOReconciliacaoBancaria)
-
-        Assert.Equal({9, 3, 7}, lista.Select(Function(m) m.NumDoc))
+        Assert.Equal(22, t.Count)
+        Assert.Equal(5, t(5))   ' every candidatura counts in the total, also one of no bracket
+        Assert.Equal(1, t(4))   ' special needs
+        Assert.Equal(1, t(0))   ' A, not repeating
+        Assert.Equal(1, t(1))   ' A, repeating
+        Assert.Equal(1, t(2))   ' B, not repeating
+        Assert.Equal(1, t(18))  ' C, repeating
     End Sub
 
     <Fact>
-    Public Sub TheApplicationsAreListedByPupilNameAndTheChoicesByTheirText()
-        Dim candidaturas As New List(Of DTOCandidatura) From {Candidatura("Rui"), Candidatura(Nothing), Candidatura("Ana")}
-        candidaturas.Sort(New ComparadorDTOListasCandidaturas)
-        Assert.Equal({Nothing, "Ana", "Rui"}, candidaturas.Select(Function(c) c.Nome_Aluno))
+    Public Sub BooksGoToTheLoanColumnForBorrowersAndMaterialAndGrantsFollowTheirBracket()
+        Dim t = New ImpressoesService().CalculaTotaisAlunosABonificareBolsasMerito(
+            Candidaturas({10, 7, False, False, False, 0}, {10, 7, False, False, True, 0}, {20, 7, False, False, False, 5}, {30, 8, False, False, False, 6}),
+            Bonificacoes({10, 7, 5}, {20, 7, 2}, {30, 7, 5}), New List(Of Integer) From {5, 6}, Escaloes)
 
-        Dim escolas As New List(Of DALDTOs.DTOGenericoComboBoxListas) From {New DALDTOs.DTOGenericoComboBoxListas(2, "EB Sul"), New DALDTOs.DTOGenericoComboBoxListas(1, "EB Norte")}
-        escolas.Sort(New ComparadorDTOGenericoComboBoxListas)
-        Assert.Equal({1, 2}, escolas.Select(Function(e) e.PK_Tabela))
+        Assert.Equal(1, t(6))   ' LivrosA
+        Assert.Equal(1, t(10))  ' EmprestimoA
+        Assert.Equal(1, t(9))   ' MaterialB
+        Assert.Equal(0, t(19))  ' C's books bonus is for year code 7, the pupil is in 8
+        Assert.Equal(1, t(13))  ' BolsasB
+        Assert.Equal(1, t(14))  ' BolsasC
     End Sub
 
     <Fact>
-    Public Sub ThePophTierCodesReadPochFrom2018On()
-        Dim escaloes As New SASE.EscaloesService
-        Assert.Equal("POPHA", escaloes.GetConversionTipoEscalaoPOPH(2017, "POPHA"))
-        Assert.Equal("POCHA", escaloes.GetConversionTipoEscalaoPOPH(2018, "POPHA"))
+    Public Sub TheCourseLabelsFollowTheCourseTypeIndex()
+        Dim s As New ImpressoesService()
+        Assert.Equal(" Científico-Humanísticos", s.GetTextoCursos(0))
+        Assert.Equal(" Tecnológicos", s.GetTextoCursos(1))
+        Assert.Equal(" Profissionais", s.GetTextoCursos(2))
     End Sub
 
 End Class
