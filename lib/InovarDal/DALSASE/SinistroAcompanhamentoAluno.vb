@@ -75,6 +75,17 @@ Namespace DALSASE
 				colvarPk_SinistroAcompanhamentoAluno.IsReadOnly = False
 				schema.Columns.Add(colvarPk_SinistroAcompanhamentoAluno)
 
+				Dim colvarAcompanhamentoAluno As New TableSchema.TableColumn(schema)
+				colvarAcompanhamentoAluno.ColumnName = "AcompanhamentoAluno"
+				colvarAcompanhamentoAluno.DataType = DbType.String
+				colvarAcompanhamentoAluno.MaxLength = 0
+				colvarAcompanhamentoAluno.AutoIncrement = False
+				colvarAcompanhamentoAluno.IsNullable = True
+				colvarAcompanhamentoAluno.IsPrimaryKey = False
+				colvarAcompanhamentoAluno.IsForeignKey = False
+				colvarAcompanhamentoAluno.IsReadOnly = False
+				schema.Columns.Add(colvarAcompanhamentoAluno)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderSase").AddSchema("S_SinistroAcompanhamentoAluno", schema)
 			End If
@@ -96,6 +107,16 @@ Namespace DALSASE
 				SetColumnValue(Columns.Pk_SinistroAcompanhamentoAluno, value)
 			End Set
 		End Property
+
+		<XmlAttribute("AcompanhamentoAluno")> _
+		Public Property AcompanhamentoAluno() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.AcompanhamentoAluno)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.AcompanhamentoAluno, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -105,12 +126,19 @@ Namespace DALSASE
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property AcompanhamentoAlunoColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_SinistroAcompanhamentoAluno As String = "PK_SinistroAcompanhamentoAluno"
+			Public Shared AcompanhamentoAluno As String = "AcompanhamentoAluno"
 		End Structure
 #End Region
 	End Class

@@ -75,6 +75,17 @@ Namespace DALSASE
 				colvarPk_SinistroLocalAcindente.IsReadOnly = False
 				schema.Columns.Add(colvarPk_SinistroLocalAcindente)
 
+				Dim colvarLocalAcidente As New TableSchema.TableColumn(schema)
+				colvarLocalAcidente.ColumnName = "LocalAcidente"
+				colvarLocalAcidente.DataType = DbType.String
+				colvarLocalAcidente.MaxLength = 0
+				colvarLocalAcidente.AutoIncrement = False
+				colvarLocalAcidente.IsNullable = True
+				colvarLocalAcidente.IsPrimaryKey = False
+				colvarLocalAcidente.IsForeignKey = False
+				colvarLocalAcidente.IsReadOnly = False
+				schema.Columns.Add(colvarLocalAcidente)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderSase").AddSchema("S_SinistroLocalAcindente", schema)
 			End If
@@ -96,6 +107,16 @@ Namespace DALSASE
 				SetColumnValue(Columns.Pk_SinistroLocalAcindente, value)
 			End Set
 		End Property
+
+		<XmlAttribute("LocalAcidente")> _
+		Public Property LocalAcidente() As String
+			Get
+				Return GetColumnValue(Of String)(Columns.LocalAcidente)
+			End Get
+			Set(ByVal value As String)
+				SetColumnValue(Columns.LocalAcidente, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -105,12 +126,19 @@ Namespace DALSASE
 			End Get
 		End Property
 
+		Public Shared ReadOnly Property LocalAcidenteColumn() As TableSchema.TableColumn
+			Get
+				Return Schema.Columns(1)
+			End Get
+		End Property
+
 #End Region
 
 #Region "Columns Struct"
 		Public Structure Columns
 			Dim x As Integer
 			Public Shared Pk_SinistroLocalAcindente As String = "PK_SinistroLocalAcindente"
+			Public Shared LocalAcidente As String = "LocalAcidente"
 		End Structure
 #End Region
 	End Class
