@@ -68,4 +68,32 @@ Public Class SaseTests
         Assert.Equal(" Profissionais", s.GetTextoCursos(2))
     End Sub
 
+    <Fact>
+    Public Sub TheYearCodesFallIntoTheirCycles()
+        Assert.Equal(0, MISIService.CicloDoAno(3))
+        Assert.Equal(1, MISIService.CicloDoAno(5))
+        Assert.Equal(1, MISIService.CicloDoAno(8))
+        Assert.Equal(2, MISIService.CicloDoAno(10))
+        Assert.Equal(3, MISIService.CicloDoAno(13))
+        Assert.Equal(4, MISIService.CicloDoAno(14))
+    End Sub
+
+    <Fact>
+    Public Sub TheThirdQuarterIsJulyAndAugustAndTheFourthRunsToDecember()
+        Dim inicio As Date, fim As Date
+        MISIService.PeriodoDoTrimestre(2024, 3, inicio, fim)
+        Assert.Equal(New Date(2024, 7, 1), inicio)
+        Assert.Equal(New Date(2024, 9, 1), fim)
+        MISIService.PeriodoDoTrimestre(2024, 4, inicio, fim)
+        Assert.Equal(New Date(2024, 9, 1), inicio)
+        Assert.Equal(New Date(2025, 1, 1), fim)
+    End Sub
+
+    <Fact>
+    Public Sub ACanteenIsExportedUnderItsMisiCodeCutToTheGivenLength()
+        Dim s As New MISIService()
+        Assert.Equal("1234567", s.GetCodigoEscolasMISIExportacao(" 1234567 ", 20, 0, 2024, 3))
+        Assert.Equal("123", s.GetCodigoEscolasMISIExportacao("1234567", 3, 0, 2024, 3))
+    End Sub
+
 End Class

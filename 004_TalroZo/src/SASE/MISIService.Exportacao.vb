@@ -141,10 +141,21 @@ Namespace SASE
             Dim tri As New DALSASE.Trimestre(aet.Fk_Trimestre)
             Dim ano As Integer = CInt(Val(ae.AnoEconomicoX))
             Dim nTri As Integer = CInt(Val(tri.TrimestreX))
-            Dim inicio As New Date(ano, Math.Max(1, (nTri - 1) * 3 + 1), 1)
-            Dim fim As Date = inicio.AddMonths(3)
+            Dim inicio As Date, fim As Date
+            PeriodoDoTrimestre(ano, nTri, inicio, fim)
             Return New DTOBalancoMercadorias(ItemBalanco(ae.Fk_Escola, ano, "R", inicio, fim), ItemBalanco(ae.Fk_Escola, ano, "B", inicio, fim), ItemBalanco(ae.Fk_Escola, ano, "P", inicio, fim))
         End Function
+
+        ''' <summary>
+        ''' The months of an economic year's quarter, as the SASE quarters close (DaDadosExportacaoMISI, ImprimirMapaST04):
+        ''' 1 January to March, 2 April to June, 3 July and August, 4 September to December. Fim is the first day after it.
+        ''' </summary>
+        Public Shared Sub PeriodoDoTrimestre(ByVal AnoEconomico As Integer, ByVal Trimestre As Integer, ByRef Inicio As Date, ByRef Fim As Date)
+            Dim meses As Integer() = {1, 4, 7, 9, 13}
+            Dim t As Integer = Math.Min(Math.Max(Trimestre, 1), 4)
+            Inicio = New Date(AnoEconomico, meses(t - 1), 1)
+            Fim = New Date(AnoEconomico, 1, 1).AddMonths(meses(t) - 1)
+        End Sub
 
         Private Function ItemBalanco(ByVal IDEscola As Integer, ByVal AnoEconomico As Integer, ByVal GrupoSector As String, ByVal Inicio As Date, ByVal Fim As Date) As DTOItemBalancoMercadoria
             Dim sectores As List(Of Integer) = New SetoresService().GetIDSectoresPeloGrupo(GrupoSector)
