@@ -6,26 +6,7 @@ Namespace SASE
     ''' <summary>
     ''' The students' transport records (S_FichaTransporte), their monthly passes (S_Passe) and boarding points.
     ''' </summary>
-    Public Class TransportesService
-
-        ''' <summary>
-        ''' The student's transport record of that school and year, with its class and year; Nothing when none.
-        ''' </summary>
-        Public Function GetFichaTransporte(IDEscola As Integer, AnoLectivo As Integer, IDAluno As Integer) As DTOFichaTransporteAlunoSimplificado
-            Dim dt As DataTable = DB.Select().From(FichaTransporte.Schema).
-                Where(FichaTransporte.Columns.Fk_Escola).IsEqualTo(IDEscola).
-                And(FichaTransporte.Columns.AnoLectivo).IsEqualTo(AnoLectivo).
-                And(FichaTransporte.Columns.Fk_Aluno).IsEqualTo(IDAluno).ExecuteDataSet.Tables(0)
-            If dt.Rows.Count = 0 Then Return Nothing
-            Dim dr As DataRow = dt.Rows(0)
-            ' The ficha holds no enrolment: its callers use it for students with none.
-            Return New DTOFichaTransporteAlunoSimplificado With {
-                .FK_Matricula = 0,
-                .FK_Turma = dr.Try(FichaTransporte.Columns.Fk_Turma, 0),
-                .Nome_Turma = dr.Try(FichaTransporte.Columns.NomeTurma, ""),
-                .FK_Ano = dr.Try(FichaTransporte.Columns.Fk_AnoEscolar, 0),
-                .Nome_Aluno = ""}
-        End Function
+    Partial Public Class TransportesService
 
         ''' <summary>
         ''' The passes of the school's transport records for that month of the school year. With SoLevantados,
