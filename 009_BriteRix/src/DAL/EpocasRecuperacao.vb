@@ -208,6 +208,7 @@ Namespace DAL
 			Public Shared Pk_EpocaRecuperacao As String = "PK_EpocaRecuperacao"
 			Public Shared Ano As String = "Ano"
 			Public Shared Fk_Escola As String = "FK_Escola"
+			Public Shared Activo As String = "Activo"
 		End Structure
 #End Region
 	End Class

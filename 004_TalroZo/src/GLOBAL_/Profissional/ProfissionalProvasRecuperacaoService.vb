@@ -1,6 +1,8 @@
 Imports InovarDal.DALIDENT
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections
+Imports InovarDal
 Imports System.Data.Common
 Imports BriteRix
 Imports BriteRix.DALDTOs
@@ -24,9 +26,9 @@ Namespace GLOBAL_.Profissional
             Dim R As BriteRix.DALDTOs.DTOEpocasRecuperacao = Nothing
 
             Dim DT As DataSet = DAL.DB.Select() _
-                        .From(EpocasRecuperacao.Schema) _
-                            .Where(EpocasRecuperacao.Columns.Pk_EpocaRecuperacao).IsEqualTo(PKEpocaRecuperacao) _
-                            .And(EpocasRecuperacao.Columns.Activo).IsNotEqualTo(0) _
+                        .From(DAL.EpocasRecuperacao.Schema) _
+                            .Where(DAL.EpocasRecuperacao.Columns.Pk_EpocaRecuperacao).IsEqualTo(PKEpocaRecuperacao) _
+                            .And(DAL.EpocasRecuperacao.Columns.Activo).IsNotEqualTo(0) _
                         .ExecuteDataSet
 
             For Each dr As DataRow In DT.Tables(0).Rows
@@ -74,7 +76,7 @@ Namespace GLOBAL_.Profissional
 
         Private Shared Function SaveCalendarioEpocaRecuperacao(ByVal R As DTOCalendarioEpocaRecuperacao, UtilizadorLOG As String) As Integer
 
-            Dim MyCalendario As New CalendarioEpocaRecuperacao(R.PK_CalendarioEpocaRecuperacao)
+            Dim MyCalendario As New DAL.CalendarioEpocaRecuperacao(R.PK_CalendarioEpocaRecuperacao)
             If MyCalendario.IsNew = False Then
                 ' Any change to time, room, teacher or date makes existing notifications stale.
                 ' The sent-e-mail link is then cleared, so AlunoNotificado reports false until the
@@ -133,11 +135,11 @@ Namespace GLOBAL_.Profissional
                 Dim AddLastPK As List(Of Tuple(Of Integer, Integer)) = GetPKModulosProvaRecuperacaoDaDisciplinaModulo(DT, MyPR.Fk_Modulo, MyPR.Fk_Disciplina, OrdemModulosANQ)
 
                 For Each TplIDM In AddLastPK
-                    Dim MY_DT As DataTable = DAL.DB.Select(CalendarioEpocaRecuperacao.Columns.Pk_CalendarioEpocaRecuperacao, CalendarioEpocaRecuperacao.Columns.DataProva, CalendarioEpocaRecuperacao.Columns.HoraProva) _
-                                        .From(CalendarioEpocaRecuperacao.Schema) _
-                                        .Where(CalendarioEpocaRecuperacao.Columns.Fk_EpocaRecuperacao).IsEqualTo(MyPR.Fk_EpocaRecuperacao) _
-                                        .And(CalendarioEpocaRecuperacao.Columns.Fk_Disciplina).IsEqualTo(TplIDM.Item1) _
-                                        .And(CalendarioEpocaRecuperacao.Columns.Fk_Modulo).IsEqualTo(TplIDM.Item2).ExecuteDataSet.Tables(0)
+                    Dim MY_DT As DataTable = DAL.DB.Select(DAL.CalendarioEpocaRecuperacao.Columns.Pk_CalendarioEpocaRecuperacao, DAL.CalendarioEpocaRecuperacao.Columns.DataProva, DAL.CalendarioEpocaRecuperacao.Columns.HoraProva) _
+                                        .From(DAL.CalendarioEpocaRecuperacao.Schema) _
+                                        .Where(DAL.CalendarioEpocaRecuperacao.Columns.Fk_EpocaRecuperacao).IsEqualTo(MyPR.Fk_EpocaRecuperacao) _
+                                        .And(DAL.CalendarioEpocaRecuperacao.Columns.Fk_Disciplina).IsEqualTo(TplIDM.Item1) _
+                                        .And(DAL.CalendarioEpocaRecuperacao.Columns.Fk_Modulo).IsEqualTo(TplIDM.Item2).ExecuteDataSet.Tables(0)
 
                     ' With no calendar row for this pair, a new one is created with PK 0. Its
                     ' dictionary has a single entry, so GravaCalendarioEpocaRecuperacao saves R1's
@@ -163,7 +165,7 @@ Namespace GLOBAL_.Profissional
 
                             If REcalcula Then
                                 Dim IDCalendarioEpocaRecuperacao As Integer = Z.Try("Pk_CalendarioEpocaRecuperacao", 0)
-                                Dim MyCalendario As New CalendarioEpocaRecuperacao(IDCalendarioEpocaRecuperacao)
+                                Dim MyCalendario As New DAL.CalendarioEpocaRecuperacao(IDCalendarioEpocaRecuperacao)
                                 If MyCalendario.IsNew = False Then
                                     ' Notifications are cleared only when the date or time
                                     ' actually changes. Room and teacher are not touched here.
@@ -329,7 +331,7 @@ Namespace GLOBAL_.Profissional
         ''' Date.MinValue), which fails validation on the room.
         ''' </summary>
         Public Shared Function GetDadosProvaPorIdCalendario(idCalendarioEpocaRecuperacao As Integer) As DadosProva
-            Dim calEpocaRec As New CalendarioEpocaRecuperacao(idCalendarioEpocaRecuperacao)
+            Dim calEpocaRec As New DAL.CalendarioEpocaRecuperacao(idCalendarioEpocaRecuperacao)
             If calEpocaRec.IsNew Then Return New DadosProva()
 
             Dim dados As New DadosProva() With {.Data = calEpocaRec.DataProva, .Hora = calEpocaRec.HoraProva, _
@@ -452,8 +454,8 @@ Namespace GLOBAL_.Profissional
                                     idUser As Int32,
                                     ip As String) As ValidationResult
 
-            Dim emailService As New EmailService()
-            Dim nomeAmigavelRespondePara = New EmailService().Get_EmailNomeAmigavel_EmailRespondPara()
+            Dim emailService As New EMAIL.EmailService()
+            Dim nomeAmigavelRespondePara = New EMAIL.EmailService().Get_EmailNomeAmigavel_EmailRespondPara()
             ' The student address is the main recipient, and the guardian address goes in the
             ' trailing array. A non-empty return value is the error text.
             Dim msg = emailService.SendEmail(configEmail.SMTP, configEmail.LoginSMTP, configEmail.PasswSMTP, assunto,
@@ -596,13 +598,13 @@ Namespace GLOBAL_.Profissional
                 ' without adding an error. So the call can report success when nobody was
                 ' notified.
                 If Not hashPKAlIdent.ContainsKey(idAluno) Then Continue For
-                Dim ia As IdentAluno = hashPKAlIdent(idAluno)
+                Dim ia As InovarDal.DALIDENT.IdentAluno = hashPKAlIdent(idAluno)
 
                 If Not hashIdAlunoIdEncEduc.ContainsKey(idAluno) Then Continue For
                 Dim idEncEduc As Integer = hashIdAlunoIdEncEduc(idAluno)
 
                 If Not hashPKIEncEducIdet.ContainsKey(idEncEduc) Then Continue For
-                Dim ee As EncarregadoEducacao = hashPKIEncEducIdet(idEncEduc)
+                Dim ee As DAL.EncarregadoEducacao = hashPKIEncEducIdet(idEncEduc)
 
                 ' App recipients are limited to the student's and guardian's logins that match one
                 ' of these four addresses.
