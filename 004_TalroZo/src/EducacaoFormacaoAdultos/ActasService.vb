@@ -48,7 +48,7 @@ Public Class ActasService
 
     End Sub
 
-    Public Function DaActaEquipaPedagogica(pkActa As Integer) As DALDTOs.DTOActas
+    Public Function DaActaEquipaPedagogica(pkActa As Integer) As GLOBAL_.DALDTOsProfissional.DTOActas
 
         Dim objacta As New EquipaPedagogicaActas(pkActa)
 
@@ -84,7 +84,7 @@ Public Class ActasService
 
         ' A missing date becomes now and an empty time becomes the current short time. A null
         ' minute number becomes 0.
-        Dim oActa As New TalroZo.DALDTOs.DTOActas(
+        Dim oActa As New GLOBAL_.DALDTOsProfissional.DTOActas(
             objacta.Pk_EquipaPedagogicaActas,
             If(oUtils.EData(objacta.Data), objacta.Data, Now),
             If(objacta.Hora = "", Now.ToShortTimeString, objacta.Hora),

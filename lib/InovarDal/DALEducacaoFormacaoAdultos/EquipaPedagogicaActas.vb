@@ -442,17 +442,13 @@ Namespace DALEducacaoFormacaoAdultos
 			End Set
 		End Property
 
+		' The minute's number is read as stored, Nothing when NULL (ActasService.DaActaEquipaPedagogica tests Is Nothing).
 		<XmlAttribute("NumAta")> _
-		Public Property NumAta() As Integer
+		Public Property NumAta() As Nullable(Of Integer)
 			Get
-				Dim columnValue As Nullable(Of Integer) = GetColumnValue(Of Nullable(Of Integer))(Columns.NumAta)
-				If columnValue Is Nothing Then
-					Return 0
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of Nullable(Of Integer))(Columns.NumAta)
 			End Get
-			Set(ByVal value As Integer)
+			Set(ByVal value As Nullable(Of Integer))
 				SetColumnValue(Columns.NumAta, value)
 			End Set
 		End Property

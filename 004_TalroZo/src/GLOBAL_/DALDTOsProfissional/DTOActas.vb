@@ -4,7 +4,7 @@ Namespace GLOBAL_.DALDTOsProfissional
 ''' <summary>
 ''' Meeting minutes with members, agenda and the presiding and recording members.
 ''' </summary>
-Public Class DTOActas
+Partial Public Class DTOActas
     Public Property idActa() As Integer
     Public Property Data() As Date
     ''' <summary>

@@ -272,7 +272,7 @@ Public Class ProfissionalService
     ''' the school has no such classes.
     ''' </summary>
     Public Shared Function DevolveTurmasProfissional(ByVal EscolaID As Integer, ByVal AnoLetivo As Integer, ByVal comHorarioAtendimentoDT As Boolean, ByVal AnoCurricular123 As Boolean) As IEnumerable(Of TalroZo.DALDTOs.DTOTurmas)
-        Dim turmas = New TurmaService().DaListaTurmasDisponiveis(EscolaID, AnoLetivo, ModalidadeDeEnsino.Profissional, AnoCurricular123)
+        Dim turmas = New BriteRix.DAL.TurmaService().DaListaTurmasDisponiveis(EscolaID, AnoLetivo, ModalidadeDeEnsino.Profissional, AnoCurricular123)
 
         Dim toReturn As New List(Of TalroZo.DALDTOs.DTOTurmas)
 
@@ -283,7 +283,7 @@ Public Class ProfissionalService
             Return toReturn
         End If
 
-        Dim escolasAgrupamento = New EscolaService().DaListaEscolaAgrupamento(EscolaID)
+        Dim escolasAgrupamento = New BriteRix.DAL.EscolaService().DaListaEscolaAgrupamento(EscolaID)
         ' Grouping by agrupamento key before ToDictionary keeps the first name for each key, so
         ' repeated keys do not throw.
         Dim nomesAgrupamento = escolasAgrupamento.GroupBy(Function(x) x.Pk_EscolaAgrupamento).ToDictionary(Function(x) x.Key, Function(z) z.First.NomeEscola)
@@ -297,8 +297,8 @@ Public Class ProfissionalService
             ' A class whose agrupamento is missing from the dictionary gets an empty name.
             Dim nomeAgrupamento As String = nomesAgrupamento.Try(turma.FK_EscolaAgrupamento, "")
             Dim Novo As New TalroZo.DALDTOs.DTOTurmas(turma.PK_Turma, pKAnoProfssionalEB, turma.FK_EscolaAgrupamento, turma.Nome_Turma, turma.Ano_Turma, "Prof - " & turma.Ano_Turma, nomeAgrupamento,
-                                      True, turma._FKCurso, turma.Nome_Curso, If(turma.FK_ProfessorDirectorTurma.HasValue, turma.FK_ProfessorDirectorTurma.Value, 0),
-                                      turma.DiaSemanaAtendeDT, 0, "", "", turma.Ano_Lectivo, ModalidadeDeEnsino.Profissional)
+                                      True, turma._FKCurso, turma.Nome_Curso, turma.FK_ProfessorDirectorTurma,
+                                      turma.DiaSemanaAtendeDT, 0, "", "", turma.AnoLectivo, ModalidadeDeEnsino.Profissional)
             ' A class with no sub-director row gets 0.
             Novo.FK_SubDirectorTurma = subDT.Try(turma.PK_Turma, 0)
             Novo.FK_NivelEnsino = 46
@@ -512,7 +512,7 @@ Public Class ProfissionalService
         Dim result As DataTable = Q(1, Query, EmptyParam)
         ' Teacher identities are fetched in one batch for the distinct teacher keys in the result,
         ' not once per row.
-        Dim dictIdentProfs As Dictionary(Of Int32, Professor) = EnsinoBasico.UtilService.DaIdentProfs(result.Distinct("PK_Professor"))
+        Dim dictIdentProfs As Dictionary(Of Int32, InovarDal.DALIDENT.Professor) = EnsinoBasico.UtilService.DaIdentProfs(result.Distinct("PK_Professor"))
 
         For Each row As DataRow In result.Rows
             Dim pkhorario As Int32 = row.Try(HorarioData.Columns.Pk_HorarioDatas, 0)
@@ -523,7 +523,7 @@ Public Class ProfissionalService
 
             ' A teacher key with no identity gets a new Professor instead of failing, and its name
             ' is taken from that object.
-            Dim prof As Professor = dictIdentProfs.Try(pkProfessor, New Professor)
+            Dim prof As InovarDal.DALIDENT.Professor = dictIdentProfs.Try(pkProfessor, New InovarDal.DALIDENT.Professor)
             toReturn.Add(New DetalhesTurmaConjuntoNoHorarioProfissional With {.Ano = BriteRix.DAL.UtilService.GetDescricaoAnoCurricular(pkAno, AnoCurricular123),
                                                                               .PK_Ano = pkAno, .PK_Horario = pkhorario,
                                                                               .PK_Turma = pkTurma, .Turma = row.Try("DesignacaoTurma", ""),
