@@ -274,7 +274,7 @@ Public Class P051
             Dim listaAVals As New List(Of String)
 
             ' Verificar se é para mostrar só os modulos com nota
-            Dim ListaModulos2 As DataSet = New MatriculaService().DaModulosMatriculaDisciplinaDosAnosTurmasDataSet(ID2, ID, IDAluno, CType(row("PK_Disciplina"), Integer), OrdemNaturalModulos, AnoCurricular123)
+            Dim ListaModulos2 As DataSet = New DAL.MatriculaService().DaModulosMatriculaDisciplinaDosAnosTurmasDataSet(ID2, ID, IDAluno, CType(row("PK_Disciplina"), Integer), OrdemNaturalModulos, AnoCurricular123)
 
             Dim dataView1 As New DataView(ListaModulos2.Tables(0))
             If MostrarModulosSoComNotas = True Then

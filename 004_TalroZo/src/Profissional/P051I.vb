@@ -371,7 +371,7 @@ Public Class P051I
             Dim ListaSemestresTurmaMod As New List(Of String)
             Dim ListaSemestresTurmaNota As New List(Of String)
 
-            Dim dsMods As DataSet = New MatriculaService().DaModulosMatriculaDisciplinaDosAnosTurmasDataSet(linhaMatricula, ofertaCurr, IDAluno, currentRow("PK_Disciplina"), OrdemNaturalModulos, AnoCurricular123)
+            Dim dsMods As DataSet = New DAL.MatriculaService().DaModulosMatriculaDisciplinaDosAnosTurmasDataSet(linhaMatricula, ofertaCurr, IDAluno, currentRow("PK_Disciplina"), OrdemNaturalModulos, AnoCurricular123)
 
             Dim dv As New DataView(dsMods.Tables(0))
             ' Rows with an empty DataNota are filtered out when only graded modules are wanted,
