@@ -1,6 +1,7 @@
 Imports i9.Services
 Imports MilaLia.Core.Extensions
 Imports MilaLia.Core.Extensions.Collections
+Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.[Shared]
 
 Namespace Consulta
@@ -165,7 +166,7 @@ Namespace Consulta
 
                     Dim notasCriteriosList As New List(Of NotaCriterioV2)
 
-                    For Each avaliacao In grps
+                    For Each avaliacao As GalmelioDal.IdentOrmModel.CriteriosAvalV2Avaliacao In grps
 
                         Dim criterio = criteriosDict.Try(avaliacao.IdCriteriosAvalV2, Nothing)
                         ' Both criterio and subdominio are dereferenced without a check, so an
