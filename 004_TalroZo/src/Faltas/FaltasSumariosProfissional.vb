@@ -1,4 +1,5 @@
 Imports MilaLia.Avaliacoes
+Imports TalroZo.DALDTOs
 
 Namespace Faltas
 ''' <summary>

@@ -292,7 +292,7 @@ Namespace InovarProfij
 
             Dim identAlunos = EnsinoBasico.UtilService.DaIdentAlunos(dtFaltas.Distinct("Fk_Aluno"))
 
-            Dim sService As New SumariosService
+            Dim sService As New EnsinoBasico.SumariosService
 
             Dim dicNumS = sService.DaNumeroInicialSumariosModulos({pkOfertaTurno}.ToList)
             ' The dictionary must contain pkOfertaTurno, or the indexer throws

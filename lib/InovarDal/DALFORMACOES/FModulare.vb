@@ -153,6 +153,19 @@ Namespace DALFORMACOES
 				colvarUnidadeFormacaoCurtaDuracao.IsReadOnly = False
 				schema.Columns.Add(colvarUnidadeFormacaoCurtaDuracao)
 
+				' Termo: whether the modular training is closed (as DTOSaveTurma.Termo closes a class), read by
+				' Formacoes.SumariosService.LoadLable.
+				Dim colvarTermo As New TableSchema.TableColumn(schema)
+				colvarTermo.ColumnName = "Termo"
+				colvarTermo.DataType = DbType.Boolean
+				colvarTermo.MaxLength = 0
+				colvarTermo.AutoIncrement = False
+				colvarTermo.IsNullable = True
+				colvarTermo.IsPrimaryKey = False
+				colvarTermo.IsForeignKey = False
+				colvarTermo.IsReadOnly = False
+				schema.Columns.Add(colvarTermo)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderEFA").AddSchema("F_FModulares", schema)
 			End If
@@ -324,6 +337,16 @@ Namespace DALFORMACOES
 				SetColumnValue(Columns.UnidadeFormacaoCurtaDuracao, value)
 			End Set
 		End Property
+
+		<XmlAttribute("Termo")> _
+		Public Property Termo() As Boolean
+			Get
+				Return If(GetColumnValue(Of Nullable(Of Boolean))(Columns.Termo), False)
+			End Get
+			Set(ByVal value As Boolean)
+				SetColumnValue(Columns.Termo, value)
+			End Set
+		End Property
 #End Region
 
 #Region "Typed Columns"
@@ -388,6 +411,7 @@ Namespace DALFORMACOES
 			Public Shared Inicio As String = "Inicio"
 			Public Shared Turma As String = "Turma"
 			Public Shared UnidadeFormacaoCurtaDuracao As String = "UnidadeFormacaoCurtaDuracao"
+			Public Shared Termo As String = "Termo"
 		End Structure
 #End Region
 	End Class
