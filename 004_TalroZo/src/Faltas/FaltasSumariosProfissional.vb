@@ -1,5 +1,7 @@
 Imports MilaLia.Avaliacoes
 Imports TalroZo.DALDTOs
+Imports MilaLia.Core.Shared
+Imports MilaLia.Core.Extensions.Collections
 
 Namespace Faltas
 ''' <summary>

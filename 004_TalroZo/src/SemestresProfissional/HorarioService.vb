@@ -283,7 +283,7 @@ Namespace SemestresProfissional
             ' SQL.
             Dim tempos As New Dictionary(Of DayOfWeek, List(Of Integer))
             Dim tempos_Distintos As New List(Of Integer)
-            For Each x In horarios.Select(Function(y) New Tuple(Of DayOfWeek, Integer)(y.Data.DayOfWeek, y.TempoLectivo))
+            For Each x As Tuple(Of DayOfWeek, Integer) In horarios.Select(Function(y) New Tuple(Of DayOfWeek, Integer)(y.Data.DayOfWeek, y.TempoLectivo))
                 If tempos.ContainsKey(x.Item1) Then
                     tempos(x.Item1).AddWhenNotExists(x.Item2)
                 Else
