@@ -156,7 +156,7 @@ Namespace SemestresProfissional
                         Dim keyStrHoraIndividual = String.Format(keyStr, h.Data, h.TempoLectivo, h.Fk_Turma, h.Fk_OfertaCurricular, h.Fk_OfertaTurno, h.HoraInicio, h.HoraTermo)
 
                         If Not mapeamentoWi.ContainsKey(keyStrHoraIndividual) Then
-                            mapeamentoWi(keyStrHoraIndividual) = d.FKProfessores 'a chave também é o id do horário da original, para podermos fazer uma ligação
+                            mapeamentoWi(keyStrHoraIndividual) = d.FK_Professores 'a chave também é o id do horário da original, para podermos fazer uma ligação
                             ' The default umDiaDaSemanaMatriz is Nothing, which is Date.MinValue.
                             ' Overtime source dates are only mapped when the caller passes a
                             ' template date.
@@ -165,7 +165,7 @@ Namespace SemestresProfissional
                             End If
                             copiados.Add(h)
                         Else
-                            mapeamentoWi(keyStrHoraIndividual).AddRange(d.FKProfessores)
+                            mapeamentoWi(keyStrHoraIndividual).AddRange(d.FK_Professores)
                         End If
                     Next
 
