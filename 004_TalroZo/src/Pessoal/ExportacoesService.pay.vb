@@ -1,0 +1,22 @@
+Imports InovarDal
+Imports MilaLia.Core
+Imports MilaLia.Core.Extensions.Data
+
+Namespace Pessoal
+    Partial Public Class ExportacoesService
+
+        ''' <summary>
+        ''' The id of the MISI staff export report of the year and month (RelatorioExportacaoFicheiros), the
+        ''' latest when there are several; 0 when there is none yet, so that the caller's record is a new one.
+        ''' </summary>
+        Public Function DaIdExportacaoPessoalMISI(ByVal Ano As Integer, ByVal Mes As Integer) As Integer
+            Dim T As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.VencimentosP,
+                                       "SELECT MAX(" & DALVENC.RelatorioExportacaoFicheiro.Columns.Id & ") AS Id FROM " & DALVENC.RelatorioExportacaoFicheiro.Schema.TableName &
+                                       " WHERE (" & DALVENC.RelatorioExportacaoFicheiro.Columns.Ano & " = @Ano) AND (" & DALVENC.RelatorioExportacaoFicheiro.Columns.Mes & " = @Mes)",
+                                       SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes))
+            If T.Rows.Count = 0 Then Return 0
+            Return T.Rows(0).Try("Id", 0)
+        End Function
+
+    End Class
+End Namespace
