@@ -283,7 +283,7 @@ Namespace Pessoal
                 ' This loop only writes the flag and never reads it, so passing an entry that is
                 ' already marked applies the subtraction to every total again.
                 SQL = "UPDATE dbo.Tmp_IRSSETOUT2024 SET JaAplicouCorrecao = 1 WHERE (PK = @PK)"
-                X(BdItem.GalmelioPessoal, SQL, Parameter("PK", x._PKTabelaTMP))
+                MilaLia.Core.SQL.X(BdItem.GalmelioPessoal, SQL, Parameter("PK", x._PKTabelaTMP))
 
                 ' Set only when an entry reaches the end of the loop, so a run where every slip
                 ' was skipped writes no log and keeps the tax file.
