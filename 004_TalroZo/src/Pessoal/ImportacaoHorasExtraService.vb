@@ -69,6 +69,15 @@ Namespace Pessoal
             Next
         End Sub
 
+        ''' <summary>The person's overtime hours processed in that payroll year and month are unpaid again (not paid, no processing year or month).</summary>
+        Public Shared Sub ReverterPagamentoDoProcessamento(FKPessoal As Integer, AnoProcessamento As Integer, MesProcessamento As Integer, LogIp As String)
+            GaranteTabela()
+            SQL.X(Cn, "UPDATE h SET h.Paga = 0, h.AnoProcessamento = 0, h.MesProcessamento = 0, h.ModifiedBy = @By, h.ModifiedOn = GETDATE() " &
+                      "FROM dbo.HoraExtraImportada h WHERE (h.Nif = (SELECT TOP 1 CAST(CAST(p.CF AS BIGINT) AS NVARCHAR(20)) FROM " & InovarDal.DALPESSOAL.Tables.Pessoal & " p WHERE p.PK_Pessoal = @Pessoal)) " &
+                      "AND (h.AnoProcessamento = @Ano) AND (h.MesProcessamento = @Mes)",
+                  SQL.Parameter("By", Left(If(LogIp, ""), 100)), SQL.Parameter("Pessoal", FKPessoal), SQL.Parameter("Ano", AnoProcessamento), SQL.Parameter("Mes", MesProcessamento))
+        End Sub
+
         ''' <summary>
         ''' Counts one hour in its cell: first (1) or later (2) hour of the week, day (D) or night (N); teaching hours
         ''' go to the _L cells of the pay year or the _LR cells of an earlier year, other hours to the plain cells of
