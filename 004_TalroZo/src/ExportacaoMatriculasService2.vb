@@ -4,6 +4,7 @@ Imports InovarDal
 Imports MilaLia.Core
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core.Extensions.Types
+Imports MilaLia.Core.Extensions.Objects
 Imports MilaLia.Core.Extensions.Dates
 Imports MilaLia.Core.Extensions.StringExt
 Imports MilaLia.Core.Extensions.Data

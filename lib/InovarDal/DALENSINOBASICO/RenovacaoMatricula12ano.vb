@@ -220,7 +220,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMudarEscola1 As New TableSchema.TableColumn(schema)
 				colvarMudarEscola1.ColumnName = "MudarEscola1"
-				colvarMudarEscola1.DataType = DbType.Boolean
+				colvarMudarEscola1.DataType = DbType.String
 				colvarMudarEscola1.MaxLength = 0
 				colvarMudarEscola1.AutoIncrement = False
 				colvarMudarEscola1.IsNullable = True
@@ -231,7 +231,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMudarEscola2 As New TableSchema.TableColumn(schema)
 				colvarMudarEscola2.ColumnName = "MudarEscola2"
-				colvarMudarEscola2.DataType = DbType.Boolean
+				colvarMudarEscola2.DataType = DbType.String
 				colvarMudarEscola2.MaxLength = 0
 				colvarMudarEscola2.AutoIncrement = False
 				colvarMudarEscola2.IsNullable = True
@@ -242,7 +242,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMudarEscola3 As New TableSchema.TableColumn(schema)
 				colvarMudarEscola3.ColumnName = "MudarEscola3"
-				colvarMudarEscola3.DataType = DbType.Boolean
+				colvarMudarEscola3.DataType = DbType.String
 				colvarMudarEscola3.MaxLength = 0
 				colvarMudarEscola3.AutoIncrement = False
 				colvarMudarEscola3.IsNullable = True
@@ -253,7 +253,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMudarEscola4 As New TableSchema.TableColumn(schema)
 				colvarMudarEscola4.ColumnName = "MudarEscola4"
-				colvarMudarEscola4.DataType = DbType.Boolean
+				colvarMudarEscola4.DataType = DbType.String
 				colvarMudarEscola4.MaxLength = 0
 				colvarMudarEscola4.AutoIncrement = False
 				colvarMudarEscola4.IsNullable = True
@@ -264,7 +264,7 @@ Namespace DALENSINOBASICO
 
 				Dim colvarMudarEscola5 As New TableSchema.TableColumn(schema)
 				colvarMudarEscola5.ColumnName = "MudarEscola5"
-				colvarMudarEscola5.DataType = DbType.Boolean
+				colvarMudarEscola5.DataType = DbType.String
 				colvarMudarEscola5.MaxLength = 0
 				colvarMudarEscola5.AutoIncrement = False
 				colvarMudarEscola5.IsNullable = True
@@ -810,152 +810,52 @@ Namespace DALENSINOBASICO
 		End Property
 
 		<XmlAttribute("MudarEscola1")> _
-		Public Property MudarEscola1() As Boolean
+		Public Property MudarEscola1() As String
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola1)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.MudarEscola1)
 			End Get
-			Set(ByVal value As Boolean)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.MudarEscola1, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property MudarEscola1HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola1) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola1)
-				If Not value Then
-					SetColumnValue(Columns.MudarEscola1, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.MudarEscola1, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("MudarEscola2")> _
-		Public Property MudarEscola2() As Boolean
+		Public Property MudarEscola2() As String
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola2)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.MudarEscola2)
 			End Get
-			Set(ByVal value As Boolean)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.MudarEscola2, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property MudarEscola2HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola2) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola2)
-				If Not value Then
-					SetColumnValue(Columns.MudarEscola2, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.MudarEscola2, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("MudarEscola3")> _
-		Public Property MudarEscola3() As Boolean
+		Public Property MudarEscola3() As String
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola3)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.MudarEscola3)
 			End Get
-			Set(ByVal value As Boolean)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.MudarEscola3, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property MudarEscola3HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola3) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola3)
-				If Not value Then
-					SetColumnValue(Columns.MudarEscola3, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.MudarEscola3, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("MudarEscola4")> _
-		Public Property MudarEscola4() As Boolean
+		Public Property MudarEscola4() As String
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola4)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.MudarEscola4)
 			End Get
-			Set(ByVal value As Boolean)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.MudarEscola4, value)
 			End Set
 		End Property
 
-		<XmlIgnore()> _
-		Public Property MudarEscola4HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola4) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola4)
-				If Not value Then
-					SetColumnValue(Columns.MudarEscola4, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.MudarEscola4, False)
-				End If
-			End Set
-		End Property
-
 		<XmlAttribute("MudarEscola5")> _
-		Public Property MudarEscola5() As Boolean
+		Public Property MudarEscola5() As String
 			Get
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola5)
-				If columnValue Is Nothing Then
-					Return False
-				Else
-					Return columnValue.Value
-				End If
+				Return GetColumnValue(Of String)(Columns.MudarEscola5)
 			End Get
-			Set(ByVal value As Boolean)
+			Set(ByVal value As String)
 				SetColumnValue(Columns.MudarEscola5, value)
-			End Set
-		End Property
-
-		<XmlIgnore()> _
-		Public Property MudarEscola5HasValue() As Boolean
-			Get
-				Return GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola5) IsNot Nothing
-			End Get
-			Set(ByVal value As Boolean)
-				Dim columnValue As Nullable(Of Boolean) = GetColumnValue(Of Nullable(Of Boolean))(Columns.MudarEscola5)
-				If Not value Then
-					SetColumnValue(Columns.MudarEscola5, Nothing)
-				ElseIf columnValue Is Nothing Then
-					SetColumnValue(Columns.MudarEscola5, False)
-				End If
 			End Set
 		End Property
 
