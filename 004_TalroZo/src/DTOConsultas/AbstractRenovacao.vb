@@ -9,5 +9,7 @@ Public MustInherit Class AbstractRenovacao
     Public Property AnoTurma As Integer
     Public Property DataAlteracao As DateTime
     Public Property Obs As String
+    ''' <summary>The year the student moves to when he passes (RenovacaoDeMatriculaAlunoLoger.Add sets it).</summary>
+    Public Property NextAno As Integer
 End Class
 End Namespace
