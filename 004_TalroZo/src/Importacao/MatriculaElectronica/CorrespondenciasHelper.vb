@@ -15,7 +15,7 @@ Public Class CorrespondenciasHelper
     ''' system course whose name contains the normalized portal name, otherwise 0. A known code
     ''' always gets its name back, even when the course list is empty or no course matches.
     ''' </summary>
-    Friend Shared Function TryGetNomeCursoPortal_IdCursoGalmelio(codCursoPortal As String, cursosGalmelio As List(Of DTOCurso)) As Tuple(Of String, Integer)
+    Friend Shared Function TryGetNomeCursoPortal_IdCursoInovar(codCursoPortal As String, cursosGalmelio As List(Of DTOCurso)) As Tuple(Of String, Integer)
         ' Holds the matched course id. It stays 0 until a match is found, so 0 means "no course
         ' found" to callers. A course whose PK_Curso is 0 cannot be told apart from no match.
         Dim cursoTentativas As Integer = 0
@@ -85,7 +85,7 @@ Public Class CorrespondenciasHelper
         Return Tuple.Create(nomeCursoPortal, cursoTentativas)
     End Function
     ''' <summary>
-    ''' Same lookup and matching as TryGetNomeCursoPortal_IdCursoGalmelio, but returns only the id,
+    ''' Same lookup and matching as TryGetNomeCursoPortal_IdCursoInovar, but returns only the id,
     ''' with 0 for every failure case. The course list is checked before the code is looked up.
     ''' </summary>
     Friend Shared Function TryGetIdCursoGalmelio(codCursoPortal As String, cursosGalmelio As List(Of DTOCurso)) As Integer
@@ -108,7 +108,7 @@ Public Class CorrespondenciasHelper
 
         Dim nomeCursoPortal = CursosPortal(codCursoPortalTrimmed)
 
-        ' Must stay identical to the normalization in TryGetNomeCursoPortal_IdCursoGalmelio, so
+        ' Must stay identical to the normalization in TryGetNomeCursoPortal_IdCursoInovar, so
         ' both methods agree on which course a code maps to.
         Dim normalized = nomeCursoPortal.ToLower.Replace("técnico/a", "técnico").Replace("variante de ", "").Replace(" ", "")
 

@@ -352,7 +352,7 @@ Public Class MatriculaProfissionalV2
         MyBase.SetLogImportacaoEscalao(atualizacao, escalao, idsAtualizados, user, ip)
     End Sub
 
-    Public Function ObterEGravarFotos(ByVal progressReport As Global.MilaLia.Core.Shared.ProgressReporter) As Global.TalroZo.Importacao.MatriculaElectronica.ValidationResult Implements IMatriculasElectronicas.ObterEGravarFotos
+    Public Function ObterEGravarFotos(ByVal progressReport As Global.MilaLia.Core.Shared.ProgressReporter) As Global.TalroZo.ValidationResult Implements IMatriculasElectronicas.ObterEGravarFotos
 
         Return Nothing
 

@@ -241,7 +241,7 @@ Public Class MatriculasRegimeNormal
     End Function
     Public Overloads Sub Import(rs() As DataRow, ByVal alteraAbonoeASE As Boolean)
         Import(rs, New List(Of DTOCurso))
-        Dim service As ServiceRegimeRegular = New ServiceRegimeRegular()
+        Dim service As ServiceRegimeRegularV2 = New ServiceRegimeRegularV2()
         service.ImportV2(ldto, EscolaID, Me.AnoLetivo, Me.PK_AnoLetivo, Me.FkAno, True, IP, user, userId, alteraAbonoeASE)
         SaveLogImportacao(Me.user, Me.IP, alteraAbonoeASE)
     End Sub
@@ -249,7 +249,7 @@ Public Class MatriculasRegimeNormal
     Public Function AtualizaDadosIdentificacaoMaisEncEdu(ByVal rs() As System.Data.DataRow, ByVal alteraAbonoeASE As Boolean) As AtualizarDadosResult Implements IMatriculasElectronicas.AtualizaDadosIdentificacaoMaisEncEdu
         Me.ldto = New List(Of DTO.Matricula)
         Import(rs, New List(Of DTOCurso))
-        Dim service As New ServiceRegimeRegular
+        Dim service As New ServiceRegimeRegularV2
         Dim result As AtualizarDadosResult = service.AtualizaDadosIdentificacaoMaisEncEdu(ldto, EscolaID, FkAno, True, IP, user, userId, alteraAbonoeASE)
         Me.ldto = New List(Of DTO.Matricula)
         SaveLogAtualizacao(Me.user, Me.IP, alteraAbonoeASE, result.IdsAlunosAtualizado())
@@ -297,7 +297,7 @@ Public Class MatriculasRegimeNormal
 
     Public Function DaTurmasInovar(ByVal idsAno As List(Of Integer), ByVal anoLetivo As Integer) As Dictionary(Of Integer, String) Implements IMatriculasElectronicas.DaTurmasInovar
         Dim res As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String) From {{0, "Nova turma"}}
-        Dim srvTurma As TurmaService = New TurmaService
+        Dim srvTurma As EnsinoBasico.TurmaService = New EnsinoBasico.TurmaService
         Dim lDtoTurmas = From t In srvTurma.DaListaTurmas(TipoTurma.Normal, anoLetivo) Where idsAno.Contains(t.FK_Ano)
 
         For Each t In lDtoTurmas

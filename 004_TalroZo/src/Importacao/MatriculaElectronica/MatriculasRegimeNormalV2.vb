@@ -112,8 +112,8 @@ Public Class MatriculasRegimeNormalV2
     ''' </summary>
     ''' <returns>Avisos e erros encontrados na validação</returns>
     ''' <remarks>preenche _dados com as matrículas electrónicas do xml que existem em lIdMatricElecStr</remarks>
-    Public Function Valida(refresh As Boolean, anoCurricular123 As Boolean) As Avisos Implements IMatriculasElectronicas.Valida
-        Dim avisos As New Avisos
+    Public Function Valida(refresh As Boolean, anoCurricular123 As Boolean) As DTO.Avisos Implements IMatriculasElectronicas.Valida
+        Dim avisos As New DTO.Avisos
 
         If _doc Is Nothing Then
             avisos.Erros.Add("Ficheiro xml sem dados")
@@ -323,11 +323,11 @@ Public Class MatriculasRegimeNormalV2
         End Set
     End Property
 
-    Public Function DaCursosGalmelio() As List(Of DTOCurso) Implements IMatriculasElectronicas.DaCursosGalmelio
+    Public Function DaCursosGalmelio() As List(Of DTOCurso) Implements IMatriculasElectronicas.DaCursosInovar
         Throw New Exception("Método DaCursosGalmelio não implementada.")
     End Function
 
-    Public Function DaTurmasGalmelio(idsAno As List(Of Integer), anoLetivo As Integer) As Dictionary(Of Integer, String) Implements IMatriculasElectronicas.DaTurmasGalmelio
+    Public Function DaTurmasGalmelio(idsAno As List(Of Integer), anoLetivo As Integer) As Dictionary(Of Integer, String) Implements IMatriculasElectronicas.DaTurmasInovar
         Dim turmasGalmelio As New Dictionary(Of Integer, String)
         turmasGalmelio.Add(0, "Nova turma")
 

@@ -21,7 +21,7 @@ Namespace Importacao.MatriculaElectronica.Api
     Implements IMatriculasElectronicas
 
 
-    Public Overrides Function DaDadosAlunoParaImportacaoMatriculasElectronicas(condicao As String, anoLectivo As Integer, anoCurricular123 As Boolean) As Aluno
+    Public Overrides Function DaDadosAlunoParaImportacaoMatriculasElectronicas(condicao As String, anoLectivo As Integer, anoCurricular123 As Boolean) As Aluno Implements IMatriculasElectronicas.DaDadosAlunoParaImportacaoMatriculasElectronicas
       Dim util As New UtilService
       Dim dto As New Aluno
       Dim dtoMatricula As DTOMatriculaTurma
@@ -54,7 +54,7 @@ Namespace Importacao.MatriculaElectronica.Api
       Return dto
     End Function
 
-    Public Overrides Function DaDadosAlunosPossiveis(condicao As String, anoLectivo As Integer) As System.Collections.Generic.List(Of TalroZo.Importacao.MatriculaElectronica.DTO.Aluno)
+    Public Overrides Function DaDadosAlunosPossiveis(condicao As String, anoLectivo As Integer) As System.Collections.Generic.List(Of TalroZo.Importacao.MatriculaElectronica.DTO.Aluno) Implements IMatriculasElectronicas.DaDadosAlunosPossiveis
       Dim util As New UtilService
       Dim ldto As New List(Of Aluno)
 
@@ -82,7 +82,7 @@ Namespace Importacao.MatriculaElectronica.Api
                                  Where(DAL.Matricula.Columns.Fk_Aluno).In(DataTables.Distinct(dtAlunos, "PK_Aluno")).ExecuteDataSet.Tables(0)
 
       Dim dtoEscolas As Dictionary(Of Integer, EscolasAgrupamento) = EnsinoBasico.UtilService.HashEscolaAgrupamento(DataTables.Distinct(dt, "Fk_Escola"))
-      Dim dtoAnoEscolar As Dictionary(Of Integer, NomeAnoEscolar) = EnsinoBasico.UtilService.HashNomeAnoEscolar(DataTables.Distinct(dt, "Fk_Ano"))
+      Dim dtoAnoEscolar As Dictionary(Of Integer, InovarDal.DALIDENT.NomeAnoEscolar) = EnsinoBasico.UtilService.HashNomeAnoEscolar(DataTables.Distinct(dt, "Fk_Ano"))
 
       For Each ra As DataRow In dtAlunos.Rows
 
@@ -116,7 +116,7 @@ Namespace Importacao.MatriculaElectronica.Api
 
     End Function
 
-    Public Overrides Function AtualizaDadosIdentificacaoMaisEncEdu(rs As DataRow(), alteraAbonoeASE As Boolean) As AtualizarDadosResult
+    Public Overrides Function AtualizaDadosIdentificacaoMaisEncEdu(rs As DataRow(), alteraAbonoeASE As Boolean) As AtualizarDadosResult Implements IMatriculasElectronicas.AtualizaDadosIdentificacaoMaisEncEdu
 
 
       Import(rs)
@@ -129,7 +129,7 @@ Namespace Importacao.MatriculaElectronica.Api
 
     End Function
 
-    Public Overrides Function Report(pksMatriculas As System.Collections.Generic.IEnumerable(Of Integer)) As System.Collections.Generic.Dictionary(Of String, System.Collections.Generic.List(Of String))
+    Public Overrides Function Report(pksMatriculas As System.Collections.Generic.IEnumerable(Of Integer)) As System.Collections.Generic.Dictionary(Of String, System.Collections.Generic.List(Of String)) Implements IMatriculasElectronicas.Report
 
       Dim resultado As New Dictionary(Of String, List(Of String))
 
@@ -146,7 +146,7 @@ Namespace Importacao.MatriculaElectronica.Api
                                  InnerJoin(DAL.Turma.Pk_TurmaColumn, DAL.OfertaCurricular.Fk_TurmaColumn).
                                  Where(DAL.Matricula.Columns.Pk_Matricula).In(pksMatriculas).ExecuteDataSet.Tables(0)
 
-      Dim dtoAnoEscolar As Dictionary(Of Integer, NomeAnoEscolar) = EnsinoBasico.UtilService.HashNomeAnoEscolar(DataTables.Distinct(dt, "Fk_Ano"))
+      Dim dtoAnoEscolar As Dictionary(Of Integer, InovarDal.DALIDENT.NomeAnoEscolar) = EnsinoBasico.UtilService.HashNomeAnoEscolar(DataTables.Distinct(dt, "Fk_Ano"))
       Dim dtoEscolas As Dictionary(Of Integer, EscolasAgrupamento) = EnsinoBasico.UtilService.HashEscolaAgrupamento(DataTables.Distinct(dt, "Fk_Escola"))
       Dim dtoAlunos As Dictionary(Of Integer, IdentAluno) = EnsinoBasico.UtilService.DaIdentAlunos(DataTables.Distinct(dt, "Fk_Aluno"))
 
@@ -169,7 +169,7 @@ Namespace Importacao.MatriculaElectronica.Api
       Return resultado
     End Function
 
-    Public Overrides Function DaCursosInovar() As System.Collections.Generic.List(Of DTOCurso)
+    Public Overrides Function DaCursosInovar() As System.Collections.Generic.List(Of DTOCurso) Implements IMatriculasElectronicas.DaCursosInovar
 
       Dim dtoTurmas = ProfisionalService.DevolveTurmasProfissional(Me.EscolaID, Me.AnoLetivo, False, False)
 
@@ -178,7 +178,7 @@ Namespace Importacao.MatriculaElectronica.Api
       Return dtoCursos
     End Function
 
-    Public Overrides Function DaTurmasInovar(idAno As List(Of Integer), anoLetivo As Integer) As Dictionary(Of Integer, String)
+    Public Overrides Function DaTurmasInovar(idAno As List(Of Integer), anoLetivo As Integer) As Dictionary(Of Integer, String) Implements IMatriculasElectronicas.DaTurmasInovar
       Throw New Exception("Método DaTurmasInovar não implementada.")
     End Function
 
@@ -241,7 +241,7 @@ Namespace Importacao.MatriculaElectronica.Api
       MyBase.New(ldtoMatriculas, anoletivo, pkAnoLetivo, user, ip, escolaId, ano, userId)
     End Sub
 
-    Public Function Valida(refresh As Boolean, anoCurricular123 As Boolean) As Avisos
+    Public Function Valida(refresh As Boolean, anoCurricular123 As Boolean) As Avisos Implements IMatriculasElectronicas.Valida
 
       Return MyBase.Valida(refresh, anoCurricular123)
 

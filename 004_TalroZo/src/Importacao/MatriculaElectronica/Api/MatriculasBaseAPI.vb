@@ -28,7 +28,7 @@ Namespace Importacao.MatriculaElectronica.Api
         Public MustOverride Function DaPkTurma(dados As DTO.Aluno) As Integer
         Public MustOverride Sub Importar(ByVal rs() As System.Data.DataRow, ByVal alteraAbonoeASE As Boolean)
 
-        Sub New(ByVal ldtoMatriculas As List(Of Matricula), ByVal anoLetivo As Integer, pkAnoLetivo As Integer, ByVal user As String, ByVal ip As String, ByVal escolaID As Integer, ByVal ano As Integer, ByVal userId As Integer)
+        Sub New(ByVal ldtoMatriculas As List(Of DTO.Matricula), ByVal anoLetivo As Integer, pkAnoLetivo As Integer, ByVal user As String, ByVal ip As String, ByVal escolaID As Integer, ByVal ano As Integer, ByVal userId As Integer)
 
             MyBase.Init(anoLetivo, pkAnoLetivo, user, ip, escolaID, ano, userId)
 
@@ -41,7 +41,7 @@ Namespace Importacao.MatriculaElectronica.Api
         ''' SQL condition that found the student, and it is stored in the row.
         ''' </summary>
         Private Class AlunoEncontrado
-            Public Property Dto As Matricula
+            Public Property Dto As DTO.Matricula
             Public Property Dados As Aluno
             Public Property Where As String
             Public Property PorDocumento As Boolean

@@ -22,7 +22,7 @@ Public Class MatriculasRegimeNormalAPI
             Return _dados
         End Get
     End Property
-    Public Property lunknownStudents As List(Of String) Implements IMatriculasElectronicas.unknownStudents
+    Public Property lunknownStudents As List(Of String) Implements IMatriculasElectronicas.lunknownStudents
         Set(value As List(Of String))
             unknownStudents = value
         End Set
@@ -30,7 +30,7 @@ Public Class MatriculasRegimeNormalAPI
             Return unknownStudents
         End Get
     End Property
-    Public Property lupdatedIdentities As List(Of Integer) Implements IMatriculasElectronicas.updatedIdentities
+    Public Property lupdatedIdentities As List(Of Integer) Implements IMatriculasElectronicas.lupdatedIdentities
         Set(value As List(Of Integer))
             updatedIdentities = value
         End Set
@@ -39,7 +39,7 @@ Public Class MatriculasRegimeNormalAPI
         End Get
     End Property
 
-    Public Overrides Function DaDadosAlunoParaImportacaoMatriculasElectronicas(condicao As String, anoLectivo As Integer, anoCurricular As Boolean) As Aluno
+    Public Overrides Function DaDadosAlunoParaImportacaoMatriculasElectronicas(condicao As String, anoLectivo As Integer, anoCurricular As Boolean) As Aluno Implements IMatriculasElectronicas.DaDadosAlunoParaImportacaoMatriculasElectronicas
         Dim util As New GLOBAL_.UtilService
         Dim aluno As New Aluno
 
@@ -66,7 +66,7 @@ Public Class MatriculasRegimeNormalAPI
         Return aluno
     End Function
 
-    Public Overrides Function DaDadosAlunosPossiveis(condicao As String, anoLectivo As Integer) As List(Of Aluno)
+    Public Overrides Function DaDadosAlunosPossiveis(condicao As String, anoLectivo As Integer) As List(Of Aluno) Implements IMatriculasElectronicas.DaDadosAlunosPossiveis
         Dim util As New GLOBAL_.UtilService
         Dim alunos As New List(Of Aluno)
 
@@ -114,14 +114,14 @@ Public Class MatriculasRegimeNormalAPI
         Return Tuple.Create("", 0)
     End Function
 
-    Public Overrides Function AtualizaDadosIdentificacaoMaisEncEdu(rs() As DataRow, alteraAbonoeASE As Boolean) As AtualizarDadosResult
+    Public Overrides Function AtualizaDadosIdentificacaoMaisEncEdu(rs() As DataRow, alteraAbonoeASE As Boolean) As AtualizarDadosResult Implements IMatriculasElectronicas.AtualizaDadosIdentificacaoMaisEncEdu
         Import(rs)
         Dim res As AtualizarDadosResult = (New ServiceRegimeRegularV2).AtualizaDadosIdentificacaoMaisEncEdu(ldto, EscolaID, FkAno, True, IP, user, userId, alteraAbonoeASE)
         SaveLogAtualizacao(user, IP, alteraAbonoeASE, res.IdsAlunosAtualizado)
         Return res
     End Function
 
-    Public Overrides Function Report(pksMatriculas As IEnumerable(Of Integer)) As Dictionary(Of String, List(Of String))
+    Public Overrides Function Report(pksMatriculas As IEnumerable(Of Integer)) As Dictionary(Of String, List(Of String)) Implements IMatriculasElectronicas.Report
         Dim relatorio As New Dictionary(Of String, List(Of String))
         Dim dt As DataTable = DALENSINOBASICO.DB.Select("DISTINCT " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & " Fk_Aluno" _
                                         , DALENSINOBASICO.Turma.Columns.Designacao & " Designacao" _
@@ -168,15 +168,15 @@ Public Class MatriculasRegimeNormalAPI
         Return GetDadosParaRelatorio(atualizacao, resAtualizacao)
     End Function
 
-    Public Overrides Function DaCursosInovar() As List(Of DTOCurso)
+    Public Overrides Function DaCursosInovar() As List(Of DTOCurso) Implements IMatriculasElectronicas.DaCursosInovar
         Return New List(Of DTOCurso)
     End Function
 
-    Public Overrides Function DaTurmasInovar(idsAno As List(Of Integer), anoLetivo As Integer) As Dictionary(Of Integer, String)
+    Public Overrides Function DaTurmasInovar(idsAno As List(Of Integer), anoLetivo As Integer) As Dictionary(Of Integer, String) Implements IMatriculasElectronicas.DaTurmasInovar
         Dim turmas As New Dictionary(Of Integer, String)
 
         turmas.Add(0, "Nova turma")
-        For Each e In (New TurmaService).DaListaTurmas(1, anoLetivo, idsAno)
+        For Each e In (New EnsinoBasico.TurmaService).DaListaTurmas(1, anoLetivo, idsAno)
             turmas(e.PK_Turma) = e.NomeTurmaComNomeAnoEscolar
         Next
 
