@@ -435,7 +435,7 @@ Partial Public Class RenovacaoMatricula
             ' A t10 subject is added only when no clist entry matches it, so t151 wins on overlap.
             For Each d10 In t10
                 Dim d10_ = d10
-                Dim r = clist.Find(Function(x) x.Final = d10_.aycq)
+                Dim r = clist.Find(Function(x) x.Final = d10_.Disciplina)
                 If (r Is Nothing) Then
                     clist.Add(d10_)
                 End If
@@ -447,9 +447,9 @@ Partial Public Class RenovacaoMatricula
                 ' Only failures that are not improvement requests get " X" appended to the column
                 ' of the current level, e.g. Ano11 "9" becomes "9 X" at level 15. Improvement
                 ' requests and levels other than 14 to 16 are never marked.
-                Dim reprovada = dadosRenovacao.DisciplinasReprovadas.Find(Function(x) x.aycq = actr.Final)
+                Dim reprovada = dadosRenovacao.DisciplinasReprovadas.Find(Function(x) x.Disciplina = actr.Final)
                 If reprovada Is Nothing Then
-                    listadisciplinas.Add(New Relatorios.Alunos.EBBM00.Formula.Disciplina() With {.Disciplina = act.aycq, .Exame = actr.Exame, .Final = act.Final, .Ano10 = act.Ano10, .Ano11 = act.Ano11, .Ano12 = act.Ano12})
+                    listadisciplinas.Add(New Relatorios.Alunos.EBBM00.Formula.Disciplina() With {.Disciplina = act.Disciplina, .Exame = actr.Exame, .Final = act.Final, .Ano10 = act.Ano10, .Ano11 = act.Ano11, .Ano12 = act.Ano12})
                 Else
 
                     'Apenas é possível valorizar o ano, caso o ano já tenha dados não é possível que este se preenchga com a excepção do exame.
@@ -478,7 +478,7 @@ Partial Public Class RenovacaoMatricula
 
                     End Select
 
-                    listadisciplinas.Add(New Relatorios.Alunos.EBBM00.Formula.Disciplina() With {.Disciplina = act.aycq, .Exame = actr.Exame, .Final = act.Final, .Ano10 = act.Ano10, .Ano11 = act.Ano11, .Ano12 = act.Ano12})
+                    listadisciplinas.Add(New Relatorios.Alunos.EBBM00.Formula.Disciplina() With {.Disciplina = act.Disciplina, .Exame = actr.Exame, .Final = act.Final, .Ano10 = act.Ano10, .Ano11 = act.Ano11, .Ano12 = act.Ano12})
                 End If
             Next
 

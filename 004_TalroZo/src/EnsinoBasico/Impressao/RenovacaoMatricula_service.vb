@@ -282,7 +282,7 @@ Namespace EnsinoBasico.Impressao
         ''' The signature title is "Os Serviços Administrativos:" for the Servicos type, and
         ''' otherwise the director designation for the given level with a trailing colon.
         ''' </summary>
-        Private Function GetTituloAssinatura(q As InovarDal.QuestionariosCommonObjects.QRenovacao, nivel As Integer) As String
+        Private Function GetTituloAssinatura(q As QRenovacao, nivel As Integer) As String
             If (q.TipoAssinatura = QRenovacaoTipoAssinatura.Servicos) Then
                 Return "Os Serviços Administrativos:"
             End If
