@@ -57,4 +57,26 @@ Public Class RenTests
         Assert.Equal(2, loger.GetNextID())
     End Sub
 
+    <Fact>
+    Public Sub TheImprovementRequestsAreTheSubjectsNamedAfterTheMark()
+        Dim r = EnsinoBasico.RenovacaoServiceNew.DisciplinasMelhoria("Quer mudar de turno. Pedido de melhoria a: Matemática A, Física e Química A")
+        Assert.Equal({"Matemática A", "Física e Química A"}, r.Select(Function(x) x.Disciplina).ToArray())
+        Assert.All(r, Sub(x) Assert.True(x.melhoria))
+        Assert.Empty(EnsinoBasico.RenovacaoServiceNew.DisciplinasMelhoria("Sem pedidos"))
+    End Sub
+
+    <Fact>
+    Public Sub TheFramingListIsTheCoFinancingAndPrintsAsItsLegend()
+        Dim lista = EnumsIgefe.Enquadramento.Lista()
+        Assert.Equal({EnumEnquadramento.CoFinanciamento}, lista.Select(Function(x) x.Id).ToArray())
+        Dim legenda As Relatorios.Profissional.SubLegenda.Legenda = lista.First()
+        Assert.Equal("1", legenda.Id)
+        Assert.Equal("Co-financiamento", legenda.Descricao)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutTheConsentsSettingThereIsNoConsentToList()
+        Assert.Empty(EnumsIgefe.Consentimento.Lista(New List(Of String)))
+    End Sub
+
 End Class
