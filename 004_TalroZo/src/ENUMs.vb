@@ -92,8 +92,6 @@ End Enum
 Public Enum TipoTurma
     NaoAplicavel = 0
     Basico
-    ' The regular classes, as MatriculasRegimeNormal names them; 1, the value MatriculasRegimeNormalAPI passes in its place.
-    Normal = 1
     Secundario
     Cef
     Profissional

@@ -6,7 +6,9 @@ Namespace DAL
         ''' yearly renewal, RenovacaoMatriculaProVoc): the guardian given becomes the enrolment's guardian, and the
         ''' enrolment gets one line per curricular offer of the class (shift 1) with its module lines, as
         ''' GravaMatriculaAlunoNaTurma writes them. A student already enrolled in the class keeps his enrolment.
-        ''' The numeric options passed 0 leave the enrolment's own defaults. Returns the enrolment's id.
+        ''' The numeric options passed 0 leave the enrolment's own defaults; the only caller passes blanks for
+        ''' dadosExtra and idTurmaOrigem, which no file shows being stored, and ip is already in byWho. Returns the
+        ''' enrolment's id.
         ''' </summary>
         Public Function SaveMatriculaAluno_FromExternal(idAluno As Integer, numeroProcesso As Integer, idTurma As Integer,
                                                         tipoEE As Integer, nomeEE As String, moradaEE As String, idCodigoPostalEE As Integer,
@@ -52,6 +54,7 @@ Namespace DAL
             If zona > 0 Then M.Zona = zona
             If fkAverbamento > 0 Then M.Fk_Averbamento = fkAverbamento
             If fkSituacaoDaMatricula > 0 Then M.Fk_SituacaoDaMatricula = fkSituacaoDaMatricula
+            If idContratoME > 0 Then M.Fk_ContratoME = idContratoME
             If Not String.IsNullOrEmpty(observacoes) Then M.Observacoes = observacoes
             If Not String.IsNullOrEmpty(extra) Then M.Extra = extra
             M.Save(utilizador)

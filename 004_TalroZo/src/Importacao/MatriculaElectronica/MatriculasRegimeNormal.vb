@@ -298,7 +298,7 @@ Public Class MatriculasRegimeNormal
     Public Function DaTurmasInovar(ByVal idsAno As List(Of Integer), ByVal anoLetivo As Integer) As Dictionary(Of Integer, String) Implements IMatriculasElectronicas.DaTurmasInovar
         Dim res As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String) From {{0, "Nova turma"}}
         Dim srvTurma As EnsinoBasico.TurmaService = New EnsinoBasico.TurmaService
-        Dim lDtoTurmas = From t In srvTurma.DaListaTurmas(TipoTurma.Normal, anoLetivo) Where idsAno.Contains(t.FK_Ano)
+        Dim lDtoTurmas = From t In srvTurma.DaListaTurmas(TipoTurma.Basico, anoLetivo) Where idsAno.Contains(t.FK_Ano)
 
         For Each t In lDtoTurmas
             res(t.PK_Turma) = t.NomeTurmaComNomeAnoEscolar
