@@ -274,7 +274,7 @@ Namespace EnsinoBasico
                     Function(r)
                         Return disciplinasNaoFrequentadas.Any(
                     Function(d)
-                        Return d.FK_AlunosDiscLeccionadas = r.Pk_AlunoDisciplina
+                        Return d.IdDisciplina = r.FK_Disciplina AndAlso d.IdGrupo = r.FK_GrupoOpcaoDisciplinar
                     End Function
                         )
                     End Function

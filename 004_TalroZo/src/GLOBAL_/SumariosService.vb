@@ -10,7 +10,7 @@ Namespace GLOBAL_
 ''' App-specific calls branch on AppItem or idAplicacao. The absence email job reads both databases
 ''' into one list before anything is sent.
 ''' </summary>
-Public Class SumariosService
+Partial Public Class SumariosService
 
 
     ''' <summary>

@@ -68,7 +68,7 @@ Public Class SumariosAulasProfissionalHelper
             Return ValidacaoSumario
         End If
 
-        Dim sumarioService As New SumariosService
+        Dim sumarioService As New TalroZo.Profissional.SumariosService
         Dim professorWebService As New BriteRix.DAL.ProfessorWebServise
         Dim professorCursoService As New BriteRix.DAL.CursoService
         Dim professorService As New BriteRix.DAL.ProfessorService()

@@ -248,7 +248,7 @@ Public Class SumariosCargosHelper
         End If
 
         'Valida regras AGSE
-        For Each err In Utils.ValidaRegrasAGSE(ResultadoDaCriacao)
+        For Each err As String In Utils.ValidaRegrasAGSE(ResultadoDaCriacao)
             validacoes(err) = True
         Next
 
