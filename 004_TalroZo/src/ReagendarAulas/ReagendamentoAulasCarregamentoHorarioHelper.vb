@@ -34,12 +34,12 @@ Namespace ReagendarAulas
 
 			' The vocational view takes the school year, while the regular view takes the modality
 			' instead.
-			If modalidadeDeEnsino = Global.ModalidadeDeEnsino.Profissional Then
+			If modalidadeDeEnsino = Global.TalroZo.ModalidadeDeEnsino.Profissional Then
 				Dim o As New TalroZo.Profissional.ViewModel.HorarioView()
 				res = o.Get_HorarioTurma(idTurma, monday, saturday, anoLetivo)
 			Else
 				Dim o As New TalroZo.ViewModel.HorarioView()
-				res = o.Get_HorarioTurma(idTurma, monday, saturday, Global.ModalidadeDeEnsino.Regular)
+				res = o.Get_HorarioTurma(idTurma, monday, saturday, Global.TalroZo.ModalidadeDeEnsino.Regular)
 			End If
 			Return res
 		End Function
@@ -49,7 +49,7 @@ Namespace ReagendarAulas
 			Dim s = o.Get_HorarioDocenteConjuntoAgrupado(pkProfessor, monday, saturday)
 			' Marks each entry as regular so callers can tell it apart from the vocational entries
 			' in the same list.
-			s.ForEach(Sub(x) x.ModalidadeDeEnsino = Global.ModalidadeDeEnsino.Regular)
+			s.ForEach(Sub(x) x.ModalidadeDeEnsino = Global.TalroZo.ModalidadeDeEnsino.Regular)
 
 			Return s
 		End Function
@@ -64,7 +64,7 @@ Namespace ReagendarAulas
 			' empty sequence.
 			Dim s = BriteRix.DAL.HorariosService.DaHorarioProfessorEntreDatas(pkProfessor, dias.Min(), dias.Max(), anoLetivo, BriteRix.DAL.UtilService.GetSumariosPorHoraInicioFim())
 			' Fields with no vocational source are filled with "" or 0.
-			s.ToList.ForEach(Sub(x) res.Add(New DTOHorarioDocenteConjunto(x.PKHorario, x.Dia, x.HoraInicio, x.HoraTermo, x.NumeroTurno, "", pkProfessor, x.FK_Turma, x.FK_Disciplina, x.FK_GrupoOpcaoDisciplinar, 0, x.FK_Sala, x.Disciplina, x.Sala, x.FK_Turno, x.FK_OfertaCurricular, "", x.Turma, x.Ano, 0, x.DisciplinaExtenso, 0) With {.IDTempoLetivo = x.FK_TempoLetivo, .ModalidadeDeEnsino = Global.ModalidadeDeEnsino.Profissional}))
+			s.ToList.ForEach(Sub(x) res.Add(New DTOHorarioDocenteConjunto(x.PKHorario, x.Dia, x.HoraInicio, x.HoraTermo, x.NumeroTurno, "", pkProfessor, x.FK_Turma, x.FK_Disciplina, x.FK_GrupoOpcaoDisciplinar, 0, x.FK_Sala, x.Disciplina, x.Sala, x.FK_Turno, x.FK_OfertaCurricular, "", x.Turma, x.Ano, 0, x.DisciplinaExtenso, 0) With {.IDTempoLetivo = x.FK_TempoLetivo, .ModalidadeDeEnsino = Global.TalroZo.ModalidadeDeEnsino.Profissional}))
 			Return res
 		End Function
 	End Class

@@ -16,7 +16,7 @@ Namespace ReagendarAulas
 			Dim sql = GalmelioDal.DALIDENT.DB.Select(GalmelioDal.DALIDENT.LigacaoUtilizadorProfessor.Columns.Fk_Utilizador).From(GalmelioDal.DALIDENT.Tables.LigacaoUtilizadorProfessor).BuildSqlStatement() &
 							"WHERE " & GalmelioDal.DALIDENT.LigacaoUtilizadorProfessor.Columns.Fk_Professor &
 							" IN " & GLOBAL_.UtilService.BuildIN(idProfessores, "")
-			Dim result = MilaLia.Core.SQL.Q(DAL.Bases.Activa, sql, MilaLia.Core.SQL.EmptyParam)
+			Dim result = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.Ident, sql, MilaLia.Core.SQL.EmptyParam)
 
 			Dim ids As New List(Of Integer)
 			For Each r As Data.DataRow In result.Rows

@@ -333,7 +333,7 @@ Public Class SumariosPesquisa
 
             ' The per-module position comes from the map built above. A summary missing from it
             ' gets 0.
-            Dim s = New SumarioPesquisaResult(dadosedicao, TipoSumario.Aula, idSumario, DescricaoSumario, numeroSumario, dataGravacao, "", pp_PrintIDDistribuioModulo, Codigo, NumeroTemposSumário, lstSumConta0.Try(idSumario, 0), "")
+            Dim s = New SumarioPesquisaResult(dadosedicao, Models.TipoSumario.Aula, idSumario, DescricaoSumario, numeroSumario, dataGravacao, "", pp_PrintIDDistribuioModulo, Codigo, NumeroTemposSumário, lstSumConta0.Try(idSumario, 0), "")
             s.KeyAulasConjuntas = SumarioAulasConjuntas
             ' Each row holds one professor, so the signature list has at most one entry.
             UpdateAssinaturas(s, {row.Try(Of Integer)("Fk_Professor", 0)}.ToList(), nomesProfessores)
@@ -575,7 +575,7 @@ Public Class SumariosPesquisa
 
             Dim numTurno = If(hasIdOfertaTurno.ContainsKey(fkOfertaTurno), hasIdOfertaTurno(fkOfertaTurno).Numero, 0)
             Dim dadosedicao = SumarioPesquisaDadosParaEdicao.FromAulaRecorrente(DataSumario, InicioSumario, FimSumario, IDTurma, IDDisciplina, fkOfertaTurno, numTurno, ofertasTurnos, FKTempolectivo)
-            Dim sumario = New SumarioPesquisaResult(dadosedicao, TipoSumario.Aula, idSumario, pp_Codigo, numeroSumario, DataGravacao, "", "", "", 0, 0, "")
+            Dim sumario = New SumarioPesquisaResult(dadosedicao, Models.TipoSumario.Aula, idSumario, pp_Codigo, numeroSumario, DataGravacao, "", "", "", 0, 0, "")
             sumario.KeyAulasConjuntas = SumarioAulasConjuntas
             UpdateAssinaturas(sumario, {row.Try(Of Integer)("Fk_Professor", 0)}.ToList(), nomesProfessores)
 
@@ -673,7 +673,7 @@ Public Class SumariosPesquisa
                     codigoModulo = moduloSimple.Codigo
                 End If
 
-                Dim s = New SumarioPesquisaResult(DadosParaEdicao, TipoSumario.Aula, idSumario, descricao, numero, data, "", codigoModulo, descrModulo, 0, 0, "")
+                Dim s = New SumarioPesquisaResult(DadosParaEdicao, Models.TipoSumario.Aula, idSumario, descricao, numero, data, "", codigoModulo, descrModulo, 0, 0, "")
                 If AlunosComAusencias.ContainsKey(idSumario) Then
                     ' Each absent student shows their number, with " (J)" added when justified, as
                     ' in "12 (J); 15".
@@ -748,7 +748,7 @@ Public Class SumariosPesquisa
                 pp_PrintCodigoMatriz = If(sumario.NumeroModulo > 0, sumario.NumeroModulo.ToString(), sumario.CodModulo)
             End If
             Dim dadosedicao = SumarioPesquisaDadosParaEdicao.FromAulaRegular(sumario.DataSumario, sumario.HoraInicio, sumario.HoraTermo, sumario.FK_Turma, sumario.FK_Disciplina, sumario.FK_GrupoOpcaoDisciplinar, sumario.FK_TipoDisciplina, sumario.FK_OfertaTurno, sumario.NumeroTurno, ofertasTurno)
-            Dim s = New SumarioPesquisaResult(dadosedicao, TipoSumario.Aula, sumario.PK_ProfessorSumario, sumario.DescricaoSumario, sumario.NumeroSumario, sumario.DataGravacao, "descricao atividade: turma/disciplina", pp_PrintCodigoMatriz, sumario.DescricaoModulo, sumario.NumeroTemposDoModulo, sumario.NumeroSumarioAoModulo, "")
+            Dim s = New SumarioPesquisaResult(dadosedicao, Models.TipoSumario.Aula, sumario.PK_ProfessorSumario, sumario.DescricaoSumario, sumario.NumeroSumario, sumario.DataGravacao, "descricao atividade: turma/disciplina", pp_PrintCodigoMatriz, sumario.DescricaoModulo, sumario.NumeroTemposDoModulo, sumario.NumeroSumarioAoModulo, "")
             ' IsNumerado is the inverse of sumarioSemNumeracao.
             s.IsNumerado = Not sumario.sumarioSemNumeracao
             s.KeyAulasConjuntas = sumario.SumarioAulasConjuntas
@@ -776,7 +776,7 @@ Public Class SumariosPesquisa
         For Each sumario In toConvert
             'profissional nao assinala presencas
             Dim dadosEdicao = SumarioPesquisaDadosParaEdicao.FromApoio(MilaLia.Core.Shared.AppItem.Profissional, ModalidadeDeEnsino.Profissional, sumario.DataSumario, "hora inicio", "hora termo", sumario.Fk_Disciplina, "", {sumario.Grupo}.ToList())
-            Dim s = New SumarioPesquisaResult(dadosEdicao, TipoSumario.Apoio, sumario.Pk_SumarioApoio, sumario.DescricaoSumario, 0, sumario.DataGravacao, sumario.Grupo, "", "", 0, 0, "")
+            Dim s = New SumarioPesquisaResult(dadosEdicao, Models.TipoSumario.Apoio, sumario.Pk_SumarioApoio, sumario.DescricaoSumario, 0, sumario.DataGravacao, sumario.Grupo, "", "", 0, 0, "")
             UpdateAssinaturas(s, {sumario.Fk_Professor}.ToList(), nomesProfessores)
             result.Add(s)
         Next
@@ -799,7 +799,7 @@ Public Class SumariosPesquisa
         For Each sumario In toConvert
             'ja nao assinala presencas
             Dim dadosedicao = SumarioPesquisaDadosParaEdicao.FromApoio(MilaLia.Core.Shared.AppItem.Regular, ModalidadeDeEnsino.Regular, sumario.DataSumario, "hora inicio", "hora termo", sumario.Fk_Disciplina, "", {sumario.Grupo}.ToList())
-            Dim s = New SumarioPesquisaResult(dadosedicao, TipoSumario.Apoio, sumario.Pk_SumarioApoio, sumario.DescricaoSumario, 0, sumario.DataGravacao, sumario.Grupo, "", "", 0, 0, "")
+            Dim s = New SumarioPesquisaResult(dadosedicao, Models.TipoSumario.Apoio, sumario.Pk_SumarioApoio, sumario.DescricaoSumario, 0, sumario.DataGravacao, sumario.Grupo, "", "", 0, 0, "")
             UpdateAssinaturas(s, {sumario.Fk_Professor}.ToList(), nomesProfessores)
             result.Add(s)
         Next
@@ -822,7 +822,7 @@ Public Class SumariosPesquisa
             Dim dadosedicao = SumarioPesquisaDadosParaEdicao.FromCargo(sumario.Aplicacao, ModalidadeDeEnsino.Regular, sumario.DataSumario, sumario.HoraInicio, sumario.HoraTermo, sumario.FK_ActividadeNaoLectiva, sumario.FK_ProfessorActividadeNaoLectiva, sumario.FK_Turma, sumario.AtividadeAberta)
             ' The enrolled students are passed as the last argument. Duties carry their own
             ' summary number.
-            Dim s = New SumarioPesquisaResult(dadosedicao, TipoSumario.Cargo, sumario.PK_SumarioActividadeNaoLectiva, sumario.DescricaoSumario, sumario.NumeroSumario, sumario.DataGravacao, "descricao atividade: ", "", "", 0, 0, sumario.AlunosInscritos)
+            Dim s = New SumarioPesquisaResult(dadosedicao, Models.TipoSumario.Cargo, sumario.PK_SumarioActividadeNaoLectiva, sumario.DescricaoSumario, sumario.NumeroSumario, sumario.DataGravacao, "descricao atividade: ", "", "", 0, 0, sumario.AlunosInscritos)
             UpdateAssinaturas(s, {sumario.FK_Professor}.ToList(), nomesProfessores)
             result.Add(s)
         Next

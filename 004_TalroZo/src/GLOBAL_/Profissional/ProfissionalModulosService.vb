@@ -7,7 +7,7 @@ Namespace GLOBAL_.Profissional
     ''' <summary>
     ''' The modules of the vocational track's subjects (BriteRix's DistribuicaoModulo of a class's subject offer).
     ''' </summary>
-    Public Class ProfissionalModulosService
+    Partial Public Class ProfissionalModulosService
 
         ''' <summary>
         ''' The modules of the subject in the class (PK_DistribuicaoModulo, Descricao "number - designation",
