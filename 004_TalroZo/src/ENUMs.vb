@@ -98,6 +98,8 @@ Public Enum TipoTurma
     Cargo
     Apoio
     EFA
+    ' A class of the regular (non-vocational) modality, as the timetable import's support lessons name it.
+    Classe
 End Enum
 
 ''' <summary>

@@ -229,7 +229,7 @@ Public Class HelperImportacaoHorarios
         ' Returns one entry per subject, group and class type, however many lessons share
         ' them. Any modality other than vocational is mapped to Classe.
         Return (From a In aEB
-                Let tipo = If(a.Modalidade_Ensino = ModalidadeDeEnsino.Profissional, TipoTurma.Profissional, TipoTurma.Classe)
+                Let tipo = If(a.ModalidadeEnsino = ModalidadeDeEnsino.Profissional, TipoTurma.Profissional, TipoTurma.Classe)
                 Group a By key = New With {Key .IDDisciplina = a.FK_Disciplina, Key .Disciplina = a.Disciplina, Key .GrupoApoio = a.Grupo, Key .TipoTurma = tipo}
                 Into Apoios = Group
                 Select New ApoiosGalmelioImportarHorarios With {.IDProfessor = idProfessor _

@@ -30,7 +30,7 @@ Public Class HorarioMensagemEEService
         ' straight from the row, while GalmelioConsulta derives it further down.
         If appItem = MilaLia.Core.Shared.AppItem.GalmelioAlunos Then
 
-            Dim horarioI As EnsinoBasico.HorariosService.HorarioGalmelioAlunos = EnsinoBasico.HorariosService.DaHorarioPeloPK(idHorario, True)
+            Dim horarioI As BriteRix.DAL.HorariosService.HorarioInovarAlunos = BriteRix.DAL.HorariosService.DaHorarioPeloPK(idHorario, True)
             idTurma = horarioI.FK_Turma
             idDisciplina = horarioI.FK_Disciplina
             idGOD = horarioI.FK_GrupoOpcaoDisciplinar

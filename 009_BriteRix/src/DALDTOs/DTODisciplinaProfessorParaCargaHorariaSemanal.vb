@@ -8,6 +8,9 @@ Namespace DALDTOs
         Public Property FK_Disciplina As Integer
         Public Property FK_OfertaTurno As Integer
         Public Property CargaHoraria As Double
+        Public Property FK_Professor As Integer
+        Public Property Turno As Integer
+        Public Property FK_GrupoOpcaoDisciplinar As Integer
 
         Public Sub New()
         End Sub

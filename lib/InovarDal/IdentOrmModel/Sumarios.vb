@@ -7,7 +7,7 @@ Namespace IdentOrmModel
         Inherits OrmBase
 
         Public Property IdSumario As Integer
-        Public Property SumarioAulasConjuntas As Integer?
+        Public Property SumarioAulasConjuntas As String
         Public Property TipoSumario As Integer
         Public Property App As Integer
         Public Property Descricao As String

@@ -34,9 +34,9 @@ Public Class P051
         Dim ListaAlunos = From x In turmaWebService.GetListaAlunosTurma_InovarAlunos(idTurma) Where x._IDMatricula = idMatricula
         ' Materialised once so the report receives a list rather than a deferred query.
         Dim lstAlunosTurma = (From x In ListaAlunos
-                            Select New DTOs.DTOListaAlunosDirectorTurma(x._NumOrdem, x._FKAluno, x._NomeAluno, x._Idade, x._Processo, x._IDMatricula)).ToList()
+                            Select New BriteRix.DALDTOs.DTOListaAlunosDirectorTurma(x._NumOrdem, x._FKAluno, x._NomeAluno, x._Idade, x._Processo, x._IDMatricula)).ToList()
 
-        Dim disciplinas = ServicoTurma.DaListaDisciplinasTurma(idTurma, percEsc, False)
+        Dim disciplinas = ServicoTurma.DaListaDisciplinasTurma(idTurma, percEsc)
 
         ' Arguments are positional, so the literal flags and zeros must stay in the order the
         ' method declares.
