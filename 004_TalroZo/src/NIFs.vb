@@ -4,7 +4,7 @@ Option Explicit On
 ''' <summary>
 ''' NIFs de escolas "especiais"
 ''' </summary>
-Public Class NIFs
+Partial Public Class NIFs
 
 #Region " Escolas 'extintas' "
 

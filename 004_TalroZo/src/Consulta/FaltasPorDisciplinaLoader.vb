@@ -46,24 +46,24 @@ Namespace Consulta
             ' DISTINCT over class, year and school year yields one row per class. A class reached
             ' through several curricular offers or shifts is therefore read once, so its absences
             ' are not added twice.
-            Dim listatableturma As DataTable = DB.Select("DISTINCT " & OfertaCurricular.Columns.Fk_Turma, Turma.Columns.Fk_Ano, Turma.Columns.AnoLectivo).From(LinhaMatricula.Schema) _
-                                .InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn) _
-                                .InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn) _
-                                .InnerJoin(Turma.Pk_TurmaColumn, OfertaCurricular.Fk_TurmaColumn) _
-                                .Where(LinhaMatricula.Columns.Fk_Matricula).IsEqualTo(pkMatricula).ExecuteDataSet().Tables(0)
+            Dim listatableturma As DataTable = DALENSINOBASICO.DB.Select("DISTINCT " & DALENSINOBASICO.OfertaCurricular.Columns.Fk_Turma, DALENSINOBASICO.Turma.Columns.Fk_Ano, DALENSINOBASICO.Turma.Columns.AnoLectivo).From(DALENSINOBASICO.LinhaMatricula.Schema) _
+                                .InnerJoin(DALENSINOBASICO.OfertaTurno.Pk_OfertaTurnoColumn, DALENSINOBASICO.LinhaMatricula.Fk_OfertaTurnoColumn) _
+                                .InnerJoin(DALENSINOBASICO.OfertaCurricular.Pk_OfertaCurricularColumn, DALENSINOBASICO.OfertaTurno.Fk_OfertaCurricularColumn) _
+                                .InnerJoin(DALENSINOBASICO.Turma.Pk_TurmaColumn, DALENSINOBASICO.OfertaCurricular.Fk_TurmaColumn) _
+                                .Where(DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula).IsEqualTo(pkMatricula).ExecuteDataSet().Tables(0)
 
             For Each r As DataRow In listatableturma.Rows
 
                 ' A missing or null column becomes 0, and 0 is then passed on as the class key.
-                Dim PK_Turma As Integer = r.Try(OfertaCurricular.Columns.Fk_Turma, 0)
-                Dim dadosNivel As Dictionary(Of NivelEnsino, Boolean) = _turmaBO.VerificaNivelPeloAno(r.Try(Turma.Columns.Fk_Ano, 0))
+                Dim PK_Turma As Integer = r.Try(DALENSINOBASICO.OfertaCurricular.Columns.Fk_Turma, 0)
+                Dim dadosNivel As Dictionary(Of NivelEnsino, Boolean) = _turmaBO.VerificaNivelPeloAno(r.Try(DALENSINOBASICO.Turma.Columns.Fk_Ano, 0))
                 ' Counting by hours needs both the school setting and a CEF or Vocacional year
                 ' level. The dictionary must hold both keys, because its indexer throws when a key
                 ' is absent.
                 Dim contarPorHora = configEscola.CalculaContagemPelasHoras AndAlso (dadosNivel(NivelEnsino.CEF) OrElse dadosNivel(NivelEnsino.Vocacional))
                 ' The enrolment key is passed in the student position, via aluno.
                 Dim listafaltasbyturma As List(Of DALDTOs.DTOFaltasAlunoDirectorTurma) = _
-                        faltasSvc.PreencheFaltasAlunoTurma(Today, aluno, PK_Turma, True, False, False, contarPorHora, countFaltasNormal(r.Try(Turma.Columns.AnoLectivo, 0)))
+                        faltasSvc.PreencheFaltasAlunoTurma(Today, aluno, PK_Turma, True, False, False, contarPorHora, countFaltasNormal(r.Try(DALENSINOBASICO.Turma.Columns.AnoLectivo, 0)))
                 For Each fa As DALDTOs.DTOFaltasAlunoDirectorTurma In listafaltasbyturma
                     listafalta.Add(New FaltasPorDisciplina With {.IdDisciplina = fa.IDDisciplina, .Disciplina = fa.Disciplina, .FaltasDisciplinares = fa.FaltaD,
                                                                      .FaltasInjustificadas = fa.FaltaI, .FaltasJustificadas = fa.FaltaJ, .FaltasMaterial = fa.FaltaM,
@@ -75,8 +75,8 @@ Namespace Consulta
 
             ' The school year for support and activities comes from IdTurma's class. Classes of
             ' other years found by the query above do not change it.
-            Dim objTurma As New Turma(IdTurma)
-            Dim objMatricula As New Matricula(pkMatricula)
+            Dim objTurma As New DALENSINOBASICO.Turma(IdTurma)
+            Dim objMatricula As New DALENSINOBASICO.Matricula(pkMatricula)
             Dim apoiosSvc As New EnsinoBasico.ApoiosService()
             ' Support rows keep the subject's IdDisciplina. Only the " (Apoio)" suffix and
             ' GrupoApoio set them apart from the regular row of the same subject.

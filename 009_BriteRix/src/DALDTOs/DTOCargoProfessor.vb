@@ -5,13 +5,13 @@ Namespace DALDTOs
     Public Class DTOCargoProfessor
 
         Public Property FK_Turma As Integer
-        Public Property Tipo_Cargo As Integer
-        Public Property Descricao As String
+        Public Property ID_Cargo As Integer
+        Public Property Descricao_Cargo As String
 
         Public Sub New(ByVal FK_Turma As Integer, ByVal Tipo_Cargo As Integer, ByVal Descricao As String)
             Me.FK_Turma = FK_Turma
-            Me.Tipo_Cargo = Tipo_Cargo
-            Me.Descricao = Descricao
+            Me.ID_Cargo = Tipo_Cargo
+            Me.Descricao_Cargo = Descricao
         End Sub
 
     End Class

@@ -187,11 +187,11 @@ Public Class FaltasProfissional
 
             ' Absences that cannot be justified are dropped before conversion and permission
             ' setup.
-            If Not FaltasHelper.IsFaltaJustificavel(f) Then Continue For
+            If Not InovarApp.FaltasHelper.IsFaltaJustificavel(f) Then Continue For
 
             Dim falta As AlunoFaltas = AlunoFaltas.FromDTOAlunoFaltas(f, False, "", "")
 
-            FaltasRegular.SetPermissoesEdicao(falta, podeEditar, isAdmin, isDT, podeTodosPeriodos, inicioPeriodoAtivo)
+            InovarApp.FaltasRegular.SetPermissoesEdicao(falta, podeEditar, isAdmin, isDT, podeTodosPeriodos, inicioPeriodoAtivo)
 
             ' Only absences left enabled by the permission rules are returned.
             If falta.IsEnabled Then  ret.Add(falta)
@@ -236,7 +236,7 @@ Public Class FaltasProfissional
             ' types.
             falta.AddTiposFaltaQueNaoExistam(tiposFaltaObrigatorios)
 
-            FaltasRegular.SetPermissoesEdicao(falta, podeEditar, isAdmin, isDT, podeTodosPeriodos, inicioPeriodoAtivo)
+            InovarApp.FaltasRegular.SetPermissoesEdicao(falta, podeEditar, isAdmin, isDT, podeTodosPeriodos, inicioPeriodoAtivo)
 
             ret.Add(falta)
         Next

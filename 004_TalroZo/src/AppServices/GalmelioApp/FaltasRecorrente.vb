@@ -86,7 +86,7 @@ Public Class FaltasRecorrente
             Dim f As AlunoFaltas = AlunoFaltas.FromDTOAlunoFaltas(item, False, "", "")
             ' Each row gets any of tiposFaltaObrigatorios it lacks.
             f.AddTiposFaltaQueNaoExistam(tiposFaltaObrigatorios)
-            FaltasRegular.SetPermissoesEdicao(f, podeEditar, isAdmin, isDirectorTurma, isSumarios, inicioPeriodoAtivo)
+            InovarApp.FaltasRegular.SetPermissoesEdicao(f, podeEditar, isAdmin, isDirectorTurma, isSumarios, inicioPeriodoAtivo)
             faltas.Add(f)
         Next
         Return ValidationResult(Of List(Of AlunoFaltas)).ValidResult(faltas)
@@ -121,9 +121,9 @@ Public Class FaltasRecorrente
         Dim lista As List(Of DALDTOs.DTOAlunoFaltas) = API.Recorrente.RecorrenteFaltasService.GetFaltas(idTurma, idMatricula, dataInicio, dataFim)
         For Each item In lista
             ' Absences that cannot be justified are skipped before conversion.
-            If Not FaltasHelper.IsFaltaJustificavel(item) Then Continue For
+            If Not InovarApp.FaltasHelper.IsFaltaJustificavel(item) Then Continue For
             Dim f As AlunoFaltas = AlunoFaltas.FromDTOAlunoFaltas(item, False, "", "")
-            FaltasRegular.SetPermissoesEdicao(f, podeEditar, isAdmin, isDirectorTurma, isSumarios, inicioPeriodoAtivo)
+            InovarApp.FaltasRegular.SetPermissoesEdicao(f, podeEditar, isAdmin, isDirectorTurma, isSumarios, inicioPeriodoAtivo)
             ' Rows left disabled by SetPermissoesEdicao are dropped, so the list holds only
             ' absences the user can act on.
             If f.IsEnabled Then faltas.Add(f)

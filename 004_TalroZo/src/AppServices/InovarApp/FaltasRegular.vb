@@ -138,7 +138,7 @@ Namespace AppServices.InovarApp
                 Return listFaltas
             End If
 
-            Dim idAlunos = If(idMatricula.HasValue, New List(Of Integer) From {TurmaService.GetIdAlunoRegularProfissional(aplicacao, idMatricula.Value)}, TurmaService.GetIdsAlunosRegularProfissional(idTurma, aplicacao))
+            Dim idAlunos = If(idMatricula.HasValue, New List(Of Integer) From {GLOBAL_.TurmaService.GetIdAlunoRegularProfissional(aplicacao, idMatricula.Value)}, GLOBAL_.TurmaService.GetIdsAlunosRegularProfissional(idTurma, aplicacao))
 
             'Faltas de Atividades Não Letivas
             If (atividades) Then
@@ -156,7 +156,7 @@ Namespace AppServices.InovarApp
 
             'retirar faltas de alunos que não são alunos do professor logado
             If listFaltas.Any() AndAlso apenasAlunosProf Then
-                Dim faltAlunosProf As List(Of DTOAlunosDaDisciplinaDoProfessor) = AlunosService.GetAlunosTurmaProfessor(aplicacao, idTurma, idProf, False)
+                Dim faltAlunosProf As List(Of DTOAlunosDaDisciplinaDoProfessor) = GalmelioApp.AlunosService.GetAlunosTurmaProfessor(aplicacao, idTurma, idProf, False)
                 Dim alunosProfSet = New HashSet(Of Integer)(faltAlunosProf.Select(Function(x) x.FK_Aluno).Distinct())
                 listFaltas.RemoveAll(Function(x) Not alunosProfSet.Contains(x.FK_Aluno))
             End If
@@ -255,7 +255,7 @@ Namespace AppServices.InovarApp
                     faltaPresenca.IsEnabled = False
                 End If
             Else
-                Dim allFaltasComoPresenca = faltasJaGravadas.Count(Function(x) x.IdTipoFalta = 6) = faltasJaGravadas.Count 'Presenças
+                Dim allFaltasComoPresenca = Enumerable.Count(faltasJaGravadas, Function(x) x.IdTipoFalta = 6) = faltasJaGravadas.Count 'Presenças
                 If (allFaltasComoPresenca) Then
                     falta.Faltas.ForEach(Sub(x) x.IsEnabled = False)
                 End If
