@@ -6,7 +6,7 @@ Imports MilaLia.Core.Extensions.Data
 ''' A student's non-teaching activities (ProfessorActividadesNaoLectiva) with the absences recorded in their summaries
 ''' (SumariosActividadesNaoLectivasFalta), counted by type.
 ''' </summary>
-Public Class AtividadesNaoLetivas
+Partial Public Class AtividadesNaoLetivas
 
     ''' <summary>One absence in an activity (or a support summary), with its type's letter and description.</summary>
     Public Class Falta
