@@ -4,7 +4,7 @@ Namespace EducacaoFormacaoAdultos
     ''' <summary>
     ''' The lesson summaries of the adult-education (EFA) classes.
     ''' </summary>
-    Public Class SumarioService
+    Partial Public Class SumarioService
 
         ''' <summary>
         ''' The EFA summary of the subject in the class on the day whose lesson starts at horaInicio (as a time of day), as a

@@ -22,6 +22,8 @@ Namespace EFAOrmModel
         Public Property Financiada As Boolean
         ''' <summary>The class's extra settings, as JSON by key.</summary>
         Public Property DadosExtra As String
+        ''' <summary>The class is closed (its records read-only), as DALEducacaoFormacaoAdultos.Turma keeps it.</summary>
+        Public Property Termo As Boolean
     End Class
 
     ''' <summary>A student's enrolment in an EFA class.</summary>
