@@ -37,4 +37,19 @@ Public Class HorTests
         Assert.False("600000000".IsIn(NIFs.AgrupamentoDeEscolasDeAlveviaONovo))
     End Sub
 
+    <Fact>
+    Public Sub AnEfaAbsenceWithinTheLessonIsWrittenAsHoursAndMinutes()
+        Dim r = EducacaoFormacaoAdultos.SumarioService.ValidaHoraAusencia("1:30", New TimeSpan(3, 0, 0))
+        Assert.True(r.IsValid)
+        Assert.Equal("01:30", r.ResultObject)
+        Assert.Equal("02:00", EducacaoFormacaoAdultos.SumarioService.ValidaHoraAusencia("2", New TimeSpan(3, 0, 0)).ResultObject)
+        Assert.Equal("", EducacaoFormacaoAdultos.SumarioService.ValidaHoraAusencia("  ", New TimeSpan(3, 0, 0)).ResultObject)
+    End Sub
+
+    <Fact>
+    Public Sub AnEfaAbsenceLongerThanTheLessonOrNotATimeIsRefused()
+        Assert.False(EducacaoFormacaoAdultos.SumarioService.ValidaHoraAusencia("03:30", New TimeSpan(3, 0, 0)).IsValid)
+        Assert.False(EducacaoFormacaoAdultos.SumarioService.ValidaHoraAusencia("uma hora", New TimeSpan(3, 0, 0)).IsValid)
+    End Sub
+
 End Class
