@@ -8,7 +8,7 @@ Namespace CriteriosDeAvaliacao
     ''' obsolete: "Usar os critérios em ORM"): the AnosCriteriosAvaliacaoSemestres setups of the
     ''' Identificacao database that CriteriosV2Factory stores.
     ''' </summary>
-    Public Class Service
+    Partial Public Class Service
 
         ''' <summary>
         ''' Every setup (year, discipline, group, type, module) of the curriculum for the school year,

@@ -7,7 +7,7 @@ Namespace DAL
     ''' its distribution by year, the offers of each class and their shifts, the teaching loads,
     ''' the absence limits and the training contract.
     ''' </summary>
-    Public Class CursoService
+    Partial Public Class CursoService
 
         Private Shared ReadOnly Property Cnn As String
             Get

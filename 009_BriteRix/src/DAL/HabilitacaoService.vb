@@ -8,7 +8,7 @@ Namespace DAL
 ''' grades) and computes subject grades, MCD and course averages. It has no fields, so nothing is
 ''' kept between calls.
 ''' </summary>
-Public Class HabilitacaoService
+Partial Public Class HabilitacaoService
 
     Public Function GetLivroFolhaTermos(ByVal IDAluno As Integer) As List(Of String)
 

@@ -2,7 +2,7 @@ Namespace DALDTOs
     ''' <summary>
     ''' A student of a class with his FCT placement: company, its monitor and the supervising teacher.
     ''' </summary>
-    Public Class DTOAlunosFCT
+    Partial Public Class DTOAlunosFCT
 
         Public Property PK_MatriculaAlunoFCT As Integer
         Public Property Processo As Integer

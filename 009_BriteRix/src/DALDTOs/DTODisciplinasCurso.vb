@@ -3,7 +3,7 @@ Namespace DALDTOs
     ''' One subject within a course's curriculum, with its fixed hours, its hours in years 1 and 2,
     ''' and its total. Hours are Double, so fractional values are kept.
     ''' </summary>
-    Public Class DTODisciplinasCurso
+    Partial Public Class DTODisciplinasCurso
         Private _IDMatrizCurricular As Integer
         Private _Fk_Disciplina As Integer
         Private _NomeExtenso As String

@@ -2,7 +2,7 @@ Namespace DALDTOs
 ''' <summary>
 ''' Absence values for one student line, kept as five separate Integers with no total stored.
 ''' </summary>
-Public Class DTOFaltasAlunoParaSumario
+Partial Public Class DTOFaltasAlunoParaSumario
 
     ''' <summary>
     ''' PK_LinhaMatriculaFalta, FK_LinhaMatricula and FK_Aluno are separate Integer keys taken in
