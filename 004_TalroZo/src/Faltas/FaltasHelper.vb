@@ -6,7 +6,7 @@ Namespace Faltas
     ''' What the absence screens of the summaries share: the extended deadline of a lesson and the
     ''' absence records as the screens' DTOs.
     ''' </summary>
-    Public Class FaltasHelper
+    Partial Public Class FaltasHelper
 
         ''' <summary>
         ''' Whether the lesson (the day of dataAula, from horaInicio to horaTermo) has a new limit for

@@ -195,6 +195,7 @@ Namespace DAL
                                                                    MyStrModDesignacao))
             Next
 
+            CompletaHorasEMotivo(Lista)
             Return Lista
         End Function
 

@@ -3,7 +3,7 @@ Namespace DALDTOs
 ''' One absence line with its subject and module data copied in as values. Nothing here looks
 ''' anything up, so names and codes reflect the source at construction time.
 ''' </summary>
-Public Class DTOFaltasAlunoDisciplinaDiscriminado
+Partial Public Class DTOFaltasAlunoDisciplinaDiscriminado
     Private _PK_Aluno As Integer
     Public Property PK_Aluno() As Integer
         Get
