@@ -2,7 +2,7 @@ Namespace DALDTOs
 ''' <summary>
 ''' There is no parameterless constructor, so every instance must supply all ten values below.
 ''' </summary>
-Public Class DTONotaAlineaSinteseAlunoDisciplina
+Partial Public Class DTONotaAlineaSinteseAlunoDisciplina
  
     Public Property PK_Disciplina As Integer
     Public Property FK_Alinea As Integer

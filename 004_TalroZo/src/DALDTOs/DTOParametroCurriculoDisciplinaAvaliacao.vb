@@ -1,7 +1,7 @@
 Imports MilaLia.Core.Shared
 
 Namespace DALDTOs
-Public Class DTOParametroCurriculoDisciplinaAvaliacao
+Partial Public Class DTOParametroCurriculoDisciplinaAvaliacao
 
     Public Property PK_LinhaMatriculaNota As Integer
     Public Property Area As String

@@ -11,7 +11,7 @@ Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.SubSonicHelper.ConnString
 
 Namespace EnsinoBasico
-Public Class FaltasServiceNovoLayout
+Partial Public Class FaltasServiceNovoLayout
 
     ''' <summary>
     ''' Set only when VerificaSeOAlunoPodeLevarAFaltar refuses an absence and never cleared, so it

@@ -22,7 +22,8 @@ Partial Public Class MatriculasNovoLayoutService
         Dim tabelaNotas As DataTable = DB.Select(Group(ProfessorSintesesAvaliacao.Fk_LinhaMatriculaNotaColumn, "Fk_LinhaMatriculaNota"), Group(AreaParametroCurriculoDisciplina.DescricaoAreaColumn, "DescricaoArea"),
                                                  Group(ProfessorSintesesAvaliacao.NotaDescricaoColumn, "Descricao"), Group(ProfessorSintesesAvaliacao.NotaColumn, "Valor"),
                                                  Group(ParametroCurriculoDisciplina.ParametroColumn, "Parametro"), Group(ParametroCurriculoDisciplina.Pk_ParametroCurriculoDisciplinaColumn, "Pk_ParametroCurriculoDisciplina"),
-                                                 Group(AreaParametroCurriculoDisciplina.Pk_AreaParametroCurriculoDisciplinaColumn, "PK_Area"), Group(ParametroCurriculoDisciplina.OrdemParametroColumn, "Ordem"), Group(AreaParametroCurriculoDisciplina.OrdemAreaColumn, "")).
+                                                 Group(AreaParametroCurriculoDisciplina.Pk_AreaParametroCurriculoDisciplinaColumn, "PK_Area"), Group(ParametroCurriculoDisciplina.OrdemParametroColumn, "Ordem"), Group(AreaParametroCurriculoDisciplina.OrdemAreaColumn, ""),
+                                                 Group(ParametroCurriculoDisciplina.Fk_MatrizCurricularColumn, "Fk_MatrizCurricular")).
             From(ProfessorSintesesAvaliacao.Schema).InnerJoin(ParametroCurriculoDisciplina.Pk_ParametroCurriculoDisciplinaColumn, ProfessorSintesesAvaliacao.Fk_ParametroCurriculoDisciplinaColumn).
             LeftOuterJoin(AreaParametroCurriculoDisciplina.Pk_AreaParametroCurriculoDisciplinaColumn, ParametroCurriculoDisciplina.Fk_AreaParametroCurriculoDisciplinaColumn).
             Where(ProfessorSintesesAvaliacao.Columns.Periodo).IsEqualTo(periodo).
@@ -42,6 +43,7 @@ Partial Public Class MatriculasNovoLayoutService
     ''' assessment (the description, else the value) and its area's domain mark; "--" reads as none.</summary>
     Private Shared Function ListaParametrosAvaliacao(pks As IEnumerable(Of Integer), tabelaNotas As DataTable, tabelaDominiosNotas As DataTable) As List(Of DTOParametroCurriculoDisciplinaAvaliacao)
         Dim listaRet As New List(Of DTOParametroCurriculoDisciplinaAvaliacao)
+        Dim matrizes As New Dictionary(Of Integer, InovarDal.DALENSINOBASICO.MatrizCurricular)
         For Each pk As Integer In pks.Distinct()
             Dim parametrosVistos As New HashSet(Of Integer)
             For Each row As DataRow In tabelaNotas.Select("Fk_LinhaMatriculaNota = " & pk)
@@ -55,8 +57,16 @@ Partial Public Class MatriculasNovoLayoutService
                 If dominio.Trim = "--" Then dominio = ""
                 If avaliacao.Trim = "--" Then avaliacao = ""
 
-                listaRet.Add(New DTOParametroCurriculoDisciplinaAvaliacao(pk, DataRows.Try(Of String)(row, "DescricaoArea", ""),
-                                                                          DataRows.Try(Of String)(row, "Parametro", ""), avaliacao, dominio))
+                Dim dto = New DTOParametroCurriculoDisciplinaAvaliacao(pk, DataRows.Try(Of String)(row, "DescricaoArea", ""),
+                                                                       DataRows.Try(Of String)(row, "Parametro", ""), avaliacao, dominio)
+                ' The parameter's subject and option group, from its matrix (where the query read it).
+                Dim idMatriz = If(row.Table.Columns.Contains("Fk_MatrizCurricular"), DataRows.Try(row, "Fk_MatrizCurricular", 0), 0)
+                If idMatriz <> 0 Then
+                    If Not matrizes.ContainsKey(idMatriz) Then matrizes(idMatriz) = New InovarDal.DALENSINOBASICO.MatrizCurricular(idMatriz)
+                    dto.Fk_Disciplina = matrizes(idMatriz).Fk_Disciplina
+                    dto.Fk_GrupoOpcaoDisciplinar = matrizes(idMatriz).Fk_GrupoOpcaoDisciplinar
+                End If
+                listaRet.Add(dto)
             Next
         Next
         Return listaRet

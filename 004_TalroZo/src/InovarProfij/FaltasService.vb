@@ -14,7 +14,7 @@ Namespace InovarProfij
 ''' Absence queries and updates for module-based courses, with subject-based versions of some. Raw
 ''' SQL parts use named parameters against the Basico connection.
 ''' </summary>
-Public Class FaltasService
+Partial Public Class FaltasService
 
     ''' <summary>
     ''' Counts a student's absences by type for each enrolment, subject and group option between two

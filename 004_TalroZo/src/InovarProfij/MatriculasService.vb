@@ -8,7 +8,7 @@ Namespace InovarProfij
     ''' The vocational enrolments' module lines (LinhaMatriculaModulo): their situation and curricular
     ''' matrix.
     ''' </summary>
-    Public Class MatriculasService
+    Partial Public Class MatriculasService
 
         ''' <summary>
         ''' The situation of each module line of the given enrolments and modules (IdDisciplina is the
