@@ -8,7 +8,7 @@ Imports MilaLia.Core.Extensions.Statistical
 Imports SubSonic
 
 
-Public Class MapaGestaoTurmaProfissional
+Partial Public Class MapaGestaoTurmaProfissional
 
     Private Shared cnnProfissional As String = DataService.GetInstance("SubSonicProvider").DefaultConnectionString
     Shared NotasInvalidas As String() = New String() {"", " ", "0"}
@@ -429,7 +429,7 @@ Public Class MapaGestaoTurmaProfissional
 
     End Class
 
-    Public Class Modulo
+    Partial Public Class Modulo
         Property Modulo As String
         Property Notas As List(Of Nota)
 

@@ -11,7 +11,7 @@ Namespace DAL
 ''' Reports and records for FCT and PAP: attendance totals, supervisor hours, summary sheets, grade
 ''' sheets, the PAP schedule and student dossier entries.
 ''' </summary>
-Public Class FCTService
+Partial Public Class FCTService
     Public Sub New()
 
     End Sub
