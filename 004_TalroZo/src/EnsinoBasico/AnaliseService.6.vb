@@ -1,6 +1,7 @@
 Imports InovarDal
 Imports MilaLia.Avaliacoes.Model.Avaliacoes
 Imports MilaLia.Core.Extensions
+Imports MilaLia.Core.Extensions.Collections
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_
 Imports SisoDb

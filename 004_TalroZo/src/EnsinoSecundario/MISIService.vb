@@ -10,6 +10,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
 Imports DAL = InovarRecorrenteDAL.DAL
+Imports Curso = InovarDal.DALENSINOBASICO.Curso
 
 Namespace EnsinoSecundario
 Public Class MISIService

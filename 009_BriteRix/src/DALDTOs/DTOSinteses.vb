@@ -3,7 +3,7 @@ Namespace DALDTOs
 ''' A teacher's end-of-term summary for one matricula in one class, subject and period.
 ''' PK_ProfessorSintese identifies the summary itself, and the FK_ fields point to its context.
 ''' </summary>
-Public Class DTOSinteses
+Partial Public Class DTOSinteses
 
     Private _PK_ProfessorSintese As Integer
     Public Property PK_ProfessorSintese() As Integer

@@ -2,7 +2,7 @@ Namespace EnsinoBasico.Impressao
     ''' <summary>
     ''' What the mark sheets and minutes share: the dates of a term (or semester) and times in words.
     ''' </summary>
-    Public Class Helper
+    Partial Public Class Helper
 
         ''' <summary>
         ''' The dates of term periodo for a sheet of the class. A class organised in semesters takes its main period
