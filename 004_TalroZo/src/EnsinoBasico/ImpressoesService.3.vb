@@ -87,7 +87,7 @@ Partial Public Class ImpressoesService
         Dim ultimoMomento = Semestres.MomentosAvaliacaoHelper.GetLastMomento(pkTurma)
         Dim oMomentosHelper = Semestres.ImpressoesPautasAvaliacaoHelper.InitPorMatriculasEDisciplinas(pkTurma, lDisciplinas.ToList(), pksMatricula.ToList(), ultimoMomento.Id, anoLectivo, Nothing)
         Dim periodos = New AnoLectivoService().DaDatasPeriodoAnoLectivo(3, anoLectivo, False)
-        Dim configuracao = New Configuracao(Configuracao.Columns.Fk_Escola, 1)
+        Dim configuracao As Configuracao = New Configuracao(Configuracao.Columns.Fk_Escola, 1)
         Dim hashSituacoes = UtilService.HashSituacao(dtMatriculas.Distinct("IDSituacao"))
         Dim hashNomeAlunoFormat = GLOBAL_.AlunoService.GetNomeAlunoFormatado(hahsAluno.ToDictionary(Function(k) k.Key, Function(v) v.Value.Nome), formatoNome)
 

@@ -348,7 +348,7 @@ Namespace EnsinoBasico
                     ' "abbreviation (dd/mm/yyyy)". An unknown situation gives an empty
                     ' abbreviation.
                     If Not util.GetSituacoesMatriculado().Contains(situacaoMatr) Then
-                        suObservacao.Add(dictOrdemSituacoes.Try(Of Integer, SituacaoMatricula)(situacaoMatr, (New SituacaoMatricula())).Abreviatura & " (" & infoAluno(8) & ")")
+                        suObservacao.Add(dictOrdemSituacoes.Try(situacaoMatr, (New SituacaoMatricula())).Abreviatura & " (" & infoAluno(8) & ")")
                     End If
 
                     Dim observacoesString = String.Join(" - ", suObservacao)

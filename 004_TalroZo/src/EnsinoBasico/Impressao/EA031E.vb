@@ -29,7 +29,7 @@ Namespace EnsinoBasico.Impressao
                     .And(RegistoProvasEquivFreq.Columns.Inscrito).IsEqualTo(True) _
                     .ExecuteDataSet().Tables(0)
 
-            Dim dsAlunosUnicos As DataTable = tDados.Distinct(InscricaoProvasEquivFreq.Columns.Fk_Aluno)
+            Dim dsAlunosUnicos As List(Of Integer) = tDados.Distinct(InscricaoProvasEquivFreq.Columns.Fk_Aluno)
 
             Dim dDadosAluno As Dictionary(Of Integer, IdentAluno) = UtilService.DaIdentAlunos(dsAlunosUnicos)
 

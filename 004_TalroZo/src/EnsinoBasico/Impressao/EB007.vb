@@ -210,7 +210,7 @@ Public Class EB007
             reportBook.AddPage(rpt01)
             ' The last flag records whether the shown guardian is of type EncarregadoEducacao, for
             ' the access log.
-            alunosAfectados.Add(New IdsAlunoMatricula(identAluno.Pk_IdentAluno, matriculaAtual.Pk_Matricula, dadosEE.PK_EncarregadoEducacao, dadosEE.Tipo = TipoEncEducacao.EncarregadoEducacao))
+            alunosAfectados.Add(New IdsAlunoMatricula(identAluno.Pk_IdentAluno, matriculaAtual.Pk_Matricula, dadosEE.PK_EncarregadoEducacao, dadosEE.Tipo = TipoEncarregadoEducacao.EncarregadoEducacao))
         Next
 
         Dim result As New AlunosReportResult

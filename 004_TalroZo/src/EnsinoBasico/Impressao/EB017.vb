@@ -196,10 +196,10 @@ Namespace EnsinoBasico.Impressao
                 .MudarDeEscola = data.MudancaEscola,
                 .LEI = dadosMat("LEI"),
                 .LEII = dadosMat("LEII"),
-                .OitavoAno = mat.Fk_Nivel = NivelEnsino.OITAVOCURSONOCTURNO,
+                .OitavoAno = mat.Fk_Nivel = EnumAnosEscolares.oitavoAno,
                 .OpoCidAno = anosDaTurma(NivelEnsino.Oportunidade) OrElse anosDaTurma(NivelEnsino.Cidadania),
-                .QuartoAno = mat.Fk_Nivel = NivelEnsino.OITAVOCURSO,
-                .SextoAno = mat.Fk_Nivel = NivelEnsino.DECIMOCURSO,
+                .QuartoAno = mat.Fk_Nivel = EnumAnosEscolares.quartoAno,
+                .SextoAno = mat.Fk_Nivel = EnumAnosEscolares.sextoAno,
                 .CodigoPostal4 = dtsCodigoPostal.Codigo,
                 .CodigoPostal3 = dtsCodigoPostal.CP3,
                 .Vocacional = anosDaTurma(NivelEnsino.Vocacional),
@@ -224,7 +224,7 @@ Namespace EnsinoBasico.Impressao
 
                 With formula
                     ' AEC is shown only when QuartoAno is set, which means Fk_Nivel equals
-                    ' OITAVOCURSO.
+                    ' the 4th year (key 8), as EA017 reads it.
                     .SuprimeAEC = Not .QuartoAno
                     .EnsinoArticulado = New Relatorios.Alunos.SubEnsinoArticulado.Formula
                 End With
@@ -241,8 +241,8 @@ Namespace EnsinoBasico.Impressao
                     Dim nome = NomeAnoEscolarService.GetNomeAnoAbreviadoTurma(ano)
                     formula.AnoSeguinte = nome
                     ' This overrides the AEC rule set above, so the AEC part is always hidden when
-                    ' the next year is NOVENOCURSO.
-                    If ano = NivelEnsino.NOVENOCURSO Then formula.SuprimeAEC = True
+                    ' the next year is the 5th (key 9), the first without AEC.
+                    If ano = EnumAnosEscolares.quintoAno Then formula.SuprimeAEC = True
                 End If
 
                 ' The second argument is true only when exporting to Excel.

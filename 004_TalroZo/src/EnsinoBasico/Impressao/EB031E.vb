@@ -16,7 +16,7 @@ Namespace EnsinoBasico.Impressao
         ''' callers must check the key. Subject columns are numbered 1..N in the iteration order of
         ''' dDisciplinas.
         ''' </summary>
-        Public Function Listar(ByVal dDisciplinas As Dictionary(Of Integer, DTODisciplinaProvaEquiv), ByVal PK_Turmas As IEnumerable(Of Integer), ByVal FK_NivelEnsino As TalroZo.GLOBAL_.NivelEnsino, ByVal Fase As Integer, ByVal AnoLectivo As Integer, FK_Escola As Integer, formatoNome As TalroZo.GLOBAL_.FormatoNomeAluno) As Dictionary(Of Integer, DataTable)
+        Public Function Listar(ByVal dDisciplinas As Dictionary(Of Integer, DTODisciplinaProvaEquiv), ByVal PK_Turmas As IEnumerable(Of Integer), ByVal FK_NivelEnsino As TalroZo.GLOBAL_.NivelEnsino, ByVal Fase As Integer, ByVal AnoLectivo As Integer, FK_Escola As Integer, formatoNome As TalroZo.FormatoNomeAluno) As Dictionary(Of Integer, DataTable)
             ' DISTINCT is needed because the join gives one row per exam record, and a student
             ' registered in several subjects for this phase would otherwise repeat. Only students
             ' with at least one registered record in this phase are listed.

@@ -268,8 +268,8 @@ Public Class EB067_Report
             Dim dict = service.VerificaAnoTurmaPelaTurma(idTurma)
             ' Pre-school or first cycle selects the alternative layout in GetReport.
             Dim eNivelEnsinoBasicoPre_Pri = (
-                  dict(MilaLia.Core.NivelEnsino.Pre) OrElse
-                  dict(MilaLia.Core.NivelEnsino.PriCiclo)
+                  dict(EnsinoBasico.NivelEnsino.Pre) OrElse
+                  dict(EnsinoBasico.NivelEnsino.PriCiclo)
                   )
             Return New DadosTurma() With {
                 .Ensino = nivelEnsino.Designacao,

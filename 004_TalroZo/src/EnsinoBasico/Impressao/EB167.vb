@@ -5,6 +5,7 @@ Imports MilaLia.Core.Extensions.Data
 Imports TalroZo.EnsinoBasico.Vocacional
 Imports TalroZo.EnsinoBasico.Vocacional.DTO
 Imports TalroZo.GLOBAL_
+Imports LinhaMatricula = InovarDal.DALENSINOBASICO.LinhaMatricula
 
 
 Namespace EnsinoBasico.Impressao
