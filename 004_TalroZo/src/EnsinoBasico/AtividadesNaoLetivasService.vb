@@ -4,7 +4,7 @@ Namespace EnsinoBasico
     ''' <summary>
     ''' The non-teaching activities (cargos) given to teachers.
     ''' </summary>
-    Public Class AtividadesNaoLetivasService
+    Partial Public Class AtividadesNaoLetivasService
 
         ''' <summary>
         ''' The activity that a teacher's activity assignment (PK_ProfessorActividadeNaoLectiva)
