@@ -113,7 +113,7 @@ Namespace EnsinoBasico.Impressao
             If concluiuNivelEnsino Then
                 estado = "concluiu"
             Else
-                Dim ano As AnoLectivo = New TurmaService().Get_AnoLectivo(pkTurma)
+                Dim ano As InovarDal.DALIDENT.AnoLectivo = New TurmaService().Get_AnoLectivo(pkTurma)
                 ' A class from an earlier school year than anoLetivo means attendance is in the
                 ' past.
                 If ano.Ano < anoLetivo Then
