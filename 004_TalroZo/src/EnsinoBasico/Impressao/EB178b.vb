@@ -1,4 +1,5 @@
 Imports MilaLia.Reporting
+Imports MilaLia.Core.Shared
 Imports TalroZo.EnsinoBasico.Vocacional
 Imports Relatorios.Alunos
 
