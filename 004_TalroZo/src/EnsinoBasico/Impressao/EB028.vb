@@ -29,7 +29,7 @@ Public Class EB028
         Dim result As New DataTable
         Dim sDisciplinas As String = ""
         Dim Matricula As New DALENSINOBASICO.Matricula(pkMatricula)
-        Dim TurmaService As New TalroZo.TurmaServiceNovoLayout
+        Dim TurmaService As New TalroZo.EnsinoBasico.TurmaServiceNovoLayout
         Dim tipoAno = TurmaService.VerificaAnoTurmaPelaTurma(Matricula.Fk_Turma)
         Dim isPre = tipoAno(NivelEnsino.Pre)
 
@@ -50,7 +50,7 @@ Public Class EB028
         ' CEF and vocational courses span two years, so the other year's class and enrolment are
         ' queried too. First() is the class and Last() the enrolment.
         If tipoAno(NivelEnsino.CEF) OrElse tipoAno(NivelEnsino.Vocacional) Then
-            Dim outraMatricula = New TalroZo.TurmaService().Get_TurmaAndMatriculaDoutroAnoDoCursoCEFOuVOC(pkMatricula)
+            Dim outraMatricula = New TalroZo.EnsinoBasico.TurmaService().Get_TurmaAndMatriculaDoutroAnoDoCursoCEFOuVOC(pkMatricula)
             lFkTurma.Add(outraMatricula.First())
             lFkMatricula.Add(outraMatricula.Last())
         End If
@@ -163,7 +163,7 @@ Public Class EB028
         End If
 
         Dim lstDisciplinas = faltas.Distinct(Of String)("Disciplina")
-        lstDisciplinas.AddRange(lDisciplinas.[Select](Function(x) x.aydh).Distinct)
+        lstDisciplinas.AddRange(lDisciplinas.[Select](Function(x) x.Disciplina).Distinct)
         For Each sDisciplina In lstDisciplinas.Distinct()
             ' The name is escaped because it is embedded in a DataTable.Select filter, where a
             ' quote would break the expression.
@@ -186,12 +186,12 @@ Public Class EB028
                 _FaltasCarregadas(tipoFalta.Letra) = tipoFalta.Descricao
                 Datas.Add(dataFalta.To_ddmmyyyy_ZeroPadded & "[" & tipoFalta.Letra & "]")
             Next
-            Dim listaFaltasSecundario = lDisciplinas.FindAll(Function(x) x.aydh = sDisciplina)
+            Dim listaFaltasSecundario = lDisciplinas.FindAll(Function(x) x.Disciplina = sDisciplina)
             For Each Disciplina In listaFaltasSecundario
                 ' Only types in pkTipoFaltasInc add to the total, but every entry of ListaFaltas
                 ' is added to the dates and the legend.
-                nIJ = nIJ + Disciplina.ListaFaltas.Count(Function(x) pkTipoFaltasInc.Contains(x.IdTipo))
-                nIN = nIN + Disciplina.ListaFaltas.Count(Function(x) {1, 3}.Contains(x.IdTipo))
+                nIJ = nIJ + Disciplina.ListaFaltas.Where(Function(x) pkTipoFaltasInc.Contains(x.IdTipo)).Count()
+                nIN = nIN + Disciplina.ListaFaltas.Where(Function(x) {1, 3}.Contains(x.IdTipo)).Count()
                 For Each dFalta In Disciplina.ListaFaltas
                     _FaltasCarregadas(dFalta.Letra) = dFalta.Descricao
                     Datas.Add(dFalta.Data.To_ddmmyyyy_ZeroPadded & "[" & dFalta.Letra & "]")
@@ -235,7 +235,7 @@ Public Class EB028
         '= Itera as matrizes faltas de apoio (Não foi feito iterando matrizes, já que
         For Each faltaApoio In lFaltasApoios
             Dim nIJ = faltaApoio.Faltas.Count
-            Dim nIN = faltaApoio.Faltas.Count(Function(x) {1, 3}.Contains(x.IDTipoFalta))
+            Dim nIN = faltaApoio.Faltas.Where(Function(x) {1, 3}.Contains(x.IDTipoFalta)).Count()
             Dim Datas As New List(Of String)
             ' The "Apoio " prefix keeps support rows apart from the class subject row with the
             ' same name.
