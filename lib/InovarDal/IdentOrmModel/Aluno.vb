@@ -118,6 +118,14 @@ Namespace IdentOrmModel
                 Return IdLinhaMatricula
             End Get
         End Property
+
+        ''' <summary>The parameter as a code (an exam's code, as the basic-education exam sheets keep it there); 0 when it is no number.</summary>
+        Public ReadOnly Property Codigo As Integer
+            Get
+                Dim n As Integer
+                Return If(Integer.TryParse(If(Parametro, "").Trim(), n), n, 0)
+            End Get
+        End Property
     End Class
 
     ''' <summary>An e-mail sent about a recovery exam.</summary>

@@ -1,7 +1,7 @@
 Imports TalroZo.DALDTOs.ProvasEquivFreq
 
 Namespace DALDTOs.ProvasEquivFreq
-Public Class DTORegistoProvaDisciplinaAluno
+Partial Public Class DTORegistoProvaDisciplinaAluno
     Public Property FK_InscricaoProvasEquivFreq As Int32
     Public Property FK_Disciplina As Int32
     Public Property FK_NivelEnsino As Int32

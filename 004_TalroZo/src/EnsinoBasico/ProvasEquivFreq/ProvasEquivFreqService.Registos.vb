@@ -45,6 +45,7 @@ Namespace EnsinoBasico.ProvasEquivFreq
                     If Not nomes.ContainsKey(idDisciplina) Then nomes(idDisciplina) = If(idDisciplina > 0, New InovarDal.DALENSINOBASICO.Disciplina(idDisciplina).NomeExtenso, "")
                     reg = New DTORegistoProvaDisciplinaAluno(r.Try("PK_InscricaoProvasEquivFreq", 0), idDisciplina, r.Try("FK_NivelEnsino", 0), idAluno,
                                                              r.Try("FK_Escola", 0), r.Try("AnoLectivo", 0), codigo, nomes(idDisciplina), False)
+                    reg.TurmaAberta = r.Try("FK_Turma", 0) > 0
                     res(idAluno).Add(reg)
                 End If
                 Dim fase = r.Try("Fase", 0)
