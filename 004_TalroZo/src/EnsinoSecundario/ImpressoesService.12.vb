@@ -429,7 +429,7 @@ Partial Public Class ImpressoesService
                                             notaCFporValores = "--"
                                         Case 2:
                                             Dim d As Double = If(IsNumeric(MEDIA_INTEIRO), UTILS.CDouble(MEDIA_INTEIRO), 0)
-                                            Dim soEstaNoAno As Integer = New AlunosService().DaListaAnosQueDisciplinaSoEstaNoCurso(T.Fk_Turno, DT.PK_Disciplina)
+                                            Dim soEstaNoAno As Integer = New SecundarioService().DaListaAnosQueDisciplinaSoEstaNoCurso(T.Pk_Turma, DT.PK_Disciplina)
                                             ConceitoInterno = "NP"
                                             If soEstaNoAno > 0 Then
                                                 If (soEstaNoAno = 2) Then

@@ -6,7 +6,7 @@ Namespace EnsinoSecundario
     ''' Rules of the secondary courses (years 14, 15 and 16: 10º, 11º and 12º) that enrolment, qualifications and
     ''' the final marks rest on.
     ''' </summary>
-    Public Class SecundarioService
+    Partial Public Class SecundarioService
 
         Public Shared ReadOnly AnosSecundario As Integer() = {14, 15, 16}
 
