@@ -110,9 +110,11 @@ Namespace EnsinoBasico
         End Function
 
         ''' <summary>
-        ''' The student's exam in the subject and school year, in the call asked (1 or 2): its level, its percentage
-        ''' ("57%") and whether the level is positive (3 or more). Empty texts when there is no exam.
+        ''' The student's exam record in the subject and school year (M_RegistoExames) in the form its callers pass on to
+        ''' GetScoreByCallsAndDiscipline and GetFinalScoreBy*: the first call's mark, the second call's mark (as recorded,
+        ''' "" when none) and whether the student sat it as an external one. Empty marks and False with no record.
         ''' </summary>
+        ''' <remarks>The fourth argument (1 from most callers, the school from EB079) does not narrow the read: there is one record per student, subject and year.</remarks>
         Public Shared Function GetScores(pkAluno As Integer, pkDisciplina As Integer, anoLectivo As Integer, fase As Integer) As Tuple(Of String, String, Boolean)
             Dim registo = DALENSINOBASICO.DB.Select().From(DALENSINOBASICO.RegistoExame.Schema) _
                           .Where(DALENSINOBASICO.RegistoExame.Columns.Fk_Aluno).IsEqualTo(pkAluno) _
@@ -120,11 +122,9 @@ Namespace EnsinoBasico
                           .And(DALENSINOBASICO.RegistoExame.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
                           .ExecuteSingle(Of DALENSINOBASICO.RegistoExame)()
             If registo Is Nothing Then Return Tuple.Create("", "", False)
-            Dim temNota = If(fase = 2, registo.NotaExame2FaseHasValue, registo.NotaExame1FaseHasValue)
-            If Not temNota Then Return Tuple.Create("", "", False)
-            Dim percentagem = If(fase = 2, registo.NotaExame2Fase, registo.NotaExame1Fase)
-            Dim nivel = NivelDaPercentagem(percentagem)
-            Return Tuple.Create(nivel.ToString(), percentagem & "%", nivel >= 3)
+            Dim nota1 = If(registo.NotaExame1FaseHasValue, registo.NotaExame1Fase.ToString(), "")
+            Dim nota2 = If(registo.NotaExame2FaseHasValue, registo.NotaExame2Fase.ToString(), "")
+            Return Tuple.Create(nota1, nota2, registo.AlunoExterno)
         End Function
 
         ''' <summary>
@@ -153,7 +153,7 @@ Namespace EnsinoBasico
 
         Private Shared Function Percentagem(nota As String) As Double
             Dim v As Double
-            If String.IsNullOrWhiteSpace(nota) OrElse Not Double.TryParse(nota.Trim().Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v) Then Return -1
+            If String.IsNullOrWhiteSpace(nota) OrElse Not Double.TryParse(nota.Trim().TrimEnd("%"c).Trim().Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v) Then Return -1
             Return v
         End Function
 

@@ -133,7 +133,7 @@ Namespace EnsinoBasico
                 Dim pkAlinea3P = dr.Try("Fk_Alinea3Periodo", 0)
 
                 ' The school year comes from the row and becomes 0 when it is null. The tuple is
-                ' read as grade, description and positive flag, in that order.
+                ' read as the exam's first-call mark, second-call mark and external flag, in that order.
                 Dim t = examesServ.GetScores(pkAluno, pkDisciplina, dr.Try("AnoLectivo", 0), 1)
 
                 Dim _pfexterno = t.Item1
