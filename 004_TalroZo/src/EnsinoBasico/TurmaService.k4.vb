@@ -1,17 +1,12 @@
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
-Imports TalroZo.DALDTOs
 
 Namespace EnsinoBasico
     Partial Public Class TurmaService
 
-        ''' <summary>How many students of each class pass its year by their secondary record, by class.</summary>
+        ''' <summary>How many students of each class pass its year by their secondary record, by class (the classes given as records).</summary>
         Public Function DaNumeroAlunosTransitantesPelaHabilitacaoEmTurmas(turmas As IEnumerable(Of Turma)) As Dictionary(Of Integer, Integer)
-            Dim res As New Dictionary(Of Integer, Integer)
-            For Each t In turmas
-                res(t.Pk_Turma) = DaMatriculasTransitantesPelaHabilitacaoDaTurma(t.Pk_Turma).Select(Function(x) x.Item2).Distinct().Count()
-            Next
-            Return res
+            Return DaNumeroAlunosTransitantesPelaHabilitacaoEmTurmas(turmas.Select(Function(t) t.Pk_Turma))
         End Function
 
     End Class
