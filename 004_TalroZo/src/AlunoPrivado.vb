@@ -60,7 +60,7 @@ Partial Public Module AlunoPrivado
         Dim ListaModalidadeCurso As XElement = Nothing
         ' The course modality element comes first in InformacaoEscolar, before the enrolment
         ' count.
-        ListaModalidadeCurso = TalroZo.Aluno.RegularDecLei357(IDModalidade)
+        ListaModalidadeCurso = TalroZo.AlunosMISI.RegularDecLei357(IDModalidade)
 
 
         ' Embedded Nothing values add no content. So InternatoPME is left out, and

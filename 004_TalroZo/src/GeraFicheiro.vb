@@ -44,7 +44,7 @@ Public Module GeraFicheiro
         ListaErrosComXml = New List(Of String)
 
         Dim Escola As XElement = EscolaBasico.Extracao(DateTime.Now.Date, NomeResp, EmailResp, TelefResp, FaxResp, Software)
-        Dim Alunos As List(Of XElement) = Aluno.DadosAlunos(IDEscola, AnoLectivoInteiro, Momento, DataInicioAnoLectivo, DataFimAnoLectivo, DataMaxima, ListaAlunosBasico, ListaAlunosSecundario, ListaAlunosEFA, ListaAlunosProfissional, ListaAlunosRecorrente, ListaClassificacoesBasico, ListaClassificacoesSecundario, ListaClassificacoesProfissional, ListaClassificacoesRecorrente, ListaDisciplinasAlunosEFA, ListaFaltasBasico, ListaFaltasSecundario, ListaFaltasProfissional, ListaFaltasRecorrente, ListaDeTurmasNormalMisi, ListaDeTurmasProfMisi, ListaAlunosDecLei357, ListaDeTurmasRecoMISi)
+        Dim Alunos As List(Of XElement) = AlunosMISI.DadosAlunos(IDEscola, AnoLectivoInteiro, Momento, DataInicioAnoLectivo, DataFimAnoLectivo, DataMaxima, ListaAlunosBasico, ListaAlunosSecundario, ListaAlunosEFA, ListaAlunosProfissional, ListaAlunosRecorrente, ListaClassificacoesBasico, ListaClassificacoesSecundario, ListaClassificacoesProfissional, ListaClassificacoesRecorrente, ListaDisciplinasAlunosEFA, ListaFaltasBasico, ListaFaltasSecundario, ListaFaltasProfissional, ListaFaltasRecorrente, ListaDeTurmasNormalMisi, ListaDeTurmasProfMisi, ListaAlunosDecLei357, ListaDeTurmasRecoMISi)
         ' Both a Nothing list and an empty list give the same code 3 message.
         If Alunos Is Nothing Then
             Mensagens.Add("Não existem Alunos para exportar")
@@ -140,7 +140,7 @@ Public Module GeraFicheiro
         ListaErros = New List(Of String)
         ListaErrosComXml = New List(Of String)
         Dim Escola As XElement = EscolaBasico.Extracao(DateTime.Now.Date, NomeResp, EmailResp, TelefResp, FaxResp, Software)
-        Dim Alunos As List(Of XElement) = Aluno.DadosAlunos_0M(IDEscola, AnoLectivoInteiro, Momento, DataInicioAnoLectivo, DataFimAnoLectivo, DataMaxima, ListaAlunosBasico, ListaAlunosSecundario, ListaAlunosProfissional, ListaAlunosRecorrente, ListaAlunosEFA, ListaAlunosDecLei357)
+        Dim Alunos As List(Of XElement) = AlunosMISI.DadosAlunos_0M(IDEscola, AnoLectivoInteiro, Momento, DataInicioAnoLectivo, DataFimAnoLectivo, DataMaxima, ListaAlunosBasico, ListaAlunosSecundario, ListaAlunosProfissional, ListaAlunosRecorrente, ListaAlunosEFA, ListaAlunosDecLei357)
         If Alunos Is Nothing Then
             Mensagens.Add("Não existem Alunos para exportar")
             result.Add(3, Mensagens)
