@@ -1,10 +1,10 @@
 Namespace API.SIGEWeb
     ''' <summary>
-    ''' The students' side of the SIGE user export (Utilizadores holds the staff's). Only the nested
-    ''' model is here: the builders that ExportToSigeService calls (GetUtilizadores_Alunos,
-    ''' GetUtilizadores_AlunosDaTurma) are not written yet.
+    ''' The students' side of the SIGE user export (Utilizadores holds the staff's). The builders that
+    ''' ExportToSigeService calls (GetUtilizadores_Alunos, GetUtilizadores_AlunosDaTurma) are in
+    ''' UtilizadoresAlunos.Builders.vb.
     ''' </summary>
-    Public Class UtilizadoresAlunos
+    Partial Public Class UtilizadoresAlunos
 
         ''' <summary>
         ''' A student's situation in the class, sent as objUtilizador.SituacaoAluno. No code here fills
