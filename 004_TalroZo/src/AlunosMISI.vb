@@ -7,7 +7,7 @@ Imports TalroZo.DALDTOs
 ''' Pai_Privado) from DTODadosAlunoMISI's fields; the school part holds the student's class (the class a
 ''' grouped class is exported under, as TurmasMISI.DadosTurmas writes only that one) and, outside moment
 ''' zero, the grades and absences of the enrolment (the dictionaries are keyed by IDMatricula, as
-''' ExportacaoMISIService builds them). Rests on GeraFicheiro's calls and the DTOs; the identity number
+''' ExportacaoMISIService builds them); a Dec.-Lei 357 student's school part is AlunoPrivado's. Rests on GeraFicheiro's calls and the DTOs; the identity number
 ''' is written in BI Tipo, as GeraFicheiro.ConstruirErros reads it back. The callers name it Aluno; it is named
 ''' after its neighbour TurmasMISI, as a root-level Aluno would hide the Aluno classes other files import.
 ''' </summary>
@@ -21,12 +21,12 @@ Public Module AlunosMISI
                          ListaDeTurmasNormalMisi As Dictionary(Of Integer, List(Of String)), ListaDeTurmasProfMisi As Dictionary(Of Integer, List(Of String)),
                          ListaAlunosDecLei357 As List(Of DTODadosAlunoMISI), ListaDeTurmasRecoMISi As Dictionary(Of Integer, List(Of String))) As List(Of XElement)
         Dim L As New List(Of XElement)
-        L.AddRange(Alunos(ListaAlunosBasico, ListaClassificacoesBasico, ListaFaltasBasico, Nothing, ListaDeTurmasNormalMisi, False))
-        L.AddRange(Alunos(ListaAlunosSecundario, ListaClassificacoesSecundario, ListaFaltasSecundario, Nothing, ListaDeTurmasNormalMisi, False))
-        L.AddRange(Alunos(ListaAlunosEFA, Nothing, Nothing, ListaDisciplinasAlunosEFA, Nothing, False))
-        L.AddRange(Alunos(ListaAlunosProfissional, ListaClassificacoesProfissional, ListaFaltasProfissional, Nothing, ListaDeTurmasProfMisi, False))
-        L.AddRange(Alunos(ListaAlunosRecorrente, ListaClassificacoesRecorrente, ListaFaltasRecorrente, Nothing, ListaDeTurmasRecoMISi, False))
-        L.AddRange(Alunos(ListaAlunosDecLei357, Nothing, Nothing, Nothing, Nothing, True))
+        L.AddRange(Alunos(ListaAlunosBasico, ListaClassificacoesBasico, ListaFaltasBasico, Nothing, ListaDeTurmasNormalMisi, False, Momento, AnoLectivo, DataMaxima))
+        L.AddRange(Alunos(ListaAlunosSecundario, ListaClassificacoesSecundario, ListaFaltasSecundario, Nothing, ListaDeTurmasNormalMisi, False, Momento, AnoLectivo, DataMaxima))
+        L.AddRange(Alunos(ListaAlunosEFA, Nothing, Nothing, ListaDisciplinasAlunosEFA, Nothing, False, Momento, AnoLectivo, DataMaxima))
+        L.AddRange(Alunos(ListaAlunosProfissional, ListaClassificacoesProfissional, ListaFaltasProfissional, Nothing, ListaDeTurmasProfMisi, False, Momento, AnoLectivo, DataMaxima))
+        L.AddRange(Alunos(ListaAlunosRecorrente, ListaClassificacoesRecorrente, ListaFaltasRecorrente, Nothing, ListaDeTurmasRecoMISi, False, Momento, AnoLectivo, DataMaxima))
+        L.AddRange(Alunos(ListaAlunosDecLei357, Nothing, Nothing, Nothing, Nothing, True, Momento, AnoLectivo, DataMaxima))
         Return L
     End Function
 
@@ -38,21 +38,23 @@ Public Module AlunosMISI
                             ListaAlunosDecLei357 As List(Of DTODadosAlunoMISI)) As List(Of XElement)
         Dim L As New List(Of XElement)
         For Each Lista In {ListaAlunosBasico, ListaAlunosSecundario, ListaAlunosProfissional, ListaAlunosRecorrente, ListaAlunosEFA}
-            L.AddRange(Alunos(Lista, Nothing, Nothing, Nothing, Nothing, False))
+            L.AddRange(Alunos(Lista, Nothing, Nothing, Nothing, Nothing, False, Momento, AnoLectivo, DataMaxima))
         Next
-        L.AddRange(Alunos(ListaAlunosDecLei357, Nothing, Nothing, Nothing, Nothing, True))
+        L.AddRange(Alunos(ListaAlunosDecLei357, Nothing, Nothing, Nothing, Nothing, True, Momento, AnoLectivo, DataMaxima))
         Return L
     End Function
 
     ''' <summary>
-    ''' The course modality of a Dec.-Lei 357 enrolment, first in its InformacaoEscolar.
+    ''' The course modality of a Dec.-Lei 357 enrolment, first in its InformacaoEscolar
+    ''' (AlunoPrivado.MatriculaDecLei357, which writes a Dec.-Lei 357 student's school part).
     ''' </summary>
     Function RegularDecLei357(IDModalidade As Integer) As XElement
         Return <ModalidadeCurso><%= IDModalidade %></ModalidadeCurso>
     End Function
 
     Private Function Alunos(Lista As List(Of DTODadosAlunoMISI), Classificacoes As Dictionary(Of Integer, List(Of DTOClassificacoesMISI)), Faltas As Dictionary(Of Integer, List(Of DTOFaltasMISI)),
-                            DisciplinasEFA As Dictionary(Of Integer, List(Of DTODisciplinaProfessorTurmaMISI)), TurmasAgrupadas As Dictionary(Of Integer, List(Of String)), DecLei357 As Boolean) As List(Of XElement)
+                            DisciplinasEFA As Dictionary(Of Integer, List(Of DTODisciplinaProfessorTurmaMISI)), TurmasAgrupadas As Dictionary(Of Integer, List(Of String)), DecLei357 As Boolean,
+                            Momento As Integer, AnoLectivo As Integer, DataMaxima As String) As List(Of XElement)
         Dim L As New List(Of XElement)
         If Lista Is Nothing Then Return L
         For Each A As DTODadosAlunoMISI In Lista
@@ -75,7 +77,8 @@ Public Module AlunosMISI
             L.Add(AlunoPrivado.Raiz_Privado(Identificacao(A),
                                             AlunoPrivado.Contacto_Privado_2021(A.Residencia, A.CodigoPostal, A.Telefone, A.Email, A.CodConcelho),
                                             Pai, Mae, EE,
-                                            InformacaoEscolar(A, Lista, Classificacoes, Faltas, DisciplinasEFA, TurmasAgrupadas, DecLei357),
+                                            If(DecLei357, AlunoPrivado.InformacaoEscolarDecLei357(Momento, AnoLectivo, A.IDMatricula, A.IDTurma, A.CodigoTurma, DataMaxima, DataMaxima),
+                                               InformacaoEscolar(A, Lista, Classificacoes, Faltas, DisciplinasEFA, TurmasAgrupadas)),
                                             Extras(A)))
         Next
         Return L
@@ -111,7 +114,7 @@ Public Module AlunosMISI
     End Function
 
     Private Function InformacaoEscolar(A As DTODadosAlunoMISI, Lista As List(Of DTODadosAlunoMISI), Classificacoes As Dictionary(Of Integer, List(Of DTOClassificacoesMISI)), Faltas As Dictionary(Of Integer, List(Of DTOFaltasMISI)),
-                                       DisciplinasEFA As Dictionary(Of Integer, List(Of DTODisciplinaProfessorTurmaMISI)), TurmasAgrupadas As Dictionary(Of Integer, List(Of String)), DecLei357 As Boolean) As XElement
+                                       DisciplinasEFA As Dictionary(Of Integer, List(Of DTODisciplinaProfessorTurmaMISI)), TurmasAgrupadas As Dictionary(Of Integer, List(Of String))) As XElement
         ' A grouped class is exported under its host class (the first entry of its list); its code is
         ' taken from a student of the host class, else the student's own code stays.
         Dim CodigoTurma As String = A.CodigoTurma
@@ -144,7 +147,6 @@ Public Module AlunosMISI
         End If
 
         Return <InformacaoEscolar>
-                   <%= If(DecLei357, RegularDecLei357(A.IDCursoMISI), Nothing) %>
                    <Escola><%= A.EscolaDeReferencia %></Escola>
                    <AnoEscolaridade><%= A.AnoTurma %></AnoEscolaridade>
                    <Nivel><%= A.NivelTurma %></Nivel>
