@@ -66,7 +66,7 @@ Namespace E360
                 request.AddJsonBody(New With {.AnoLetivo = AnoLetivo, .CodEscola = CodEscola, .DocsIdentificacao = DocsIdentificacao, .SoAtivos = SoAtivos})
                 Dim response = client.Execute(Of List(Of AlunoE360))(request)
                 If response.StatusCode <> Net.HttpStatusCode.OK Then
-                    res.ErroComunicacao = If(response.ErrorMessage, If(response.Content, CStr(CInt(response.StatusCode))))
+                    res.ErroComunicacao = If(Not String.IsNullOrEmpty(response.ErrorMessage), response.ErrorMessage, If(Not String.IsNullOrEmpty(response.Content), response.Content, "E360: HTTP " & CInt(response.StatusCode)))
                     Return res
                 End If
                 res.alunos = If(response.Data, New List(Of AlunoE360))
