@@ -1,5 +1,4 @@
-' The pupil DTOs the letters' view model declared; they stand here so that they compile while that model
-' (which needs a letters' store, OFICIOS.OficiosCon) stays out.
+' The pupil DTOs the letters' view model (OficiosViewModel) declared, in a file of their own.
 Namespace DALDTOs
 
     Public Class DTOAlunoIdentSimples
