@@ -6,7 +6,7 @@ Namespace Pessoal
     ''' prefixes of the SIGE export (teachers and other staff) and the file attached to the birthday
     ''' e-mails.
     ''' </summary>
-    Public Class ConfiguracoesService
+    Partial Public Class ConfiguracoesService
 
         ' No record of the staff database holds these settings: they sit in a one-row table named after
         ' the model in that database, created when missing (ruling 2, as Utils.CheckTabelaLoginAunoExiste does).

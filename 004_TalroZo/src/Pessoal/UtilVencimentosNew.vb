@@ -6,7 +6,7 @@ Imports TalroZo.DALDTOs
 
 Namespace Pessoal
 ''' <summary>The payroll's newer helpers: the minimum wage, overtime hourly values, and the sheets' corrections.</summary>
-Public Class UtilVencimentosNew
+Partial Public Class UtilVencimentosNew
 
     ''' <summary>
     ''' The national minimum monthly wage of a year (the official values: 485 euros from 2011, 505 from
