@@ -40,15 +40,15 @@ Partial Public Class VencimentosServiceNew
     End Function
 
     ''' <summary>
-    ''' The governing bodies' allowance (rubrics named "ORG"): its stored lines; on a new payslip of a
+    ''' The governing bodies' allowance (rubrics named "SOCIAIS"): its stored lines; on a new payslip of a
     ''' member of a governing body (the caller passes the base only for them) the base itself.
     ''' </summary>
     Public Function CalculaRubrica_OrgaosSociais(ByVal IDEscola As Integer, ByVal PKPessoal As Integer, ByVal Ano As Integer, ByVal Mes As Integer, ByVal FonteFinanc As Integer,
                                                  ByVal PKVencimento As Integer, ByVal Docente As Boolean, ByVal LAbonos As List(Of DTOVencimentoAbono), ByVal BaseCalculo As Double) As Dictionary(Of DTOVencAbonoSimples, List(Of DTOVencimentoAbono))
-        Dim R As Dictionary(Of DTOVencAbonoSimples, List(Of DTOVencimentoAbono)) = RubricaPeloNome(PKVencimento, "ORG", LAbonos)
+        Dim R As Dictionary(Of DTOVencAbonoSimples, List(Of DTOVencimentoAbono)) = RubricaPeloNome(PKVencimento, "SOCIAIS", LAbonos)
         If PKVencimento > 0 OrElse BaseCalculo = 0 Then Return R
         Dim P As New DTOVencAbonoSimples With {.Valor_Abono = VencimentosService.BaseVezesTaxa(BaseCalculo, 1)}
-        Return VencimentosService.Resultado(P, LAbonos, {LinhaPeloNome("ORG", P.Valor_Abono)})
+        Return VencimentosService.Resultado(P, LAbonos, {LinhaPeloNome("SOCIAIS", P.Valor_Abono)})
     End Function
 
     ''' <summary>The technical collaboration allowance (rubrics named "COLAB"): its stored lines.</summary>
