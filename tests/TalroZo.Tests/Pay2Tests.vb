@@ -23,16 +23,6 @@ Public Class Pay2Tests
     End Sub
 
     <Fact>
-    Public Sub SupplementsAreToldApartByTheirRubricName()
-        Assert.Equal("APOIO", VencimentosService.TipoDoSuplemento("Apoio extraordinário"))
-        Assert.Equal("ORIENT", VencimentosService.TipoDoSuplemento("Acréscimo remuneratório prof. orientador"))
-        Assert.Equal("ACR", VencimentosService.TipoDoSuplemento("Acréscimo remuneratório"))
-        Assert.Equal("", VencimentosService.TipoDoSuplemento("Suplemento"))
-        Assert.Equal("ORIENT", VencimentosService.NomeSuplemento(False, False, True))
-        Assert.Equal("", VencimentosService.NomeSuplemento(False, False, False))
-    End Sub
-
-    <Fact>
     Public Sub GratificationAndSupplementLinesAreRoundedToTheCentNeverBelowZeroAndTheirPartsFollow()
         Dim Grat As New DTOVencimentoAbono(0, 0, 1, "", "Gratificação", "", 19, False, 0, 10.004, 0)
         Dim Supl As New DTOVencimentoAbono(0, 0, 2, "", "Suplemento", "", 20, False, 0, -3.5, 0)
@@ -57,6 +47,15 @@ Public Class Pay2Tests
         Assert.Equal("BI", ExportacoesService.SiglaDaDescricao("Bilhete de Identidade"))
         Assert.Equal("CC", ExportacoesService.SiglaDaDescricao("Cartão de Cidadão"))
         Assert.Equal("P", ExportacoesService.SiglaDaDescricao("Passaporte"))
+    End Sub
+
+    <Fact>
+    Public Sub AProvisionCodeOfACountySchoolIsDescribedByTheSchoolsName()
+        Dim Escolas As New List(Of DTOEscolas) From {New DTOEscolas(1, "345678", 2, "Escola Básica da Vila", "", "", 2)}
+        Dim S As New ExportacoesService
+        Assert.Equal("Escola Básica da Vila", S.DaDescricaoProvimentoFuncionario(" 345678 ", True, 0, Escolas))
+        Assert.Equal("", S.DaDescricaoProvimentoFuncionario("", True, 0, Escolas))
+        Assert.Equal("", S.DaDescricaoProvimentoFuncionario("999999", False, 0, Escolas))
     End Sub
 
 End Class

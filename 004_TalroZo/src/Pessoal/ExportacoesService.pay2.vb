@@ -137,6 +137,9 @@ Partial Public Class ExportacoesService
         Return TS
     End Function
 
+    ' The teaching zones, read once for all the staff of an export.
+    Private _QZPsProvimento As List(Of DTOQZP)
+
     ''' <summary>
     ''' The description of a teacher's provision: the school of provision's name (the county's schools given),
     ''' else the teaching zone's "(number) name" (ME_QZP), else "" (as the staff listings describe it).
@@ -147,7 +150,8 @@ Partial Public Class ExportacoesService
         Dim E As DTOEscolas = If(ListaEscolas, New List(Of DTOEscolas)).FirstOrDefault(Function(x) Trim(x.CodEscola) = Cod)
         If E IsNot Nothing Then Return E.Nome
         If Not Docente Then Return ""
-        Dim Q As DTOQZP = (New GLOBAL_.ComboBoxService).DaListaQZP(False).FirstOrDefault(Function(x) x.CodQZP = Cod)
+        If _QZPsProvimento Is Nothing Then _QZPsProvimento = (New GLOBAL_.ComboBoxService).DaListaQZP(False)
+        Dim Q As DTOQZP = _QZPsProvimento.FirstOrDefault(Function(x) x.CodQZP = Cod)
         Return If(Q Is Nothing, "", "(" & Q._NumeroQZP & ") " & Q.QZP)
     End Function
 
