@@ -21,7 +21,7 @@ Partial Public Class VencimentosService
         If IDVencimento > 0 Then
             Dim V As New Vencimento(IDVencimento)
             If Not V.IsNew Then
-                Return New DTOVencimentosDadosFunc(V.Pk_Vencimento, V.Nome, V.Fk_Vinculo, "", CInt(V.Indice), V.Actividade, V.HorarioSemanal, V.HorarioCompleto, V.VencimentoBase, V.VencimentoHorario,
+                Return New DTOVencimentosDadosFunc(V.Pk_Vencimento, V.Nome, V.Fk_Vinculo, NomeVinculo(V.Fk_Vinculo), CInt(V.Indice), V.Actividade, V.HorarioSemanal, V.HorarioCompleto, V.VencimentoBase, V.VencimentoHorario,
                                                    0, 0, 0, V.TotalAbonos, V.TotalDescontos, V.TotalReceber, If(V.Observacoes, ""), If(V.TipoProcessamento, TipoProcessamento),
                                                    If(V.CreatedOnHasValue, V.CreatedOn.ToString("dd-MM-yyyy"), ""), If(V.ModifiedOnHasValue, V.ModifiedOn.ToString("dd-MM-yyyy"), ""), "",
                                                    V.ValorAbonosParaRetroactivo, V.TaxaIRSParaRetroactivo, V.TaxaIRSVencimento, V.FonteFinanciamento, V.TaxaReducaoSalarial, V.TaxaEntidadeSS,
@@ -50,12 +50,23 @@ Partial Public Class VencimentosService
         Dim NovoPosto As Boolean = TS IsNot Nothing AndAlso TS.Try(PessoalTempoServico.Columns.NovoPostoDeTrabalho, False)
         Dim Categoria As String = If(P.Id_CategoriaHasValue, New CategoriaProfissional(P.Id_Categoria).Categoria, "")
 
-        Return New DTOVencimentosDadosFunc(0, P.Nome, If(P.VinculoHasValue, P.Vinculo, 0), "", Indice, AtividadePorDefeito, HorarioSemanal, HorarioCompleto, VencimentoBase,
+        Dim Vinculo As Integer = If(P.VinculoHasValue, P.Vinculo, 0)
+        Return New DTOVencimentosDadosFunc(0, P.Nome, Vinculo, NomeVinculo(Vinculo), Indice, AtividadePorDefeito, HorarioSemanal, HorarioCompleto, VencimentoBase,
                                            VencimentoProporcionalHorario(VencimentoBase, HorarioSemanal, HorarioCompleto),
-                                           If(FonteFinanc = 111, HorarioSemanal, 0), If(FonteFinanc = 123, HorarioSemanal, 0), If(FonteFinanc <> 111 AndAlso FonteFinanc <> 123, HorarioSemanal, 0),
+                                           HorarioDaFonte(TS, PessoalTempoServico.Columns.HorarioFonteFinanc111), HorarioDaFonte(TS, PessoalTempoServico.Columns.HorarioFonteFinanc123), HorarioDaFonte(TS, PessoalTempoServico.Columns.HorarioFonteFinanc242),
                                            0, 0, 0, "", TipoProcessamento, Date.Today.ToString("dd-MM-yyyy"), "", "", 0, 0, 0, FonteFinanc, 0, UtilVencimentosService.DaTaxaEntidadeSS_FuncDescontamCGA(Ano, Docente, PKPessoal, Mes),
                                            UtilVencimentosService.GetTaxaCGAEntidadePatronal(Ano) * 100, "", If(P.NumtitHasValue, P.Numtit, 0), If(P.NumfilHasValue, P.Numfil, 0), NovoPosto,
                                            "", 0, If(Categoria, ""), False, "", 0)
+    End Function
+
+    Private Shared Function HorarioDaFonte(ByVal TS As DataRow, ByVal Coluna As String) As Double
+        Return If(TS Is Nothing, 0, TS.Try(Of Double)(Coluna, 0))
+    End Function
+
+    ''' <summary>The bond's abbreviation (ME_Acessos); "" without a bond.</summary>
+    Private Shared Function NomeVinculo(ByVal FKVinculo As Integer) As String
+        If FKVinculo = 0 Then Return ""
+        Return If(New Me_Acesso(FKVinculo).Abreviatura, "")
     End Function
 
     ''' <summary>The person's service-time row (PessoalTempoServico) in force on the month's first day: the latest begun by then.</summary>
