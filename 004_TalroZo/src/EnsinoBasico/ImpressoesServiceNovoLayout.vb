@@ -2,7 +2,7 @@ Namespace EnsinoBasico
     ''' <summary>
     ''' What the enrolment prints (EA017, EB017, EA100, the renewal forms) read of an enrolment.
     ''' </summary>
-    Public Class ImpressoesServiceNovoLayout
+    Partial Public Class ImpressoesServiceNovoLayout
 
         ''' <summary>
         ''' The foreign languages of the enrolment by key ("LEI", "LEII", "LEIII"): the subject's name, "" when it has none.
