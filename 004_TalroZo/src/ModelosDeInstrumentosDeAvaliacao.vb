@@ -81,12 +81,12 @@ Public Class ModelosDeInstrumentosDeAvaliacao
         End Property
 
         ''' <summary>
-        ''' The level of a class: a professional class (AppItem.Profissional) is Profissional when
+        ''' The level of a class: a professional class (AppItem.Profissional or MaisSybenia) is Profissional when
         ''' it exists; any other class by its MISI level. Empty when no level holds it.
         ''' </summary>
         Public Shared Function GetNivelEnsinoTurma(idTurma As Integer, app As AppItem) As List(Of NivelDeEnsino)
             If idTurma = 0 Then Return New List(Of NivelDeEnsino)
-            If app = AppItem.Profissional Then
+            If app = AppItem.Profissional OrElse app = AppItem.MaisSybenia Then
                 If SubSistema.TemProfissional(False) AndAlso Not New BriteRix.DAL.Turma(idTurma).IsNew Then Return New List(Of NivelDeEnsino) From {Profissional}
                 Return New List(Of NivelDeEnsino)
             End If

@@ -9,7 +9,7 @@ Imports MilaLia.Core.Extensions.Collections
 Imports MilaLia.Core.Enums
 Imports MilaLia.Core.Shared
 Imports InovarDal.DALENSINOBASICO
-Imports ModelosDeInstrumentosDeAvaliacao
+Imports TalroZo.ModelosDeInstrumentosDeAvaliacao
 Imports TalroZo.DALDTOs
 Imports TalroZo.EnsinoBasico
 Imports TalroZo.GLOBAL_.Profissional
@@ -41,7 +41,7 @@ Namespace Consulta
 
 
             ' Each student of the turma adds their own tests through their enrolment.
-            For Each al As BriteRix.DALDTOs.DTOAlunoTurma_GalmelioAlunos In serAlunos.GetListaAlunosTurma_GalmelioAlunos(idTurma)
+            For Each al As BriteRix.DALDTOs.DTOAlunoTurma_InovarAlunos In serAlunos.GetListaAlunosTurma_InovarAlunos(idTurma)
                 listaTestesdaTurma.AddRange(DaListaTestesSybenia(al._IDMatricula))
             Next
 
@@ -185,7 +185,7 @@ Namespace Consulta
 
                 ' Unlike GetTestes, the date shown here comes from the assessment, not the test,
                 ' so ava.Data must hold a value.
-                Dim t = New InstrumentoDeAvaliacaoSybenia(idTeste, ava.Data.Value, nota, "", nomeDis, fkTipoAValiacao,
+                Dim t = New InstrumentoDeAvaliacaoSybenia(idTeste, ava.Data, nota, "", nomeDis, fkTipoAValiacao,
                                                         dto.DescricaoInstrumento, siglaDis, notasZeroVinte,
                                                         notaValor, positiva)
 
