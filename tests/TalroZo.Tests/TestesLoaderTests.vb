@@ -1,6 +1,6 @@
 Imports TalroZo.GLOBAL_.Profissional
 
-Public Class TstTests
+Public Class TestesLoaderTests
 
     <Fact>
     Public Sub TheInstrumentKindsKeepTheIdsOfTipoAvaliacaoInstrumentos()
