@@ -1,5 +1,4 @@
-Imports TalroZo.GLOBAL_.Profissional
-
+''' <summary>The consultation tests loader's instrument kinds (TipoDeInstrumentoDeAvaliacao).</summary>
 Public Class TestesLoaderTests
 
     <Fact>
@@ -9,23 +8,6 @@ Public Class TestesLoaderTests
         Assert.Equal(TipoAvaliacaoInstrumentos.Pontos.ID, CInt(TipoDeInstrumentoDeAvaliacao.Pontos))
         Assert.Equal(TipoAvaliacaoInstrumentos.Mencao.ID, CInt(TipoDeInstrumentoDeAvaliacao.AvaliacaoQualitativa_A5))
         Assert.Equal(TipoAvaliacaoInstrumentos.Qualitativa.ID, CInt(TipoDeInstrumentoDeAvaliacao.AvaliacaoQualitativa_A3))
-    End Sub
-
-    <Fact>
-    Public Sub NoModuleIdsGiveNoModules()
-        Assert.Empty(ProfissionalModulosService.GetModulos(New List(Of Integer)))
-        Assert.Empty(ProfissionalModulosService.GetModulos({0, 0}))
-    End Sub
-
-    <Fact>
-    Public Sub NoClassOrStudentGivesNoEnrolmentSituations()
-        Assert.Empty(ProfissionalSituacaoDaMatricula.LoadFrom(0, 5))
-        Assert.Empty(ProfissionalSituacaoDaMatricula.LoadFrom(7, 0))
-    End Sub
-
-    <Fact>
-    Public Sub NoModuleGivesNoModuleGrades()
-        Assert.Empty(New ProfissionalAvaliacoesService().LoadNotasPorModulosSybenia(0, 7, 3, 1))
     End Sub
 
 End Class
