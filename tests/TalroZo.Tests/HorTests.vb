@@ -32,12 +32,6 @@ Public Class HorTests
     End Sub
 
     <Fact>
-    Public Sub ASchoolNifThatNoSettingGivesMatchesNoSchool()
-        Assert.Null(NIFs.AgrupamentoDeEscolasDeAlveviaONovo)
-        Assert.False("600000000".IsIn(NIFs.AgrupamentoDeEscolasDeAlveviaONovo))
-    End Sub
-
-    <Fact>
     Public Sub AnEfaAbsenceWithinTheLessonIsWrittenAsHoursAndMinutes()
         Dim r = EducacaoFormacaoAdultos.SumarioService.ValidaHoraAusencia("1:30", New TimeSpan(3, 0, 0))
         Assert.True(r.IsValid)

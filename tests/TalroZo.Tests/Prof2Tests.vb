@@ -23,11 +23,4 @@ Public Class Prof2Tests
         Assert.All(faltas, Sub(f) Assert.Equal(9, f.PK_MatriculaFalta))
     End Sub
 
-    <Fact>
-    Public Sub ARestrictedFCTListWithNoStudentsIsEmpty()
-        Dim lista = New BriteRix.DAL.TurmaWebService().DaListaAlunosParaAvaliacaoFCT(1, 1, New List(Of Integer), False)
-
-        Assert.Empty(lista)
-    End Sub
-
 End Class

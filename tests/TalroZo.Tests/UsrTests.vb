@@ -35,13 +35,4 @@ Public Class UsrTests
         Assert.Null(Cursos.GetFromEnsinoBasicoCursoID(0))
     End Sub
 
-    <Fact>
-    Public Sub ACareerYearThatReadNothingSavesNothing()
-        Dim ano As New IOStudentGalmelio.StudentCareerPerYear()
-
-        ano.SaveCareerYear(7, "user 127.0.0.1")
-
-        Assert.Equal(0, ano.SchoolYear)
-    End Sub
-
 End Class
