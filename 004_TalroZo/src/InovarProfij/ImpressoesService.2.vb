@@ -124,7 +124,7 @@ Partial Public Class ImpressoesService
 
         Dim notasModulo As List(Of DTONotaAlineaSinteseAlunoDisciplina) = matriculasServiceModulos.DaNotasAlineasSinteseDoAlunoEModulos(pkMatricula, chaveModulos, periodo, True)
 
-        Dim pkLinhaMatriculaNotaModulo As List(Of Integer) = (From x In notas
+        Dim pkLinhaMatriculaNotaModulo As List(Of Integer) = (From x In notasModulo
                                                               Select x.PK_LinhaMatriculaNota).ToList()
 
         Dim listaEscalasModulo = matriculasServiceModulos.DaListaParametrosParaRelatoriosModulos(pkLinhaMatriculaNotaModulo, periodo)
