@@ -65,22 +65,6 @@ Public Class QRenovacaoService
         Return If(r, New QRenovacaoResponse(idAluno, idQuestionario))
     End Function
 
-    ''' <summary>Stores the questionnaire (a new one gets an id) and lists it in its school year.</summary>
-    Public Sub SaveQuestionario(q As QRenovacao)
-        If String.IsNullOrEmpty(q.ID) Then q.ID = Guid.NewGuid().ToString()
-        NewModelPersistence.SerializeModel(q, ChaveQuestionario(q.ID))
-        Dim ids = If(NewModelPersistence.DeSerializeModel(Of List(Of String))(ChaveAno(q.AnoLetivo)), New List(Of String))
-        If Not ids.Contains(q.ID) Then
-            ids.Add(q.ID)
-            NewModelPersistence.SerializeModel(ids, ChaveAno(q.AnoLetivo))
-        End If
-    End Sub
-
-    ''' <summary>Stores the student's answers.</summary>
-    Public Sub SaveResposta(r As QRenovacaoResponse)
-        NewModelPersistence.SerializeModel(r, ChaveResposta(r.IDQuestionario, r.IdAluno))
-    End Sub
-
     ''' <summary>
     ''' The pre-school year of a child of that age (on 31 December): the pre-school year whose name gives that age
     ''' ("3 anos", ...), read from the years' names table; 0 when none does.

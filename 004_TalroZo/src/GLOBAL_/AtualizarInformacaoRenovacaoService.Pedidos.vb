@@ -14,10 +14,5 @@ Namespace GLOBAL_
             Return res
         End Function
 
-        ''' <summary>Keeps the request under its key (replacing the one there).</summary>
-        Public Shared Sub SaveUpdateRequest(key As String, pedido As DALDTOs.PedidoAlteracaoIdentificacao)
-            NewModelPersistence.SerializeModel(pedido, key)
-        End Sub
-
     End Class
 End Namespace
