@@ -91,7 +91,7 @@ Namespace GLOBAL_.Helpers.Sumarios
             If sumariosComValidacao.SemNumeracaoPelaGestao Then
                 ' This runs before every other check. A summary excluded from numbering returns at
                 ' once with every permission false.
-                sumariosComValidacao.GuardaValidacaoSumario(False, False, False, False, "A edição não é permitida dado que o sumário foi marcado, superiormente, como não numerado. Para mais informações, contacte o administrador da plataforma.")
+                sumariosComValidacao.GuardaValidacaoSumario(False, False, False, False, {"A edição não é permitida dado que o sumário foi marcado, superiormente, como não numerado. Para mais informações, contacte o administrador da plataforma."})
                 Return sumariosComValidacao
             End If
 
@@ -100,7 +100,7 @@ Namespace GLOBAL_.Helpers.Sumarios
             ' IgnorarRestricoesEscritaSumario skips the check that the date falls inside an active
             ' offer.
             If Not IgnorarRestricoesEscritaSumario AndAlso Not professorService.VerificaSeDocentePodeTerActividadeLectivaA(Dia, FK_Professor, FK_OfertaTurno) Then
-                sumariosComValidacao.GuardaValidacaoSumario(False, False, False, False, "A data selecionada não se enquadra nas datas de início e termo de uma oferta ativa desta disciplina.")
+                sumariosComValidacao.GuardaValidacaoSumario(False, False, False, False, {"A data selecionada não se enquadra nas datas de início e termo de uma oferta ativa desta disciplina."})
                 Return sumariosComValidacao
             End If
 
@@ -209,7 +209,7 @@ Namespace GLOBAL_.Helpers.Sumarios
             Dim ErroMsgs As New Generic.Dictionary(Of String, Boolean)
             ' NumeroTurno = 0 is rejected here, although ValidaEscritaDeSumario does not check it.
             If Not (sumario.FK_Professor <> 0 AndAlso sumario.FK_Disciplina <> 0 AndAlso sumario.FK_Turma <> 0 AndAlso sumario.DataSumario <> Nothing AndAlso Not String.IsNullOrWhiteSpace(sumario.HoraInicio) AndAlso Not String.IsNullOrWhiteSpace(sumario.HoraTermo)) OrElse sumario.NumeroTurno = 0 Then
-                sumario.GuardaValidacaoSumario(False, False, False, False, "Falta preencher informações do sumário!")
+                sumario.GuardaValidacaoSumario(False, False, False, False, {"Falta preencher informações do sumário!"})
                 Return sumario
             End If
             ' Revalidates from the stored state, because the returned record does not carry the

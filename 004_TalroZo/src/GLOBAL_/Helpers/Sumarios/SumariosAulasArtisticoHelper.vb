@@ -97,7 +97,7 @@ Public Class SumariosAulasArtisticoHelper
         ' Without these fields the lookup below cannot run, so the method returns early.
         If sumario.FK_Professor = 0 OrElse sumario.FK_Disciplina = 0 OrElse sumario.DataSumario = Nothing OrElse
             String.IsNullOrWhiteSpace(sumario.HoraInicio) OrElse String.IsNullOrWhiteSpace(sumario.HoraTermo) Then
-            sumario.GuardaValidacaoSumario(False, False, False, False, "Falta preencher informações do sumário!")
+            sumario.GuardaValidacaoSumario(False, False, False, False, {"Falta preencher informações do sumário!"})
             Return sumario
         End If
 
