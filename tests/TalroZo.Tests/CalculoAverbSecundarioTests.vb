@@ -19,4 +19,12 @@ Public Class CalculoAverbSecundarioTests
         Assert.Equal(13, MatrizSecCH.CalculaCFDComExame(13.4D, 14D))
     End Sub
 
+    <Theory>
+    <InlineData(Anos.Onze, 0, 0, AverbFinalMatricula.Transita)>
+    <InlineData(Anos.Doze, 0, 0, AverbFinalMatricula.Concluiu)>
+    <InlineData(Anos.Dez, 0, 3, AverbFinalMatricula.NaoTransita)>
+    Public Sub TheYearOutcomeOfAScientificHumanisticCourseComesFromTheSecondaryGrids(ano As Anos, nExames As Integer, nNegativas As Integer, esperado As AverbFinalMatricula)
+        Assert.Equal(esperado, MatrizSecCH.CalculaAverbamentoMatricula(ano, nExames, nNegativas))
+    End Sub
+
 End Class

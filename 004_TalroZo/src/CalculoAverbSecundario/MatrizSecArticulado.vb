@@ -17,10 +17,10 @@ Public Class MatrizSecArticulado
 #Region "Gregas com as Avaliações"
 
     ''' <summary>
-    ''' Fills the shared grids that CalculaAverbamentoMatricula reads. Every course builder creates
-    ''' an instance, so each CarregaMatrizDoCurso call writes the same values again.
+    ''' Fills the shared grids that CalculaAverbamentoMatricula reads, once, before the class is
+    ''' first used, also when MatrizSecCH or MatrizSecCT asks for an outcome first.
     ''' </summary>
-    Private Sub New()
+    Shared Sub New()
         GrelhaAverb12(0, 0) = AverbFinalMatricula.Concluiu
         GrelhaAverb12(0, 1) = AverbFinalMatricula.SituacaoPendente
         GrelhaAverb12(0, 2) = AverbFinalMatricula.SituacaoPendente
@@ -57,8 +57,11 @@ Public Class MatrizSecArticulado
 
     End Sub
 
+    Private Sub New()
+    End Sub
+
     ''' <summary>
-    ''' Reads the outcome grids filled by the private constructor. Rows are the count of failed
+    ''' Reads the outcome grids filled by the shared constructor. Rows are the count of failed
     ''' subjects and columns are nExames; both are capped at the last row and column. Counts below
     ''' zero are not raised to zero and would index outside the array.
     ''' </summary>
