@@ -34,7 +34,7 @@ Partial Public Class SegurancaSocialService
         Dim V As String = Tables.Vencimento, P As String = Tables.Pessoal, SS As String = Tables.VencimentosDescontosSegSocial
         Dim S As String = "SELECT " & V & "." & Vencimento.Columns.Pk_Vencimento & " AS FK_Vencimento, " & V & "." & Vencimento.Columns.Fk_Pessoal & " AS FK_Pessoal, " & V & "." & Vencimento.Columns.FonteFinanciamento & " AS FF, " &
                           V & "." & Vencimento.Columns.TaxaEntidadeSS & " AS TaxaEntidade, " & V & "." & Vencimento.Columns.HorarioSemanal & " AS Horario, " & V & "." & Vencimento.Columns.HorarioCompleto & " AS HorarioCompleto, " &
-                          P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Numproc & " AS Numproc, " & P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Nome & " AS Nome, " &
+                          P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Numproc & " AS Numproc, " & P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Nome & " AS Nome, " & P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Data_Nas & " AS DataNascimento, " &
                           SS & "." & VencimentosDescontosSegSocial.Columns.AnoMesReferencia & " AS AnoMes, " & SS & "." & VencimentosDescontosSegSocial.Columns.TipoRemuneracao & " AS Tipo, " &
                           SS & "." & VencimentosDescontosSegSocial.Columns.NumeroDias & " AS Dias, " & SS & "." & VencimentosDescontosSegSocial.Columns.ValorAbono & " AS Valor, " &
                           SS & "." & VencimentosDescontosSegSocial.Columns.SinalRemun & " AS Sinal, " & SS & "." & VencimentosDescontosSegSocial.Columns.TaxaAplicada & " AS Taxa" &
@@ -57,13 +57,21 @@ Partial Public Class SegurancaSocialService
             If Tipo = "" OrElse Tipo = "0" Then Tipo = "P"
             Dim Sinal As String = R.Try(Of String)("Sinal", "+")
             If Sinal = "" Then Sinal = "+"
-            Lista.Add(New DTOLinhaFicheiroSS(0, 0, R.Try("FK_Vencimento", 0), R.Try("FK_Pessoal", 0), R.Try("Numproc", 0), R.Try("Nome", ""), "",
+            Lista.Add(New DTOLinhaFicheiroSS(0, 0, R.Try("FK_Vencimento", 0), R.Try("FK_Pessoal", 0), R.Try("Numproc", 0), R.Try("Nome", ""), DataNascimentoFicheiroSS(R),
                                              DescontosService.DaNumeroDescontoPessoal(R.Try("FK_Pessoal", 0), DTOVencimentoDesconto.eTipoDesconto.SeguracaSocial),
                                              R.Try(Of String)("AnoMes", ""), Tipo, Tipo, Sinal, Dias, CStr(FF),
                                              If(FF = FF111, Valor, 0), If(FF = FF123 AndAlso FF <> FF111, Valor, 0), If(FF <> FF111 AndAlso FF <> FF123, Valor, 0), Valor,
                                              R.Try(Of Double)("Taxa", 0), TaxaEnt, False, False))
         Next
         Return Lista
+    End Function
+
+    ''' <summary>
+    ''' A line's birth date as the file's writer reads it into the record's yyyyMMdd (dd-MM-yyyy, 1 January
+    ''' 1900 when the record holds none, as the insurance file's lines give it).
+    ''' </summary>
+    Friend Shared Function DataNascimentoFicheiroSS(ByVal R As DataRow) As String
+        Return Extensions.Dates.To_ddmmyyyy_ZeroPadded(R.Try("DataNascimento", New DateTime(1900, 1, 1)))
     End Function
 
     ''' <summary>Stores the file's header and a line per person; returns the header's key.</summary>
