@@ -1,0 +1,7 @@
+-- The step mobilisations (PessoalAvalDesempenhoMobilizaEsc) of the listed staff's performance evaluations
+SELECT PessoalAvalDesempenhoMobilizaEsc.FK_PessoalAvalDesempenho, PessoalAvalDesempenhoMobilizaEsc.MobilizaEscalao,
+       PessoalAvalDesempenhoMobilizaEsc.DataMobilizacao, PessoalAvalDesempenhoMobilizaEsc.DeletedOn
+FROM PessoalAvalDesempenhoMobilizaEsc
+INNER JOIN PessoalAvaliacaoDesempenho ON PessoalAvalDesempenhoMobilizaEsc.FK_PessoalAvalDesempenho = PessoalAvaliacaoDesempenho.PK_PessoalAvalDesempenho
+WHERE PessoalAvaliacaoDesempenho.FK_Pessoal IN {0}
+ORDER BY PessoalAvalDesempenhoMobilizaEsc.FK_PessoalAvalDesempenho, PessoalAvalDesempenhoMobilizaEsc.DataMobilizacao
