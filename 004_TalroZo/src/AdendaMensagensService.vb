@@ -8,7 +8,7 @@ Public Class AdendaMensagensService
 
     ' No record holds the addenda's messages: they sit beside S_SumarioAdenda and
     ' S_SumarioAdendaConsulta in the shared database, in a table named after the model, created when
-    ' missing (ruling 2).
+    ' missing.
     Private Const CriaTabela As String =
         "IF OBJECT_ID(N'dbo.S_SumarioAdendaMensagem', N'U') IS NULL " &
         "CREATE TABLE dbo.S_SumarioAdendaMensagem (Id INT IDENTITY(1,1) NOT NULL PRIMARY KEY, IdSumarioAdenda INT NOT NULL, " &

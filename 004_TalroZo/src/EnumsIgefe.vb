@@ -42,7 +42,7 @@ Public Class EnumsIgefe
 
         ''' <summary>
         ''' The consents the forms list (only those of the ids given, when any is). No file gives IGeFE's list, so it
-        ''' is read from appSettings "EnumsIgefe.Consentimentos" as "id|description" pairs split by ";" (ruling 7);
+        ''' is read from appSettings "EnumsIgefe.Consentimentos" as "id|description" pairs split by ";";
         ''' none set: no consent.
         ''' </summary>
         Public Shared Function Lista(ids As List(Of String)) As List(Of Consentimento)

@@ -17,7 +17,7 @@ Public Class TokenManager
     End Class
 
     ' The key is a fixed value of the installation that no file gives: read from appSettings
-    ' "InovarDiretorApi.TokenKey" (ruling 7). None set: no token is made and none is accepted.
+    ' "InovarDiretorApi.TokenKey". None set: no token is made and none is accepted.
     Private Shared Function Chave() As String
         Return System.Configuration.ConfigurationManager.AppSettings("InovarDiretorApi.TokenKey")
     End Function

@@ -24,7 +24,7 @@ Namespace Cursos
             Public Const FormacaoEmContexoTrabalho As Integer = 227
 
             ' The other subjects of the technical courses, which no compiled file gives an id: read once from the
-            ' subjects table (C_Disciplina) by designation (004-rulings ruling 3); a designation the table lacks gives 0.
+            ' subjects table (C_Disciplina) by designation; a designation the table lacks gives 0.
             Public Shared ReadOnly MatematicaBasica As Integer = PorDesignacao("Matemática Básica")
             Public Shared ReadOnly HistoriaCidadania As Integer = PorDesignacao("História e Cidadania")
             Public Shared ReadOnly Filosofia As Integer = PorDesignacao("Filosofia")

@@ -42,7 +42,7 @@ Namespace DL54
         ''' </summary>
         Public Shared Function GetQuestionarioPIT(processo As DL54_ProcessoCompleto, comEstagios As Boolean) As QQuestionario
             Dim q = DefaultQuestionarioPIT.GetQuestionario(AnoLetivo(processo))
-            ' every caller passes True (EB209f prints the internships): ruling 5
+            ' every caller passes True (EB209f prints the internships)
             If Not comEstagios Then q.Seccoes.RemoveAll(Function(s) s.ID = DefaultQuestionarioPIT.SeccaoEstagios.ID)
             Return q
         End Function

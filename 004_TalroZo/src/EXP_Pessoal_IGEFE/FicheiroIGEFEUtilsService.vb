@@ -164,13 +164,13 @@ Namespace EXP_Pessoal_IGEFE
             Return New OContaBancaria(Replace(Trim(Row.Try(Of String)("Iban", "")), " ", ""), Trim(Row.Try(Of String)("Swift_Bic", "")))
         End Function
 
-        ''' <summary>The insurances among the person's deductions (by the deduction's name, ruling 3).</summary>
+        ''' <summary>The insurances among the person's deductions (by the deduction's name).</summary>
         Public Function GetOSeguro(PKPessoa As Integer, DTPessoalDesc As DataTable) As List(Of OSeguro)
             Return Linhas(DTPessoalDesc, PKPessoa).Where(Function(R) Descricao(R).Contains("SEGURO")).
                 Select(Function(R) New OSeguro(Trim(R.Try(Of String)("Descricao", R.Try(Of String)("DescontoX", ""))), Trim(R.Try(Of String)("NumBeneficiario", "")))).ToList()
         End Function
 
-        ''' <summary>The unions among the person's deductions (by the deduction's name, ruling 3).</summary>
+        ''' <summary>The unions among the person's deductions (by the deduction's name).</summary>
         Public Function GetOSindicato(PKPessoa As Integer, DTPessoalDesc As DataTable) As List(Of OSindicato)
             Return Linhas(DTPessoalDesc, PKPessoa).Where(Function(R) Descricao(R).Contains("SINDICATO")).
                 Select(Function(R) New OSindicato(Trim(R.Try(Of String)("Descricao", R.Try(Of String)("DescontoX", ""))), Trim(R.Try(Of String)("NumBeneficiario", "")))).ToList()

@@ -8,7 +8,7 @@ Namespace EXP_Pessoal_IGEFE
     ''' The log of the IGeFE staff sends: one ExportacaoIGEFE row per school, year and month, one ExportacaoIGEFELog row
     ''' per send (with the zip sent) and one ExportacaoIGEFELogPessoal row per person it covered. The tables are those
     ''' FicheiroIGEFEService reads, in the IGeFE files' database, with the columns it reads and writes; created when
-    ''' missing (ruling 2).
+    ''' missing.
     ''' </summary>
     Public Class IGEFEService
 

@@ -15,7 +15,7 @@ Namespace EnsinoBasico
                 .ExecuteSingle(Of EquipaPedagogicaSintese)()
             If sintese Is Nothing Then sintese = New EquipaPedagogicaSintese() With {.Fk_Matricula = pkMatricula, .Periodo = periodo}
             sintese.ApreciacaoGlobal = apreciacaoGlobal
-            ' every caller passes True with no measures (the syntheses screen writes only the appreciation): ruling 5
+            ' every caller passes True with no measures (the syntheses screen writes only the appreciation)
             If Not apenasApreciacao Then sintese.MedidasApoio = medidasApoio
             sintese.Save(UtilService.BuildBySubSonic(user, If(ip, ""), 50))
         End Sub

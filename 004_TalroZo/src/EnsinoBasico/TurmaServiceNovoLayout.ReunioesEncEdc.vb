@@ -7,7 +7,7 @@ Namespace EnsinoBasico
 Partial Public Class TurmaServiceNovoLayout
 
     ' Which guardians were told of a meeting (by e-mail, on paper) is shown by no table: ReuniaoEncarregadoEducacaoHistorico of the
-    ' basic-education database, created when missing with the columns DTOAlunoReuniaoEncEdc reads (ruling 2).
+    ' basic-education database, created when missing with the columns DTOAlunoReuniaoEncEdc reads.
     Private Const SQL_TABELA_HISTORICO_REUNIOES As String =
         "IF OBJECT_ID('ReuniaoEncarregadoEducacaoHistorico') IS NULL CREATE TABLE ReuniaoEncarregadoEducacaoHistorico (" &
         "PK_ReuniaoHistorico INT IDENTITY(1,1) PRIMARY KEY, FK_ReuniaoEncarregadoEducacao INT NOT NULL, FK_Matricula INT NOT NULL, Email BIT NOT NULL DEFAULT 0, Impresso BIT NOT NULL DEFAULT 0); "

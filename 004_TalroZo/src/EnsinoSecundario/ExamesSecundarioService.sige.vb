@@ -6,7 +6,7 @@ Namespace EnsinoSecundario
         ''' course has none. Profissional reads the professional database's table, else the regular one.
         ''' </summary>
         Public Shared Function GetCodigoENESCurso(FKCurso As Integer, Profissional As Boolean) As String
-            ' The flag rests on its name (ruling 5): the only caller passes False for the regular courses.
+            ' The flag rests on its name: the only caller passes False for the regular courses.
             Dim bd As MilaLia.Core.Shared.BdItem = If(Profissional, MilaLia.Core.Shared.BdItem.INOVAR_PROFISSIONAL, MilaLia.Core.Shared.BdItem.INOVAR)
             Dim sql As String = "SELECT CodigoENES FROM D_CursosENES WHERE (FK_Curso = @FKCurso)"
             Dim dt As DataTable = MilaLia.Core.SQL.Q(bd, sql, MilaLia.Core.SQL.Parameter("FKCurso", FKCurso))

@@ -6,7 +6,7 @@ Namespace EnsinoSecundario
         ' The deleted grades and absences are kept in the school's deleted-records tables
         ' (M_AlunoFaltasNotasApagadas, one header per student and school year, with
         ' M_MatriculaNotasApagadas and M_MatriculaFaltasApagadas beneath it), whose records carry the
-        ' columns these pieces write (ruling 2); MatriculasService.VerificaAlunoTemFaltasOuNotasParaRecuperar reads them.
+        ' columns these pieces write; MatriculasService.VerificaAlunoTemFaltasOuNotasParaRecuperar reads them.
 
         ''' <summary>The student's header of deleted records for the school year, created when missing.</summary>
         Private Shared Function DaCabecalhoApagadas(idAluno As Integer, anoLectivo As Integer) As AlunoFaltasNotasApagada

@@ -5,7 +5,7 @@ Namespace InovarProfij
     ''' </summary>
     Public Enum TipoFalta
         ' Valued as D_TipoFalta numbers them (BriteRix.DAL.TipoFaltasEnum: 1 unjustified, 4 justified, 5 punctuality);
-        ' no file gives the already-justified kind, which takes the next free number (004-rulings ruling 3).
+        ' no file gives the already-justified kind, which takes the next free number.
         Injustificada = 1
         Justificada = 4
         Atraso = 5

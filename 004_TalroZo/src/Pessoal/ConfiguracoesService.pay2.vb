@@ -6,7 +6,7 @@ Partial Public Class ConfiguracoesService
     ''' 0, by the table of the month the back pay refers to, unless the school sets another kind.
     ''' </summary>
     Public Function GetConfigTipoTaxaIRSRetroativos() As Integer
-        ' No record holds this setting: it is read from appSettings under its own name (ruling 7); none set gives 0.
+        ' No record holds this setting: it is read from appSettings under its own name; none set gives 0.
         Dim V As String = System.Configuration.ConfigurationManager.AppSettings("TipoTaxaIRSRetroativos")
         Dim Tipo As Integer
         Return If(Integer.TryParse(If(V, "").Trim(), Tipo), Tipo, 0)

@@ -9,7 +9,7 @@ Namespace Pessoal
     Partial Public Class ConfiguracoesService
 
         ' No record of the staff database holds these settings: they sit in a one-row table named after
-        ' the model in that database, created when missing (ruling 2, as Utils.CheckTabelaLoginAunoExiste does).
+        ' the model in that database, created when missing (as Utils.CheckTabelaLoginAunoExiste does).
         Private Const CriaTabela As String =
             "IF OBJECT_ID(N'dbo.ConfiguracoesPessoal', N'U') IS NULL " &
             "CREATE TABLE dbo.ConfiguracoesPessoal (PK_ConfiguracoesPessoal INT IDENTITY(1,1) NOT NULL PRIMARY KEY, " &

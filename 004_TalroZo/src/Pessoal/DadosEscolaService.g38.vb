@@ -3,7 +3,7 @@ Partial Public Class DadosEscolaService
 
     ''' <summary>
     ''' The school's SIOE code (its head office's). No record holds it: read from appSettings
-    ''' "CodigoSIOE" (ruling 7); none set gives "", and SIOEService then asks the SIOE service by NIF.
+    ''' "CodigoSIOE"; none set gives "", and SIOEService then asks the SIOE service by NIF.
     ''' </summary>
     Public Function GetCodigoSIOE(ByVal IDEscola As Integer) As String
         Return If(System.Configuration.ConfigurationManager.AppSettings("CodigoSIOE"), "").Trim()

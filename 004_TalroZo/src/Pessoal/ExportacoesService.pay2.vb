@@ -20,7 +20,7 @@ Partial Public Class ExportacoesService
 #Region "Listas de códigos"
     ''' <summary>
     ''' The MISI code of each motive for leaving (D_MotivoCessacaoFuncao), by its key: the table's CodME
-    ''' column where it keeps one, else the key itself (ruling 3).
+    ''' column where it keeps one, else the key itself.
     ''' </summary>
     Public Function GetListaCodigosME_CessacaoFuncoes() As Dictionary(Of Integer, String)
         Dim D As New Dictionary(Of Integer, String)

@@ -7,7 +7,7 @@ Namespace Pessoal
     ''' <summary>
     ''' The SEPA payment files sent to IGeFE: one T_ExpFaturaSEPAIGEFE row per school, year and month (the table
     ''' DTOExpIGEFESepa names) and one T_ExpFaturaSEPAIGEFELog row per export, with the DTOs' fields as columns, in
-    ''' the IGeFE files' database; created when missing (ruling 2).
+    ''' the IGeFE files' database; created when missing.
     ''' </summary>
     Public Class FicheiroSepaIGEFEService
 

@@ -6,7 +6,7 @@ Imports TalroZo.DALDTOs
 Namespace Pessoal
     ''' <summary>
     ''' The teachers' overtime hours imported for payment (DTOHoraExtraImportada): kept one row per hour in the
-    ''' payroll database's HoraExtraImportada table, with the DTO's fields as columns, created when missing (ruling 2,
+    ''' payroll database's HoraExtraImportada table, with the DTO's fields as columns, created when missing (it sits
     ''' beside VencHorasExtraRetroativo). The payroll classifies each hour into its cell (first or later hour of the
     ''' week, day or night, teaching or not) and marks the hours paid in the month it processes them.
     ''' </summary>

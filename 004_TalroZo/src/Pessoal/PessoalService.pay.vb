@@ -24,7 +24,7 @@ Partial Public Class PessoalService
     End Function
 
     ''' <summary>
-    ''' The key of the religious fund's deduction, read from the deductions table by its name (ruling 3: the MISI
+    ''' The key of the religious fund's deduction, read from the deductions table by its name (the MISI
     ''' export's CaixaReligiosa column names it); 0 when the school has none.
     ''' </summary>
     Public Function DevIdDescontoCaixaReligiosa() As Integer

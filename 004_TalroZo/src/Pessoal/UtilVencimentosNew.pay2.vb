@@ -32,7 +32,7 @@ Partial Public Class UtilVencimentosNew
         Parte.Valor_FixoR = GLOBAL_.UtilService.Arredonda(Linhas.Where(Function(a) a.Abono_Retroactivo).Sum(Function(a) a.Valor_Abono), 2)
     End Sub
 
-    ' No record holds the month's general payslip notes: a table named after them in the payroll database, created when missing (ruling 2).
+    ' No record holds the month's general payslip notes: a table named after them in the payroll database, created when missing.
     Private Const CriaTabelaObsGerais As String =
         "IF OBJECT_ID(N'dbo.VencimentosObsGerais', N'U') IS NULL " &
         "CREATE TABLE dbo.VencimentosObsGerais (PK_VencimentosObsGerais INT IDENTITY(1,1) NOT NULL PRIMARY KEY, Ano INT NOT NULL, Mes INT NOT NULL, Observacoes NVARCHAR(MAX) NULL)"

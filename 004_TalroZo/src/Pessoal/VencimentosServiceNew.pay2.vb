@@ -10,7 +10,7 @@ Namespace Pessoal
 ''' </summary>
 Partial Public Class VencimentosServiceNew
 
-    ' These rubrics have no kind of their own in the pay sheets' labels: each is told by its rubric's name (ruling 3).
+    ' These rubrics have no kind of their own in the pay sheets' labels: each is told by its rubric's name.
     Private Shared Function RubricaPeloNome(ByVal PKVencimento As Integer, ByVal Nome As String, ByVal LAbonos As List(Of DTOVencimentoAbono)) As Dictionary(Of DTOVencAbonoSimples, List(Of DTOVencimentoAbono))
         Return VencimentosService.RubricaSimples(PKVencimento, 0, LAbonos, Nome)
     End Function
@@ -80,7 +80,7 @@ Partial Public Class VencimentosServiceNew
         Dim Alteracao As Double = Progressao._ValorAlteracaoParaVencimentoHorario
         Dim Principal As DTOVencimentoAbono = LAbonos.FirstOrDefault(Function(x) x.Tipo_Abono = VencimentosService.TipoRubrica.Principal AndAlso Not x.Abono_Retroactivo)
         If Alteracao = 0 OrElse Principal Is Nothing OrElse Principal.Valor_Abono < Alteracao Then Exit Sub
-        ' A bond is "of the staff" (quadro) when its abbreviation says so (ruling 3: read by name from the bonds table).
+        ' A bond is "of the staff" (quadro) when its abbreviation says so (read by name from the bonds table).
         Dim Quadro As Boolean = Vinculo <> 0 AndAlso If(New Me_Acesso(Vinculo).Abreviatura, "").ToUpper.Contains("QUADRO")
         Dim FKAbono As Integer = (New VencimentosServiceNew2).GetIDAbono_AltPosRemun(Docente, Vinculo, Quadro, Ano, False, Mes, Progressao._EstatutoCarreiraDocente)
         If FKAbono = 0 Then Exit Sub

@@ -5,7 +5,7 @@ Namespace Profissional
     ''' </summary>
     Public Enum TipoFaltaID
         ' Valued as D_TipoFalta numbers them (BriteRix.DAL.TipoFaltasEnum: 1 unjustified, 2 material, 4 justified,
-        ' 5 punctuality); no file gives the still-to-justify kind, which takes the next free number (004-rulings ruling 3).
+        ' 5 punctuality); no file gives the still-to-justify kind, which takes the next free number.
         Injustificada = 1
         Participacao_ComFaltaMaterial = 2
         Justificada = 4

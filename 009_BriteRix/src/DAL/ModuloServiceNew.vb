@@ -3,7 +3,7 @@ Imports MilaLia.Core.Extensions.Data
 Namespace DAL
     ''' <summary>
     ''' The vocational modules' grade sheets waiting for authorisation: one row per class and module distribution in
-    ''' the NotaModuloPorAutorizar table of the vocational database, created when missing (ruling 2: no DAL record
+    ''' the NotaModuloPorAutorizar table of the vocational database, created when missing (no DAL record
     ''' holds them), with whether it was authorised.
     ''' </summary>
     Public Class ModuloServiceNew

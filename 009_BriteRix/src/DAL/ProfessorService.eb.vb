@@ -7,7 +7,7 @@ Partial Public Class ProfessorService
     ''' </summary>
     Function DaListaProfessoresAnoLectivo(AnoLectivo As Integer, IDEscola As Integer, soDaEscola As Boolean) As DataTable
         Dim dt = DaListaProfessoresAnoLectivo(AnoLectivo, IDEscola)
-        ' every caller passes False (all the year's teachers, as the two-argument read gives them): ruling 5
+        ' every caller passes False (all the year's teachers, as the two-argument read gives them)
         If Not soDaEscola Then Return dt
         For Each r As DataRow In dt.Select()
             If New Professor(CInt(r("IDProfessor"))).Fk_Escola <> IDEscola Then r.Delete()

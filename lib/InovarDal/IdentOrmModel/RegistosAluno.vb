@@ -1,7 +1,7 @@
 Namespace IdentOrmModel
 
     ' The three records of a student's certificate annex (EB230) are shown by no file but the print: tables named after
-    ' the models in the Identificacao database, created when missing (ruling 2), with the columns the print reads.
+    ' the models in the Identificacao database, created when missing, with the columns the print reads.
 
     ''' <summary>What the three records share: the student, the school year and the project's description.</summary>
     Public MustInherit Class RegistoAlunoBase

@@ -32,7 +32,7 @@ Namespace EnsinoBasico.Impressao
     Public Class EB009B
 
         Public Function Listar(idTurma As Integer, anoLectivo As Integer, ordemProcesso As Boolean, comEMR As Boolean, diaContagemDN As Integer, nomeAbreviado As Boolean, ordenar As Boolean) As DataTable
-            ' the one flag no caller names (EB058B passes False) is read as EB009E's first extra marker, religious education: ruling 5
+            ' the one flag no caller names (EB058B passes False) is read as EB009E's first extra marker, religious education
             Return (New EB009E()).Listar(idTurma, anoLectivo, ordemProcesso, diaContagemDN, nomeAbreviado, ordenar, comEMR, False)
         End Function
 

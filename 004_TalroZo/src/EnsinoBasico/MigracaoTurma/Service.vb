@@ -9,7 +9,7 @@ Namespace EnsinoBasico.MigracaoTurma
 
         ' No record holds the guardians' consents (the RGPD consents the enrolment portal sends): they sit
         ' beside the guardians in the identity database, in a table named after the model, created when
-        ' missing (ruling 2).
+        ' missing.
         Private Const CriaTabelaConsentimentos As String =
             "IF OBJECT_ID(N'dbo.ConsentimentoEncarregadoEducacao', N'U') IS NULL " &
             "CREATE TABLE dbo.ConsentimentoEncarregadoEducacao (Id INT IDENTITY(1,1) NOT NULL PRIMARY KEY, " &

@@ -75,7 +75,7 @@ Namespace EnsinoBasico.ProvasEquivFreq
 
         ''' <summary>
         ''' The ids of the TIC subjects (Tecnologias de Informação e Comunicação), read from the subjects table by their
-        ''' abbreviation or name (004-rulings ruling 3).
+        ''' abbreviation or name.
         ''' </summary>
         Public Shared Function GetIdsDisciplinaTIC() As List(Of Integer)
             Return SQL.Q(BdItem.EnsinoBasico, "SELECT PK_Disciplina FROM C_Disciplina WHERE Sigla = @sigla OR NomeReduzido = @sigla OR NomeExtenso LIKE @nome",

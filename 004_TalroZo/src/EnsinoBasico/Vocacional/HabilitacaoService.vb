@@ -33,7 +33,7 @@ Namespace EnsinoBasico.Vocacional
         End Class
 
         ' The subjects' table of the qualification, which the module lines point at (Fk_HabilitacaoVocacionalDisciplina), is in no
-        ' file: D_HabilitacaoVocacionalDisciplina of the same database, created when missing with the columns read here (ruling 2).
+        ' file: D_HabilitacaoVocacionalDisciplina of the same database, created when missing with the columns read here.
         Private Const SQL_TABELA_DISCIPLINAS As String =
             "IF OBJECT_ID('D_HabilitacaoVocacionalDisciplina') IS NULL CREATE TABLE D_HabilitacaoVocacionalDisciplina (" &
             "PK_HabilitacaoVocacionalDisciplina INT IDENTITY(1,1) PRIMARY KEY, FK_HabilitacaoVocacional INT NOT NULL, FK_Disciplina INT NULL, NomeDisciplina NVARCHAR(250) NULL); "

@@ -9,7 +9,7 @@ Namespace GLOBAL_.Mensagens
     Partial Public Class MensagensService
 
         ' The users' internal messages (DTOMensagens' fields): one row per recipient in M_MensagemUtilizador, in the
-        ' Identificacao database beside M_MensagemAluno; the table is created when missing (004-rulings ruling 2).
+        ' Identificacao database beside M_MensagemAluno; the table is created when missing.
         Private Const TABELA As String = "M_MensagemUtilizador"
         Private Shared tabelaVerificada As Boolean
 

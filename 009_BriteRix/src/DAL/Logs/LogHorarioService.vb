@@ -11,8 +11,8 @@ Namespace DAL.Logs
     Public Class LogHorarioService
 
         Private Const PROVIDER As String = "SubSonicProvider"
-        ' The details of the timetable's log entries, one row per D_Log entry; the table is created when missing
-        ' (004-rulings ruling 2). An entry without details is one of this (the professional) application.
+        ' The details of the timetable's log entries, one row per D_Log entry; the table is created when missing.
+        ' An entry without details is one of this (the professional) application.
         Private Const TABELA_DETALHES As String = "D_LogHorario"
 
         Private ReadOnly user As String
