@@ -126,7 +126,8 @@ Namespace EnsinoBasico
             Next
             If Not ids.Any() Then Return New List(Of DTOHorario)
 
-            Dim horarios = LeHorariosAluno("h.FK_ProfessorActividadeNaoLectiva IN (" & String.Join(",", ids.Distinct()) & ")", matriculaId, alunoId, dataInicio, dataTermo, dataFiltro)
+            Dim horarios = LeHorariosAluno("h.FK_ProfessorActividadeNaoLectiva IN (" & String.Join(",", ids.Distinct().Select(Function(id, i) "@act" & i)) & ")", matriculaId, alunoId, dataInicio, dataTermo, dataFiltro,
+                                           ids.Distinct().Select(Function(id, i) SQL.Parameter("act" & i, id)).ToArray())
             For Each h In horarios
                 h.AplicacaoOrigem = appItem
                 h.Actividade = New InovarDal.DALENSINOBASICO.ActividadesNaoLectiva(h.FK_ActividadeNaoLectiva).Actividade

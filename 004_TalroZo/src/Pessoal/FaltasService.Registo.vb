@@ -129,7 +129,8 @@ Partial Public Class FaltasService
     Public Function CheckJustificacaoFalta(ByVal IDFuncionario As Integer, ByVal PKsFaltaFuncionario As List(Of Integer), ByVal DataInicio As Date, ByVal DataFim As Date) As List(Of Integer)
         If PKsFaltaFuncionario Is Nothing OrElse PKsFaltaFuncionario.Count = 0 Then Return New List(Of Integer)
         Dim T As DataTable = SQL.Q(CnFaltas, "SELECT DISTINCT " & JustificacaoFalta.Columns.Fk_FaltaFuncionario & " AS PK FROM " & Tables.JustificacaoFalta & " WHERE (" & JustificacaoFalta.Columns.DeletedOn & " IS NULL) AND " &
-                                   JustificacaoFalta.Columns.Fk_FaltaFuncionario & " IN (" & String.Join(",", PKsFaltaFuncionario.Select(Function(x) CInt(x))) & ")")
+                                   JustificacaoFalta.Columns.Fk_FaltaFuncionario & " IN (" & String.Join(",", PKsFaltaFuncionario.Select(Function(x, i) "@PK" & i)) & ")",
+                                   PKsFaltaFuncionario.Select(Function(x, i) SQL.Parameter("PK" & i, CInt(x))).ToArray())
         Return T.Rows.Cast(Of DataRow).Select(Function(r) r.Try("PK", 0)).ToList()
     End Function
 
@@ -137,7 +138,8 @@ Partial Public Class FaltasService
     Public Function CheckJustificacaoFaltaPorGrupoComunicacao(ByVal Grupos As List(Of Integer)) As List(Of Integer)
         If Grupos Is Nothing OrElse Grupos.Count = 0 Then Return New List(Of Integer)
         Dim T As DataTable = SQL.Q(CnFaltas, "SELECT DISTINCT " & JustificacaoFalta.Columns.GrupoComunicacao & " AS G FROM " & Tables.JustificacaoFalta & " WHERE (" & JustificacaoFalta.Columns.DeletedOn & " IS NULL) AND " &
-                                   JustificacaoFalta.Columns.GrupoComunicacao & " IN (" & String.Join(",", Grupos.Select(Function(x) CInt(x))) & ")")
+                                   JustificacaoFalta.Columns.GrupoComunicacao & " IN (" & String.Join(",", Grupos.Select(Function(x, i) "@G" & i)) & ")",
+                                   Grupos.Select(Function(x, i) SQL.Parameter("G" & i, CInt(x))).ToArray())
         Return T.Rows.Cast(Of DataRow).Select(Function(r) CInt(r.Try(Of Double)("G", 0))).ToList()
     End Function
 

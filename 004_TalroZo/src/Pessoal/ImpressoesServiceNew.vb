@@ -93,11 +93,12 @@ Public Class ImpressoesServiceNew
         If Trim(GrupoDocencia) <> "" Then
             S &= " AND (" & P & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Gr & " = @Grupo)"
         Else
-            S &= " AND (" & V & "." & Vencimento.Columns.Fk_Vinculo & " IN (" & If(Vinculos.Count = 0, "0", String.Join(",", Vinculos.Select(Function(x) CInt(x)))) & "))"
+            S &= " AND (" & V & "." & Vencimento.Columns.Fk_Vinculo & " IN (" & If(Vinculos.Count = 0, "0", String.Join(",", Vinculos.Select(Function(x, j) "@Vinculo" & j))) & "))"
         End If
         S &= " ORDER BY " & TR & "." & TabelaRubrica.Columns.TipoAbono
-        Dim T As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, S, MilaLia.Core.SQL.Parameter("IDEscola", IDEscola), MilaLia.Core.SQL.Parameter("Ano", Ano),
-                                                MilaLia.Core.SQL.Parameter("Mes", Mes), MilaLia.Core.SQL.Parameter("FF", FF), MilaLia.Core.SQL.Parameter("Grupo", If(GrupoDocencia, "")))
+        Dim T As DataTable = MilaLia.Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, S, {MilaLia.Core.SQL.Parameter("IDEscola", IDEscola), MilaLia.Core.SQL.Parameter("Ano", Ano),
+                                                MilaLia.Core.SQL.Parameter("Mes", Mes), MilaLia.Core.SQL.Parameter("FF", FF), MilaLia.Core.SQL.Parameter("Grupo", If(GrupoDocencia, ""))}.
+                                                Concat(Vinculos.Select(Function(x, j) MilaLia.Core.SQL.Parameter("Vinculo" & j, CInt(x)))).ToArray())
         Dim Rubricas As New RubricasVencimentosService
         Dim Tipos As New Dictionary(Of Integer, String)
         Dim Linhas As New List(Of Tuple(Of Integer, String, String, Integer, Double))

@@ -281,7 +281,8 @@ Partial Public Class UtilVencimentosFolhas
     Function DaUltimaDataAlteracaoGuiasVencimentos(ByVal LPKS As List(Of Integer)) As String
         If LPKS Is Nothing OrElse LPKS.Count = 0 Then Return ""
         Dim T As DataTable = SQL.Q(CnFolhas, "SELECT MAX(" & GuiasVencimento.Columns.CreatedOn & ") AS Data FROM " & Tables.GuiasVencimento & " WHERE " &
-                                   GuiasVencimento.Columns.Pk_GuiaVencimento & " IN (" & String.Join(",", LPKS.Select(Function(x) CInt(x))) & ")")
+                                   GuiasVencimento.Columns.Pk_GuiaVencimento & " IN (" & String.Join(",", LPKS.Select(Function(x, i) "@PK" & i)) & ")",
+                                   LPKS.Select(Function(x, i) SQL.Parameter("PK" & i, CInt(x))).ToArray())
         If T.Rows.Count = 0 OrElse IsDBNull(T.Rows(0)("Data")) Then Return ""
         Return CStr(T.Rows(0)("Data"))
     End Function

@@ -43,7 +43,10 @@ Namespace GLOBAL_.SumariosRecursos
 
             Dim conds As New List(Of String)
             Dim ps As New List(Of System.Data.SqlClient.SqlParameter) From {SQL.Parameter("tipo", CInt(tipoSumario)), SQL.Parameter("app", CInt(appItem))}
-            If ids.Any() Then conds.Add("IdSumario IN (" & String.Join(",", ids) & ")")
+            If ids.Any() Then
+                conds.Add("IdSumario IN (" & String.Join(",", ids.Select(Function(id, i) "@s" & i)) & ")")
+                ps.AddRange(ids.Select(Function(id, i) SQL.Parameter("s" & i, id)))
+            End If
             If keys.Any() Then
                 Dim nomes As New List(Of String)
                 For i As Integer = 0 To keys.Count - 1
