@@ -39,7 +39,7 @@ Partial Public Class AtividadesNaoLetivas
         Public Property lFaltas As New List(Of Falta)
     End Class
 
-    ' Ruling 3: the absence types' letters and names as ApoiosService and ProfissionalApoiosService give them (1 I .. 6 TPC).
+    ' The absence types' letters and names as ApoiosService and ProfissionalApoiosService give them (1 I .. 6 TPC).
     Private Shared ReadOnly TiposFalta As New Dictionary(Of Integer, Tuple(Of String, String)) From {
         {1, Tuple.Create("I", "Injustificada")},
         {2, Tuple.Create("M", "Material")},

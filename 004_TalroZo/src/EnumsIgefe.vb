@@ -4,7 +4,7 @@ Imports System.ComponentModel
 ''' The guardian's framing with the student that IGeFE's forms ask for (the co-financing of the student's course).
 ''' </summary>
 Public Enum EnumEnquadramento
-    ' Ruling 3: the one member callers use (the renewal forms select it), valued in their order.
+    ' The one member callers use (the renewal forms select it), valued in their order.
     <Description("Co-financiamento")> CoFinanciamento = 1
 End Enum
 

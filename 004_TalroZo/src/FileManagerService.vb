@@ -8,7 +8,7 @@ Imports MilaLia.Core.Shared
 ''' </summary>
 Public Class FileManagerService
 
-    ' Ruling 2: no DALIMAGENS record holds files by id alone; the table FileRelation (after the callers' FK_FileRelation)
+    ' No DALIMAGENS record holds files by id alone; the table FileRelation (after the callers' FK_FileRelation)
     ' is created in the images database when missing, as Utils does for LoginDoAluno.
     Private Const Tabela As String = "dbo.FileRelation"
     Private Shared _tabelaVerificada As Boolean

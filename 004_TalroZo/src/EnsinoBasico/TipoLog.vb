@@ -4,7 +4,7 @@ Namespace EnsinoBasico
     ''' rather than an Enum, so that no Integer (the audit text's length) converts to it.
     ''' </summary>
     Public NotInheritable Class TipoLog
-        ' Ruling 3: the one value callers use (RenovacaoMatriculaProVoc), in their order; no file gives a value.
+        ' The one value callers use (RenovacaoMatriculaProVoc), in their order; no file gives a value.
         Public Shared ReadOnly ProfissionalCriarMatricula As New TipoLog(1)
 
         Public ReadOnly Property Id As Integer

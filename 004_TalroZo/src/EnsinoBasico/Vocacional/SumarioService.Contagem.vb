@@ -8,7 +8,7 @@ Namespace EnsinoBasico.Vocacional
         ''' States a summary row can be in, as the teachers' summary lists filter them.
         ''' </summary>
         Public Enum SUMARIOS_ESTADO
-            ' Ruling 3: the only member callers use; valued 1 so that a DTOSumarios whose Estado was never set (0) is not taken for it.
+            ' The only member callers use; valued 1 so that a DTOSumarios whose Estado was never set (0) is not taken for it.
             DADOS_GPS = 1
         End Enum
 
