@@ -17,4 +17,18 @@ Public Class SIOEServiceTests
         Assert.False(SIOEService.IsTecnicoEspecializado(True, Nothing, 0))
     End Sub
 
+    <Fact>
+    Public Sub AFichaIsCodedFromTheSIOEReferenceTablesAndThenValidated()
+        Dim d As New DadosSIOE
+        d.Trabalhador.Dados.Nacionalidade = New SIOEService.Nacionalidade With {.Sigla = "PT"}
+        d.EntidadeOrigem.SituacaoOrigem.SituacaoProfissao = "Trabalhador por Conta de Outrem"
+
+        Dim f = SIOEFichaValidador.ConverteEValida({d}.ToList(), 2025, 3).Single()
+
+        Assert.Equal("1", f.Ficha.EntidadeOrigem.SituacaoEntidadeOrigem.SituacaoProfissao)
+        Assert.Contains("Tipo de contrato na origem: obrigatório para trabalhador por conta de outrem", f.Erros)
+        Assert.DoesNotContain("Nacionalidade: 'PT' não existe na Tab. 04", f.Erros)
+        Assert.Contains("Nacionalidade portuguesa obriga a documento CC", f.Erros)
+    End Sub
+
 End Class
