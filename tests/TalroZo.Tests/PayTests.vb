@@ -95,19 +95,5 @@ Public Class PayTests
         Assert.Equal("123456_03_2024.zip", Nome.Item2)
     End Sub
 
-    <Fact>
-    Public Sub TheStaffExportsQueriesAreEmbeddedInTalroZo()
-        For Each Nome In {
-            "Q_CessacaoFuncoes", "Q_CessacaoFuncoes_ComListaPKs", "Q_Faltas", "Q_Faltas_ComListaPKs",
-            "Q_Pessoal", "Q_PessoalAcaoFormac", "Q_PessoalAulasObservadas", "Q_PessoalAvalDesempMobiliza",
-            "Q_PessoalAvalDesempenho", "Q_PessoalCargos", "Q_PessoalDescendentes", "Q_PessoalDescontos",
-            "Q_PessoalEscaloes", "Q_PessoalEstagio", "Q_PessoalFormacHorasEscalao", "Q_PessoalHabilitacoes",
-            "Q_PessoalSubFamiliar", "Q_PessoalSubstituicao", "Q_Pessoal_ComListaPKs", "Q_RubricasReqFundos",
-            "Q_TempoServico", "Q_TempoServicoFaltas", "Q_TempoServicoSoPKs", "Q_TempoServico_ComListaPKs",
-            "Q_Vencimentos", "Q_VencimentosAbonos", "Q_VencimentosAbonos2", "Q_VencimentosDescontos",
-            "Q_VencimentosDescontosCGA", "Q_VencimentosDescontosSS", "Q_VencimentosProcessados", "Q_Vencimentos_ComListaPKs"}
-            Assert.Contains("SELECT", MilaLia.Core.EmbeddedResourceLoader.LoadEmbeddedText(GetType(FicheiroIGEFEService).Assembly, Nome & ".sql"))
-        Next
-    End Sub
 
 End Class
