@@ -128,7 +128,7 @@ Module Program
         Return text.Split(","c).Select(Function(s) s.Trim()).Where(Function(s) s <> "")
     End Function
 
-    ''' <summary>The result as indented JSON; data sets and tables as their rows (column name to value); Nothing as null.</summary>
+    ''' <summary>The result as indented JSON; data sets and tables as their rows (column name to value); a stream as its bytes; Nothing as null.</summary>
     Function ToJson(result As Object) As String
         If result Is Nothing Then Return "null"
         Return JsonSerializer.SerializeToString(Plain(result)).IndentJson()
@@ -141,6 +141,14 @@ Module Program
         If TypeOf value Is DataTable Then
             Dim table = CType(value, DataTable)
             Return table.Rows.Cast(Of DataRow)().Select(Function(r) table.Columns.Cast(Of DataColumn)().ToDictionary(Function(c) c.ColumnName, Function(c) If(r.IsNull(c), Nothing, r(c)))).ToList()
+        End If
+        If TypeOf value Is IO.Stream Then
+            Dim stream = CType(value, IO.Stream)
+            If stream.CanSeek Then stream.Position = 0
+            Using bytes As New IO.MemoryStream()
+                stream.CopyTo(bytes)
+                Return bytes.ToArray()
+            End Using
         End If
         Return value
     End Function

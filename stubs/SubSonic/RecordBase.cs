@@ -35,7 +35,8 @@ namespace SubSonic
             }
         }
 
-        [XmlIgnore] public bool IsNew { get; set; }
+        /// <summary>True until a row is loaded into the record, or it is saved or marked old.</summary>
+        [XmlIgnore] public bool IsNew { get; set; } = true;
         [XmlIgnore] public bool IsLoaded { get; set; }
         [XmlIgnore] public bool IsDirty => columnSettings.Any(s => s.IsDirty);
 
