@@ -71,6 +71,22 @@ Public Class PayTests
     End Sub
 
     <Fact>
+    Public Sub ADeductionWithNoRetroactiveMarkCountsUnderThePlainItemOnly()
+        Dim T As New DataTable
+        For Each C In {"Mes", "FonteFinanciamento", "TipoDesconto", "CF"}
+            T.Columns.Add(C, GetType(Integer))
+        Next
+        T.Columns.Add("Actividade", GetType(String))
+        T.Columns.Add("Descricao", GetType(String))
+        T.Columns.Add("Valor", GetType(Double))
+        T.Rows.Add(3, 111, 4, 123456789, "282", "CGA", 165)
+
+        Dim S As New FicheiroIGEFEUtilsService
+        Assert.Equal(165.0, S.GetFuncRubrica_Descontos(3, 111, "282", 4, False, T).Single().linhas.Single().valor)
+        Assert.Empty(S.GetFuncRubrica_Descontos(3, 111, "282", 4, True, T))
+    End Sub
+
+    <Fact>
     Public Sub AnOvertimeHourCountsInTheCellOfItsKindAndYear()
         Dim A As New ContagemCelulaHorasExtra
         ImportacaoHorasExtraService.AcumulaNaCelula(A, True, False, True, True, False)

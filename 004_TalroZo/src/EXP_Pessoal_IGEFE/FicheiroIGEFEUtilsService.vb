@@ -309,7 +309,7 @@ Namespace EXP_Pessoal_IGEFE
         ''' <summary>The people (by tax number) and values of one fund-request item of deductions of the type given.</summary>
         Public Function GetFuncRubrica_Descontos(Mes As Integer, FF As Integer, Actividade As Object, TipoDesconto As Integer, IsRetroactivo As Boolean, DT As DataTable) As List(Of Func)
             Dim Rows = DT.Select("Mes = " & Mes & " AND FonteFinanciamento = " & FF).Where(Function(R) Equals(CStr(R("Actividade")), CStr(Actividade)) AndAlso
-                                                                                          R.Try(Of Integer)("TipoDesconto", TipoDesconto) = TipoDesconto AndAlso R.Try(Of Boolean)("Retroactivo", IsRetroactivo) = IsRetroactivo)
+                                                                                          R.Try(Of Integer)("TipoDesconto", TipoDesconto) = TipoDesconto AndAlso R.Try(Of Boolean)("Retroactivo", False) = IsRetroactivo)
             Return Agrupa(Rows, "D")
         End Function
 
