@@ -54,6 +54,14 @@ Namespace Sige3ws36
         DocumentoInternoEstorno
         RequisicaoAFornecedor
         EstornoAutoConsumo
+        Regularizacao_de_entrada = 31
+        Regularizacao_de_saida = 32
+        DevolucaoAFornecedor = 33
+        Stock_inicial = 34
+        TalaoDespesa = 35
+        ConsumoMenus = 36
+        AnulacaoConsumoMenus = 37
+        CarregamentoSocial = 38
     End Enum
 
     <System.Serializable(),
@@ -77,6 +85,8 @@ Namespace Sige3ws36
         ''' Seleccionar is 9 in this enum, not 0 as in the others.
         ''' </summary>
         Seleccionar
+        Inactivo
+        ExAluno
     End Enum
 
 #End Region

@@ -33,6 +33,15 @@ Namespace Sige3ws36
         
         '''<remarks/>
         Suplementos
+        
+        '''<remarks/>
+        VisitasEstudo = 8
+        
+        '''<remarks/>
+        SIGA = 9
+        
+        '''<remarks/>
+        ParaFaturacao = 10
     End Enum
     
     '''<remarks/>
@@ -92,6 +101,12 @@ Namespace Sige3ws36
         
         '''<remarks/>
         Adiantamento
+        
+        '''<remarks/>
+        Retencao = 8
+        
+        '''<remarks/>
+        Carregamento = 9
     End Enum
     
     '''<remarks/>
@@ -114,6 +129,15 @@ Namespace Sige3ws36
         
         '''<remarks/>
         Devolucao
+        
+        '''<remarks/>
+        CorreccaoStock
+        
+        '''<remarks/>
+        DevolucaoAFornecedor
+        
+        '''<remarks/>
+        StockInicial
     End Enum
     
     '''<remarks/>
@@ -163,6 +187,18 @@ Namespace Sige3ws36
         
         '''<remarks/>
         Seleccionar
+        
+        '''<remarks/>
+        MateriaPrima
+        
+        '''<remarks/>
+        AluguerEspacosAcessoPontual
+        
+        '''<remarks/>
+        ProdutoConfecaoRefeicao
+        
+        '''<remarks/>
+        AAAF
     End Enum
     
 End Namespace
