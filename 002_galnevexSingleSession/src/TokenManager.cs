@@ -36,7 +36,15 @@ namespace galnevex.SingleSession
         
         public static SingleSessionToken ValidateToken(String token, bool ignoreExpiracyDate = false)
         {
-            var tok = JWT.Decode<SingleSessionToken>(token, KEY);
+            SingleSessionToken tok;
+            try
+            {
+                tok = JWT.Decode<SingleSessionToken>(token, KEY);
+            }
+            catch (Exception)
+            {
+                return null;
+            }
             
             if (tok == null)
                 return null;

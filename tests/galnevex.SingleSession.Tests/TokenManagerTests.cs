@@ -45,7 +45,7 @@ namespace galnevex.SingleSession.Tests
             c[0] = c[0] == 'A' ? 'B' : 'A';
             parts[3] = new string(c);
 
-            Assert.ThrowsAny<Jose.JoseException>(() => TokenManager.ValidateToken(string.Join(".", parts)));
+            Assert.Null(TokenManager.ValidateToken(string.Join(".", parts)));
         }
     }
 }
