@@ -117,16 +117,15 @@ namespace PAAServices.Turmas
             var alunosDaTurma = new IdentAlunoCollection().Where(IdentAluno.Columns.Pk_IdentAluno, SubSonic.Comparison.In, alunos).Load().GetList();
 
             // Iterates enrolment records, not distinct students, so a student with two records is
-            // handled twice. With one record in status 1 and a later one in status 3, the first
-            // adds them and the second removes them again. The final outcome follows the row order
-            // of the load.
+            // handled twice. Each pass checks all of that student's records, so the outcome does
+            // not depend on the row order of the load.
             foreach (var mAluno in alunosMatriculados)
             {
                 var al = alunoJaNaTurma.Find(x => x.ExternalID == mAluno.Fk_Aluno);
 
                 // Statuses 1, 8 and 6 count as enrolled here. The EFA module uses the same set,
                 // while the vocational and recurrent modules use different codes.
-                var isAlunoMatriculado = mAluno.Fk_SituacaoDaMatricula.IsIn(1, 8, 6);
+                var isAlunoMatriculado = alunosMatriculados.Any(m => m.Fk_Aluno == mAluno.Fk_Aluno && m.Fk_SituacaoDaMatricula.IsIn(1, 8, 6));
                                                            
                 var aluno = alunosDaTurma.Find(x => x.Pk_IdentAluno == mAluno.Fk_Aluno);
 
@@ -239,7 +238,7 @@ namespace PAAServices.Turmas
             {
                 var al = alunoJaNaTurma.Find(x => x.ExternalID == mAluno.Fk_Aluno);
 
-                var isAlunoMatriculado = mAluno.Fk_Situacao.IsIn(1, 8, 6);
+                var isAlunoMatriculado = alunosMatriculados.Any(m => m.Fk_Aluno == mAluno.Fk_Aluno && m.Fk_Situacao.IsIn(1, 8, 6));
 
                 var aluno = alunosDaTurma.Find(x => x.Pk_IdentAluno == mAluno.Fk_Aluno);
 
