@@ -25,8 +25,9 @@ Public Class GalmelioMembership
     Public Shared Function CreateUser(ByVal login As String, ByVal password As String, ByVal email As String) As MembershipUser
         Dim status As MembershipCreateStatus
         ' A Nothing email is stored as ""; the question and answer are empty and the account
-        ' starts approved. Callers get only the returned user, not the create status.
+        ' starts approved. A status other than Success is thrown as a MembershipCreateUserException.
         Dim result = I9Provider.CreateUser(login, password, If(email Is Nothing, "", email), "", "", True, Nothing, status)
+        If status <> MembershipCreateStatus.Success Then Throw New MembershipCreateUserException(status)
         Return result
     End Function
 

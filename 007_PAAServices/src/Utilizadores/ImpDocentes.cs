@@ -52,7 +52,7 @@ namespace PAAServices.Utilizadores
             // a name row.
             if (membershipUser == null) //Caso ainda NÃO Exista
             {
-                // CreateUser returns null on failure, which makes the next lines throw.
+                // CreateUser throws a MembershipCreateUserException when the account cannot be created.
                 membershipUser = InovarMembership.CreateUser(login, senha, email);
                 Roles.AddUserToRole(membershipUser.UserName, "Pessoal Docente");
                 CriaLigacaoEntreUtilizadorEProfessor(Convert.ToInt32(membershipUser.ProviderUserKey), pkProfDocente, username);

@@ -55,8 +55,11 @@ namespace PAAServices.Utilizadores
 		{
 			MembershipCreateStatus status;
 			// Question and answer are empty, the user is approved, and the provider picks the key;
-			// the status is ignored.
-			return I9Provider.CreateUser(login, password, email, "", "", true, null, out status);
+			// any status other than Success is thrown as a MembershipCreateUserException.
+			MembershipUser user = I9Provider.CreateUser(login, password, email, "", "", true, null, out status);
+			if (status != MembershipCreateStatus.Success)
+				throw new MembershipCreateUserException(status);
+			return user;
 		}
 		//-------------------------------------------------------------------------------
 		public static void UpdateUser(MembershipUser user)
