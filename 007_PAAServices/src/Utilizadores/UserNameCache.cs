@@ -19,24 +19,32 @@ namespace PAAServices.Utilizadores
         /// </summary>
         static Dictionary<object, string> hash;
 
+        static readonly object hashLock = new object();
+
         public static string GetUserFullName(object id)
         {
-            if (hash == null)
+            lock (hashLock)
             {
-                FillHash();
-            }
+                if (hash == null)
+                {
+                    FillHash();
+                }
 
-            // Unknown IDs give "" rather than throwing.
-            if (!hash.ContainsKey(id))
-            {
-                return ""; // isto nem deveria acontecer
+                // Unknown IDs give "" rather than throwing.
+                if (!hash.ContainsKey(id))
+                {
+                    return ""; // isto nem deveria acontecer
+                }
+                return hash[id];
             }
-            return hash[id];
         }
 
         public static void ClearHashUtilizadores()
         {
-            hash = null;
+            lock (hashLock)
+            {
+                hash = null;
+            }
         }
 
         /// <summary>
@@ -83,9 +91,12 @@ namespace PAAServices.Utilizadores
         {
             // While the cache is unloaded the item is skipped; the next FillHash reads it from the
             // database.
-            if (hash != null)
+            lock (hashLock)
             {
-                hash[pkUtilizador] = Nome;
+                if (hash != null)
+                {
+                    hash[pkUtilizador] = Nome;
+                }
             }
         }
 
@@ -117,19 +128,26 @@ namespace PAAServices.Utilizadores
             SqlParameter p2 = new SqlParameter("@nome", nome);
             string query = "update NomesUtilizadores set Nome = @nome where fk_utilizador = @id";
             MilaLia.Core.SQL.X(MilaLia.Core.Shared.BdItem.Mysql, query, p1, p2);
-            if (hash != null)
+            lock (hashLock)
             {
-                // The cache key is a string here while FillHash stores int keys, so this adds a
-                // separate entry instead of replacing the loaded one.
-                hash[providerUserKey] = nome;
+                if (hash != null)
+                {
+                    // FillHash stores int keys, so a numeric key is stored as int to replace the
+                    // loaded entry.
+                    int idUtilizador;
+                    hash[int.TryParse(providerUserKey, out idUtilizador) ? (object)idUtilizador : providerUserKey] = nome;
+                }
             }
         }
 
         public static void RemoveItem(object pkUtilizador)
         {
-            if (hash != null)
+            lock (hashLock)
             {
-                hash.Remove(pkUtilizador);
+                if (hash != null)
+                {
+                    hash.Remove(pkUtilizador);
+                }
             }
         }
     }
