@@ -101,7 +101,7 @@ namespace MilaLia.Gizmox.Tests
             Assert.Equal(0, grid.CurrentPage);
             grid.UseInternalPaging = true;
             grid.SetPageToLine(25);
-            Assert.Equal(2, grid.CurrentPage);
+            Assert.Equal(3, grid.CurrentPage);
         }
     }
 }

@@ -62,9 +62,9 @@ namespace MilaLia.Gizmox.Extensions
 		public static void SetPageToLine(this DataGridView dgv, int lineIndex)
 		{
 			if (!dgv.UseInternalPaging) return;
-			// Integer division by page size, e.g. line 25 with 10 per page gives 2. ItemsPerPage
-			// must not be zero.
-			dgv.CurrentPage = (Math.Floor(lineIndex.As<decimal>() / dgv.ItemsPerPage)).As<int>();
+			// Integer division by page size plus one for 1-based pages, e.g. line 25 with 10 per
+			// page gives 3. ItemsPerPage must not be zero.
+			dgv.CurrentPage = (Math.Floor(lineIndex.As<decimal>() / dgv.ItemsPerPage)).As<int>() + 1;
 			dgv.Update();
 		}
 
