@@ -82,6 +82,7 @@ namespace MilaLia.Gizmox.Tests
                 Assert.False(combo.SkipSelectedValueChanged<string>());
                 Assert.True(combo.SkipSelectedValueChanged<string>());
                 combo.SelectedIndex = 1;
+                Assert.True(combo.SkipSelectedValueChanged<int>());
                 Assert.False(combo.SkipSelectedValueChanged<string>());
                 Assert.Equal("s2", combo.Tag);
             }

@@ -54,7 +54,7 @@ namespace MilaLia.Gizmox.Extensions
 		public static bool SkipSelectedValueChanged<T>(this ComboBox combo)
 		{
 			if (combo.SelectedItem == null) return true;
-			if (combo.SelectedValue.GetType() is T) return true;
+			if (!(combo.SelectedValue is T)) return true;
 			var skip = combo.SelectedValue == combo.Tag;
 			combo.Tag = combo.SelectedValue;
 			return skip;
