@@ -254,8 +254,8 @@ namespace MilaLia.Gizmox
 
             SetContextMenuItemsSomeValues();
 
-            // Swapping starts off, which also hides the "Cambio" entry until a host enables it.
-            AllowDragDrop(false); 
+            // Swapping starts off unless a host already enabled it; the "Cambio" entry follows that setting.
+            cmSource.Visible = _DragDrop; 
             #endregion
         }
 
@@ -759,6 +759,8 @@ namespace MilaLia.Gizmox
                 this.DisplayMessage("No hay clases esta semana a cambio.");
                 return;
             }
+
+            UndoDrag();
 
             _eventSource = evento; //remember value        
             _customContextMenu = new Dictionary<string, ContextMenu>(); //nice dictionary to store all old values

@@ -137,10 +137,32 @@ namespace MilaLia.Gizmox.Tests
             var details = new List<string>();
             planner.SetHandlerToMenuClickDetails(e => details.Add(e.Subject));
             planner.Box.PerformMenuClick(planner.Item("cmSource"), maths);
+            planner.Box.PerformMenuClick(planner.Item("cmSource"), maths);
             planner.Box.PerformMenuClick(planner.Item("cmDetalhes"), maths);
             Assert.Equal(new[] { "Maths" }, details);
             Assert.Same(menu, art.ContextMenu);
             Assert.Equal(new DateTime(2024, 10, 7, 9, 0, 0), maths.Start);
+        }
+
+        [Fact]
+        public void SwapsAllowedBeforeThePlannerIsShownStayAllowed()
+        {
+            var early = new Planner();
+            var swaps = new List<string>();
+            early.AllowDragDrop(true, false, (from, to) => swaps.Add(from.Subject + " > " + to.Subject));
+            using (new Screen(early))
+            {
+                early.SetDataInicial(YearStart);
+                early.SetDataFinal(YearEnd);
+                early.SetMonday(new DateTime(2024, 10, 7));
+                var maths = early.AddEvent("Maths", new DateTime(2024, 10, 7, 9, 0, 0), new DateTime(2024, 10, 7, 10, 0, 0));
+                var art = early.AddEvent("Art", new DateTime(2024, 10, 9, 11, 0, 0), new DateTime(2024, 10, 9, 12, 0, 0));
+                early.Box.PerformMenuClick(early.Item("cmSource"), maths);
+                early.Box.PerformMenuClick(early.Item("cmTarget"), art);
+
+                Assert.True(early.Item("cmSource").Visible);
+                Assert.Equal(new[] { "Maths > Art" }, swaps);
+            }
         }
 
         [Fact]
