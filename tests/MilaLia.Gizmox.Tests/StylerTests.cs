@@ -24,6 +24,17 @@ namespace MilaLia.Gizmox.Tests
         }
     }
 
+    /// <summary>A second styler of the same control type, with its own template word.</summary>
+    public class QuietButtonStyles : BaseStyle<Button>, IStyle
+    {
+        void IStyle.Apply(Control c) => Apply(c);
+        void IStyle.ForceApply(Control c) => ForceApply(c);
+
+        protected override void ApplyDefaultStyles(Button c) { }
+
+        private void Discreto(Button c) => c.Text += "q";
+    }
+
     public class TestScreen : UserControlBase
     {
         public readonly Button Plain = new Button { Name = "plain", CustomTemplate = "" };
@@ -73,6 +84,10 @@ namespace MilaLia.Gizmox.Tests
             Styler.ForceApply(button);
             Assert.Equal("dada", button.Text);
             Assert.Equal("alerta already_styled", button.CustomTemplate);
+
+            var quiet = new Button { CustomTemplate = "discreto" };
+            Styler.ForceApply(quiet);
+            Assert.Equal("dq", quiet.Text);
         }
 
         [Fact]

@@ -58,7 +58,7 @@ namespace MilaLia.Gizmox.Style
 				c.CustomTemplate += " " + ALREADY_STYLED;
 		}
 
-		private static MethodInfo[] myMethods;
+		private MethodInfo[] myMethods;
 		private void ApplyNamedStyles(T c)
 		{
 			foreach (var methodName in GetStylesOf(c))
