@@ -24,6 +24,24 @@ namespace MilaLia.Gizmox.Tests
         }
 
         [Fact]
+        public void FotoShowsAPhotoGivenAfterAnEmptyOne()
+        {
+            var foto = new MilaLia.Gizmox.XP.Foto();
+            using (new Screen(foto))
+            using (var png = new System.IO.MemoryStream())
+            {
+                var picture = Screen.Field<PictureBox>(foto, "PictFoto");
+                foto.MostraFoto();
+                Assert.False(picture.Visible);
+
+                new System.Drawing.Bitmap(2, 2).Save(png, System.Drawing.Imaging.ImageFormat.Png);
+                foto.FotoParaControlo = new global::Gizmox.WebGUI.Common.ImageResourceHandle(png.ToArray(), "image/png");
+                foto.MostraFoto();
+                Assert.True(picture.Visible);
+            }
+        }
+
+        [Fact]
         public void FindControlsSearchesDepthFirstFromTheParent()
         {
             var inner = new Panel { Name = "inner" };

@@ -17,7 +17,7 @@ namespace MilaLia.Gizmox.XP
 		{
 			// With no handle, the picture box is hidden.
 			if (FotoParaControlo == null) PictFoto.Visible = false;
-			else PictFoto.Image = FotoParaControlo;
+			else { PictFoto.Image = FotoParaControlo; PictFoto.Visible = true; }
 		}
 
 		private void OnDuploClick(object sender, EventArgs e)
