@@ -52,15 +52,16 @@ namespace ManageExcel
                 IRow row = sheet.GetRow(i);
                 if (row != null)
                 {
-                    // Once a row has narrowed colEndIndex to its LastCellNum, later rows never go
-                    // past that narrower value, so a short early row caps every row after it.
+                    // Each row narrows the end column to its own LastCellNum, without changing
+                    // the end column used for later rows.
                     // LastCellNum is one past the last cell, so the inclusive loop also asks for
                     // one index beyond the row's end, and GetCell simply returns null there.
+                    int rowColEndIndex = colEndIndex ?? row.LastCellNum;
                     if (!colEndIndex.HasValue || (colEndIndex.Value > row.LastCellNum))
                     {
-                        colEndIndex = new int?(row.LastCellNum);
+                        rowColEndIndex = row.LastCellNum;
                     }
-                    for (int j = colStartIndex; j <= colEndIndex.Value; j++)
+                    for (int j = colStartIndex; j <= rowColEndIndex; j++)
                     {
                         ICell cell = row.GetCell(j);
                         if (cell != null)

@@ -180,12 +180,12 @@ namespace ManageExcel.Tests
         }
 
         [Fact]
-        public void GetCells_SkipsMissingCellsClampsRowsAndIsCappedByTheFirstShortRow()
+        public void GetCells_SkipsMissingCellsClampsRowsAndEachRowsColumns()
         {
             var sheet = Sheet(new[] { "a", "b" }, new[] { "c", null, "e", "f" }, new[] { "g", "h", "i" });
             Func<List<ICell>, string> text = cells => string.Join(" ", cells.Select(c => c.StringCellValue));
 
-            Assert.Equal("a b c e g h i", text(sheet.GetCells(0, 0)));
+            Assert.Equal("a b c e f g h i", text(sheet.GetCells(0, 0)));
             Assert.Equal("b h", text(sheet.GetCellsFromColumn(1, 0)));
             Assert.Equal("e f", text(sheet.GetCellsFromRow(1, 1)));
             Assert.Equal("g h i", text(sheet.GetCells(2, 99, 0, null)));
