@@ -64,10 +64,10 @@ namespace ManageExcel
                 ICell cell2 = row.CreateCell(column);
                 cell2.SetCellValue(cell.Value);
                 cell2.CellStyle = this.GetCellStyte((cell.FontSize == 0) ? fontSize : cell.FontSize, cell.ColorIndex, cell.CellAlign);
-                if (cell.CollSpan > 0)
+                if (cell.CollSpan > 1)
                 {
-                    // A span of 3 starting at column 2 merges columns 2 to 4. A span of 1 produces
-                    // a single-cell merged region.
+                    // A span of 3 starting at column 2 merges columns 2 to 4. A span of 1 merges
+                    // nothing.
                     this.sheet.AddMergedRegion(new CellRangeAddress(rowIndex, rowIndex, column, (column + cell.CollSpan) - 1));
                 }
                 column += cell.CollSpan;
@@ -100,7 +100,7 @@ namespace ManageExcel
                     ICell cell2 = row.CreateCell(column);
                     cell2.SetCellValue(cell.Value);
                     cell2.CellStyle = this.GetCellStyte((cell.FontSize == 0) ? fontSize : cell.FontSize, cell.ColorIndex, cell.CellAlign);
-                    if (cell.CollSpan > 0)
+                    if (cell.CollSpan > 1)
                     {
                         sheet.AddMergedRegion(new CellRangeAddress(rowIndex, rowIndex, column, (column + cell.CollSpan) - 1));
                     }

@@ -107,7 +107,7 @@ namespace ManageExcel
 
                 // The region covers CollSpan columns and RowSpan rows from this cell. At column 2
                 // with CollSpan 3 and RowSpan 2 on row 5, it spans rows 5–6 and columns 2–4.
-                if (cel.CollSpan > 0 || cel.RowSpan > 0)
+                if (cel.CollSpan > 1 || cel.RowSpan > 1)
                 {
                     sheet.AddMergedRegion(new CellRangeAddress(rowIndex, rowIndex +(cel.RowSpan >1 ? cel.RowSpan -1 : 0), i, i +(cel.CollSpan >1 ? cel.CollSpan -1 : 0) ));
                 }
@@ -157,7 +157,7 @@ namespace ManageExcel
                     cell.SetCellValue(parseDouble);
                 }
 
-                if (cel.CollSpan > 0 || cel.RowSpan > 0)
+                if (cel.CollSpan > 1 || cel.RowSpan > 1)
                 {
                     sheet.AddMergedRegion(new CellRangeAddress(rowIndex, rowIndex + (cel.RowSpan > 1 ? cel.RowSpan - 1 : 0), i, i + (cel.CollSpan > 1 ? cel.CollSpan - 1 : 0)));
                 }
@@ -230,7 +230,7 @@ namespace ManageExcel
                         cell.SetCellValue(parseDouble);
                     }
 
-                    if (cel.CollSpan > 0 || cel.RowSpan > 0)
+                    if (cel.CollSpan > 1 || cel.RowSpan > 1)
                     {
                         sheet.AddMergedRegion(new CellRangeAddress(rowIndex, rowIndex + (cel.RowSpan > 1 ? cel.RowSpan - 1 : 0), i, i + (cel.CollSpan > 1 ? cel.CollSpan - 1 : 0)));
                     }

@@ -36,6 +36,7 @@ namespace ManageExcel.Tests
             Assert.Equal("Alunos 202425", table.TableName);
             Assert.Equal(new[] { "Nome", "Turma" }, table.Columns.Cast<DataColumn>().Select(c => c.ColumnName));
             Assert.Equal(new object[] { "Ana", "7A" }, Assert.Single(table.Rows.Cast<DataRow>()).ItemArray);
+            Assert.Equal(0, new NPOI.HSSF.UserModel.HSSFWorkbook(new MemoryStream(xls.AsByteArray())).GetSheetAt(0).NumMergedRegions);
         }
 
         [Fact]
@@ -61,7 +62,7 @@ namespace ManageExcel.Tests
             Assert.Equal("SUM(2,3.5)*2", row.GetCell(2).CellFormula);
             Assert.Equal(11, row.GetCell(2).NumericCellValue);
             Assert.Equal(BorderStyle.Thin, row.GetCell(2).CellStyle.BorderLeft);
-            Assert.Equal("C1:D1", sheet.GetMergedRegion(2).FormatAsString());
+            Assert.Equal("C1:D1", sheet.GetMergedRegion(0).FormatAsString());
         }
 
         [Fact]
