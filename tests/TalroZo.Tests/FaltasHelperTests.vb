@@ -1,7 +1,7 @@
 Imports TalroZo.DALDTOs
 Imports TalroZo.Faltas
 
-Public Class Prof2Tests
+Public Class FaltasHelperTests
 
     <Fact>
     Public Sub AVocationalMarkingGivesOneEntryPerKindSetWithTheKindsCodes()

@@ -1,7 +1,7 @@
 Imports TalroZo.DTOConsultas
 Imports TalroZo.Importacao.MatriculaElectronica
 
-Public Class RenTests
+Public Class RenovacaoMatriculaTests
 
     Private Class Renovacao
         Inherits AbstractRenovacao

@@ -1,4 +1,4 @@
-Public Class Eb2Tests
+Public Class FSEServiceTests
 
     <Fact>
     Public Sub TheFseTrainingAreasCarryTheCnaefCodeBesideItsName()
