@@ -1,6 +1,6 @@
 ' The ministry's (MISI) lists that the upgrade puts in its tables. The lists themselves are not in
 ' the code: each is read from its data file (DAL/Dados, see DadosActualizacao), holding the rows the
-' first commit shows (Actualizacoes_MISI's inserts), and a row goes in only when its code is missing.
+' code shows (Actualizacoes_MISI's inserts), and a row goes in only when its code is missing.
 
 ''' <summary>The private schools of D_EscolasPrivadoMISI (Codigo, Designacao, DRE), from EscolasPrivadoMISI.csv.</summary>
 Public Class Actualizacoes_Scripts_EscolasPrivadas

@@ -5,7 +5,7 @@ Partial Public Class Actualizacoes_Scripts_Modulos
     ''' <summary>
     ''' The catalogue of curricular modules and their internal codes: TMP_ModuloCurricular
     ''' (PK_ModuloCurricular, CodigoInterno), created when missing and filled from
-    ''' ModuloCurricular.csv (the pairs the first commit shows: module 1 is code 1, and the
+    ''' ModuloCurricular.csv (the pairs the code shows: module 1 is code 1, and the
     ''' modules whose CorrigeTextoModulo call gives both key and code); then every module of
     ''' C_ModuloCurricular still without an internal code takes the one its key has there.
     ''' </summary>

@@ -8,7 +8,7 @@ Namespace OFICIOS
     ''' <summary>
     ''' The letters' data on the school's databases: the classes of a school year, their pupils with their guardians,
     ''' the identification records, and the record of each letter sent (table RegistoOficio of the Identificacao
-    ''' database, created when missing: no file of the first commit shows the letters' store).
+    ''' database, created when missing: no file of the source shows the letters' store).
     ''' </summary>
     Public Class OficiosCon
         Implements IBDConOficios

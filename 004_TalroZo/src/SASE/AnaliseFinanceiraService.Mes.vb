@@ -67,7 +67,7 @@ Namespace SASE
         ''' <summary>
         ''' The back page of an analysis: the stationery and insurance sections from the month's paid charges (as
         ''' GetPapelariaVerso and GetSeguroVerso work them out). The canteen, buffet, milk and aid sections have no
-        ''' source in the first commit and are left empty; the flags therefore change nothing.
+        ''' source in the code and are left empty; the flags therefore change nothing.
         ''' </summary>
         Public Function GetAnaliseFinanceiraVerso(ByVal Analise As DTOAnaliseFinanceira, ByVal Recalcular As Boolean, ByVal CalculoRefeitorioFC As Boolean) As DTOAnaliseFinanceiraVerso
             Dim papelaria = GetPapelariaVerso(Analise.PK_AnaliseFinanceira, Analise.Mes, Analise.AnoEconomico, Analise.FK_Escola)

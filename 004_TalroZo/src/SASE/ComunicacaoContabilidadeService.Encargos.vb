@@ -2,7 +2,7 @@ Imports TalroZo.DALDTOsSASE
 
 Namespace SASE
     ' The charges', needs lists' and ledger entries' side of the link to the accounting program. Like the rest
-    ' of this class it refuses (the program's database is not in the first commit); the social services call it
+    ' of this class it refuses (the program's database is not in the source); the social services call it
     ' only when the school uses that program (TemContabilidade).
     Partial Public Class ComunicacaoContabilidadeService
 

@@ -1,7 +1,7 @@
 Namespace SASE
     ''' <summary>
     ''' Stands in for the link to the maker's accounting program (its own database, SubSonicProviderContabilidade,
-    ''' whose tables are not in the first commit): it refuses. The social services call it only when the school
+    ''' whose tables are not in the source): it refuses. The social services call it only when the school
     ''' uses that program.
     ''' </summary>
     Partial Public Class ComunicacaoContabilidadeService

@@ -1,7 +1,7 @@
 Namespace SIGE3WebServiceConn
     ''' <summary>
     ''' The "token" header of the SIGE3 web service's calls. The scheme that builds it from the service user and
-    ''' password is the SIGE3 maker's and is not in the first commit, so no token is made: GenerateToken throws, and
+    ''' password is the SIGE3 maker's and is not in the source, so no token is made: GenerateToken throws, and
     ''' Sige3Connection then opens its client without the header (its own fallback).
     ''' </summary>
     Public NotInheritable Class SigeAutentication

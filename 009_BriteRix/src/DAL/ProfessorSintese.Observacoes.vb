@@ -4,7 +4,7 @@ Namespace DAL
     Partial Public Class ProfessorSintese
 
         ' The teacher's remarks of each period (Observacoes1Periodo..3Periodo), beside the difficulties and
-        ' strategies of each period: text columns like them, which the first commit's generated schema
+        ' strategies of each period: text columns like them, which the generated schema
         ' lacks; they are added to it once, before the record is first used, so that loads and saves
         ' carry them.
         Shared Sub New()

@@ -227,7 +227,7 @@ Namespace DALIDENT
 			End If
 		End Sub
 
-		' No file of the first commit shows this table: it is created when missing, in the identification database
+		' No file of the source shows this table: it is created when missing, in the identification database
 		' its neighbours use, with the columns RenovacaoMatriculaProVoc reads and writes (as NewModelPersistence's).
 		Private Shared Sub CriaTabela()
 			SQL.X(BdItem.Identificacao, "if not exists (select table_name from information_schema.tables where table_name = 'D_RenovacaoMatriculaVocPro') " &
