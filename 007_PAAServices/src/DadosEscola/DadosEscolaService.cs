@@ -18,8 +18,8 @@ namespace PAAServices.DadosEscola
         public static DadosEscola Save(DadosEscola a)
         {
 
-            // Unlike the generic Save extension, this does not read the new identity back after an
-            // insert, so a new record keeps Id 0 in the returned object.
+            // The session's Insert sets the new record's Id on the object, so the returned object
+            // carries it.
             using (var db = DB.GetSession())
             {
                 if (a.IsNew())
