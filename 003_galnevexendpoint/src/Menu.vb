@@ -57,7 +57,7 @@ Public Class Menu
     ''' replaces the previous key.
     ''' </summary>
     Private Sub DGEnderecos_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DGEnderecos.CellClick
-        If e.ColumnIndex = dgtDisponivel.Index Then
+        If e.ColumnIndex = dgtDisponivel.Index AndAlso e.RowIndex >= 0 Then
             Dim available As Boolean = CBool(DGEnderecos.Rows(e.RowIndex).Cells(dgtDisponivel.Index).Value)
             Dim endereco As api.Endereco = DGEnderecos.Rows(e.RowIndex).Tag
 
