@@ -71,6 +71,8 @@ Namespace API.PortalMatriculas
                     If Not processesResult.IsValid Then
                         MsgFromPortal.Add(processesResult.Message)
                         HasMore = False
+                        AllProcesses = Nothing
+                        Exit While
                     End If
                     If processesResult.ResultObject IsNot Nothing Then
                         If processesResult.ResultObject.Result Then
@@ -148,7 +150,7 @@ Namespace API.PortalMatriculas
                 If fotoObtida IsNot Nothing Then
                     Return ValidationResult(Of Foto).ValidResult(fotoObtida, String.Join(Environment.NewLine, ListMsg))
                 Else
-                    Return ValidationResult(Of Foto).NotValidResult("", Nothing)
+                    Return ValidationResult(Of Foto).NotValidResult(String.Join(Environment.NewLine, ListMsg), Nothing)
                 End If
             Catch ex As Exception
                 Return ValidationResult(Of Foto).NotValidResult(MsgGenericError, Nothing)
