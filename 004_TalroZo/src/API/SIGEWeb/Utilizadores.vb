@@ -29,9 +29,12 @@ Namespace API.SIGEWeb
             Try
                 If (LFKPessoalParaFiltrar.Count = 0 AndAlso NifViaSige <> "") Then
                     ' The NIF is mapped only when no explicit keys were given. If it matches
-                    ' nothing, the list stays empty and both queries below return every active
-                    ' record for the year.
+                    ' nothing, the list stays empty and an empty, successful response is
+                    ' returned.
                     Me.MapNifsEmPks(LFKPessoalParaFiltrar, NifViaSige, TipoUtilizadorViaSIGE)
+                    If LFKPessoalParaFiltrar.Count = 0 Then
+                        Return New responseUtilizadores(True, "", LObjsUtilizadores)
+                    End If
                 End If
 
                 ' Without the Pessoal subsystem only teachers are listed, taken from class
