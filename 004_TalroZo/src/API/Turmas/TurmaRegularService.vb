@@ -325,7 +325,7 @@ Namespace API.Turmas
                 o.Id = row.Try("Pk_Disciplina", 0)
                 o.IdGrupoOpcao = row.Try("Fk_GrupoOpcaoDisciplinar", 0)
                 o.IdOfertaTurno = row.Try("Pk_OfertaTurno", 0)
-                o.Ordem = row.Try("PK_OfertaTurno", 0)
+                o.Ordem = row.Try("Ordem", 0)
                 ' Turno falls back to 1 when Numero is null.
                 o.Turno = row.Try("Numero", 1)
                 lstDisciplinas.Add(o)
@@ -369,7 +369,7 @@ Namespace API.Turmas
                                             New Aggregate(InovarRecorrenteDAL.DAL.OfertaCurricular.Fk_TurmaColumn, AggregateFunction.GroupBy),
                                             New Aggregate(InovarRecorrenteDAL.DAL.LinhaMatricula.Fk_SituacaoMatriculaColumn, AggregateFunction.GroupBy),
                                             New Aggregate(InovarRecorrenteDAL.DAL.LinhaMatricula.Fk_MatriculaColumn, AggregateFunction.GroupBy),
-                                            New Aggregate(InovarRecorrenteDAL.DAL.OfertaTurno.Pk_OfertaTurnoColumn, AggregateFunction.Max),
+                                            New Aggregate(InovarRecorrenteDAL.DAL.OfertaTurno.Pk_OfertaTurnoColumn, "Pk_OfertaTurno", AggregateFunction.Max),
                                             New Aggregate(InovarRecorrenteDAL.DAL.OfertaTurno.NumeroColumn, AggregateFunction.Max)).
                         From(InovarRecorrenteDAL.DAL.LinhaMatricula.Schema).
                         InnerJoin(InovarRecorrenteDAL.DAL.OfertaTurno.Pk_OfertaTurnoColumn, InovarRecorrenteDAL.DAL.LinhaMatricula.Fk_OfertaTurnoColumn).
@@ -391,8 +391,8 @@ Namespace API.Turmas
                 o.Nome = disciplinaNome
                 o.Id = row.Try("Pk_Disciplina", 0)
                 o.IdGrupoOpcao = row.Try("Fk_GrupoOpcaoDisciplinar", 0)
-                o.IdOfertaTurno = row.Try("", 0)
-                o.Ordem = row.Try("PK_OfertaTurno", 0)
+                o.IdOfertaTurno = row.Try("Pk_OfertaTurno", 0)
+                o.Ordem = row.Try("Ordem", 0)
                 o.Turno = row.Try("Numero", 1)
                 lstDisciplinas.Add(o)
             Next
