@@ -298,13 +298,13 @@ Public Class AdicaoDisciplinasDeOutrosCursosService
 
                Dim newDisciplinaEne As New DisciplinaENE()
                newDisciplinaEne.Fk_Disciplina = Matriz.IDDisciplina
-               newDisciplinaEne.Fk_TipoDisciplina = Matriz.IDTipo
+               newDisciplinaEne.Fk_TipoDisciplina = 6
                newDisciplinaEne.Fk_GrupoOpcaoDisciplinar = Matriz.IDGrupo
                newDisciplinaEne.Codigo = "N170"
                newDisciplinaEne.Save()
 
                Dim CursoDestino As Curso = DB.Select.From(Curso.Schema).Where(Curso.Columns.Codigo_Interno).IsEqualTo(curso.Codigo_Interno).And(Curso.Columns.CursoOficial).IsNotEqualTo(0).ExecuteSingle(Of Curso)()
-               Dim coll = DB.Select.From(MatrizCurricular.Schema).InnerJoin(CorrespondenciaTipoDisciplinasSecundario.Fk_MatrizCurricularColumn, MatrizCurricular.Pk_MatrizCurricularColumn).Where(MatrizCurricular.Columns.Fk_Curso).IsEqualTo(CursoDestino.Pk_Curso).And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(Matriz.IDDisciplina).And(MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).IsEqualTo(Matriz.IDGrupo).And(CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_TipoDisciplina).IsEqualTo(Matriz.IDTipo).ExecuteAsCollection(Of MatrizCurricularCollection)()
+               Dim coll = DB.Select.From(MatrizCurricular.Schema).InnerJoin(CorrespondenciaTipoDisciplinasSecundario.Fk_MatrizCurricularColumn, MatrizCurricular.Pk_MatrizCurricularColumn).Where(MatrizCurricular.Columns.Fk_Curso).IsEqualTo(CursoDestino.Pk_Curso).And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(Matriz.IDDisciplina).And(MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).IsEqualTo(Matriz.IDGrupo).And(CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_TipoDisciplina).IsEqualTo(6).ExecuteAsCollection(Of MatrizCurricularCollection)()
                If Not coll.Any() Then
                   ' Same insertion-after-type-6 ordering as above, applied to the official course.
                   Dim ultimaOrdemOficial As Integer = SQL.Q(BdItem.Serviços, "select max(ordem) from c_matrizcurricular join C_CorrespondenciaTipoDisciplinasSecundario on PK_MatrizCurricular = Fk_MatrizCurricular where FK_Curso = @Pk_Curso and Fk_TipoDisciplina = 6", SQL.Parameter("Pk_Curso", CursoDestino.Pk_Curso)).FirstCell(Of Integer)(0)
@@ -395,9 +395,8 @@ Public Class AdicaoDisciplinasDeOutrosCursosService
 
    Private Function GetOrdem(idCurso As Integer) As Integer
       Dim coll As MatrizCurricularCollection = New MatrizCurricularCollection().Where(MatrizCurricular.Columns.Fk_Curso, idCurso).Load()
-      ' The course must already have at least one curriculum row. LINQ Max over an empty sequence
-      ' throws. Example: a highest Ordem of 12 gives 13.
-      Return coll.Max(Function(x) x.Ordem) + 1
+      ' A course with no curriculum rows yet gets 1. Example: a highest Ordem of 12 gives 13.
+      Return coll.Select(Function(x) x.Ordem).DefaultIfEmpty(0).Max() + 1
    End Function
 
    ''' <summary>
