@@ -128,9 +128,9 @@ Public Class AgregadorExportacaoPessoalIgefe
         ' serialization in the process, ToJson included, writes null properties as explicit nulls.
         JsConfig.IncludeNullValues = True
         Dim json As String = JsonSerializer.SerializeToString(data)
-        ' ASCIIEncoding turns any character above 127 into "?", so the zip copy can differ from
-        ' the UTF-8 text that SaveAsJson writes for the same data.
-        Dim encoder As New ASCIIEncoding()
+        ' UTF-8 without a byte order mark, so the zip copy matches the text that SaveAsJson
+        ' writes for the same data.
+        Dim encoder As New UTF8Encoding(False)
         Dim datab = encoder.GetBytes(json)
         Dim ze As ZipEntry = New ZipEntry(filename)
         ' The entry timestamp is the local clock at packing time, not dataExp.
