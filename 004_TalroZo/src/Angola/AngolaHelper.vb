@@ -25,7 +25,7 @@ Public Class AngolaHelper
 
     Public Shared Function GetRealAnteriorAnoLetivo(ano As Integer) As String
         If ano = 20211 Then
-            ano = 2021
+            Return GetRealAnoLetivo(2021)
         End If
         Return GetRealAnoLetivo(ano - 1)
     End Function
