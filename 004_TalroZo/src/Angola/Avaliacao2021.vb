@@ -418,7 +418,11 @@ Namespace Angola
                                                         .MT = av.NotaValor,
                                                         .DisciplinaId = CInt(av.Disciplina),
                                                         .GrupoOpcaoDisciplinarId = parsed.GrupoOpcaoDisciplinarId,
-                                                        .Id = av.Id})
+                                                        .Id = av.Id,
+                                                        .MFD = parsed.MFD,
+                                                        .EXA = parsed.EXA,
+                                                        .EXAR = parsed.EXAR,
+                                                        .MF = parsed.MF})
             Next
             Return toRet
         End Function
@@ -433,13 +437,15 @@ Namespace Angola
             For Each n As AvaliacaoDisciplina In notas
 
                 Dim av As New MilaLia.Avaliacoes.V3.Avaliacao
-                ' The activity JSON built here carries MAC, PP, PT and MF but not MFD, EXA or
-                ' EXAR, so a record saved through this method holds none of those three.
+                ' The activity JSON built here carries MAC, PP, PT, MF and the exam fields.
                 av.Actividade = New ActividadeParaAvaliacao With {.GrupoOpcaoDisciplinarId = n.GrupoOpcaoDisciplinarId,
                                                                  .MAC = n.MAC,
                                                                  .PP = n.PP,
                                                                  .PT = n.PT,
-                                                                 .MF = n.MF}.ToJson
+                                                                 .MF = n.MF,
+                                                                 .MFD = n.MFD,
+                                                                 .EXA = n.EXA,
+                                                                 .EXAR = n.EXAR}.ToJson
                 av.Aluno = matricula.Fk_Aluno
                 av.Ano = matricula.Fk_Nivel
                 av.AnoLectivo = turma.AnoLectivo
@@ -480,14 +486,14 @@ Namespace Angola
                 da.MT1 = av1.NotaValor
                 If actAv1 IsNot Nothing Then
                     da.PP1 = ChangeFromDoubleToString(actAv1.PP)
-                    ' When the activity JSON parses, MT1 is replaced by the activity's MF. The
-                    ' bare NotaValor only remains when the JSON is missing or unparseable.
-                    da.MT1 = ChangeFromDoubleToString(actAv1.MF)
+                    ' When the activity JSON parses and its MF is not blank, MT1 is replaced by
+                    ' that MF. Otherwise the bare NotaValor remains.
+                    If Not String.IsNullOrWhiteSpace(actAv1.MF) Then da.MT1 = ChangeFromDoubleToString(actAv1.MF)
                 End If
             End If
 
             Dim fj2 As DataRow() = dtFaltas2.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 4")
-            Dim fi2 As DataRow() = dtFaltas2.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 1")
+            Dim fi2 As DataRow() = dtFaltas2.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)")
             If fj2.Count > 0 Then
                 da.FJ2 = DataRows.Try(fj2.FirstOrDefault, "Faltas", 0)
             End If
@@ -501,13 +507,13 @@ Namespace Angola
                 If actAv2 IsNot Nothing Then
                     da.PP2 = ChangeFromDoubleToString(actAv2.PP)
                     ' As for term 1, the activity's MF takes the place of NotaValor when the JSON
-                    ' parses.
-                    da.MT2 = ChangeFromDoubleToString(actAv2.MF)
+                    ' parses and that MF is not blank.
+                    If Not String.IsNullOrWhiteSpace(actAv2.MF) Then da.MT2 = ChangeFromDoubleToString(actAv2.MF)
                 End If
             End If
 
             Dim fj3 As DataRow() = dtFaltas3.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 4")
-            Dim fi3 As DataRow() = dtFaltas3.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 1")
+            Dim fi3 As DataRow() = dtFaltas3.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)")
             If fj3.Count > 0 Then
                 da.FJ3 = DataRows.Try(fj3.FirstOrDefault, "Faltas", 0)
             End If
