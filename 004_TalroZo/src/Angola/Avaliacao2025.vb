@@ -394,7 +394,8 @@ Namespace Angola
         Dim act As ActividadeParaAvaliacao = avaliacao.Actividade.FromJson(Of ActividadeParaAvaliacao)()
         If act Is Nothing Then Continue For
         res.Add(New AvaliacaoDisciplina With {.MAC = ChangeFromDoubleToString(act.MAC), .PT = ChangeFromDoubleToString(act.PT), .MT = avaliacao.NotaValor,
-                                              .DisciplinaId = avaliacao.Disciplina, .GrupoOpcaoDisciplinarId = act.GrupoOpcaoDisciplinarId, .Id = avaliacao.Id})
+                                              .DisciplinaId = avaliacao.Disciplina, .GrupoOpcaoDisciplinarId = act.GrupoOpcaoDisciplinarId, .Id = avaliacao.Id,
+                                              .MFD = act.MFD, .EXA = act.EXA, .EXAR = act.EXAR, .MF = act.MF})
       Next
 
       Return res
@@ -408,8 +409,8 @@ Namespace Angola
 
       For Each a In notas
         Dim av As New MilaLia.Avaliacoes.V3.Avaliacao
-        ' This activity carries MAC, PT and MF but no exam fields.
-        av.Actividade = New ActividadeParaAvaliacao With {.GrupoOpcaoDisciplinarId = a.GrupoOpcaoDisciplinarId, .MAC = a.MAC, .PT = a.PT, .MF = a.MF}.ToJson()
+        ' This activity carries MAC, PT, MF and the exam fields.
+        av.Actividade = New ActividadeParaAvaliacao With {.GrupoOpcaoDisciplinarId = a.GrupoOpcaoDisciplinarId, .MAC = a.MAC, .PT = a.PT, .MF = a.MF, .MFD = a.MFD, .EXA = a.EXA, .EXAR = a.EXAR}.ToJson()
         av.Aluno = matricula.Fk_Aluno
         av.Ano = matricula.Fk_Nivel
         av.AnoLectivo = turma.AnoLectivo
@@ -430,7 +431,7 @@ Namespace Angola
 
     ''' <summary>
     ''' Builds one subject's row for the student summary. Each term's MT is taken from the
-    ''' activity's MF when the JSON parses, and falls back to the record's NotaValor otherwise.
+    ''' activity's MF when the JSON parses and holds an MF, and falls back to the record's NotaValor otherwise.
     ''' Absences are read from the three per-term tables passed in.
     ''' </summary>
     Public Overrides Function GetDisciplinaAvaliar(av1 As MilaLia.Avaliacoes.V3.Avaliacao, av2 As MilaLia.Avaliacoes.V3.Avaliacao, av3 As MilaLia.Avaliacoes.V3.Avaliacao, dtFaltas1 As DataTable, dtFaltas2 As DataTable, dtFaltas3 As DataTable, idMatricula As Integer, idDisciplina As Integer, idGrupo As Integer, disciplina As String, componente As String) As DisciplinaAvaliar
@@ -450,14 +451,14 @@ Namespace Angola
         Dim orig As ActividadeParaAvaliacao = av1.Actividade.FromJson(Of ActividadeParaAvaliacao)()
         aluno.AvaliacaoId1 = av1.Id
         aluno.MT1 = av1.NotaValor
-        If orig IsNot Nothing Then
+        If orig IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(orig.MF) Then
           aluno.MT1 = ChangeFromDoubleToString(orig.MF)
         End If
       End If
 
       Dim drsJ2 = dtFaltas2.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 4") ' TipoFalta Justificada = 3 : 4 : 3
-      ' From term 2 on, FI counts type 1 only, while term 1 counts types 1 and 3.
-      Dim drsI2 = dtFaltas2.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 1") ' TipoFalta Injustificada = 2 : 1 : 5
+      ' Every term counts types 1 and 3 as FI.
+      Dim drsI2 = dtFaltas2.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)") ' TipoFalta Injustificada = 2 : 1 : 5
 
       If drsJ2.Count > 0 Then
         aluno.FJ2 = drsJ2.FirstOrDefault().Try("Faltas", 0)
@@ -469,14 +470,14 @@ Namespace Angola
         Dim orig As ActividadeParaAvaliacao = av2.Actividade.FromJson(Of ActividadeParaAvaliacao)()
         aluno.AvaliacaoId2 = av2.Id
         aluno.MT2 = av2.NotaValor
-        If orig IsNot Nothing Then
+        If orig IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(orig.MF) Then
           aluno.MT2 = ChangeFromDoubleToString(orig.MF)
         End If
       End If
 
 
       Dim drsJ3 = dtFaltas3.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 4") ' TipoFalta Justificada = 3 : 4 : 3
-      Dim drsI3 = dtFaltas3.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 1") ' TipoFalta Injustificada = 2 : 1 : 5
+      Dim drsI3 = dtFaltas3.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)") ' TipoFalta Injustificada = 2 : 1 : 5
 
       If drsJ3.Count > 0 Then
         aluno.FJ3 = drsJ3.FirstOrDefault().Try("Faltas", 0)
