@@ -416,10 +416,10 @@ Public Class AvaliacaoPorAluno
                 }
 
             Dim rFaltasJust As DataRow() = dtFaltas.Select($"Fk_Matricula = {nMatriculaId} AND Fk_TipoFalta = 4")
-            ' For term 1, absence types 1 and 3 both count as unjustified here. Terms 2 and 3
-            ' below, and every term in GetAlunosDaTurma, count only type 1. Type 4 is the
+            ' For term 1, only absence type 1 counts as unjustified, as in terms 2 and 3
+            ' below and every term in GetAlunosDaTurma. Type 4 is the
             ' justified count everywhere.
-            Dim rFaltasInjust As DataRow() = dtFaltas.Select($"Fk_Matricula = {nMatriculaId} AND Fk_TipoFalta IN (1, 3)")
+            Dim rFaltasInjust As DataRow() = dtFaltas.Select($"Fk_Matricula = {nMatriculaId} AND Fk_TipoFalta = 1")
             If rFaltasJust.Count > 0 Then
                 disciplinaParaAvaliar.FJ1 = rFaltasJust.FirstOrDefault.Try("Faltas", 0)
             End If
