@@ -329,7 +329,7 @@ Public Class AvaliacaoPorAluno2021
             End If
 
             Dim faltasTotalP2_J() As DataRow = dFaltasP2.Select("Fk_Matricula = " & idM & " AND Fk_TipoFalta = 4")
-            Dim faltasTotalP2_I() As DataRow = dFaltasP2.Select("Fk_Matricula = " & idM & " AND Fk_TipoFalta = 1")
+            Dim faltasTotalP2_I() As DataRow = dFaltasP2.Select("Fk_Matricula = " & idM & " AND Fk_TipoFalta IN (1, 3)")
             If faltasTotalP2_J.Count > 0 Then
                 itemD.FJ2 = Data.DataRows.Try(faltasTotalP2_J.FirstOrDefault, "Faltas", 0)
             End If
@@ -348,7 +348,7 @@ Public Class AvaliacaoPorAluno2021
             End If
 
             Dim faltasTotalP3_J() As DataRow = dFaltasP3.Select("Fk_Matricula = " & idM & " AND Fk_TipoFalta = 4")
-            Dim faltasTotalP3_I() As DataRow = dFaltasP3.Select("Fk_Matricula = " & idM & " AND Fk_TipoFalta = 1")
+            Dim faltasTotalP3_I() As DataRow = dFaltasP3.Select("Fk_Matricula = " & idM & " AND Fk_TipoFalta IN (1, 3)")
             If faltasTotalP3_J.Count > 0 Then
                 itemD.FJ3 = Data.DataRows.Try(faltasTotalP3_J.FirstOrDefault, "Faltas", 0)
             End If
