@@ -84,7 +84,7 @@ Public Class FaltasApoios
   Private Shared Function PodeGravarFaltasProfissional(s As Models.SumarioModel, ip As String, isAdmin As Boolean, edicao As Boolean, idEscola As Int32, anoLetivo As Integer) As Boolean
     Dim configsProfissional As GalmelioAppConfigsProfissional = GalmelioAppHelper.GetConfigsProfissional(idEscola)
     Dim dataInicioLectivo As DateTime = s.DataSumario.Date.AddTime(s.HoraInicio)
-    Dim configAppManager As New ConfigGalmelioAlunosManager(MilaLia.Core.Shared.AppItem.Regular)
+    Dim configAppManager As New ConfigGalmelioAlunosManager(MilaLia.Core.Shared.AppItem.Profissional)
     Dim sumarioMarcadoAntesDaAula As Boolean = configAppManager.PontualidadeSumarioPermitida(True)
     ' The client IP is passed together with the school's EscolaUsaGamaIPS setting. The regular
     ' check receives no IP.
