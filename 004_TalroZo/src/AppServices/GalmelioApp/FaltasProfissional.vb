@@ -222,8 +222,8 @@ Public Class FaltasProfissional
 
         End If
 
-        ' Users who are not the class director, admins included, see only the students they teach.
-        Dim faltasDto = GetFaltasTurma(anoLetivo, idTurma, aplicacao, dataInicio, dataFim, aulas, atividades, apoios, apenasAnoLetivo, configs.ConfigOrdemNAturalModulos, Nothing, ip, idProf, Not isDT)
+        ' Users who are neither admins nor the class director see only the students they teach.
+        Dim faltasDto = GetFaltasTurma(anoLetivo, idTurma, aplicacao, dataInicio, dataFim, aulas, atividades, apoios, apenasAnoLetivo, configs.ConfigOrdemNAturalModulos, Nothing, ip, idProf, Not isDT AndAlso Not isAdmin)
 
         ' Unlike the justification list, nothing is refused here. Every absence is returned with
         ' its own edit permissions.

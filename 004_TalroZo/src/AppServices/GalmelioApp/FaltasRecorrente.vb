@@ -75,7 +75,7 @@ Public Class FaltasRecorrente
         Dim lista As List(Of DALDTOs.DTOAlunoFaltas) = API.Recorrente.RecorrenteFaltasService.GetFaltas(idTurma, Nothing, dataInicio, dataFim)
         ' The filter runs only when there are rows, so an empty result never queries the teacher's
         ' students.
-        If lista.Any AndAlso Not isDirectorTurma Then
+        If lista.Any AndAlso Not isDirectorTurma AndAlso Not isAdmin Then
             ' The HashSet keeps the RemoveAll lookups constant-time, and Distinct drops repeated
             ' student ids.
             Dim idsAlunosDaDisciplinaDoProfessor As HashSet(Of Integer) = New HashSet(Of Integer)((From x In AlunosService.GetAlunosTurmaProfessor(MilaLia.Core.Shared.AppItem.Recorrente, idTurma, idProf, False) Select x.FK_Aluno).Distinct())
