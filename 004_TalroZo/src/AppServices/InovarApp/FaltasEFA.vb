@@ -122,6 +122,9 @@ Public Class FaltasEFA
             ' Presence is lesson length minus absence: 09:00–12:00 with absence "01:30" shows
             ' presence 01:30.
             Dim termoPrev = (s.Termo - s.Inicio)
+            If termoPrev < TimeSpan.Zero Then
+                termoPrev = termoPrev.Add(New TimeSpan(24, 0, 0))
+            End If
             Dim ausencia = f.Ausencia
             ' No absence recorded: shown as "00:00", and presence equals the whole lesson.
             If ausencia = "" Then
