@@ -34,11 +34,11 @@ Public Class FaltasHelper
     End Function
 
     ''' <summary>
-    ''' 100 or more gives Excedeu, 50–99 gives MaisMetade, and anything lower gives Nenhum.
+    ''' 100 or more gives Excedeu, 50 up to below 100 gives MaisMetade, and anything lower gives Nenhum.
     ''' </summary>
     Public Shared Function GetTipoPercentagemFaltas(percentagem As Double) As Models.TipoPercentagemFaltas
 
-        If percentagem.IsBetween(50, 99) Then
+        If percentagem >= 50 AndAlso percentagem < 100 Then
             Return Models.TipoPercentagemFaltas.MaisMetade
         ElseIf percentagem >= 100 Then
             Return Models.TipoPercentagemFaltas.Excedeu
