@@ -187,7 +187,7 @@ Namespace AppServices.InovarApp
             End If
 
 
-            Dim faltas = GetFaltasTurma(anoLetivo, idTurma, aplicacao, dataInicio, dataFim, aulas, atividades, apoios, Nothing, idMatricula, ip, idProf, Not isUserDT)
+            Dim faltas = GetFaltasTurma(anoLetivo, idTurma, aplicacao, dataInicio, dataFim, aulas, atividades, apoios, Nothing, idMatricula, ip, idProf, Not isUserDT AndAlso Not isAdmin)
             For Each f In faltas
                 If Not FaltasHelper.IsFaltaJustificavel(f) Then Continue For
                 Dim fModel = Models.AlunoFaltas.FromDTOAlunoFaltas(f, False, "", "")
@@ -204,7 +204,7 @@ Namespace AppServices.InovarApp
 
             Dim turmaService = New EnsinoBasico.TurmaServiceNovoLayout()
             Dim isUserDT As Boolean = turmaService.VerificaDirectorTumaDaTurma(idTurma, idProf)
-            Dim faltas = GetFaltasTurma(anoLetivo, idTurma, aplicacao, dataInicio, dataFim, aulas, atividades, apoios, Nothing, ip, idProf, Not isUserDT)
+            Dim faltas = GetFaltasTurma(anoLetivo, idTurma, aplicacao, dataInicio, dataFim, aulas, atividades, apoios, Nothing, ip, idProf, Not isUserDT AndAlso Not isAdmin)
 
             Dim configs = GalmelioApp.GalmelioAppHelper.GetConfigsRegular(1)
             Dim Config_DTPodeJustificarFaltasTodosPeriodos = configs.DTPodeJustificarFaltasTodosPeriodos
@@ -234,7 +234,7 @@ Namespace AppServices.InovarApp
 
             If Not isAdmin Then
                 If (isDT AndAlso Not Config_DTPodeJustificarFaltasTodosPeriodos) Then
-                    If (falta.Data.Date <= inicioPeriodActivo.Date) Then
+                    If (falta.Data.Date < inicioPeriodActivo.Date) Then
                         falta.Disable(MSG_FaltaPeriodoPassado)
                         Return
                     End If
