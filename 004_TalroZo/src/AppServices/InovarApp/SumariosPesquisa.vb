@@ -72,10 +72,10 @@ Public Class SumariosPesquisa
         ' returned.
         Dim ct = result.Count
 
-        ' Page 0 or less returns every row unpaged. Otherwise Page times ItemsPerPage rows are
-        ' skipped: page 2 at 20 per page returns rows 41 to 60.
+        ' Page 0 or less returns every row unpaged. Otherwise (Page - 1) times ItemsPerPage rows are
+        ' skipped: page 2 at 20 per page returns rows 21 to 40.
         If dados.Page > 0 Then
-            result = result.Skip(dados.Page * dados.ItemsPerPage).Take(dados.ItemsPerPage).ToList()
+            result = result.Skip((dados.Page - 1) * dados.ItemsPerPage).Take(dados.ItemsPerPage).ToList()
         End If
 
         Return New PagedResult(Of List(Of SumarioPesquisaResult))(result, ct)
@@ -358,7 +358,7 @@ Public Class SumariosPesquisa
                     BriteRix.DAL.DistribuicaoModulo.Columns.Ordem
                 ).From(BriteRix.DAL.DistribuicaoModulo.Schema).Where(
                     BriteRix.DAL.DistribuicaoModulo.Columns.Pk_DistribuicaoModulo
-                ).In(idsDistribuicaoModulo).ExecuteDataSet().Tables(0).ToDictionary(Of Integer, Integer)(
+                ).In(ids).ExecuteDataSet().Tables(0).ToDictionary(Of Integer, Integer)(
                     "Pk_DistribuicaoModulo",
                     "Ordem"
                 )
@@ -685,7 +685,7 @@ Public Class SumariosPesquisa
                 ' module total.
                 Dim duracao = GetDuracaoEAcumulado(sCadufcd.HoraInicio, sCadufcd.HoraFim, tempoTotal)
                 s.EfaDuracao = duracao.Item1.ToString("hh\:mm")
-                s.EfaAcumulado = duracao.Item2.ToString("hh\:mm")
+                s.EfaAcumulado = (duracao.Item2.Days * 24 + duracao.Item2.Hours).ToString("00") & ":" & duracao.Item2.Minutes.ToString("00")
 
                 ' Numbers are fixed here, before the whole list is re-sorted newest first across
                 ' all modules on return.
