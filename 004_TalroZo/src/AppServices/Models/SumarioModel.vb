@@ -459,6 +459,7 @@ Public Class SumarioModel
             .FK_TempoLectivo = Me.FK_TempoLectivo,
             .TipoSumario = Me.TipoSumario,
             .PodeEditar = Me.PodeGravar,
+            .PodeAbrir = Me.PodeAbrir,
             .FK_ActividadeNaoLectiva = Me.FK_ActividadeNaoLectiva,
             .AlunosInscritos = Me.AlunosInscritos,
             .Grupo = Me.Grupo,
