@@ -215,6 +215,8 @@ Namespace AppServices.Models
             Me.DescricaoAtividade = descricaoAtividade
             Me.NumeroModulo = numeroModulo
             Me.DescricaoModulo = descricaoModulo
+            Me.TemposTotal = TemposTotal
+            Me.TemposDados = TemposDados
             Me.AlunosInscritos = alunosInscritos
         End Sub
 
