@@ -186,11 +186,12 @@ Namespace AppServices.Models
             Me.FaltaD = faltaD
             Me.FaltaP = faltaP
             Me.Falta_TPC = falta_TPC
+            Me.Faltas_RecuperaI = faltas_RecuperaI
             Me.Faltas_RecuperaJ = faltas_RecuperaJ
             Me.FaltaMx = faltaMx
             Me.NomeDocente = nomeDocente
             Me.TipoPercentagemFaltas = tipoPercentagemFaltas
-            Me.UsaFaltaMx = True
+            Me.UsaFaltaMx = usafaltaMx
         End Sub
 
 #End Region
