@@ -174,9 +174,9 @@ Public Class ApplicationHelperRH
                 Dim minor = res2(0)
 
                 Dim revision = res2(1).Replace("r", "")
-                ' Major and minor must not be lower and revision must be strictly higher. When
+                ' Compared by major, then minor, then revision, and must be strictly higher. When
                 ' running 2.5 r17, "2.005 r18" is accepted but "2.005 r17" is not.
-                If CDbl(major) >= versaoAtual.Major AndAlso CDbl(minor) >= versaoAtual.Minor AndAlso CDbl(revision) > versaoAtual.Revision Then ' versao encontrada mais atual
+                If CDbl(major) > versaoAtual.Major OrElse (CDbl(major) = versaoAtual.Major AndAlso (CDbl(minor) > versaoAtual.Minor OrElse (CDbl(minor) = versaoAtual.Minor AndAlso CDbl(revision) > versaoAtual.Revision))) Then ' versao encontrada mais atual
                     RetVal = New DTOVersaoUpdaterRH(DataRows.Try(_Table.Rows(0), "Dia", Date.Now), versao, iversao, DataRows.Try(_Table.Rows(0), "LogURL", ""), DataRows.Try(_Table.Rows(0), "Erro", ""))
                 End If
 
