@@ -21,7 +21,7 @@ Public Class AtribuirNumeroInternoModel
     Public Function GetErrors() As List(Of String)
         Dim errors As New List(Of String)
         If Me.Prefixo = 0 Then errors.Add("Prefixo inválido.")
-        If Me.CodigoEscola.Length <> 4 Then errors.Add("Código da escola inválido.")
+        If Me.CodigoEscola Is Nothing OrElse Me.CodigoEscola.Length <> 4 Then errors.Add("Código da escola inválido.")
         Return errors
     End Function
 
@@ -184,10 +184,10 @@ Public Class AtribuirNumeroInternoService
         If max = 0 Then Return 1
         Dim strNumero As String = max.ToString
         Try
-            ' Keeps the last sequence-width digits of the highest code and adds 1. E.g. a max of
-            ' 11234007 with a 1-character prefix gives "007", so the next number is 8. A max
-            ' shorter than the width makes Substring throw, and numbering restarts at 1.
-            Return New GLOBAL_.UtilService().CInteger(strNumero.Substring(strNumero.Length - GetMaxLengthProximoNumeroInterno(prefixo.Length)), 0) + 1
+            ' Keeps the digits after the prefix and school code of the highest code and adds 1. E.g. a
+            ' max of 11234007 with prefix "1" and code "1234" gives "007", so the next number is 8. A
+            ' max shorter than prefix and code makes Substring throw, and numbering restarts at 1.
+            Return New GLOBAL_.UtilService().CInteger(strNumero.Substring(prefixo.Length + codigoEscola.Length), 0) + 1
         Catch ex As Exception
             Return 1
         End Try
