@@ -119,6 +119,8 @@ Public Class ActualizaCursoService
             X(BdItem.Basico, "UPDATE C_MatrizCurricular SET MostraDisciplinaNaPauta = 1 WHERE FK_Curso = @pkCurso ", Parameter("pkCurso", pkCursoNovo))
         Next
 
+        CorrigeActualizacao()
+
         Return Get_CursosNaoOficiaisNovos()
     End Function
 
