@@ -52,6 +52,7 @@ Public Class MigraHabilitacoesParaNovosCursos
             ' Matches by internal code to the course flagged official, so new records point at the
             ' official course.
             Dim cursoH As Curso = InovarDal.DALENSINOBASICO.DB.Select().From(Curso.Schema).Where(Curso.Columns.CursoOficial).IsNotEqualTo(0).And(Curso.Columns.Codigo_Interno).IsEqualTo(curso.Codigo_Interno).ExecuteSingle(Of Curso)
+            If cursoH Is Nothing Then Continue For
 
             Dim habSecObj = (New GLOBAL_.AlunoService).DaHabilitacoesSecundario(pkAluno, cursoH.Pk_Curso)
 
