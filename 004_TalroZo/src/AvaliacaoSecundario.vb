@@ -333,7 +333,7 @@ Public Class AvaliacaoSecundario
           .Where(AdicaoCurriculoAluno.Columns.Fk_Matricula).IsEqualTo(idMatricula) _
           .ExecuteDataSet().Tables(0)
 
-        If dtAdicoes.Rows.Count = 0 Then Return dtAvaliacoes
+        If dtAdicoes.Rows.Count = 0 OrElse dtAvaliacoes.Rows.Count = 0 Then Return dtAvaliacoes
 
         Dim idAluno As Integer = dtAvaliacoes.FirstCell(Of Integer)(0)
         Dim codInterno As Integer = dtAvaliacoes.Rows(0).Try(Curso.Columns.Codigo_Interno, 0)
@@ -571,7 +571,7 @@ Public Class AvaliacaoSecundario
             Dim positivasEmFalta As Integer = 2 - listPositivas.Count
 
             If positivasEmFalta > 0 Then
-                listPositivas.AddRange(listaDisciplinasTipoComportReprov_Ordenada.Take(positivasEmFalta))
+                listPositivas.AddRange(listaDisciplinasTipoComportReprov_Ordenada.Where(Function(x) x.IDSituacao <> 1).Take(positivasEmFalta))
             End If
 
             listaOrdenada.RemoveAll(Function(x) x.IDTipo = 4)
@@ -588,7 +588,7 @@ Public Class AvaliacaoSecundario
             Dim positivasEmFalta As Integer = 2 - listPositivas.Count
 
             If positivasEmFalta > 0 Then
-                listPositivas.AddRange(listaDisciplinasTipoAB_Ordenada.Take(positivasEmFalta))
+                listPositivas.AddRange(listaDisciplinasTipoAB_Ordenada.Where(Function(x) x.IDSituacao <> 1).Take(positivasEmFalta))
             End If
 
             listaOrdenada.RemoveAll(Function(x) x.IDTipo.IsIn(New Integer() {5, 6}))
@@ -664,14 +664,16 @@ Public Class AvaliacaoSecundario
 
         ' The And evaluates both sides. For year 15, which GetNomeTurma labels 11º, with a course
         ' where IsArtisticoComum holds, PREGO replaces the active qualification record in the
-        ' database and the method calls itself with it. The recursion ends only if the class's
-        ' course code is not such a course.
+        ' database and the method calls itself with it, but only when the class's course code is
+        ' not such a course. Otherwise the calculation goes on with the current record.
         If idAno = 15 And EnsinoSecundario.CodigosCursoSecundario.IsArtisticoComum(codInterno) Then
             Dim c As DALDTOs.DTOCursoTurma = New EnsinoBasico.CurriculosService().DaCursoDaTurma(fTurma.Pk_Turma)
             Dim fCurso As New Curso(c.PK_Curso)
-            codInterno = fCurso.Codigo_Interno
-            Dim hz As Habilitacoes = PREGO(discHabs, fMatricula.Fk_Aluno, codInterno)
-            Return CalculaNotasArtisticas(idMatricula, idAno, disciplinas, hz)
+            If Not EnsinoSecundario.CodigosCursoSecundario.IsArtisticoComum(fCurso.Codigo_Interno) Then
+                codInterno = fCurso.Codigo_Interno
+                Dim hz As Habilitacoes = PREGO(discHabs, fMatricula.Fk_Aluno, codInterno)
+                Return CalculaNotasArtisticas(idMatricula, idAno, disciplinas, hz)
+            End If
         End If
 
 
@@ -1218,7 +1220,7 @@ Public Class AvaliacaoSecundario
         Dim newHabs As New HabilitacoesSecundario
         newHabs.Activo = True
         newHabs.AnoLect10Ano = habs.AnoLect10Ano
-        newHabs.AnoLect10AnoTexto = CStr(habs.AnoLect11Ano)
+        newHabs.AnoLect10AnoTexto = habs.AnoLect10AnoTexto
         newHabs.AnoLect11Ano = 0
         newHabs.AnoLect11AnoTexto = ""
         newHabs.AnoLect12Ano = 0
