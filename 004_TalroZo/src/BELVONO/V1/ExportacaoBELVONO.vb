@@ -87,6 +87,10 @@ Namespace BELVONO.V1
             ' InitMaps must run before GetRegistos. Every Get* lookup reads these dictionaries,
             ' and the course and subject maps are preloaded from the target database.
             InitMaps()
+            _escolasGravar.Clear()
+            _freguesiasGravar.Clear()
+            _disciplinasGravar.Clear()
+            _cursosGravar.Clear()
             Dim idCodEscola As Integer
             ' If the code is not numeric, idCodEscola stays 0, and 0 is then used as the group id
             ' in every row.
