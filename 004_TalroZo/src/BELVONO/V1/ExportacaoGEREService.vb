@@ -117,7 +117,7 @@ Public Class ExportacaoGEREService
 
                 toAdd.refAno = If(refAnoNatIntegracao > 17, GetAnoByAno(refAnoNatIntegracao), refAnoNatIntegracao)
                 toAdd.refValencia = If(refValenciaNatIntegracao = 0, GetValenciaByAno(refAnoNatIntegracao), refValenciaNatIntegracao)
-                toAdd.refTipoFormacao = If(refTipoFormacaoNatIntegracao = 0, GetTipoFormacaoByAno(toAdd.refAno), refTipoFormacaoNatIntegracao)
+                toAdd.refTipoFormacao = If(refTipoFormacaoNatIntegracao = 0, GetTipoFormacaoByAno(refAnoNatIntegracao), refTipoFormacaoNatIntegracao)
 
                 toAdd.Curso = New Curso With {.Nome = ln.Try("CursoNome"), .Tipo = ln.Try("CursoTipo", 0)}
                 'normalizar curso tipo
@@ -394,7 +394,7 @@ Public Class ExportacaoGEREService
             'cursos regulamentados antigos v5
         ElseIf idAno.Between(9, 10) OrElse idAno.Between(18, 20) OrElse idAno.IsIn(48, 50, 51) Then
             Return 4
-        ElseIf idAno.Between(11, 13) OrElse idAno.Between(21, 23) OrElse idAno.IsIn(54, 52, 49, 53, 56) Then
+        ElseIf idAno.Between(11, 13) OrElse idAno.Between(21, 23) OrElse idAno.IsIn(54, 52, 55, 49, 53, 56) Then
             Return 5
         ElseIf idAno.Between(14, 16) OrElse idAno.IsIn(42, 43, 44, 45, 47) OrElse idAno.IsIn(60, 58, 61, 57, 59, 62) Then
             Return 6
