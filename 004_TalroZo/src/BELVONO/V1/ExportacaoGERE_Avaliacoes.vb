@@ -433,6 +433,7 @@ Public Class ExportacaoGERE_Avaliacoes
                             For Each periodo In [Enum].GetValues(GetType(PeriodsEnum))
 
                                 Dim novoPeriodo As PeriodsEnum = periodo
+                                flgAlgumaInformacaoColocada = False
                                 Dim linha_aluno_periodo As DataRow = todas_as_colunas.NewRow
 
                                 linha_aluno_periodo.ItemArray = linha_aluno.ItemArray
@@ -462,7 +463,7 @@ Public Class ExportacaoGERE_Avaliacoes
 
                                 'FALTAS POR PERIODO
                                 'verificar se o periodo tem data inicio e fim definido
-                                If Not datasInicioFimPeriodoRegular.ContainsKey(novoPeriodo) Then Continue For
+                                If datasInicioFimPeriodoRegular.ContainsKey(novoPeriodo) Then
 
                                 'obter as datas de inicio e fim do periodo
                                 Dim periodoRange = datasInicioFimPeriodoRegular(novoPeriodo)
@@ -479,6 +480,7 @@ Public Class ExportacaoGERE_Avaliacoes
                                         flgAlgumaInformacaoColocada = True
                                     End If
                                 Next
+                                End If
 
                                 'Adicionar a linha do Aluno só se tiver encontrada alguma informação para as colunas
                                 If flgAlgumaInformacaoColocada Then
@@ -619,7 +621,7 @@ Public Class ExportacaoGERE_Avaliacoes
             Case HabEnum.H13_15 : Return "3.º ciclo"
             Case HabEnum.DESCONHECIDO : Return "Desconhecida"
             Case HabEnum.Posgrad : Return "Pós graduação"
-            Case HabEnum.Superior : Return "Secundário"
+            Case HabEnum.Superior : Return "Ensino superior"
             Case HabEnum.SemHabilitação : Return "Sem habilitações"
 
             Case Else : Return String.Empty
