@@ -77,12 +77,13 @@ Public Class DocentesLoader
 
   Private Function GetDataTableDocentes(anoLetivo As Int32) As DataTable
     ' Age is measured at 15 September of the school year, e.g. 2023 becomes '20230915'.
-    ' DATEDIFF(YY) counts calendar-year boundaries, so someone born 1980-12-01 gets 43, not 42.
+    ' DATEDIFF(YY) counts calendar-year boundaries, so one year is taken off when the birthday falls
+    ' after that date; someone born 1980-12-01 gets 42.
     Dim dataFinal = anoLetivo & "0915"
 
     ' Both qualification subqueries sort by DataConclusao DESC to take the latest one. Seniority
     ' adds up all days up to and including this year; for example, 3650 days gives 10.0 years.
-    Dim query = "SELECT datediff(YY,P.DATA_NAS,'{0}') AS Idade, " _
+    Dim query = "SELECT datediff(YY,P.DATA_NAS,'{0}') - CASE WHEN DATEADD(YY, datediff(YY,P.DATA_NAS,'{0}'), P.DATA_NAS) > '{0}' THEN 1 ELSE 0 END AS Idade, " _
       & "(SELECT TOP 1 ME_FormacaoAcademica.FormacaoAcademica " _
       & "FROM PessoalHabilitacoes inner join ME_FormacaoAcademica on PessoalHabilitacoes.Habilitacao = ME_FormacaoAcademica.PK_FormacaoAcademica WHERE (PessoalHabilitacoes.FK_Pessoal = P.PK_Pessoal) " _
       & "ORDER BY PessoalHabilitacoes.DataConclusao DESC) AS [FormacaoAcademica], " _
