@@ -82,8 +82,8 @@ Friend Class DataMapper
             Dim codProf = dr.Try("CodProf")
             Dim codClasseProf = ToInt32(dr.Try("CodClasseProf"))
 
-            ' Rows with an empty profession code or class 0 are skipped.
-            If codProf = "" OrElse codClasseProf = 0 Then Continue For
+            ' Rows with an empty profession code or a class that is 0 or not a number are skipped.
+            If codProf = "" OrElse codClasseProf <= 0 Then Continue For
 
             ' The indexer overwrites, so if one profession code comes back with two classes, the
             ' last row read wins.
