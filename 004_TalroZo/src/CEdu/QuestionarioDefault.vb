@@ -818,7 +818,7 @@ Partial Public Class QuestionarioDefault
                     .IncluirSeparador = True
                 },
                 New QPergunta() With {
-                    .ID = "d66b6f9c-b25e-49b6-83bd-7004db331752",
+                    .ID = "5b1f7c2e-8a43-4d9e-b6f0-2c7d91e4a358",
                     .Seccao = nomeSeccao,
                     .RespostaObrigatoria = False,
                     .Texto = "2.1 - A intervenção foi:",
