@@ -229,7 +229,7 @@ Public Class AulasPrevistaEDadasIntercalaresCaderneta
       Case 3
         dataInicio = lDatasPeriodos(4)
         dataTermop = lDatasPeriodos(5)
-        dataTermo = configs.Data2PeriodoIntercalar
+        dataTermo = configs.Data3PeriodoIntercalar
     End Select
 
     Dim lVerNiv As Dictionary(Of NivelEnsino, Boolean) = New TurmaServiceNovoLayout() _
@@ -426,7 +426,7 @@ Public Class AulasPrevistaEDadasIntercalaresCaderneta
       Case 3
         dataInicio = lDatasPeriodos(4)
         dataTermop = lDatasPeriodos(5)
-        dataTermo = configs.Data2PeriodoIntercalar
+        dataTermo = configs.Data3PeriodoIntercalar
     End Select
 
     Dim lVerNiv As Dictionary(Of NivelEnsino, Boolean) = New TurmaServiceNovoLayout() _
@@ -590,8 +590,8 @@ Public Class AulasPrevistaEDadasIntercalaresCaderneta
       aulasDadas = lAulasDadasEPrevistas(1)
 
       faltasAlunoFalta = (From x In dtFaltasDadasEPrevistas.Select("Fk_TipoFalta = 1") Select x.Try("Faltas", 0)).Sum
-      ' In this method the second total comes from type 2, not type 4 as in the other methods.
-      faltasAlunos = (From x In dtFaltasDadasEPrevistas.Select("Fk_TipoFalta = 2") Select x.Try("Faltas", 0)).Sum
+      ' As in the other methods, the second total comes from type 4.
+      faltasAlunos = (From x In dtFaltasDadasEPrevistas.Select("Fk_TipoFalta = 4") Select x.Try("Faltas", 0)).Sum
 
     End If
 
