@@ -93,8 +93,8 @@ Namespace CadernetaDoAluno.BusinessLayer
             Dim dtoSumariosDiarios As DTOAulasEFaltasAluno = DaDosBll.DaAulasEFaltasAlunoFinaisSumariosDiarios(Me._idMatricula, 0, 0, Me._periodo, Me._UsaSumarios, Me._ListaDatasPeriodos, Me._AnoLectivo, pdasAcumuladas)
 
             ' Planned starts from the computed count and is replaced by the stored value below
-            ' unless pdasAcumuladas is set. When no row exists it is reset to 0 whatever
-            ' pdasAcumuladas says.
+            ' unless pdasAcumuladas is set. When no row exists it is reset to 0 unless
+            ' pdasAcumuladas is set.
             _aulasPrevistas = dto.AulasPrevistas
             If ExistsInDataBase() = True Then
                 Dim dbOBject As PrevistasDadasPrePriCiclo = GetDBObject()
@@ -128,7 +128,9 @@ Namespace CadernetaDoAluno.BusinessLayer
             Else
                 ' An id of 0 marks the row as new, so Save creates it.
                 _idPevistasDadas = 0
-                _aulasPrevistas = 0
+                If Not pdasAcumuladas Then
+                    _aulasPrevistas = 0
+                End If
                 If usaSumarios = True Then
                     If Me._UsaSumariosPorTempo = True Then
                         _aulasDadas = dto.AulasDadas
