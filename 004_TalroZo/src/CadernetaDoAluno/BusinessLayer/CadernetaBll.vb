@@ -341,7 +341,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             ' The stored Data is converted with style 105, which is dd-mm-yyyy, and compared with
             ' the zero-padded day-month-year text. Rows whose Data cannot be converted in that
             ' style make the query fail. Both values go in as parameters.
-            Dim suery = DB.Select(MonitorizacaoDium.Columns.Pk_DiaMonitorizacao).From(MonitorizacaoDium.Schema).BuildSqlStatement() & " WHERE " & MonitorizacaoDium.Columns.Fk_Monitorizacao & " = @idMonitoriazacao AND CONVERT(DATETIME," & MonitorizacaoDium.Columns.Data & ", 105) = @dia"
+            Dim suery = DB.Select(MonitorizacaoDium.Columns.Pk_DiaMonitorizacao).From(MonitorizacaoDium.Schema).BuildSqlStatement() & " WHERE " & MonitorizacaoDium.Columns.Fk_Monitorizacao & " = @idMonitoriazacao AND CONVERT(DATETIME," & MonitorizacaoDium.Columns.Data & ", 105) = CONVERT(DATETIME, @dia, 105)"
             Dim uts As New UtilService
             Dim dt As DataTable = SQL.Q(InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, suery, SQL.Parameter(Of Integer)("idMonitoriazacao", idMonitoriazacao), SQL.Parameter(Of String)("dia", dia))
             ' 0 makes MonitorizacaoDium(0) start a new row in the caller.
