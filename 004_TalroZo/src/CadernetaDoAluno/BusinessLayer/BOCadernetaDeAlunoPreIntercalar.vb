@@ -165,8 +165,7 @@ Namespace CadernetaDoAluno.BusinessLayer
         End Function
 
         Public Sub Save()
-            ' Built from the id found at load time, so a record that did not exist then is created
-            ' here.
+            ' Built from the held id, so a record that does not exist yet is created here.
             Dim previstasDadas As New PrevistasDadasPrePriCiclo(Me._idPevistasDadas)
 
             previstasDadas.Fk_Matricula = Me._idMatricula
@@ -180,6 +179,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             ' Nothing is written when no field changed from what the record already holds.
             If previstasDadas.IsDirty Then
                 previstasDadas.Save()
+                _idPevistasDadas = previstasDadas.Pk_PrevistasDadasPrePriCiclo
             End If
         End Sub
 
@@ -353,6 +353,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             previstasDadas.AulasPrevistas = Me._aulasPrevistas
             If previstasDadas.IsDirty Then
                 previstasDadas.Save()
+                _idPevistasDadas = previstasDadas.Pk_PrevistasDadasPrePriCicloIntercalares
             End If
         End Sub
 

@@ -71,6 +71,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             ' The write is skipped when no field differs from the loaded record.
             If sinteseDisciplina.IsDirty Then
                 sinteseDisciplina.Save()
+                _idSinteseDisciplina = sinteseDisciplina.Pk_StinteseDisciplinaFinal
             End If
         End Sub
 
@@ -149,6 +150,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             ' No write when the text and keys match the loaded record.
             If sinteseDominio.IsDirty Then
                 sinteseDominio.Save()
+                _idSinteseDominio = sinteseDominio.Pk_StinteseDominiosFinal
             End If
         End Sub
 
@@ -314,6 +316,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             ' The save runs only when something differs from the loaded record.
             If sinteseConfig.IsDirty Then
                 sinteseConfig.Save()
+                _IDConfiguracaoSintese = sinteseConfig.Pk_ConfiguracoesSintesesCaderneta
             End If
         End Sub
 

@@ -81,6 +81,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             ' it was.
             If obj.IsDirty Then
                 obj.Save()
+                _idSinteseDisciplinas = obj.Pk_StinteseDisciplinaIntercalar
             End If
         End Sub
 
