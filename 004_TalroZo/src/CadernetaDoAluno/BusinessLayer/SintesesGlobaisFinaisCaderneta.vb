@@ -80,6 +80,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             ' Only a changed record is written.
             If obj.IsDirty Then
                 obj.Save()
+                _idSinteseFinalGlobal = obj.Pk_StinteseGlobaisFinal
             End If
         End Sub
 
