@@ -62,8 +62,8 @@ Namespace CadernetaDoAluno.BusinessLayer
         End Sub
 
         ''' <summary>
-        ''' Fields are copied onto the record for the held id. An id of 0 means no stored row was
-        ''' found when this object was built.
+        ''' Fields are copied onto the record for the held id. An id of 0 means no stored row
+        ''' exists yet for this object.
         ''' </summary>
         Public Sub Save()
             Dim obj As New SintesesGlobaisIntercalarCadernetum(_idSinteseIntecalarGlobal)
@@ -79,6 +79,7 @@ Namespace CadernetaDoAluno.BusinessLayer
             ' row untouched.
             If obj.IsDirty Then
                 obj.Save()
+                _idSinteseIntecalarGlobal = obj.Pk_StinteseGlobaisIntercalar
             End If
         End Sub
 
