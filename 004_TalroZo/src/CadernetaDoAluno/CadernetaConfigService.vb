@@ -22,23 +22,22 @@ Public Class CadernetaConfigService
         Dim config As ConfiguracaoTitulosPrograma = DB.Select().From(ConfiguracaoTitulosPrograma.Schema).Where(ConfiguracaoTitulosPrograma.Columns.Fk_Nivel).IsEqualTo(idNivel).ExecuteSingle(Of ConfiguracaoTitulosPrograma)()
         ' No stored row for this level: build unsaved default titles. The returned DTO carries the
         ' key of a record that was never saved.
-        If config Is Nothing Then
-            config = New ConfiguracaoTitulosPrograma
-            config.Fk_Nivel = idNivel
-            config.DisplayTextDominios = "Dominios"
-            config.DisplayTextConteudos = "Conteudos"
-            config.DisplayTextDesritores = "Descritores"
-        End If
+        If config Is Nothing Then config = NovaConfigPadrao(idNivel)
         Dim res As TalroZo.DALDTOs.DtoConfigMenuProgramas = New TalroZo.DALDTOs.DtoConfigMenuProgramas(config.Pk_ConfiguracaoTitulosPrograma, config.Fk_Nivel, config.DisplayTextDominios, config.DisplayTextConteudos, config.DisplayTextDesritores)
         Return res
     End Function
 
     Sub UpdateDisplayTextDominios(ByVal idNivel As Int32, ByVal newText As String)
-        ' A row for idNivel must already exist. The defaults from GetMenuProgramasConfig are never
-        ' stored.
+        ' If no row exists for idNivel, a new one is created with the defaults from
+        ' GetMenuProgramasConfig.
         Dim config As ConfiguracaoTitulosPrograma = DB.Select().From(ConfiguracaoTitulosPrograma.Schema).Where(ConfiguracaoTitulosPrograma.Columns.Fk_Nivel).IsEqualTo(idNivel).ExecuteSingle(Of ConfiguracaoTitulosPrograma)()
         ' Reloads the record by primary key so that only this title column is set before saving.
-        Dim toUpdate As New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
+        Dim toUpdate As ConfiguracaoTitulosPrograma
+        If config Is Nothing Then
+            toUpdate = NovaConfigPadrao(idNivel)
+        Else
+            toUpdate = New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
+        End If
         toUpdate.DisplayTextDominios = newText
         ' Save runs only when the record reports a change, so no write happens otherwise.
         If (toUpdate.IsDirty) Then
@@ -49,7 +48,12 @@ Public Class CadernetaConfigService
 
     Sub updateDisplayTextConteudos(ByVal idNivel As Int32, ByVal newText As String)
         Dim config As ConfiguracaoTitulosPrograma = DB.Select().From(ConfiguracaoTitulosPrograma.Schema).Where(ConfiguracaoTitulosPrograma.Columns.Fk_Nivel).IsEqualTo(idNivel).ExecuteSingle(Of ConfiguracaoTitulosPrograma)()
-        Dim toUpdate As New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
+        Dim toUpdate As ConfiguracaoTitulosPrograma
+        If config Is Nothing Then
+            toUpdate = NovaConfigPadrao(idNivel)
+        Else
+            toUpdate = New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
+        End If
         toUpdate.DisplayTextConteudos = newText
         If (toUpdate.IsDirty) Then
             toUpdate.Save()
@@ -59,13 +63,27 @@ Public Class CadernetaConfigService
 
     Sub updateDisplayTextDescritores(ByVal idNivel As Int32, ByVal newText As String)
         Dim config As ConfiguracaoTitulosPrograma = DB.Select().From(ConfiguracaoTitulosPrograma.Schema).Where(ConfiguracaoTitulosPrograma.Columns.Fk_Nivel).IsEqualTo(idNivel).ExecuteSingle(Of ConfiguracaoTitulosPrograma)()
-        Dim toUpdate As New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
+        Dim toUpdate As ConfiguracaoTitulosPrograma
+        If config Is Nothing Then
+            toUpdate = NovaConfigPadrao(idNivel)
+        Else
+            toUpdate = New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
+        End If
         toUpdate.DisplayTextDesritores = newText
         If (toUpdate.IsDirty) Then
             toUpdate.Save()
         End If
 
     End Sub
+
+    Private Function NovaConfigPadrao(ByVal idNivel As Int32) As ConfiguracaoTitulosPrograma
+        Dim config As New ConfiguracaoTitulosPrograma
+        config.Fk_Nivel = idNivel
+        config.DisplayTextDominios = "Dominios"
+        config.DisplayTextConteudos = "Conteudos"
+        config.DisplayTextDesritores = "Descritores"
+        Return config
+    End Function
 
 End Class
 End Namespace
