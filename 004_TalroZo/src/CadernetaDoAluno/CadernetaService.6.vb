@@ -128,12 +128,12 @@ Namespace CadernetaDoAluno
             Dim queryDef As String = DB.Select(Avaliaco.Columns.Pk_Avaliacao, ItemsAvaliacao.Columns.Pk_ItemAvaliacao,
                                       Avaliaco.Columns.Pk_Avaliacao, ItemsAvaliacao.SiglaColumn.QualifiedName & " SiglaSubCategoria",
                                       Avaliaco.SiglaColumn.QualifiedName & " SiglaCategoria ",
-                                      ItemsAvaliacao.Columns.Texto).From(Avaliaco.Schema).InnerJoin(ItemsAvaliacao.Fk_AvaliacaoColumn, Avaliaco.Pk_AvaliacaoColumn).BuildSqlStatement() & " Where " & Avaliaco.Columns.AnoLectivo & " = " & anolectivo & " AND " & Avaliaco.Columns.Fk_NivelDeEnsino & " =  " & idNivel & " And (" & ItemsAvaliacao.Columns.SubAvaliacaoDefault & " <> 1  OR " & ItemsAvaliacao.Columns.SubAvaliacaoDefault & " IS NULL )"
+                                      ItemsAvaliacao.TextoColumn.QualifiedName & " " & ItemsAvaliacao.Columns.Texto).From(Avaliaco.Schema).InnerJoin(ItemsAvaliacao.Fk_AvaliacaoColumn, Avaliaco.Pk_AvaliacaoColumn).BuildSqlStatement() & " Where " & Avaliaco.Columns.AnoLectivo & " = " & anolectivo & " AND " & Avaliaco.Columns.Fk_NivelDeEnsino & " =  " & idNivel & " And (" & ItemsAvaliacao.Columns.SubAvaliacaoDefault & " <> 1  OR " & ItemsAvaliacao.Columns.SubAvaliacaoDefault & " IS NULL )"
 
 
             Dim queryCat As String = DB.Select(Avaliaco.Columns.Pk_Avaliacao, ItemsAvaliacao.Columns.Pk_ItemAvaliacao,
                                        Avaliaco.Columns.Pk_Avaliacao, ItemsAvaliacao.SiglaColumn.QualifiedName & " SiglaSubCategoria",
-                                       Avaliaco.SiglaColumn.QualifiedName & " SiglaCategoria ", ItemsAvaliacao.Columns.Texto).From(Avaliaco.Schema) _
+                                       Avaliaco.SiglaColumn.QualifiedName & " SiglaCategoria ", ItemsAvaliacao.TextoColumn.QualifiedName & " " & ItemsAvaliacao.Columns.Texto).From(Avaliaco.Schema) _
             .InnerJoin(ItemsAvaliacao.Fk_AvaliacaoColumn, Avaliaco.Pk_AvaliacaoColumn).BuildSqlStatement() & " Where " & Avaliaco.Columns.AnoLectivo & " = @anolectivo AND " & Avaliaco.Columns.Fk_NivelDeEnsino & " =  @idNivel And " & ItemsAvaliacao.Columns.SubAvaliacaoDefault & " = 1 "
 
             Dim _dtAvaliacoesSubs As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, queryDef, SQL.Parameter(Of Integer)("anolectivo", anolectivo), New SqlClient.SqlParameter() {SQL.Parameter(Of Integer)("idNivel", idNivel)})
