@@ -88,10 +88,8 @@ Partial Public Class CadernetaService
 
 
     ''' <summary>
-    ''' Same grouping as GetAvaliacoesByAlunoAno, but rows are filtered by descriptor and student
-    ''' only, not by school year. Records from any school year therefore land in the same month
-    ''' keys, and ano only chooses the acronym map. Each month's inner dictionary holds at most the
-    ''' key idDescritor.
+    ''' Same grouping as GetAvaliacoesByAlunoAno, with rows filtered by descriptor, student and
+    ''' school year. Each month's inner dictionary holds at most the key idDescritor.
     ''' </summary>
     Public Function GetAvaliacoesByAlunoAnoIDDescritor(ByVal idNivel As Integer, ByVal idAluno As Integer, ByVal ano As Integer, ByVal idDescritor As Integer) As Dictionary(Of Integer, Dictionary(Of Integer, DtoAvaliacaoDoMes))
 
@@ -105,6 +103,7 @@ Partial Public Class CadernetaService
                          InnerJoin(MonitorizacaoDium.Fk_MonitorizacaoColumn, Monitorizacao.Pk_MonitorizacaoColumn).
                          Where(Monitorizacao.Columns.Fk_Descritor).IsEqualTo(idDescritor).
                          And(Monitorizacao.Columns.Fk_Aluno).IsEqualTo(idAluno).
+                         And(Monitorizacao.Columns.AnoLectivo).IsEqualTo(ano).
                          ExecuteDataSet().Tables(0)
         dt.UnNullify(False)
 
