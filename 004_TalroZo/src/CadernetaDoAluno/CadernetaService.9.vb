@@ -267,10 +267,10 @@ Namespace CadernetaDoAluno
             If dt.Rows.Count = 0 Then
                 Return ""
             Else
-                ' This splits after the fourth digit, so 201500 becomes "2015.00". Substring(0, 4)
-                ' throws when the value has fewer than four digits, as the 0 for an empty table
-                ' has.
+                ' This splits after the fourth digit, so 201500 becomes "2015.00". A value with
+                ' fewer than four digits, such as the 0 for an empty table, is returned as it is.
                 Dim numero As String = dt.Rows(0)(0)
+                If numero.Length < 4 Then Return numero
                 Dim szAno = numero.Substring(0, 4)
                 Dim szNumero = numero.Substring(4)
                 Return szAno & "." & szNumero '201500
@@ -366,7 +366,7 @@ Namespace CadernetaDoAluno
             .ExecuteDataSet.Tables(0)
 
             If dt.Rows.Count <> 0 Then
-                Dim row As DataRow = dt(0)
+                Dim row As DataRow = dt.Rows(0)
 
                 Dim idLinhaConfiguracao As Integer = DataRows.Try(Of Integer)(row, DALIDENT.LinhaConfiguracoesSumario.Columns.Pk_LinhaConfiguracoesSumarios, 0)
                 Dim numeroMaximoDias As Integer = DataRows.Try(Of Integer)(row, DALIDENT.LinhaConfiguracoesSumario.Columns.NumeroMaximoDiasParaFazerSumario, 0)
