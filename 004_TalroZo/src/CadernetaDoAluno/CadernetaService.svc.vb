@@ -87,8 +87,8 @@ Namespace CadernetaDoAluno
 
             Dim AtividadeCol As AtividadesMetaCollection = DB.Select() _
                 .From(AtividadesMeta.Schema) _
-                .Where(AtividadesMeta.Columns.TempoLetivo).IsEqualTo(horaInicio) _
-                .And(AtividadesMeta.Columns.TempoLetivo).IsEqualTo(horaTermo) _
+                .Where(AtividadesMeta.Columns.HoraInicio).IsEqualTo(horaInicio) _
+                .And(AtividadesMeta.Columns.HoraTermo).IsEqualTo(horaTermo) _
                 .And(AtividadesMeta.Columns.Fk_Turma).IsEqualTo(idTurma) _
                 .And(AtividadesMeta.Columns.DiaDoAno).IsEqualTo(diaDoAno) _
                 .ExecuteAsCollection(Of AtividadesMetaCollection)()
@@ -178,7 +178,7 @@ Namespace CadernetaDoAluno
                 listaRecursos.Add(New DtoRecursoDiaMetas(
                                   row.Try(Of Integer)(DescritorMetaTempoLetivoRecurso.Columns.Pk_DescritorMetaTempoLetivoRecurso, 0),
                                   row.Try(Of String)(DescritorMetaTempoLetivoRecurso.Columns.HoraInicio),
-                                  row.Try(Of String)(DescritorMetaTempoLetivoRecurso.Columns.HoraInicio),
+                                  row.Try(Of String)(DescritorMetaTempoLetivoRecurso.Columns.HoraTermo),
                                   row.Try(Of Integer)(DescritorMetaTempoLetivoRecurso.Columns.Fk_Recurso, 0),
                                   row.Try(Of Integer)(DescritorMetaTempoLetivoRecurso.Columns.Fk_Turma, 0),
                                   row.Try(Of Date)(DescritorMetaTempoLetivoRecurso.Columns.DiaDoAno, Now),
