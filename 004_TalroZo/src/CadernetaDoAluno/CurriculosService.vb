@@ -49,6 +49,7 @@ Namespace CadernetaDoAluno
                 If objCorrespondencia.IsDirty Then
                     objCorrespondencia.Save()
                 End If
+                item.PK_CorrespondenciaValorAvaliacao = objCorrespondencia.Pk_CorrespondenciaValorAvaliacao
 
             Next
 
