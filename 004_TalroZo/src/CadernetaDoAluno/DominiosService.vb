@@ -42,8 +42,8 @@ Namespace CadernetaDoAluno
         End Function
 
         ''' <summary>
-        ''' ano is saved, but the existence check does not filter on it, so a matching domain in any
-        ''' year blocks the save and 0 is returned. The arguments are passed in the check's own
+        ''' ano is saved, and the existence check filters on it, so only a matching domain in the
+        ''' same year blocks the save and 0 is returned. The arguments are passed in the check's own
         ''' order, with level first.
         ''' </summary>
         Public Shared Function GravaDominioCheche(ByVal id As Integer, ByVal descricao As String, ByVal idNivelEnsino As Integer, ByVal idDisciplina As Integer, ByVal ano As Integer, ByVal idadeMinina As Integer, ByVal idadeMaxima As Integer) As Integer
@@ -83,8 +83,7 @@ Namespace CadernetaDoAluno
         End Function
 
         ''' <summary>
-        ''' Matches on subject, age range, description and level only. The year argument is not
-        ''' used.
+        ''' Matches on subject, age range, description, level and year.
         ''' </summary>
         Public Shared Function DominioCrecheExiste(ByVal idNivel As Integer, ByVal descricao As String, ByVal idDisciplina As Integer, ByVal anoLectivo As Integer, ByVal idadeMinima As Integer, ByVal idadeMaxima As Integer) As Boolean
             Return DALENSINOBASICO.DB.Select() _
@@ -93,6 +92,7 @@ Namespace CadernetaDoAluno
                     .And(Dominio.Columns.IdadeMinima).IsEqualTo(idadeMinima) _
                     .And(Dominio.Columns.IdadeMaxima).IsEqualTo(idadeMaxima) _
                     .And(Dominio.Columns.Descricao).IsEqualTo(descricao) _
+                    .And(Dominio.Columns.AnoLectivo).IsEqualTo(anoLectivo) _
                     .And(Dominio.Columns.Fk_NivelDeEnsino).IsEqualTo(idNivel) _
                     .ExecuteScalar(Of Boolean)
         End Function
