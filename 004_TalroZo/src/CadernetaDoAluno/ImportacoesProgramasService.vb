@@ -74,6 +74,10 @@ Public Class ImportacoesProgramasService
             dicIndiceConteudoOldNew(lidConteudo(indice)) = conteudoColl(indice).Pk_Conteudo
         Next
 
+        If (lidConteudo.Count = 0) Then
+            Return
+        End If
+
         Dim descritorColl = DALENSINOBASICO.DB.Select().From(DALENSINOBASICO.Descritore.Schema).Where(DALENSINOBASICO.Descritore.Columns.Fk_Conteudo).In(lidConteudo).ExecuteAsCollection(Of DALENSINOBASICO.DescritoreCollection)()
         Dim lidDescritores As List(Of Integer) = descritorColl.Select(Function(x) x.Pk_Descritor).ToList()
 
@@ -86,6 +90,10 @@ Public Class ImportacoesProgramasService
         For indice = 0 To lidDescritores.Count - 1
             dicIndiceDescritorOldNew(lidDescritores(indice)) = descritorColl(indice).Pk_Descritor
         Next
+
+        If (lidDescritores.Count = 0) Then
+            Return
+        End If
 
         Dim AnosDescritoreColl = DALENSINOBASICO.DB.Select().From(DALENSINOBASICO.AnosDescritore.Schema).Where(DALENSINOBASICO.AnosDescritore.Columns.Fk_Descritivo).In(lidDescritores).ExecuteAsCollection(Of DALENSINOBASICO.AnosDescritoreCollection)()
 
