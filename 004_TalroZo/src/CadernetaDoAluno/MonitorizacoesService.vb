@@ -1914,9 +1914,7 @@ Public Class MonitorizacoesService
             Dim sDescricaoByCont As String = ""
 
             Dim sDesc_ As String
-            sDesc_ = mapdescritorObs(rDescritor.Try(filterCollumnPK, 0))
-            sDesc_ = mapdescritorObs(rDescritor.Try(filterCollumnPK, 0))
-            sDesc_ = mapdescritorObs(rDescritor.Try(filterCollumnPK, 0))
+            sDesc_ = If(mapdescritorObs.ContainsKey(rDescritor.Try(filterCollumnPK, 0)), mapdescritorObs(rDescritor.Try(filterCollumnPK, 0)), "")
 
             Dim dataString As String = rDescritor("Data")
             Dim aDate As String() = dataString.Split("-")
