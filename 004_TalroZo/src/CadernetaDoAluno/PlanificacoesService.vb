@@ -196,6 +196,7 @@ Public Class PlanificacoesService
             DALENSINOBASICO.Dominio.Columns.Fk_Disciplina & " = " & DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina &
             " Where " & DALENSINOBASICO.Dominio.Columns.Fk_NivelDeEnsino & " = @Fk_NivelEnsino And " &
             DALENSINOBASICO.AnosDescritore.Columns.Estado & " = 1  And " &
+            DALENSINOBASICO.AnosDescritore.Columns.Fk_AnoNome & " = @idAno And " &
             DALENSINOBASICO.Dominio.Columns.Fk_Disciplina & " in " & GLOBAL_.UtilService.BuildIN(lDisciplinas, "")
 
         ' For level 22 there is no filter on school year, month or active month, so planning from
@@ -215,6 +216,7 @@ Public Class PlanificacoesService
 
         Dim dtPlanificacao As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sqlTexto, SQL.Parameter(Of Int32)("Fk_NivelEnsino", oNomeAno.Fk_NivelEnsino),
                                                 SQL.Parameter(Of Int32)("anoLetivo", anoLetivo),
+                                                SQL.Parameter(Of Int32)("idAno", fk_ano),
                                                 SQL.Parameter(Of Int32)("mes", mes))
 
 
