@@ -109,7 +109,7 @@ Namespace CadernetaDoAluno
                     .ExecuteSingle(Of PortfolioAluno)()
 
             If portfolio IsNot Nothing Then
-                itematual = New TalroZo.DALDTOs.DtoPortfolioAluno(portfolio.Pk_PortfolioAluno, portfolio.Fk_Aluno, portfolio.Fk_NivelDeEnsino, portfolio.Fk_AnoEscolar, portfolio.Fk_Descritor, portfolio.RegistoDeObservacoes, CDate(portfolio.Data))
+                itematual = New TalroZo.DALDTOs.DtoPortfolioAluno(portfolio.Pk_PortfolioAluno, portfolio.Fk_Aluno, portfolio.Fk_NivelDeEnsino, portfolio.Fk_AnoEscolar, portfolio.Fk_Descritor, portfolio.RegistoDeObservacoes, UtilService.CDateMinha(portfolio.Data))
                 itematual.Anexos = fiservice.GetFilesByPortfolioAluno(itematual.IdPortfolioAluno)
             Else
 
