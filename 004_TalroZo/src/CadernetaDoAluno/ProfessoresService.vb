@@ -271,7 +271,7 @@ Namespace CadernetaDoAluno
             Else
                 log.SumarioEditado(old)
                 Dim FFS As New FaltasServiceNovoLayout
-                FFS.ActualizaFaltas(es.HoraInicio, es.HoraTermo, es.DataSumario, sum.FK_OfertaTurno, sum.HoraInicio, sum.HoraTermo, sum.DataSumario, utilizador)
+                FFS.ActualizaFaltas(old.HoraInicio, old.HoraTermo, old.DataSumario, sum.FK_OfertaTurno, sum.HoraInicio, sum.HoraTermo, sum.DataSumario, utilizador)
             End If
 
             Return es.Pk_ProfessorSumario
@@ -379,13 +379,12 @@ Namespace CadernetaDoAluno
 
             Dim sumariosAulasConjuntas As List(Of DTOSumarios) = DaSumariosAulasConjuntas(dataInicio, dataTermo, pksTurmas, pkDisciplina, pkProf, pksOfertaTurnos, False)
 
-            Dim result As ProfessorSumarioCollection = InovarDal.DALENSINOBASICO.DB.Select.From(ProfessorSumario.Schema) _
-                       .Where(ProfessorSumario.Columns.Fk_Professor).In(sumariosAulasConjuntas.Select(Function(x) x.PK_ProfessorSumario)) _
-                       .OrderAsc(ProfessorSumario.Columns.DataSumario) _
-                       .ExecuteAsCollection(Of ProfessorSumarioCollection)
+            Dim result As ProfessorPresenteSumarioCollection = InovarDal.DALENSINOBASICO.DB.Select.From(ProfessorPresenteSumario.Schema) _
+                       .Where(ProfessorPresenteSumario.Columns.Fk_ProfessorSumario).In(sumariosAulasConjuntas.Select(Function(x) x.PK_ProfessorSumario)) _
+                       .ExecuteAsCollection(Of ProfessorPresenteSumarioCollection)
 
             For Each AC As DTOSumarios In sumariosAulasConjuntas
-                Dim RelacoesSumario As IEnumerable(Of ProfessorSumario) = result.Where(Function(x) x.Fk_Professor = AC.PK_ProfessorSumario)
+                Dim RelacoesSumario As IEnumerable(Of ProfessorPresenteSumario) = result.Where(Function(x) x.Fk_ProfessorSumario = AC.PK_ProfessorSumario)
 
                 '------------se não tem relação entre sumários----------------
                 If RelacoesSumario.Count() = 0 Then Continue For
@@ -459,7 +458,7 @@ Namespace CadernetaDoAluno
                     pssUp.Fk_Disciplina = pss.Fk_Disciplina
                     pssUp.Fk_OfertaTurno = sum.FK_OfertaTurno
                     pssUp.DescricaoSumario = sum.DescricaoSumario
-                    pssUp.DataGravacao = sum.DataSumario
+                    pssUp.DataGravacao = sum.DataGravacao
                     pssUp.SumarioAulasConjuntas = sum.SumarioAulasConjuntas
                     pssUp.HoraInicio = sum.HoraInicio
                     pssUp.HoraTermo = sum.HoraTermo
