@@ -39,6 +39,9 @@ Namespace CadernetaDoAluno
             For Each ano In lAno
                 lPkAno.Add(ano.Pk_NomeAnoEscolar)
             Next
+            If lPkAno.Count = 0 Then
+                lPkAno.Add(0)
+            End If
 
             Dim lEsc As List(Of Integer) = DataTables.Distinct(DALIDENT.DB.Select(DALIDENT.EscolasAgrupamento.Columns.Pk_EscolaAgrupamento) _
                 .From(DALIDENT.EscolasAgrupamento.Schema).ExecuteDataSet().Tables(0), DALIDENT.EscolasAgrupamento.Columns.Pk_EscolaAgrupamento)
