@@ -289,7 +289,7 @@ Public Class CalculoDeAverbArtistico
         ' Numero de negativas sem cif
         Dim numNegSCif As Integer = (From dh In negativas
                                      Where dh.CIF = 0
-                                     Where CInt(dh(anoMatricula)) < 10).Count
+                                     Where CInt(dh(anoMatricula)) < 10 AndAlso CInt(dh(anoMatricula)) > 0).Count
 
         ' Numero de negativas com cif
         Dim numNegCCif = (From dh In _disciplinas
