@@ -72,7 +72,7 @@ Public Class CalculoDeAverbArtisticoComum
         ' Complement subjects are left out of the exam and failure counts.
         Dim disciplinasSemMatriz As IEnumerable(Of DTODisciplina) = disciplinasDaMatricula.Where(Function(x) x.Complemento).Select(Function(x) x.Disciplina)
 
-        disciplinasSemMatriz.Union(
+        disciplinasSemMatriz = disciplinasSemMatriz.Union(
                 disciplinasDaMatricula.Where(Function(x) x.IDSituacao = 8).Select(Function(x) x.Disciplina)
             )
         ' As disciplinas realizadas em EFA C.S. estão no tipo integração
@@ -84,7 +84,7 @@ Public Class CalculoDeAverbArtisticoComum
         ' Critério nacional: Estágio Integração Européia- ignorar caso não exista apenas no Décimo.
 
         If Not anoMatricula = Anos.Doze Then
-            disciplinasSemMatriz.Union _
+            disciplinasSemMatriz = disciplinasSemMatriz.Union _
                     (disciplinasDaMatricula.Where _
                          (Function(x) Not matriz.DisciplinaOferecida(x.Disciplina, anoMatricula)).Select(Function(x) x.Disciplina))
         End If
