@@ -181,7 +181,7 @@ Namespace CalculoAverbSecundario
                     ' The new row holds the mark only in the column of its enrolment year. The
                     ' exam mark goes to the external or internal slot by the flag, and both
                     ' mandatory-exam flags are False.
-                    novaHab.Add(New DTODisciplinaDaHabilitacao(dMat.Disciplina, If(anoMatricula = Anos.Dez, dMat.Nota3P, ""), "", If(anoMatricula = Anos.Doze, dMat.Nota3P, ""), If(anoMatricula = Anos.Doze And IsNumeric(dMat.Nota3P), CInt(dMat.Nota3P), 0), "", If(dMat.NotaExameExterno, 0, dMat.NotaExame), If(dMat.NotaExameExterno, dMat.NotaExame, 0), False, False, dMat.ID_LMN))
+                    novaHab.Add(New DTODisciplinaDaHabilitacao(dMat.Disciplina, If(anoMatricula = Anos.Dez, dMat.Nota3P, ""), If(anoMatricula = Anos.Onze, dMat.Nota3P, ""), If(anoMatricula = Anos.Doze, dMat.Nota3P, ""), If(anoMatricula = Anos.Doze And IsNumeric(dMat.Nota3P), CInt(dMat.Nota3P), 0), "", If(dMat.NotaExameExterno, 0, dMat.NotaExame), If(dMat.NotaExameExterno, dMat.NotaExame, 0), False, False, dMat.ID_LMN))
                 End If
 
             Next
