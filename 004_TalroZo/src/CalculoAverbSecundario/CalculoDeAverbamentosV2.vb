@@ -155,7 +155,7 @@ Public Class CalculoDeAverbamentosV2
                 ' enrolment year. The exam mark goes to the internal or external slot according to
                 ' NotaExameExterno.
                 disciplinas.Add(New DTODisciplinaDaHabilitacao(dm.Disciplina, If(anoMatricula = 14, dm.Nota3P, ""),
-                                                               "", If(anoMatricula = 16, dm.Nota3P, ""),
+                                                               If(anoMatricula = 15, dm.Nota3P, ""), If(anoMatricula = 16, dm.Nota3P, ""),
                                                                If(anoMatricula = 16 And IsNumeric(dm.Nota3P), CInt(dm.Nota3P),
                                                                  0), "",
                                                                If(dm.NotaExameExterno, 0, dm.NotaExame),
