@@ -11,10 +11,16 @@ Namespace CalculoAverbSecundario
 Public Class MatrizSecArtistico
 #Region " Auxiliares "
     ''' <summary>
-    ''' The grids are shared but filled by this instance constructor. They hold their outcomes only
-    ''' after some MatrizSecArtistico has been built, for example by CarregaMatrizDoCurso with a
-    ''' known code. Until then every cell is the enum's zero value. Each new instance writes the
-    ''' same values again.
+    ''' Builds one instance so the shared grids hold their outcomes before any shared member is used.
+    ''' </summary>
+    Shared Sub New()
+        Dim inicial As New MatrizSecArtistico()
+    End Sub
+
+    ''' <summary>
+    ''' The grids are shared but filled by this instance constructor. The shared constructor builds
+    ''' one instance, so they hold their outcomes before any shared member is used. Each new
+    ''' instance writes the same values again.
     ''' </summary>
     Private Sub New()
         ListaMatrizes = New List(Of Matriz)()
@@ -365,11 +371,6 @@ Public Class MatrizSecArtistico
 
         matrizCurso.ListaMatrizes.Add(New Matriz(1006, 0, 27, {Anos.Dez, Anos.Onze, Anos.Doze})) '16. Ent.Mundo Trab.
 
-        matrizCurso.ListaMatrizes.Add(New Matriz(1019, 0, 21, {Anos.Dez, Anos.Onze, Anos.Doze})) '2. Matemática
-        matrizCurso.ListaMatrizes.Add(New Matriz(1022, 0, 1, {Anos.Dez, Anos.Onze, Anos.Doze})) '6. Oficina de Projecto
-
-        matrizCurso.ListaMatrizes.Add(New Matriz(168, 0, 21, {Anos.Dez, Anos.Onze, Anos.Doze})) '2. Português
-        matrizCurso.ListaMatrizes.Add(New Matriz(379, 0, 21, {Anos.Dez, Anos.Onze, Anos.Doze})) '3. Inglês
         matrizCurso.ListaMatrizes.Add(New Matriz(1019, 0, 21, {Anos.Dez, Anos.Onze, Anos.Doze})) '2. Matemática
         matrizCurso.ListaMatrizes.Add(New Matriz(1022, 0, 1, {Anos.Dez, Anos.Onze, Anos.Doze})) '6. Oficina de Projecto
 
