@@ -10,18 +10,19 @@ Namespace CalculoAverbSecundario
         Public Property CodigoCurso As Integer
         Public Property ListaMatrizes As List(Of Matriz)
         ''' <summary>
-        ''' This grid is shared but is only filled by the instance constructor. It is read correctly
-        ''' only after some matrix has been built through CarregaMatrizDoCurso. Row and column 4 are
-        ''' never set or read.
+        ''' This grid is shared and is filled by the shared constructor before its first use. Row and
+        ''' column 4 are never set or read.
         ''' </summary>
         Private Shared GrelhaAverb1011(4, 4) As AverbFinalMatricula
 
         ''' <summary>
-        ''' The constructor is private, so plans are built only by the course functions, which also
-        ''' fill the shared grid.
+        ''' The constructor is private, so plans are built only by the course functions.
         ''' </summary>
         Private Sub New()
             ListaMatrizes = New List(Of Matriz)
+        End Sub
+
+        Shared Sub New()
 
             GrelhaAverb1011(0, 0) = AverbFinalMatricula.Transita
             GrelhaAverb1011(0, 1) = AverbFinalMatricula.Transita
