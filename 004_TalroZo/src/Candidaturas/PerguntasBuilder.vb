@@ -238,7 +238,7 @@ Public Class PerguntasBuilder
 
     ''' <summary>
     ''' Returns the guardian's questions with the relationship question first. The document validity
-    ''' and the freguesia of birth are cleared, so they are removed.
+    ''' and the freguesias of residence and of birth are cleared, so they are removed.
     ''' </summary>
     Public Shared Function GetPerguntasEE() As List(Of Models.ConfiguracaoPerguntas)
 
@@ -264,6 +264,7 @@ Public Class PerguntasBuilder
         ID_Email = PerguntasEE.Email
         ID_Telefone = PerguntasEE.Telefone
         ID_Telemovel = PerguntasEE.Telemovel
+        ID_ResidenciaFreguesia = ""
         ID_NaturalidadeFreguesia = ""
 
         _seccao = PerguntasEE.NomeSeccao
