@@ -85,6 +85,8 @@ Namespace CategoriasDificuldadesApoioHelper
 
             ' Existing difficulties are read once, before anything is saved in this run.
             Dim dd = CategoriasDificuldadesApoio.GetDificuldadesExistentes(ccd.Distinct(Of Integer)(Function(x) x.Pk_CategoriaDificuldade))
+            Dim novasCat As New List(Of CategoriasDificuldade)
+            Dim novasDif As New List(Of Dificuldade)
 
             Dim dtmat As DataTable = DB.Select(MatrizCurricular.Columns.Pk_MatrizCurricular, MatrizCurricular.Columns.Fk_Disciplina, MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar) _
                 .From(MatrizCurricular.Schema) _
@@ -111,7 +113,7 @@ Namespace CategoriasDificuldadesApoioHelper
                     Dim isNew As Boolean = False
                     ' An existing category is reused when the subject and description match,
                     ' ignoring case.
-                    Dim cat = ccd.FirstOrDefault(Function(x) x.Fk_Disciplina = fkDisciplina AndAlso String.Equals(x.Descricao, descricao, StringComparison.InvariantCultureIgnoreCase))
+                    Dim cat = ccd.Concat(novasCat).FirstOrDefault(Function(x) x.Fk_Disciplina = fkDisciplina AndAlso String.Equals(x.Descricao, descricao, StringComparison.InvariantCultureIgnoreCase))
                     If IsNothing(cat) Then
                         cat = New CategoriasDificuldade
                         cat.AnoLectivo = AnoLectivo
@@ -121,19 +123,21 @@ Namespace CategoriasDificuldadesApoioHelper
                         ' The category is saved first so its key exists for the difficulties
                         ' below.
                         cat.Save(nomeUser)
+                        novasCat.Add(cat)
                         isNew = True
                     End If
                     For Each Dificuldade As String In dSel.Where(Function(x) x.Categoria = descricao AndAlso Not String.IsNullOrWhiteSpace(x.Dificuldade)).Distinct(Function(x) x.Dificuldade)
                         Dim _desc As String = Dificuldade
-                        ' A category created here has no difficulties yet, so each one is saved
-                        ' without a lookup. An existing category only gets difficulties whose
+                        ' A category created here has no earlier difficulties, so only those saved
+                        ' in this run are checked. An existing category only gets difficulties whose
                         ' description, ignoring case, it does not already have.
-                        Dim _tosave As Boolean = (Not isNew AndAlso Not dd.Any(Function(x) x.Fk_CategoriaDificuldade = cat.Pk_CategoriaDificuldade AndAlso String.Equals(x.Descricao, _desc, StringComparison.InvariantCultureIgnoreCase))) OrElse isNew
+                        Dim _tosave As Boolean = (isNew OrElse Not dd.Any(Function(x) x.Fk_CategoriaDificuldade = cat.Pk_CategoriaDificuldade AndAlso String.Equals(x.Descricao, _desc, StringComparison.InvariantCultureIgnoreCase))) AndAlso Not novasDif.Any(Function(x) x.Fk_CategoriaDificuldade = cat.Pk_CategoriaDificuldade AndAlso String.Equals(x.Descricao, _desc, StringComparison.InvariantCultureIgnoreCase))
                         If _tosave Then
                             Dim d As Dificuldade = New Dificuldade
                             d.Fk_CategoriaDificuldade = cat.Pk_CategoriaDificuldade
                             d.Descricao = _desc
                             d.Save(nomeUser)
+                            novasDif.Add(d)
                         End If
                     Next
                 Next
