@@ -236,9 +236,9 @@ Public Class CentralCandidaturasService
 
     ''' <summary>
     ''' Turns one DataTable of enrolments into one CandidaturaCab per row, each with a single
-    ''' first-preference line for the student's current school. Every PKESCOLA in qMatAlunos must be
-    ''' a key of escolasMisi, because the indexer below throws KeyNotFoundException for a missing
-    ''' key. Schools without a MISI link are not in that dictionary.
+    ''' first-preference line for the student's current school. Rows whose PKESCOLA is not a key of
+    ''' escolasMisi are skipped and get no application. Schools without a MISI link are not in that
+    ''' dictionary.
     ''' </summary>
     Private Shared Function TrataAlunos2(ByVal qMatAlunos As DataTable, ByVal Repetente As Boolean, anoLetivo As Int32, codAgrupamento As Int32, codAno As Integer, escolasMisi As Dictionary(Of Int32, Escolas_Misi)) As List(Of CandidaturaCab)
 
@@ -281,7 +281,8 @@ Public Class CentralCandidaturasService
 			' the same cut-off again when choosing the year.
 			If codAno = 5 And IdadeEm15DeSetembro(nascimentoAluno, anoLetivo) < 6 Then Continue For
 			Dim escolaID As Integer = aluno.Try("PKESCOLA", 0)
-			Dim escolaMisi As Escolas_Misi = escolasMisi(escolaID)
+			Dim escolaMisi As Escolas_Misi = Nothing
+			If Not escolasMisi.TryGetValue(escolaID, escolaMisi) Then Continue For
 			Dim novaCandidatura As CandidaturaCab = New CandidaturaCab()
 			novaCandidatura.CodigoAgrupamentoMISIEnvio = codAgrupamento
 			novaCandidatura.ImportadaDoPortal = False
@@ -842,7 +843,7 @@ Public Class CentralCandidaturasService
         lOpcoes.Add(Tuple.Create(201, 16, "Mandarim"))
         lOpcoes.Add(Tuple.Create(201, 16, "Psicologia B"))
 
-        lOpcoes.Add(Tuple.Create(201, 14, "Educação Moral e Religiosa"))
+        lOpcoes.Add(Tuple.Create(201, 16, "Educação Moral e Religiosa"))
 
         '280	<option value="280">Ensino Secundário, Línguas e Humanidades</option>
 
@@ -991,7 +992,7 @@ Public Class CentralCandidaturasService
 			retorno.Add(Tuple.Create(codCurso, codAno, "Francês"))
 			Return retorno
 		End If
-		Return InitOpcoesPorCursoAno().Where(Function(x) x.Item1 = codCurso AndAlso x.Item2 = codAno).ToList()
+		Return InitOpcoesPorCursoAno().Where(Function(x) x.Item1 = codCurso AndAlso x.Item2 = codAno).Distinct().ToList()
     End Function
 
 
@@ -1145,6 +1146,8 @@ Public Class CentralCandidaturasService
 				Dim discLEII As New Disciplina(LEII)
 				If linhaDaCandidatura.Opcoes.Length > 0 Then
 					linhaDaCandidatura.Opcoes &= "," & discLEII.NomeExtenso
+				Else
+					linhaDaCandidatura.Opcoes = discLEII.NomeExtenso
 				End If
 			End If
 			' The course follows from the line's year, and a year with no course makes (0) throw.
@@ -1167,10 +1170,11 @@ Public Class CentralCandidaturasService
 	''' </summary>
 	Private Shared Function RetornaCandidatura(ByVal qRenovacoes As DataTable) As List(Of Candidatura)
 		Dim retorno As New List(Of Candidatura)
-		Dim lCodigosPostais = (From x In qRenovacoes Select x.Try("IDCodigoPostal", 0)).ToList()
-		Dim dicCodPostalAluno = RetornaCodigosPostais(lCodigosPostais).ToLookup(Function(x) x.Id)
 		Dim lAlunosPK = (From x In qRenovacoes Select x.Try("FK_Aluno", 0)).ToList()
 		Dim lAlunos = RetormaAlunos(lAlunosPK)
+		Dim lCodigosPostais = (From x In qRenovacoes Select x.Try("IDCodigoPostal", 0)).ToList()
+		lCodigosPostais.AddRange(From a In lAlunos Select Convert.ToInt32(a.Id_Codigo_Postal))
+		Dim dicCodPostalAluno = RetornaCodigosPostais(lCodigosPostais).ToLookup(Function(x) x.Id)
 		Dim lFKEscola = (From x In qRenovacoes Select x.Try("FK_Escola", 0)).ToList()
         Dim lEscolas = RetornaEscolasTurmas(lFKEscola)
         Dim lCodigoEscolas = (From x In lEscolas Select x.CodigoEscolaMISI).ToList()
@@ -1283,7 +1287,7 @@ Public Class CentralCandidaturasService
 			If strLE.Length > 0 Then
 				Dim disc = CentralCandidaturasService.RetornaDisciplinas(strLE, "", "")
 				If linhaDaCandidatura.Opcoes.Length > 0 Then
-					linhaDaCandidatura.Opcoes &= "," & disc
+					If disc.Length > 0 Then linhaDaCandidatura.Opcoes &= "," & disc
 				Else
 					linhaDaCandidatura.Opcoes = disc
 				End If
@@ -1296,7 +1300,7 @@ Public Class CentralCandidaturasService
 			Dim disciplinas = CentralCandidaturasService.RetornaDisciplinas(D1, D2, D3)
 			' acrescenta no item 
 			If linhaDaCandidatura.Opcoes.Length > 0 Then
-				linhaDaCandidatura.Opcoes &= "," & disciplinas
+				If disciplinas.Length > 0 Then linhaDaCandidatura.Opcoes &= "," & disciplinas
 			Else
 				linhaDaCandidatura.Opcoes = disciplinas
 			End If
@@ -1306,7 +1310,7 @@ Public Class CentralCandidaturasService
 			Dim cursoRenovacao As New Curso(renovacao.Try("Id_Curso", 0))
 			If Not cursoRenovacao.IsNew() Then
 				''codigo interno
-				Dim cursoCentral = CentralCandidaturasService.CursosPorCodigo(cursoRenovacao.Codigo_Interno)(0)
+				Dim cursoCentral = CentralCandidaturasService.CursosPorCodigo(CentralCandidaturasService.ConverteCodigoInternoCurso(cursoRenovacao.Codigo_Interno))(0)
 				linhaDaCandidatura.CodigoCurso = cursoCentral.Item1
 				linhaDaCandidatura.Curso = cursoCentral.Item2
 			End If
@@ -1864,7 +1868,7 @@ Public Class CentralCandidaturasService
                 InnerJoin(TipoAvaliacaoSecundario.Pk_TipoAvaliacaoSecundarioColumn, AvaliacaoMatriculaTurma.Fk_AvaliacaoMatriculaColumn).Where(
                 Turma.Columns.AnoLectivo).IsEqualTo(anoLetivo).
                 And(Matricula.Columns.Fk_Nivel).In(14).And(Matricula.Columns.Fk_SituacaoDaMatricula).In(1, 4, 6).AndExpression(
-                TipoAvaliacaoSecundario.Columns.Descricao).NotIn("Progride", "Aprovado").Or(Matricula.Columns.TransitaExtenso).IsNull().
+                TipoAvaliacaoSecundario.Columns.Descricao).NotIn("Progride", "Aprovado").Or(TipoAvaliacaoSecundario.Columns.Descricao).IsNull().
                 ExecuteDataSet().Tables(0)
     End Function
 
