@@ -35,7 +35,7 @@ Public Class ActividadeLoader
 
             ret.Add(New DTOConsultas.Actividade(CDateMinha(CStr(dr(GalmelioDal.DALENSINOBASICO.MatriculaRegistoAvaliacao.Columns.DataAvaliacao))), _
                                     CStr(dr(GalmelioDal.DALENSINOBASICO.MatriculaRegistoAvaliacao.Columns.TipoAvaliacao)), _
-                                     CStr(dr(GalmelioDal.DALENSINOBASICO.MatriculaRegistoAvaliacao.Columns.Comentarios)), _
+                                     Convert.ToString(dr(GalmelioDal.DALENSINOBASICO.MatriculaRegistoAvaliacao.Columns.Comentarios)), _
                                      CStr(dr(GalmelioDal.DALENSINOBASICO.Disciplina.Columns.NomeExtenso)), _
                                      professor))
         Next
