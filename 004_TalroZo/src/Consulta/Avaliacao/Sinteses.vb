@@ -85,6 +85,10 @@ Namespace Consulta.Avaliacao
                     ' same pair used to request the grades.
                     Dim doutd = notas.Find(Function(x) x.PK_Disciplina = d.Pk_Disciplina AndAlso x.PK_GrupoOpcaoDisciplinar = d.Fk_GrupoOpcaoDisciplinar)
 
+                    If doutd Is Nothing Then
+                        Continue For
+                    End If
+
                     ' Unpublished values are blanked on the returned grade row itself. MostraNotas
                     ' still tells the caller whether the blanks mean "hidden" or "not graded".
                     If mostraPrimiera = False Then
@@ -242,9 +246,9 @@ Namespace Consulta.Avaliacao
 
             Dim turmas = DataTables.Distinct(ds, DALENSINOBASICO.Turma.Columns.Pk_Turma)
 
-            ' These flags are declared outside the class loop. A class without extra configuration
-            ' for this period keeps the values of the previous class, and the appreciation check
-            ' after the loop uses whatever the last configured class set.
+            ' These flags are declared outside the class loop and reset for each class. A class
+            ' without extra configuration for this period publishes nothing, and the appreciation
+            ' check after the loop uses the values of the last class.
             Dim publicarS As Boolean = False
             Dim publicarSS As Boolean = False
             Dim DICSPLINAS As New List(Of Disciplina)
@@ -261,6 +265,8 @@ Namespace Consulta.Avaliacao
 
                 Dim disciplinasAlunoLista As List(Of DTODisciplinaAluno) = inTurmaService.DaListaDisciplinasAlunoRegAvaliacoes(turmaId, matriculaId, True)
 
+                publicarS = False
+                publicarSS = False
                 If configExtraPeriodos IsNot Nothing Then
                     publicarS = configExtraPeriodos.Publicar
                     publicarSS = configExtraPeriodos.PublicarSinteses
