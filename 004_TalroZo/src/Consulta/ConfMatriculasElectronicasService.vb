@@ -76,7 +76,7 @@ Public Class ConfMatriculasElectronicasService
             For i = 9 To 12
                 Dim anocurr = i & "º"
                 Dim averbamentoativopoano = AverbamentoPorDefeitoSecundarioService.EscolaComAverbamentoPorDefeitoAtivoPorAnoCurricular(averbamentoativo, anocurr)
-                l.Add(New DTODatasMatElec(0, anocurr, "", "", "", averbamentoativo))
+                l.Add(New DTODatasMatElec(0, anocurr, "", "", "", averbamentoativopoano))
             Next i
         End If
 
