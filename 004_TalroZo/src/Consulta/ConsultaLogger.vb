@@ -112,7 +112,7 @@ Namespace Consulta
 
         ''' <summary>
         ''' descricaoUtilizador uses the report labels. "Nativo" matches a stored null or "Aluno",
-        ''' and any other value must match the stored text exactly.
+        ''' and any other value goes through TipoAcessoToDescricao and must match the stored text exactly.
         ''' </summary>
         Public Function DaDetalheAcessoConsultaLog(ByVal idAluno As Integer, ByVal dataInicio As DateTime, ByVal dataTermo As DateTime, descricaoUtilizador As String) As List(Of DTOConsultas.DTOAcessoAlunoConsultaLog)
 
@@ -131,7 +131,7 @@ Namespace Consulta
                .Or(DALIDENT.RegistoDeEntradaConsultum.Columns.DescricaoUtilizador).IsEqualTo("Aluno").CloseExpression()
 
             Else
-                q.And(DALIDENT.RegistoDeEntradaConsultum.Columns.DescricaoUtilizador).IsEqualTo(descricaoUtilizador)
+                q.And(DALIDENT.RegistoDeEntradaConsultum.Columns.DescricaoUtilizador).IsEqualTo(TipoAcessoToDescricao(descricaoUtilizador))
             End If
 
 
