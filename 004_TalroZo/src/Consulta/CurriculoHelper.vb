@@ -15,10 +15,10 @@ Namespace Consulta
             ' parameter.
             sqlTexto += " Where " + InovarDal.DALENSINOBASICO.Curso.Columns.Fk_NivelEnsino + " in (33, 34, 35) And "
             sqlTexto += InovarDal.DALENSINOBASICO.Curso.Columns.CursoOficial + " = 0 And "
-            ' A course is listed only if it starts exactly in the given year and has no end year
+            ' A course is listed only if it starts in the given year or earlier and has no end year
             ' (0) or ends in that year or later. With anoLetivo N, a course that started in N-1 is
-            ' left out even if it is still running.
-            sqlTexto += InovarDal.DALENSINOBASICO.Curso.Columns.AnoLectivoInicio + " = @anoLetivo And ("
+            ' listed while it is still running.
+            sqlTexto += InovarDal.DALENSINOBASICO.Curso.Columns.AnoLectivoInicio + " <= @anoLetivo And ("
             sqlTexto += InovarDal.DALENSINOBASICO.Curso.Columns.AnoLectivoFim + " = 0  Or " + InovarDal.DALENSINOBASICO.Curso.Columns.AnoLectivoFim + " >= @anoLetivo)"
 
             Dim dtCursos = SQL.Q([Shared].BdItem.EB, sqlTexto,
@@ -42,7 +42,7 @@ Namespace Consulta
 
             sqlTexto += " Where " + InovarDal.DALENSINOBASICO.Curso.Columns.Fk_NivelEnsino + " in (16, 17) And "
             sqlTexto += InovarDal.DALENSINOBASICO.Curso.Columns.CursoOficial + " = 0 And "
-            sqlTexto += InovarDal.DALENSINOBASICO.Curso.Columns.AnoLectivoInicio + " = @anoLetivo And ("
+            sqlTexto += InovarDal.DALENSINOBASICO.Curso.Columns.AnoLectivoInicio + " <= @anoLetivo And ("
             sqlTexto += InovarDal.DALENSINOBASICO.Curso.Columns.AnoLectivoFim + " = 0  Or " + InovarDal.DALENSINOBASICO.Curso.Columns.AnoLectivoFim + " >= @anoLetivo)"
 
             Dim dtCursos = SQL.Q([Shared].BdItem.EB, sqlTexto,
