@@ -35,9 +35,9 @@ Public Class DisciplinasLoader
     Public Function LoadForPro(idTurma As Integer, idMatricula As Integer) As List(Of Disciplina)
         Dim lst As New List(Of Disciplina)
 
-        ' There is no DISTINCT here, so a subject appears once per matching enrolment line. Under
+        ' DISTINCT collapses duplicate enrolment lines for the same subject and Ordem. Under
         ' SQL comparison rules, IsNotEqualTo(5) also drops rows whose status is NULL.
-        Dim ds As DataSet = BriteRix.DAL.DB.Select(BriteRix.DAL.Disciplina.Columns.Pk_Disciplina,
+        Dim ds As DataSet = BriteRix.DAL.DB.Select("DISTINCT " & BriteRix.DAL.Disciplina.Columns.Pk_Disciplina,
                                                BriteRix.DAL.Disciplina.Columns.NomeExtenso,
                                                BriteRix.DAL.Disciplina.Columns.NomeReduzido,
                                                BriteRix.DAL.MatrizCurricular.Columns.Ordem).
