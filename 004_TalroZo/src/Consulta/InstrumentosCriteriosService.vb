@@ -83,9 +83,8 @@ Namespace Consulta
 
             Dim studentDetail = ms.GetStudentDetails(matriculaId, tipoEnsino)
 
-            ' Any exception here, including a missing criterion, subdomain or teaching level, ends
-            ' in the empty list at the end. Callers cannot tell a failure from a student with no
-            ' grades.
+            ' Any exception here, including a missing criterion, subdomain or teaching level, is
+            ' passed on to the caller, so a failure is not mistaken for a student with no grades.
             Try
 
                 Dim cursoId As Int32 = 0
@@ -122,7 +121,7 @@ Namespace Consulta
                 Dim nivelEnsino = ModelosDeInstrumentosDeAvaliacao.NivelDeEnsino.GetNivelEnsinoTurma(studentDetail.TurmaId, app).FirstOrDefault()
 
                 ' If the class has no teaching level, nivelEnsino is Nothing, this line throws and
-                ' the catch returns an empty list.
+                ' the exception reaches the caller.
                 Dim taZeroVinte As Boolean = ModelosDeInstrumentosDeAvaliacao.NivelDeEnsino.NiveisQueUsamNotasZeroVinte.Any(Function(x) x.Codigo = nivelEnsino.Codigo)
 
                 Dim qualitativas = GetQualitativa(studentDetail.TurmaId, app)
@@ -170,7 +169,7 @@ Namespace Consulta
 
                         Dim criterio = criteriosDict.Try(avaliacao.IdCriteriosAvalV2, Nothing)
                         ' Both criterio and subdominio are dereferenced without a check, so an
-                        ' unknown id throws and the catch returns an empty list.
+                        ' unknown id throws and the exception reaches the caller.
                         Dim subdominio = subdominiosDict.Try(criterio.IDSubDominio, Nothing)
                         ' Criteria whose domain is not among the course's domains are labelled
                         ' "SD".
@@ -242,7 +241,7 @@ Namespace Consulta
 
 
             Catch ex As Exception
-                'ignore
+                Throw
             End Try
 
             Return New List(Of Nota)
