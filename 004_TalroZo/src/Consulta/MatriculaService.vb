@@ -172,7 +172,7 @@ Namespace Consulta
                 InnerJoin(GalmelioRecorrenteDAL.DAL.LinhaMatricula.Fk_MatriculaColumn, GalmelioRecorrenteDAL.DAL.Matricula.Pk_MatriculaColumn).
                 InnerJoin(GalmelioRecorrenteDAL.DAL.OfertaTurno.Pk_OfertaTurnoColumn, GalmelioRecorrenteDAL.DAL.LinhaMatricula.Fk_OfertaTurnoColumn).
                 InnerJoin(GalmelioRecorrenteDAL.DAL.OfertaCurricular.Pk_OfertaCurricularColumn, GalmelioRecorrenteDAL.DAL.OfertaTurno.Fk_OfertaCurricularColumn).
-                InnerJoin(GalmelioRecorrenteDAL.DAL.Turma.Pk_TurmaColumn, DAL.OfertaCurricular.Fk_TurmaColumn).
+                InnerJoin(GalmelioRecorrenteDAL.DAL.Turma.Pk_TurmaColumn, GalmelioRecorrenteDAL.DAL.OfertaCurricular.Fk_TurmaColumn).
                         Where(GalmelioRecorrenteDAL.DAL.Matricula.Columns.Fk_Aluno).IsEqualTo(pkAluno).
                         And(GalmelioRecorrenteDAL.DAL.Turma.Columns.AnoLectivo).IsEqualTo(anolectivo).ExecuteDataSet().Tables(0)
             Dim dec As New Dictionary(Of Integer, String)
