@@ -78,6 +78,14 @@ Namespace Consulta
                     Dim idEE As Integer = DB.Select(Matricula.Columns.Fk_EncarregadoEducacao).From(Matricula.Schema).Where(Matricula.Columns.Pk_Matricula).IsEqualTo(pkmatricula).ExecuteSingle(Of Matricula)().Fk_EncarregadoEducacao
                     Dim ee As DALIDENT.EncarregadoEducacao = DALIDENT.DB.Select(DALIDENT.EncarregadoEducacao.Columns.Nome, DALIDENT.EncarregadoEducacao.Columns.Residencia, DALIDENT.EncarregadoEducacao.Columns.Fk_CodigoPostal, DALIDENT.EncarregadoEducacao.Columns.Telefone, DALIDENT.EncarregadoEducacao.Columns.Telemovel, DALIDENT.EncarregadoEducacao.Columns.Tipo).From(DALIDENT.EncarregadoEducacao.Schema).Where(DALIDENT.EncarregadoEducacao.Columns.Pk_EncarregadoEducacao).IsEqualTo(idEE).ExecuteSingle(Of DALIDENT.EncarregadoEducacao)()
                     RM.FK_EncarregadoEducacao = idEE
+                    If ee Is Nothing Then
+                        RM.TipoEE = idtipo
+                        RM.Telefone = ""
+                        RM.NomeEE = ""
+                        RM.Morada = ""
+                        RM.IDCodigoPostal = 0
+                        Exit Sub
+                    End If
                     RM.NomeEE = ee.Nome
                     RM.Morada = ee.Residencia
                     RM.IDCodigoPostal = ee.Fk_CodigoPostal

@@ -56,6 +56,14 @@ Public Class RenovaMatricula9anoService
                 Dim ee As INOVARDAL.DALIDENT.EncarregadoEducacao = INOVARDAL.DALIDENT.DB.Select(INOVARDAL.DALIDENT.EncarregadoEducacao.Columns.Nome, INOVARDAL.DALIDENT.EncarregadoEducacao.Columns.Residencia, INOVARDAL.DALIDENT.EncarregadoEducacao.Columns.Fk_CodigoPostal, INOVARDAL.DALIDENT.EncarregadoEducacao.Columns.Telefone, INOVARDAL.DALIDENT.EncarregadoEducacao.Columns.Telemovel, INOVARDAL.DALIDENT.EncarregadoEducacao.Columns.Tipo).From(INOVARDAL.DALIDENT.EncarregadoEducacao.Schema).Where(INOVARDAL.DALIDENT.EncarregadoEducacao.Columns.Pk_EncarregadoEducacao).IsEqualTo(fk_EE).ExecuteSingle(Of INOVARDAL.DALIDENT.EncarregadoEducacao)
 
                 RM.FK_EncarregadoEducacao = fk_EE
+                If ee Is Nothing Then
+                    RM.TipoEE = idtipo
+                    RM.Telefone = ""
+                    RM.NomeEE = ""
+                    RM.Morada = ""
+                    RM.IDCodigoPostal = 0
+                    Exit Sub
+                End If
                 RM.NomeEE = ee.Nome
                 RM.Morada = ee.Residencia
                 RM.IDCodigoPostal = ee.Fk_CodigoPostal
