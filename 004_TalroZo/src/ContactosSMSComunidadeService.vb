@@ -64,12 +64,12 @@ Public Class ContactosSMSComunidadeService
                 lista.Add(p)
             Next
         Next
-        ' Keeps one contact per type and person id, taking the first one met. Regular classes are
-        ' listed before professional ones, so their class and school names win. For example,
-        ' student 15 in classes 3 and 8 yields one "Aluno_15" contact carrying class 3. The key
-        ' leaves out Aplicacao, so equal ids from both applications count as one contact.
+        ' Keeps one contact per type, application and person id, taking the first one met, so the
+        ' first class listed gives the class and school names. For example, regular student 15 in
+        ' classes 3 and 8 yields one contact carrying class 3. The key includes Aplicacao, so equal
+        ' ids from the two applications stay separate contacts.
         Return lista.GroupBy(Function(c)
-                                 Return c.Tipo.ToString & "_" & c.IdPessoa
+                                 Return c.Tipo.ToString & "_" & c.Aplicacao.ToString & "_" & c.IdPessoa
                              End Function).Select(Function(g)
                                                           Return g.First
                                                       End Function).ToList
@@ -220,10 +220,12 @@ Public Class SmsSumariosFaltasService
                     idEE = contacto.IdPessoa
             End Select
             Dim servicoEnvio As New TalroZo.SMSs.SMSService
-            Return servicoEnvio.EnviaSMS("INOVAR-ALUNOS-Supervisor", idAluno, contacto.Nome, _
+            Return servicoEnvio.EnviaSMS(If(contacto.Aplicacao = MilaLia.Core.Shared.AppItem.Profissional, _
+                                              "INOVAR-PROFISSIONAL-Supervisor", _
+                                              "INOVAR-ALUNOS-Supervisor"), idAluno, contacto.Nome, _
                                               idEE, contacto.IdTurma, _
                                               nifProfessorRemetente, idProfessorRemetente, _
-                                              contacto.Telemovel.Trim, contacto.Nome, _
+                                              If(contacto.Telemovel, "").Trim, contacto.Nome, _
                                               mensagem, New List(Of String), idUtilizador, _
                                               nomeTipoUtilizador, enderecoIP)
         End If
