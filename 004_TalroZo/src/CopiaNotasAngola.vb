@@ -36,9 +36,9 @@ Public Class CopiaNotasAngola
             Temp.Turma = New_Turma.Pk_Turma
             Temp.Professor = 0
             Temp.AplicacaoOrigem = MilaLia.Core.Shared.AppItem.Profissional
-            ' Student and enrolment key come from the origin, while year level, school year and
+            ' Student comes from the origin, while enrolment key, year level, school year and
             ' class come from the destination.
-            Temp.Matricula = Old_Matricula.Pk_Matricula.ToString()
+            Temp.Matricula = New_Matricula.Pk_Matricula.ToString()
 
             Temp.Actividade = (New Angola.Avaliacao.ActividadeParaAvaliacao With {.MAC = Disciplina.MAC1, .CPP = Disciplina.CPP1, .GrupoOpcaoDisciplinarId = Disciplina.GrupoId}).ToJson()
             Temp.NotaValor = Disciplina.CT1
@@ -68,6 +68,8 @@ Public Class CopiaNotasAngola
 
             API.GravarAvaliacao(Temp)
         Next
+
+        Return True
 
     End Function
 End Class
