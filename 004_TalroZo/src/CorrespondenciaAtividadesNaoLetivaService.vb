@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Globalization
 Imports InovarDal.DALENSINOBASICO
 Imports TalroZo.DALDTOs
 Imports TalroZo.GLOBAL_
@@ -64,17 +65,18 @@ Public Class CorrespondenciaAtividadesNaoLetivaService
                     Dim sHoraInicio As String = dr.Try(SumariosActividadesNaoLectiva.Columns.HoraInicio)
                     Dim sHoraTermo As String = dr.Try(SumariosActividadesNaoLectiva.Columns.HoraTermo)
                     Try
-                        ' The date is written as dd/MM/yyyy and joined to the stored time
-                        ' text, then converted by the current culture. A row whose text does
-                        ' not convert adds nothing, because of the empty Catch.
-                        Dim dateInicio As DateTime = date_.To_ddmmyyyy_ZeroPadded & " " & sHoraInicio
-                        Dim dateTermo As DateTime = date_.To_ddmmyyyy_ZeroPadded & " " & sHoraTermo
+                        ' The stored time text is added to the summary date, read the same
+                        ' way whatever the current culture. A row whose text does not convert
+                        ' adds nothing, and a warning is traced.
+                        Dim dateInicio As DateTime = date_.Date.Add(TimeSpan.Parse(sHoraInicio, CultureInfo.InvariantCulture))
+                        Dim dateTermo As DateTime = date_.Date.Add(TimeSpan.Parse(sHoraTermo, CultureInfo.InvariantCulture))
                         ' An end time earlier than the start time gives a negative span, and
                         ' it is added as it is.
                         Dim tempo As TimeSpan = dateTermo - dateInicio
                         totalDuracao = totalDuracao + tempo
 
                     Catch ex As Exception
+                        System.Diagnostics.Trace.TraceWarning($"Sumário do professor {kv} em {date_:yyyy-MM-dd} ignorado: horas '{sHoraInicio}' - '{sHoraTermo}'. {ex.Message}")
                     End Try
                 Next
 
@@ -133,12 +135,13 @@ Public Class CorrespondenciaAtividadesNaoLetivaService
                 Dim sHoraInicio As String = dr.Try(SumariosActividadesNaoLectiva.Columns.HoraInicio)
                 Dim sHoraTermo As String = dr.Try(SumariosActividadesNaoLectiva.Columns.HoraTermo)
                 Try
-                    Dim dateInicio As DateTime = date_.To_ddmmyyyy_ZeroPadded & " " & sHoraInicio
-                    Dim dateTermo As DateTime = date_.To_ddmmyyyy_ZeroPadded & " " & sHoraTermo
+                    Dim dateInicio As DateTime = date_.Date.Add(TimeSpan.Parse(sHoraInicio, CultureInfo.InvariantCulture))
+                    Dim dateTermo As DateTime = date_.Date.Add(TimeSpan.Parse(sHoraTermo, CultureInfo.InvariantCulture))
                     Dim tempo As TimeSpan = dateTermo - dateInicio
                     totalDuracao = totalDuracao + tempo
 
                 Catch ex As Exception
+                    System.Diagnostics.Trace.TraceWarning($"Sumário do professor {pkProfessor}, turma {idTurma}, em {date_:yyyy-MM-dd} ignorado: horas '{sHoraInicio}' - '{sHoraTermo}'. {ex.Message}")
                 End Try
             Next
 
