@@ -123,7 +123,7 @@ Namespace CriteriosDeAvaliacaoSybenia
 
                 ' This also holds when the year has no records at all (0 = 0), so an empty year is
                 ' recorded as done without any updates.
-                If allCrit.Count = critEmpty.Count Then
+                If critEmpty.Count = 0 Then
                     PreferenceService.Save(key, True)
                     Return True
                 End If
@@ -132,7 +132,7 @@ Namespace CriteriosDeAvaliacaoSybenia
 
                 'Fica a aguardar pelo update. Podia-se colocar numa task mas não garante que estaria atualizado quando o utilizador fosse usar a aplicação
 
-                Parallel.ForEach(allCrit.Where(Function(x) Not lstIds.Contains(x.Id)),
+                Parallel.ForEach(allCrit.Where(Function(x) lstIds.Contains(x.Id)),
                                      Sub(criterio As AnosCriteriosAvaliacao)
                                          If IsNothing(criterio.AplicacaoOrigem) OrElse criterio.AplicacaoOrigem = 0 Then
                                              criterio.AplicacaoOrigem = AppItem.E360
@@ -144,9 +144,9 @@ Namespace CriteriosDeAvaliacaoSybenia
                 ' Queried again so the count reflects the state after the updates above.
                 allCrit = session.Query(Of AnosCriteriosAvaliacao).ToEnumerable().Where(Function(x) x.AnoLetivo = anoLectivo)
 
-                ' The stored flag and the return value are True only when the recount matches the
-                ' count of records without an origin.
-                Dim num As Boolean? = allCrit.Count = critEmpty.Count
+                ' The stored flag and the return value are True only when the recount finds no
+                ' record without an origin.
+                Dim num As Boolean? = Not allCrit.Any(Function(x) IsNothing(x.AplicacaoOrigem) OrElse x.AplicacaoOrigem = 0)
 
                 PreferenceService.Save(key, num)
                 Return num
@@ -181,7 +181,7 @@ Namespace CriteriosDeAvaliacaoSybenia
 
                 Dim critEmpty = allCrit.Where(Function(x) IsNothing(x.AplicacaoOrigem) OrElse x.AplicacaoOrigem = 0)
 
-                If allCrit.Count = critEmpty.Count Then
+                If critEmpty.Count = 0 Then
                     PreferenceService.Save(Of Boolean?)(key, True)
                     Exit Sub
                 End If
@@ -190,7 +190,7 @@ Namespace CriteriosDeAvaliacaoSybenia
 
                 'Fica a aguardar pelo update. Podia-se colocar numa task mas não garante que estaria atualizado quando o utilizador fosse usar a aplicação
 
-                For Each criterio As AnosCriteriosAvaliacao In allCrit.Where(Function(x) Not lstIds.Contains(x.Id))
+                For Each criterio As AnosCriteriosAvaliacao In allCrit.Where(Function(x) lstIds.Contains(x.Id))
                     If IsNothing(criterio.AplicacaoOrigem) OrElse criterio.AplicacaoOrigem = 0 Then
                         criterio.AplicacaoOrigem = AppItem.E360
                     End If
