@@ -55,7 +55,7 @@ Namespace CriteriosV2
 
             Dim subdominios = InovarDal.DataAcessFactorys.CriteriosV2Factory.GetSubdominios(criterios.Select(Function(x) x.IDSubDominio).ToList())
 
-            Dim lDomESub = criterios.Select(Function(l) New With {l.IDDominio, l.IDSubDominio, l.Id, l.DataInico, l.DataFim}).Distinct()
+            Dim lDomESub = criterios.Select(Function(l) New With {Key l.IDDominio, Key l.IDSubDominio, Key l.Id, Key l.DataInico, Key l.DataFim}).Distinct()
 
             For Each crit In lDomESub
 
