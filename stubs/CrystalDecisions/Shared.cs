@@ -3,6 +3,7 @@ namespace CrystalDecisions.Shared
 {
     public enum ExportFormatType
     {
+        RichText,
         WordForWindows,
         Excel,
         PortableDocFormat,

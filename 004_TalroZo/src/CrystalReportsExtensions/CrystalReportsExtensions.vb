@@ -33,7 +33,7 @@ Namespace CrystalReportsExtensions
                 Case MilaLia.Core.Shared.DownloadContentType.Word
                     Return CrystalDecisions.Shared.ExportFormatType.WordForWindows
                 Case MilaLia.Core.Shared.DownloadContentType.Rtf
-                    Return CrystalDecisions.Shared.ExportFormatType.Text
+                    Return CrystalDecisions.Shared.ExportFormatType.RichText
                 Case Else
                     Throw New Exception("Invalid format for Crystal Reports: " & format.GetDescription)
             End Select
