@@ -154,8 +154,8 @@ Partial Public Class CursoArtisticoHelper
 
         If lAlunos Is Nothing Then
             ' The stored text is concatenated only if it holds nothing but digits, whitespace,
-            ' commas and parentheses. Anything else returns an empty list.
-            If Not Regex.IsMatch(alunos, "^[\d\s,()]*$") Then Return resultado
+            ' commas and parentheses, with at least one digit. Anything else returns an empty list.
+            If Not Regex.IsMatch(alunos, "^[\d\s,()]*$") OrElse Not Regex.IsMatch(alunos, "\d") Then Return resultado
             sql &= " AND " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & " IN " & alunos
         Else
             sql &= " AND " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & " IN " & GLOBAL_.UtilService.BuildIN(lAlunos, "")
@@ -213,7 +213,7 @@ Partial Public Class CursoArtisticoHelper
         sql &= " AND " & DALENSINOBASICO.OfertaProfessor.Columns.Fk_Professor & " = @pk_professor"
 
         If lAlunos Is Nothing Then
-            If Not Regex.IsMatch(alunos, "^[\d\s,()]*$") Then Return resultado
+            If Not Regex.IsMatch(alunos, "^[\d\s,()]*$") OrElse Not Regex.IsMatch(alunos, "\d") Then Return resultado
             sql &= " AND " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & " IN " & alunos
         Else
             sql &= " AND " & DALENSINOBASICO.Matricula.Columns.Fk_Aluno & " IN " & GLOBAL_.UtilService.BuildIN(lAlunos, "")
