@@ -220,20 +220,18 @@ Partial Public Class CursoArtisticoHelper
                         anoLecMinimo = anoLecMaximoBasico
                     End If
 
-                    If anoLecMaximo = anoLecMinimo Then
-                        Exit For
-                    End If
-
+                    If anoLecMaximo <> anoLecMinimo Then
                     For Each fkDisciplina As Integer In allFKDisciplinas
                         Dim disciplinaJaAdicionada = (From hab In h2
-                                             Where hab.Fk_Disciplina = fkDisciplina
+                                             Where hab.Fk_Disciplina = fkDisciplina AndAlso hab.AnoLetivo = anoLecMaximo
                                              Select hab.Fk_Disciplina).Count
 
                         Dim disciplinaNaEstavaAdicionada = (From hab In h2
-                                              Where hab.Fk_Disciplina = fkDisciplina
+                                              Where hab.Fk_Disciplina = fkDisciplina AndAlso hab.AnoLetivo = anoLecMinimo
                                               Select hab.Fk_Disciplina).Count
 
-                        ' A discipline is flagged when h2 has no qualification for it in any year.
+                        ' A discipline is flagged when h2 has no qualification for it in either
+                        ' year of the window.
                         If (disciplinaJaAdicionada = 0 And disciplinaNaEstavaAdicionada = 0) Then
 
                             ' First always finds a match here, because allFKDisciplinas only holds
@@ -290,6 +288,8 @@ Partial Public Class CursoArtisticoHelper
 
                     End If
 
+                    End If
+
                     ' Alternate-year window. For anoLet 2023 it compares 2022 with 2020, and a
                     ' basic-cycle year of 2021 would move the start to 2021.
                     anoLecMaximo = anoLet - 1
@@ -299,9 +299,7 @@ Partial Public Class CursoArtisticoHelper
                         anoLecMinimo = anoLecMaximoBasico
                     End If
 
-                    If anoLecMaximo = anoLecMinimo Then
-                        Exit For
-                    End If
+                    If anoLecMaximo <> anoLecMinimo Then
 
 
                     ' The checks from here to the end of the block compare only the two endpoint
@@ -378,6 +376,8 @@ Partial Public Class CursoArtisticoHelper
                             avCount.Aviso = "O aluno não teve aproveitamento em dois anos interpolados na disciplina de Instrumento"
                             lst.Add(avCount)
                         End If
+
+                    End If
 
                     End If
 
