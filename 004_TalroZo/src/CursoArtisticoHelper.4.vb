@@ -72,10 +72,11 @@ Partial Public Class CursoArtisticoHelper
         If varDataInicio <> "" And varDataInicio <> "01-01-1900" Then strSql &= " AND " & DALENSINOBASICO.ExameTransicao.DiaColumn.QualifiedName & ">= @varDataInicio"
         If varDataFim <> "" And varDataFim <> "01-01-1900" Then strSql &= " AND " & DALENSINOBASICO.ExameTransicao.DiaColumn.QualifiedName & "<= @varDataFim"
         If fkExame > 0 Then strSql &= " AND " & DALENSINOBASICO.ExameTransicao.Pk_ExameTransicaoColumn.QualifiedName & " = @fkExame"
+        strSql &= " ORDER BY " & DALENSINOBASICO.ExameTransicao.Pk_ExameTransicaoColumn.QualifiedName
 
-        ' Every parameter is sent even when its filter was skipped. Both date strings are
-        ' converted here regardless, so each must be a date CDate can read.
-        Dim dt As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, strSql, SQL.Parameter("varAnoLetivo", varAnoLetivo), SQL.Parameter("varPkDisciplina", varPkDisciplina), SQL.Parameter("varGrau", varGrau), SQL.Parameter("varDataInicio", CDate(varDataInicio).Date), SQL.Parameter("varDataFim", CDate(varDataFim).Date), SQL.Parameter("fkExame", fkExame))
+        ' Every parameter is sent even when its filter was skipped. An empty date string is
+        ' sent as the "01-01-1900" default; any other must be a date CDate can read.
+        Dim dt As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, strSql, SQL.Parameter("varAnoLetivo", varAnoLetivo), SQL.Parameter("varPkDisciplina", varPkDisciplina), SQL.Parameter("varGrau", varGrau), SQL.Parameter("varDataInicio", CDate(If(varDataInicio = "", "01-01-1900", varDataInicio)).Date), SQL.Parameter("varDataFim", CDate(If(varDataFim = "", "01-01-1900", varDataFim)).Date), SQL.Parameter("fkExame", fkExame))
 
         ' PEGA Todos PK de IdentAluno
         Dim L_pkIdentAluno As New List(Of Integer)
@@ -229,7 +230,7 @@ Partial Public Class CursoArtisticoHelper
         Dim daExame As New DALENSINOBASICO.ExameTransicao(dtoExame.PK_ExameTransicao)
         daExame.Dia = CDate(dtoExame.dia)
         daExame.Hora = dtoExame.hora
-        daExame.Sala = dtoExame.sala
+        daExame.Sala = dtoExame.pkSala.ToString
         daExame.Save(userTransaction)
 
         For Each dtoAlunos As DALDTOs.DTOExameTransicaoAlunos In dtoExame.lExameAluno

@@ -43,13 +43,15 @@ Namespace GLOBAL_
             If varDataInicio <> "" And varDataInicio <> "01-01-1900" Then strSQL &= " AND " & GalmelioDal.DALENSINOBASICO.ExameTransicao.DiaColumn.QualifiedName & ">= @varDataInicio"
             If varDataFim <> "" And varDataFim <> "01-01-1900" Then strSQL &= " AND " & GalmelioDal.DALENSINOBASICO.ExameTransicao.DiaColumn.QualifiedName & "<= @varDataFim"
             If fkExame > 0 Then strSQL &= " AND " & GalmelioDal.DALENSINOBASICO.ExameTransicao.Pk_ExameTransicaoColumn.QualifiedName & " = @fkExame"
+            strSQL &= " ORDER BY " & GalmelioDal.DALENSINOBASICO.ExameTransicao.Pk_ExameTransicaoColumn.QualifiedName
 
-            ' Every parameter is always passed, even when its filter was left out of the SQL. The
-            ' date strings must parse in the current culture.
+            ' Every parameter is always passed, even when its filter was left out of the SQL. An
+            ' empty date string is sent as the "01-01-1900" default; any other must parse in the
+            ' current culture.
             Dim dt As DataTable = SQL.Q(ConnString.SubsonicProviderHelpers.Basico, strSQL, SQL.Parameter("varAnoLetivo", varAnoLetivo),
                                         SQL.Parameter("varPkDisciplina", varPkDisciplina), SQL.Parameter("varGrau", varGrau),
-                                        SQL.Parameter("varDataInicio", CType(varDataInicio, Date).Date),
-                                        SQL.Parameter("varDataFim", CType(varDataFim, Date).Date), SQL.Parameter("fkExame", fkExame))
+                                        SQL.Parameter("varDataInicio", CType(If(varDataInicio = "", "01-01-1900", varDataInicio), Date).Date),
+                                        SQL.Parameter("varDataFim", CType(If(varDataFim = "", "01-01-1900", varDataFim), Date).Date), SQL.Parameter("fkExame", fkExame))
 
             If dt.Rows.Count > 0 Then
 
