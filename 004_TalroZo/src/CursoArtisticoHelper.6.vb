@@ -192,16 +192,16 @@ Partial Public Class CursoArtisticoHelper
         If dpk_DisciplinaAlunos.Count > 0 Then
             lsSQl &= " and ("
             For Each key As KeyValuePair(Of Integer, String) In dpk_DisciplinaAlunos
-                lsSQl &= " OR (" & DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina & "<>" & key.Key
-                lsSQl &= " and " & Turma.Columns.Pk_Turma & "  not in (" & key.Value & ")"
+                lsSQl &= " AND (" & DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina & "<>" & key.Key
+                lsSQl &= " OR " & Matricula.Columns.Fk_Aluno & "  not in (" & key.Value & ")"
                 lsSQl &= ")"
             Next
 
             lsSQl &= ")"
 
-            ' Same dangling-OR removal as in the first query. The groups here are joined by OR, so
-            ' a row passes if it matches any single group.
-            lsSQl = lsSQl.Replace("( OR (", " ( (")
+            ' Same dangling-connector removal as in the first query. The groups here are joined by
+            ' AND, so a row passes only if it matches every group.
+            lsSQl = lsSQl.Replace("( AND (", " ( (")
 
         End If
 
