@@ -202,9 +202,10 @@ Partial Public Class CursoArtisticoHelper
         If dt.Rows.Count = 0 Then
             Return True
         End If
-        ' Rows are checked in result order and the first decisive row ends the loop. Because a
-        ' True from an earlier row returns at once, later rows are never compared with the
+        ' Rows are checked in result order and the first decisive row ends the loop. A free
+        ' course row does not end the loop, so later rows are still compared with the
         ' destination.
+        Dim temCursoLivre As Boolean = False
         For Each dr As DataRow In dt.Rows
 
             Dim idTurma As Int32 = DataRows.Try(dr, "Pk_Turma", 0)
@@ -221,7 +222,8 @@ Partial Public Class CursoArtisticoHelper
                 ' Verificar se é um Curso Livre
                 Dim isCursoLivre = CursoLivreService.IsCursoLivre(codigoInternoCursoOrigem)
                 If isCursoLivre Then
-                    Return True
+                    temCursoLivre = True
+                    Continue For
                 End If
                 ' Two initiation courses may be combined, but only when both the existing
                 ' course and the destination are initiation courses.
@@ -231,9 +233,9 @@ Partial Public Class CursoArtisticoHelper
             End If
 
         Next
-        ' Reached when every row has id 0 or belongs to a course that is neither free nor a
-        ' matching initiation course.
-        Return False
+        ' Reached when no row matched the destination course or a matching initiation course;
+        ' allowed only when a free course row was found.
+        Return temCursoLivre
     End Function
 
     ''' <summary>
