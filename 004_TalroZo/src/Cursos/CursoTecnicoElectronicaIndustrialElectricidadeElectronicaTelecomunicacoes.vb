@@ -13,7 +13,7 @@ Public Class CursoTecnicoElectronicaIndustrialElectricidadeElectronicaTelecomuni
         ID = 535
         Nome = "Curso: Técnico de Electrónica Industrial e Automação"
         Nivel = NivelEnsinoAN.SegundoCicloEnsinoSecundario
-        AreaFormacao = "Construção Civil"
+        AreaFormacao = "Electricidade, Electrónica e Telecomunicações"
 
         Disciplinas.Add(ConstroiDisciplina(Disciplina.Portugues, New Double() {3, 3, 0}, Componente.Sociocultural))
         Disciplinas.Add(ConstroiDisciplina(Disciplina.LnguaEstrangeiraI, New Double() {3, 3, 0}, Componente.Sociocultural))
