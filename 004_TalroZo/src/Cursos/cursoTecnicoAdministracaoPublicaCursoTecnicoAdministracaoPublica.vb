@@ -147,7 +147,7 @@ Public Class CursoTecnicoSecretariadoAdministracaoServicos
     Public Shared Instance As New CursoTecnicoSecretariadoAdministracaoServicos
     Public Sub New()
         ID = 525
-        Nome = "Curso: Técnico de Contabilidade"
+        Nome = "Curso: Técnico de Secretariado"
         Nivel = NivelEnsinoAN.SegundoCicloEnsinoSecundario
         AreaFormacao = "Administração e Serviços"
         Disciplinas.Add(ConstroiDisciplina(168, {3, 3, 0}, Componente.Sociocultural)) 'L1 - Português
