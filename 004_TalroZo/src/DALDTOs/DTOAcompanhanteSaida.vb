@@ -16,7 +16,7 @@ Namespace DALDTOs
         End Function
 
         Public Overrides Function GetHashCode() As Integer
-            Return Nome.GetHashCode() Xor NIF.GetHashCode()
+            Return MilaLia.Core.Extensions.StringExt.NormComp2(Nome).GetHashCode() Xor MilaLia.Core.Extensions.StringExt.NormComp2(NIF).GetHashCode()
         End Function
 
 
