@@ -117,6 +117,7 @@ Public Class DTOAlunosComNotas
         Me.Nota1PPositiva = nota1pPositiva
         Me.Nota2PPositiva = nota2pPositiva
         Me.Nota3PPositiva = nota3pPositiva
+        Me.Grau = grau
 
     End Sub
 End Class
