@@ -560,8 +560,8 @@ Namespace DALDTOs
         End Function
 
         Public Function DataTermo() As Date
-            ' This checks HoraInicio, as DataInicio does, and falls back to midnight of Dia.
-            If Not IsDate(HoraInicio) Then Return Dia.Date
+            ' This checks HoraInicio, as DataInicio does, and HoraTermo, and falls back to midnight of Dia.
+            If Not IsDate(HoraInicio) OrElse Not IsDate(HoraTermo) Then Return Dia.Date
             Dim d = Dia.To_ddmmyyyy_ZeroPadded
 
             Dim f = Date.Parse(d & " " & HoraTermo)
