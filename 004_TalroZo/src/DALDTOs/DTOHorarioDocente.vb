@@ -283,7 +283,7 @@ Partial Public Class DTOHorarioDocente
         Dim re As Date = Date.Parse(d & " " & Me.HoraInicio)
 
 
-        Date.SpecifyKind(re, DateTimeKind.Utc)
+        re = Date.SpecifyKind(re, DateTimeKind.Utc)
 
         Return re
     End Function
@@ -298,7 +298,7 @@ Partial Public Class DTOHorarioDocente
 
         Dim re As Date = Date.Parse(d & " " & Me.HoraTermo)
 
-        Date.SpecifyKind(re, DateTimeKind.Utc)
+        re = Date.SpecifyKind(re, DateTimeKind.Utc)
 
         ' An end before the start means the entry crosses midnight. For example, 23:00 to 01:00
         ' ends at 01:00 the next day.
