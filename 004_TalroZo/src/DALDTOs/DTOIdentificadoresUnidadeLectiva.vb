@@ -172,7 +172,7 @@ Namespace DALDTOs
         Public Sub ConstroiTexto(NomeAno As String, NomeTurma As String, NomeDisciplina As String)
             Dim novoTexto As String
             novoTexto = NomeAno & " / " & NomeTurma & " / " & NomeDisciplina
-            If _Texto <> "" Or _Texto IsNot Nothing Then
+            If _Texto <> "" AndAlso _Texto IsNot Nothing Then
                 _Texto += " + " & novoTexto
             Else
                 _Texto = novoTexto
