@@ -190,7 +190,7 @@ Public Class DTOIdentificadoresUnidadeLectivaProfij
     ''' </summary>
     Public Sub ConstroiTexto(NomeAno As String, NomeTurma As String, NomeDisciplina As String)
         Dim txtAux As String = NomeAno + " / " + NomeTurma + " / " + NomeDisciplina
-        If _Texto <> "" Or _Texto IsNot Nothing Then
+        If _Texto <> "" And _Texto IsNot Nothing Then
             _Texto += " + " + txtAux
         Else
             _Texto = txtAux
