@@ -40,7 +40,7 @@ Public Class DTOMarcacaoFaltasAlunoPRofij
     End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Return New DTOMarcacaoFaltasAluno(_PK_MatriculaFalta, _FK_Matricula, _FK_TipoFalta, _FK_Disciplina, _NomeDisciplina, _Hora_Inicio, _Hora_Termo, _DataFalta, _FK_LinhaMatricula)
+        Return New DTOMarcacaoFaltasAlunoPRofij(_PK_MatriculaFalta, _FK_Matricula, _FK_TipoFalta, _FK_Disciplina, _NomeDisciplina, _Hora_Inicio, _Hora_Termo, _DataFalta, _FK_LinhaMatricula, _EModulo)
     End Function
 
 End Class
