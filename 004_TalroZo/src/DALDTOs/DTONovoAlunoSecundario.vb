@@ -31,10 +31,10 @@ Namespace DALDTOs
         Public Property Fk_Aluno() As Integer
 
             Get
-                Return _NProcesso
+                Return _Fk_Aluno
             End Get
             Set(ByVal value As Integer)
-                _NProcesso = value
+                _Fk_Aluno = value
             End Set
         End Property
 
@@ -279,7 +279,7 @@ Namespace DALDTOs
 
             _PK_NovoAluno = PK_NovoAluno
             _NProcesso = NProcesso
-            _Fk_Aluno = Fk_Aluno
+            _Fk_Aluno = Fk_Ano
             _DocID = DocID
             _Nome = Nome
             _AnoAnterior = AnoAnterior
