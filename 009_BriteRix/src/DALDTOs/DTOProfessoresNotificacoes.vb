@@ -52,8 +52,8 @@ Namespace DALDTOs
 
 
         Public Sub New(ByVal idProfProfissional As Integer, idProfAlunos As Integer, ByVal nome As String, ByVal nif As String)
-            Me.Pk_ProfessorAlunos = idProfProfissional
-            Me.Pk_ProfessorProfissional = idProfAlunos
+            Me.Pk_ProfessorAlunos = idProfAlunos
+            Me.Pk_ProfessorProfissional = idProfProfissional
             Me.NomeProfessor = nome
             Me.NIFProfessor = nif
         End Sub
