@@ -168,7 +168,7 @@ Namespace DALDTOs
         Public Function Clone() As DTOTurmaAnoProfessores
             ' The clone receives the same ListaProfessores instance, because the base constructor
             ' stores the list as given, so changes through either object show in both.
-            Return New DTOTurmaAnoProfessores(Me.Turma, Me.FK_Ano, Me.ListaProfessores, True)
+            Return New DTOTurmaAnoProfessores(Me.Turma, Me.FK_Ano, Me.ListaProfessores, Me.EnsinoRegular)
         End Function
     End Class
 
