@@ -220,6 +220,7 @@ Namespace DALDTOs
             Me.InfoPai = infoPai
             Me.InfoMae = infoMae
             Me.AnoLetivo = anoLetivo
+            Me.DataSubmissao = DataSub
             Me.InfoNaturalidade = nat
             Me.InfoEE = infoEE
             ' This replaces the AppItem.Mais default from the property initializer, so only the
