@@ -7,10 +7,11 @@ Public Class dtoCategoriasDificuldades
     Private _lista As List(Of dtoDificuldades)
 
     ''' <summary>
-    ''' Appends to lista, so lista must already be assigned. After New() it is Nothing until set,
-    ''' and calling this first throws NullReferenceException.
+    ''' Appends to lista. After New() it is Nothing until set, so the first call creates an
+    ''' empty list before adding.
     ''' </summary>
     Public Sub adiciona(dto As dtoDificuldades)
+        If _lista Is Nothing Then _lista = New List(Of dtoDificuldades)()
         lista.Add(dto)
     End Sub
 
