@@ -95,8 +95,8 @@ Public Class dtoDificuldades
         Me.nomeTipoDificuldade = nomeTipoDificuldade
         Me.idFichaApoio = idFichaApoio
         Me.idMatriz = idMatriz
-        Me.comunicadoEm = If(comunicadoEm.HasValue AndAlso comunicadoEm <> Nothing, comunicadoEm, Nothing)
-        Me.encerradoEm = If(encerradoEm.HasValue AndAlso encerradoEm <> Nothing, encerradoEm, Nothing)
+        Me.comunicadoEm = If(comunicadoEm.HasValue AndAlso comunicadoEm.Value <> Nothing, comunicadoEm, Nothing)
+        Me.encerradoEm = If(encerradoEm.HasValue AndAlso encerradoEm.Value <> Nothing, encerradoEm, Nothing)
         Me.Obs = obs
     End Sub
 
