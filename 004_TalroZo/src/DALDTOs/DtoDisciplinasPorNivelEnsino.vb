@@ -65,11 +65,11 @@ Public Class DtoDisciplinasPorNivelEnsino
     End Property
 
     ''' <summary>
-    ''' The constructor never sets ListaDominios, so reading NumeroDeProgramas before assigning it
-    ''' throws NullReferenceException. An empty list gives "0".
+    ''' The constructor never sets ListaDominios. Until it is assigned, NumeroDeProgramas gives
+    ''' "0", as it does for an empty list.
     ''' </summary>
     Private Function ProgramasCount() As Integer
-        Return _listaDominios.Count
+        Return If(_listaDominios Is Nothing, 0, _listaDominios.Count)
     End Function
 
     Public Sub New(ByVal idDisciplina As Integer, ByVal idNivelEnsino As Integer,
