@@ -171,6 +171,7 @@ Namespace DALDTOs
             Me.TotalAM = Me.TotalAM + Dto.TotalAM
             Me.TotalTR = Me.TotalTR + Dto.TotalTR
             Me.TotalEF = Me.TotalEF + Dto.TotalEF
+            Me.TotalRepetentes = Me.TotalRepetentes + Dto.TotalRepetentes
         End Sub
 
         ''' <summary>
