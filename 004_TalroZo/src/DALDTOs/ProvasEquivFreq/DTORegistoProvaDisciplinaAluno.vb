@@ -107,10 +107,10 @@ Partial Public Class DTORegistoProvaDisciplinaAluno
             Return False
         End If
 
-        CF = claF.CF.Trim.ToLower
-        If IsNothing(CF) Then
+        If IsNothing(claF.CF) Then
             Return False
         End If
+        CF = claF.CF.Trim.ToLower
 
         ' A numeric grade passes only from 3 up. A value IsNumeric accepts but Int32.TryParse
         ' rejects (e.g. "3.5") leaves nota at 0, which fails.
