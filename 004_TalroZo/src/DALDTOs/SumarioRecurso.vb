@@ -28,7 +28,7 @@ Namespace DALDTOs
                 'adiciona protocolo ao link se nao estiver preenchido, porque o WebBrowser tem
                 'um bug que nao mostra nada caso o link nao tenha o protocolo
 
-                If (Not String.IsNullOrWhiteSpace(value) AndAlso Not value.StartsWith("http://", StringComparison.OrdinalIgnoreCase) AndAlso Not value.StartsWith("https://", StringComparison.OrdinalIgnoreCase)) Then
+                If (Not String.IsNullOrWhiteSpace(value) AndAlso Not value.Trim().StartsWith("http://", StringComparison.OrdinalIgnoreCase) AndAlso Not value.Trim().StartsWith("https://", StringComparison.OrdinalIgnoreCase)) Then
                     _link = "https://" & value.Trim()
                 Else
                     ' Null, blank or already http/https values are kept unchanged, untrimmed, and
