@@ -12,7 +12,9 @@ Public Class ComparadorDTODescontosCGA
     Public Function Compare(ByVal x As DTOVencimentoDescontoCGA, ByVal y As DTOVencimentoDescontoCGA) As Integer Implements System.Collections.Generic.IComparer(Of DTOVencimentoDescontoCGA).Compare
 
         If x.Data_Efeito = y.Data_Efeito Then
-            If x.Codigo_Situacao = "" Then
+            If x.Codigo_Situacao = y.Codigo_Situacao Then
+                Return 0
+            ElseIf x.Codigo_Situacao = "" Then
                 Return -1
             ElseIf y.Codigo_Situacao = "" Then
                 Return 1
