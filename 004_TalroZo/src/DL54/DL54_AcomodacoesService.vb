@@ -129,7 +129,7 @@ Partial Public Class DL54_AcomodacoesService
             For Each k As KeyValuePair(Of Integer, Integer) In idsOrdens
                 Dim id As Integer = k.Key
                 Dim newOrdem As Integer = k.Value
-                db.UpdateOnly(New IdentOrmModel.DL54_Acomodacao With {.Ordem = newOrdem, .ModifiedBy = user, .ModifiedOn = Now},
+                db.UpdateOnly(New IdentOrmModel.DL54_Acomodacao With {.Ordem = newOrdem, .ModifiedBy = EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 250), .ModifiedOn = Now},
                               Function(x) New With {x.Ordem, x.ModifiedBy, x.ModifiedOn},
                               Function(z) z.Id = id)
             Next
@@ -173,7 +173,7 @@ Partial Public Class DL54_AcomodacoesService
             For Each k As KeyValuePair(Of Integer, Integer) In idsOrdens
                 Dim id As Integer = k.Key
                 Dim newOrdem As Integer = k.Value
-                db.UpdateOnly(New IdentOrmModel.DL54_AcomodacaoCategoria With {.Ordem = newOrdem, .ModifiedBy = user, .ModifiedOn = Now},
+                db.UpdateOnly(New IdentOrmModel.DL54_AcomodacaoCategoria With {.Ordem = newOrdem, .ModifiedBy = userChangeDB, .ModifiedOn = Now},
                               Function(x) New With {x.Ordem, x.ModifiedBy, x.ModifiedOn},
                               Function(z) z.Id = id)
             Next
