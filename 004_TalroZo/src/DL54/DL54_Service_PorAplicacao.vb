@@ -36,7 +36,7 @@ Public Class DL54_Service_PorAplicacao
         Dim res As New List(Of DL54_Disciplina)
         ' Grouping collapses the teacher's several shifts of one subject into one row. Only
         ' assignments with Activo = 1 on offerings with non-zero hours count.
-        Dim Table As DataTable = EBDAL.DB _
+        Dim Table As DataTable = ProDAL.DB _
                                   .Select(ProDAL.MatrizCurricular.Fk_DisciplinaColumn.Group("IDDisciplina"),
                                           ProDAL.MatrizCurricular.Fk_ComponenteFormacaoColumn.Group("IDComponenteFormacao"),
                                           ProDAL.MatrizCurricular.Fk_GrupoOpcaoDisciplinarColumn.Group("IDGrupoOpcaoDisciplinar")) _
@@ -350,7 +350,7 @@ Public Class DL54_Service_PorAplicacao
                               .Select(ProDAL.MatrizCurricular.Fk_DisciplinaColumn.Group("Fk_Disciplina"),
                                       ProDAL.MatrizCurricular.Fk_ComponenteFormacaoColumn.Group("Fk_ComponenteFormacao"),
                                       ProDAL.MatrizCurricular.Fk_GrupoOpcaoDisciplinarColumn.Group("Fk_GrupoOpcaoDisciplinar"),
-                                      ProDAL.LinhaMatricula.DataSituacaoColumn.Group("DataSituacao"),
+                                      ProDAL.LinhaMatricula.DataSituacaoColumn.Max("DataSituacao"),
                                       ProDAL.Disciplina.NomeExtensoColumn.Group("NomeExtenso"),
                                       ProDAL.Disciplina.SiglaColumn.Group("Sigla"),
                                       ProDAL.OfertaCurricular.OrdemColumn.Group("Ordem")) _
