@@ -98,6 +98,8 @@ Namespace DL54
         ''' </summary>
         Sub New(aplicacao As MilaLia.Core.Shared.AppItem, ByVal idAno As Integer, ByVal ano As String, idTurma As Integer, ByVal turma As String)
             Me.New(aplicacao, idAno, idTurma, ano & " " & turma)
+            Me.Ano = ano
+            Me.Turma = turma
         End Sub
 
         Private Function GetNomeTurmaComAno(Optional separator As String = " ") As String
