@@ -159,7 +159,7 @@ Public Class DefaultQuestionarioRTP
 
         q.Seccoes.Add(QSeccao.BuildSeccaoComPergunta(1, "Situação atual e antecedentes escolares relevantes", "", "02219C96-2203-4E2A-A2FA-898F27D3FD44", "AF3DB167-6722-4F8F-B24A-586A8E6F473D"))
         q.Seccoes.Add(QSeccao.BuildSeccaoComPergunta(2, "Potencialidades, expetativas e necessidades na perspetiva do aluno e família", "", "2F452D45-F2E4-4CE1-9D46-F2FF866EBA00", "92A74A46-9A93-4CF4-8D8A-96D5F7EB016F"))
-        ' s is read again when section 14 is built, so it must keep holding section 3 until then.
+        ' s holds section 3, s3 holds section 12 and s2 holds section 14.
         Dim s, s2, s3 As QSeccao
         s = New QSeccao() With {.Ordem = 3, .Nome = "Fatores que, de forma significativa, afetam o progresso e o desenvolvimento do aluno", .ID = "71D0BC86-8152-4C6B-8A91-7AD2952A3882"}
 
@@ -189,8 +189,8 @@ Public Class DefaultQuestionarioRTP
         s2 = New QSeccao() With {.Ordem = 14, .Nome = "Procedimentos de avaliação", .ID = "456DF2AF-7E82-440B-A101-0FB22981520B"}
 
         s2.AddPergunta("586F1F95-79C6-4EDE-942F-42B811D41B8B", 1, "Eficácia das medidas de suporte à aprendizagem e à inclusão")
-        ' The section name passed in is that of section 3, still held in s, not the name of s2.
-        s2.AddPergunta(PerguntaMonitorizacaoAvaliacaoPEI.GetPergunta(2, s.Nome), False)
+        ' The section name passed in is that of s2, the section the question belongs to.
+        s2.AddPergunta(PerguntaMonitorizacaoAvaliacaoPEI.GetPergunta(2, s2.Nome), False)
         q.Seccoes.Add(s2)
         q.Seccoes.Add(QSeccao.BuildSeccaoComPerguntaComObs(15, "Envolvimento, participação e acompanhamento dos pais/encarregados de educação e do aluno", "Procedimentos e estratégias adotadas na tomada de decisão e implementação das medidas", "0FC2CF1E-13CE-4C40-9833-89B623A0B59C", "55C54F36-242F-4270-A232-21496D94AE71", "Observações"))
 
