@@ -30,10 +30,16 @@ Namespace DL54
             Tabela.Columns.Add("Turma")
 
             For Each item In OrdemPerguntas.OrderBy(Function(x) x.ordemSeccao).ThenBy(Function(x) x.ordemPergunta)
-                ' Column names are "section-question text". Two questions with the same text in
-                ' the same section would give the same column name, and DataTable rejects
-                ' duplicate column names.
-                Dim col As New System.Data.DataColumn(item.seccaoQuestionario & "-" & item.pergunta.Texto)
+                ' Column names are "section-question text". DataTable rejects duplicate column
+                ' names, so a repeated name gets a number appended.
+                Dim nomeColuna = item.seccaoQuestionario & "-" & item.pergunta.Texto
+                Dim nomeUnico = nomeColuna
+                Dim n = 2
+                While Tabela.Columns.Contains(nomeUnico)
+                    nomeUnico = nomeColuna & " (" & n & ")"
+                    n += 1
+                End While
+                Dim col As New System.Data.DataColumn(nomeUnico)
                 Tabela.Columns.Add(col)
             Next
 
