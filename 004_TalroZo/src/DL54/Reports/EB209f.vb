@@ -163,6 +163,8 @@ Public Class EB209f
                                      seccaoPergunata = s.Nome,
                                      pergunta = p,
                                      ordem = New UtilService().CInteger(q.Ordem.ToString & s.Ordem.ToString & p.Ordem.ToString, 0),
+                                     ordemSeccao = s.Ordem,
+                                     ordemPergunta = p.Ordem,
                                      opcoes = p.OpcoesDeResposta,
                                      tipoResposta = CInt(p.TipoDeResposta),
                                      mostraTextoPergunta = p.MostrarTextoImpressoes)
@@ -171,14 +173,15 @@ Public Class EB209f
         ' are both left out of the report.
         Dim formulas = (From s In r.Respostas
                         Join p In dadosPerguntas On s.Key Equals p.pergunta.ID
+                        Order By p.ordemSeccao, p.ordemPergunta
                         Select New Relatorios.Alunos.SubQuestionarios_Perguntas.Formula() With
-                         {.SeccaoPergunta = p.seccaoQuestionario,
+                         {.SeccaoPergunta = p.seccaoPergunata,
                           .Pergunta = If(p.mostraTextoPergunta, p.pergunta.Texto, ""),
                           .Respostas = GetRespostas(s.Value),
                           .Ordem = p.ordem,
                           .OpcoesResposta = GetOpcoesResposta(p.opcoes),
                           .TipoResposta = p.tipoResposta,
-                          .PreencherRespostas = True}).OrderBy(Function(x) x.Ordem).ToList
+                          .PreencherRespostas = True}).ToList
 
         Return formulas
     End Function
