@@ -27,6 +27,7 @@ Public Class DTORenovacaoMatricula10
         ' without Me. these lines would assign the parameter to itself.
         Me.Obs = obs
         Me.PK_Renovacao = PK_Renovacao
+        Me.FK_Matricula = FK_Matricula
         ' AnoLectivo, AnoTurma, DataAlteracao and Obs are not declared here, so they are members
         ' of AbstractRenovacao.
         Me.AnoLectivo = AnoLectivo
