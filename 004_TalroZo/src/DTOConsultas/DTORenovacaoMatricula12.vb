@@ -74,6 +74,7 @@ Public Class DTORenovacaoMatricula12
         ' The Me. prefix is what makes these lines write the property instead of assigning the
         ' parameter to itself.
         Me.PK_Renovacao = PK_Renovacao
+        Me.FK_Matricula = FK_Matricula
         Me.AnoLectivo = AnoLectivo
         Me.AnoTurma = AnoTurma
         Me.Transita = Transita
