@@ -14,6 +14,7 @@ Public Class DTORenovacaoMatricula9
         ' AbstractRenovacao, not here.
         Me.Obs = obs
         Me.PK_Renovacao = PK_Renovacao
+        Me.FK_Matricula = FK_Matricula
         Me.AnoLectivo = AnoLectivo
         Me.AnoTurma = AnoTurma
         Me.Transita = Transita
