@@ -146,6 +146,7 @@ Public Class DadosExtraTurmaService
         Else
             If (toTurma.AnoLectivo >= 2019 AndAlso toEH_EA_Vocacional) Then
                 currentConTurSum.PermitirSumariosSemNumeracao = False
+                dadosExtraDic.Item(GetKey(currentConTurSum.GetType)) = currentConTurSum.ToJson
             End If
         End If
 
@@ -199,6 +200,7 @@ Public Class DadosExtraTurmaService
                         peri.IdOrganizacaoPeriodoBase = per.Id
                         peri.IdOrganizacao = o.Id
 
+                        peri.Inicio = peri.Inicio.AddYears(1)
                         peri.Fim = peri.Fim.AddYears(1)
 
                         PeriodosLetivosConfiguraveisService.SavePeriodo(peri)

@@ -307,6 +307,7 @@ Public Class PeriodosLetivosConfiguraveisService
                     inter.Id = 0
                     inter.IdOrganizacaoPeriodoBase = p.Id
                     inter.IdOrganizacao = org.Id
+                    inter.Inicio = inter.Inicio.AddYears(1)
                     inter.Fim = inter.Fim.AddYears(1)
                     inter.PeriodoClassico = 0
                     inter.Interrupcoes = New List(Of Date)
