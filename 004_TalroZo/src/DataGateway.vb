@@ -95,7 +95,13 @@ Public Class DataGateway
             ' The stream is rewound first, so bytes the caller already read are still sent. This
             ' needs a seekable stream.
             dataStream.Position = 0
-            dataStream.Read(bytArray, 0, intLength)
+            Dim intOffset As Integer = 0
+            Dim intRead As Integer
+            Do While intOffset < intLength
+                intRead = dataStream.Read(bytArray, intOffset, intLength - intOffset)
+                If intRead = 0 Then Exit Do
+                intOffset += intRead
+            Loop
             dataStream.Close()
 
             Return bytArray
