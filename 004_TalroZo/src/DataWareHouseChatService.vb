@@ -431,8 +431,8 @@ Public Class DataWareHouseChatService
     Private Shared Function DetectarPeriodo(pergunta As String) As PeriodsEnum
         ' P2 is tested before P3, so a question naming both periods gets P2. A question naming
         ' neither defaults to P1.
-        If ContémPalavras(pergunta, "2.º", "2o", "segundo") Then Return PeriodsEnum.P2
-        If ContémPalavras(pergunta, "3.º", "3o", "terceiro") Then Return PeriodsEnum.P3
+        If ContémPalavras(pergunta, "2.º", "2º", "2o", "segundo") Then Return PeriodsEnum.P2
+        If ContémPalavras(pergunta, "3.º", "3º", "3o", "terceiro") Then Return PeriodsEnum.P3
         Return PeriodsEnum.P1
     End Function
 
