@@ -52,8 +52,8 @@ Partial Public Class DataWareHouseLoader
                & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Codigo_Nivel_Mae & ", 0) FormacaoAcademicaMae, " _
                & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Codigo_Prof_Mae & ", '') ProfissaoMae, " _
                & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Codigo_Prof_Pai & ", '') ProfissaoPai, " _
-               & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadePai, " _
-               & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadeMae, " _
+               & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadePai, " _
+               & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadeMae, " _
                & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade & ", 0) IDNacionalidade, " _
                & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_NaturalidadePais & ", 0) IDNaturalidade , " _
                & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Freguesia_Residencia & ", 0) IDFregesiaResidencia, " _
@@ -178,8 +178,8 @@ Partial Public Class DataWareHouseLoader
        & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Codigo_Nivel_Mae & ", 0) FormacaoAcademicaMae, " _
        & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Codigo_Prof_Mae & ", '') ProfissaoMae, " _
        & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Codigo_Prof_Pai & ", '') ProfissaoPai, " _
-       & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadePai, " _
-       & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadeMae, " _
+       & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadePai, " _
+       & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadeMae, " _
        & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Nacionalidade & ", 0) IDNacionalidade, " _
        & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_NaturalidadePais & ", 0) IDNaturalidade , " _
        & "ISNULL(" & InovarDal.DALIDENT.IdentAluno.Columns.Id_Freguesia_Residencia & ", 0) IDFregesiaResidencia, " _
