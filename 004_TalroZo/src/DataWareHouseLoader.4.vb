@@ -434,12 +434,12 @@ Partial Public Class DataWareHouseLoader
             Dim nacionalidadeMae = Dictionaries.Try(DicNacionalidades, _EE.IDNacionalidadeMae, "")
             Dim NacAluno = Dictionaries.Try(DicNacionalidades, _EE.IDNacionalidade, "")
 
-            ' These lookups use the indexer, not Dictionaries.Try, so a naturalidade id missing
-            ' from DicNacionalidades throws and stops the whole load.
-            Dim natPai = DicNacionalidades(_EE.IDNaturalidadePai)
-            Dim nateEE = DicNacionalidades(DadosEE.Fk_Naturalidade)
-            Dim natMae = DicNacionalidades(_EE.IDNaturalidadeMae)
-            Dim natAluno = DicNacionalidades(_EE.IDNaturalidade)
+            ' These lookups use Dictionaries.Try, so a naturalidade id missing from
+            ' DicNacionalidades gives an empty string.
+            Dim natPai = Dictionaries.Try(DicNacionalidades, _EE.IDNaturalidadePai, "")
+            Dim nateEE = Dictionaries.Try(DicNacionalidades, DadosEE.Fk_Naturalidade, "")
+            Dim natMae = Dictionaries.Try(DicNacionalidades, _EE.IDNaturalidadeMae, "")
+            Dim natAluno = Dictionaries.Try(DicNacionalidades, _EE.IDNaturalidade, "")
 
             Dim alunoFreg = New DALMISI.Freguesias_Misi With {.CodFreg = 0}
             Dim FregAluno = Dictionaries.Try(DicFregesias, _EE.IDFregesiaResidencia, alunoFreg)
@@ -501,17 +501,16 @@ Partial Public Class DataWareHouseLoader
             pkAlunosRecorrentes.Add(_EE.PK_Aluno)
             Dim DadosEE = Dictionaries.Try(DicEncarregadosBasico, _EE.IDEncarregadoEducacao, New DALIDENT.EncarregadoEducacao With {.Nome = "", .Nif = 0, .Residencia = "", .Fk_Profissao = 0, .Telefone = "0", .Fk_Naturalidade = 0, .Telemovel = "0", .Tipo = 0, .Email = "", .Fk_Nacionalidade = 0, .Fax = "0", .Fk_Concelho = 0, .Fk_CodigoPostal = 0})
 
-            ' Indexer lookups: a missing nationality or naturalidade id throws
-            ' KeyNotFoundException.
-            Dim NacEE = DicNacionalidades(DadosEE.Fk_Nacionalidade)
-            Dim nacionalidadePai = DicNacionalidades(_EE.IDNacionalidadePai)
-            Dim nacionalidadeMae = DicNacionalidades(_EE.IDNacionalidadeMae)
-            Dim NacAluno = DicNacionalidades(_EE.IDNacionalidade)
+            ' A missing nationality or naturalidade id gives an empty string.
+            Dim NacEE = Dictionaries.Try(DicNacionalidades, DadosEE.Fk_Nacionalidade, "")
+            Dim nacionalidadePai = Dictionaries.Try(DicNacionalidades, _EE.IDNacionalidadePai, "")
+            Dim nacionalidadeMae = Dictionaries.Try(DicNacionalidades, _EE.IDNacionalidadeMae, "")
+            Dim NacAluno = Dictionaries.Try(DicNacionalidades, _EE.IDNacionalidade, "")
 
-            Dim natPai = DicNacionalidades(_EE.IDNaturalidadePai)
-            Dim nateEE = DicNacionalidades(DadosEE.Fk_Naturalidade)
-            Dim natMae = DicNacionalidades(_EE.IDNaturalidadeMae)
-            Dim natAluno = DicNacionalidades(_EE.IDNaturalidade)
+            Dim natPai = Dictionaries.Try(DicNacionalidades, _EE.IDNaturalidadePai, "")
+            Dim nateEE = Dictionaries.Try(DicNacionalidades, DadosEE.Fk_Naturalidade, "")
+            Dim natMae = Dictionaries.Try(DicNacionalidades, _EE.IDNaturalidadeMae, "")
+            Dim natAluno = Dictionaries.Try(DicNacionalidades, _EE.IDNaturalidade, "")
 
             Dim alunoFreg = New DALMISI.Freguesias_Misi With {.CodFreg = "0"}
             Dim FregAluno = Dictionaries.Try(DicFregesias, _EE.IDFregesiaResidencia, alunoFreg)
