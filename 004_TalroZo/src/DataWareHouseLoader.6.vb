@@ -84,7 +84,7 @@ Partial Public Class DataWareHouseLoader
 
         For Each Items In PK_Alunos
             apoios.AddRange(BriteRix.DAL.DB _
-                                                                .Select(BriteRix.DAL.FichaAlunoApoio.Pk_FichaAlunoApoioColumn.Group("PK_Apoio") _
+                                                                .Select(BriteRix.DAL.FichaAlunoApoio.Pk_FichaAlunoApoioColumn.Group("PK_Apoio"), BriteRix.DAL.FichaAlunoApoio.Fk_ProfessorApoioColumn.Group("PK_ProfessorApoio") _
                                                     , BriteRix.DAL.FichaAlunoApoio.GrupoColumn.Group("Grupo"), BriteRix.DAL.FichaAlunoApoio.Fk_AlunoColumn.Group("PK_Aluno") _
                                                     , BriteRix.DAL.FichaAlunoApoio.Fk_DisciplinaColumn.Group("PK_Disciplina")) _
                                                 .From(BriteRix.DAL.FichaAlunoApoio.Schema) _
