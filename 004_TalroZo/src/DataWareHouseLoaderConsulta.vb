@@ -154,25 +154,26 @@ Public Class DataWareHouseLoaderConsulta
 
         Next
 
+        Dim util As New GLOBAL_.UtilService()
         Try
             Using DbEdu As IDbConnection = DBFactory.OpenDbConnection()
+                Using trans As IDbTransaction = DbEdu.OpenTransaction()
 
-                ' All rows for the school year are replaced, so one run must cover every class of
-                ' that year.
-                DbEdu.Delete(Of EvolucaoAlunoConsulta)(Function(x) x.anoLetivo = anoLetivo)
+                    ' All rows for the school year are replaced, so one run must cover every class of
+                    ' that year.
+                    DbEdu.Delete(Of EvolucaoAlunoConsulta)(Function(x) x.anoLetivo = anoLetivo)
 
+                    ' Inserts are sent in batches of 1000 rows.
+                    For Each item In util.GetSplittedList(evolucoes, 1000)
+                        DbEdu.InsertAll(item)
+                    Next
+
+                    trans.Commit()
+                End Using
             End Using
         Catch ex As Exception
-
+            Throw
         End Try
-
-        Dim util As New GLOBAL_.UtilService()
-        Using DbEV As IDbConnection = DBFactory.OpenDbConnection()
-            ' Inserts are sent in batches of 1000 rows.
-            For Each item In util.GetSplittedList(evolucoes, 1000)
-                DbEV.InsertAll(item)
-            Next
-        End Using
 
     End Sub
 
