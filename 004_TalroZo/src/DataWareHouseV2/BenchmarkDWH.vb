@@ -71,8 +71,8 @@ Namespace DataWareHouseV2
         End Function
 
         Private Shared Sub AppendRunLine(sb As System.Text.StringBuilder, r As RunResult)
-            ' Iterations must be at least 1, because integer division by zero throws here.
-            sb.AppendLine($"  {r.Label,-6} {r.TotalMs,10} {r.TotalMs \ r.Iterations,8} {r.GcGen0,9} {r.GcGen1,9} {r.GcGen2,9} {r.MemDeltaKB,14}")
+            ' Avg ms is reported as 0 when no iteration ran.
+            sb.AppendLine($"  {r.Label,-6} {r.TotalMs,10} {If(r.Iterations > 0, r.TotalMs \ r.Iterations, 0L),8} {r.GcGen0,9} {r.GcGen1,9} {r.GcGen2,9} {r.MemDeltaKB,14}")
         End Sub
 
         Private Shared Function MeasureRun(label As String, iterations As Integer, factory As Func(Of DW.WareHouse)) As RunResult
