@@ -76,8 +76,8 @@ Namespace DataWareHouseV2
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Codigo_Nivel_Mae & ", 0) FormacaoAcademicaMae, " & _
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Codigo_Prof_Mae & ", '') ProfissaoMae, " & _
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Codigo_Prof_Pai & ", '') ProfissaoPai, " & _
-                                  "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadePai, " & _
-                                  "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadeMae, " & _
+                                  "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadePai, " & _
+                                  "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadeMae, " & _
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade & ", 0) IDNacionalidade, " & _
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_NaturalidadePais & ", 0) IDNaturalidade , " & _
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Freguesia_Residencia & ", 0) IDFregesiaResidencia, " & _
@@ -214,8 +214,8 @@ Namespace DataWareHouseV2
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Codigo_Nivel_Mae & ", 0) FormacaoAcademicaMae, " &
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Codigo_Prof_Mae & ", '') ProfissaoMae, " &
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Codigo_Prof_Pai & ", '') ProfissaoPai, " &
-                                  "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadePai, " &
-                                  "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadeMae, " &
+                                  "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadePai, " &
+                                  "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadeMae, " &
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Nacionalidade & ", 0) IDNacionalidade, " &
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_NaturalidadePais & ", 0) IDNaturalidade , " &
                                   "ISNULL(" & DALIDENT.IdentAluno.Columns.Id_Freguesia_Residencia & ", 0) IDFregesiaResidencia, " &
