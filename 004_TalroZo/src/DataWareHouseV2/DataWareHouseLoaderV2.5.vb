@@ -70,9 +70,9 @@ Namespace DataWareHouseV2
                 Dim t = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, q, SQL.EmptyParam)
                 Dim turmas As List(Of Integer) = t.Distinct("PK_Matriz")
                 ' BuildIN-free CSV below needs at least one matrix id, because "in ()" would not
-                ' be valid SQL. Whatever earlier batches collected is returned.
+                ' be valid SQL. Such a batch is skipped and the next one is read.
                 If Not turmas.Any Then
-                    Return notasf
+                    Continue For
                 End If
                 Dim matrizTipos = SQL.Q(
                     BdItem.Secundario,
