@@ -449,12 +449,12 @@ Partial Public Class DataWareHouseLoaderV2
 			Dim NacionalidadeMae = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, OEncarregadoEducacao.Fk_Nacionalidade, "")
 			Dim IdNacionalidadeMae = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosEFA.IDNacionalidadeMae, "")
 			Dim Nacionalidade = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosEFA.IDNacionalidade, "")
-			' These four lookups index dictNacionalidade directly, not through Try with an
-			' empty-string default. Every ID used here must be present in it.
-			Dim NaturalidadePai = dictNacionalidade(_dadoAlunosEFA.IDNaturalidadePai)
-			Dim naturalidadeEncarregado = dictNacionalidade(OEncarregadoEducacao.Fk_Naturalidade)
-			Dim NaturalidadeMae = dictNacionalidade(_dadoAlunosEFA.IDNaturalidadeMae)
-			Dim naturalidade = dictNacionalidade(_dadoAlunosEFA.IDNaturalidade)
+			' These four lookups go through Try with an empty-string default, as in the
+			' regular loop.
+			Dim NaturalidadePai = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosEFA.IDNaturalidadePai, "")
+			Dim naturalidadeEncarregado = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, OEncarregadoEducacao.Fk_Naturalidade, "")
+			Dim NaturalidadeMae = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosEFA.IDNaturalidadeMae, "")
+			Dim naturalidade = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosEFA.IDNaturalidade, "")
 			Dim freguesiaVazia As New Freguesias_Misi() With {.CodFreg = 0}
 			Dim misiFreguesiaAluno = MilaLia.Core.Extensions.Collections.Dictionaries.Try(freguesiasMisi, _dadoAlunosEFA.IDFregesiaResidencia, freguesiaVazia)
 			Dim concelhoDistritoAluno = LoaderHelpers.GetCodigsoDistritoConcelhoFregesia(misiFreguesiaAluno.CodFreg)
@@ -518,16 +518,16 @@ Partial Public Class DataWareHouseLoaderV2
 			End If
 			AllStudentsRec.Add(_dadoAlunosREC.PK_Aluno)
 			Dim OEncarregadoEducacao = MilaLia.Core.Extensions.Collections.Dictionaries.Try(EncarregadoEducacao, _dadoAlunosREC.IDEncarregadoEducacao, New InovarDal.DALIDENT.EncarregadoEducacao() With {.Nome = "", .Nif = 0, .Residencia = "", .Fk_Profissao = 0, .Telefone = "0", .Fk_Naturalidade = 0, .Telemovel = "0", .Tipo = 0, .Email = "", .Fk_Nacionalidade = 0, .Fax = "0", .Fk_Concelho = 0, .Fk_CodigoPostal = 0})
-			' In the REC loop every nationality and naturalness lookup indexes dictNacionalidade
-			' directly, the guardian's included. No empty-string default applies.
-			Dim NacionalidadeEncarregado = dictNacionalidade(OEncarregadoEducacao.Fk_Nacionalidade)
-			Dim NacionalidadePai = dictNacionalidade(_dadoAlunosREC.IDNacionalidadePai)
-			Dim NacionalidadeMae = dictNacionalidade(_dadoAlunosREC.IDNacionalidadeMae)
-			Dim Nacionalidade = dictNacionalidade(_dadoAlunosREC.IDNacionalidade)
-			Dim NaturalidadePai = dictNacionalidade(_dadoAlunosREC.IDNaturalidadePai)
-			Dim naturalidadeEncarregado = dictNacionalidade(OEncarregadoEducacao.Fk_Naturalidade)
-			Dim NaturalidadeMae = dictNacionalidade(_dadoAlunosREC.IDNaturalidadeMae)
-			Dim naturalidade = dictNacionalidade(_dadoAlunosREC.IDNaturalidade)
+			' In the REC loop every nationality and naturalness lookup goes through Try with an
+			' empty-string default, the guardian's included.
+			Dim NacionalidadeEncarregado = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, OEncarregadoEducacao.Fk_Nacionalidade, "")
+			Dim NacionalidadePai = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosREC.IDNacionalidadePai, "")
+			Dim NacionalidadeMae = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosREC.IDNacionalidadeMae, "")
+			Dim Nacionalidade = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosREC.IDNacionalidade, "")
+			Dim NaturalidadePai = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosREC.IDNaturalidadePai, "")
+			Dim naturalidadeEncarregado = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, OEncarregadoEducacao.Fk_Naturalidade, "")
+			Dim NaturalidadeMae = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosREC.IDNaturalidadeMae, "")
+			Dim naturalidade = MilaLia.Core.Extensions.Collections.Dictionaries.Try(dictNacionalidade, _dadoAlunosREC.IDNaturalidade, "")
 			' Same role as freguesiaVazia in the other loops: it stands for a parish not found.
 			Dim Inv_Concelho As New Freguesias_Misi() With {.CodFreg = "0"}
 			Dim misiFreguesiaAluno = MilaLia.Core.Extensions.Collections.Dictionaries.Try(freguesiasMisi, _dadoAlunosREC.IDFregesiaResidencia, Inv_Concelho)
