@@ -224,8 +224,8 @@ or (t.Inicio < @P1DataInicio and t.Fim > @P3DataFim)", DALEducacaoFormacaoAdulto
 
         Dim QDadosTurmaRec As DataTable = InovarRecorrenteDAL.DAL.DB.[Select](sqlCols2).From(InovarRecorrenteDAL.DAL.Turma.Schema) _
             .InnerJoin(InovarRecorrenteDAL.DAL.OfertaCurricular.Fk_TurmaColumn, InovarRecorrenteDAL.DAL.Turma.Pk_TurmaColumn) _
-            .InnerJoin(InovarRecorrenteDAL.DAL.MatrizCurricular.Pk_MatrizCurricularColumn, InovarDal.DALENSINOBASICO.OfertaCurricular.Fk_MatrizCurricularColumn) _
-            .InnerJoin(InovarRecorrenteDAL.DAL.DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn, InovarRecorrenteDAL.DAL.MatrizCurricular.Pk_MatrizCurricularColumn) _
+            .InnerJoin(InovarRecorrenteDAL.DAL.MatrizCurricular.Pk_MatrizCurricularColumn, InovarRecorrenteDAL.DAL.OfertaCurricular.Fk_MatrizCurricularColumn) _
+            .InnerJoin(InovarRecorrenteDAL.DAL.DistribuicaoCurricular.Fk_MatrizCurricularColumn, InovarRecorrenteDAL.DAL.MatrizCurricular.Pk_MatrizCurricularColumn) _
             .InnerJoin(InovarRecorrenteDAL.DAL.Disciplina.Pk_DisciplinaColumn, InovarRecorrenteDAL.DAL.MatrizCurricular.Fk_DisciplinaColumn) _
             .InnerJoin(InovarRecorrenteDAL.DAL.OfertaTurno.Fk_OfertaCurricularColumn, InovarRecorrenteDAL.DAL.OfertaCurricular.Pk_OfertaCurricularColumn) _
             .InnerJoin(InovarRecorrenteDAL.DAL.Curso.Pk_CursoColumn, InovarRecorrenteDAL.DAL.MatrizCurricular.Fk_CursoColumn) _
