@@ -237,8 +237,8 @@ Namespace DataWareHouseV2
 "ISNULL(" & IdentAluno.Columns.Codigo_Nivel_Mae & ", 0) FormacaoAcademicaMae, " &
 "ISNULL(" & IdentAluno.Columns.Codigo_Prof_Mae & ", '') ProfissaoMae, " &
 "ISNULL(" & IdentAluno.Columns.Codigo_Prof_Pai & ", '') ProfissaoPai, " &
-"ISNULL(" & IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadePai, " &
-"ISNULL(" & IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadeMae, " &
+"ISNULL(" & IdentAluno.Columns.Id_Nacionalidade_Pai & ", 0) IDNacionalidadePai, " &
+"ISNULL(" & IdentAluno.Columns.Id_Nacionalidade_Mae & ", 0) IDNacionalidadeMae, " &
 "ISNULL(" & IdentAluno.Columns.Id_Nacionalidade & ", 0) IDNacionalidade, " &
 "ISNULL(" & IdentAluno.Columns.Id_NaturalidadePais & ", 0) IDNaturalidade ," &
 " ISNULL(" & IdentAluno.Columns.Id_Freguesia_Residencia & ", 0) IDFregesiaResidencia," &
