@@ -224,10 +224,10 @@ Public Class DominiosEParametros
         qPar.And(DALENSINOBASICO.ParametroCurriculoDisciplinaAnoEscolar.Columns.Disponivel).IsNotEqualTo(0)
 
         Dim params As List(Of DALENSINOBASICO.ParametroCurriculoDisciplina) = qPar.ExecuteAsCollection(Of DALENSINOBASICO.ParametroCurriculoDisciplinaCollection).OrderBy(Function(x) x.OrdemParametro).ToList
-        ' The `OrderBy` on the primary key plus `GroupBy`/`First` keeps one row per parameter and
-        ' leaves P in primary-key order. The `OrdemParametro` sort on the line above does not
-        ' carry into P, so `BuildParametrosAluno` returns parameters in key order.
-        Dim paramsDisp As IEnumerable(Of DALENSINOBASICO.ParametroCurriculoDisciplina) = params.OrderBy(Function(x) x.Pk_ParametroCurriculoDisciplina).GroupBy(Function(x) x.Pk_ParametroCurriculoDisciplina).Select(Function(x) x.First)
+        ' The `OrderBy` on the primary key plus `GroupBy`/`First` keeps one row per parameter. The
+        ' result is then sorted by `OrdemParametro`, so `BuildParametrosAluno` returns parameters
+        ' in their configured order.
+        Dim paramsDisp As IEnumerable(Of DALENSINOBASICO.ParametroCurriculoDisciplina) = params.OrderBy(Function(x) x.Pk_ParametroCurriculoDisciplina).GroupBy(Function(x) x.Pk_ParametroCurriculoDisciplina).Select(Function(x) x.First).OrderBy(Function(x) x.OrdemParametro)
 
 
         Dim lIdArea As List(Of Integer) = params.Select(Function(x) x.Fk_AreaParametroCurriculoDisciplina).Distinct.ToList
