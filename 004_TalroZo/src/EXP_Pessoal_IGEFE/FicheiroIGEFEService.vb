@@ -658,7 +658,11 @@ Namespace EXP_Pessoal_IGEFE
                 Dim LogID = _lgService.GravaExportacaoIGEFE(IDEscola, Ano, Mes, CodigoEscola, CreatedBy)
                 _lgService.GravaExportacaoIGEFELOG(LogID, VersaoPrograma, True, ResultadoDoEnvio.Item2, Nothing, ResultadoDoEnvio.Item1, ResultadoDoEnvio.Item3, NomeFicheiro, IP, Utilizador, CreatedBy, ResultadoDoEnvio.Item4, CodigoEscola)
             Catch ex As Exception
-
+                System.Diagnostics.Trace.TraceError(ex.ToString)
+                If Not ExpMisiLog.IsNew Then
+                    ExpMisiLog.ResultadoIGEFE = Mid(ExpMisiLog.ResultadoIGEFE & vbCrLf & " - ERRO: " & ex.ToString, 1, 2000)
+                    ExpMisiLog.Save(UtilizadorLOG)
+                End If
             End Try
 
         End Sub
