@@ -13,6 +13,7 @@ Public Class ConsultaService
         ' A student can have several enrolments in one class, so each id is kept only once for the
         ' IN list.
         Dim oListaAlunos As List(Of Integer) = oMatriculas.Select(Function(x) x.IdAluno).Distinct.ToList
+        If oListaAlunos.Count = 0 Then Return New IdentAlunoCollection()
 
         Dim oColIdentAluno = DB.Select.From(IdentAluno.Schema).Where(IdentAluno.Columns.Pk_IdentAluno).In(oListaAlunos).ExecuteAsCollection(Of IdentAlunoCollection)()
 
