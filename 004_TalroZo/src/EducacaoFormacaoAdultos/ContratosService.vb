@@ -41,6 +41,7 @@ Public Class ContratosService
         ' The source enrolment is the one on the first row this query returns, and no school or
         ' enrolment filter is applied.
         Dim oRegulamento As ContratosEFA = DB.Select("TOP 1 *").From(ContratosEFA.Schema).ExecuteSingle(Of ContratosEFA)
+        If oRegulamento Is Nothing Then Exit Sub
 
         Dim oColRegulamentos = New ContratosEFACollection().Where(ContratosEFA.Columns.Fk_Matricula, SubSonic.Comparison.Equals, oRegulamento.Fk_Matricula).Load()
 
