@@ -179,7 +179,7 @@ Public Class EFA015e16
             ' DataSituacao and DataFinalizacaoCurso count as unset when their year is 1900 or
             ' earlier. When both are set, the earlier one ends the student's period.
             If alunoMatricula.Fk_Situacao <> 1 OrElse (alunoMatricula.DataFinalizacaoCurso.HasValue AndAlso alunoMatricula.DataFinalizacaoCurso.Value.Year > 1900) Then
-                Fim = dataSituacao
+                If dataSituacao.HasValue AndAlso dataSituacao.Value.Year > 1900 Then Fim = dataSituacao
                 If alunoMatricula.DataFinalizacaoCurso.HasValue AndAlso alunoMatricula.DataFinalizacaoCurso.Value.Year > 1900 Then
                     If dataSituacao.HasValue AndAlso dataSituacao.Value.Year > 1900 Then
                         If alunoMatricula.DataFinalizacaoCurso < dataSituacao Then
@@ -209,9 +209,8 @@ Public Class EFA015e16
 
             Dim lDisciplinasAluno As New List(Of Disciplina)
 
-            ' This total is not reset for each discipline. Every discipline after the first gets
-            ' the school hours of all disciplines handled so far for this student, both as its
-            ' percentage base and as its stored hour count.
+            ' This total is reset for each discipline. Every discipline gets only its own school
+            ' hours for this student, both as its percentage base and as its stored hour count.
             Dim numHorasEscolaresAluno As Integer = 0
 
             For Each disc As GalmelioDal.DALEducacaoFormacaoAdultos.Disciplina In lDisciplinas
@@ -220,6 +219,8 @@ Public Class EFA015e16
                 ' are being processed. This check keeps it out of the per-discipline pass for
                 ' every student after that.
                 If disc.Pk_Disciplina <= 0 Then Continue For
+
+                numHorasEscolaresAluno = 0
 
                 Dim lModulosDisciplina As List(Of GalmelioDal.DALEducacaoFormacaoAdultos.Modulo) = lModulos.FindAll(Function(x) x.Fk_Disciplina = disc.Pk_Disciplina)
 
@@ -303,7 +304,7 @@ Public Class EFA015e16
                 ' 2_. Sumários Ausências Formação Tecnológica...
 
                 Dim lSumarioFormTecnologica As List(Of Sumario) = lSumarios.FindAll(Function(x) x.IdDisciplina = -1 And x.Data.IsBetween(inicioModulo, Fim.Value))
-                Dim horasFormTecnologica As Horas = CalculaNumeros(lSumarioFormTecnologica, lAusencias, -1, 0, alunoMatricula.IdAluno, minutosPorTempo, numHorasEscolaresAluno)
+                Dim horasFormTecnologica As Horas = CalculaNumeros(lSumarioFormTecnologica, lAusencias, -1, 0, alunoMatricula.IdAluno, minutosPorTempo, numHorasUFCD)
 
                 lDisciplinasAluno.Add(New Disciplina("Formação Tecnológica", lmodulosFormacaoTecnologica, Math.Round(horasFormTecnologica.Presenca, 3, MidpointRounding.AwayFromZero), Math.Round(horasFormTecnologica.Ausencia, 3, MidpointRounding.AwayFromZero), Math.Round(horasFormTecnologica.Tempos, 3, MidpointRounding.AwayFromZero), Math.Round(horasFormTecnologica.Percentagem, 3, MidpointRounding.AwayFromZero), Convert.ToDouble(Math.Round(numHorasUFCD, 3, MidpointRounding.AwayFromZero))))
             End If
@@ -323,14 +324,14 @@ Public Class EFA015e16
 
         Dim lSumariosFiltrado As List(Of Sumario) = New List(Of Sumario)
 
-        ' Only one filter applies. A positive module id selects by module. Otherwise a positive
-        ' discipline id with module 0 selects by discipline. Any other pair leaves the list empty,
-        ' and all hours and tempos come out zero.
+        ' Only one filter applies. A positive module id selects by module. Otherwise a non-zero
+        ' discipline id with module 0 selects by discipline, so -1 selects technological training.
+        ' Any other pair leaves the list empty, and all hours and tempos come out zero.
         If idModulo > 0 Then
             lSumariosFiltrado = lSumarios.FindAll(Function(x) x.IdModulo = idModulo)
         End If
 
-        If idDisciplina > 0 And idModulo = 0 Then
+        If idDisciplina <> 0 And idModulo = 0 Then
             lSumariosFiltrado = lSumarios.FindAll(Function(x) x.IdDisciplina = idDisciplina)
         End If
 
