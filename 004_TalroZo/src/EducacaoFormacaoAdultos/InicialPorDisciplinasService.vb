@@ -144,7 +144,9 @@ Public Class InicialPorDisciplinasService
                         End If
 
                     Next
-                ElseIf mods.Any(Function(x) x.IdModuloProprio > 0) Then
+                End If
+
+                If disciplina.Pk_Disciplina <> -1 AndAlso mods.Any(Function(x) x.IdModuloProprio > 0) Then
 
                     For Each mod_proprio In mods.FindAll(Function(x) x.IdModuloProprio > 0)
 
