@@ -35,6 +35,8 @@ Namespace EducacaoFormacaoAdultos
             l.Ip = _ip
             l.Tipo = task
             l.Descricao = description
+            l.Ficheiro = file
+            l.NomeFicheiro = fileName
             l.Save(_utilizador)
         End Sub
 
@@ -49,12 +51,15 @@ Namespace EducacaoFormacaoAdultos
             ' A blank description is replaced by the serialized table, which GetLogAsDataTable
             ' falls back to when the file cannot be read.
             If des.Trim = "" Then des = dts
+            Dim fn As String = ""
             Try
-                Dim fn As String = My.Computer.FileSystem.GetTempFileName()
+                fn = My.Computer.FileSystem.GetTempFileName()
                 IO.File.WriteAllText(fn, dts)
                 SetLog(task, des, IO.File.ReadAllBytes(fn), $"{task}.xml")
             Catch ex As Exception
                 SetLog(task, des, Nothing, "")
+            Finally
+                If fn <> "" AndAlso IO.File.Exists(fn) Then IO.File.Delete(fn)
             End Try
         End Sub
 
