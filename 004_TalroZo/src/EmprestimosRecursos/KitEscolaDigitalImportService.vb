@@ -124,7 +124,7 @@ Namespace EmprestimosRecursos
 
             If erros.Length > 0 Then
                 Dim msgInicio = ""
-                If erros.Length = dt.Rows.Count Then
+                If erros.ToString().Split({System.Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries).Length = dt.Rows.Count Then
                     msgInicio = "Nenhum registo foi importado: "
 
                 Else
