@@ -207,7 +207,7 @@ Public Class ArtisticoFaltasService
 
     ''' <summary>
     ''' Each student gets a presence on the first summary whose class matches the student's class.
-    ''' Students with no matching summary get none, and any existing Presenca is replaced.
+    ''' Students with no matching summary get none, and an existing Presenca keeps its saved row, which is updated.
     ''' </summary>
     Public Shared Sub GravaPresencasSemHorario(lpresencas As List(Of DTOAlunoFaltas), lPkSumarios As List(Of Integer), user As String, ip As String)
 
@@ -217,7 +217,9 @@ Public Class ArtisticoFaltasService
                 ' summary pair.
                 Dim sumario As New ProfessorSumario(sm)
                 If sumario.Fk_Turma = p.pk_turma Then
+                    Dim pkExistente As Integer = If(p.Presenca Is Nothing, 0, p.Presenca.PK_SumarioPresenca)
                     p.Presenca = New DTOSumarioPresenca()
+                    p.Presenca.PK_SumarioPresenca = pkExistente
                     p.Presenca.FK_Aluno = p.FK_Aluno
                     p.Presenca.FK_Sumario = sm
                     GravaApagaPresenca(p.Presenca, user, ip)
