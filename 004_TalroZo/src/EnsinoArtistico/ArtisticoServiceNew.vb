@@ -1094,7 +1094,7 @@ Public Class ArtisticoServiceNew
             Return Nothing
         Else
             ' When the subject has several shift offers, the first row returned is used.
-            Return CInt(dt(0)(0))
+            Return CInt(dt.Rows(0)(0))
         End If
     End Function
 
