@@ -252,7 +252,7 @@ Namespace EnsinoArtistico.Impressao
                 Dim linhaM As New DALENSINOBASICO.LinhaMatricula(linha.Fk_LinhaMatricula)
                 Dim notasSec As New DALENSINOBASICO.LinhaMatriculaNotasSecundario(DALENSINOBASICO.LinhaMatriculaNotasSecundario.Columns.Fk_LinhaMatriculaNotas, nota.PK_LinhaMatriculaNota)
                 Dim grau As String = a.Grau
-                If notasSec IsNot Nothing Then
+                If notasSec IsNot Nothing AndAlso notasSec.IsLoaded() Then
                     CIF = notasSec.Nota_Cif.ToString
                     ' A missing CFD prints as an empty cell, not "-".
                     CFD = If(notasSec.Nota_Cfd Is Nothing, "", notasSec.Nota_Cfd.ToString)
@@ -272,7 +272,7 @@ Namespace EnsinoArtistico.Impressao
                             NOTAFCD = If(IsNumeric(SD), servU.CDouble(SD), 0)
                             ' SP needs both Fk_AvaliacaoMatricula 5 and a numeric grade above 7. A
                             ' non-numeric SD counts as 0 and gives NP.
-                            SIT = If(avMatriculaT.Fk_AvaliacaoMatricula = 5 And NOTAFCD > 7, "SP", "NP")
+                            SIT = If(avMatriculaT IsNot Nothing AndAlso avMatriculaT.Fk_AvaliacaoMatricula = 5 AndAlso NOTAFCD > 7, "SP", "NP")
                             If _As IsNot Nothing Then
                                 Dim hsn As DALIDENT.HabilitacoesSecundarioNota = DALIDENT.DB.Select().From(DALIDENT.HabilitacoesSecundarioNota.Schema).Where(DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_HabilitacoesSecundario).IsEqualTo(_As.Pk_HabilitacoesSecundario).And(DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_Disciplina).IsEqualTo(a.Pk_Disciplina).And(DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_GrupoOpcaoDisciplinar).IsEqualTo(a.Fk_GrupoOpcaoDisciplinar).ExecuteSingle(Of DALIDENT.HabilitacoesSecundarioNota)()
                                 If hsn IsNot Nothing Then
