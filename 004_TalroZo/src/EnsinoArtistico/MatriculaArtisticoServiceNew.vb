@@ -1235,7 +1235,7 @@ Public Class MatriculaArtisticoServiceNew
                                                  .InnerJoin(DALENSINOBASICO.MatrizCurricular.Pk_MatrizCurricularColumn, DALENSINOBASICO.OfertaCurricular.Fk_MatrizCurricularColumn) _
                                                  .Where(DALENSINOBASICO.Matricula.Columns.Pk_Matricula).IsEqualTo(matriculaAluno.Pk_Matricula).ExecuteDataSet().Tables(0)
 
-            If dtLinhasMatricula.Rows.Count > 0 Then
+            If dtLinhasMatricula IsNot Nothing Then
 
                 For Each disc As DTODisciplinasParaMatricularArtisticoBasico In listaDisciplinas
                     Dim linhaMat() As DataRow
@@ -1468,11 +1468,11 @@ Public Class MatriculaArtisticoServiceNew
                                          .ExecuteSingle(Of DALENSINOBASICO.Curso)()
 
         Dim cOficial As New DALENSINOBASICO.Curso(idCursoOficial)
-        Dim nmCurso As String = c.Nome
+        Dim nmCurso As String = If(c Is Nothing, "", c.Nome)
 
         Dim h As DALIDENT.HabilitacoesSecundario = DALIDENT.DB.Select() _
                                          .From(DALIDENT.HabilitacoesSecundario.Schema) _
-                                         .Where(DALIDENT.HabilitacoesSecundario.Columns.Fk_Curriculo).IsEqualTo(c.Pk_Curso) _
+                                         .Where(DALIDENT.HabilitacoesSecundario.Columns.Fk_Curriculo).IsEqualTo(If(c Is Nothing, 0, c.Pk_Curso)) _
                                          .And(DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).In(idAluno) _
                                          .ExecuteSingle(Of DALIDENT.HabilitacoesSecundario)()
         ' Fallback when no history exists for the mapped course. The student's active history is
@@ -2005,7 +2005,7 @@ Public Class MatriculaArtisticoServiceNew
 
         ' Vai buscar o ultimo historico noutro curso - Out Regular
         Dim ultHis As DALIDENT.HabilitacoesSecundario = lHab.Find(Function(x) x.Activo)
-        Dim listaNotas As List(Of DALIDENT.HabilitacoesSecundarioNota) = (New DALIDENT.HabilitacoesSecundarioNotaCollection).Where(DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_HabilitacoesSecundario, ultHis.Pk_HabilitacoesSecundario).Load().GetList()
+        Dim listaNotas As List(Of DALIDENT.HabilitacoesSecundarioNota) = If(ultHis Is Nothing, New List(Of DALIDENT.HabilitacoesSecundarioNota), (New DALIDENT.HabilitacoesSecundarioNotaCollection).Where(DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_HabilitacoesSecundario, ultHis.Pk_HabilitacoesSecundario).Load().GetList())
 
         Dim distinctDisc As List(Of Integer) = DataTables.Distinct(Of Integer)(dtDisc, DALENSINOBASICO.MatrizCurricular.Columns.Fk_Disciplina)
         Dim lstDisc As List(Of DALENSINOBASICO.Disciplina) = DALENSINOBASICO.DB.Select() _
