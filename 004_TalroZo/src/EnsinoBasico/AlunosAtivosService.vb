@@ -64,9 +64,9 @@ Public Class AlunosAtivosService
 
             Dim dataNasc = butdEBss(0).Try(Dto.IdentAluno.Columns.Nascimento, New DateTime(1900, 1, 1))
 
-            ' This compares calendar years only. A student born in the next calendar year is
-            ' skipped here, even if the query matched them.
-            If Now.Year - dataNasc.Year < 18 Then
+            ' This applies the same cutoff as the query, so a student whose 18th birthday falls
+            ' within diasParaAniv days is kept even across a change of calendar year.
+            If dataNasc.Date > Now.AddYears(-18).AddDays(diasParaAniv).Date Then
                 Continue For
             End If
 
@@ -95,21 +95,21 @@ Public Class AlunosAtivosService
             Else
 
 
-                ' This is the birthday in the current year. Feb 29 in a non-leap year throws in
+                ' This is the 18th birthday. Feb 29 in a non-leap year throws in
                 ' the DateTime constructor, so it falls back to Feb 28.
                 Dim niver As DateTime = New DateTime(1900, 1, 1).Date
                 If dataNasc.Month = 2 Then
                     If dataNasc.Day = 29 Then
                         Try
-                            niver = New DateTime(hoje.Year, dataNasc.Month, dataNasc.Day)
+                            niver = New DateTime(dataNasc.Year + 18, dataNasc.Month, dataNasc.Day)
                         Catch ex As Exception
-                            niver = New DateTime(hoje.Year, dataNasc.Month, 28)
+                            niver = New DateTime(dataNasc.Year + 18, dataNasc.Month, 28)
                         End Try
                     Else
-                        niver = New DateTime(hoje.Year, dataNasc.Month, dataNasc.Day)
+                        niver = New DateTime(dataNasc.Year + 18, dataNasc.Month, dataNasc.Day)
                     End If
                 Else
-                    niver = New DateTime(hoje.Year, dataNasc.Month, dataNasc.Day)
+                    niver = New DateTime(dataNasc.Year + 18, dataNasc.Month, dataNasc.Day)
                 End If
 
                 If niver.Year = 1900 Then
@@ -327,9 +327,9 @@ Public Class AlunosAtivosService
     End Function
 
     Private Shared Function DaAlunos18Anos(pksAlunos As List(Of Integer)) As DataTable
-        ' The cutoff is 1 January seventeen years back. In 2024 it is 2007-01-01, so anyone born
+        ' The cutoff is 31 December eighteen years back. In 2024 it is 2006-12-31, so anyone born
         ' on or before that day matches, whatever the month of the birthday.
-        Return DaAlunos18AnosOuPrestes(pksAlunos, New DateTime(Now.Year - 17, 1, 1))
+        Return DaAlunos18AnosOuPrestes(pksAlunos, New DateTime(Now.Year - 18, 12, 31))
     End Function
 
     Private Shared Function DaAlunos18AnosOuPrestes(pksAlunos As List(Of Integer), ano As DateTime) As DataTable
@@ -435,7 +435,7 @@ Public Class AlunosAtivosService
 
     Private Shared Function TemAlunosMaiores18(mat As List(Of DALDTOs.DTOMatriculasAtivas)) As Boolean
         Dim lstPkAlunos As List(Of Integer) = mat.Select(Function(x) x.Fk_Aluno).Distinct.ToList()
-        ' This uses the 1 January cutoff, not the 30-day rule of DaAlunosMaioresIdade, so the
+        ' This uses the 31 December cutoff, not the 30-day rule of DaAlunosMaioresIdade, so the
         ' alert and the list can disagree.
         Dim dtAlunos18Anos = DaAlunos18Anos(lstPkAlunos)
         Return dtAlunos18Anos.Rows.Count > 0

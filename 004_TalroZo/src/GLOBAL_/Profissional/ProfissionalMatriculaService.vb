@@ -221,14 +221,13 @@ Public Class ProfissionalMatriculaService
             If aluno.Length = 0 Then Continue For
 
             Dim dataNascimento = aluno(0).Try(BriteRix.DALIDENT.IdentAluno.Columns.Nascimento, New Date(1900, 1, 1))
-            ' Compares calendar years only, ignoring month and day. The exact age is worked out
-            ' later with CalculaIdade.
-            Dim totalAnosDiferenca = Now.Year - dataNascimento.Year
 
             Dim nomeFinal As String
             nomeFinal = aluno(0).Try("Nome", "")
 
-            If totalAnosDiferenca < 18 Then
+            ' The same cutoff as the query, so a student turning 18 within dias days is kept even
+            ' across a change of calendar year. The exact age is worked out later with CalculaIdade.
+            If dataNascimento.Date > Now.AddYears(-18).AddDays(dias).Date Then
                 Continue For
             End If
 
@@ -259,28 +258,28 @@ Public Class ProfissionalMatriculaService
             Else
                 Dim dtMaiorIdade = New Date(1900, 1, 1).Date
 
-                ' Builds this year's birthday. For 29 February in a non-leap year the Date
+                ' Builds the 18th birthday. For 29 February in a non-leap year the Date
                 ' constructor throws, and the catch falls back to 28 February. For example,
                 ' someone born 29/02/2008 gets 28/02/2026.
                 If dataNascimento.Month = 2 Then 'Trato o Ano bissexto
                     If dataNascimento.Day = 29 Then
                         'Se é ano bisexto, vai fazer 18 anos no dia 29/02 do ano atual?
                         Try
-                            dtMaiorIdade = New Date(dataHoje.Year, dataNascimento.Month, dataNascimento.Day)
+                            dtMaiorIdade = New Date(dataNascimento.Year + 18, dataNascimento.Month, dataNascimento.Day)
                         Catch ex As Exception
                             'Se o ano atual não tiver dia 29/02
-                            dtMaiorIdade = New Date(dataHoje.Year, dataNascimento.Month, 28)
+                            dtMaiorIdade = New Date(dataNascimento.Year + 18, dataNascimento.Month, 28)
                         End Try
                     Else
-                        dtMaiorIdade = New Date(dataHoje.Year, dataNascimento.Month, dataNascimento.Day)
+                        dtMaiorIdade = New Date(dataNascimento.Year + 18, dataNascimento.Month, dataNascimento.Day)
                     End If
                 Else
-                    dtMaiorIdade = New Date(dataHoje.Year, dataNascimento.Month, dataNascimento.Day)
+                    dtMaiorIdade = New Date(dataNascimento.Year + 18, dataNascimento.Month, dataNascimento.Day)
                 End If
 
                 If dtMaiorIdade.Year = 1900 Then Continue For
 
-                ' Counts days from today to this year's birthday. For example, today 15 March and
+                ' Counts days from today to the 18th birthday. For example, today 15 March and
                 ' birthday 10 April gives 26, shown as "Maior de idade em 26 dia(s)". A zero or
                 ' negative count leaves Situacao unset, but the student is still added to the
                 ' list.

@@ -176,9 +176,10 @@ Public Class RecorrenteMatriculaService
                 ' and is counted as an adult.
                 dataNascimento = matAlunoDtt(0).Try(Of DateTime)(InovarDal.DALIDENT.IdentAluno.Columns.Nascimento, New DateTime(1900, 1, 1))
 
-                ' Compares calendar years only. The exact age is decided further down by
+                ' The same cutoff as the query, so a student turning 18 within dias days is kept
+                ' even across a change of calendar year. The exact age is decided further down by
                 ' CalculaIdade.
-                If Now.Year - dataNascimento.Year < 18 Then
+                If dataNascimento.Date > Now.AddYears(-18).AddDays(dias).Date Then
                     Continue For
                 End If
 
@@ -208,23 +209,22 @@ Public Class RecorrenteMatriculaService
                 If idade >= 18 Then
                     dtoAlunos.Situacao = "Maior de idade"
                 Else
-                    ' Builds this year's birthday so the days until the 18th birthday can be
-                    ' counted.
+                    ' Builds the 18th birthday so the days until it can be counted.
                     Dim dateAniversario As DateTime = New DateTime(1900, 1, 1).Date
                     If dataNascimento.Month = 2 Then
                         If dataNascimento.Day = 29 Then
                             ' A 29 February birth fails in a non-leap year and is then taken as 28
                             ' February.
                             Try
-                                dateAniversario = New DateTime(dataBase.Year, dataNascimento.Month, dataNascimento.Day)
+                                dateAniversario = New DateTime(dataNascimento.Year + 18, dataNascimento.Month, dataNascimento.Day)
                             Catch ex As Exception
-                                dateAniversario = New DateTime(dataBase.Year, dataNascimento.Month, 28)
+                                dateAniversario = New DateTime(dataNascimento.Year + 18, dataNascimento.Month, 28)
                             End Try
                         Else
-                            dateAniversario = New DateTime(dataBase.Year, dataNascimento.Month, dataNascimento.Day)
+                            dateAniversario = New DateTime(dataNascimento.Year + 18, dataNascimento.Month, dataNascimento.Day)
                         End If
                     Else
-                        dateAniversario = New DateTime(dataBase.Year, dataNascimento.Month, dataNascimento.Day)
+                        dateAniversario = New DateTime(dataNascimento.Year + 18, dataNascimento.Month, dataNascimento.Day)
                     End If
                     If dateAniversario.Year = 1900 Then
                         Continue For
