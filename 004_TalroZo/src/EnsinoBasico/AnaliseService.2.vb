@@ -108,18 +108,18 @@ Namespace EnsinoBasico
                                 Select CInt(x(MatrizCurricular.Columns.Fk_Disciplina))).Distinct
                     For Each FkDisciplina As Integer In linq
                         Dim rowsDisc As IEnumerable(Of DataRow) = rows.Where(Function(r) r("Fk_Disciplina") = FkDisciplina)
-                        Dim totnota1Disc As Integer = rows.Where(Function(r) r("Fk_Disciplina") = FkDisciplina).Count
-                        Dim totnota2Disc As Integer = rows.Where(Function(r) r("Fk_Disciplina") = FkDisciplina).Count
-                        Dim totnota3Disc As Integer = rows.Where(Function(r) r("Fk_Disciplina") = FkDisciplina).Count
+                        Dim totnota1Disc As Integer = rowsDisc.Where(Function(r) r("Nota1P").ToString() <> "").Count
+                        Dim totnota2Disc As Integer = rowsDisc.Where(Function(r) r("Nota2P").ToString() <> "").Count
+                        Dim totnota3Disc As Integer = rowsDisc.Where(Function(r) r("Nota3P").ToString() <> "").Count
 
                         If totnota1Disc + totnota2Disc + totnota3Disc = 0 Then Continue For
 
                         Dim valorNota1PPosDisc As Integer = rowsDisc.Where(Function(r) CBool(r("Nota1PPositiva"))).Count
                         Dim valorNota2PPosDisc As Integer = rowsDisc.Where(Function(r) CBool(r("Nota2PPositiva"))).Count
                         Dim valorNota3PPosDisc As Integer = rowsDisc.Where(Function(r) CBool(r("Nota3PPositiva"))).Count
-                        Dim pnota1Disc As Integer = (valorNota1PPosDisc * 100) / totnota1Disc
-                        Dim pnota2Disc As Integer = (valorNota2PPosDisc * 100) / totnota2Disc
-                        Dim pnota3Disc As Integer = (valorNota3PPosDisc * 100) / totnota3Disc
+                        Dim pnota1Disc As Integer = If(totnota1Disc = 0, 0, (valorNota1PPosDisc * 100) / totnota1Disc)
+                        Dim pnota2Disc As Integer = If(totnota2Disc = 0, 0, (valorNota2PPosDisc * 100) / totnota2Disc)
+                        Dim pnota3Disc As Integer = If(totnota3Disc = 0, 0, (valorNota3PPosDisc * 100) / totnota3Disc)
 
                         ' There is one record per level, school year and subject, found or created
                         ' as above.
@@ -148,10 +148,10 @@ Namespace EnsinoBasico
 
                     ' Each coordinator gets its own set of rows, tagged with its key in Fk_Escola.
                     For Each coordenador In coordenadores
-                        Dim rowsCoord() As DataRow = dt.Select()
-                        Dim totnota1Depart As Integer = dt.Select(Turma.Columns.Fk_Ano & " = " & fkAno).Count
-                        Dim totnota2Depart As Integer = dt.Select(Turma.Columns.Fk_Ano & " = " & fkAno).Count
-                        Dim totnota3Depart As Integer = dt.Select(Turma.Columns.Fk_Ano & " = " & fkAno).Count
+                        Dim rowsCoord() As DataRow = dt.Select(Turma.Columns.Fk_Ano & " = " & fkAno)
+                        Dim totnota1Depart As Integer = rowsCoord.Where(Function(r) r("Nota1P").ToString() <> "").Count
+                        Dim totnota2Depart As Integer = rowsCoord.Where(Function(r) r("Nota2P").ToString() <> "").Count
+                        Dim totnota3Depart As Integer = rowsCoord.Where(Function(r) r("Nota3P").ToString() <> "").Count
 
                         If totnota1Depart + totnota2Depart + totnota3Depart = 0 Then Continue For
 
@@ -159,9 +159,9 @@ Namespace EnsinoBasico
                         Dim valorNota2PPosDepart As Integer = rowsCoord.Where(Function(r) CBool(r("Nota2PPositiva"))).Count
                         Dim valorNota3PPosDepart As Integer = rowsCoord.Where(Function(r) CBool(r("Nota3PPositiva"))).Count
 
-                        Dim pnota1Depart As Integer = (valorNota1PPosDepart * 100) / totnota1Depart
-                        Dim pnota2Depart As Integer = (valorNota2PPosDepart * 100) / totnota2Depart
-                        Dim pnota3Depart As Integer = (valorNota3PPosDepart * 100) / totnota3Depart
+                        Dim pnota1Depart As Integer = If(totnota1Depart = 0, 0, (valorNota1PPosDepart * 100) / totnota1Depart)
+                        Dim pnota2Depart As Integer = If(totnota2Depart = 0, 0, (valorNota2PPosDepart * 100) / totnota2Depart)
+                        Dim pnota3Depart As Integer = If(totnota3Depart = 0, 0, (valorNota3PPosDepart * 100) / totnota3Depart)
 
 
                         If totnota1Depart = 0 Then pnota1Depart = 0
@@ -191,9 +191,9 @@ Namespace EnsinoBasico
                                 Select CInt(x(MatrizCurricular.Columns.Fk_Disciplina))).Distinct
                         For Each FkDisciplinaDep As Integer In linqDisci
                             Dim rowsCoordDisciplina As IEnumerable(Of DataRow) = rowsCoord.Where(Function(r) r("Fk_Disciplina") = FkDisciplinaDep)
-                            Dim totnota1DisciplinaDep As Integer = rowsCoord.Where(Function(r) r("Fk_Disciplina") = FkDisciplinaDep).Count
-                            Dim totnota2DisciplinaDep As Integer = rowsCoord.Where(Function(r) r("Fk_Disciplina") = FkDisciplinaDep).Count
-                            Dim totnota3DisciplinaDep As Integer = rowsCoord.Where(Function(r) r("Fk_Disciplina") = FkDisciplinaDep).Count
+                            Dim totnota1DisciplinaDep As Integer = rowsCoordDisciplina.Where(Function(r) r("Nota1P").ToString() <> "").Count
+                            Dim totnota2DisciplinaDep As Integer = rowsCoordDisciplina.Where(Function(r) r("Nota2P").ToString() <> "").Count
+                            Dim totnota3DisciplinaDep As Integer = rowsCoordDisciplina.Where(Function(r) r("Nota3P").ToString() <> "").Count
 
                             If totnota1DisciplinaDep + totnota2DisciplinaDep + totnota3DisciplinaDep = 0 Then Continue For
 
@@ -201,9 +201,9 @@ Namespace EnsinoBasico
                             Dim valorNota2PPosDepartDisciplina As Integer = rowsCoordDisciplina.Where(Function(r) CBool(r("Nota2PPositiva"))).Count
                             Dim valorNota3PPosDepartDisciplina As Integer = rowsCoordDisciplina.Where(Function(r) CBool(r("Nota3PPositiva"))).Count
 
-                            Dim pnota1DepartDisciplina As Integer = (valorNota1PPosDepartDisciplina * 100) / totnota1DisciplinaDep
-                            Dim pnota2DepartDisciplina As Integer = (valorNota2PPosDepartDisciplina * 100) / totnota2DisciplinaDep
-                            Dim pnota3DepartDisciplina As Integer = (valorNota3PPosDepartDisciplina * 100) / totnota3DisciplinaDep
+                            Dim pnota1DepartDisciplina As Integer = If(totnota1DisciplinaDep = 0, 0, (valorNota1PPosDepartDisciplina * 100) / totnota1DisciplinaDep)
+                            Dim pnota2DepartDisciplina As Integer = If(totnota2DisciplinaDep = 0, 0, (valorNota2PPosDepartDisciplina * 100) / totnota2DisciplinaDep)
+                            Dim pnota3DepartDisciplina As Integer = If(totnota3DisciplinaDep = 0, 0, (valorNota3PPosDepartDisciplina * 100) / totnota3DisciplinaDep)
 
 
                             If totnota1DisciplinaDep = 0 Then pnota1DepartDisciplina = 0
