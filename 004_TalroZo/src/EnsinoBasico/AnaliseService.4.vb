@@ -60,9 +60,9 @@ Namespace EnsinoBasico
                     End If
 
                 Next
-                Dim TotalN1P As Double = Math.Round(((nPositivosN1P * 100) / nTotalN1P), 1)
-                Dim TotalN2P As Double = Math.Round(((nPositivosN2P * 100) / nTotalN2P), 1)
-                Dim TotalN3P As Double = Math.Round(((nPositivosN3P * 100) / nTotalN3P), 1)
+                Dim TotalN1P As Double = If(nTotalN1P = 0, 0.0, Math.Round(((nPositivosN1P * 100) / nTotalN1P), 1))
+                Dim TotalN2P As Double = If(nTotalN2P = 0, 0.0, Math.Round(((nPositivosN2P * 100) / nTotalN2P), 1))
+                Dim TotalN3P As Double = If(nTotalN3P = 0, 0.0, Math.Round(((nPositivosN3P * 100) / nTotalN3P), 1))
 
                 lista.Add(New DALDTOs.DTOAnaliseTurmaDisciplina(codDisciplina, disciplina.NomeExtenso, TotalN1P, TotalN2P, TotalN3P))
             Next
@@ -215,6 +215,7 @@ Namespace EnsinoBasico
             ReturnDataTable.Columns.Add("Nota2P", GetType(Integer))
             ReturnDataTable.Columns.Add("Nota3P", GetType(Integer))
             ReturnDataTable.AcceptChanges()
+            Dim idAnoActual As Integer = If(ListaDeFk_Anos.Count > 0, ListaDeFk_Anos(0), 0)
             ListaDeFk_Anos.Sort()
 
             ReturnDataTable.Rows.Add(9, "5º Ano", 0, 0, 0)
@@ -233,7 +234,7 @@ Namespace EnsinoBasico
 
                 Dim idMatriculaFinal As Integer = idMatricula
 
-                If index <> 0 Then
+                If idAno <> idAnoActual Then
                     idMatriculaFinal = DaFkMatriculaDoAno(idMatricula, idAno)
                 End If
 
