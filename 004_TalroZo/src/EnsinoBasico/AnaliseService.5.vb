@@ -22,7 +22,7 @@ Partial Public Class AnaliseService
         ' Example: period 2 reads column "Nota2P".
         Dim nomecoluna As String = ("Nota" & PeriodoActivo) & "P"
         Dim dt_Mtrs As List(Of Integer) = dt.Distinct(Of Integer)(DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula)
-        Dim col_Mtrs As List(Of DALENSINOBASICO.Matricula) = DALENSINOBASICO.DB.Select().From(DALENSINOBASICO.Matricula.Schema).Where(DALENSINOBASICO.Matricula.Columns.Pk_Matricula).In(dt_Mtrs).ExecuteAsCollection(Of DALENSINOBASICO.MatriculaCollection)().GetList()
+        Dim col_Mtrs As List(Of DALENSINOBASICO.Matricula) = If(dt_Mtrs.Count = 0, New List(Of DALENSINOBASICO.Matricula), DALENSINOBASICO.DB.Select().From(DALENSINOBASICO.Matricula.Schema).Where(DALENSINOBASICO.Matricula.Columns.Pk_Matricula).In(dt_Mtrs).ExecuteAsCollection(Of DALENSINOBASICO.MatriculaCollection)().GetList())
         Dim Lst_Esc As List(Of String) = col_Mtrs.Distinct(Of String)(DALENSINOBASICO.Matricula.Columns.EscalaoAse).ToList()
         ' This is the catch-all row. It must match the literal used further down for enrolments
         ' with no tier or no enrolment found.
@@ -94,7 +94,7 @@ Partial Public Class AnaliseService
                         ' Each row with this grade adds its share of 100 to its tier, so each
                         ' grade column sums to about 100 across tiers. Example: 4 rows with grade
                         ' "3" add 25 each.
-                        linhaEsc(fk_Filtro) = CInt(linhaEsc(fk_Filtro)) + (100 / nr_linhas)
+                        linhaEsc(fk_Filtro) = CDbl(linhaEsc(fk_Filtro)) + (100 / nr_linhas)
                     End If
 
                 Next
