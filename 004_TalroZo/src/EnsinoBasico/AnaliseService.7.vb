@@ -148,13 +148,13 @@ Namespace EnsinoBasico
             Dim percentPos_1P As Double = If(NegativasNo_1P = 0, 0, Math.Round((noPos_1P * 100) / NegativasNo_1P, 0))
             Dim percentPos_2P As Double = If(NegativasNo_2P = 0, 0, Math.Round((noPos_2P * 100) / NegativasNo_2P, 0))
             Dim percentPos_3P As Double = If(NegativasNo_3P = 0, 0, Math.Round((noPos_3P * 100) / NegativasNo_3P, 0))
-            ' This guard checks the raw exam row count, not total_exame, which counts only rows
-            ' classified 1 to 5.
-            Dim percentPos_exame As Double = If(dtExames.Rows.Count = 0, 0, Math.Round((noPos_exame * 100) / total_exame, 0))
+            ' This guard checks total_exame, which counts only rows classified 1 to 5, not the raw
+            ' exam row count.
+            Dim percentPos_exame As Double = If(total_exame = 0, 0, Math.Round((noPos_exame * 100) / total_exame, 0))
             Dim percentNeg_1P As Double = If(NegativasNo_1P = 0, 0, Math.Round((no_1P * 100) / NegativasNo_1P, 0))
             Dim percentNeg_2P As Double = If(NegativasNo_2P = 0, 0, Math.Round((no_2P * 100) / NegativasNo_2P, 0))
             Dim percentNeg_3P As Double = If(NegativasNo_3P = 0, 0, Math.Round((no_3P * 100) / NegativasNo_3P, 0))
-            Dim percentNeg_exame As Double = If(dtExames.Rows.Count = 0, 0, Math.Round((no_exame * 100) / total_exame, 0))
+            Dim percentNeg_exame As Double = If(total_exame = 0, 0, Math.Round((no_exame * 100) / total_exame, 0))
 
             ' Callers read the exam at key 0 and the terms at keys 1 to 3, with list positions in
             ' the order set out above.
@@ -228,9 +228,9 @@ Namespace EnsinoBasico
                 Dim drExc_3P = dtT.Select("Nota3P = '4'")
                 Dim drMexc_3P = dtT.Select("Nota3P = '5'")
 
-                ' This sums the counts for grades 0, 1 and 2. no_3P counts every row graded 0 to
+                ' This sums the counts for grades 3, 4 and 5. no_3P counts every row graded 0 to
                 ' 5.
-                Dim noPos_3P As Integer = drNeg_3P.Count + drBoa_3P.Count + drPas_3P.Count
+                Dim noPos_3P As Integer = drMbo_3P.Count + drExc_3P.Count + drMexc_3P.Count
                 Dim no_3P As Integer = drNeg_3P.Count + drPas_3P.Count + drBoa_3P.Count + drMbo_3P.Count + drExc_3P.Count + drMexc_3P.Count
 
                 Dim exameService As New ExamesService
@@ -249,15 +249,15 @@ Namespace EnsinoBasico
                 Dim drExc_exame As DataRow() = dtClass.Select("NotaExame = 4")
                 Dim drMexc_exame As DataRow() = dtClass.Select("NotaExame = 5")
 
-                ' This sums the exam counts for grades 0, 1 and 2. no_exame counts every row
+                ' This sums the exam counts for grades 3, 4 and 5. no_exame counts every row
                 ' graded 0 to 5.
-                Dim noPos_exame As Integer = drNeg_exame.Count + drPas_exame.Count + drBoa_exame.Count
+                Dim noPos_exame As Integer = drMbo_exame.Count + drExc_exame.Count + drMexc_exame.Count
                 Dim no_exame As Integer = drNeg_exame.Count + drPas_exame.Count + drBoa_exame.Count + drMbo_exame.Count + drExc_exame.Count + drMexc_exame.Count
 
-                ' This division has no zero guard. When the denominator is 0, Double division
-                ' gives NaN (0/0), and Math.Round returns NaN.
-                Dim percentPosIserir_exame As Double = Math.Round(noPos_exame / no_exame * 100, 0)
-                Dim percentPos_3P As Double = Math.Round(noPos_3P / no_3P * 100, 0)
+                ' When the denominator is 0, the share is 0, as in the guards used
+                ' above.
+                Dim percentPosIserir_exame As Double = If(no_exame = 0, 0, Math.Round(noPos_exame / no_exame * 100, 0))
+                Dim percentPos_3P As Double = If(no_3P = 0, 0, Math.Round(noPos_3P / no_3P * 100, 0))
                 ' Callers read these two exact key strings.
                 Dim dic As New Dictionary(Of String, Double)
                 dic("Exame") = percentPosIserir_exame
