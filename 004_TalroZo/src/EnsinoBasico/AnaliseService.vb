@@ -148,7 +148,8 @@ Partial Public Class AnaliseService
     End Sub
 
     ''' <summary>
-    ''' Returns the same rows the rebuild query reads for the year. Unlike ActualizaDados, rows with
+    ''' Returns the same rows the rebuild query reads for the year, limited to one school unless
+    ''' escola is -1 (all schools). Unlike ActualizaDados, rows with
     ''' no grade in any term are kept and nothing is written.
     ''' </summary>
     Public Function DadosAno(ByVal AnoLectivo As Integer, escola As Integer) As DataTable
@@ -174,10 +175,11 @@ Partial Public Class AnaliseService
         query &= "WHERE " & Tables.Turma & "." & Turma.Columns.AnoLectivo & " = @AnoLectivo"
         query &= " AND " & Matricula.Columns.Fk_Nivel & " IN (1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13)"
         query &= " AND " & Tables.DistribuicaoCurricular & "." & DistribuicaoCurricular.Columns.Fk_TipoAvaliacao & " <> 0"
+        If escola > 0 Then query &= " AND " & Tables.Turma & "." & Turma.Columns.Fk_Escola & " = @Escola"
 
         Dim _UtilService As New GLOBAL_.UtilService
 
-        Dim dt As DataTable = SQL.Q(SubsonicProviderHelpers.Basico, query, SQL.Parameter("AnoLectivo", AnoLectivo))
+        Dim dt As DataTable = SQL.Q(SubsonicProviderHelpers.Basico, query, SQL.Parameter("AnoLectivo", AnoLectivo), SQL.Parameter("Escola", escola))
         dt.UnNullify()
 
         Return dt
