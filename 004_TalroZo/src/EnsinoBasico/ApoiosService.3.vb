@@ -221,7 +221,7 @@ Partial Public Class ApoiosService
             For Each item In categoriasDificuldadeAnoLetivoAnterior.Where(Function(p) p.Item1 = pkAno)
                 Dim idCategoriaAnterior As Integer = item.Item2
 
-                Dim dific = old.FirstOrDefault(Function(d) d.Fk_CategoriaDificuldade = idCategoriaAnterior)
+                Dim dific = old.FirstOrDefault(Function(d) d.Pk_Dificuldade = idCategoriaAnterior)
                 If dific Is Nothing Then
                     Continue For
                 End If
