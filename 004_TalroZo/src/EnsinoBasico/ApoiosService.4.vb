@@ -117,14 +117,14 @@ Partial Public Class ApoiosService
     End Function
 
     Public Function dataDataDaPrimeiraDoficuldadeApoio(ByVal idFichaApoio As Integer) As Date
-        ' MAX is an aggregate without GROUP BY, so the table always has exactly one row. A sheet
+        ' MIN is an aggregate without GROUP BY, so the table always has exactly one row. A sheet
         ' with no lines yields NULL there, and 1900-01-01 is returned.
-        Dim tabela = DB.Select(New SubSonic.Aggregate(LinhasApoio.Columns.PropostoEm, "maxData", SubSonic.AggregateFunction.Max)) _
+        Dim tabela = DB.Select(New SubSonic.Aggregate(LinhasApoio.Columns.PropostoEm, "minData", SubSonic.AggregateFunction.Min)) _
                     .From(LinhasApoio.Schema) _
                     .Where(LinhasApoio.Columns.Fk_FichaApoio).IsEqualTo(idFichaApoio) _
                     .ExecuteDataSet().Tables(0)
 
-        Return tabela.Rows(0).Try("maxData", New Date(1900, 1, 1)).Date
+        Return tabela.Rows(0).Try("minData", New Date(1900, 1, 1)).Date
     End Function
 
     Public Function DificuldadeTemProcessoAssociados(ByVal idDificuldade As Integer) As Boolean
