@@ -33,6 +33,7 @@ Namespace EnsinoBasico
             parameters.Add(New SqlClient.SqlParameter("@inicio", anoLectivo.P1DataInicio))
             parameters.Add(New SqlClient.SqlParameter("@fim", anoLectivo.P3DataFim))
             Dim pksSumarios = SQL.Q([Shared].BdItem.Basico, sqlIDsSumarios, SQL.Parameter("@idProfessor", IDProfessor), parameters.ToArray()).ColumnAsList("Pk_SumarioApoio")
+            If Not pksSumarios.Any() Then Return ret
 
 
             Dim faltas = DALENSINOBASICO.DB.Select().From(DALENSINOBASICO.SumarioFaltaApoioIndividual.Schema) _
