@@ -71,6 +71,7 @@ Namespace EnsinoBasico
             Dim result As New List(Of DtoEpocas)
             Dim dt = DALENSINOBASICO.DB.Select(EpocasLectiva.Columns.Pk_EpocaLectiva, EpocasLectiva.Columns.DataEpoca, EpocasLectiva.Columns.Designacao, EpocasLectiva.Columns.Editavel) _
                           .From(EpocasLectiva.Schema) _
+                          .Where(EpocasLectiva.Columns.AnoLetivo).IsEqualTo(anoLectivo) _
                           .ExecuteDataSet.Tables(0)
 
             For Each row As DataRow In dt.Rows
@@ -101,7 +102,7 @@ Namespace EnsinoBasico
                 Return result
             End If
             Dim dt = DALENSINOBASICO.DB.Select(EpocasLectiva.Columns.Pk_EpocaLectiva, EpocasLectiva.Columns.Designacao, EpocasLectiva.Columns.DataEpoca, EpocasLectiva.Columns.AnoLetivo) _
-                          .From(EpocasLectiva.Schema).OrderAsc(EpocasLectiva.Columns.DataEpoca) _
+                          .From(EpocasLectiva.Schema).Where(EpocasLectiva.Columns.AnoLetivo).IsEqualTo(anoLectivo).OrderAsc(EpocasLectiva.Columns.DataEpoca) _
                           .ExecuteDataSet.Tables(0)
 
             For Each row As DataRow In dt.Rows
