@@ -53,7 +53,7 @@ Namespace EnsinoBasico.Auxilio
                 Dim ofertasProfessoresProf = DAL.DB.Select(DAL.ProfessorTurno.Columns.Pk_ProfessorTurno) _
                                   .From(DAL.ProfessorTurno.Schema) _
                                   .InnerJoin(DAL.OfertaTurno.Pk_OfertaTurnoColumn, DAL.ProfessorTurno.Fk_OfertaTurnoColumn) _
-                                  .InnerJoin(DAL.OfertaCurricular.Pk_OfertaCurricularColumn, DALENSINOBASICO.OfertaTurno.Fk_OfertaCurricularColumn) _
+                                  .InnerJoin(DAL.OfertaCurricular.Pk_OfertaCurricularColumn, DAL.OfertaTurno.Fk_OfertaCurricularColumn) _
                                   .InnerJoin(DAL.Turma.Pk_TurmaColumn, DAL.OfertaCurricular.Fk_TurmaColumn) _
                                   .Where(DAL.Turma.Columns.AnoLectivo).IsEqualTo(anoLetivo) _
                                   .And(DAL.ProfessorTurno.Columns.Activo).IsEqualTo(1) _
