@@ -105,6 +105,8 @@ Namespace EnsinoBasico
         End Function
 
         Private Function GetScores_Acores(anoId As Integer, cei As Boolean, disciplinaId As Integer, tipoAvaliacaoId As Integer) As Dictionary(Of String, Avaliacao)
+            _manyScoreTypes = False
+
             ' The portaria rules apply from school year 2014 on. Earlier years use only the type
             ' switch at the end.
             If _anoLectivo > 2013 Then 'Ao abrigo da portaria 9/2013
@@ -168,8 +170,8 @@ Namespace EnsinoBasico
             Dim basicoPrim = Lists.IsIn(anoId, 5, 6, 7)
             Dim cursoLivre = CursoLivreService.IsCursoLivreByIdAno(anoId)
 
-            ' Only the mainland path resets this flag. On the Açores path it keeps its previous
-            ' value unless GetQuantitative sets it, so read ManyScoreTypes after each GetScores
+            ' Both paths reset this flag at the start, and GetQuantitative may set it again, so
+            ' read ManyScoreTypes after each GetScores
             ' call.
             _manyScoreTypes = False
 
@@ -242,9 +244,9 @@ Namespace EnsinoBasico
         End Sub
 
         Public Sub RemoveScoresIfCantUse(value As String, description As String, positive As Boolean)
-            ' An added grade is removed only when it differs in value, description and positiva
-            ' all at once. An entry matching any one of the three is kept.
-            _avaliacoes.RemoveAll(Function(x) x.Ordem = 9999 AndAlso x.Valor <> value AndAlso x.Descricao <> description AndAlso x.Positiva <> positive)
+            ' An added grade is kept only when it matches value, description and positiva
+            ' all at once. An entry differing in any one of the three is removed.
+            _avaliacoes.RemoveAll(Function(x) x.Ordem = 9999 AndAlso Not (x.Valor = value AndAlso x.Descricao = description AndAlso x.Positiva = positive))
         End Sub
 
         Public Function GetDadosNoObjeto_Avaliacoes() As List(Of DTOAvaliacaoClassificacao)
