@@ -40,4 +40,33 @@ Public Class LogServiceTests
         log.SetLog(Of DALENSINOBASICO.MatriculaFaltumCollection)("tarefa", New DALENSINOBASICO.MatriculaFaltumCollection())
     End Sub
 
+    <Fact>
+    Public Sub LoggingATableLeavesNoTemporaryFileBehind()
+        Dim log As New LogEmMemoria()
+        Dim dt As New DataTable("t" & Guid.NewGuid().ToString("N"))
+        dt.Columns.Add("Nome")
+        dt.Rows.Add("Ana")
+
+        log.SetLog("tarefa", dt)
+
+        Assert.NotEmpty(log.Ficheiros)
+        Assert.All(log.Ficheiros, Sub(f) Assert.False(IO.File.Exists(f)))
+    End Sub
+
+    ''' <summary>Keeps the entry in memory and notes the temporary files that hold the logged bytes.</summary>
+    Private Class LogEmMemoria
+        Inherits TalroZo.EducacaoFormacaoAdultos.LogService
+
+        Public ReadOnly Ficheiros As New List(Of String)
+
+        Public Sub New()
+            MyBase.New("ana", "127.0.0.1")
+        End Sub
+
+        Public Overrides Sub SetLog(task As String, description As String, Optional file As Byte() = Nothing, Optional fileName As String = "")
+            If file Is Nothing Then Exit Sub
+            Ficheiros.AddRange(IO.Directory.GetFiles(IO.Path.GetTempPath()).Where(Function(f) New IO.FileInfo(f).Length = file.Length AndAlso IO.File.ReadAllBytes(f).SequenceEqual(file)))
+        End Sub
+    End Class
+
 End Class
