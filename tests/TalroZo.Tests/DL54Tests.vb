@@ -22,4 +22,11 @@ Public Class DL54Tests
         Assert.False(pei.Seccoes(4).IsReadonly)
     End Sub
 
+    <Fact>
+    Public Sub TheRTPMonitoringQuestionIsLabelledWithItsOwnSection()
+        Dim seccao = DefaultQuestionarioRTP.GetQuestionario(2024).Seccoes.Single(Function(s) s.Ordem = 14)
+
+        Assert.All(seccao.Perguntas, Sub(p) Assert.Equal(seccao.Nome, p.Seccao))
+    End Sub
+
 End Class
