@@ -45,4 +45,9 @@ Public Class AppServicesTests
         Assert.Empty(v.ResultObject)
     End Sub
 
+    <Fact>
+    Public Sub AnAbsenceShareJustUnderTheLimitStillWarnsOfMoreThanHalf()
+        Assert.Equal(TipoPercentagemFaltas.MaisMetade, TalroZo.AppServices.InovarApp.FaltasHelper.GetTipoPercentagemFaltas(99.5))
+    End Sub
+
 End Class
