@@ -26,6 +26,14 @@ Public Class CEduTests
     End Sub
 
     <Fact>
+    Public Sub EveryQuestionOfAStageOfTheDefaultFormHasItsOwnID()
+        For Each questionario In CEdu_QuestionarioService.GetQuestionarioDefault().Questionarios
+            Dim ids = questionario.GetPerguntas().Select(Function(p) p.ID).ToList()
+            Assert.Equal(ids.Count, ids.Distinct().Count())
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ClassLeaderRolesHoldOnePersonAndOthersAddUp()
         Dim registo As New CEdu_Registo(New CEdu_Formulario(), 2024)
 
