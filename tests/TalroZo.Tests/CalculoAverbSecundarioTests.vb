@@ -27,4 +27,14 @@ Public Class CalculoAverbSecundarioTests
         Assert.Equal(esperado, MatrizSecCH.CalculaAverbamentoMatricula(ano, nExames, nNegativas))
     End Sub
 
+    <Fact>
+    Public Sub TheYearOutcomeOfAnArtisticCourseComesFromItsGridsBeforeAnyPlanIsLoaded()
+        Assert.Equal(AverbFinalMatricula.NaoTransita, MatrizSecArtistico.CalculaAverbamentoMatricula(Anos.Dez, 0, 3))
+    End Sub
+
+    <Fact>
+    Public Sub TheYearOutcomeOfAnArtisticCoursesCommonPartComesFromItsGridBeforeAnyPlanIsLoaded()
+        Assert.Equal(AverbFinalMatricula.SituacaoPendente, MatrizSecArtisticoComum.CalculaAverbamentoMatricula(Anos.Onze, 2, 1))
+    End Sub
+
 End Class
