@@ -31,6 +31,14 @@ Public Class SigeECandidaturasTests
     End Sub
 
     <Fact>
+    Public Sub TheGuardiansFormHasNoResidenceQuestionAfterThePupilsFormWasBuilt()
+        PerguntasBuilder.GetPerguntasCandidato()
+        Dim perguntas = PerguntasBuilder.GetPerguntasEE()
+
+        Assert.DoesNotContain(perguntas, Function(p) p.UID = PerguntasBuilder.PerguntasCandidato.ResidenciaFreguesia)
+    End Sub
+
+    <Fact>
     Public Sub AStudentsSaseTierGoesToTheSavedSigeTierThenToTheSigeTierOfThatLetterElseToTheNormalOne()
         Dim sige As New List(Of BriteRix.Sige3ws36.WSEscalao)
         For Each e In {(7L, "Escalão A"), (8L, "Escalão B"), (9L, "Normal"), (10L, "Ordinário")}
