@@ -32,12 +32,7 @@ Public Class CadernetaConfigService
         ' GetMenuProgramasConfig.
         Dim config As ConfiguracaoTitulosPrograma = DB.Select().From(ConfiguracaoTitulosPrograma.Schema).Where(ConfiguracaoTitulosPrograma.Columns.Fk_Nivel).IsEqualTo(idNivel).ExecuteSingle(Of ConfiguracaoTitulosPrograma)()
         ' Reloads the record by primary key so that only this title column is set before saving.
-        Dim toUpdate As ConfiguracaoTitulosPrograma
-        If config Is Nothing Then
-            toUpdate = NovaConfigPadrao(idNivel)
-        Else
-            toUpdate = New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
-        End If
+        Dim toUpdate As ConfiguracaoTitulosPrograma = If(config Is Nothing, NovaConfigPadrao(idNivel), New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma))
         toUpdate.DisplayTextDominios = newText
         ' Save runs only when the record reports a change, so no write happens otherwise.
         If (toUpdate.IsDirty) Then
@@ -48,12 +43,7 @@ Public Class CadernetaConfigService
 
     Sub updateDisplayTextConteudos(ByVal idNivel As Int32, ByVal newText As String)
         Dim config As ConfiguracaoTitulosPrograma = DB.Select().From(ConfiguracaoTitulosPrograma.Schema).Where(ConfiguracaoTitulosPrograma.Columns.Fk_Nivel).IsEqualTo(idNivel).ExecuteSingle(Of ConfiguracaoTitulosPrograma)()
-        Dim toUpdate As ConfiguracaoTitulosPrograma
-        If config Is Nothing Then
-            toUpdate = NovaConfigPadrao(idNivel)
-        Else
-            toUpdate = New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
-        End If
+        Dim toUpdate As ConfiguracaoTitulosPrograma = If(config Is Nothing, NovaConfigPadrao(idNivel), New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma))
         toUpdate.DisplayTextConteudos = newText
         If (toUpdate.IsDirty) Then
             toUpdate.Save()
@@ -63,12 +53,7 @@ Public Class CadernetaConfigService
 
     Sub updateDisplayTextDescritores(ByVal idNivel As Int32, ByVal newText As String)
         Dim config As ConfiguracaoTitulosPrograma = DB.Select().From(ConfiguracaoTitulosPrograma.Schema).Where(ConfiguracaoTitulosPrograma.Columns.Fk_Nivel).IsEqualTo(idNivel).ExecuteSingle(Of ConfiguracaoTitulosPrograma)()
-        Dim toUpdate As ConfiguracaoTitulosPrograma
-        If config Is Nothing Then
-            toUpdate = NovaConfigPadrao(idNivel)
-        Else
-            toUpdate = New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma)
-        End If
+        Dim toUpdate As ConfiguracaoTitulosPrograma = If(config Is Nothing, NovaConfigPadrao(idNivel), New ConfiguracaoTitulosPrograma(config.Pk_ConfiguracaoTitulosPrograma))
         toUpdate.DisplayTextDesritores = newText
         If (toUpdate.IsDirty) Then
             toUpdate.Save()
