@@ -371,7 +371,7 @@ Namespace EnsinoBasico
             ' Same columns, but for meetings of other classes on the same date. The comparison is
             ' against the meeting's date at midnight, so only rows whose Data equals that exact
             ' value are returned.
-            Dim DTminus = Q(ConnString.SubsonicProviderHelpers.Basico, DB.Select(ReuniaoEncarregadoEducacao.Columns.Pk_ReuniaoEncarregadoEducacao,
+            Dim DTminus = Q(ConnString.SubsonicProviderHelpers.Basico, DB.Select("DISTINCT " & ReuniaoEncarregadoEducacao.Columns.Pk_ReuniaoEncarregadoEducacao,
                          ReuniaoEncarregadoEducacao.DataColumn.QualifiedName,
                          BlocosReuniaoEncarregadoEducacao.Columns.Hora,
                          ConfirmacoesBlocosReuniaoEncarregadoEducacao.Columns.Fk_Aluno,
