@@ -156,7 +156,7 @@ Public Class BotaoImpressaoService
     Public Shared Function Cache_Get_ButtonCertified(btnName As String) As String
         Cache_Init()
         Dim value As String = ""
-        _cache.TryGetValue(btnName, value)
+        If Not _cache.TryGetValue(btnName, value) Then value = ""
         ' Unknown buttons give "".
         Return value
     End Function
