@@ -260,6 +260,7 @@ Namespace EnsinoBasico
             ' The minutes are found through the meeting key. The audit name recorded is the fixed
             ' text BLOCOS_UPDATE, not the calling user.
             Dim ata = New DALENSINOBASICO.EquipaPedagogicaActa(DALENSINOBASICO.EquipaPedagogicaActa.Columns.Fk_CalendarioReunioes, idCalendario)
+            If ata.IsNew Then Exit Sub
             ata.Data = data
             ata.Hora = hora
             ata.Save("BLOCOS_UPDATE")
@@ -268,6 +269,7 @@ Namespace EnsinoBasico
             ' The professional minutes are found through Fk_CalendarioAta. The audit name is the
             ' fixed text BLOCOS_UPDATE.
             Dim ata = New DALPROF.EquipaPedagogicaActa(DALPROF.EquipaPedagogicaActa.Columns.Fk_CalendarioAta, idCalendario)
+            If ata.IsNew Then Exit Sub
             ata.Data = data
             ata.Hora = hora
             ata.Save("BLOCOS_UPDATE")
@@ -562,9 +564,9 @@ Namespace EnsinoBasico
 
             '' Parte Grafica Retorno
             Dim turDRMacro As DALPROF.TurmaCollection =
-                DALPROF.DB.Select().From(DALPROF.Turma.Schema).Where(DALPROF.Turma.Columns.Pk_Turma).In(lIDsTurmasEquipaPedagogicas).ExecuteAsCollection(Of DALPROF.TurmaCollection)
+                DALPROF.DB.Select().From(DALPROF.Turma.Schema).Where(DALPROF.Turma.Columns.Pk_Turma).In(lIDsTurmasEquipaPedagogicas.Concat({-1}).ToList).ExecuteAsCollection(Of DALPROF.TurmaCollection)
             Dim turDRProf As DALPROF.TurmaCollection =
-                DALPROF.DB.Select().From(DALPROF.Turma.Schema).Where(DALPROF.Turma.Columns.Pk_Turma).In(lIDsTurmasProcessar).ExecuteAsCollection(Of DALPROF.TurmaCollection)
+                DALPROF.DB.Select().From(DALPROF.Turma.Schema).Where(DALPROF.Turma.Columns.Pk_Turma).In(lIDsTurmasProcessar.Concat({-1}).ToList).ExecuteAsCollection(Of DALPROF.TurmaCollection)
 
             Dim dicAnos As New Dictionary(Of Integer, String)
             ' Only years 14, 15 and 16 have labels. A class in any other year makes the lookups
