@@ -52,7 +52,7 @@ Namespace EnsinoBasico.ConfiguracaoEscola
 
             ' A partial change needs the stored values. When every property is dirty, config is
             ' written as it is.
-            If config.DirtyProps.Count < PropCache.Count Then
+            If config.DirtyProps.Distinct().Count() < PropCache.Count Then
                 Dim atual As DTOConfiguracao = Listar(pkEscola)
                 If Not atual.IsNew Then
                     For Each prop In PropCache
