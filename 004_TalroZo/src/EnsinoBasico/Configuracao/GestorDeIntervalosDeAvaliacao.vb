@@ -167,7 +167,7 @@ Namespace EnsinoBasico.ConfiguracaoEscola
                 End If
 
                 sp.NomeIntervalo = i.NomeIntervalo
-                sp.NomeIntervaloReduzido = i.NomeIntervalo
+                sp.NomeIntervaloReduzido = i.NomeIntervaloReduzido
                 sp.Inicio = i.Inicio
                 sp.Termo = i.Termo
                 ds.Set(t.Pk_Turma, cta, "", "")
