@@ -42,6 +42,8 @@ Namespace EnsinoBasico
 
             CopiaNotasIntercalaresHelper(rowsMatriculaOrigem, rowsMatriculaDestino)
 
+            Return True
+
         End Function
 
         Private Sub CopiaNotasHelper(de As DataRow(), para As DataRow())
@@ -134,9 +136,10 @@ Namespace EnsinoBasico
 
 
                 Dim newEntity As New DALENSINOBASICO.ProfessorSintesesDominiosAvaliacao(pk)
-                ' The loaded origin object itself is reused from here. Its key and parent are
-                ' replaced by the target's, or 0 when the target has no row for that area.
-                newEntity = ld
+                ' The origin data is copied into the target entity. Its key and parent are
+                ' set to the target's, or 0 when the target has no row for that area.
+                Dim utilServices As New UtilService
+                utilServices.CopySubSonicTablesData(ld, newEntity)
                 newEntity.Pk_ProfessorSinteseDominioAvaliacao = pk
                 newEntity.Fk_LinhaMatriculaNota = toPKLinhaMatriculaNota
 
@@ -174,7 +177,7 @@ Namespace EnsinoBasico
 
                 Dim newEntity As New DALENSINOBASICO.ProfessorSintesesAvaliacao(pk)
 
-                newEntity = ld
+                UtilService.CopySubSonicTablesData(ld, newEntity)
                 newEntity.Pk_ProfessorSinteseAvaliacao = pk
                 newEntity.Fk_LinhaMatriculaNota = toPKLinhaMatriculaNota
 
@@ -261,7 +264,7 @@ Namespace EnsinoBasico
 
 
                 Dim newEntity As New DALENSINOBASICO.ProfessorSintesesDominiosAvaliacaoIntercalar(pk)
-                newEntity = ld
+                UtilService.CopySubSonicTablesData(ld, newEntity)
                 newEntity.Pk_ProfessorSinteseDominioAvaliacaoIntercalar = pk
                 newEntity.Fk_LinhaMatriculaNotasIntercalares = toPKLinhaMatriculaNota
 
@@ -293,7 +296,7 @@ Namespace EnsinoBasico
 
                 Dim newEntity As New DALENSINOBASICO.ProfessorSintesesAvaliacaoIntercalar(pk)
 
-                newEntity = ld
+                UtilService.CopySubSonicTablesData(ld, newEntity)
                 newEntity.Pk_ProfessorSinteseAvaliacaoIntercalar = pk
                 newEntity.Fk_LinhaMatriculaNotasIntercalares = toPKLinhaMatriculaNota
 
