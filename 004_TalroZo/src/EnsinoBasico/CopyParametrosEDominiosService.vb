@@ -252,7 +252,7 @@ Public Class CopyParametrosEDominiosService
         If Not lMatrizCurso.Any() Then Exit Sub
 
         Dim lTurmasCurso = DaIdsTurmasCurso(numeroOfertaCursoDestino)
-        Dim lDisciplinas As List(Of BriteRix.DALDTOs.DTODisciplinasCurso) = (New BriteRix.DAL.CursoService()).PreencheDisciplinasCursoDisponivel(lTurmasCurso(0), lTurmasCurso(1), lTurmasCurso(2))
+        Dim lDisciplinas As List(Of BriteRix.DALDTOs.DTODisciplinasCurso) = (New BriteRix.DAL.CursoService()).PreencheDisciplinasCursoDisponivel(lTurmasCurso.ElementAtOrDefault(0), lTurmasCurso.ElementAtOrDefault(1), lTurmasCurso.ElementAtOrDefault(2))
 
         Dim relacoes = (From l In lParametrosDominiosParaCriar Select l.IdDisciplina, l.IdGrupoOpcaoDisciplinar, l.IdTipo, l.Parametro, l.CodigoParametro, l.OrdemParametro, l.DescricaoArea).Distinct()
         Dim lParametrosProfissionalExistentes = GetParametrosProfissionalExistentes(numeroOfertaCursoDestino)
