@@ -49,17 +49,17 @@ Namespace EnsinoBasico
 
 
                 ' —–– num ano em que o parametro não tem disponibilidade definida ——
-                If Not listaDispParametro.Any Then
-                    ' Listing has a side effect: a parameter with no year rows gets one saved row
-                    ' per entry of anosParaDisp, so later calls find them and skip this block.
-                    For Each novoAno In anosParaDisp
+                ' Listing has a side effect: each entry of anosParaDisp that has no year row for
+                ' the parameter gets one saved row, so later calls find it and skip it.
+                For Each novoAno In anosParaDisp
+                    If Not listaDispParametro.Any(Function(x) x.Fk_AnoEscolar = novoAno.PK_NomeAnoEscolar) Then
                         Dim lineToAdd As New ParametroCurriculoDisciplinaAnoEscolar
                         lineToAdd.Fk_AnoEscolar = novoAno.PK_NomeAnoEscolar
                         lineToAdd.Fk_Parametro = item.Pk_ParametroCurriculoDisciplina
                         lineToAdd.Save()
                         listaDispParametro.Add(lineToAdd)
-                    Next
-                End If
+                    End If
+                Next
 
                 For Each disp In listaDispParametro
                     dtoParam.AnosDisponiveis.Add(New DTOParametroAvaliacao.AnoDisponivel() With {
