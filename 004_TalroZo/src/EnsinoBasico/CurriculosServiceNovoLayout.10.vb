@@ -328,6 +328,7 @@ Namespace EnsinoBasico
         End Function
 
         Public Shared Function GetDCIdMatriculaIdLinhaMatriculaPLNM(idsMatricula As List(Of Integer)) As Dictionary(Of Integer, Integer)
+            If idsMatricula.Count = 0 Then Return New Dictionary(Of Integer, Integer)
             Return SQL.Q(BdItem.BD_ALUNOS,
                  "select distinct Pk_Matricula, PK_LinhaMatricula from M_Matricula " &
                  "inner join M_LinhaMatricula on M_Matricula.PK_Matricula = M_LinhaMatricula.fk_matricula " &
