@@ -37,8 +37,8 @@ Partial Public Class CurriculosServiceNovoLayout
         dtCurriculosEscola.From(Curso.Schema)
         dtCurriculosEscola.Where(Curso.Columns.Fk_Escola).IsEqualTo(idEscola)
         ' The name is looked up in Nome for CEF and in DecretoLei otherwise, matching where
-        ' UpdateNomeCurso stores it. LIKE applies any % or _ in nomeCurriculo as a pattern.
-        dtCurriculosEscola.And(If(cef, Curso.Columns.Nome, Curso.Columns.DecretoLei)).Like(nomeCurriculo)
+        ' UpdateNomeCurso stores it. The name is compared as plain text, not as a pattern.
+        dtCurriculosEscola.And(If(cef, Curso.Columns.Nome, Curso.Columns.DecretoLei)).IsEqualTo(nomeCurriculo)
         dtCurriculosEscola.And(Curso.Columns.Pk_Curso).IsNotEqualTo(idCurso)
         dtCurriculosEscola.And(Curso.Columns.Fk_NivelEnsino).IsEqualTo(idNivelEnsino)
         dtCurriculosEscola.And(Curso.Columns.CursoOficial).IsEqualTo(0)
@@ -118,9 +118,11 @@ Partial Public Class CurriculosServiceNovoLayout
             Else
                 ' dtDistribuicao is ordered by Fk_Ano, so First is the earliest year and Last the
                 ' latest. With a single row both are the same record. A matrix row with no
-                ' distribution rows makes First throw here.
-                chr1 = dcFilter.First.CargaHoraria
-                chr2 = dcFilter.Last.CargaHoraria
+                ' distribution rows leaves both at 0.
+                If dcFilter.Any() Then
+                    chr1 = dcFilter.First.CargaHoraria
+                    chr2 = dcFilter.Last.CargaHoraria
+                End If
                 cargaHorariaTotal = r.Try("CargaHorariaTotal", 0)
             End If
 
@@ -194,14 +196,14 @@ Partial Public Class CurriculosServiceNovoLayout
     End Function
 
     Public Function DaListaCursosOficiaisGaia(anoLectivo As Integer) As List(Of DALDTOs.DTOCursos)
-        ' Unlike DaListaCursosOficiais there is no Isnull here, so a row with a null
-        ' AnoLectivoInicio or AnoLectivoFim fails the comparison and is left out. No school filter
+        ' As in DaListaCursosOficiais, a null AnoLectivoInicio counts as 0 and a null
+        ' AnoLectivoFim means open-ended. No school filter
         ' is applied.
         Dim mylist As List(Of DALDTOs.DTOCursos) = Q(2, (DB.Select().From(Curso.Schema)).BuildSqlStatement() &
                                                      " WHERE " & Curso.Columns.Fk_NivelEnsino & " = 5 " &
                                                      " AND " & Curso.Columns.Codigo_Interno & " IN (488,489,490,491,492,493,494,495,496,497,498,499,500,501,502,503,504,505,506,507,508,509,510) " &
-                                                     " AND " & Curso.Columns.CursoOficial & " <> 0 AND " & Curso.Columns.AnoLectivoInicio & " <= @anoLectivo " &
-                                                     " AND (" & Curso.Columns.AnoLectivoFim & " = 0 OR " & Curso.Columns.AnoLectivoFim & " >= @anoLectivo)" &
+                                                     " AND " & Curso.Columns.CursoOficial & " <> 0 AND Isnull(" & Curso.Columns.AnoLectivoInicio & ",0) <= @anoLectivo " &
+                                                     " AND (Isnull(" & Curso.Columns.AnoLectivoFim & ",0) = 0 OR " & Curso.Columns.AnoLectivoFim & " >= @anoLectivo)" &
                                                      " ORDER BY " & Curso.Columns.Nome, Parameter(Of Integer)("anoLectivo", anoLectivo)).ToTypedList(Of DALDTOs.DTOCursos)()
 
         Return mylist
