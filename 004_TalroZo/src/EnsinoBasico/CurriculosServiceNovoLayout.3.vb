@@ -235,7 +235,7 @@ Partial Public Class CurriculosServiceNovoLayout
         Dim _curso As New DALENSINOBASICO.Curso
 
         'Nome limitado a 50 caracteres.
-        Dim decretoLei = nomeCurriculo.Substring(0, If(nomeCurriculo.Length > 49, 48, nomeCurriculo.Length))
+        Dim decretoLei = nomeCurriculo.Substring(0, If(nomeCurriculo.Length > 50, 50, nomeCurriculo.Length))
 
         Dim isArtisticoBAsicoIntegrado = CursoArtisticoHelper.isArtisticoBAsicoIntegrado(curso.ID)
         Dim isArtistico = CursoArtisticoHelper.isArtistico(curso.ID)
