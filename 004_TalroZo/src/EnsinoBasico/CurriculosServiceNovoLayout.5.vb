@@ -283,20 +283,20 @@ Namespace EnsinoBasico
                     new_4A_distribuicaoCurr.Fk_TipoAvaliacao = disciplina.FK_TipoAvaliacao
                 End If
 
-                distribuicaoCurr.Add(new_1A_distribuicaoCurr)
-                distribuicaoCurr.Add(new_2A_distribuicaoCurr)
-                distribuicaoCurr.Add(new_3A_distribuicaoCurr)
-                distribuicaoCurr.Add(new_4A_distribuicaoCurr)
+                If disciplina.Pk_DistribuicaoCurricularPriAno <> 0 Then distribuicaoCurr.Add(new_1A_distribuicaoCurr)
+                If disciplina.Pk_DistribuicaoCurricularSegAno <> 0 Then distribuicaoCurr.Add(new_2A_distribuicaoCurr)
+                If disciplina.Pk_DistribuicaoCurricularTerAno <> 0 Then distribuicaoCurr.Add(new_3A_distribuicaoCurr)
+                If disciplina.Pk_DistribuicaoCurricularQuaAno <> 0 Then distribuicaoCurr.Add(new_4A_distribuicaoCurr)
 
                 new_InovarDAL_MatrizCurricular.MostraDisciplinaNaPauta = disciplina.MostraDisciplinaNaPauta
                 new_InovarDAL_MatrizCurricular.Ordem = disciplina.Ordem
                 matrizes.Add(new_InovarDAL_MatrizCurricular)
 
                 'Guardar a carga horário para actualizar disciplina turmas
-                dicionarioTempos(new_1A_distribuicaoCurr.Fk_MatrizCurricular & "#" & new_1A_distribuicaoCurr.Fk_Ano) = disciplina.CargaHorariaPriAno
-                dicionarioTempos(new_2A_distribuicaoCurr.Fk_MatrizCurricular & "#" & new_2A_distribuicaoCurr.Fk_Ano) = disciplina.CargaHorariaSegAno
-                dicionarioTempos(new_3A_distribuicaoCurr.Fk_MatrizCurricular & "#" & new_3A_distribuicaoCurr.Fk_Ano) = disciplina.CargaHorariaTerAno
-                dicionarioTempos(new_4A_distribuicaoCurr.Fk_MatrizCurricular & "#" & new_4A_distribuicaoCurr.Fk_Ano) = disciplina.CargaHorariaQuaAno
+                If disciplina.Pk_DistribuicaoCurricularPriAno <> 0 Then dicionarioTempos(new_1A_distribuicaoCurr.Fk_MatrizCurricular & "#" & new_1A_distribuicaoCurr.Fk_Ano) = disciplina.CargaHorariaPriAno
+                If disciplina.Pk_DistribuicaoCurricularSegAno <> 0 Then dicionarioTempos(new_2A_distribuicaoCurr.Fk_MatrizCurricular & "#" & new_2A_distribuicaoCurr.Fk_Ano) = disciplina.CargaHorariaSegAno
+                If disciplina.Pk_DistribuicaoCurricularTerAno <> 0 Then dicionarioTempos(new_3A_distribuicaoCurr.Fk_MatrizCurricular & "#" & new_3A_distribuicaoCurr.Fk_Ano) = disciplina.CargaHorariaTerAno
+                If disciplina.Pk_DistribuicaoCurricularQuaAno <> 0 Then dicionarioTempos(new_4A_distribuicaoCurr.Fk_MatrizCurricular & "#" & new_4A_distribuicaoCurr.Fk_Ano) = disciplina.CargaHorariaQuaAno
 
             Next
 
