@@ -74,7 +74,7 @@ Partial Public Class CurriculosServiceNovoLayout
         Dim AllParametrosSecundariosAnoPassado As ParametroSecundarioCollection = DB.Select().From(ParametroSecundario.Schema).Where(ParametroSecundario.Columns.AnoLectivo).IsEqualTo(anoLectivoPassado).ExecuteAsCollection(Of ParametroSecundarioCollection)()
         ' All year-level links of last year's parameters are read in one query and then filtered
         ' in memory for each parameter.
-        Dim AllParametroSecundarioAnoEscolar As List(Of ParametroSecundarioAnoEscolar) = (New ParametroSecundarioAnoEscolarCollection()).Where(ParametroSecundarioAnoEscolar.Columns.Fk_Parametro, SubSonic.Comparison.In, AllParametrosSecundariosAnoPassado.Distinct(ParametroSecundario.Columns.Pk_ParametroSecundario)).Load().GetList()
+        Dim AllParametroSecundarioAnoEscolar As List(Of ParametroSecundarioAnoEscolar) = If(AllParametrosSecundariosAnoPassado.Count = 0, New List(Of ParametroSecundarioAnoEscolar)(), (New ParametroSecundarioAnoEscolarCollection()).Where(ParametroSecundarioAnoEscolar.Columns.Fk_Parametro, SubSonic.Comparison.In, AllParametrosSecundariosAnoPassado.Distinct(ParametroSecundario.Columns.Pk_ParametroSecundario)).Load().GetList())
         ' This snapshot is read once before the loop. Parameters inserted during this run are not
         ' seen by the existence check.
         Dim dsParamtros As DataSet = DB.Select().From(ParametroSecundario.Schema).Where(ParametroSecundario.Columns.AnoLectivo).IsEqualTo(anoLectivo).ExecuteDataSet()
@@ -257,6 +257,7 @@ Partial Public Class CurriculosServiceNovoLayout
                                       Disciplina.Columns.NomeExtenso).From(OfertaCurricular.Schema).InnerJoin(Turma.Pk_TurmaColumn, OfertaCurricular.Fk_TurmaColumn).InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, OfertaCurricular.Fk_MatrizCurricularColumn).InnerJoin(Disciplina.Pk_DisciplinaColumn, MatrizCurricular.Fk_DisciplinaColumn).Where(Turma.Columns.Pk_Turma).IsEqualTo(idTurma).And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(78).OrderAsc(MatrizCurricular.Columns.Ordem).ExecuteDataSet().Tables(0)
 
         Dim idsDisciplinasECt As List(Of Integer) = disciplinasECT.Distinct(Of Integer)(MatrizCurricular.Columns.Pk_MatrizCurricular)
+        If idsDisciplinasECt.Count = 0 Then Return listaDisciplinas
 
         ' All distributions are read in one query and filtered in memory for each matrix row.
         Dim DistribuicaoCurricularDisciplina As DataTable = DB.Select().From(DistribuicaoCurricular.Schema).Where(DistribuicaoCurricular.Columns.Fk_MatrizCurricular).In(idsDisciplinasECt).OrderAsc(DistribuicaoCurricular.Columns.Ordem).ExecuteDataSet().Tables(0)
