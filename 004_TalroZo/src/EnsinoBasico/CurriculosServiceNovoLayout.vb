@@ -299,7 +299,7 @@ Namespace EnsinoBasico
             Dim cursos = SQL.Q(BdItem.MilaLia, DB.Select().From(Curso.Schema).BuildSqlStatement() & _
                  " WHERE " & Curso.Columns.Fk_NivelEnsino & " IN " & GLOBAL_.UtilService.BuildIN((From n In nivelEnsino Select n.Pk_NivelEnsino), "") & _
                  " AND " & Curso.Columns.Fk_Escola & " = @pkEscola " & _
-                 " AND " & Curso.Columns.CursoOficial & " = 0 " & _
+                 If(acores, "", " AND " & Curso.Columns.CursoOficial & " = 0 ") & _
                  "AND " & Curso.Columns.AnoLectivoInicio & " <= @anoLectivo " & _
                  " AND (" & Curso.Columns.AnoLectivoFim & " = 0 OR " & Curso.Columns.AnoLectivoFim & " >= @anoLectivo )", _
                  SQL.Parameter("pkEscola", pkEscola), SQL.Parameter("anoLectivo", anoLectivo)).ToTypedList(Of DTOCursos)()
@@ -310,8 +310,8 @@ Namespace EnsinoBasico
                 ' Levels with no matching course are left out of the result entirely.
                 If cs.Count = 0 Then Continue For
 
-                ' Courses with CursoOficial set never reach this point because the query keeps
-                ' only CursoOficial = 0.
+                ' Courses with CursoOficial set reach this point only when acores is true, because
+                ' otherwise the query keeps only CursoOficial = 0.
                 cs.RemoveAll(Function(r) r.CursoOficial AndAlso acores = False) 'removar OFICIAIS e ficar só os IVARES
 
                 res.Add(New DTONiveisEnsinoECursos(niveis.Pk_NivelEnsino, niveis.Designacao, niveis.Abreviatura, niveis.Tipo, niveis.Ordem, cs.ToList))
