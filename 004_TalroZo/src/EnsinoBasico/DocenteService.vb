@@ -109,6 +109,8 @@ Public Class DocenteService
             ' expression.
             If Not bi = "0" AndAlso Not bi = "" Then conds.Add("ISNULL(" & Professor.Columns.NumID & ", '') = '" & bi.Replace("'", "''") & "'")
 
+            If conds.Count = 0 Then Return 0
+
             Dim rows As DataRow() = dt.Select(String.Join(" AND ", conds))
             If rows.Length = 0 Then Return 0
 
@@ -355,8 +357,8 @@ Public Class DocenteService
             CriaLigacaoEntreUtilizadorEProfessor(CInt(oU.ProviderUserKey), pkDocente, username, ip)
         Else
             Dim uo As New MembershipRolesProfiles.UserAdministration(SQL.GetConnectionString(SQL.BD.Inovar3), Membership.ApplicationName(), SQL.SqlClient)
-            uo.ChangeLogin(oU.UserName, login)
             uo.ChangePassword(oU.UserName, senha)
+            uo.ChangeLogin(oU.UserName, login)
         End If
 
         Return CInt(oU.ProviderUserKey)
