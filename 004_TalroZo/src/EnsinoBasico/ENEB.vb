@@ -652,7 +652,7 @@ Public Class ENEB
                     currExame.AlunoExterno = alunoENEB.Externo
                 Next
 
-                examesColl.Add(currExame)
+                If currExame.Fk_Aluno <> 0 Then examesColl.Add(currExame)
             Next
         Next
 
