@@ -178,9 +178,9 @@ Public Class EventosService
 			Dim importancia As ImportanciaEventos = ImportanciaEventos.Normal
 
 			Dim percentagemFaltasAluno = percentagemDeFaltasPorAluno.Try(row.Try("Pk_Matricula", 0), 0)
-			' Only a value of exactly 50 gives Importante, and 100 or more gives MuitoImportante.
-			' Every other value, such as 60, stays Normal.
-			If percentagemFaltasAluno = 50 Then '50% do máx de faltas do aluno
+			' A value from 50 up to below 100 gives Importante, and 100 or more gives MuitoImportante.
+			' Values below 50 stay Normal.
+			If percentagemFaltasAluno >= 50 AndAlso percentagemFaltasAluno < 100 Then '50% do máx de faltas do aluno
 				importancia = ImportanciaEventos.Importante
 			ElseIf percentagemFaltasAluno >= 100 Then '100% do máx de faltas do aluno
 				importancia = ImportanciaEventos.MuitoImportante
