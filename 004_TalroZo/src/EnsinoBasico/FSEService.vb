@@ -70,7 +70,7 @@ Namespace EnsinoBasico
             ' Once the enrolment has an end-situation date, counting stops at that date. If the
             ' date falls before DataInicio, nothing in the period qualifies and the result is 0
             ' hours and 0 days.
-            If AnulouMatricula = True Then
+            If AnulouMatricula = True AndAlso UtilService.CDateMinha(DataAnulouMatricula) < UtilService.CDateMinha(DataFim) Then
                 DataFinal = DataAnulouMatricula
             End If
             Dim ListaDiasAulas As New List(Of String)
@@ -204,12 +204,12 @@ Namespace EnsinoBasico
                 'se existir o mesmo professor (IDProfsAnt = oProfessor.Pk_Professor) 
                 'Dessa forma, no caso do mesmo professor ministrar + do que 1 disciplina de caracterização , 
                 'também é acedido e apresentado no Relatorio da Funcionária
-                If (DisciplinaAnt <> CStr(Rw.Item("Disciplina")) And IDProfsAnt <> oProfessor.Pk_Professor) Then
+                If (DisciplinaAnt <> CStr(Rw.Item("Disciplina")) Or IDProfsAnt <> oProfessor.Pk_Professor) Then
 
-                    ' This runs only when both the subject and the teacher differ from the row
+                    ' This runs when the subject or the teacher differs from the row
                     ' just before. It then looks for the same teacher's summaries for this subject
                     ' with no shift (Fk_OfertaTurno = 0). Because the starting values are "" and
-                    ' 0, the first row takes this branch unless its subject name is empty or its
+                    ' 0, the first row takes this branch unless its subject name is empty and its
                     ' teacher id is 0.
                     DSSumarios = Schema.DB.Select() _
                                 .From(Schema.ProfessorSumario.Schema) _
@@ -607,7 +607,7 @@ Namespace EnsinoBasico
                 Dim DiasTotalRealizados As Double = 0.0
                 Dim HorasTotalRealizadas As Double = 0.0
                 Dim NumTurnos As Integer = 0
-                Dim HorasLeccionadasDoutrosTurnos As Integer = 0
+                Dim HorasLeccionadasDoutrosTurnos As Double = 0.0
 
                 'Calcula as HORASCEF previstas para cada Disciplina...
                 'Tabela OfertaCurricular
