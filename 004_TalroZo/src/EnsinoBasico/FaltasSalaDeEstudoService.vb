@@ -158,6 +158,9 @@ Public Class FaltasSalaDeEstudoService
     ''' </summary>
     Public Function GetNomeTurmaByNumeroProcesso(numeroProcesso As Integer) As Dictionary(Of String, String)
         Dim identAluno = DB.Select().From(InovarDal.DALIDENT.IdentAluno.Schema).Where(InovarDal.DALIDENT.IdentAluno.Columns.NumeroProcesso).IsEqualTo(numeroProcesso).ExecuteSingle(Of InovarDal.DALIDENT.IdentAluno)()
+        If identAluno Is Nothing Then
+            Return Nothing
+        End If
 
         Dim nomeAluno As String = identAluno.Nome
         Dim idAluno As Integer = identAluno.Pk_IdentAluno
