@@ -94,8 +94,12 @@ Partial Public Class FaltasService
         Dim DadosExtraTurmaService As New DadosExtraTurmaService
         Dim DicConfigTurma = DadosExtraTurmaService.GetMany(Of ConfigTurmaSumario)(lIdTurma)
 
-        ' Every class pass writes a value for every enrolment in pksMatriculas, so each enrolment
-        ' ends with the value from the last class in lIdTurma.
+        ' Each class pass writes a value only for the enrolments of that class. An enrolment whose
+        ' class is not in lIdTurma ends with the value from the last class in lIdTurma.
+        Dim TurmaDaMatricula As New Dictionary(Of Integer, Integer)
+        For Each pkMat As Integer In pksMatriculas
+            TurmaDaMatricula(pkMat) = New GalmelioDal.DALENSINOBASICO.Matricula(pkMat).Fk_Turma
+        Next
         For Each pkTurma In lIdTurma
             Dim contagemPorMatriculasSimilares As Boolean
             ' A class without stored config falls back to a new ConfigTurmaSumario.
@@ -169,6 +173,7 @@ Partial Public Class FaltasService
             Dim EstatutoAlunoServiceV As New Vocacional.EstatutoAlunoService
             For Each pkMatricula As Integer In pksMatriculas
                 Dim _pkMatricula As Integer = pkMatricula
+                If lIdTurma.Contains(TurmaDaMatricula(_pkMatricula)) AndAlso TurmaDaMatricula(_pkMatricula) <> pkTurma Then Continue For
 
                 Dim pkIdentAluno As Integer = Dictionaries.Try(matriculaIdentAluno, _pkMatricula, 0)
 
