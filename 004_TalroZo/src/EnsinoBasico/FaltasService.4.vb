@@ -65,11 +65,11 @@ Namespace EnsinoBasico
                 ' This list replaces whatever was assigned above, including idsMatriculas. The
                 ' given ids are applied separately below.
                 lstMAtriculas = DataTables.Distinct(DB _
-                       .Select _
+                       .Select(LinhaMatricula.Columns.Fk_Matricula) _
                        .From(OfertaCurricular.Schema) _
                        .InnerJoin(OfertaTurno.Fk_OfertaCurricularColumn, OfertaCurricular.Pk_OfertaCurricularColumn) _
                        .InnerJoin(LinhaMatricula.Fk_OfertaTurnoColumn, OfertaTurno.Pk_OfertaTurnoColumn) _
-                       .Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteDataSet.Tables(0))
+                       .Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteDataSet.Tables(0), LinhaMatricula.Columns.Fk_Matricula)
                 query &= " AND " & Matricula.Columns.Pk_Matricula & " IN " & GLOBAL_.UtilService.BuildIN(lstMAtriculas, "")
 
             End If
