@@ -91,8 +91,8 @@ Partial Public Class FaltasService
             Dim matorigin = faltasmat.FindAll(Function(x) x.Pk_Matricula = idM)
             Dim falmat As New ContagemDeFaltasAluno With {
                     .IdMatricula = idM,
-                    .NumFaltasPeriodo_Pontualidade = matorigin.FindAll(Function(x) x.DataFalta >= inicio And x.DataFalta <= fim).Sum(Function(x) x.NFaltas),
-                    .NumFaltasPeriodo_Material = matorigin.FindAll(Function(x) x.DataFalta >= inicio And x.DataFalta <= fim).Sum(Function(x) x.NFaltas),
+                    .NumFaltasPeriodo_Pontualidade = matorigin.FindAll(Function(x) x.FK_TipoFalta = 5 And x.DataFalta >= inicio And x.DataFalta <= fim).Sum(Function(x) x.NFaltas),
+                    .NumFaltasPeriodo_Material = matorigin.FindAll(Function(x) x.FK_TipoFalta = 2 And x.DataFalta >= inicio And x.DataFalta <= fim).Sum(Function(x) x.NFaltas),
                     .NumFaltasTotal_Pontualidade = matorigin.FindAll(Function(x) x.FK_TipoFalta = 5).Sum(Function(x) x.NFaltas),
                     .NumFaltasTotal_Material = matorigin.FindAll(Function(x) x.FK_TipoFalta = 2).Sum(Function(x) x.NFaltas)
                 }
@@ -127,8 +127,8 @@ Partial Public Class FaltasService
             Dim matorigin = faltasmat.FindAll(Function(x) x.Pk_Matricula = idM)
             Dim falmat As New ContagemDeFaltasAluno With {
                     .IdMatricula = idM,
-                    .NumFaltasPeriodo_Pontualidade = matorigin.FindAll(Function(x) x.DataFalta >= inicio And x.DataFalta <= fim).Sum(Function(x) x.NFaltas),
-                    .NumFaltasPeriodo_Material = matorigin.FindAll(Function(x) x.DataFalta >= inicio And x.DataFalta <= fim).Sum(Function(x) x.NFaltas),
+                    .NumFaltasPeriodo_Pontualidade = matorigin.FindAll(Function(x) x.FK_TipoFalta = 5 And x.DataFalta >= inicio And x.DataFalta <= fim).Sum(Function(x) x.NFaltas),
+                    .NumFaltasPeriodo_Material = matorigin.FindAll(Function(x) x.FK_TipoFalta = 2 And x.DataFalta >= inicio And x.DataFalta <= fim).Sum(Function(x) x.NFaltas),
                     .NumFaltasTotal_Pontualidade = matorigin.FindAll(Function(x) x.FK_TipoFalta = 5).Sum(Function(x) x.NFaltas),
                     .NumFaltasTotal_Material = matorigin.FindAll(Function(x) x.FK_TipoFalta = 2).Sum(Function(x) x.NFaltas)
                 }
