@@ -94,21 +94,23 @@ Partial Public Class FaltasService
                                           Parameter("HoraInicio", primeiraAula.HoraInicio),
                                           Parameter("HoraTermo", primeiraAula.HoraTermo)).Distinct(Matricula.Columns.Fk_Aluno)
 
-        Dim dtAlunos As DataTable = DALIDENT.DB.Select(DALIDENT.IdentAluno.Columns.NumeroProcesso, DALIDENT.IdentAluno.Columns.Nome) _
-            .From(DALIDENT.IdentAluno.Schema) _
-            .Where(DALIDENT.IdentAluno.Columns.Pk_IdentAluno).In(CType(fetch, IEnumerable)) _
-            .ExecuteDataSet().Tables(0)
+        If fetch.Count > 0 Then
+            Dim dtAlunos As DataTable = DALIDENT.DB.Select(DALIDENT.IdentAluno.Columns.NumeroProcesso, DALIDENT.IdentAluno.Columns.Nome) _
+                .From(DALIDENT.IdentAluno.Schema) _
+                .Where(DALIDENT.IdentAluno.Columns.Pk_IdentAluno).In(CType(fetch, IEnumerable)) _
+                .ExecuteDataSet().Tables(0)
 
-        For Each r As DataRow In dtAlunos.Rows
-            Dim numProcesso As Integer = r.Try(DALIDENT.IdentAluno.Columns.NumeroProcesso, 0)
-            Dim nomeAluno As String = r.Try(Of String)(DALIDENT.IdentAluno.Columns.Nome, "")
-            ' Students with no process number or name are left out of the result.
-            If numProcesso = 0 OrElse nomeAluno = "" Then
-                Continue For
-            End If
-            ' adicionar aluno ao dicionário de faltas
-            alunosFaltas(numProcesso) = nomeAluno
-        Next
+            For Each r As DataRow In dtAlunos.Rows
+                Dim numProcesso As Integer = r.Try(DALIDENT.IdentAluno.Columns.NumeroProcesso, 0)
+                Dim nomeAluno As String = r.Try(Of String)(DALIDENT.IdentAluno.Columns.Nome, "")
+                ' Students with no process number or name are left out of the result.
+                If numProcesso = 0 OrElse nomeAluno = "" Then
+                    Continue For
+                End If
+                ' adicionar aluno ao dicionário de faltas
+                alunosFaltas(numProcesso) = nomeAluno
+            Next
+        End If
 
         ' These fields are only filled when a first class exists.
         res.Dia = dia
