@@ -1501,11 +1501,12 @@ DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " Fk_Matricula, " & _
             InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, OfertaCurricular.Fk_MatrizCurricularColumn).
             InnerJoin(MatriculaFaltum.Fk_LinhaMatriculaColumn, LinhaMatricula.Pk_LinhaMatriculaColumn).BuildSqlStatement()
         strSql &= " Where " & DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " = @idMatricula And " & DALENSINOBASICO.MatrizCurricular.Columns.Fk_Disciplina & " = @idDisciplina And " & DALENSINOBASICO.MatriculaFaltum.Columns.DataFalta & " = @dia And " & DALENSINOBASICO.MatriculaFaltum.Columns.HoraInicio & " = @horaInicio And " & DALENSINOBASICO.MatriculaFaltum.Columns.HoraTermo & " = @horaFim"
-        ' FirstCell returns 0 when no absence matches the lesson, and the log entry below is then
-        ' skipped.
+        ' FirstCell returns 0 when no absence matches the lesson, and nothing is then logged or
+        ' saved.
         Dim pkFalta As Integer = SQL.Q(DB_NAME, strSql, Parameter("idMatricula", idMatricula), Parameter("idDisciplina", idDisciplina), Parameter("dia", dia.Date), Parameter("horaInicio", horaInicio), Parameter("horaFim", horaFim)).FirstCell(Of Integer)(0)
 
         Dim falta As New DALENSINOBASICO.MatriculaFaltum(pkFalta)
+        If falta.IsNew Then Return
         Dim LogService As New LogService(user, ip)
 
         If Not falta.IsNew Then
@@ -1534,6 +1535,7 @@ DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " Fk_Matricula, " & _
         pkFalta = SQL.Q(DB_NAME, strSql, Parameter("idAluno", pkAluno), Parameter("idDisciplina", idDisciplina), Parameter("dia", dia.Date), Parameter("horaInicio", horaInicio), Parameter("horaFim", horaFim)).FirstCell(Of Integer)(0)
 
         Dim falta As New DALENSINOBASICO.SumarioFaltaApoioIndividual(pkFalta)
+        If falta.IsNew Then Return
         Dim LogService As New LogService(user, ip)
 
         If Not falta.IsNew Then
@@ -1568,6 +1570,7 @@ DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " Fk_Matricula, " & _
                                        Parameter("dia", dia.Date), Parameter("horaInicio", horaInicio), Parameter("horaFim", horaFim), Parameter("appOrigem", CInt(appItem))).FirstCell(Of Integer)(0)
 
         Dim falta As New DALENSINOBASICO.SumariosActividadesNaoLectivasFalta(pkFalta)
+        If falta.IsNew Then Return
         Dim LogService As New LogService(user, ip)
 
         If Not falta.IsNew Then
@@ -1596,6 +1599,7 @@ DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " Fk_Matricula, " & _
         ' record.
         Dim pkFalta As Integer = SQL.Q(BriteRix.DAL.DB_NAME, strSql, Parameter("idMatricula", idMatricula), Parameter("idDisciplina", idDisciplina), Parameter("dia", dia.Date), Parameter("horaInicio", horaInicio), Parameter("horaFim", horaFim)).FirstCell(Of Integer)(0)
         Dim falta As New BriteRix.DAL.TempoTipoFaltum(pkFalta), LogService As New BriteRix.DAL.LogService
+        If falta.IsNew Then Return
         If Not falta.IsNew Then
             LogService.SaveLog("e68d2a53-2b93-4f8e-83af-aad5c7b02a1b", ip, "Falta justificada (Pk_TempoTipoFalta): " & falta.Pk_TempoTipoFalta, "", Nothing, user, 0)
         End If
@@ -1628,6 +1632,7 @@ DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " Fk_Matricula, " & _
         pkFalta = SQL.Q(BriteRix.DAL.DB_NAME, strSql, Parameter("idAluno", pkAluno), Parameter("idDisciplina", idDisciplina), Parameter("dia", dia.Date), Parameter("horaInicio", horaInicio), Parameter("horaFim", horaFim)).FirstCell(Of Integer)(0)
 
         Dim falta As New BriteRix.DAL.SumarioFaltaApoioIndividual(pkFalta)
+        If falta.IsNew Then Return
         Dim LogService As New LogService(user, ip)
 
         If Not falta.IsNew Then
@@ -1732,7 +1737,7 @@ DALENSINOBASICO.LinhaMatricula.Columns.Fk_Matricula & " Fk_Matricula, " & _
 
             Dim DRAL() As DataRow = dtAL.Select("PK_IdentAluno = " & DTOAlunoFaltas.FK_Aluno & "")
 
-            Dim NomeAluno As String = DRAL(0).Try("Nome", "")
+            Dim NomeAluno As String = If(DRAL IsNot Nothing AndAlso DRAL.Count > 0, DRAL(0).Try("Nome", ""), "")
 
 
             ' The text carries the process number, lesson date and times, discipline abbreviation
