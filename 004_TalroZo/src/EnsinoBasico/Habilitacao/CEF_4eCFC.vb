@@ -55,7 +55,7 @@ Public Class CEF_4eCFC
                                                                InnerJoin(DALENSINOBASICO.Disciplina.Pk_DisciplinaColumn, DALENSINOBASICO.MatrizCurricular.Fk_DisciplinaColumn).
                                                                Where(DistribuicaoCurricular.Columns.Fk_Ano).IsEqualTo(fkAno).
                                                                And(DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina).IsEqualTo(disc.Fk_Disciplina).
-                                                               And(MatrizCurricular.Columns.Categoria).IsNotEqualTo("''").
+                                                               And(MatrizCurricular.Columns.Categoria).IsNotEqualTo("").
                                                                And(DistribuicaoCurricular.CargaHorariaColumn.QualifiedName).IsGreaterThan(0).ExecuteScalar(Of Double)()
 
             End If
@@ -164,9 +164,10 @@ Public Class CEF_4eCFC
 
         habilitation.CertificadoDiplomaDL54 = hab.CertificadoDiplomaDL54
 
+        Dim wasNew As Boolean = habilitation.IsNew
         habilitation.Save(UtilService.BuildBySubSonic(user, ip, 50))
-        ' The update is logged only when IsNew is False after Save.
-        If Not habilitation.IsNew Then
+        ' The update is logged only when the record already existed before Save.
+        If Not wasNew Then
             Dim log = New LogService(user, ip)
             log.SetLog("db9e7a74-8de2-4b9d-8410-5b38cfc22b5a", habilitation)
         End If
