@@ -66,6 +66,8 @@ Namespace EnsinoBasico
                 SQL.Parameter("dataTermo", dataTermo.Date))
             ' Curricular offers taught by this teacher, limited to the disciplines found in the
             ' slots.
+            Dim disciplinas = DataTables.Distinct(dataTable, "Fk_Disciplina")
+            If disciplinas.Count = 0 Then disciplinas = New Integer() {-1}.ToList
             Dim dTDisc = DALENSINOBASICO.DB.Select("DISTINCT " & DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina & " Pk_Disciplina",
                                 DALENSINOBASICO.Disciplina.Columns.Sigla & " Sigla",
                                 DALENSINOBASICO.Disciplina.Columns.NomeExtenso & " Disciplina",
@@ -85,7 +87,7 @@ Namespace EnsinoBasico
                             InnerJoin(DALENSINOBASICO.Turma.Pk_TurmaColumn, DALENSINOBASICO.OfertaCurricular.Fk_TurmaColumn).
                             LeftOuterJoin(DALENSINOBASICO.CorrespondenciaTipoDisciplinasSecundario.Fk_MatrizCurricularColumn, DALENSINOBASICO.MatrizCurricular.Pk_MatrizCurricularColumn).
                             Where(DALENSINOBASICO.OfertaProfessor.Columns.Fk_Professor).IsEqualTo(pkDocente).
-                            And(DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina).In(DataTables.Distinct(dataTable, "Fk_Disciplina")).
+                            And(DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina).In(disciplinas).
                             ExecuteDataSet.Tables(0)
             Dim grupos = DataTables.Distinct(Of String)(dataTable, "GrupoApoio")
             ' A single empty group keeps the IN list on Grupo non-empty when no slot has a support
@@ -294,8 +296,10 @@ Namespace EnsinoBasico
                                             From(DALENSINOBASICO.Disciplina.Schema).
                                             Where(DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina).IsEqualTo(Fk_Disciplina).
                                             ExecuteDataSet.Tables(0)
-                    siglaDisciplina = element.AsEnumerable.ElementAtOrDefault(0)("sigla").ToString
-                    descriçãoDisciplina = element.AsEnumerable.ElementAtOrDefault(0)("disciplina").ToString
+                    If element.Rows.Count > 0 Then
+                        siglaDisciplina = element.AsEnumerable.ElementAtOrDefault(0)("sigla").ToString
+                        descriçãoDisciplina = element.AsEnumerable.ElementAtOrDefault(0)("disciplina").ToString
+                    End If
                 End If
 
                 Dim nomeAluno = ""
