@@ -190,6 +190,7 @@ Namespace EnsinoBasico
                         DALIDENT.Horario.Columns.Fk_Disciplina & " Fk_Disciplina",
                         DALIDENT.Horario.Columns.Fk_GrupoOpcaoDisciplinar & " Fk_GrupoOpcaoDisciplinar",
                         DALIDENT.Horario.Columns.Fk_ActividadeNaoLectiva & " Fk_ActividadeNaoLectiva",
+                        DALIDENT.Horario.Columns.AplicacaoOrigem & " AplicacaoOrigem",
                         DALIDENT.Horario.Columns.Dia & " Data",
                         DALIDENT.Sala.Columns.Pk_Sala & " Pk_Sala",
                         DALIDENT.Sala.Columns.Abreviatura & " Sala",
@@ -270,7 +271,7 @@ Namespace EnsinoBasico
                 ' positions of the DTO.
                 If disciplinasPorOfertaTurno.ContainsKey(fkOfertaTurno) Then siglaDisciplina = disciplinasPorOfertaTurno(fkOfertaTurno).Texto
 
-                ' AplicacaoOrigem is not among the columns selected above.
+                ' AplicacaoOrigem falls back to 2 when the stored value is null.
                 resultados.Add(New DTOHorario(row.Try(Of Integer)("Pk_Horario", 0),
                                               row.Try(Of Date)("Data", New Date(1900, 1, 1)),
                                               horaInicio,
