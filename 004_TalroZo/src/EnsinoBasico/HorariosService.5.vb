@@ -41,10 +41,10 @@ Partial Public Class HorariosService
             ' key.
             SQL.X(Ident, "UPDATE " & Tables.Horario & " SET " &
                           Horario.Columns.Fk_Professor & " = -" & Horario.Columns.Fk_Professor & ", " &
-                          Horario.Columns.ModifiedBy & " = ''" & ", " &
+                          Horario.Columns.ModifiedBy & " = @modifiedBy" & ", " &
                           Horario.Columns.ModifiedOn & " = GETDATE()" &
                        " WHERE " & Horario.Columns.Pk_Horario & " IN " & TalroZo.GLOBAL_.UtilService.BuildIN(dtHrs.Distinct(Horario.Columns.Pk_Horario), ""),
-                  SQL.EmptyParam)
+                  SQL.Parameter("modifiedBy", UtilService.BuildBySubSonic(user, ip, 50)))
         End Using
 
     End Sub
