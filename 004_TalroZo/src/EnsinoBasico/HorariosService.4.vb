@@ -205,6 +205,7 @@ Namespace EnsinoBasico
                                                                         Parameter("dataInicio", dataInicio.Date),
                                                                          Parameter("dataTermo", dataTermo.Date)
                                                                       })
+            If horario.Rows.Count = 0 Then Return resultados
 
             ' Offers are limited to the classes and subjects found in horario and to offers
             ' assigned to this professor. The lookup below resolves the OfertaTurno from this

@@ -50,6 +50,10 @@ Partial Public Class HorariosService
              SQL.Parameter("dataTermo", dataTermo.Date),
              SQL.Parameter("galmelioAlunos", 2)
         )
+        If allDatas.Rows.Count = 0 Then
+            allDatas.Dispose()
+            Return lsHorario
+        End If
 
         ' Offerings are loaded once for the class and limited to the disciplines found above. The
         ' loop below then matches them in memory instead of running one query per entry.
