@@ -125,7 +125,7 @@ Namespace EnsinoBasico
 
                 condsTurmas.Add("(" & Horario.Columns.Fk_Turma & " = " & fkTurma & " AND " & Horario.Columns.Fk_Disciplina & " = " & fkDisciplina & " AND " & Horario.Columns.Fk_GrupoOpcaoDisciplinar & " = " & fkGrupoOpcao & " AND " & Horario.Columns.NumeroTurno & " = " & numeroTurno & " AND " & Horario.Columns.Fk_TipoDisciplina & " = " & fkTipoDisciplina & ")")
             Next
-            condsTurmas.Add("(" & Horario.Columns.ListaAlunos & " LIKE '[" & alunoId & ",%' OR " & Horario.Columns.ListaAlunos & " LIKE '%," & alunoId & ",%' OR " & Horario.Columns.ListaAlunos & " LIKE '%," & alunoId & "]' OR cast(" & Horario.Columns.ListaAlunos & " as varchar(4000)) = '[" & alunoId & "]')")
+            condsTurmas.Add("(" & Horario.Columns.ListaAlunos & " LIKE '[[]" & alunoId & ",%' OR " & Horario.Columns.ListaAlunos & " LIKE '%," & alunoId & ",%' OR " & Horario.Columns.ListaAlunos & " LIKE '%," & alunoId & "]' OR cast(" & Horario.Columns.ListaAlunos & " as varchar(4000)) = '[" & alunoId & "]')")
 
             If Not condsTurmas.Any() Then Return horarios
 
@@ -259,9 +259,11 @@ Namespace EnsinoBasico
             End If
 
             'Horário de apoio
-            horarios.AddRange(Get_HorarioApoioAlunoInovarAlunos(appItem, matriculaId, dataMatricula.Value.Date, alunoId, idTurma.Value, anoLetivo.Value, dataInicio, dataTermo, dataFiltro))
+            If dataMatricula.HasValue AndAlso idTurma.HasValue AndAlso anoLetivo.HasValue Then
+                horarios.AddRange(Get_HorarioApoioAlunoInovarAlunos(appItem, matriculaId, dataMatricula.Value.Date, alunoId, idTurma.Value, anoLetivo.Value, dataInicio, dataTermo, dataFiltro))
 
-            horarios.AddRange(Get_HorarioAtividadeAlunoInovarAlunos(appItem, matriculaId, dataMatricula.Value.Date, alunoId, idTurma.Value, anoLetivo.Value, dataInicio, dataTermo, dataFiltro))
+                horarios.AddRange(Get_HorarioAtividadeAlunoInovarAlunos(appItem, matriculaId, dataMatricula.Value.Date, alunoId, idTurma.Value, anoLetivo.Value, dataInicio, dataTermo, dataFiltro))
+            End If
 
             Dim disciplinasNaoFrequentadas As List(Of GLOBAL_.HorarioAlunoService.DisciplinaNaoFrequentadaHelper)
             disciplinasNaoFrequentadas = GLOBAL_.HorarioAlunoService.GetDisciplinasNaoFrequenta(appItem, {matriculaId}.ToList)
