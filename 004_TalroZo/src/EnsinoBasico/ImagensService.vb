@@ -152,9 +152,10 @@ Public Class ImagensService
         ' inside this Using block.
         Using stream As New MemoryStream(foto)
             stream.Position = 0
-            Dim img As Image = Image.FromStream(stream)
-            Dim servico As New ImagensService
-            Return servico.GravaFotoAlunoResizedAndRotated(idAluno, img, idUser, user, ip)
+            Using img As Image = Image.FromStream(stream)
+                Dim servico As New ImagensService
+                Return servico.GravaFotoAlunoResizedAndRotated(idAluno, img, idUser, user, ip)
+            End Using
         End Using
     End Function
 
@@ -273,7 +274,7 @@ Public Class ImagensService
     Public Function GetFotoAluno(IDAluno As Integer) As Byte()
         Dim Result As DataSet = DB.Select(DALIMAGENS.Imagem.Columns.ImagemX).From(DALIMAGENS.Imagem.Schema).Where(DALIMAGENS.Imagem.Columns.Fk_Aluno).IsEqualTo(IDAluno).ExecuteDataSet()
         ' Nothing when the student has no photo row; only the first row is read.
-        If Result.Tables(0).Rows.Count = 0 Then
+        If Result.Tables(0).Rows.Count = 0 OrElse Result.Tables(0).Rows(0).Item(0) Is DBNull.Value Then
             Return Nothing
         Else
             Dim ImagemX() As Byte = DirectCast(Result.Tables(0).Rows(0).Item(0), Byte())
@@ -458,7 +459,7 @@ Public Class ImagensService
                     .ExecuteDataSet.Tables(0)
 
         ' Nothing when the school has no row.
-        If dt.Rows.Count = 0 Then Return Nothing
+        If dt.Rows.Count = 0 OrElse dt.Rows(0).Item("LogotipoEscola") Is DBNull.Value Then Return Nothing
         Return DirectCast(dt.Rows(0).Item("LogotipoEscola"), Byte())
 
     End Function
@@ -617,7 +618,9 @@ Public Class ImagensService
                                     Continue While
                                 End If
 
-                                Dim foto = dr.GetSqlBinary(1).Value
+                                Dim sqlFoto = dr.GetSqlBinary(1)
+                                If sqlFoto.IsNull Then Continue While
+                                Dim foto = sqlFoto.Value
 
                                 If foto Is Nothing Then Continue While
 
