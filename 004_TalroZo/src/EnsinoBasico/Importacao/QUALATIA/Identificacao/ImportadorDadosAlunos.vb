@@ -340,7 +340,7 @@ Namespace EnsinoBasico.Importacao.QUALATIA.Identificacao
         ' PeekChars looks at the first 80 characters without consuming them. Any quote or comma
         ' there selects quoted comma-delimited parsing; otherwise it uses plain semicolons.
         Dim all = sr.PeekChars(80) ' ver se é Com Aspas ou sem Aspas
-        If all.Contains("""") OrElse all.Contains(",") Then
+        If all IsNot Nothing AndAlso (all.Contains("""") OrElse all.Contains(",")) Then
           sr.Delimiters = New String() {","}
           sr.HasFieldsEnclosedInQuotes = True
         Else
@@ -359,9 +359,9 @@ Namespace EnsinoBasico.Importacao.QUALATIA.Identificacao
           Dim ri As New RegistoImportacao(CInt(sr.LineNumber), Nothing)
           Try
             Dim p As String() = sr.ReadFields()
-            ' A row with fewer fields than the column list is dropped with the header label and
-            ' produces no error record.
-            If p Is Nothing OrElse p.Count < dcols.Count OrElse p(0).ToString() = dcols(0).Coluna Then ' a linha deve estar vazia, ou se o número for menor, então é inválido ou
+            ' A row with fewer fields than the column list is not ignored; reading a missing field
+            ' throws and the row is recorded as an error.
+            If p Is Nothing OrElse p(0).ToString() = dcols(0).Coluna Then ' a linha deve estar vazia, ou se o número for menor, então é inválido ou
               ri.Estado = Status.NaoImportado
               ri.Erro = "Linha de cabeçalho. Ignorada"
 
