@@ -21,11 +21,8 @@ Namespace EnsinoBasico.ImportadoresHorarios.Map
     Public Class DisciplinaEFA
         Inherits Disciplina
 
-        Private anoL As Integer
-
         Public Sub New(ByVal anoLectivo As Integer)
             MyBase.New(anoLectivo)
-            anoL = anoLectivo
         End Sub
 
         Protected Overrides ReadOnly Property MasterKey() As String
@@ -365,7 +362,7 @@ Namespace EnsinoBasico.ImportadoresHorarios.Map
     Public Class Disciplina
         Inherits BdMapBase
 
-        Private anoL As Integer
+        Protected anoL As Integer
 
         Public Sub New(ByVal anoLectivo As Integer)
             anoL = anoLectivo
