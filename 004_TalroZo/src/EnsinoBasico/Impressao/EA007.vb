@@ -70,10 +70,11 @@ Namespace EnsinoBasico.Impressao
                 ' narrower images pass through unchanged.
                 If imagemBytes IsNot Nothing AndAlso imagemBytes.Length > 0 Then
                     Using ms = New IO.MemoryStream(imagemBytes)
-                        Dim py = System.Drawing.Image.FromStream(ms)
-                        If py.Width > 200 Then
-                            imagemBytes = ms.ResizeAs(System.Drawing.Imaging.ImageFormat.Jpeg, 200, 0)
-                        End If
+                        Using py = System.Drawing.Image.FromStream(ms)
+                            If py.Width > 200 Then
+                                imagemBytes = ms.ResizeAs(System.Drawing.Imaging.ImageFormat.Jpeg, 200, 0)
+                            End If
+                        End Using
                     End Using
                 End If
 
