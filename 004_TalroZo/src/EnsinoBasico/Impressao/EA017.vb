@@ -88,10 +88,11 @@ Namespace EnsinoBasico.Impressao
                 ' arguments.
                 If Not foto Is Nothing AndAlso foto.Length > 0 Then
                     Using ms As IO.MemoryStream = New IO.MemoryStream(foto)
-                        Dim telerikImage As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                        Using telerikImage As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
                         If telerikImage.Width > 200 Then
                             foto = MilaLia.Core.Extensions.Images.ResizeAs(ms, System.Drawing.Imaging.ImageFormat.Jpeg, 200, 0)
                         End If
+                        End Using
                     End Using
                 End If
 
