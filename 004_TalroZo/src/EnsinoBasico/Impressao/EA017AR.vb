@@ -92,7 +92,7 @@ Namespace EnsinoBasico.Impressao
                 If foto IsNot Nothing AndAlso foto.Length > 0 Then
 
                     Using ms As New IO.MemoryStream(foto)
-                        Dim im As Image = Image.FromStream(ms)
+                        Using im As Image = Image.FromStream(ms)
 
                         ' Photos wider than 200 pixels are re-encoded as JPEG at width 200, so a
                         ' 640-pixel-wide photo arrives 200 wide. Narrower photos keep their
@@ -104,6 +104,8 @@ Namespace EnsinoBasico.Impressao
                             foto = Images.ResizeAs(ms, ImageFormat.Jpeg, 200, 0)
 
                         End If
+
+                        End Using
 
                     End Using
 
