@@ -165,7 +165,7 @@ Namespace EnsinoBasico.Impressao
 
             '     '***********LISTA DE SITUAÇÕES DE MATRICULA*************
             Dim lSituacoesPossiveis = UtilService.HashSituacao(dtMatriculas.Distinct("IDSituacao"))
-            Dim lAdicaoCurricular As List(Of DTOMatriculaDisciplina) = New MatriculaService().GetAdicaoCurricular(pkTurma)
+            Dim lAdicaoCurricular As List(Of DTOMatriculaDisciplina) = If(curso, DaTurmasDoCurso(pkCurso, anoLectivo).Where(Function(t) t <> -1).SelectMany(Function(t) New MatriculaService().GetAdicaoCurricular(t)).ToList(), New MatriculaService().GetAdicaoCurricular(pkTurma))
 
 
             Dim nivel = New TurmaService().DaIDNivelEnsinoPelaTurma(pkTurma)
