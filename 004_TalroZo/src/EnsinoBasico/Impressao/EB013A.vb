@@ -277,6 +277,8 @@ verificaoutras:
                                 If idade < 18 Then
                                     Mencao = "RF - " & DataDeSituacao.To_ddmmyyyy_ZeroPadded
                                     listaNotas("RF - Retido por Faltas") = 999
+                                Else
+                                    listaNotas("EF - Excluido por Faltas") = 999
                                 End If
 
                             Else

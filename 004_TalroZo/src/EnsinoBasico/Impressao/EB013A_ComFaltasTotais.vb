@@ -253,6 +253,8 @@ Public Class EB013A_ComFaltasTotais
                             If idadeAluno < 18 Then
                                 semana = "RF - " & dataSituacao.To_ddmmyyyy_ZeroPadded()
                                 legendasLista("RF - Retido por Faltas") = 999
+                            Else
+                                legendasLista("EF - Excluido por Faltas") = 999
                             End If
                         Else
                             legendasLista("EF - Excluido por Faltas") = 999
