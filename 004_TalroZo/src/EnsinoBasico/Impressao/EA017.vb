@@ -110,7 +110,7 @@ Namespace EnsinoBasico.Impressao
                 ' when BiHasValue), then Cedula, then Passaporte. If none is set, the field stays
                 ' empty.
                 Dim numBI As String = ""
-                If Not aluno.OutroDocIdent Is Nothing Then
+                If Not String.IsNullOrEmpty(aluno.OutroDocIdent) Then
                     numBI = aluno.OutroDocIdent
                 ElseIf aluno.BiHasValue Then 'Funcao BiHasValue => Verifica simultaneamente que NAO é dbNull e <> 0
                     numBI = aluno.Bi

@@ -114,7 +114,7 @@ Namespace EnsinoBasico.Impressao
                 ' The first identity document present wins: other document, then BI, then Cedula,
                 ' then passport. If none is present, the number stays empty.
                 Dim num As String = ""
-                If ident.OutroDocIdent IsNot Nothing Then
+                If Not String.IsNullOrEmpty(ident.OutroDocIdent) Then
                     num = ident.OutroDocIdent
                 ElseIf ident.BiHasValue = True Then
                     num = ident.Bi

@@ -85,7 +85,7 @@ Namespace EnsinoBasico.Impressao
                 ' The document number comes from the first field that is set: OutroDocIdent, then
                 ' Bi, then Cedula, then Passaporte. If none is set, the sheet shows an empty
                 ' string.
-                If aluno.OutroDocIdent IsNot Nothing Then
+                If Not String.IsNullOrEmpty(aluno.OutroDocIdent) Then
                     current_doc = aluno.OutroDocIdent
                 Else
                     If aluno.BiHasValue Then

@@ -123,10 +123,10 @@ Namespace EnsinoBasico.Impressao
                 Dim docIdent As String = ""
                 Dim validadeDocIdent As String = ""
 
-                ' Document priority is OutroDocIdent, then Bi, Cedula, then Passaporte. A non-null
-                ' OutroDocIdent wins even if it is empty. With none of them, the number is printed
+                ' Document priority is OutroDocIdent, then Bi, Cedula, then Passaporte. An empty
+                ' OutroDocIdent is skipped. With none of them, the number is printed
                 ' blank.
-                If (identos.OutroDocIdent IsNot Nothing) Then
+                If Not String.IsNullOrEmpty(identos.OutroDocIdent) Then
                     docIdent = identos.OutroDocIdent
                 ElseIf identos.BiHasValue Then
                     docIdent = identos.Bi

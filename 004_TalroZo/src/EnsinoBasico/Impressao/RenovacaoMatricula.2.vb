@@ -88,7 +88,7 @@ Partial Public Class RenovacaoMatricula
             ' Document priority is other document, then BI, then Cédula, then passport. With none
             ' present the field stays empty.
             Dim docIdent As String = ""
-            If ia.OutroDocIdent IsNot Nothing Then
+            If Not String.IsNullOrEmpty(ia.OutroDocIdent) Then
                 docIdent = ia.OutroDocIdent
             ElseIf ia.BiHasValue Then
                 docIdent = ia.Bi

@@ -205,7 +205,7 @@ Namespace EnsinoBasico.Impressao
 
                 ' The first document present wins: other document, then BI, then Cedula, then
                 ' Passaporte. If none is present, the number prints empty.
-                If aluno.OutroDocIdent IsNot Nothing Then
+                If Not String.IsNullOrEmpty(aluno.OutroDocIdent) Then
 
                     numBI = aluno.OutroDocIdent
 

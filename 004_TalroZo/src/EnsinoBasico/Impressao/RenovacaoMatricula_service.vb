@@ -85,7 +85,7 @@ Namespace EnsinoBasico.Impressao
                 Dim numBI = ""
                 ' Document number precedence is OutroDocIdent, then Bi, then Cedula, then
                 ' Passaporte. It stays empty when none is present.
-                If aluno.OutroDocIdent IsNot Nothing Then
+                If Not String.IsNullOrEmpty(aluno.OutroDocIdent) Then
                     numBI = aluno.OutroDocIdent
                 ElseIf aluno.BiHasValue Then
                     numBI = aluno.Bi

@@ -90,7 +90,7 @@ Public Class EA12
             ' The first document present wins, in this order; a student with none gets an empty
             ' number.
             Dim NumBI = ""
-            If aluno.OutroDocIdent IsNot Nothing Then
+            If Not String.IsNullOrEmpty(aluno.OutroDocIdent) Then
                 NumBI = aluno.OutroDocIdent
             ElseIf aluno.BiHasValue Then
                 NumBI = aluno.Bi

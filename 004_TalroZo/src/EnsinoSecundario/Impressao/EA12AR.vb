@@ -98,7 +98,7 @@ Public Class EA12AR
             ' Document number priority is other document, then BI, then Cedula, then passport. If
             ' none is present, the field is printed empty.
             Dim numero_doc As String = ""
-            If ident.OutroDocIdent IsNot Nothing Then
+            If Not String.IsNullOrEmpty(ident.OutroDocIdent) Then
                 numero_doc = ident.OutroDocIdent
             ElseIf ident.BiHasValue Then
                 numero_doc = ident.Bi
