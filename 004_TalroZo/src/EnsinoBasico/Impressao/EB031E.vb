@@ -75,9 +75,15 @@ Namespace EnsinoBasico.Impressao
 
 
                     If ProvasEquivFreqService.GetIdsDisciplinaTIC().Contains(idDisciplinaGlobal) Then
-                        ' For TIC subjects with no record, no cells at all are added for that
-                        ' subject.
-                        If IsNothing(regDisciplina) Then Continue For
+                        ' For TIC subjects with no record, the four cells of that subject are
+                        ' filled with "--".
+                        If IsNothing(regDisciplina) Then
+                            wLine.Add("--")
+                            wLine.Add("--")
+                            wLine.Add("--")
+                            wLine.Add("--")
+                            Continue For
+                        End If
                     End If
 
                     Dim regFase As DTORegistoProvaDisciplinaAlunoClassificacaoFase
