@@ -99,12 +99,12 @@ Namespace EnsinoBasico.Impressao
                 For i As Integer = 1 To 3
                     Dim FI As Integer = row.Try("FI" & i & "P", 0)
                     For j As Integer = 1 To FI
-                        dt1.Rows.Add(P1_Inicio, 1, CStr(row("Disciplina")), 0, i)
+                        dt1.Rows.Add(P1_Inicio, 1, CStr(row("Disciplina")), DBNull.Value, DBNull.Value, i)
                     Next
 
                     Dim FJ As Integer = row.Try("FJ" & i & "P", 0)
                     For j As Integer = 1 To FJ
-                        dt1.Rows.Add(P1_Inicio, 4, CStr(row("Disciplina")), 0, i)
+                        dt1.Rows.Add(P1_Inicio, 4, CStr(row("Disciplina")), DBNull.Value, DBNull.Value, i)
                     Next
 
                 Next
@@ -162,7 +162,7 @@ Namespace EnsinoBasico.Impressao
                 End If
 
 
-                dt.Rows.Add(dadosAluno.Nome, If(dataFalta.Year > 1900, dataFalta.To_ddmmyyyy_ZeroPadded(), ""), row("Disciplina"), "(" & Falta.Letra & ")", IDFalta, tempos, periodo, dadosAluno.Processo)
+                dt.Rows.Add(dadosAluno.Nome, If(dataFalta.Year > 1900, CObj(dataFalta.To_ddmmyyyy_ZeroPadded()), DBNull.Value), row("Disciplina"), "(" & Falta.Letra & ")", IDFalta, tempos, periodo, dadosAluno.Processo)
             Next
 
             dt.AcceptChanges()
@@ -272,7 +272,7 @@ Namespace EnsinoBasico.Impressao
                     tempos = tlService.DaTempo(pkTurma, horaInicio, horaTermo)
                 End If
 
-                dt.Rows.Add(dadosAluno.Nome, If(dataFalta.Year > 1900, dataFalta.To_ddmmyyyy_ZeroPadded(), ""), row("Disciplina"), "(" & Falta.Letra & ")", IDFalta, tempos, periodo, dadosAluno.Processo)
+                dt.Rows.Add(dadosAluno.Nome, If(dataFalta.Year > 1900, CObj(dataFalta.To_ddmmyyyy_ZeroPadded()), DBNull.Value), row("Disciplina"), "(" & Falta.Letra & ")", IDFalta, tempos, periodo, dadosAluno.Processo)
             Next
 
             dt.AcceptChanges()
