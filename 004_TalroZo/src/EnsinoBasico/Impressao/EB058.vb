@@ -186,7 +186,7 @@ Namespace EnsinoBasico.Impressao
             dt.AcceptChanges()
 
             If ordenar Then
-                Return GLOBAL_.UtilService.SortDT(Of Integer)(dt, If(ordemProcesso, "Nome", "NumMatricula"), True)
+                Return GLOBAL_.UtilService.SortDT(Of Integer)(dt, If(ordemProcesso, "NumProcesso", "NumMatricula"), True)
             Else
                 Return dt
             End If
