@@ -59,7 +59,10 @@ Public Class EB061
                     Dim alineas = UtilService.HashAvaliacaoAlineas({nota.FK_Alinea}.ToList)
                     If alineas.Any Then
                         txtAlin &= " " & alineas.First.Value.Valor
-                        txtAlineas &= "; " & alineas.First.Value.Valor & " » " & alineas.First.Value.Descricao
+                        If Not lAlineas.Contains(nota.FK_Alinea) Then
+                            lAlineas.Add(nota.FK_Alinea)
+                            txtAlineas &= "; " & alineas.First.Value.Valor & " » " & alineas.First.Value.Descricao
+                        End If
                     End If
                 End If
             End If
