@@ -54,11 +54,10 @@ Namespace EnsinoBasico.Impressao
 				Next
 			End If
 
-			Dim tempos As List(Of Tempo) = ConstroiListaTempos(horario)
-
 			' Both lists are filtered by the same rule so that grid rows and lessons still line
 			' up.
 			horario.RemoveAll(Function(x) (Not util.EHora(x.HoraInicio) OrElse Not util.EHora(x.HoraTermo)))
+			Dim tempos As List(Of Tempo) = ConstroiListaTempos(horario)
 			tempos.RemoveAll(Function(x) (Not util.EHora(x.HoraInicio) OrElse Not util.EHora(x.HoraTermo)))
 
 			Dim dataTable As DataTable = If(novaVersaoHorario, GetHorario_Novo(horario), GetHorario(tempos, horario))
