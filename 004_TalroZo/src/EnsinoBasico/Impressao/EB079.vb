@@ -241,7 +241,7 @@ Public Class EB079
                             notaParaMedia = globalUtilService.CInteger(alinea)
                         ElseIf pkAno = 43 AndAlso disciplina.PK_Disciplina > 0 AndAlso periodo = 3 Then
                             Dim alineaAnoAnterior = mService.DaNotaAlineaDisciplinaAnoAnteriorCEF(alu.FK_Matricula, disciplina.PK_Disciplina, 3)
-                            notaParaMedia = Math.Round(New Integer() {notaParaMedia, globalUtilService.CInteger(alineaAnoAnterior)}.Average, 0, MidpointRounding.AwayFromZero)
+                            notaParaMedia = Math.Round(New Integer() {notaParaMedia, globalUtilService.CInteger(alineaAnoAnterior)}.Where(Function(n) n > 0).DefaultIfEmpty(0).Average, 0, MidpointRounding.AwayFromZero)
                         End If
                     End If
 
@@ -348,6 +348,8 @@ Public Class EB079
                         If idade < 18 Then
                             situacao = $"RF - {alu.DataSituacaoData.To_ddmmyyyy_ZeroPadded()}"
                             listAlineas.Add($"RF » Retido por Faltas")
+                        Else
+                            listAlineas.Add($"{oSit.Abreviatura} » {oSit.Descricao}")
                         End If
                     Else
                         listAlineas.Add($"{oSit.Abreviatura} » {oSit.Descricao}")

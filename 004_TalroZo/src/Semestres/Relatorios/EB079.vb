@@ -315,7 +315,7 @@ Public Class EB079
                                 Dim nota_ano_anterior = s.DaNotaAlineaDisciplinaAnoAnteriorCEF(discCEF.FK_Matricula, discpAluno.PK_Disciplina, 3)
 
                                 Dim lNotas = {notaInt, gUService.CInteger(nota_ano_anterior)}
-                                notaInt = Math.Round(lNotas.Average, 0, MidpointRounding.AwayFromZero)
+                                notaInt = Math.Round(lNotas.Where(Function(n) n > 0).DefaultIfEmpty(0).Average, 0, MidpointRounding.AwayFromZero)
 
                             End If
 
