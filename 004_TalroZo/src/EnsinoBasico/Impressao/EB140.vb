@@ -23,7 +23,7 @@ Public Class EB140
         ' callers must check for Nothing.
         If _listagem.Rows.Count = 0 Then Return Nothing
 
-        Dim _relatorio = New Relatorios.Alunos.EB140("EB140")
+        Dim _relatorio = New Relatorios.Alunos.EB140(If(String.IsNullOrEmpty(_dados.IDRelatorio), "EB140", _dados.IDRelatorio))
 
         ' Each listing row becomes one Formula item for the report.
         Dim _formulas = _listagem.ToTypedList(Of Relatorios.Alunos.EB140.Formula)()
