@@ -57,12 +57,12 @@ Namespace EnsinoBasico.Impressao
 
 
             Dim _UtilService As New UtilService
-            ' Shared by every course in the loop, so a course's Legenda also lists codes found in
-            ' earlier courses.
+            ' Cleared at the start of each course, so a course's Legenda lists only its own codes.
             Dim dictLegendaNotas As New Dictionary(Of String, String)
             Dim lstAvalNotasCEI = AvaliacaoSecundario.GetNotasCEIPositivas()
 
             For Each curso In lstCursos
+                dictLegendaNotas.Clear()
 
                 Dim dataDetail As New Detail()
                 dataDetail.Formulas = New Dictionary(Of String, Dictionary(Of String, String))
