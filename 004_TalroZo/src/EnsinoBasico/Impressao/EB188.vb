@@ -60,6 +60,7 @@ Namespace EnsinoBasico.Impressao
                 If ConfigService Is Nothing Then : Return Nothing : End If
 
                 Dim Config = ConfigService.Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacao)(PKTurma)
+                If Config Is Nothing Then : Return Nothing : End If
 
                 Dim Datas_ As String = "de " & diaIni.To_ddmmyyyy_ZeroPadded & " a " & diaFim.To_ddmmyyyy_ZeroPadded
 
@@ -176,6 +177,7 @@ Namespace EnsinoBasico.Impressao
                     Dim Turma As String = TS.DaDesignacaoTurma(PKTurma)
                     Dim AnoTurma As String = TS.DaNomeAnoTurma(PKTurma)
                     Dim ConfigService = DadosExtraTurmaFactory.GetService(CType(app, AppItem))
+                    If ConfigService Is Nothing Then : Return Nothing : End If
 
                     Dim Config = ConfigService.Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacao)(PKTurma)
                     ' A class without evaluation config returns Nothing for the whole call and
