@@ -510,8 +510,10 @@ Public Class EB216
         Dim total As New TimeSpan
 
         For Each item As String In horasLinhas
-            Dim time As DateTime = ConvertToValidTime(item)
-            total = total.Add(New TimeSpan(time.Hour, time.Minute, 0))
+            Dim parts As String() = item.Split("h"c)
+            If parts.Length = 2 Then
+                total = total.Add(New TimeSpan(CInt(parts.First), CInt(parts.Last), 0))
+            End If
         Next
 
         Dim h As Integer = total.Hours
@@ -532,7 +534,7 @@ Public Class EB216
         ' Sums lesson lengths in minutes. For example, three 50-minute lessons give 150 minutes,
         ' so the result is "2h30".
         Dim total As Double = datas.Select(Function(x) (x.Item2.Subtract(x.Item1).TotalMinutes)).Sum
-        Dim horas As Integer = TimeSpan.FromMinutes(total).Hours
+        Dim horas As Integer = CInt(Fix(TimeSpan.FromMinutes(total).TotalHours))
         Dim min As Integer = TimeSpan.FromMinutes(total).Minutes
         Return String.Format("{0}h{1}", horas, GetFormattedMinute(min))
     End Function
