@@ -111,7 +111,7 @@ Namespace EnsinoBasico.Impressao
                 End If
             End If
 
-            If aluno.Id_NaturalidadeHasValue Then
+            If aluno.Id_NaturalidadePaisHasValue Then
                 ' A nationality row that is not found (IsNew) leaves the country blank.
                 Dim naciona1 As New Nacionalidade_Misi(aluno.Id_NaturalidadePais)
                 If Not naciona1.IsNew Then
@@ -305,9 +305,8 @@ Namespace EnsinoBasico.Impressao
                     End If
                 End If
 
-                ' The concelho, freguesia and distrito ids pass through the same DaID* lookups as
-                ' the student's address before the rows are loaded. A value of 0 or less skips the
-                ' lookup.
+                ' The concelho and distrito codes pass through the DaID* lookups; the freguesia id
+                ' loads its row directly. A value of 0 or less skips the lookup.
                 If enc.Fk_Concelho > 0 Then
                     Dim municipio As New Concelhos_Misi(_utilService.DaIDConcelho(enc.Fk_Concelho))
                     If Not municipio.IsNew Then
@@ -316,7 +315,7 @@ Namespace EnsinoBasico.Impressao
                 End If
 
                 If enc.Fk_Freguesia > 0 Then
-                    Dim freguesia1 As New Freguesias_Misi(_utilService.DaIDFreguesia(enc.Fk_Freguesia))
+                    Dim freguesia1 As New Freguesias_Misi(enc.Fk_Freguesia)
                     If Not freguesia1.IsNew Then
                         freguesia = freguesia1.Freguesia
                     End If
