@@ -281,7 +281,7 @@ Partial Public Class RenovacaoMatricula
                 If infoEE.Telefone <> objInfoEE.Telefone Then dadosFormula.TelefoneEE = objInfoEE.Telefone
                 If infoEE.Nif <> objInfoEE.NIF Then dadosFormula.NifEE = objInfoEE.NIF.ToString
                 If infoEE.Tipo <> objInfoEE.IDTipo Then dadosFormula.Parentesco = New Parentesco_Misi(objInfoEE.IDTipo).Parentesco
-                If infoEE.DataNascimento <> objInfoEE.DataNasc Then dadosFormula.DataNascimentoEE = objInfoEE.DataNasc.To_yyyymmdd_ZeroPadded("")
+                If infoEE.DataNascimento <> objInfoEE.DataNasc Then dadosFormula.DataNascimentoEE = objInfoEE.DataNasc.To_ddmmyyyy_ZeroPadded("")
                 If infoEE.IdTipoDoc <> objInfoEE.IdTipoDocIdent Then
                     ' An unknown document type id prints as Nothing instead of throwing.
                     dadosFormula.TipoDocumentoIdentificacaoEE = dicTiposDocIdentidade.Try(objInfoEE.IdTipoDocIdent, Nothing)
@@ -361,9 +361,9 @@ Partial Public Class RenovacaoMatricula
 
             Dim questionario = New QRenovacaoService().GetQuestionarioParaAluno(aluno.Fk_Aluno, _data.AnoLetivo)
 
-            ' A student without a questionnaire ends the whole call with Nothing, so forms already
-            ' added for earlier students are dropped along with this one.
-            If questionario Is Nothing Then Return Nothing
+            ' A student without a questionnaire gets no form, and the other students are still
+            ' printed.
+            If questionario Is Nothing Then Continue For
 
             If preferencias.MostraAnoBoletimMatricula Then
                 ' For these levels the next year comes from age, not from the current level. Age
@@ -539,10 +539,10 @@ Partial Public Class RenovacaoMatricula
             AddSubReportQuestionarioComRespostas(selector, False, fEb00, Relatorios.Alunos.EBBM00.Formula.ReportEnum.SaidaEE, resposta)
 
 
-            ' First() throws InvalidOperationException when the questionnaire has no OutrosDados
-            ' section, while the earlier selectors accept an empty list.
+            ' FirstOrDefault() gives Nothing when the questionnaire has no OutrosDados section,
+            ' and like the earlier selectors an empty list is accepted.
             Dim section_ = questionario.Seccoes.Where(Function(x) x.Nome = GetDescription(Seccao.OutrosDados)).ToList()
-            Dim enom = section_.First()
+            Dim enom = section_.FirstOrDefault()
             ClearSeccao(section_)
             AddSubReportQuestionarioComRespostas(section_, False, fEb00, Relatorios.Alunos.EBBM00.Formula.ReportEnum.OutrosDocumentos, resposta)
 
