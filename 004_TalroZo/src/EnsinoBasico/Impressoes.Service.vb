@@ -414,7 +414,7 @@ Partial Public Class ImpressoesService
             End If
 
             dTable.Rows.Add(dtoI.anoEscolar _
-                            , dctNumProcAluno(dtoI.idAluno) _
+                            , If(dctNumProcAluno.ContainsKey(dtoI.idAluno), dctNumProcAluno(dtoI.idAluno).ToString(), "") _
                             , dtoI.turma _
                             , dtoI.nomeAluno _
                             , dtoI.nomeDisciplina _
