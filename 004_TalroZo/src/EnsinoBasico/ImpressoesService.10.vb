@@ -31,9 +31,10 @@ Namespace EnsinoBasico
                 ' An odd count gets a blank pupil so the pair loop below never reads past the last
                 ' row. The array must follow the selected column order: Fk_Aluno, Fk_Ano, the six
                 ' exit flags, Designacao, Ordem.
+                Dim linhaVazia As DataRow = Nothing
                 If dados.Rows.Count Mod 2 <> 0 Then
                     'Colocar um aluno vazio para fechar a linha 
-                    dados.Rows.Add(New Object() {0, 0, False, False, False, False, False, False, "", 0})
+                    linhaVazia = dados.Rows.Add(New Object() {0, 0, False, False, False, False, False, False, "", 0})
                     dados.AcceptChanges()
                 End If
                 Dim identAlunos As Dictionary(Of Integer, IdentAluno) = UtilService.DaIdentAlunos(dados.Distinct("Fk_Aluno"))
@@ -57,6 +58,10 @@ Namespace EnsinoBasico
 
                 ' Pairs are formed from this order, so the first two rows share the first printed
                 ' line.
+                ' The blank pupil always closes the last line.
+                If linhaVazia IsNot Nothing Then
+                    linhaVazia("Ordem") = CInt(dados.Compute("MAX(Ordem)", "")) + 1
+                End If
                 Dim dadosOrdenados As DataTable = dados.Sort("Ordem").ToTable()
 
                 For i = 0 To dadosOrdenados.Rows.Count - 1 Step PorLinha
