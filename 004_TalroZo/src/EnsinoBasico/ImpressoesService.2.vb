@@ -163,6 +163,7 @@ Partial Public Class ImpressoesService
                 ' subject to evaluation.
                 Dim semaval As String = "--"
                 Dim pos_ As Integer = 0
+                pos = 0
 
                 '-- Verifica se falta Preencher
                 If msgNaoFrequenta = "" Then
