@@ -182,7 +182,7 @@ Partial Public Class ImpressoesService
                         ' Otherwise it is matched by the curricular code of the enrolment line.
                         If disciplina = 379 Then
                             Dim oOD2 = lDisciplinas.FirstOrDefault(Function(x) x.PK_Disciplina = 168)
-                            If Not IsNothing(oOD2) AndAlso Not CInt(hashSituacoesMat(pkMatricula & "#" & oOD2.FK_OfertaCurricular)(0)) = 5 Then
+                            If Not IsNothing(oOD2) AndAlso hashSituacoesMat.ContainsKey(pkMatricula & "#" & oOD2.FK_OfertaCurricular) AndAlso Not CInt(hashSituacoesMat(pkMatricula & "#" & oOD2.FK_OfertaCurricular)(0)) = 5 Then
                                 disciplina = 168
                             Else
                                 Dim idmatLinha = (New MatriculaService().DaIDLinhaMatriculaPelaMatrizCurricular(pkMatricula, o.FK_MatrizCurricular))
