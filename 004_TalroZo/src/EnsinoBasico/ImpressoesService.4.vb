@@ -271,6 +271,9 @@ Namespace EnsinoBasico
                     Dim incluirMedia As Boolean = (Ano > 8)
 
                     Dim DadosAnaliseDaTurmaEAno As DataTable = objFSE.DaDadosAnaliseDaTurmaEAno(drTurma.Try(Turma.Columns.Pk_Turma, 0), DadosAvaliacao, incluirMedia)
+                    For Each drAnaliseDaTurmaEAno As DataRow In DadosAnaliseDaTurmaEAno.Rows
+                        DadosImp.Rows.Add(dadoAno & " " & drTurma.Try(Turma.Columns.Designacao), drAnaliseDaTurmaEAno("1"), drAnaliseDaTurmaEAno("2"), drAnaliseDaTurmaEAno("3"), drAnaliseDaTurmaEAno("4"), drAnaliseDaTurmaEAno("5"), drAnaliseDaTurmaEAno("P"))
+                    Next
                 Next
             Next
 
@@ -348,9 +351,9 @@ Namespace EnsinoBasico
                 dadosAvaliacao.Merge(UtilService.SetValueToCellsOn(tpEtAv, "", New String() {"Periodo # " & perAtivo}))
             Next
 
-            ' Outside the first cycle this holds the number of absence rows found, not the sum of
-            ' their Faltas values.
-            Dim faltasInjust As Integer = fSects.Rows.Count ' seta Faltas Injustificadas com o total de faltas encontrado
+            ' Outside the first cycle this holds the sum of the Faltas values of all absence rows
+            ' found.
+            Dim faltasInjust As Integer = fSects.Select().Sum(Function(x) x.Try("Faltas", 0)) ' seta Faltas Injustificadas com o total de faltas encontrado
             Dim totalFaltas = fSects.Select("Fk_TipoFalta = 1").Sum(Function(x) x.Try("Faltas", 0))
 
             ' -------------------------------------------------------------------------
