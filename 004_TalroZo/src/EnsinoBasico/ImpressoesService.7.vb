@@ -36,7 +36,7 @@ Partial Public Class ImpressoesService
         res.AcceptChanges()
 
         'Obter Escolas
-        Dim Escolas = DALIDENT.DB.Select().From(EscolasAgrupamento.Schema).Where(EscolasAgrupamento.Columns.Pk_EscolaAgrupamento).In(idsEscolas).ExecuteAsCollection(Of EscolasAgrupamentoCollection)()
+        Dim Escolas = If(idsEscolas.Count > 0, DALIDENT.DB.Select().From(EscolasAgrupamento.Schema).Where(EscolasAgrupamento.Columns.Pk_EscolaAgrupamento).In(idsEscolas).ExecuteAsCollection(Of EscolasAgrupamentoCollection)(), DALIDENT.DB.Select().From(EscolasAgrupamento.Schema).ExecuteAsCollection(Of EscolasAgrupamentoCollection)())
         Dim dicescolas As Dictionary(Of Integer, String) = Escolas.ToDictionary(Function(k) k.Pk_EscolaAgrupamento, Function(v) v.NomeEscola)
 
         'Obter horário no período indicado
