@@ -222,7 +222,7 @@ Namespace EnsinoBasico
                 ' A schedule slot counts as covered when a summary has the same start time and the
                 ' same date; the match is done in memory because the two tables come from
                 ' different connections.
-                Dim filter = "HoraInicio = '" + horaInicio + "' AND DataSumario = '#" + CStr(dia) + "#'"
+                Dim filter = "HoraInicio = '" + horaInicio + "' AND DataSumario = #" + dia.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "#"
                 Dim sos = sumarios.Select(filter)
                 ' Covered slots are left out, so the report lists only duty slots still without a
                 ' summary.
