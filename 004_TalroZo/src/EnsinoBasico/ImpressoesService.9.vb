@@ -141,6 +141,9 @@ Partial Public Class ImpressoesService
                     Dim FI As Integer = 0
                     ' Takes the starting year from the span, e.g. "2019/2020" gives 2019.
                     Dim pkAno As Integer = splitado(0).Split("/")(0)
+                    Dim val1p As String = "--"
+                    Dim val2p As String = "--"
+                    Dim val3p As String = "--"
 
                     For Each row As DataRow In ServiceLayoutNovo.DaFaltasENotasAlunoEB015eEB012(fk_turma, info.Key, pkDisciplina, pkAno).Rows
                         ' Absences are read before the evaluation check, so they are reported even
@@ -153,10 +156,6 @@ Partial Public Class ImpressoesService
                             Continue For
                         End If
 
-
-                        Dim val1p As String = "--"
-                        Dim val2p As String = "--"
-                        Dim val3p As String = "--"
 
                         Dim dicoDatas As List(Of Integer) = ServiceMatricula.Get_PeriodosQueDataMatriculaAbrange(fk_turma)
                         ' Only terms covered by the enrolment dates show a mark; other terms stay
@@ -185,12 +184,13 @@ Partial Public Class ImpressoesService
                             End If
                         End If
 
-                        listaResult.Add(val1p)
-                        listaResult.Add(val2p)
-                        listaResult.Add(val3p)
                         ' The fourth column repeats the third-term value of the last row read.
                         Val4P = val3p
                     Next
+
+                    listaResult.Add(val1p)
+                    listaResult.Add(val2p)
+                    listaResult.Add(val3p)
 
                     'Add Val 4P
                     listaResult.Add(val3PGeral)
