@@ -152,6 +152,9 @@ Namespace EnsinoBasico
                     Dim FaltasTotal As Integer = 0
                     ' Takes the first year of the school year, e.g. "2019/2020" gives 2019.
                     Dim anoDaTurma As Integer = Split(kvp.Value, "#")(0).Split("/"c)(0)
+                    Dim nota1P As String = "--"
+                    Dim nota2P As String = "--"
+                    Dim nota3P As String = "--"
                     '#End Region
 
                     '#Region "Preencher Notas"
@@ -164,9 +167,6 @@ Namespace EnsinoBasico
                         If NaoSujeito Then
                             '   Pode não haver notas
                         Else
-                            Dim nota1P As String = "--"
-                            Dim nota2P As String = "--"
-                            Dim nota3P As String = "--"
 
                             '#Region "Preencher Notas"
 
@@ -197,10 +197,6 @@ Namespace EnsinoBasico
                                 End If
                             End If
 
-                            linha.Add(nota1P)
-                            linha.Add(nota2P)
-                            linha.Add(nota3P)
-
                             ' Takes the earliest period that has a grade. Example: "--", "12",
                             ' "14" gives "12".
                             If nota1P <> "--" Then
@@ -217,6 +213,9 @@ Namespace EnsinoBasico
                         '#End Region
                     Next
 
+                    linha.Add(nota1P)
+                    linha.Add(nota2P)
+                    linha.Add(nota3P)
                     linha.Add(MediaFinal)
                     linha.Add(NotaFinal)
                     ' Zero absences are shown as "--".
