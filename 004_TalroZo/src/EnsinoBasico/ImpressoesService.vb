@@ -49,7 +49,7 @@ Partial Public Class ImpressoesService
 
 
         'Obter Dicionário de Matriculas relativas as turmas que têm sumários
-        Dim lFalNaoInt = New MatriculaFaltaNaoIntegradoCollection().Where(MatriculaFaltaNaoIntegrado.Columns.Fk_SumarioSubstituicao, Comparison.In, (From x In listaSumarios Where x.SumarioIntegrado = True Select x.PK_SumarioProfessor).Distinct).Load.GetList
+        Dim lFalNaoInt = New MatriculaFaltaNaoIntegradoCollection().Where(MatriculaFaltaNaoIntegrado.Columns.Fk_SumarioSubstituicao, Comparison.In, (From x In listaSumarios Where x.SumarioIntegrado = False Select x.PK_SumarioProfessor).Distinct).Load.GetList
 
         ' The dictionary maps an enrolment to its student. It stays empty when there are no linked
         ' enrolments, so the Comparison.In query never runs with an empty list.
