@@ -29,6 +29,8 @@ Public Class API
     ''' </summary>
     Private Shared Property HashID As New Dictionary(Of Tipo, TipoDetail)
 
+    Private Shared ReadOnly HashIDLock As New Object
+
     ''' <summary>
     ''' Uses indexer assignment, not Add. Registering the same Tipo twice keeps the later entry
     ''' instead of throwing, and running InitID again replaces entries in place.
@@ -417,9 +419,11 @@ Public Class API
     ''' Keys default is an empty array, not Nothing.
     ''' </summary>
     Friend Shared Function ListarTipos(task As Tipo) As IEnumerable(Of String)
-        If HashID.Count = 0 Then
-            InitID()
-        End If
+        SyncLock HashIDLock
+            If HashID.Count = 0 Then
+                InitID()
+            End If
+        End SyncLock
         Return HashID.Try(task, New TipoDetail).Keys
     End Function
 
@@ -429,9 +433,11 @@ Public Class API
     ''' by either branch.
     ''' </summary>
     Public Shared Function ListarTitulos(eGalmelio As Boolean) As List(Of Tipo)
-        If HashID.Count = 0 Then
-            InitID()
-        End If
+        SyncLock HashIDLock
+            If HashID.Count = 0 Then
+                InitID()
+            End If
+        End SyncLock
         If eGalmelio Then
             Return HashID.Keys.ToList
         Else
@@ -721,6 +727,7 @@ Public Class API
     ''' empty.
     ''' </summary>
     Private Shared Function ListarClasses(oTipo As Tipo) As List(Of ILogType)
+        SyncLock Cache
         If Cache.ContainsKey(oTipo) Then
             Return Cache.Item(oTipo)
         Else
@@ -747,6 +754,7 @@ Public Class API
             Cache.Item(oTipo) = list
             Return list
         End If
+        End SyncLock
     End Function
 
     ''' <summary>
