@@ -111,7 +111,7 @@ Public Class AlteracaoCriteriosProfissional
                 ' needs at least one change inside the range. Entries with no Logs fail it.
                 Dim data_ok As Boolean = If(query.DataDe.Year > 1900 AndAlso
                                             query.DataAte.Year > 1900 AndAlso js.Logs.Any(Function(x) _
-                                            x.TimeStamp.IsBetween(query.DataDe.Date, query.DataAte.Date)),
+                                            x.TimeStamp.Date.IsBetween(query.DataDe.Date, query.DataAte.Date)),
                                             True, query.DataDe.Year <= 1900 OrElse query.DataAte.Year <= 1900)
                 If Not (disciplina_ok AndAlso data_ok) Then
                     Continue For
