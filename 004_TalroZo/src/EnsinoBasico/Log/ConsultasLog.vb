@@ -166,9 +166,9 @@ Namespace EnsinoBasico.Log
                     A.Data = strDescricao
 
                     Dim flagBusca As Boolean = (Not (query.NomeAluno.NullOrEmpty OrElse strDescricao.NullOrEmpty) AndAlso strDescricao.NormComp2.Contains(("Nome: '" + query.NomeAluno).NormComp2)) OrElse query.NomeAluno.NullOrEmpty
-                    ' Zero means no process-number filter. Because the number is matched as the
-                    ' start of the quoted value, 12 also matches an entry whose process is 123.
-                    Dim flagBusca2 As Boolean = (Not (query.NumeroProcesso = 0 OrElse strDescricao.NullOrEmpty) AndAlso strDescricao.NormComp2.Contains(("Processo: '" + CStr(query.NumeroProcesso)).NormComp2)) OrElse query.NumeroProcesso = 0
+                    ' Zero means no process-number filter. The number is matched as the whole
+                    ' quoted value, so 12 does not match an entry whose process is 123.
+                    Dim flagBusca2 As Boolean = (Not (query.NumeroProcesso = 0 OrElse strDescricao.NullOrEmpty) AndAlso strDescricao.NormComp2.Contains(("Processo: '" + CStr(query.NumeroProcesso) + "'").NormComp2)) OrElse query.NumeroProcesso = 0
                     If Not flagBusca OrElse Not flagBusca2 Then
                         Continue For
                     Else
@@ -463,9 +463,8 @@ Namespace EnsinoBasico.Log
                     ' An empty previous date becomes 1900-01-01, the same value used throughout
                     ' for a missing date.
                     A.Data.ASituacaoENivel.DataSituacaoDaMatricula = If(DataSituacaoAnterior = "", (New Date(1900, 1, 1)).Date, TalroZo.GLOBAL_.UtilService.CDateMinha(DataSituacaoAnterior))
-                    ' The date is formatted to text and parsed back with CDate, which drops the
-                    ' time and parses with the current culture.
-                    A.Data.ASituacaoENivel.DataMatricula = CDate(row.Try(Of Date)("DataMatricula", New Date(1900, 1, 1)).To_ddmmyyyy_ZeroPadded)
+                    ' Only the date part is kept; the time is dropped.
+                    A.Data.ASituacaoENivel.DataMatricula = row.Try(Of Date)("DataMatricula", New Date(1900, 1, 1)).Date
 
                     ' Vocational rows carry no contract, PIEF, year-in-class or level data, so
                     ' these fields get fixed defaults.
