@@ -202,7 +202,7 @@ Namespace EnsinoBasico.Log
 
             If query.TemProfissional Then
                 Dim AnoLetivoProfissional As Integer = GLOBAL_.AnoLetivoService.GetAnoLectivoAtivo(1, ModalidadeDeEnsino.Profissional, AppItem.Inovar)
-                SqlText = "SELECT 'REG-' + CAST(PK_InteracaoSIGELOG AS VARCHAR(50)) AS PK_InteracaoSIGELOG, DataInteracao, Utilizador, EnderecoIP, RegistoLog "
+                SqlText = "SELECT 'PROF-' + CAST(PK_InteracaoSIGELOG AS VARCHAR(50)) AS PK_InteracaoSIGELOG, DataInteracao, Utilizador, EnderecoIP, RegistoLog "
                 SqlText += "FROM D_InteracaoSIGELOG "
                 SqlText += "WHERE (AnoLectivo = @AnoLetivo) "
 
@@ -231,8 +231,8 @@ Namespace EnsinoBasico.Log
                 If LogValue.Contains(", Processo:") Then
                     Dim lista = Split(LogValue, ", ")
                     For Each Item In lista
-                        If Item.Contains(" Processo:") Then
-                            Dim NumProc = Replace(Item, " Processo:", "")
+                        If Item.StartsWith("Processo:") Then
+                            Dim NumProc = Trim(Replace(Item, "Processo:", ""))
                             If IsNumeric(NumProc) Then
                                 Row("Processo") = CInt(NumProc)
                             End If
@@ -244,7 +244,7 @@ Namespace EnsinoBasico.Log
                     ' Only a single numeric value is accepted. Anything else fails IsNumeric and
                     ' leaves Processo at 0.
                     If IsNumeric(NumProc) Then
-                        Row("Processo") = CInt(NumProc)
+                        MatriculaProcessos.Add(DataRows.Try(Row, "PK_InteracaoSIGELOG", ""), CInt(NumProc))
                     End If
                 Else
                     'Caso tenho apenas Pk do aluno
@@ -252,7 +252,7 @@ Namespace EnsinoBasico.Log
                     For Each Item In lista
                         If Item.Contains("PKAluno:") Then
                             Dim NumPKAluno = Replace(Item, "PKAluno:", "")
-                            If IsNumeric(NumPKAluno) Then
+                            If IsNumeric(NumPKAluno) AndAlso Not MatriculaProcessos.ContainsKey(DataRows.Try(Row, "PK_InteracaoSIGELOG", "")) Then
                                 MatriculaProcessos.Add(DataRows.Try(Row, "PK_InteracaoSIGELOG", ""), CInt(NumPKAluno))
                             End If
                         End If
@@ -288,7 +288,7 @@ Namespace EnsinoBasico.Log
             For Each Dr As DataRow In Dt.Rows
                 Dim RegistoLog = DataRows.Try(Dr, "RegistoLog", "")
                 Dim Pk As String = DataRows.Try(Dr, "PK_InteracaoSIGELOG", "")
-                If RegistoLog.StartsWith("ALUNOS - ") Then
+                If RegistoLog.StartsWith("ALUNOS - ") OrElse RegistoLog.StartsWith("PROFISSIONAL - ") OrElse RegistoLog.StartsWith("EFA - ") Then
                     ' A RegistoLog can hold several CRLF-separated lines, and each "ALUNOS - "
                     ' line lists turmas separated by "; ". For "ALUNOS - PKTurma:15 x; PKTurma:16
                     ' y" the items become "15 x" and "16 y".
@@ -305,7 +305,7 @@ Namespace EnsinoBasico.Log
 
                                 TrataTurmas(Pk, Item, DictTurmas, DicPKsTurmas, True, False, False)
                             Next Item
-                        ElseIf RegistoLog.StartsWith("PROFISSIONAL - ") Then
+                        ElseIf Reg.StartsWith("PROFISSIONAL - ") Then
                             Dim linhaLog = Split(Reg, "; ")
                             For Each Item In linhaLog
                                 If Item.StartsWith("PROFISSIONAL - PKTurma:") Then
@@ -318,7 +318,7 @@ Namespace EnsinoBasico.Log
 
                                 TrataTurmas(Pk, Item, DictTurmas_Prof, DicPKsTurmas, False, True, False)
                             Next Item
-                        ElseIf RegistoLog.StartsWith("EFA - ") Then
+                        ElseIf Reg.StartsWith("EFA - ") Then
                             Dim linhaLog = Split(Reg, "; ")
                             For Each Item In linhaLog
                                 If Item.StartsWith("EFA - PKTurma:") Then
@@ -347,7 +347,7 @@ Namespace EnsinoBasico.Log
                 ' An entry passes if the number matches the resolved Processo column or appears as
                 ' "Processo:<n>" in the log text.
                 If query.NumeroProcesso Then
-                    If Not (Processo = query.NumeroProcesso OrElse Item.Contains("Processo:" & query.NumeroProcesso)) Then Continue For
+                    If Not (Processo = query.NumeroProcesso OrElse System.Text.RegularExpressions.Regex.IsMatch(Item, "Processo:" & query.NumeroProcesso & "(?!\d)")) Then Continue For
                 End If
                 ' A date in year 1900 or earlier counts as unset, and the range applies only when
                 ' both ends are set.
