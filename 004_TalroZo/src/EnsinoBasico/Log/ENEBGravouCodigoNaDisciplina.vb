@@ -65,7 +65,7 @@ Friend Class ENEBGravouCodigoNaDisciplina : Implements ILogType
       Dim util As New UtilService
       Dim returnLista As New List(Of I)
       Dim hashMC As New Dictionary(Of Int32, MatrizCurricularHelper)
-      Dim sqlMatrizes = DB.Select(MatrizCurricular.Columns.Pk_MatrizCurricular, Curso.Columns.Pk_Curso,
+      Dim sqlMatrizes = Function() DB.Select(MatrizCurricular.Columns.Pk_MatrizCurricular, Curso.Columns.Pk_Curso,
                                      Curso.Columns.DecretoLei, Curso.Columns.Nome, Curso.Columns.AnoLectivoInicio,
                                      Disciplina.Columns.Pk_Disciplina, Disciplina.Columns.NomeExtenso,
                                      MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar) _
@@ -76,7 +76,7 @@ Friend Class ENEBGravouCodigoNaDisciplina : Implements ILogType
       ' Keeps each IN list to at most 2000 ids. Results from all batches are merged into one
       ' dictionary keyed by matrix id.
       For Each _ids In util.GetSplittedList(allIds, 2000)
-         Dim listaMC = sqlMatrizes.Where(MatrizCurricular.Columns.Pk_MatrizCurricular).In(_ids).ExecuteTypedList(Of MatrizCurricularHelper)
+         Dim listaMC = sqlMatrizes().Where(MatrizCurricular.Columns.Pk_MatrizCurricular).In(_ids).ExecuteTypedList(Of MatrizCurricularHelper)
          For Each matriz In listaMC
             hashMC(matriz.PK_MatrizCurricular) = matriz
          Next
