@@ -56,6 +56,7 @@ Namespace EnsinoBasico.Log
                     L.Data.OAluno = New DTO.Aluno With {
                         .IdAluno = exame.Fk_Aluno,
                         .NomeAluno = Aluno.Nome,
+                        .NumeroProcesso = Aluno.NumeroProcesso,
                         .AlunoExterno = exame.AlunoExterno
                     }
 
