@@ -155,16 +155,19 @@ Namespace EnsinoBasico.Log
 
                 ''' <summary>
                 ''' Returns a 0–100 value. A Mencao instrument always gives 0, and a Qualitativa one
-                ''' scales Nota. Any other type takes the stored start of the mention interval. For
+                ''' scales Nota (0 when Nota is not a number). Any other type takes the stored start
+                ''' of the mention interval. For
                 ''' example, Nota "15" in a 0–20 class gives 100 * 15 / 20 = 75.
                 ''' </summary>
                 Public Function GetNotaBaseCem(idTipoAvaliacao As Integer, turmaNotasZeroVinte As Boolean) As Double
                     If idTipoAvaliacao = TipoAvaliacaoInstrumentos.Mencao.ID Then
                         Return 0
                     ElseIf idTipoAvaliacao = TipoAvaliacaoInstrumentos.Qualitativa.ID Then
-                        ' Nota is a String passed to a Double parameter, so it is converted
-                        ' implicitly. A Nota that is not numeric makes this call throw.
-                        Return ConversorBaseCem(Nota, If(turmaNotasZeroVinte, 20, 100))
+                        ' Nota is a String, so it is parsed first. A Nota that is empty or not
+                        ' numeric, such as a student not yet graded, gives 0.
+                        Dim valorNota As Double
+                        If Not Double.TryParse(Nota, valorNota) Then Return 0
+                        Return ConversorBaseCem(valorNota, If(turmaNotasZeroVinte, 20, 100))
                     Else
                         Return InicioIntervaloMensaoBaseCem
                     End If
