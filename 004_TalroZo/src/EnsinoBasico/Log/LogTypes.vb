@@ -47,9 +47,9 @@ Namespace EnsinoBasico.Log
                 For Each itemRaw As LogService.LogItem In log.GetLogAsSubSonicWithDetails(Of MatriculaTransferida)(item)
                     Dim obj = CType(itemRaw.Obj, MatriculaTransferida)
                     Dim dto As New DTOLog With {.CreatedBy = itemRaw.CreatedBy, .CreatedOn = itemRaw.CreatedOn, .IP = itemRaw.IP}
-                    Dim matricula As Matricula = CType(itemsMatricula.
-                        FirstOrDefault(Function(x) CType(x.Obj, Matricula).Pk_Matricula = obj.Fk_Matricula).
-                        Obj, Matricula)
+                    Dim matriculaItem = itemsMatricula.
+                        FirstOrDefault(Function(x) CType(x.Obj, Matricula).Pk_Matricula = obj.Fk_Matricula)
+                    Dim matricula As Matricula = If(matriculaItem Is Nothing, Nothing, CType(matriculaItem.Obj, Matricula))
                     l.Add(dto)
                 Next itemRaw
             Next item
