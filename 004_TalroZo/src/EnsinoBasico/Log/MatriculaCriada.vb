@@ -54,13 +54,13 @@ Namespace EnsinoBasico.Log
                 pkAluno = (New AlunoService()).DaIDAlunoPeloProcesso(query.NumeroProcesso, 1)
             End If
             ' The stored name is uppercased with spaces removed under a case- and accent-sensitive
-            ' collation, but the parameter is sent as typed. If several students match, only the
-            ' first row is used.
+            ' collation, and the parameter is normalised the same way. If several students match,
+            ' only the first row is used.
             If pkAluno = 0 AndAlso Trim(query.NomeAluno).Length > 0 Then
                 Dim q = "SELECT PK_IdentAluno " &
                         "FROM I_IdentAluno " &
                         "WHERE (replace(upper(Nome collate SQL_Latin1_General_Cp1251_CS_AS),' ','') = @Nome)"
-                Dim dt = SQL.Q(BdItem.Ident, q, SQL.Parameter("Nome", query.NomeAluno))
+                Dim dt = SQL.Q(BdItem.Ident, q, SQL.Parameter("Nome", Replace(UCase(query.NomeAluno), " ", "")))
                 If dt.Rows.Count > 0 Then
                     pkAluno = dt.Rows(0).Try("PK_IdentAluno", 0)
                 End If
