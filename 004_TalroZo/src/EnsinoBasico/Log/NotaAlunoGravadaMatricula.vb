@@ -169,9 +169,7 @@ Friend Class NotaAlunoGravadaMatricula
 
         'Buscar os dados da nova avaliação
         Dim logAvaliacaoList As List(Of LogAvaliacoesSecundario.LogAvaliacao) = LogAvaliacoesSecundario.GetLog()
-        If Not logAvaliacaoList.Any Then
-            Return lst
-        End If
+        If logAvaliacaoList.Any Then
 
         For Each logAvaliacao In logAvaliacaoList
             For Each avaliacao In logAvaliacao.Avaliacoes
@@ -200,6 +198,7 @@ Friend Class NotaAlunoGravadaMatricula
                 lst.Add(parcial)
             Next
         Next
+        End If
 
         '----------logAvaliacaoSemestres
         Dim logAvaliacaoSemestresList As List(Of LogAvaliacoesSecundario.LogAvaliacaoSemestres) = LogAvaliacoesSecundario.GetLogSemestres()
@@ -405,7 +404,7 @@ Friend Class NotaAlunoGravadaMatricula
                                 "Ano - Turma: " + Data.ATurma.Ano + " - " + Data.ATurma.DesignacaoTurma,
                                 "Disciplina: " + Data.ADisciplina.NomeDisciplina
                                 })
-            If Data.AsNotasEmSemestres Is Nothing Then
+            If Data.AsNotasEmSemestres Is Nothing AndAlso Data.AsNotas Is Nothing Then
                 Return resultado
             End If
 
