@@ -154,22 +154,30 @@ Public Class ProfissionaLogCelulaApagadDoHorariol
         Dim pkTurma As String = ""
         Dim pkTurno As String = ""
 
-        ' Match indexes and these positions both refer to the original text, so replacing desc
-        ' inside the loop does not shift them.
+        ' Match indexes and these positions both refer to the original text; the running offset
+        ' maps them onto desc as it is rewritten.
+        Dim deslocamento = 0
+        Dim trocaTurno = False
         While match.Success
+            Dim parte = match.Value
             If match.Index = posProf Then
                 pkProf = match.Value
-                DaProfessor(pkProf, desc)
+                DaProfessor(pkProf, parte)
             ElseIf match.Index = posTurma Then
                 pkTurma = match.Value
-                DaTurma(pkTurma, desc)
+                DaTurma(pkTurma, parte)
             ElseIf match.Index = posTurno Then
                 pkTurno = match.Value
-                DaDisciplina(pkTurno, desc)
+                DaDisciplina(pkTurno, parte)
+                Dim idTurno = 0
+                trocaTurno = Integer.TryParse(pkTurno.Replace("(", "").Replace(")", ""), idTurno) AndAlso idTurno <> 0
             End If
 
+            desc = desc.Remove(match.Index + deslocamento, match.Length).Insert(match.Index + deslocamento, parte)
+            deslocamento += parte.Length - match.Length
             match = match.NextMatch
         End While
+        If trocaTurno Then desc = desc.Replace("e turno", "e disciplina")
 
         ' Recomputed on the rewritten text. The test holds only when "turno" occurs after the
         ' first character.
@@ -186,9 +194,11 @@ Public Class ProfissionaLogCelulaApagadDoHorariol
                     ' Each comma-separated piece, brackets included, is replaced inside descTurnos
                     ' by its subject name. Integer.TryParse accepts the leading space of the later
                     ' pieces.
-                    For Each pk In pkTurno.Split(","c)
-                        DaDisciplina(pk, descTurnos)
+                    Dim pecas = pkTurno.Split(","c)
+                    For i = 0 To pecas.Length - 1
+                        DaDisciplina(pecas(i), pecas(i))
                     Next
+                    descTurnos = String.Join(",", pecas)
 
                     ' Removes leftover zero ids from the list.
                     descTurnos = descTurnos.Replace(", 0", "").Replace(",0", "")
