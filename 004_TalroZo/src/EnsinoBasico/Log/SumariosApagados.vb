@@ -79,7 +79,7 @@ Namespace EnsinoBasico.Log
                         .CreatedBy = _ProfessorSumario.CreatedBy,
                         .CreatedOn = _ProfessorSumario.CreatedOn,
                         .ModifiedBy = _ProfessorSumario.ModifiedBy,
-                        .ModifiedOn = _ProfessorSumario.CreatedOn
+                        .ModifiedOn = _ProfessorSumario.ModifiedOn
                     }
 
                     Dim _Turma = New DALENSINOBASICO.Turma(_ProfessorSumario.Fk_Turma)
@@ -188,9 +188,9 @@ Namespace EnsinoBasico.Log
                 Dim dtBd As DataTable = SQL.Q(BdItem.Profissional,
                                  bd,
                                   SQL.Parameter("NomeProfessor", "%" & query.NomeProfessor & "%"),
-                                     SQL.Parameter("Disciplina", "%" & query.Disciplina.ToUpper & "%"),
+                                     SQL.Parameter("Disciplina", "%" & If(query.Disciplina, "").ToUpper & "%"),
                                      SQL.Parameter("AnoTurma", "%" & query.AnoTurma & "%"),
-                                     SQL.Parameter("Turma", "%" & query.Turma.ToUpper & "%"),
+                                     SQL.Parameter("Turma", "%" & If(query.Turma, "").ToUpper & "%"),
                                      If(query.DataDe.Year > 1900, SQL.Parameter("DataDe", query.DataDe.Date), SQL.EmptyParam),
                                      If(query.DataAte.Year > 1900, SQL.Parameter("DataAte", query.DataAte.Date), SQL.EmptyParam))
 
@@ -205,7 +205,7 @@ Namespace EnsinoBasico.Log
                     ' A user id of 0 keeps the raw TipoUtilizador text. When a name is found,
                     ' CreatedBy takes the form "name (type)".
                     If UserId <> 0 Then
-                        If Not (String.IsNullOrWhiteSpace(User) AndAlso User.Contains("(")) OrElse User.EndsWith(")") = False Then
+                        If Not (Not String.IsNullOrWhiteSpace(User) AndAlso User.Contains("(")) OrElse User.EndsWith(")") = False Then
                             If dtUser.ContainsKey(UserId) Then
                                 User = $"{dtUser(UserId)} ({User})"
                             End If
