@@ -99,14 +99,14 @@ Public Class TrataSituacaoAluno
                 strCmdSQL = "SELECT PK_IdentAluno "
                 strCmdSQL += "FROM I_IdentAluno "
                 strCmdSQL += "WHERE (UPPER(REPLACE(Nome,' ', '')) = @NomeAluno) "
-                Dim iDT As DataTable = SQL.Q(BdItem.Ident, strCmdSQL, SQL.Parameter("NomeAluno", query.NomeAluno.ToUpper()))
+                Dim iDT As DataTable = SQL.Q(BdItem.Ident, strCmdSQL, SQL.Parameter("NomeAluno", query.NomeAluno.Replace(" ", "").ToUpper()))
                 If iDT.Rows.Count > 0 Then
                     strExprMatricula &= " AND (M_Matricula.FK_Aluno = " & iDT.Rows(0).Try("PK_IdentAluno", 0) & ") "
                 End If
             End If
 
-            ' This holds the enrolments from the student query and the class query together, so an
-            ' enrolment returned by both is read twice. When no filter is given, the list stays
+            ' This holds the enrolments from the student query and the class query. When both are
+            ' given, only enrolments returned by both are kept. When no filter is given, the list stays
             ' empty and no vocational entries are returned.
             Dim strFiltroMatriculas As New List(Of Integer)
             If Not strExprMatricula = "" Then
@@ -138,8 +138,14 @@ Public Class TrataSituacaoAluno
                 strCmdSQL += "D_NomeAnoEscolar ON M_Turma.FK_Ano = D_NomeAnoEscolar.PK_NomeAnoEscolar "
                 strCmdSQL += "WHERE (1 = 1) " & strExprTurma
 
-                Dim foo As DataTable = SQL.Q(BdItem.Enlace, strCmdSQL, SQL.Parameter("AnoTurma", "%" & query.AnoTurma & "%"), SQL.Parameter("Turma", "%" & query.Turma.ToUpper() & "%"))
-                If foo.Rows.Count > 0 Then : strFiltroMatriculas.AddRange(foo.ColumnAsList("FK_Matricula")) : End If
+                Dim foo As DataTable = SQL.Q(BdItem.Enlace, strCmdSQL, SQL.Parameter("AnoTurma", "%" & query.AnoTurma & "%"), SQL.Parameter("Turma", "%" & (query.Turma & "").ToUpper() & "%"))
+                If Not strExprMatricula = "" Then
+                    Dim porTurma As New List(Of Integer)
+                    If foo.Rows.Count > 0 Then : porTurma.AddRange(foo.ColumnAsList("FK_Matricula")) : End If
+                    strFiltroMatriculas.RemoveAll(Function(m) Not porTurma.Contains(m))
+                ElseIf foo.Rows.Count > 0 Then
+                    strFiltroMatriculas.AddRange(foo.ColumnAsList("FK_Matricula"))
+                End If
             End If
 
             For Each row As Integer In strFiltroMatriculas
