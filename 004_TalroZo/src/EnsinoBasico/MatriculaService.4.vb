@@ -108,7 +108,7 @@ Partial Public Class MatriculaService
         lingua("LEII") = New LinguaEstrangeira
         lingua("LEIII") = New LinguaEstrangeira
 
-        ' Only active lines of this enrollment, in option groups 21 to 26 inclusive, are read.
+        ' Only active lines of this enrollment, in option groups 21 to 26 inclusive and 43, are read.
         ' Grouping collapses repeated subject and group pairs.
         Using dtMatriculas = DB.Select(Disciplina.Pk_DisciplinaColumn.Group("DisciplinaId"),
                                    Disciplina.NomeExtensoColumn.Group("NomeExtenso"),
@@ -120,7 +120,7 @@ Partial Public Class MatriculaService
         .InnerJoin(Disciplina.Pk_DisciplinaColumn, MatrizCurricular.Fk_DisciplinaColumn) _
         .Where(LinhaMatricula.Columns.Fk_SituacaoMatricula).IsEqualTo(1) _
         .And(LinhaMatricula.Columns.Fk_Matricula).IsEqualTo(matriculaId) _
-        .And(MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).IsBetweenAnd(21, 26) _
+        .And(MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).In(21, 22, 23, 24, 25, 26, 43) _
         .ExecuteDataSet().Tables(0)
 
             Dim rows = dtMatriculas.Select("Fk_GrupoOpcaoDisciplinar IN (21, 22, 25)")
@@ -317,6 +317,7 @@ Partial Public Class MatriculaService
 #Region "Metodos Shared"
 
     Public Shared Function GetListaIdAlunoDasMatriculas(ByVal lIdMatriculas As List(Of Integer)) As List(Of Integer)
+        If lIdMatriculas.Count = 0 Then Return New List(Of Integer)
         Dim strQuery As String = "select " & Matricula.Columns.Fk_Aluno _
                                     & " from " & Tables.Matricula _
                                     & " where " & Matricula.Columns.Pk_Matricula & " in (" & lIdMatriculas.ToCsv & ")"
