@@ -301,7 +301,7 @@ Namespace EnsinoBasico
                     selectAux += LinhaMatriculaNotasIntercalare.Columns.Nota3P & " AS Avaliacao, " & LinhaMatriculaNotasIntercalare.Columns.Fk_Alinea3Periodo & " AS Fk_Alinea "
             End Select
 
-            Dim dtNotas As DataTable = DB.Select("DISTINCT " & selectAux).
+            Dim dtNotas As DataTable = DB.Select("DISTINCT " & Turma.Columns.AnoLectivo & ", " & selectAux).
              From(Matricula.Schema).
              InnerJoin(LinhaMatricula.Fk_MatriculaColumn, Matricula.Pk_MatriculaColumn).
              InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn).
@@ -313,6 +313,7 @@ Namespace EnsinoBasico
              And(Matricula.Columns.Fk_SituacaoDaMatricula).In(1, 6).
              And(Turma.Columns.Fk_Ano).IsEqualTo(anoAnterior).
              And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(pkDisciplina).
+             OrderDesc(Turma.Columns.AnoLectivo).
              ExecuteDataSet().Tables(0)
 
             If dtNotas.Rows.Count > 0 Then
