@@ -197,6 +197,7 @@ Partial Public Class MatriculasNovoLayoutService
             ' mat is the same object as dbMat, so the old enrolment key must be read here. After
             ' Save it holds the key of the newly inserted enrolment.
             Dim pkMatriculaAnoAnterior = dbMat.Pk_Matricula
+            Dim pkEncarregadoAnoAnterior = dbMat.Fk_EncarregadoEducacao
 
             Dim mat As New Matricula
             mat = dbMat
@@ -216,7 +217,7 @@ Partial Public Class MatriculasNovoLayoutService
             End If
 
             If manterEE Then
-                mat.Fk_EncarregadoEducacao = alunoService.Get_NewPKEncEdcCopyingOtherOne(dbMat.Fk_EncarregadoEducacao, user, ip)
+                mat.Fk_EncarregadoEducacao = alunoService.Get_NewPKEncEdcCopyingOtherOne(pkEncarregadoAnoAnterior, user, ip)
             End If
 
             mat.Save(UtilService.BuildBySubSonic(user, ip, 50))
