@@ -327,6 +327,7 @@ Namespace EnsinoBasico
                                SQL.Parameter(Of Integer)("anolectivo", anolectivo), SQL.Parameter(Of Integer)("pkaluno", pkaluno))
                 For Each dr As DataRow In dt.Rows
                     Dim nota As String = DataRows.Try(dr, "Avaliacao3Periodo")
+                    If Trim(nota) = "" Then Continue For
                     lsNotas.Add(util.CInteger(nota))
                 Next
             End Using
