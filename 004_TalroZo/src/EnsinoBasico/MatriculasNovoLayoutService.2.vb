@@ -280,9 +280,9 @@ Partial Class MatriculasNovoLayoutService
             linhaMatriNote.NotaProposta3P = nota.NotaProposta3Periodo
             linhaMatriNote.NotaProposta3PDescricao = nota.NotaPropostaDescricao3Periodo
             linhaMatriNote.NotaProposta3PPositiva = nota.NotaPropostaPositiva3Periodo
-            ' Saving a proposal always empties NotaCriterios1P for existing and new rows alike.
+            ' Saving a proposal empties NotaCriterios1P only on new rows; existing rows keep it.
             ' The criteria grades for periods 2 and 3 are left untouched.
-            linhaMatriNote.NotaCriterios1P = ""
+            If linhaMatriNote.IsNew Then linhaMatriNote.NotaCriterios1P = ""
             linhaMatriNote.NotaProposta1PFantasia = nota.Nota1PPropostaFantasia
             linhaMatriNote.NotaProposta2PFantasia = nota.Nota2PPropostaFantasia
             linhaMatriNote.NotaProposta3PFantasia = nota.Nota3PPropostaFantasia
@@ -378,9 +378,9 @@ Partial Class MatriculasNovoLayoutService
             linhaMatriNote.NotaProposta3P = nota.NotaProposta3Periodo
             linhaMatriNote.NotaProposta3PDescricao = nota.NotaPropostaDescricao3Periodo
             linhaMatriNote.NotaProposta3PPositiva = nota.NotaPropostaPositiva3Periodo
-            linhaMatriNote.NotaProposta1PFantasia = nota.Nota1PFantasia
-            linhaMatriNote.NotaProposta2PFantasia = nota.Nota2PFantasia
-            linhaMatriNote.NotaProposta3PFantasia = nota.Nota3PFantasia
+            linhaMatriNote.NotaProposta1PFantasia = nota.Nota1PPropostaFantasia
+            linhaMatriNote.NotaProposta2PFantasia = nota.Nota2PPropostaFantasia
+            linhaMatriNote.NotaProposta3PFantasia = nota.Nota3PPropostaFantasia
             ' Only new rows get the final grades, alíneas and period syntheses set to empty or
             ' zero. Existing rows keep the values they already have.
             If linhaMatriNote.IsNew Then
