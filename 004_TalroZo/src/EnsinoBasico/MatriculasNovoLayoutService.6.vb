@@ -239,6 +239,7 @@ Partial Public Class MatriculasNovoLayoutService
       ' Status 3 can be forced below even when no line has it, so it must be in the lookup used
       ' for the abbreviation.
       listaModels.Add(3)
+      listaModels.Add(defaultSituacao)
       Dim haModelsSituacoes = UtilService.HashSituacao(listaModels)
 
       Dim Util As TalroZo.GLOBAL_.UtilService = New GLOBAL_.UtilService()
