@@ -59,7 +59,7 @@ Partial Public Class MatriculasNovoLayoutService
                                            AdicaoCurriculoAluno.Columns.DataSituacao + " AS DataSituacao",
                                            AdicaoCurriculoAluno.Columns.Fk_Matricula + " AS Fk_Matricula",
                                            AdicaoCurriculoAluno.Columns.Fk_Disciplina + " AS Fk_Disciplina").From(AdicaoCurriculoAluno.Schema).Where(AdicaoCurriculoAluno.Columns.Fk_Disciplina).In(pksDisciplinas).And(AdicaoCurriculoAluno.Columns.Fk_Matricula).In(pksMatriculas).ExecuteDataSet().Tables(0)
-        Dim hashCatalogoSituacao = UtilService.HashSituacao(dtADC.Distinct(Of Integer)("Fk_SituacaoMatricula"))
+        Dim hashCatalogoSituacao = UtilService.HashSituacao(dtADC.Distinct(Of Integer)("Fk_SituacaoMatricula").Concat({1}).ToList)
         Dim utils As New TalroZo.GLOBAL_.UtilService
 
         For Each dr As DataRow In dtADC.Rows
