@@ -164,9 +164,9 @@ Namespace EnsinoBasico
                 If previstasDadas.Count > 0 Then
 
 
-                    ' Only the first matching record's planned count is used, not a sum over the
-                    ' chosen terms. With terms 1 and 2 chosen, only one of the two records counts.
-                    Dim previstas As Double = previstasDadas.First.AulasPrevistas
+                    ' Planned counts of all matching records are summed over the chosen terms.
+                    ' With terms 1 and 2 chosen, both records count.
+                    Dim previstas As Double = previstasDadas.Sum(Function(x) x.AulasPrevistas)
                     row.Item("AulasPrevistas") = previstas
                 End If
             Next
