@@ -50,7 +50,7 @@ Namespace EnsinoBasico
                 Return ""
             End If
 
-            Dim row As DataRow = dt(0)
+            Dim row As DataRow = dt.Rows(0)
 
             Dim turmaAluno = New Turma(DataRows.Try(row, Matricula.Columns.Fk_Turma, 0))
 
