@@ -231,7 +231,7 @@ Public Class MonitorizacaoApoiosService
         Dim dataTableSumarios = SQL.Q(BdItem.i9_profissional, _sqlSumarios, SQL.Parameter("dataInicio", dataInicio), SQL.Parameter("dataTermoMinima", dataTermoMinima), SQL.Parameter("pkProfessor", pkProfessor))
         '#### Sumários Apoios - Fim
 
-        Dim _LookupFaltas As LookupFaltasProfessorApoios = New LookupFaltasProfessorApoios(dataInicio, dataTermoMinima, AppItem.Ensino_Basico, pkProfessor)
+        Dim _LookupFaltas As LookupFaltasProfessorApoios = New LookupFaltasProfessorApoios(dataInicio, dataTermoMinima, AppItem.Profissional, pkProfessor)
         ' The summary lookup uses the vocational source, so TemSumario below checks vocational
         ' summaries.
         Dim lookupSumarios As LookupSumariosApoios = LookupSumariosApoios.InitProfissional(dataInicio, dataTermoMinima, pkProfessor)
