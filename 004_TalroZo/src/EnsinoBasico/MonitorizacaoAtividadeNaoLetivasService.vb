@@ -207,7 +207,7 @@ Namespace EnsinoBasico
             ' Fk_Escola.
             Dim escolasPorPk As Dictionary(Of Integer, GalmelioDal.DALIDENT.EscolasAgrupamento) = UtilService.HashEscolaAgrupamento((From x In turmasHashPorPk Select x.Value.Fk_EscolaAgrupamento))
 
-            Dim LookupFaltas As New LookupFaltasProfessorNaoLetivas(dataInicio, dataTermoMinima, AppItem.Blimunda, pkProfessor)
+            Dim LookupFaltas As New LookupFaltasProfessorNaoLetivas(dataInicio, dataTermoMinima, AppItem.Profissional, pkProfessor)
             ' This summary lookup is built for AppItem.Profissional, matching the origin of the
             ' schedule rows.
             Dim tabSumarios2 As New LookupSumariosNaoLetivos(dataInicio, dataTermoMinima, AppItem.Profissional, pkProfessor)
