@@ -316,9 +316,9 @@ Namespace EnsinoBasico
                 Dim drw As DataRow = drws(0)
 
                 Dim fkAno As Integer = drw("FK_Ano")
-                ' FK_Ano above 5 is shifted down by 4, so FK_Ano 9 gives year 5. Values up to 5
+                ' FK_Ano 5 and above is shifted down by 4, so FK_Ano 9 gives year 5. Values below 5
                 ' are kept as they are.
-                Dim anoescolar = If(fkAno > 5, fkAno - 4, fkAno)
+                Dim anoescolar = If(fkAno > 4, fkAno - 4, fkAno)
                 Dim designacao As String = drw("Designacao")
                 Dim lidsalclasse = drws.Distinct("FK_Aluno").ToList()
                 For Each idaluno As Integer In lidsalclasse
@@ -430,6 +430,7 @@ Namespace EnsinoBasico
         Function GetListaIdsDiscOferta(anolectivo As Integer) As List(Of Integer)
             ' Distinct keeps each discipline once even if it is offered in several rows.
             Return DALENSINOBASICO.DB.Select(DisciplinasOfertaEscola.Columns.Fk_Disciplina).From(DisciplinasOfertaEscola.Schema) _
+                    .Where(DisciplinasOfertaEscola.Columns.AnoLectivo).IsEqualTo(anolectivo) _
                     .ExecuteDataSet().Tables(0).Distinct(DisciplinasOfertaEscola.Columns.Fk_Disciplina)
         End Function
 
