@@ -183,10 +183,10 @@ Partial Public Class ProfessorService
         Dim lDisciplinas As New List(Of DALDTOs.DTODisciplina)
 
         For Each dr As DataRow In dt.Rows
-            ' These two reads cast directly, so a NULL in either column throws. The Try reads
-            ' below fall back to 0 instead.
+            ' The shift read casts directly, so a NULL there throws. The option-group read and the
+            ' Try reads below fall back to 0 instead.
             Dim pkOfertaTurno As Integer = dr("IDOfertaTurno")
-            Dim fk_GrupoOpcaoDisciplinar As Integer = dr("Fk_GrupoOpcaoDisciplinar")
+            Dim fk_GrupoOpcaoDisciplinar As Integer = dr.Try("Fk_GrupoOpcaoDisciplinar", 0)
 
             Dim d As New DALDTOs.DTODisciplina
 
