@@ -138,7 +138,7 @@ Namespace EnsinoBasico
             uso.Fk_Turma = fkTurma
             ' Stored with ", ". The readers above split on "; ", which leaves this form unchanged.
             uso.AlunosInscritos = String.Join(", ", alunosInscritos)
-            uso.Fk_ProfessorActividadeNaoLectiva_New = fkProfessorActividadeNaoLectiva
+            uso.Fk_ProfessorActividadeNaoLectiva_New = fkProfActividadeNaoLectiva
             uso.AplicacaoOrigem = aplicacaoOrigem
             uso.SemNumeracao = semNumeracao
             uso.NumeracaoCanceladaPelaGestao = numCanceladoAdmin
