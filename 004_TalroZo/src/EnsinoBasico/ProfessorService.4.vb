@@ -324,7 +324,7 @@ Partial Public Class ProfessorService
         ' PropostoEm condition.
         dt = DALENSINOBASICO.DB.Select("Distinct " & DALENSINOBASICO.FichaApoio.Columns.Fk_ProfessorApoio & " AS Fk_Professor ").From(DALENSINOBASICO.FichaApoio.Schema).
         Where(DALENSINOBASICO.FichaApoio.Columns.PropostoEm).IsGreaterThanOrEqualTo(Dates.To_ddmmyyyy_ZeroPadded(dataIniFichasApoio)).
-        AndExpression(DALENSINOBASICO.FichaApoio.Columns.TerminadoEm).IsNull.Or(DALENSINOBASICO.FichaApoio.Columns.TerminadoEm).IsLessThan(Dates.To_ddmmyyyy_ZeroPadded(Date.Now())).ExecuteDataSet.Tables(0)
+        AndExpression(DALENSINOBASICO.FichaApoio.Columns.TerminadoEm).IsNull.Or(DALENSINOBASICO.FichaApoio.Columns.TerminadoEm).IsGreaterThanOrEqualTo(Dates.To_ddmmyyyy_ZeroPadded(Date.Now())).ExecuteDataSet.Tables(0)
         If dt.Rows.Count > 0 Then pksProfsComServico.AddRange(DataTables.Distinct(dt, "Fk_Professor"))
 
 
