@@ -105,7 +105,7 @@ Namespace EnsinoBasico
                          Where situacoesMatriculado.Contains(item.Field(Of Integer)("FK_SituacaoMatricula")) _
                          AndAlso situacoesMatriculado.Contains(item.Field(Of Integer)("FK_SituacaoDisciplina")) _
                          AndAlso item.Field(Of DateTime)("DataMatricula") <= Date.Parse(strData) _
-                         AndAlso (Not (item.Field(Of Integer)("FK_SituacaoMatricula") = GalmelioDal.DALENSINOBASICO.SituacaoMatricula.Tranferido AndAlso (item.Field(Of DateTime)(GalmelioDal.DALENSINOBASICO.Matricula.Columns.DataSituacaoDaMatricula) <= Date.Parse(strData))))
+                         AndAlso (Not (item.Field(Of Integer)("FK_SituacaoMatricula") = GalmelioDal.DALENSINOBASICO.SituacaoMatricula.Tranferido AndAlso (item.Field(Of DateTime)("DataSituacaoMatricula") <= Date.Parse(strData))))
                          Select item)
 
                 Dim numeroTotalAlunos As Integer = selectLinhasMatriculas.Count
