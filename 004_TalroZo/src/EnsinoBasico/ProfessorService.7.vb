@@ -304,6 +304,7 @@ Namespace EnsinoBasico
                       LinhaMatricula.Columns.DataSituacao & " DataSituacaoDisciplina", _
                       Matricula.Columns.DataSituacaoDaMatricula & " DataSituacaoMatricula", _
                       Matricula.Columns.Fk_Aluno & " FK_Aluno", _
+                      "ISNULL(" & MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar & ", 0) FK_GrupoOpcaoDisciplinar", _
                       "ISNULL(" & CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_TipoDisciplina & ", 0) FK_TipoDisciplina") _
                     .From(Matricula.Schema) _
                     .InnerJoin(LinhaMatricula.Fk_MatriculaColumn, Matricula.Pk_MatriculaColumn) _
