@@ -75,7 +75,7 @@ Partial Public Class ProfessorService
     ''' </summary>
     Public Function DaListaAlunosProfessor(pkProfessor As Integer, pkTurma As Integer, preenchePercentagemFaltas As Boolean,
                                            vocacionalContagemPorHoras As Boolean, usaSemestres As Boolean) As List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
-        Return DaListaAlunosProfessor(pkProfessor, pkTurma, 0, New List(Of Integer), preenchePercentagemFaltas, True, vocacionalContagemPorHoras, usaSemestres)
+        Return DaListaAlunosProfessor(pkProfessor, pkTurma, 0, New List(Of Integer), preenchePercentagemFaltas, True, vocacionalContagemPorHoras, usaSemestres, False)
     End Function
 
     ''' <summary>
