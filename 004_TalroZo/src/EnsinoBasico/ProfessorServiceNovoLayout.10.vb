@@ -89,13 +89,13 @@ Partial Public Class ProfessorServiceNovoLayout
         lista.ForEach(Sub(x) x.Agenda = (x.ActividadeHorario <> ""))
 
         If comHorario Then
-            For Each item In (New HorariosService).DaListaNovoHorarioParaAgenda(pkTurma, dia)
+            For Each item In (New HorariosService).DaListaNovoHorarioParaAgenda(pkTurma, dia).OrderByDescending(Function(k) k.Key)
                 Dim tempo As String = item.Key
                 ' Start times are compared as strings, which orders them correctly only when both
                 ' sides use the same zero-padded format ("09:00" sorts before "10:00", but "9:00"
-                ' sorts after it). A row keeps the first value written to it, so it takes the
-                ' activity of the first key, in enumeration order, that starts at or before it.
-                ' Example: with keys "08:00" then "10:00", a row at "10:30" gets the "08:00"
+                ' sorts after it). A row keeps the first value written to it, and keys are taken
+                ' latest first, so it takes the activity of the latest key that starts at or before it.
+                ' Example: with keys "08:00" and "10:00", a row at "10:30" gets the "10:00"
                 ' activity.
                 For Each itemDto In lista.Where(Function(x) x.HoraInicio >= tempo)
                     If itemDto.ActividadeHorario = "" Then itemDto.ActividadeHorario = item.Value
