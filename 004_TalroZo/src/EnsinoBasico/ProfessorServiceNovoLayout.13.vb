@@ -85,7 +85,7 @@ Partial Public Class ProfessorServiceNovoLayout
                 Continue For
             End If
 
-            Dim situacao = listaSituacao.Find(Function(x) x.IdSituacao = stf.Item("pkMatricula"))
+            Dim situacao = listaSituacao.Find(Function(x) x.IdMatricula = stf.Item("pkMatricula"))
             ' Find returns Nothing when no situation matches, and this line then throws.
             Dim idSituacao = situacao.IdSituacao
             Dim abrevSituacao = situacao.AbreviaturaSituacao
@@ -211,7 +211,7 @@ Partial Public Class ProfessorServiceNovoLayout
             ' whatever the lesson date.
             Dim terminado As Boolean = terminoApoio.HasValue
 
-            Dim situacao = listaSituacao.Find(Function(x) x.IdSituacao = pkMatricula)
+            Dim situacao = listaSituacao.Find(Function(x) x.IdMatricula = pkMatricula)
             Dim idSituacao = situacao.IdSituacao
             Dim abrevSituacao = situacao.AbreviaturaSituacao
 
