@@ -145,7 +145,7 @@ Partial Public Class ProfessorServiceNovoLayout
                 dic(DataRows.Try(r, "Turno", 0)) = DataRows.Try(r, "PK", 0)
             Next
 
-            Return dic.Values
+            Return dic.OrderBy(Function(kv) kv.Key).Select(Function(kv) kv.Value).ToList()
         End Using
 
     End Function
