@@ -289,10 +289,36 @@ Namespace EnsinoBasico
             Return pks
         End Function
 
+        Private Function ListarPKSumarioNaoIntegrado(sum As DALDTOs.DTOSumarios) As Integer
+            Using v = SQL.Q(BdItem.BASICO,
+                            $"{DB.Select(SumariosNaoIntegrado.Columns.Pk_SumarioNaoIntegrado).From(SumariosNaoIntegrado.Schema).BuildSqlStatement()} WHERE {SumariosNaoIntegrado.Columns.DataSumario} = @DataSumario " _
+                            & $" AND {SumariosNaoIntegrado.Columns.Fk_ProfessorDoSumario} = @FK_Professor " _
+                            & $" AND {SumariosNaoIntegrado.Columns.Fk_Turma} = @FK_Turma " _
+                            & $" AND {SumariosNaoIntegrado.Columns.Fk_DisciplinaDoSumario} = @FK_Disciplina " _
+                            & $" AND ISNULL({SumariosNaoIntegrado.Columns.Fk_OfertaTurnoDoSumario}, 0) = @FK_OfertaTurno " _
+                            & $" AND ISNULL({SumariosNaoIntegrado.Columns.Fk_ProfessorAQuemVaiSubstituir}, 0) = @FK_ProfessorQueFoiSubstituido " _
+                            & $" AND ISNULL({SumariosNaoIntegrado.Columns.Fk_DisciplinaSubstituida}, 0) = @FK_DisciplinaQueFoiSubstituida " _
+                            & $" AND ISNULL({SumariosNaoIntegrado.Columns.Fk_OfertaTurnoDiscSubstituida}, 0) = @FK_OfertaTurnoDiscSubstituida " _
+                            & $" AND {SumariosNaoIntegrado.Columns.HoraInicio} = @HoraInicio " _
+                            & $" AND {SumariosNaoIntegrado.Columns.HoraTermo} = @HoraTermo ",
+                            SQL.Parameter(Of DateTime)("DataSumario", sum.DataSumario.Date),
+                            SQL.Parameter(Of Integer)("FK_Professor", sum.FK_Professor),
+                            SQL.Parameter(Of Integer)("FK_Turma", sum.FK_Turma),
+                            SQL.Parameter(Of Integer)("FK_Disciplina", sum.FK_Disciplina),
+                            SQL.Parameter(Of Integer)("FK_OfertaTurno", sum.FK_OfertaTurno),
+                            SQL.Parameter(Of Integer)("FK_ProfessorQueFoiSubstituido", sum.FK_ProfessorQueFoiSubstituido),
+                            SQL.Parameter(Of Integer)("FK_DisciplinaQueFoiSubstituida", sum.FK_DisciplinaQueFoiSubstituida),
+                            SQL.Parameter(Of Integer)("FK_OfertaTurnoDiscSubstituida", sum.FK_OfertaTurnoDiscSubstituida),
+                            SQL.Parameter(Of String)("HoraInicio", sum.HoraInicio),
+                            SQL.Parameter(Of String)("HoraTermo", sum.HoraTermo))
+                Return v.FirstCell(Of Integer)(0)
+            End Using
+        End Function
+
         Public Function GravaSumarioProfessorNaoIntegrado(sum As DALDTOs.DTOSumarios, utilizador As String, ip As String) As Integer
             Dim sumario = New SumariosNaoIntegrado(sum.PK_ProfessorSumario)
             If sumario.IsNew Then
-                Dim temSumario = ListarPKSumario(sum)
+                Dim temSumario = ListarPKSumarioNaoIntegrado(sum)
                 If sum.PK_ProfessorSumario <> temSumario Then
                     sum.PK_ProfessorSumario = temSumario
                     sumario = New SumariosNaoIntegrado(sum.PK_ProfessorSumario)
