@@ -144,10 +144,8 @@ Partial Public Class ProfessorServiceNovoLayout
                 newPCH.Fk_Professor = p.FK_Professor
                 newPCH.Fk_Turma = idTurma
                 colecaoProfCargaHoraria.Add(newPCH)
-                ' This depends only on insereTodasDisciplinas, not on p.Activo. For an inactive
-                ' entry, the other offers never entered arrayOfertaCurricular, so all of them get
-                ' 0 hours.
-                If insereTodasDisciplinas Then
+                ' Like the assignments above, this applies only to active entries.
+                If insereTodasDisciplinas AndAlso p.Activo = True Then
 
                     ' Unlike the query at the top, this one has no weekly-hours filter. Offers
                     ' with zero hours find no row in dtGetCargasDis and are saved with 0.
@@ -314,7 +312,7 @@ Partial Public Class ProfessorServiceNovoLayout
         ' Juntar as CargasHorarias num dicionário para consulta mais eficiente
         Dim registoCH As New Dictionary(Of String, ProfessorCargaHorarium)
         For Each reg As ProfessorCargaHorarium In colecaoProfCargaExistente
-            registoCH(reg.Fk_Professor & reg.Fk_Disciplina & reg.Fk_Turma & reg.Fk_OfertaTurno) = reg
+            registoCH(reg.Fk_Professor & "|" & reg.Fk_Disciplina & "|" & reg.Fk_Turma & "|" & reg.Fk_OfertaTurno) = reg
         Next
 
 
@@ -350,7 +348,7 @@ Partial Public Class ProfessorServiceNovoLayout
             Dim pk_disciplina As Integer = dr("Pk_Disciplina")
             Dim pk_OfertaTurno As Integer = dr("Pk_OfertaTurno")
 
-            Dim chave As String = pkProfessor & pk_disciplina & pk_turma & pk_OfertaTurno
+            Dim chave As String = pkProfessor & "|" & pk_disciplina & "|" & pk_turma & "|" & pk_OfertaTurno
 
             ' With no stored record, the DTO carries key 0 and 0 hours.
             If registoCH.ContainsKey(chave) Then
