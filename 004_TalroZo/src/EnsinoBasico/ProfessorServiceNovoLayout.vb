@@ -291,9 +291,9 @@ Namespace EnsinoBasico
                 list.Add(CInt(dr("IDDisciplina")) & "#" & CInt(dr("IDOfertaTurno")) & "#" & pkTurma & "#" & CInt(dr("Fk_GrupoOpcaoDisciplinar")))
                 Dim key = CInt(dr("IDDisciplina")) & "#" & 0 & "#" & pkTurma & "#" & CInt(dr("Fk_GrupoOpcaoDisciplinar"))
                 ' The turno-0 key stands for the discipline as a whole in this turma. It is added
-                ' when the professor holds all its turnos, or when that key is already in the
+                ' once, when the professor holds all its turnos and that key is not yet in the
                 ' list.
-                If Not list.Contains(key) AndAlso Not VerificaSeProfTemTodosTurnos(pkProfessor, pkTurma, CInt(dr("IDDisciplina"))) Then
+                If list.Contains(key) OrElse Not VerificaSeProfTemTodosTurnos(pkProfessor, pkTurma, CInt(dr("IDDisciplina"))) Then
                 Else
                     list.Add(key)
                 End If

@@ -263,9 +263,9 @@ Namespace InovarProfij
 
                 Dim idModuloTodosTurnos = CInt(r("IDModulo")) & "#" & 0 & "#" & pkTurma & "#" & 0
 
-                ' The "all shifts" key module#0#class#0 is skipped only when it is not yet listed
-                ' and the teacher lacks some shift of the module.
-                If listaIDsDisciplinasUtilizadas.Contains(idModuloTodosTurnos) = False AndAlso turmaService.VerificaSeProfTemTodosTurnosModulos(pkProfessor, pkTurma, CInt(r("IDModulo"))) = False Then
+                ' The "all shifts" key module#0#class#0 is added once, when it is not yet listed
+                ' and the teacher holds every shift of the module.
+                If listaIDsDisciplinasUtilizadas.Contains(idModuloTodosTurnos) OrElse turmaService.VerificaSeProfTemTodosTurnosModulos(pkProfessor, pkTurma, CInt(r("IDModulo"))) = False Then
                     Continue For
                 End If
                 listaIDsDisciplinasUtilizadas.Add(idModuloTodosTurnos)
