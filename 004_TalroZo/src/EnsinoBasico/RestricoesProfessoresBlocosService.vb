@@ -224,7 +224,7 @@ Namespace EnsinoBasico
             Dim dicID_Contr As Dictionary(Of Integer, Integer) = GetDicIDProfessorContribuinteProfissional()
 
             'Dico de professores com turma
-            Dim strSql As String = DB.Select(OfertaProfessor.Columns.Fk_Professor, ProfessorAplicacao.Columns.Pk_ProfessorAplicacao).From(OfertaProfessor.Schema).InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, OfertaProfessor.Fk_OfertaTurnoColumn).InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn).InnerJoin(Turma.Pk_TurmaColumn, OfertaCurricular.Fk_TurmaColumn).LeftOuterJoin(ProfessorAplicacao.Fk_ProfessorColumn, OfertaProfessor.Fk_ProfessorColumn).BuildSqlStatement & " Where " & Turma.Columns.AnoLectivo & " = @anoLetivo And " & OfertaProfessor.Columns.Activo & " <> 0 "
+            Dim strSql As String = DB.Select(OfertaProfessor.Columns.Fk_Professor, ProfessorAplicacao.Columns.Pk_ProfessorAplicacao, ProfessorAplicacao.Columns.CodigoAplicacao).From(OfertaProfessor.Schema).InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, OfertaProfessor.Fk_OfertaTurnoColumn).InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn).InnerJoin(Turma.Pk_TurmaColumn, OfertaCurricular.Fk_TurmaColumn).LeftOuterJoin(ProfessorAplicacao.Fk_ProfessorColumn, OfertaProfessor.Fk_ProfessorColumn).BuildSqlStatement & " Where " & Turma.Columns.AnoLectivo & " = @anoLetivo And " & OfertaProfessor.Columns.Activo & " <> 0 "
 
             ' The left join keeps teachers without an application row. Their application id is
             ' read with default 0, which SaveRetricao treats as a request to create one.
@@ -267,10 +267,14 @@ Namespace EnsinoBasico
                         Continue For
                     Else
 
-                        Dim ProfessorDto1 As New DTOProfessoresBasicoEProfissional(strNIF, drProfessorRegular.Try(OfertaProfessor.Columns.Fk_Professor, 0), True, dicIDContribuinteNameRegular(strNIF), drProfessorRegular.Try(ProfessorAplicacao.Columns.Pk_ProfessorAplicacao, 0))
+                        Dim intAplicacaoRegular As Integer = If(drProfessorRegular.Try(ProfessorAplicacao.Columns.CodigoAplicacao, 0) = 2, 0, drProfessorRegular.Try(ProfessorAplicacao.Columns.Pk_ProfessorAplicacao, 0))
+                        If intAplicacaoRegular = 0 AndAlso dicRegular.ContainsKey(strNIF) Then
+                            Continue For
+                        End If
+                        Dim ProfessorDto1 As New DTOProfessoresBasicoEProfissional(strNIF, drProfessorRegular.Try(OfertaProfessor.Columns.Fk_Professor, 0), True, dicIDContribuinteNameRegular(strNIF), intAplicacaoRegular)
                         ' The query returns one row per active offering and per matching
-                        ' application row from the left join. The last row for the teacher sets
-                        ' the stored application id.
+                        ' application row from the left join. Only a code-1 application id is
+                        ' stored for the regular entry.
                         dicRegular(strNIF) = ProfessorDto1
                         hs_Regular.Add(strNIF)
 
@@ -421,9 +425,10 @@ Namespace EnsinoBasico
 
             For Each kvp In dicProfor
 
-                ' For a tax number present in both maps, the vocational name replaces the regular
-                ' one.
-                dicNIFName(kvp.Key) = kvp.Value
+                ' For a tax number present in both maps, the regular name is kept.
+                If Not dicNIFName.ContainsKey(kvp.Key) Then
+                    dicNIFName(kvp.Key) = kvp.Value
+                End If
 
             Next
 
