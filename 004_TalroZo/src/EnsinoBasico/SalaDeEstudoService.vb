@@ -393,6 +393,9 @@ Namespace EnsinoBasico
             Dim dicProfessores = GetProfessoresDisciplinasSalaDeEstudo(New List(Of Integer) From {idDisciplinaSalaDeEstudo})
             Dim lProfessoresDisciplinaSalaDeEstudo = If(dicProfessores.ContainsKey(idDisciplinaSalaDeEstudo), dicProfessores(idDisciplinaSalaDeEstudo), New List(Of DTOProfessorDisciplinaSalaDeEstudo))
             For Each professorDisciplinaSalaDeEstudo In lProfessoresDisciplinaSalaDeEstudo
+                For Each idAlunoProfessorDisciplinaSalaDeEstudo In GetIDsALunosProfessorSalaDeEstudo(professorDisciplinaSalaDeEstudo.PK_ProfessorDisciplinaSalaDeEstudo)
+                    DeleteAlunosProfessorDisciplinaSalaDeEstudos(idAlunoProfessorDisciplinaSalaDeEstudo)
+                Next
                 DeleteProfessorDisciplinaSalaDeEstudos(professorDisciplinaSalaDeEstudo.PK_ProfessorDisciplinaSalaDeEstudo)
             Next
             DeleteDisciplinaSalaDeEstudos(idDisciplinaSalaDeEstudo)
