@@ -44,6 +44,7 @@ Public Class SumariosAnexosService
     Dim idFile As Integer
     ' The file is stored first so its id can be written into the row. Documento is cleared so the
     ' bytes live only in the file store.
+    Dim idFileAnterior As Integer = GetIdFicheiro(IDDocumentoSumario)
     idFile = FileManagerService.SaveFile(NomeFicheiro, Documento)
 
     Dim dsumDC As New DocumentosSumario(IDDocumentoSumario)
@@ -55,6 +56,9 @@ Public Class SumariosAnexosService
       .Fk_Ficheiro = idFile
       .Documento = Nothing
       .Save()
+      If idFileAnterior > 0 AndAlso idFileAnterior <> idFile Then
+        FileManagerService.DeleteFile(idFileAnterior)
+      End If
       Return .Pk_DocumentoSumario
     End With
   End Function
