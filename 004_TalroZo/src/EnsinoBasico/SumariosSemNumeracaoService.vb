@@ -280,7 +280,10 @@ Public Class SumariosSemNumeracaoService
         X(MilaLia.Core.Shared.BdItem.Novo, "update " + GalmelioDal.DALENSINOBASICO.Tables.SumarioApoioIndividual + " set " + GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.SemNumeracao + " = 0, " & GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.NumeracaoCanceladaPelaGestao + " = 0 where " + GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Pk_SumarioApoioIndividual + " in (" + lIdSumarios.ToCsv + ")", EmptyParam)
         X(MilaLia.Core.Shared.BdItem.Novo, "delete from P_SumarioApoioIndividualMotivoNaoNumerado where " + GalmelioDal.DALENSINOBASICO.SumarioApoioIndividualMotivoNaoNumerado.Columns.Fk_Sumario + " in (" + lIdSumarios.ToCsv + ")", EmptyParam)
 
-        serviceApoio.GravaNumeracaoSumariosApoioindividual(sumario.Fk_Professor, sumario.Fk_Disciplina, sumario.Grupo, dataInicioNum, dataTermoNum)
+        Dim dtDisc = Q(MilaLia.Core.Shared.BdItem.Novo, "select distinct " + GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Fk_Professor + ", " + GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Fk_Disciplina + ", " + GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Grupo + " from " + GalmelioDal.DALENSINOBASICO.Tables.SumarioApoioIndividual + " where " + GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Pk_SumarioApoioIndividual + " in (" + lIdSumarios.ToCsv + ")", EmptyParam)
+        For Each dr As DataRow In dtDisc.Rows
+            serviceApoio.GravaNumeracaoSumariosApoioindividual(dr.Try(GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Fk_Professor, 0), dr.Try(GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Fk_Disciplina, 0), dr.Try(GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Grupo), dataInicioNum, dataTermoNum)
+        Next
 
         logDesmarcacoes(Now) = "Em " & Now.ToShortDateString() & ", " & user & " renumerou " & lIdSumarios.Count & " sumário(s) sem numeração para o dia " & sumario.DataSumario.To_ddmmyyyy_ZeroPadded
         NewModelPersistence.SerializeModel(logDesmarcacoes, DesmarcacaoKey(anoLetivo))
