@@ -73,7 +73,8 @@ Partial Public Class SumariosService
                                                                     "ISNULL(" & ProfessorPresenteSumario.Fk_ProfessorColumn.QualifiedName & ", 0) ProfessorId",
                                                                     "ISNULL(" & OfertaTurno.NumeroColumn.QualifiedName & ", 0) Turno",
                                                                     "ISNULL(" & MatrizCurricular.Fk_GrupoOpcaoDisciplinarColumn.QualifiedName & ", 0) GrupoOpcaoId",
-                                                                    "ISNULL(" & CorrespondenciaTipoDisciplinasSecundario.Fk_TipoDisciplinaColumn.QualifiedName & ", 0) TipoDisciplinaId").
+                                                                    "ISNULL(" & CorrespondenciaTipoDisciplinasSecundario.Fk_TipoDisciplinaColumn.QualifiedName & ", 0) TipoDisciplinaId",
+                                                                    "ISNULL(" & ProfessorSumario.Pk_ProfessorSumarioColumn.QualifiedName & ", 0) ProfessorSumarioId").
                                                                     From(ProfessorSumario.Schema).
                                                                     InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, ProfessorSumario.Fk_OfertaTurnoColumn).
                                                                     InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn).
@@ -199,6 +200,8 @@ Partial Public Class SumariosService
                     evento.Estado = GLOBAL_.SumariosService.EstadoEventoEmFalta.NaoElaborado
                     professorFaltou = True
                 End If
+
+                If rowSumarios.Length > 0 Then evento.ProfessorSumarioId = CInt(rowSumarios(0).Item("ProfessorSumarioId"))
 
                 ' A summary exists, but no row has this teacher as present. In that case the
                 ' lesson is reported as not signed.
