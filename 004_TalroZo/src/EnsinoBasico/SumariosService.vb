@@ -291,7 +291,7 @@ Namespace EnsinoBasico
             ' The weekday list passed to SQLIsBetween decides which days inside the range are
             ' returned. Records with no class (Fk_Turma 0 or below) are excluded.
             Using dt As DataTable = SQL.Q(BdItem.Inovar, DB.Select().From(ProfessorSumario.Schema).BuildSqlStatement &
-                                          " WHERE " & u.SQLIsBetween(ProfessorSumario.Columns.DataSumario, "dataInicio", "dataTermo", DayOfWeek.Monday, DayOfWeek.Tuesday, DayOfWeek.Wednesday, DayOfWeek.Thursday, DayOfWeek.Friday) & " AND " &
+                                          " WHERE " & u.SQLIsBetween(ProfessorSumario.Columns.DataSumario, "dataInicio", "dataTermo", DayOfWeek.Saturday, DayOfWeek.Sunday) & " AND " &
                                     ProfessorSumario.Columns.Fk_Turma & " > 0",
                                           Parameter("dataInicio", dataInicio.Date),
                                           Parameter("dataTermo", dataTermo.Date)
