@@ -140,7 +140,7 @@ Partial Public Class TurmaService
         ' below reduce each column to its own set.
         Using dt As DataTable = InovarDal.DALENSINOBASICO.DB.Select("DISTINCT " + OfertaTurno.Columns.Pk_OfertaTurno + " PK_OfertaTurno",
                                         LinhaMatricula.Columns.Pk_LinhaMatricula + " PK_LinhaMatricula",
-                                        LinhaMatricula.Columns.Fk_Matricula + " FK_Matricula",
+                                        Matricula.Columns.Pk_Matricula + " FK_Matricula",
                                         Matricula.Columns.Fk_EncarregadoEducacao + " FK_EncEdc") _
                                  .From(Turma.Schema) _
                                  .LeftOuterJoin(Matricula.Fk_TurmaColumn, Turma.Pk_TurmaColumn) _
