@@ -463,7 +463,7 @@ Namespace EnsinoBasico
                 item.Disciplina &= " ({0})".FormatWith(gop.Abreviatura)
             Next
 
-            Dim final = From x In retorno Order By x.Ordem Order By x.NumeroModulo
+            Dim final = From x In retorno Order By x.Ordem, x.NumeroModulo
 
             Return final
         End Function
