@@ -206,13 +206,13 @@ Partial Public Class TurmaService
             dto.E_Delegado = r.Try(Matricula.Columns.DelegadoTurma, False)
             dto.E_SubDelegado = r.Try(Matricula.Columns.SubdelegadoTurma, False)
             dto.E_RepresentantePais = r.Try(Matricula.Columns.RepresentanteDosPais, False)
-            ' Every selected student and guardian must have a row in the identity tables.
-            ' Dictionary.Item throws KeyNotFoundException for a missing id, including the 0 that
-            ' Try returns for an empty guardian.
+            ' Every selected student must have a row in the identity table; Dictionary.Item
+            ' throws KeyNotFoundException for a missing student id. A guardian that is empty or
+            ' has no identity row gives an empty name and email.
             dto.NomeAluno = dictDadosAlunos.Item(dto.idAluno).Item1
             dto.EMailAluno = dictDadosAlunos.Item(dto.idAluno).Item2
-            dto.NomeEE = dictDadosEE.Item(dto.idEncarregadoEducacao).Item1
-            dto.EMailEE = dictDadosEE.Item(dto.idEncarregadoEducacao).Item2
+            dto.NomeEE = dictDadosEE.Try(dto.idEncarregadoEducacao, Tuple.Create("", "")).Item1
+            dto.EMailEE = dictDadosEE.Try(dto.idEncarregadoEducacao, Tuple.Create("", "")).Item2
             resultado.Add(dto)
         Next
 
