@@ -254,7 +254,7 @@ Namespace EnsinoBasico
                                                                pkMatriz,
                                                                DataRows.Try(row, "PK_DistribuicaoCurricular", 0),
                                                                grupoOpcao,
-                                                               nomeDisc,
+                                                               nomeDisciplina,
                                                                DataRows.Try(row, "NomeReduzido"),
                                                                DataRows.Try(row, "Ordem", 0),
                                                                "", 1, 1, cargaHoraria, False, "",
