@@ -176,6 +176,7 @@ Namespace EnsinoBasico
             ' These are the offer ids used to fetch all teachers in a single query instead of one
             ' query per subject.
             Dim lstOfCurrs As List(Of Integer) = dt.Distinct("Pk_OfertaCurricular")
+            If lstOfCurrs.Count = 0 Then Return lst
 
             ' Returns one row per teacher per offer, counting only rows where Activo is not 0.
             ' Numero is the highest shift number that teacher has within the offer.
