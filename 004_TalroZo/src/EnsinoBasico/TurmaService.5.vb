@@ -54,6 +54,12 @@ Partial Public Class TurmaService
                                         .And(Matricula.Columns.Fk_SituacaoDaMatricula).IsEqualTo(1) _
                                         .ExecuteAsCollection(Of MatriculaCollection)()
 
+        If oMatriculasCursoAntigo.Count = 0 Then
+            oTurmaVelha.MigrouTurmaParaNovoAno = True
+            oTurmaVelha.Save(UtilService.BuildBySubSonic(user, ip, 50))
+            Exit Sub
+        End If
+
         Dim oMatriculasCursoNovo = InovarDal.DALENSINOBASICO.DB.Select() _
                                         .From(Matricula.Schema) _
                                         .InnerJoin(Turma.Pk_TurmaColumn, Matricula.Fk_TurmaColumn) _
