@@ -165,9 +165,9 @@ Partial Public Class TurmaServiceNovoLayout
     ''' <param name="pkordem"></param>
     ''' <remarks></remarks>
     Public Sub ApagaOrdemTrabalhoCalendario(ByVal pkordem As Integer, idNivel As Integer)
-        ' The table is chosen only by idNivel, without the TemProfissional check used when
+        ' The table is chosen by idNivel and the same TemProfissional check used when
         ' listing. A professional key passed with another level deletes from the regular table.
-        If idNivel = 46 Then
+        If idNivel = 46 AndAlso SubSistema.TemProfissional(False) Then
             CalendarioReunioesOrdemTrabalhoProfissional.Delete(pkordem)
         Else
             CalendarioReunioesOrdemTrabalho.Delete(pkordem)
