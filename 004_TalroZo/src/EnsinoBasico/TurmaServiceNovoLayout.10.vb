@@ -114,11 +114,11 @@ Partial Public Class TurmaServiceNovoLayout
         Dim log As New LogService(user, ip)
         ' Enrolment keys are split into lists of at most 2000 for the IN clause. For example, 4500
         ' keys give 2000, 2000 and 500.
-        For Each lstData In uService.GetSplittedList(alunos.Select(Function(x) x.FK_Matricula), 2000)
+        For Each lstData In uService.GetSplittedList(alunos.Select(Function(x) x.FK_Matricula).Distinct(), 2000)
             ' This loads the lines of this chunk's enrolments that have TransitaAno set. It is
             ' used only to fill TransitaAno on lines created below.
             Dim lstLinhas = DB.Select.From(LinhaMatricula.Schema).Where(LinhaMatricula.Columns.Fk_Matricula).In(lstData).And(LinhaMatricula.Columns.TransitaAno).IsNotEqualTo(0).ExecuteAsCollection(Of LinhaMatriculaCollection)
-            For Each al In alunos
+            For Each al In alunos.Where(Function(x) lstData.Contains(x.FK_Matricula))
                 Dim dbo As New LinhaMatricula(al.PK_LinhaMatricula)
                 ' The log state is captured before any field is changed below.
                 log.SetLog(Of LinhaMatricula)("51C9B061-5B5C-44D1-B4D3-2C3E374758E7", dbo)
