@@ -116,7 +116,7 @@ Partial Public Class TurmaServiceNovoLayout
         ' here.
         For Each t In lTurmas
             'Le os temposAnoLectivo
-            For Each tt In lTemposAnoLectivo
+            For Each tt In lTemposAnoLectivo.GroupBy(Function(x) x.Tempo).Select(Function(g) g.OrderBy(Function(x) x.Pk_AnoLectivoTempoLectivo).First)
                 Dim ttFound As Integer = 0
                 Dim lstt = lTemposTurma.Where(Function(x) x.Fk_Turma = t.Pk_Turma AndAlso x.Tempo = tt.Tempo)
 
