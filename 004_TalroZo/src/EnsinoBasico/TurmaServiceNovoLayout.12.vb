@@ -121,6 +121,11 @@ Namespace EnsinoBasico
                 turmasID.Add(fk_Turma)
                 turmasID.RemoveAll(Function(x) x = 0)
                 turmasID.ForEach((Sub(t)
+                                      Dim actaTurma As New EquipaPedagogicaActasTurma
+                                      actaTurma.Fk_EquipaPedagogicaActas = NovoAcativo.Pk_EquipaPedagogicaActas
+                                      actaTurma.Fk_Turma = t
+                                      actaTurma.Save(bd)
+                                      If t <> fk_Turma Then Return
                                       Dim Cbas = InovarDal.DALENSINOBASICO.DB.Select().From(CalendarioReunioesOrdemTrabalho.Schema).
                                           Where(CalendarioReunioesOrdemTrabalho.Columns.Fk_CalendarioMomento).IsEqualTo(pkMomento).
                                           And(CalendarioReunioesOrdemTrabalho.Columns.AnoLectivo).IsEqualTo(anolectivo).
