@@ -24,6 +24,9 @@ Partial Public Class TurmaServiceNovoLayout
             ExecuteDataSet().Tables(0)
 
         Dim listaPkAlunos As List(Of Integer) = dtAlunos.Distinct("Fk_Aluno")
+        If listaPkAlunos.Count = 0 Then
+            Return res
+        End If
         Dim dictAlunos As Dictionary(Of Integer, DALIDENT.IdentAluno) = UtilService.DaIdentAlunos(listaPkAlunos)
 
         Dim service As New CurriculosService
@@ -74,10 +77,12 @@ Partial Public Class TurmaServiceNovoLayout
                 nomeReduzidoMonitor = DataRows.Try(listaRegs(0), "NomeReduzido")
                 nomeMonitor = DataRows.Try(listaRegs(0), "Nome")
                 pkProfOrientador = DataRows.Try(listaRegs(0), "Fk_ProfessorOrientador", 0)
-                ' Every placement row must carry a professor that DaIdentProfs resolves. An absent
-                ' key, including 0 from an empty column, throws here.
-                nomeReduzidoProfOrientador = dictProfOrientadores(pkProfOrientador).NomeReduzido
-                nomeProfOrientador = dictProfOrientadores(pkProfOrientador).Nome
+                ' A professor that DaIdentProfs does not resolve, including 0 from an empty
+                ' column, leaves the names empty.
+                If dictProfOrientadores.ContainsKey(pkProfOrientador) Then
+                    nomeReduzidoProfOrientador = dictProfOrientadores(pkProfOrientador).NomeReduzido
+                    nomeProfOrientador = dictProfOrientadores(pkProfOrientador).Nome
+                End If
             End If
 
             ' Every student returned by the first query must be present in dictAlunos, or the
