@@ -228,10 +228,10 @@ Namespace EnsinoBasico
 
                 If matematicaNegativa OrElse portuguesNegativa Then
                     Dim notasFiltradas As IEnumerable(Of DTOAvaliacaoAlunoBasico) = notas _
-                        .Where(Function(x) Not x.FK_Disciplina.IsIn(4, 5, 168))
+                        .Where(Function(x) Not x.FK_Disciplina.IsIn(4, 5, 168, 379))
 
                     ' With only one of Portuguese or Mathematics negative, subjects other than 4,
-                    ' 5 and 168 may have at most one negative. For example, Mathematics plus one
+                    ' 5, 168 and 379 may have at most one negative. For example, Mathematics plus one
                     ' other negative transits, but Mathematics plus two others does not.
                     Return notasFiltradas.Where(Function(x) Not x.Nota_Final_Positiva).Count() <= 1
                 End If
