@@ -24,7 +24,7 @@ Class AuxilioMatricularAlunosAsDisciplinasService
                 Dim linhasLM() As DataRow = dtLMExistentes.Select(
                                         "PK_Matricula = " & idAluno &
                                         " AND FK_Disciplina = " & r.Try("FK_Disciplina", 0) &
-                                        " AND FK_GrupoOpcaoDisciplinar = " & r.Try("FK_GrupoOpcaoDisciplinar", 0))
+                                        " AND ISNULL(FK_GrupoOpcaoDisciplinar, 0) = " & r.Try("FK_GrupoOpcaoDisciplinar", 0))
 
                 ' When no line exists, pkLM stays 0 and a new line is built. Otherwise the first
                 ' match is loaded and overwritten.
