@@ -21,7 +21,8 @@ Namespace EnsinoBasico.Utilitarios
                                                                 .From(ProfessorSumario.Schema) _
                                                                 .InnerJoin(Turma.Pk_TurmaColumn, ProfessorSumario.Fk_TurmaColumn).BuildSqlStatement &
                                                               " WHERE " & ProfessorSumario.Columns.DataSumario & " BETWEEN @dataInicio AND @dataTermo" &
-                                                              " AND " & Turma.Columns.Fk_Ano & " IN " & TalroZo.GLOBAL_.UtilService.BuildIN(listaPksVocacionalAno11, ""),
+                                                              " AND " & Turma.Columns.Fk_Ano & " IN " & TalroZo.GLOBAL_.UtilService.BuildIN(listaPksVocacionalAno11, "") &
+                                                              " AND " & ProfessorSumario.Columns.Fk_MatrizModuloVocacional & " IS NOT NULL",
                                                               SQL.Parameter("dataInicio", dataInicio.Date),
                                                               SQL.Parameter("dataTermo", dataTermo.Date))
                 ' Each summary runs its own UPDATE, so every absence matching that summary's slot
@@ -31,7 +32,7 @@ Namespace EnsinoBasico.Utilitarios
                     Dim dataSumario As Date = CType(r.Try(Of Date)(ProfessorSumario.Columns.DataSumario, #1/1/1900#), Date)
                     Dim horaInicioSumario As String = CType(r.Try(ProfessorSumario.Columns.HoraInicio), String)
                     Dim horaTermoSumario As String = CType(r.Try(ProfessorSumario.Columns.HoraTermo), String)
-                    ' A summary with no module yields 0, and that 0 is written to the absences.
+                    ' Summaries with no module are left out by the query above.
                     Dim fkModuloVocacional As Integer = CType(r.Try(ProfessorSumario.Columns.Fk_MatrizModuloVocacional, 0), Integer)
                     ' Only the module id is put into the SQL text. It is an Integer, so it cannot
                     ' carry SQL.
