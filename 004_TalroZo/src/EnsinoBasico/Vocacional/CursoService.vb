@@ -445,10 +445,12 @@ Namespace EnsinoBasico.Vocacional
                 Dim pkSituacaoMatricula = DataRows.Try(row, InovarDal.DALENSINOBASICO.LinhaMatricula.Columns.Fk_SituacaoMatricula, 0)
 
                 If alunosNoModuloAGravarAFrequencia.Contains(pkMatricula) Then
-                    ' The existing row is reloaded by key so that only its situation changes. A
-                    ' row created fresh here would duplicate it.
+                    ' The existing row is reloaded by key so that only its situation and deleted
+                    ' stamp change. A row created fresh here would duplicate it.
                     Dim lmm = New InovarDal.DALENSINOBASICO.LinhaMatriculaModuloVocacional(hashTotalPorModulo(pkMatricula))
                     lmm.Fk_Situacao = pkSituacaoMatricula
+                    lmm.DeletedOnHasValue = False
+                    lmm.DeletedBy = Nothing
                     lmmv.Add(lmm)
                 Else
                     Dim lmm As New InovarDal.DALENSINOBASICO.LinhaMatriculaModuloVocacional()
