@@ -52,8 +52,10 @@ Namespace EnsinoBasico.Vocacional
         End Class
 
         Private Shared Componentes As List(Of Componente)
+        Private Shared ReadOnly ComponentesLock As New Object()
 
         Private Shared Sub Init(anoLectivo As Integer)
+            SyncLock ComponentesLock
             ' The list is filled only once and then shared by every caller. Later calls return
             ' here without rebuilding it.
             If Componentes IsNot Nothing AndAlso Componentes.Count > 0 Then Exit Sub
@@ -90,6 +92,7 @@ Namespace EnsinoBasico.Vocacional
             Componentes.Add(New Componente() With {.Id = 106, .Description = "Formação Complementar", .Acores = True, .Basico = False, .Secundario = True})
             Componentes.Add(New Componente() With {.Id = 107, .Description = "Formação Vocacional", .Acores = True, .Basico = False, .Secundario = True})
             Componentes.Add(New Componente() With {.Id = 108, .Description = DESCRICAO_COMPONENTE_PRATICA_SECUNDARIO_UFCD, .Acores = True, .Basico = False, .Secundario = True})
+            End SyncLock
 
         End Sub
 
