@@ -106,7 +106,7 @@ Namespace EnsinoBasico.Vocacional
             ' the outer measure for one absence type. The doubled braces survive the first
             ' FormatWith, so {0} is later filled with the type id: 1 gives FI, 4 gives FJ. A slot
             ' saved twice for the same type counts once.
-            Dim filtroNumFaltasRecuperadas = "SELECT COUNT(DISTINCT(MO.{0} + MO.{1})) FROM {2} MO WHERE MO.{3} = {4} AND MO.{5} = {{0}}".FormatWith(EstatutoAlunoMomentoRecuperadoVocacional.Columns.Data, EstatutoAlunoMomentoRecuperadoVocacional.Columns.HoraInicio, Tables.EstatutoAlunoMomentoRecuperadoVocacional, EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_EstatutoAlunoMedidasVocacional, EstatutoAlunoMedidasVocacional.Pk_EstatutoAlunoMedidasVocacionalColumn.QualifiedName, EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_TipoFalta)
+            Dim filtroNumFaltasRecuperadas = "SELECT COUNT(DISTINCT(MO.{0} + MO.{1})) FROM {2} MO WHERE MO.{3} = {4} AND MO.{5} = {{0}} AND MO.{6} IS NULL".FormatWith(EstatutoAlunoMomentoRecuperadoVocacional.Columns.Data, EstatutoAlunoMomentoRecuperadoVocacional.Columns.HoraInicio, Tables.EstatutoAlunoMomentoRecuperadoVocacional, EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_EstatutoAlunoMedidasVocacional, EstatutoAlunoMedidasVocacional.Pk_EstatutoAlunoMedidasVocacionalColumn.QualifiedName, EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_TipoFalta, EstatutoAlunoMomentoRecuperadoVocacional.Columns.DeletedOn)
             ' The joins to the module tables can yield one row per module line. The GROUP BY folds
             ' them back to one row per measure, so any column added to the SELECT must also be
             ' added to the GROUP BY. Measures with DeletedOn set are excluded.
@@ -348,7 +348,7 @@ Namespace EnsinoBasico.Vocacional
             If eVocacional OrElse (eCEF) Then
                 FiltroFaltas = {1, 4}.ToList
                 Dim mats = BLLMatricula.ListarMatriculasDoAlunoAteMatricula(pkAluno, idCurso, pkMatricula)
-                idsMatriculas = CType(mats.OrderBy(Function(x) x.DataMatricula).Distinct(Function(x) x.fkMatricula), List(Of Integer))
+                idsMatriculas = mats.OrderBy(Function(x) x.DataMatricula).Distinct(Function(x) x.fkMatricula).ToList()
 
                 ' When a specific enrolment is given, the class setting CalcularFaltasCEFPorCurso
                 ' decides whether earlier enrolments count. If it is off, only pkMatricula is
@@ -473,7 +473,7 @@ Namespace EnsinoBasico.Vocacional
             Dim restmp As Tuple(Of Integer, Integer)
             ' One row per enrolment, module and absence type, with TotalFaltas as the moment count
             ' and TotalMinutos as the summed DATEDIFF in minutes between start and end.
-            Dim tbl = DB.Select(New Aggregate(EstatutoAlunoMedidasVocacional.Columns.Fk_Matricula, EstatutoAlunoMedidasVocacional.Columns.Fk_Matricula, AggregateFunction.GroupBy), New Aggregate(EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_MatrizModuloVocacional, EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_MatrizModuloVocacional, AggregateFunction.GroupBy), New Aggregate(EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_TipoFalta, EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_TipoFalta, AggregateFunction.GroupBy), New Aggregate(EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_TipoFalta, "TotalFaltas", AggregateFunction.Count), New Aggregate("DATEDIFF(MI," & EstatutoAlunoMomentoRecuperadoVocacional.Columns.HoraInicio & ", " & EstatutoAlunoMomentoRecuperadoVocacional.Columns.HoraTermo & ")", "TotalMinutos", AggregateFunction.Sum)).From(EstatutoAlunoMedidasVocacional.Schema).InnerJoin(EstatutoAlunoMomentoRecuperadoVocacional.Fk_EstatutoAlunoMedidasVocacionalColumn, EstatutoAlunoMedidasVocacional.Pk_EstatutoAlunoMedidasVocacionalColumn).Where(EstatutoAlunoMedidasVocacional.Columns.Fk_Matricula).[In](pkMatriculas)
+            Dim tbl = DB.Select(New Aggregate(EstatutoAlunoMedidasVocacional.Columns.Fk_Matricula, EstatutoAlunoMedidasVocacional.Columns.Fk_Matricula, AggregateFunction.GroupBy), New Aggregate(EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_MatrizModuloVocacional, EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_MatrizModuloVocacional, AggregateFunction.GroupBy), New Aggregate(EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_TipoFalta, EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_TipoFalta, AggregateFunction.GroupBy), New Aggregate(EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_TipoFalta, "TotalFaltas", AggregateFunction.Count), New Aggregate("DATEDIFF(MI," & EstatutoAlunoMomentoRecuperadoVocacional.Columns.HoraInicio & ", " & EstatutoAlunoMomentoRecuperadoVocacional.Columns.HoraTermo & ")", "TotalMinutos", AggregateFunction.Sum)).From(EstatutoAlunoMedidasVocacional.Schema).InnerJoin(EstatutoAlunoMomentoRecuperadoVocacional.Fk_EstatutoAlunoMedidasVocacionalColumn, EstatutoAlunoMedidasVocacional.Pk_EstatutoAlunoMedidasVocacionalColumn).Where(EstatutoAlunoMedidasVocacional.Columns.Fk_Matricula).[In](pkMatriculas).And(EstatutoAlunoMedidasVocacional.DeletedOnColumn).IsNull.And(EstatutoAlunoMomentoRecuperadoVocacional.DeletedOnColumn).IsNull
             If pkMatrizCurricular > 0 Then
                 tbl.And(EstatutoAlunoMedidasVocacional.Columns.Fk_MatrizCurricular).IsEqualTo(pkMatrizCurricular)
             End If
@@ -602,7 +602,8 @@ Namespace EnsinoBasico.Vocacional
                                     "SUM(DATEDIFF(MI, P." & EstatutoAlunoMomentoRecuperadoVocacional.Columns.HoraInicio & ", P." & EstatutoAlunoMomentoRecuperadoVocacional.Columns.HoraTermo & ")) AS TotalMinutos " &
                                     "FROM " & Tables.EstatutoAlunoMedidasVocacional & " EA " &
                                     "INNER JOIN " & Tables.EstatutoAlunoMomentoRecuperadoVocacional & " P ON P." & EstatutoAlunoMomentoRecuperadoVocacional.Columns.Fk_EstatutoAlunoMedidasVocacional & " = EA." & EstatutoAlunoMedidasVocacional.Columns.Pk_EstatutoAlunoMedidasVocacional & " " &
-                                    "WHERE EA." & EstatutoAlunoMedidasVocacional.Columns.Fk_Matricula & " IN " & UtilService.BuildIN(pkMatriculas, "")
+                                    "WHERE EA." & EstatutoAlunoMedidasVocacional.Columns.DeletedOn & " IS NULL AND P." & EstatutoAlunoMomentoRecuperadoVocacional.Columns.DeletedOn & " IS NULL" &
+                                    " AND EA." & EstatutoAlunoMedidasVocacional.Columns.Fk_Matricula & " IN " & UtilService.BuildIN(pkMatriculas, "")
 
             If pkMatrizCurriculares IsNot Nothing AndAlso pkMatrizCurriculares.Any Then
                 sqlText &= " AND EA." & EstatutoAlunoMedidasVocacional.Columns.Fk_MatrizCurricular & " IN " & UtilService.BuildIN(pkMatrizCurriculares, "")
