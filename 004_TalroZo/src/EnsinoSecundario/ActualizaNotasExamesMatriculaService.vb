@@ -90,6 +90,8 @@ Public Class ActualizaNotasExamesMatriculaService
                         End If
                     End If
 
+                    If ligacao01_04 Is Nothing Then Continue For
+
                     ' The first try matches student, subject and discipline type. The fallback
                     ' drops the type, so a type mismatch still finds the subject.
                     Dim rows = dtDisciplinasAluno.Select(Matricula.Columns.Fk_Aluno & " = " & exe.Fk_Aluno & " AND " & MatrizCurricular.Columns.Fk_Disciplina & " = " & ligacao01_04.Fk_Disciplina & " AND " & CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_TipoDisciplina & " = " & ligacao01_04.Fk_TipoDisciplina)
