@@ -68,6 +68,18 @@ Partial Public Class ExamesSecundarioService
             Next
         End If
 
+        Dim esActuais As ExameSecundarioCollection = New ExameSecundarioCollection().Where(ExameSecundario.Columns.AnoLectivo, anoLectivo)
+
+        If idAluno <> 0 Then esActuais = esActuais.Where(ExameSecundario.Columns.Fk_Aluno, idAluno)
+
+        esActuais = esActuais.Load()
+
+        ' With no exam records there is nothing to recalculate, so the method returns before the
+        ' clear runs, with the usual three entries left empty.
+        If Not esActuais.Any Then
+            Return New List(Of String) From {"", "", ""}
+        End If
+
         ' Only the internal exam grade columns are reset, to an empty string. The external grades
         ' and all points columns keep their previous values, and the phase 3 conditions read those
         ' points columns.
@@ -106,19 +118,6 @@ Partial Public Class ExamesSecundarioService
         Dim dt As DataTable = SQL.Q(InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sqlMatriculas, SQL.Parameter("anoLectivo", anoLectivo), SQL.Parameter("idAluno", idAluno))
 
         dt.UnNullify()
-
-        Dim esActuais As ExameSecundarioCollection = New ExameSecundarioCollection().Where(ExameSecundario.Columns.AnoLectivo, anoLectivo)
-
-        If idAluno <> 0 Then esActuais = esActuais.Where(ExameSecundario.Columns.Fk_Aluno, idAluno)
-
-        esActuais = esActuais.Load()
-
-        ' The clear has already run at this point, so an empty exam set leaves the grades cleared
-        ' with no recalculation. The method then returns an empty list instead of the usual three
-        ' entries.
-        If Not esActuais.Any Then
-            Return New List(Of String)
-        End If
 
         Dim lDisciplinasENE As List(Of DisciplinaENE) = (New DisciplinaENECollection).Load().GetList()
         Dim lLigacaoExame As List(Of LigacaoExameDisciplinaENE) = (New LigacaoExameDisciplinaENECollection).Load().GetList()
@@ -205,7 +204,7 @@ Partial Public Class ExamesSecundarioService
                     ' A matched line may have no grade rows yet, because the query used LEFT JOINs
                     ' and mapped the missing keys to 0. The missing LinhaMatriculaNota and
                     ' LinhaMatriculaNotasSecundario rows are created in that order, since each
-                    ' needs its parent's key. The dt table is not refreshed afterwards.
+                    ' needs its parent's key. The matching dt rows then receive the new keys.
                     If pkLmnes = 0 Then
                         If pkLmn = 0 Then
                             Dim newlmn As New LinhaMatriculaNota
@@ -223,6 +222,10 @@ Partial Public Class ExamesSecundarioService
                             newlmns.Save()
                             pkLmnes = newlmns.Pk_LinhaMatriculaNotasSecundario
                         End If
+                        For Each r As DataRow In dt.Select(LinhaMatricula.Columns.Pk_LinhaMatricula & " = " & pkLms)
+                            r(LinhaMatriculaNota.Columns.Pk_LinhaMatriculaNota) = pkLmn
+                            r(LinhaMatriculaNotasSecundario.Columns.Pk_LinhaMatriculaNotasSecundario) = pkLmnes
+                        Next
                     End If
 
                     Dim lmns As New LinhaMatriculaNotasSecundario(pkLmnes)
@@ -323,7 +326,8 @@ Partial Public Class ExamesSecundarioService
 
                                     ' A phase 3 grade goes into the phase 2 columns only when it
                                     ' has more points than those already stored, with a NULL count
-                                    ' treated as 0. Phase 1 and 2 writes are unconditional, so the
+                                    ' treated as 0, or, for internal exams, when the grade is empty.
+                                    ' Phase 1 and 2 writes are unconditional, so the
                                     ' final value depends on the order the exam records are loaded
                                     ' in. Phase 3 never adds a lower-grade warning.
                                     If e.Fase = 3 Then ' 3ª fase
@@ -332,7 +336,7 @@ Partial Public Class ExamesSecundarioService
 
                                             SQL.X(InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, "UPDATE " & Tables.LinhaMatriculaNotasSecundario & " SET " & LinhaMatriculaNotasSecundario.Columns.Nota_CE2_Externo & " = @exameValores, " & LinhaMatriculaNotasSecundario.Columns.Nota_CE2_PontosExterno & " = @lFinal WHERE " & LinhaMatriculaNotasSecundario.Columns.Pk_LinhaMatriculaNotasSecundario & " = @idLinhaMatriculaNotaSecundario AND ISNULL(" & LinhaMatriculaNotasSecundario.Columns.Nota_CE2_PontosExterno & ", 0) < @lFinalValor", SQL.Parameter("exameValores", uService.CDouble(exameValores)), SQL.Parameter("lFinal", e.Final), SQL.Parameter("idLinhaMatriculaNotaSecundario", pkLmnes), SQL.Parameter("lFinalValor", uService.CDouble(e.Final)))
                                         Else
-                                            SQL.X(InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, "UPDATE " & Tables.LinhaMatriculaNotasSecundario & " SET " & LinhaMatriculaNotasSecundario.Columns.Nota_Ce_2 & " = @exameValores, " & LinhaMatriculaNotasSecundario.Columns.Nota_CE2_Pontos & " = @lFinal WHERE " & LinhaMatriculaNotasSecundario.Columns.Pk_LinhaMatriculaNotasSecundario & " = @idLinhaMatriculaNotaSecundario AND ISNULL(" & LinhaMatriculaNotasSecundario.Columns.Nota_CE2_Pontos & ", 0) < @lFinalValor", SQL.Parameter("exameValores", uService.CDouble(exameValores)), SQL.Parameter("lFinal", e.Final), SQL.Parameter("idLinhaMatriculaNotaSecundario", pkLmnes), SQL.Parameter("lFinalValor", uService.CDouble(e.Final)))
+                                            SQL.X(InovarDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, "UPDATE " & Tables.LinhaMatriculaNotasSecundario & " SET " & LinhaMatriculaNotasSecundario.Columns.Nota_Ce_2 & " = @exameValores, " & LinhaMatriculaNotasSecundario.Columns.Nota_CE2_Pontos & " = @lFinal WHERE " & LinhaMatriculaNotasSecundario.Columns.Pk_LinhaMatriculaNotasSecundario & " = @idLinhaMatriculaNotaSecundario AND (ISNULL(" & LinhaMatriculaNotasSecundario.Columns.Nota_CE2_Pontos & ", 0) < @lFinalValor OR ISNULL(" & LinhaMatriculaNotasSecundario.Columns.Nota_Ce_2 & ", '') = '')", SQL.Parameter("exameValores", uService.CDouble(exameValores)), SQL.Parameter("lFinal", e.Final), SQL.Parameter("idLinhaMatriculaNotaSecundario", pkLmnes), SQL.Parameter("lFinalValor", uService.CDouble(e.Final)))
                                         End If
                                     End If
                                 End If
