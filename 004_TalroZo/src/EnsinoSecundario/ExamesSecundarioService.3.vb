@@ -41,8 +41,8 @@ Namespace EnsinoSecundario
             Dim ListaHabilitacoes = DALIDENT.DB.Select.From(DALIDENT.HabilitacoesSecundario.Schema).Where(DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).In(listaPkAlunos).And(DALIDENT.HabilitacoesSecundario.Columns.Activo).IsNotEqualTo(0).ExecuteAsCollection(Of DALIDENT.HabilitacoesSecundarioCollection).GetList
             Dim dictListaHabilitacoes = ListaHabilitacoes.ToDictionaryIgnoreDuplicates(Function(x) x.Fk_Aluno, Function(f) f)
 
-            ' Without any active record both lookup dictionaries stay empty, and any student who
-            ' reaches the grade lookups then fails on the missing key.
+            ' Without any active record both lookup dictionaries stay empty, and students without
+            ' an active record are skipped before the grade lookups.
             If dictListaHabilitacoes.Any Then
                 Dim listaPkHabilitacoes = (From x In dictListaHabilitacoes Select x.Value.Pk_HabilitacoesSecundario).ToList
 
@@ -147,7 +147,10 @@ Namespace EnsinoSecundario
                 Dim maxAno = (From x In dtLinhasMatricula Select x.FK_Ano).Max
 
                 'Localizacao no caderneta dos alunos
-                Dim habilDispensadas = dictListaHabilitacoes(al.PK_Aluno)
+                Dim habilDispensadas = dictListaHabilitacoes.Try(al.PK_Aluno, Nothing)
+                If habilDispensadas Is Nothing Then
+                    Continue For
+                End If
 
                 'POE AS HABILITACOES 9128 A PARTE
                 If dtLinhasMatricula.Any(Function(x) Cursos9128.IsCurso9128(x.codigo_interno)) Then
