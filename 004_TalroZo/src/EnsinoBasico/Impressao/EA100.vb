@@ -71,13 +71,14 @@ Namespace EnsinoBasico.Impressao
                 Dim aFoto = imgs.ImagemX
                 If aFoto IsNot Nothing AndAlso aFoto.Length > 0 Then
                     Using ms As New MemoryStream(aFoto)
-                        Dim fullImg As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                        Using fullImg As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
                         ' Only photos wider than 200 pixels are resized to 200 wide; narrower ones
                         ' go through unchanged. The resize reads from ms, so it must stay inside
                         ' the Using block.
                         If fullImg.Width > 200 Then
                             aFoto = Images.ResizeAs(ms, ImageFormat.Jpeg, 200, 0)
                         End If
+                        End Using
                     End Using
                 End If
 

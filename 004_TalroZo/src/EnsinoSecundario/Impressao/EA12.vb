@@ -78,10 +78,11 @@ Public Class EA12
             If foto IsNot Nothing Then
                 If foto.Length > 0 Then
                     Using ms As New System.IO.MemoryStream(foto)
-                        Dim imagemData As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
-                        If imagemData.Width > 200 Then
-                            foto = ms.ResizeAs(System.Drawing.Imaging.ImageFormat.Jpeg, 200, 0)
-                        End If
+                        Using imagemData As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                            If imagemData.Width > 200 Then
+                                foto = ms.ResizeAs(System.Drawing.Imaging.ImageFormat.Jpeg, 200, 0)
+                            End If
+                        End Using
                     End Using
                 End If
             End If
