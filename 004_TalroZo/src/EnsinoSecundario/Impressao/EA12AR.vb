@@ -87,12 +87,13 @@ Public Class EA12AR
             Dim pic As Byte() = foto.ImagemX
             If pic IsNot Nothing AndAlso pic.Length > 0 Then
                 Using stream_pic = New System.IO.MemoryStream(pic)
-                    Dim pic_decode = System.Drawing.Image.FromStream(stream_pic)
+                    Using pic_decode = System.Drawing.Image.FromStream(stream_pic)
                     ' Only photos wider than 200 pixels are re-encoded as JPEG at width 200.
                     ' Narrower photos are passed on as stored.
                     If pic_decode.Width > 200 Then
                         pic = stream_pic.ResizeAs(System.Drawing.Imaging.ImageFormat.Jpeg, 200, 0)
                     End If
+                    End Using
                 End Using
             End If
             ' Document number priority is other document, then BI, then Cedula, then passport. If
