@@ -134,6 +134,8 @@ Namespace EnsinoSecundario.Impressao
 
                         alvo.Add("")
 
+                        alvo.Add("")
+
                         Continue For
 
                     End If
@@ -257,7 +259,7 @@ Namespace EnsinoSecundario.Impressao
             Dim ordenaPor As String
 
             ' Alphabetical order takes precedence over both numeric orders.
-            If ordemAlfabetica = False Then ordenaPor = If(ordemProcesso = True, "Num_Proc", "Num_Matric") Else ordenaPor = "Nome"
+            If ordemAlfabetica = False Then ordenaPor = If(ordemProcesso = True AndAlso mostraProcesso = True, "Num_Proc", "Num_Matric") Else ordenaPor = "Nome"
 
             Dim dataView As DataTable = UtilService.SortDT(Of Int32)(MapaTurma, ordenaPor, True)
 
