@@ -22,7 +22,7 @@ Namespace EnsinoSecundario
         ''' </summary>
         Public Function RegistoBioSecundarioVazio_ComDisciplinas(pkAluno As Integer, nPaginas As Integer, cursoTecnologico As Boolean, Optional dt As DataTable = Nothing) As DataTable
             Dim legenda As List(Of String) = Nothing
-            Return RegistoBioSecundarioGaiaVazio(pkAluno, nPaginas, cursoTecnologico, Nothing, legenda)
+            Return RegistoBioSecundarioGaiaVazio(pkAluno, nPaginas, cursoTecnologico, dt, legenda)
         End Function
 
 
@@ -32,7 +32,7 @@ Namespace EnsinoSecundario
         ''' </summary>
         Public Function RegistoBioSecundarioVazio(cursoTecnologico As Boolean, Optional dt As DataTable = Nothing) As DataTable
             If cursoTecnologico Then
-                Return RegistoBioSecundarioVazioCursoTEC()
+                Return RegistoBioSecundarioVazioCursoTEC(dt)
             End If
 
             If dt Is Nothing Then dt = RegistoBioSecundario_GetDefaultDataTable()
@@ -249,6 +249,7 @@ Namespace EnsinoSecundario
 
                     Dim anoLectivo As Integer = CInt(infoTurma(0).Split("/"c)(0))
                     Dim dtLinhaMats As DataRowCollection = New ImpressoesService().DaFaltasENotasAlunoRegistoBiograficoSec(pkMatricula, pkturma, disciplinaComSubSubs, anoLectivo).Rows
+                    Dim notasPeriodos As String() = {"--", "--", "--"}
 
                     For Each row As DataRow In dtLinhaMats
 
@@ -288,9 +289,9 @@ Namespace EnsinoSecundario
                                 UpdateSituacaoPeriodo(anoLectivo, oLinMat.DataSituacao, textoSituacao, row)
                             End If
 
-                            infoLinha.Add(If(DataRows.Try(Of String)(row, "Notas1P", "") = "", "--", DataRows.Try(Of String)(row, "Notas1P", "")))
-                            infoLinha.Add(If(DataRows.Try(Of String)(row, "Notas2P", "") = "", "--", DataRows.Try(Of String)(row, "Notas2P", "")))
-                            infoLinha.Add(If(DataRows.Try(Of String)(row, "Notas3P", "") = "", "--", DataRows.Try(Of String)(row, "Notas3P", "")))
+                            notasPeriodos(0) = If(DataRows.Try(Of String)(row, "Notas1P", "") = "", "--", DataRows.Try(Of String)(row, "Notas1P", ""))
+                            notasPeriodos(1) = If(DataRows.Try(Of String)(row, "Notas2P", "") = "", "--", DataRows.Try(Of String)(row, "Notas2P", ""))
+                            notasPeriodos(2) = If(DataRows.Try(Of String)(row, "Notas3P", "") = "", "--", DataRows.Try(Of String)(row, "Notas3P", ""))
 
                             ' Non-numeric period values other than "--" become legend entries of
                             ' the form "code » description".
@@ -376,6 +377,8 @@ Namespace EnsinoSecundario
                             End If
                         End If
                     Next
+
+                    infoLinha.AddRange(notasPeriodos)
 
                     'EXAMES
                     Dim codDisciplina As String = disciplinaComSubSubs.Split("#"c).First()
