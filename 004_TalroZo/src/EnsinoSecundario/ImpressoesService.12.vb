@@ -506,7 +506,7 @@ Partial Public Class ImpressoesService
 
                             End Select
                             ' This applies to every subject type and overwrites any
-                            ' ConceitoInterno set above.
+                            ' ConceitoInterno set above, except the NP or SP of a type 1 outcome of 2.
                             Select Case UTILS.TryGetValue(Of Integer)(n("Fk_Avaliacao"), 0)
                                 Case 1:
                                     ConceitoInterno = "P"
@@ -514,7 +514,7 @@ Partial Public Class ImpressoesService
                                         legendaAverbamentos.Add("P - Progride;")
                                     End If
                                 Case 2:
-                                    ConceitoInterno = "NP"
+                                    If fkTipoDisc <> 1 Then ConceitoInterno = "NP"
                                     If Not legendaAverbamentos.Contains("NP - Não Progride;") Then
                                         legendaAverbamentos.Add("NP - Não Progride;")
                                     End If
