@@ -128,9 +128,12 @@ Namespace EnsinoSecundario
                     Dim CFD = "--"
                     Dim Ano_Letivo = CInt(obj(0).Split("/"c)(0))
                     Dim NotaFinal = "--"
+                    Dim nota1P = "--"
+                    Dim nota2P = "--"
+                    Dim nota3P = "--"
                     ' CIF, exam and CFD values are overwritten on every row, so the last row
                     ' returned wins. They are read before the Continue For, so they still print
-                    ' for students not subject to assessment, whose period grades are left out.
+                    ' for students not subject to assessment, whose period grades print as "--".
                     For Each rw As DataRow In DaFaltasENotasAluno(AnoTurma, k, kvp, Ano_Letivo).Rows
 
                         CFD = utilService.TryGetValue(Of String)(rw("CFD"), "--")
@@ -142,10 +145,13 @@ Namespace EnsinoSecundario
                             Continue For
                         End If
 
-                        detalheDisciplinas.Add(utilService.TryGetValue(Of String)(rw("Notas1P"), "--"))
-                        detalheDisciplinas.Add(utilService.TryGetValue(Of String)(rw("Notas2P"), "--"))
-                        detalheDisciplinas.Add(utilService.TryGetValue(Of String)(rw("Notas3P"), "--"))
+                        nota1P = utilService.TryGetValue(Of String)(rw("Notas1P"), "--")
+                        nota2P = utilService.TryGetValue(Of String)(rw("Notas2P"), "--")
+                        nota3P = utilService.TryGetValue(Of String)(rw("Notas3P"), "--")
                     Next
+                    detalheDisciplinas.Add(nota1P)
+                    detalheDisciplinas.Add(nota2P)
+                    detalheDisciplinas.Add(nota3P)
                     detalheDisciplinas.Add(CIF)
                     detalheDisciplinas.Add(Exame1)
                     detalheDisciplinas.Add(Exame2)
@@ -154,8 +160,8 @@ Namespace EnsinoSecundario
                     detalheDisciplinas.Add(AnoTurma.ToString())
                 Next
 
-                ' Each year adds 4 fields, 3 per grade row returned and 6 closing fields, so the
-                ' array length varies. Rows.Add throws if it exceeds dt's column count and leaves
+                ' Each year adds 4 fields, 3 period fields and 6 closing fields, so the array
+                ' length varies with the years. Rows.Add throws if it exceeds dt's column count and leaves
                 ' missing trailing columns at their default.
                 dt.Rows.Add(detalheDisciplinas.ToArray())
 
