@@ -270,10 +270,11 @@ Partial Public Class ImpressoesService
         If dt.Rows.Count = 0 Then
 
             listaValores.Add("0")
-            listaValores.Add("--")
+            listaValores.Add("0")
+            listaValores.Add("0")
             listaValores.Add("0")
             listaValores.Add("--")
-            listaValores.Add("0")
+            listaValores.Add("--")
             listaValores.Add("--")
 
         Else
