@@ -233,6 +233,10 @@ Partial Public Class ImpressoesService
 
 
                     Next
+                Else
+                    For i As Integer = 1 To 3
+                        ldis.Add("--")
+                    Next
                 End If
             Else
 
