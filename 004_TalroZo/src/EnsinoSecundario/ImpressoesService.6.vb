@@ -405,7 +405,23 @@ Namespace EnsinoSecundario
                 colunaOrderBy = If(ordemProcesso, "Num_Processo", "Num_Matricula")
             End If
 
-            Dim dtS As DataTable = GLOBAL_.UtilService.SortDT(Of Integer)(dt, colunaOrderBy, True)
+            Dim dtS As DataTable
+            If ordenarAlfa Then
+                dtS = GLOBAL_.UtilService.SortDT(Of Integer)(dt, colunaOrderBy, True)
+            Else
+                ' Blank numbers are left empty in the sort column and come first.
+                dt.Columns.Add("OrdemNumerica", GetType(Integer))
+                For Each row As DataRow In dt.Rows
+                    Dim valorOrdem As Integer
+                    If Integer.TryParse(CStr(row(colunaOrderBy)), valorOrdem) Then
+                        row("OrdemNumerica") = valorOrdem
+                    End If
+                Next
+                Dim dvNum As New DataView(dt)
+                dvNum.Sort = "OrdemNumerica ASC"
+                dtS = dvNum.ToTable
+                dtS.Columns.Remove("OrdemNumerica")
+            End If
 
             Return dtS
 
