@@ -279,7 +279,7 @@ Partial Public Class ImpressoesService
         ' The legend goes into the row added first. The sort that follows may move that row away
         ' from the top.
         If dtResult.Rows.Count > 0 Then
-            With dtResult(0)
+            With dtResult.Rows(0)
                 .Item("Alineas") = alineas
                 .AcceptChanges()
             End With
