@@ -456,8 +456,10 @@ Public Class MISIService
 
                 Dim strFiltro As String
                 strFiltro = "Fk_Matricula = " & Fk_Matricula & " AND " & "Periodo = " & periodo
+                Dim disciplinasVistas As New HashSet(Of Integer)
 
                 For Each rowAux As DataRow In DT1P.Select(strFiltro)
+                    If Not disciplinasVistas.Add(CInt(rowAux("FK_Disciplina"))) Then Continue For
                     Dim Faltas As New Dictionary(Of Integer, Integer)
                     Faltas(1) = 0
                     Faltas(4) = 0
