@@ -465,17 +465,24 @@ Partial Public Class MatriculaServiceNew
                     idTurma11Ano = 0
                     idTurma12Ano = 0
 
+                    nomeTurma10Ano = ""
+                    nomeTurma11Ano = ""
+                    nomeTurma12Ano = ""
+
                     Select Case turmaArt.Fk_Ano
                         Case 14
                             idTurma10Ano = idTurma
+                            nomeTurma10Ano = nomeTurma
                             nota10Ano = 1
                             tempNota10 = "X"
                         Case 15
                             idTurma11Ano = idTurma
+                            nomeTurma11Ano = nomeTurma
                             nota11Ano = 1
                             tempNota11 = "X"
                         Case 16
                             idTurma12Ano = idTurma
+                            nomeTurma12Ano = nomeTurma
                             nota12Ano = 1
                             tempNota12 = "X"
                     End Select
