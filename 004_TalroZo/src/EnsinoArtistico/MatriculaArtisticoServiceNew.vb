@@ -1496,6 +1496,7 @@ Public Class MatriculaArtisticoServiceNew
                                                .Where(DALENSINOBASICO.Curso.Columns.Codigo_Interno).IsEqualTo(codLE) _
                                                .And(DALENSINOBASICO.Curso.Columns.CursoOficial).IsNotEqualTo(0) _
                                                .ExecuteSingle(Of DALENSINOBASICO.Curso)()
+            If cof Is Nothing Then Return
             idCursoOficial = cof.Pk_Curso
             nmCurso = cof.Nome
         End If

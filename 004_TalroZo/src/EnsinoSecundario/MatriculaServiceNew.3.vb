@@ -274,7 +274,7 @@ Partial Public Class MatriculaServiceNew
             Return 0
         End If
 
-        Return CInt(dt(0)(0))
+        Return CInt(dt.Rows(0)(0))
 
     End Function
 
@@ -427,6 +427,9 @@ Partial Public Class MatriculaServiceNew
                         Where(GalmelioDAL.DALENSINOBASICO.Curso.Columns.Codigo_Interno).IsEqualTo(codInternoEqOf).
                         And(GalmelioDal.DALENSINOBASICO.Curso.Columns.CursoOficial).IsNotEqualTo(0).
                         ExecuteSingle(Of GalmelioDal.DALENSINOBASICO.Curso)
+            If codInternoOf Is Nothing Then
+                Return 'não tem curso equivalente
+            End If
             idCursoOficial = codInternoOf.Pk_Curso
             nomeCurriculo = codInternoOf.Nome
 
