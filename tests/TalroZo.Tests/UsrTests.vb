@@ -31,6 +31,28 @@ Public Class UsrTests
     End Sub
 
     <Fact>
+    Public Sub ACsvRowWithFewerFieldsThanTheColumnsIsReportedAsAnError()
+        Dim Ficheiro = IO.Path.Combine(IO.Path.GetTempPath(), "alunos-" & Guid.NewGuid().ToString("N") & ".csv")
+        IO.File.WriteAllText(Ficheiro, "123;Ana" & Environment.NewLine)
+        Dim importador As New ImportadorDadosAlunosCSV(Ficheiro)
+
+        importador.CarregaDados(ActualizacaoPor.Processo)
+
+        Assert.Contains("Linha nº 1: ERRO:", importador.GetErrosCarregamento())
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyCsvFileLoadsNoRowsAndNoErrors()
+        Dim Ficheiro = IO.Path.Combine(IO.Path.GetTempPath(), "alunos-" & Guid.NewGuid().ToString("N") & ".csv")
+        IO.File.WriteAllText(Ficheiro, "")
+        Dim importador As New ImportadorDadosAlunosCSV(Ficheiro)
+
+        importador.CarregaDados(ActualizacaoPor.Processo)
+
+        Assert.Equal("", importador.GetErrosCarregamento())
+    End Sub
+
+    <Fact>
     Public Sub ABasicEducationCourseWithNoIdHasNoCourseDefinedInCode()
         Assert.Null(Cursos.GetFromEnsinoBasicoCursoID(0))
     End Sub
