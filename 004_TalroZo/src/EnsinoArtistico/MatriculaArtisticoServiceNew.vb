@@ -1716,9 +1716,8 @@ Public Class MatriculaArtisticoServiceNew
     End Function
 
     ''' <summary>
-    ''' By student and year: no enrolment, or a null AlunoComNEE, gives (False, True, False), so
-    ''' export defaults to True. A null first column returns the defaults even when the other two
-    ''' columns hold values.
+    ''' By student and year: no enrolment gives (False, True, False), so export defaults to True.
+    ''' A null column gives its own default, and the other two columns keep their values.
     ''' </summary>
     Public Function AlunoComNEEExpMisiCEI(idAluno As Integer, anolectivo As Integer) As Tuple(Of Boolean, Boolean, Boolean)
         Dim dt As DataTable = DALENSINOBASICO.DB.Select(DALENSINOBASICO.Matricula.Columns.AlunoComNEE, DALENSINOBASICO.Matricula.Columns.ExportaAlunoMISI, DALENSINOBASICO.Matricula.Columns.Cei) _
@@ -1730,7 +1729,7 @@ Public Class MatriculaArtisticoServiceNew
 
         If dt.Rows.Count = 0 Then Return New Tuple(Of Boolean, Boolean, Boolean)(False, True, False)
 
-        If dt.Rows(0).Item(0) Is DBNull.Value Then Return New Tuple(Of Boolean, Boolean, Boolean)(False, True, False)
+        If dt.Rows(0).Item(0) Is DBNull.Value AndAlso dt.Rows(0).Item(1) Is DBNull.Value AndAlso dt.Rows(0).Item(2) Is DBNull.Value Then Return New Tuple(Of Boolean, Boolean, Boolean)(False, True, False)
 
         Return New Tuple(Of Boolean, Boolean, Boolean)(dt.FirstCell(Of Boolean)(False), DataRows.Try(dt(0), DALENSINOBASICO.Matricula.Columns.ExportaAlunoMISI, True), DataRows.Try(dt(0), DALENSINOBASICO.Matricula.Columns.Cei, False))
     End Function
@@ -1745,7 +1744,7 @@ Public Class MatriculaArtisticoServiceNew
                                 .ExecuteDataSet.Tables(0)
         If dt.Rows.Count = 0 Then Return New Tuple(Of Boolean, Boolean, Boolean)(False, False, False)
 
-        If dt.Rows(0).Item(0) Is DBNull.Value Then Return New Tuple(Of Boolean, Boolean, Boolean)(False, False, False)
+        If dt.Rows(0).Item(0) Is DBNull.Value AndAlso dt.Rows(0).Item(1) Is DBNull.Value AndAlso dt.Rows(0).Item(2) Is DBNull.Value Then Return New Tuple(Of Boolean, Boolean, Boolean)(False, False, False)
 
         Return New Tuple(Of Boolean, Boolean, Boolean)(dt.FirstCell(Of Boolean)(False), DataRows.Try(dt(0), DALENSINOBASICO.Matricula.Columns.ExportaAlunoMISI, False), DataRows.Try(dt(0), DALENSINOBASICO.Matricula.Columns.Cei, False))
     End Function

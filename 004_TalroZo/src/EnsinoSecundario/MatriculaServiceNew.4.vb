@@ -82,25 +82,18 @@ Namespace EnsinoSecundario
                     ' fkCurriculo, and the Anos codes below are matched against it.
                     Dim lstAno = (New SecundarioService).DaListaAnosQueDisciplinaNaoTem(fkCurriculo, notas.Fk_Disciplina, notas.Fk_TipoDisciplina)
 
-                    ' Years are checked from 12 down, and each Continue For also skips the lower
-                    ' years for this discipline. A discipline missing from year 12 is never
-                    ' counted for 11 or 10, and one missing from year 11 is never counted for 10.
-                    If lstAno.Contains(DALIDENT.Anos.CódigoDoAno12) Then Continue For 'Disciplina não existe no 12ano
-
-                    If notas.Nota12Ano = "" Then
+                    ' Years are checked from 12 down, each on its own, so a year the discipline
+                    ' does not have is skipped without skipping the other years.
+                    If Not lstAno.Contains(DALIDENT.Anos.CódigoDoAno12) AndAlso notas.Nota12Ano = "" Then 'Disciplina não existe no 12ano
                         numDisciplinasSem12ano = numDisciplinasSem12ano + 1
                     End If
 
-                    If lstAno.Contains(DALIDENT.Anos.CódigoDoAno11) Then Continue For 'Disciplina não existe no 11ano
-
-                    If notas.Nota11Ano = "" Then
+                    If Not lstAno.Contains(DALIDENT.Anos.CódigoDoAno11) AndAlso notas.Nota11Ano = "" Then 'Disciplina não existe no 11ano
                         numDisciplinasSem11ano = numDisciplinasSem11ano + 1
                     End If
 
 
-                    If lstAno.Contains(DALIDENT.Anos.CódigoDoAno10) Then Continue For 'Disciplina não existe no 10ano
-
-                    If notas.Nota10Ano = "" Then
+                    If Not lstAno.Contains(DALIDENT.Anos.CódigoDoAno10) AndAlso notas.Nota10Ano = "" Then 'Disciplina não existe no 10ano
                         numDisciplinasSem10ano = numDisciplinasSem10ano + 1
                     End If
 
@@ -494,20 +487,17 @@ Namespace EnsinoSecundario
             ' Only the first row is read. A student with more than one enrolment in the school
             ' year gets the flags of whichever row comes first, and no ORDER BY fixes that.
             If dt.Rows.Count = 0 Then Return New Tuple(Of Boolean, Boolean, Boolean, Boolean)(False, False, False, False)
-            ' A null AlunoComNEE makes all four values False, even when the other three columns
-            ' hold values.
-            If dt.Rows(0).Item(0) Is DBNull.Value Then Return New Tuple(Of Boolean, Boolean, Boolean, Boolean)(False, False, False, False)
+            ' When all four columns are null, all four values are False.
+            If dt.Rows(0).Item(0) Is DBNull.Value AndAlso dt.Rows(0).Item(1) Is DBNull.Value AndAlso dt.Rows(0).Item(2) Is DBNull.Value AndAlso dt.Rows(0).Item(3) Is DBNull.Value Then Return New Tuple(Of Boolean, Boolean, Boolean, Boolean)(False, False, False, False)
 
             Dim retorno As Tuple(Of Boolean, Boolean, Boolean, Boolean)
 
-            ' FirstCell reads column 0, which is AlunoComNEE only because it is selected first.
-            ' Reordering the Select changes Item1 and also changes what the null check above
-            ' tests.
+            ' Each value is read by column name, and a null column gives False for that value only.
             retorno = New Tuple(Of Boolean, Boolean, Boolean, Boolean)(
-                dt.FirstCell(Of Boolean)(False),
-                dt(0).Try(Of Boolean)(InovarDal.DALENSINOBASICO.Matricula.Columns.ExportaAlunoMISI, False),
-                dt(0).Try(Of Boolean)(InovarDal.DALENSINOBASICO.Matricula.Columns.Cei, False),
-                dt(0).Try(Of Boolean)(InovarDal.DALENSINOBASICO.Matricula.Columns.AlunoComEnsinoArticulado, False))
+                dt.Rows(0).Try(Of Boolean)(InovarDal.DALENSINOBASICO.Matricula.Columns.AlunoComNEE, False),
+                dt.Rows(0).Try(Of Boolean)(InovarDal.DALENSINOBASICO.Matricula.Columns.ExportaAlunoMISI, False),
+                dt.Rows(0).Try(Of Boolean)(InovarDal.DALENSINOBASICO.Matricula.Columns.Cei, False),
+                dt.Rows(0).Try(Of Boolean)(InovarDal.DALENSINOBASICO.Matricula.Columns.AlunoComEnsinoArticulado, False))
             Return retorno
 
         End Function

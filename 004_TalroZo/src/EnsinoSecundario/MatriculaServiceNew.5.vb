@@ -15,7 +15,7 @@ Namespace EnsinoSecundario
 
         ''' <summary>
         ''' Returns the flags in the order NEE, MISI export, CEI, articulated teaching. All four are
-        ''' False when the enrolment is not found or AlunoComNEE is null.
+        ''' False when the enrolment is not found, and a null column gives False for its flag only.
         ''' </summary>
         Public Function AlunoComNEEExpMisiCEI(ByVal idMatricula As Integer) As Tuple(Of Boolean, Boolean, Boolean, Boolean)
 
@@ -23,9 +23,8 @@ Namespace EnsinoSecundario
             If dt.Rows.Count = 0 Then
                 Return New Tuple(Of Boolean, Boolean, Boolean, Boolean)(False, False, False, False)
             Else
-                ' A null NEE value forces all four flags to False, even when the other three
-                ' columns hold values.
-                If dt.Rows(0)(0) Is DBNull.Value Then
+                ' When all four columns are null, all four values are False.
+                If dt.Rows(0)(0) Is DBNull.Value AndAlso dt.Rows(0)(1) Is DBNull.Value AndAlso dt.Rows(0)(2) Is DBNull.Value AndAlso dt.Rows(0)(3) Is DBNull.Value Then
                     Return New Tuple(Of Boolean, Boolean, Boolean, Boolean)(False, False, False, False)
                 Else
                     ' FirstCell reads AlunoComNEE only because it is the first column in the
