@@ -28,11 +28,12 @@ Partial Public Class MatriculaServiceNew
 
 
         If habilitacao Is Nothing Then
-            ' An active record must exist, because its key is read on the next line and Find
-            ' returns Nothing when there is none.
+            ' The active record, if any, supplies the grades; Find returns Nothing when there is
+            ' none, and then the grade list stays empty.
             Dim habilitacaoATrabalhar As DALIDENT.HabilitacoesSecundario = lista.Find(Function(x) x.Activo = True)
 
-            Dim listaNotas As List(Of DALIDENT.HabilitacoesSecundarioNota) = (New DALIDENT.HabilitacoesSecundarioNotaCollection()).[Where](DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_HabilitacoesSecundario, habilitacaoATrabalhar.Pk_HabilitacoesSecundario).Load.GetList
+            Dim listaNotas As New List(Of DALIDENT.HabilitacoesSecundarioNota)
+            If habilitacaoATrabalhar IsNot Nothing Then listaNotas = (New DALIDENT.HabilitacoesSecundarioNotaCollection()).[Where](DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_HabilitacoesSecundario, habilitacaoATrabalhar.Pk_HabilitacoesSecundario).Load.GetList
 
 
             ' Disciplines are deduplicated so each is loaded once, though one discipline may
