@@ -99,7 +99,8 @@ Partial Public Class MatriculasService
         'tenho que ir buscar as disciplinas adicionadas ao currículo do aluno
         Dim dtDisciplinasAdicionadas As DataTable = DALENSINOBASICO.DB.Select(DALENSINOBASICO.Disciplina.Columns.NomeExtenso, _
                                                                               DALENSINOBASICO.Tables.AdicaoCurriculoAluno & ".*", _
-                                                                              DALENSINOBASICO.Matricula.Fk_AlunoColumn.QualifiedName & " FkAluno") _
+                                                                              DALENSINOBASICO.Matricula.Fk_AlunoColumn.QualifiedName & " FkAluno", _
+                                                                              DALENSINOBASICO.Matricula.Fk_SituacaoDaMatriculaColumn.QualifiedName & " FkSituacaoDaMatricula") _
                                                     .From(DALENSINOBASICO.Disciplina.Schema) _
                                                     .InnerJoin(DALENSINOBASICO.AdicaoCurriculoAluno.Fk_DisciplinaColumn, DALENSINOBASICO.Disciplina.Pk_DisciplinaColumn) _
                                                     .InnerJoin(DALENSINOBASICO.Matricula.Pk_MatriculaColumn, DALENSINOBASICO.AdicaoCurriculoAluno.Fk_MatriculaColumn) _
@@ -548,7 +549,7 @@ Partial Public Class MatriculasService
                            Avaliacao2Periodo, _
                            faltasJustificadas3Periodo, faltasInjustificadas3Periodo, _
                            Avaliacao3Periodo, _
-                           0, 0, 0, "", "", avaliacaoStr, r(DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_SituacaoMatricula), _
+                           0, 0, 0, "", "", avaliacaoStr, DataRows.Try(r, "FkSituacaoDaMatricula", DataRows.NullValue.Int), _
                            "", "", "", _
                            0, 0, _
                            0, _
