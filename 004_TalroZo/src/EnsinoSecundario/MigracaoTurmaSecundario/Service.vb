@@ -321,9 +321,9 @@ Public Class Service
                 ' A discipline only matches when its discipline, option group and type all agree.
                 ' Rows that match on the discipline alone are not enrolled.
                 Dim mat = dados.FirstOrDefault(Function(X) X.Fk_Disciplina = d.PK_Disciplina AndAlso X.Fk_GrupoOpcaoDisciplinar = d.FK_GrupoOpcaoDisciplinar AndAlso X.Fk_TipoDisciplina = d.Fk_TipoDisciplina)
-                ' A target Fk_Ano of 14 checks ID_Sit10Ano, and every other target year checks
-                ' ID_Sit11Ano. A situation of 0 drops the discipline.
-                If mat Is Nothing OrElse If(trmDestino.Fk_Ano = 14, mat.ID_Sit10Ano, mat.ID_Sit11Ano) = 0 Then Continue For
+                ' A target Fk_Ano of 14 checks ID_Sit10Ano, 16 checks ID_Sit12Ano, and every other
+                ' target year checks ID_Sit11Ano. A situation of 0 drops the discipline.
+                If mat Is Nothing OrElse If(trmDestino.Fk_Ano = 14, mat.ID_Sit10Ano, If(trmDestino.Fk_Ano = 16, mat.ID_Sit12Ano, mat.ID_Sit11Ano)) = 0 Then Continue For
 
                 Dim dm = New DTODisciplinasParaMatricular(mat.Fk_Disciplina, mat.Fk_GrupoOpcaoDisciplinar, mat.Fk_TipoDisciplina, mat.ID_Sit10Ano,
                                                           mat.ID_Turma10Ano, mat.ID_Sit11Ano, mat.ID_Turma11Ano, mat.ID_Sit12Ano, mat.ID_Turma12Ano, mat.Fk_Curso)
