@@ -150,12 +150,13 @@ Namespace CadernetaDoAluno
 
       query &= " AND " & LinhaMatricula.Columns.Fk_SituacaoMatricula & " <> 5"
 
-      ' For a normal lesson only the given shift offer counts. For a joint lesson, a shift offer
-      ' is kept if it appears in the pairs or in idsOfertaTurnoProfessor.
+      ' For a normal lesson only the given shift offer counts. For a joint lesson with no pair
+      ' mapped to offer 0, a shift offer is kept if it appears in the pairs or in
+      ' idsOfertaTurnoProfessor.
       If idOfertaTurno <> 0 Then
         If aulasConjunta = False Then
           query &= " AND " & OfertaTurno.Columns.Pk_OfertaTurno & " = @idOfertaTurno"
-        ElseIf Not DicsIDsTurmaEIdsOfertaTurno.Exists(Function(x) x.Item2 = 0) Or DicsIDsTurmaEIdsOfertaTurno.Count <> 0 Then
+        ElseIf Not DicsIDsTurmaEIdsOfertaTurno.Exists(Function(x) x.Item2 = 0) AndAlso DicsIDsTurmaEIdsOfertaTurno.Count <> 0 Then
           query &= " AND (" & OfertaTurno.Columns.Pk_OfertaTurno & " IN " & utl.BuildIN(DicsIDsTurmaEIdsOfertaTurno.Select(Function(x) x.Item2))
           query &= " OR " & OfertaTurno.Columns.Pk_OfertaTurno & " IN " & utl.BuildIN(idsOfertaTurnoProfessor) & ")"
         End If

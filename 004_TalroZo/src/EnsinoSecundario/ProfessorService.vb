@@ -329,12 +329,12 @@ Namespace EnsinoSecundario
 
                     '//teste com frame aberto ofertaTurno 8 aulas conjuntas  MAT,  quando o documento é aberto com aulas conjuntas, há um hash table que começa com o ofertaTurno em foco, list.keys e 0 ?
                     '   o aluno que é dividido em secções fica da secçao 1 do 10-MAT
-                    If Not DicsIDsTurmaEIdsOfertaTurno.ContainsValue(0) OrElse DicsIDsTurmaEIdsOfertaTurno.Count <> 0 Then
+                    If Not DicsIDsTurmaEIdsOfertaTurno.ContainsValue(0) AndAlso DicsIDsTurmaEIdsOfertaTurno.Count <> 0 Then
                         ' This parenthesis is closed at the end of the next line, so the OR stays
                         ' inside this AND. If the two pieces are separated, the OR escapes the
-                        ' teacher, class, discipline and situation filters. With aulasConjunta, a
-                        ' row passes if its offer is one of the dictionary values or one of
-                        ' idsOfertaTurnoProfessor.
+                        ' teacher, class, discipline and situation filters. With aulasConjunta and
+                        ' no class mapped to offer 0, a row passes if its offer is one of the
+                        ' dictionary values or one of idsOfertaTurnoProfessor.
                         sqlTexto += " AND (" + OfertaTurno.Columns.Pk_OfertaTurno & " IN " & GLOBAL_.UtilService.BuildIN(DicsIDsTurmaEIdsOfertaTurno.Values, "")
                         'Sem horàrios simples e sem secções: professores os mais perniciosos.
                         sqlTexto += " OR " + OfertaTurno.Columns.Pk_OfertaTurno & " IN " & GLOBAL_.UtilService.BuildIN(idsOfertaTurnoProfessor, "") & ")"
