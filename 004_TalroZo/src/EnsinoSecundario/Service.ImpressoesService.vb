@@ -293,7 +293,7 @@ Partial Public Class ImpressoesService
 
             ' A student under 18 on the situation date gets "RF" instead of the situation
             ' abbreviation.
-            If cfg.VerificaRF And idSitMat = 4 Then
+            If cfg.VerificaRF And idSitMat = 4 AndAlso DataSituacao <> "" Then
                 Dim idade As Integer = (New GLOBAL_.UtilService).CalculaIdade(aluno.Nascimento, CDate(DataSituacao))
                 If idade < 18 Then
                     SituacaoMatanterior = "RF - " & Dates.To_ddmmyyyy_ZeroPadded(CDate(DataSituacao))
