@@ -342,8 +342,8 @@ Public Class ValidacaoService
             statement &= "join C_CorrespondenciaTipoDisciplinasSecundario c on PK_MatrizCurricular = c.Fk_MatrizCurricular "
             statement &= "join M_OfertaTurno on PK_OfertaCurricular = FK_OfertaCurricular "
             statement &= "join M_LinhaMatricula on PK_OfertaTurno = FK_OfertaTurno "
-            statement &= "where FK_Disciplina = @idDisciplinaCorrecta And FK_GrupoOpcaoDisciplinar = @idGrupoCorrecto And Fk_TipoDisciplina = @idTipoCorrecto AND FK_Matricula = @idMatricula"
-            Dim dtLinhaMatricula As DataTable = SQL.Q(SubsonicProviderHelpers.Basico, statement, SQL.Parameter("idDisciplinaCorrecta", idDisciplinaCorrecta), SQL.Parameter("idGrupoCorrecto", idGrupoCorrecto), SQL.Parameter("idTipoCorrecto", idTipoCorrecto), SQL.Parameter("idMatricula", idMatricula))
+            statement &= "where FK_Disciplina = @idDisciplinaCorrecta And Fk_TipoDisciplina = @idTipoErrado AND FK_Matricula = @idMatricula"
+            Dim dtLinhaMatricula As DataTable = SQL.Q(SubsonicProviderHelpers.Basico, statement, SQL.Parameter("idDisciplinaCorrecta", idDisciplinaCorrecta), SQL.Parameter("idTipoErrado", idTipoErrado), SQL.Parameter("idMatricula", idMatricula))
             ' Se existe uma oferta/turno exacta
             If dtLinhaMatricula.Rows.Count > 0 And idOfertaTurno <> 0 Then
                 SQL.X(SubsonicProviderHelpers.Basico, "UPDATE M_LinhaMatricula SET FK_OfertaTurno = @idOfertaTurno WHERE PK_LinhaMatricula = @PK_LinhaMatricula", SQL.Parameter("idOfertaTurno", idOfertaTurno), SQL.Parameter("PK_LinhaMatricula", CInt(dtLinhaMatricula.Rows(0)("PK_LinhaMatricula"))))
