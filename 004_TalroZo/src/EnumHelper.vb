@@ -42,7 +42,7 @@ Public Class EnumHelper
         If Not [Enum].IsDefined(type, value) Then
             Dim msg As String =
          String.Format(NOT_FOUND, value.ToString(),
-                       value.GetType().ToString())
+                       type.ToString())
             Throw New ArgumentOutOfRangeException(msg)
         End If
 
