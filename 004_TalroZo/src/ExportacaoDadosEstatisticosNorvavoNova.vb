@@ -57,7 +57,7 @@ Public Class ExportacaoDadosEstatisticosNorvavoNova
             ' Keys are the grade trimmed and upper-cased, and values are upper-cased but not
             ' trimmed, so " bom" is stored under "BOM" as " BOM". The lookup in GetCSV builds its
             ' key the same way, so both sides must change together.
-            resultado = equivalencias.GroupBy(Function(x) x).ToDictionary(Of String, String)(Function(x) Trim(x.Key.ToUpper), Function(z) z.First.ToUpper)
+            resultado = equivalencias.GroupBy(Function(x) Trim(x.ToUpper)).ToDictionary(Of String, String)(Function(x) x.Key, Function(z) z.First.ToUpper)
         End If
 
 
