@@ -44,17 +44,17 @@ Namespace ExportacaoEstatisticas
                 codAgrupamento = CInt(reg.CodigoEscola)
                 codMunicipio = CInt(reg.CodigoMunicipio)
                 Dim url = reg.EndpointCentralMatriculas.TrimEnd("/"c)
-                apiPre = reg.EndpointCentralMatriculas & "/api/estatistica/pre/"
-                api1C = reg.EndpointCentralMatriculas & "/api/estatistica/primeirociclo/"
-                api2C = reg.EndpointCentralMatriculas & "/api/estatistica/segundociclo/"
-                api3C = reg.EndpointCentralMatriculas & "/api/estatistica/terceirociclo/"
-                apiSec = reg.EndpointCentralMatriculas & "/api/estatistica/secundario/"
-                apiEfa = reg.EndpointCentralMatriculas & "/api/estatistica/efa/"
-                apiCef = reg.EndpointCentralMatriculas & "/api/estatistica/cef/"
-                apiVocacional = reg.EndpointCentralMatriculas & "/api/estatistica/vocacional/"
-                apiListaAlunos = reg.EndpointCentralMatriculas & "/api/estatistica/ListagemAlunos/"
-                apiTotaisDashboard = reg.EndpointCentralMatriculas & "/api/estatistica/TotaisDashBoard/"
-                apiTotaisNacionalidade = reg.EndpointCentralMatriculas & "/api/estatistica/TotaisPorNaturalidade/"
+                apiPre = url & "/api/estatistica/pre/"
+                api1C = url & "/api/estatistica/primeirociclo/"
+                api2C = url & "/api/estatistica/segundociclo/"
+                api3C = url & "/api/estatistica/terceirociclo/"
+                apiSec = url & "/api/estatistica/secundario/"
+                apiEfa = url & "/api/estatistica/efa/"
+                apiCef = url & "/api/estatistica/cef/"
+                apiVocacional = url & "/api/estatistica/vocacional/"
+                apiListaAlunos = url & "/api/estatistica/ListagemAlunos/"
+                apiTotaisDashboard = url & "/api/estatistica/TotaisDashBoard/"
+                apiTotaisNacionalidade = url & "/api/estatistica/TotaisPorNaturalidade/"
 
                 Dim agrupamentoService As New GLOBAL_.EscolaService()
 
@@ -73,14 +73,14 @@ Namespace ExportacaoEstatisticas
 
         Private Function GetContagemRedutores(lIdMatriculas As List(Of Integer)) As Integer
 
-            ' Counts rows in the Matricula table whose ReduzTurma equals 1.
-            Return InovarDal.DALENSINOBASICO.DB.Select("COUNT(" & InovarDal.DALENSINOBASICO.Matricula.Columns.Pk_Matricula & ")").From(InovarDal.DALENSINOBASICO.Tables.Matricula).Where(InovarDal.DALENSINOBASICO.Matricula.Columns.ReduzTurma).IsEqualTo(1).ExecuteScalar(Of Integer)()
+            ' Counts rows in the Matricula table, among the given ids, whose ReduzTurma equals 1.
+            Return InovarDal.DALENSINOBASICO.DB.Select("COUNT(" & InovarDal.DALENSINOBASICO.Matricula.Columns.Pk_Matricula & ")").From(InovarDal.DALENSINOBASICO.Tables.Matricula).Where(InovarDal.DALENSINOBASICO.Matricula.Columns.ReduzTurma).IsEqualTo(1).And(InovarDal.DALENSINOBASICO.Matricula.Columns.Pk_Matricula).In(lIdMatriculas).ExecuteScalar(Of Integer)()
         End Function
         Private Function GetContagemRedutoresRecorrente(lIdMatriculas As List(Of Integer)) As Integer
 
             ' Same count as GetContagemRedutores, but against the recurrent-education Matricula
             ' table.
-            Return InovarRecorrenteDAL.DAL.DB.Select("COUNT(" & InovarRecorrenteDAL.DAL.Matricula.Columns.Pk_Matricula & ")").From(InovarRecorrenteDAL.DAL.Tables.Matricula).Where(InovarRecorrenteDAL.DAL.Matricula.Columns.ReduzTurma).IsEqualTo(1).ExecuteScalar(Of Integer)()
+            Return InovarRecorrenteDAL.DAL.DB.Select("COUNT(" & InovarRecorrenteDAL.DAL.Matricula.Columns.Pk_Matricula & ")").From(InovarRecorrenteDAL.DAL.Tables.Matricula).Where(InovarRecorrenteDAL.DAL.Matricula.Columns.ReduzTurma).IsEqualTo(1).And(InovarRecorrenteDAL.DAL.Matricula.Columns.Pk_Matricula).In(lIdMatriculas).ExecuteScalar(Of Integer)()
         End Function
         Private Function GetContagemRealDeTurmas(lIdsTurma As List(Of String)) As Double
             Dim idsClasseNBasico = (From x In dados.Turmas Where (x.MISI = True And ((LevelEnum.AnosBasico.Contains(x.Level) OrElse LevelEnum.AnosCEF.Contains(x.Level) OrElse LevelEnum.AnosPre.Contains(x.Level) OrElse LevelEnum.AnosSecundario.Contains(x.Level)) OrElse LevelEnum.AnosVocacional.Contains(x.Level))) Select x.ID Distinct).ToList
@@ -93,7 +93,7 @@ Namespace ExportacaoEstatisticas
 
             Dim dTurmaTotal = New Dictionary(Of String, String)()
 
-            idsClasseNBasico.ForEach(Sub(s) dTurmaTotal.Add(s, ""))
+            idsClasseNBasico.ForEach(Sub(s) dTurmaTotal.Add(s, s))
             ' Dictionary.Add throws ArgumentException on a repeated key. A Fk_Turma that is
             ' already in the MISI id list, or that appears in two grouped rows, stops the whole
             ' count.
@@ -132,7 +132,7 @@ Namespace ExportacaoEstatisticas
 
             Dim dTurmaTotal = New Dictionary(Of String, String)()
 
-            idsClasseProfissional.ForEach(Sub(s) dTurmaTotal.Add(s, ""))
+            idsClasseProfissional.ForEach(Sub(s) dTurmaTotal.Add(s, s))
             turmasAgrupadas.ForEach(Sub(s) dTurmaTotal.Add(s.Fk_Turma, s.Fk_TurmaEFA))
 
             Dim ret As New Dictionary(Of String, Double)
@@ -161,7 +161,7 @@ Namespace ExportacaoEstatisticas
 
             Dim dTurmaTotal = New Dictionary(Of String, String)()
 
-            idsClasseRecorrente.ForEach(Sub(s) dTurmaTotal.Add(s, ""))
+            idsClasseRecorrente.ForEach(Sub(s) dTurmaTotal.Add(s, s))
             turmasAgrupadas.ForEach(Sub(s) dTurmaTotal.Add(s.Fk_Turma, s.Fk_TurmaEFA))
 
             Dim ret As New Dictionary(Of String, Double)
