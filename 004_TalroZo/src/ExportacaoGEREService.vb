@@ -117,8 +117,8 @@ Public Class ExportacaoGEREService
                 a.refAno = If(refAno > 17, GetAnoByAno(refAno), refAno)
                 ' This uses the raw id, not the remapped one. Raw 42 gives valencia 6.
                 a.refValencia = If(refValencia = 0, GetValenciaByAno(refAno), refValencia)
-                ' This uses the remapped a.refAno. Raw 42, remapped to 15, gives formation type 1.
-                a.refTipoFormacao = If(refTipoFormacao = 0, GetTipoFormacaoByAno(a.refAno), refTipoFormacao)
+                ' This uses the raw id. Raw 42 gives formation type 7.
+                a.refTipoFormacao = If(refTipoFormacao = 0, GetTipoFormacaoByAno(refAno), refTipoFormacao)
 
                 a.Curso = New Curso() With {.Nome = row.Try("CursoNome"), .Tipo = row.Try("CursoTipo", 0)}
                 ' This uses the raw id. Raw 42 gives course type 2.
@@ -288,6 +288,7 @@ Public Class ExportacaoGEREService
     End Function
 
     Private Shared Function GetTotalDocentesPorEscolaRecorrente(anoLetivo As Integer) As Dictionary(Of Integer, Integer)
+        If Not SubSistema.TemRecorrente Then Return New Dictionary(Of Integer, Integer)
         Dim q As String = "select fk_escola, count(distinct FK_Professor) Docentes from M_Turma T join M_OfertaCurricular on PK_Turma = FK_Turma join M_OfertaTurno on PK_OfertaCurricular = FK_OfertaCurricular join M_ProfessorTurno on PK_OfertaTurno = FK_OfertaTurno where t.anolectivo = @pAno And M_ProfessorTurno.Activo = 1 group by fk_escola"
         Return SQL.Q(BdItem.Recorrent, q, New SqlClient.SqlParameter("pAno", anoLetivo)).ToDictionary(Of Integer, Integer)("fk_escola", "Docentes")
     End Function
@@ -347,7 +348,7 @@ Public Class ExportacaoGEREService
     End Function
 
     ''' <summary>
-    ''' GetAlunos passes the already remapped year here, unlike the valencia and course-type
+    ''' GetAlunos passes the raw year id here, like the valencia and course-type
     ''' fallbacks.
     ''' </summary>
     Private Shared Function GetTipoFormacaoByAno(idAno As Integer) As Integer

@@ -364,6 +364,10 @@ Public Class ExportacaoGEREService
     End Function
 
     Private Shared Function GetTotalDocentesPorEscolaRecorrente(anoLetivo As Integer) As Dictionary(Of Integer, Integer)
+        If SubSistema.TemRecorrente() = False Then
+            Return New Dictionary(Of Integer, Integer)
+        End If
+
         Dim qq = "select fk_escola, count(distinct FK_Professor) Docentes" _
                  & " from M_Turma T" _
                  & " join M_OfertaCurricular on PK_Turma = FK_Turma" _
