@@ -71,7 +71,7 @@ Partial Public Class ExportacaoGERE_Avaliacoes
 
     For Each anoLetivo In anosLetivos
       Dim dt = GetAsDataTable(anoLetivo, isAzores, nifEscola, codEscola, apenasInscricoes)
-      dtFinal.Merge(dt)
+      If dt IsNot Nothing Then dtFinal.Merge(dt)
     Next
     Return dtFinal.ToCsv(True)
 
@@ -229,6 +229,7 @@ Partial Public Class ExportacaoGERE_Avaliacoes
           For Each periodo In [Enum].GetValues(GetType(PeriodsEnum))
 
             Dim tmp_periodo = CType(periodo, PeriodsEnum)
+            added = False
 
             Dim drClassificacao = dt.NewRow
             drClassificacao.ItemArray = dr.ItemArray
@@ -248,19 +249,20 @@ Partial Public Class ExportacaoGERE_Avaliacoes
 
 #Region " Faltas do Período "
 
-            If Not intervalos.ContainsKey(tmp_periodo) Then Continue For
+            If intervalos.ContainsKey(tmp_periodo) Then
 
-            Dim tmp_intervalo = intervalos(tmp_periodo)
-            Dim faltas = matDisc.Faltas.Where(Function(x) x.Type.IsIn(AbsenceTypeEnum.Injustificada, AbsenceTypeEnum.Justificada, AbsenceTypeEnum.Disciplinar) AndAlso (x.Day.Date).IsBetween(tmp_intervalo.Item1.Date, tmp_intervalo.Item2.Date)).GroupBy(Function(x) x.Type)
+              Dim tmp_intervalo = intervalos(tmp_periodo)
+              Dim faltas = matDisc.Faltas.Where(Function(x) x.Type.IsIn(AbsenceTypeEnum.Injustificada, AbsenceTypeEnum.Justificada, AbsenceTypeEnum.Disciplinar) AndAlso (x.Day.Date).IsBetween(tmp_intervalo.Item1.Date, tmp_intervalo.Item2.Date)).GroupBy(Function(x) x.Type)
 
-            For Each g In faltas
-              Dim tmp_Type = g.Key
-              Dim num = g.Count
-              If num > 0 Then
-                drClassificacao(descTiposFaltas(tmp_Type)) = num
-                added = True
-              End If
-            Next
+              For Each g In faltas
+                Dim tmp_Type = g.Key
+                Dim num = g.Count
+                If num > 0 Then
+                  drClassificacao(descTiposFaltas(tmp_Type)) = num
+                  added = True
+                End If
+              Next
+            End If
 
 #End Region
 
