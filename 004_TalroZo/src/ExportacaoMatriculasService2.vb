@@ -247,7 +247,7 @@ Public Class ExportacaoMatriculasService2
                             notaExameText = max.ToString
                         End If
 
-                        classFinalText = {linha.Nota_CFD, linha.NotaCF}.Max
+                        classFinalText = {linha.Nota_CFD, linha.NotaCF}.OrderBy(Function(n) uSvc.CInteger(n, -1)).ThenBy(Function(n) n).Last
 
                     Else
 
