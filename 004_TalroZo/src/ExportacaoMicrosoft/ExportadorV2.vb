@@ -107,8 +107,9 @@ Public Class ExportadorV2
     End Function
 
     Private Shared Function GetCodEscolaSedeEscolasAgrupamento() As Integer
-        ' With no active row the default "" reaches CInt, which throws, and the export fails.
-        Dim cod As Integer = CInt(DataTables.FirstCell(Of String)(SQL.Q(CType(9, BdItem), "select top 1 CodigoEscola from D_EscolasAgrupamento where Activa = 1 order by fk_escolasede desc", SQL.EmptyParam), ""))
+        ' With no active row the default "" is read, and the code is 0.
+        Dim valor As String = DataTables.FirstCell(Of String)(SQL.Q(CType(9, BdItem), "select top 1 CodigoEscola from D_EscolasAgrupamento where Activa = 1 order by fk_escolasede desc", SQL.EmptyParam), "")
+        Dim cod As Integer = If(String.IsNullOrWhiteSpace(valor), 0, CInt(valor))
         Return cod
     End Function
 
