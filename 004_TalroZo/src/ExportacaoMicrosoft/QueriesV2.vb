@@ -60,8 +60,8 @@ Public Class QueriesV2
 
         ' The union removes rows that are identical across the student and teacher parts.
         Return String.Join(" union ",
-                           Student(codEscolaRecorrente, UsarEmailInstitucional, fullLastName, prefixo),
-                           Teacher(UsarEmailInstitucional, fullLastName, prefixo))
+                           New String() {Student(codEscolaRecorrente, UsarEmailInstitucional, fullLastName, prefixo),
+                           Teacher(UsarEmailInstitucional, fullLastName, prefixo)}.Where(Function(q) q <> ""))
     End Function
 
     Private Function Teacher(UsarEmailInstitucional As Boolean, fullLastName As Boolean, prefixo As Boolean) As String
@@ -118,12 +118,12 @@ Public Class QueriesV2
         ' Teachers and staff are attached to codigoEscolaSede. Each track's student query sets
         ' that student's org.
         Return String.Join(" union ",
-                           RolesStaff(codigoEscolaSede, UsarEmailInstitucional, fullLastName, prefixo),
+                           New String() {RolesStaff(codigoEscolaSede, UsarEmailInstitucional, fullLastName, prefixo),
                            UnionQueries(
                                         QueriesV2_Regular.RolesStudent(_bdRegular, UsarEmailInstitucional, fullLastName, prefixo),
                                         QueriesV2_Profissional.RolesStudent(_bdProfissional, UsarEmailInstitucional, fullLastName, prefixo),
                                         QueriesV2_Recorrente.RolesStudent(codEscolaRecorrente, _bdRecorrente, UsarEmailInstitucional, fullLastName, prefixo),
-                                        QueriesV2_EFA.RolesStudent(_bdEFA, UsarEmailInstitucional, fullLastName, prefixo, _inicioAnoLetivo, _fimAnoLetivo)))
+                                        QueriesV2_EFA.RolesStudent(_bdEFA, UsarEmailInstitucional, fullLastName, prefixo, _inicioAnoLetivo, _fimAnoLetivo))}.Where(Function(q) q <> ""))
     End Function
 
     Private Function RolesStaff(codEscola As String, UsarEmailInstitucional As Boolean, fullLastName As Boolean, prefixo As Boolean) As String
