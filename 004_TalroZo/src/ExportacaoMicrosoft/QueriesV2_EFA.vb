@@ -76,9 +76,9 @@ Public Class QueriesV2_EFA
         Dim baseQueryAluno As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_' + cast(tm.Id as varchar) [classSourcedId], '{1}' + cast(m.IdAluno as varchar) [userSourcedId] , 'student' as [role] " & Classes_Where_EFA(inicio, fim)
         Dim baseQueryAlunoPro As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_' + cast(tm.Id as varchar) [classSourcedId], '{1}' + cast(m.IdAluno as varchar) [userSourcedId] , 'student' as [role] " & Classes_Where_EFA_PRO(inicio, fim)
         Dim baseQueryAlunoCet As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_CET_' + cast(tm.Id as varchar) [classSourcedId], '{1}' + cast(m.IdAluno as varchar) [userSourcedId] , 'student' as [role] " & Classes_Where_EFA_CET(inicio, fim)
-        Dim baseQueryProf As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_' + cast(tm.Id as varchar) [classSourcedId], '{1}' + cast(mp.IdProfessor as varchar) [userSourcedId] , 'teacher' as [role] " & Classes_Where_EFA(inicio, fim)
-        Dim baseQueryProfPro As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_' + cast(tm.Id as varchar) [classSourcedId], '{1}' + cast(mp.IdProfessor as varchar) [userSourcedId] , 'teacher' as [role] " & Classes_Where_EFA_PRO(inicio, fim)
-        Dim baseQueryProfCet As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_CET_' + cast(tm.Id as varchar) [classSourcedId], '{1}' + cast(mp.IdProfessor as varchar) [userSourcedId] , 'teacher' as [role] " & Classes_Where_EFA_CET(inicio, fim)
+        Dim baseQueryProf As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_' + cast(tm.Id as varchar) [classSourcedId], '{2}' + cast(mp.IdProfessor as varchar) [userSourcedId] , 'teacher' as [role] " & Classes_Where_EFA(inicio, fim)
+        Dim baseQueryProfPro As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_' + cast(tm.Id as varchar) [classSourcedId], '{2}' + cast(mp.IdProfessor as varchar) [userSourcedId] , 'teacher' as [role] " & Classes_Where_EFA_PRO(inicio, fim)
+        Dim baseQueryProfCet As String = "select distinct 'EFA_' + cast(T.Id as varchar) + '_CET_' + cast(tm.Id as varchar) [classSourcedId], '{2}' + cast(mp.IdProfessor as varchar) [userSourcedId] , 'teacher' as [role] " & Classes_Where_EFA_CET(inicio, fim)
 
         ' The teacher rows use the same joins, so a teacher is listed only for classes that also
         ' have an enrolment passing the filter.
