@@ -43,7 +43,7 @@ Public Class QueriesV2_Recorrente
 
         sql &= Classes_Where()
 
-        Return String.Format(sql, bdRecorrente, codEscola.Replace("'", "''"))
+        Return String.Format(sql, bdRecorrente, If(codEscola, "").Replace("'", "''"))
     End Function
 
     Friend Shared Function Enrollment(bdRecorrente As String, prefixo As Boolean) As String
