@@ -391,6 +391,7 @@ Public Class ExportadorSIGO
             ' Classes without a year id are left out of the choice list.
             If idAno = 0 Then Continue For
             If FKEscola <> 0 AndAlso dr.Try("FK_Escola", 0) <> FKEscola Then Continue For
+            If anos.Any(Function(x) x.Item1 = idAno) Then Continue For
             anos.Add(Tuple.Create(Of Integer, String)(idAno, dr.Try("Nome")))
         Next
         Return anos
