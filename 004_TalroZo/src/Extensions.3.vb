@@ -1,12 +1,13 @@
 Imports System.Runtime.CompilerServices
 Partial Public Module TalroZoExtensions
    <Extension()> Public Function [Select](Of T)(ByVal data As IEnumerable, ByVal fieldname As String) As IEnumerable(Of T)
-      Dim prop As Reflection.PropertyInfo = data.GetType().GetGenericArguments()(0).GetProperty(fieldname)
-      Return From r As T In data Select prop.GetValue(r, Nothing)
+      Return From r As Object In data
+             Let prop As Reflection.PropertyInfo = r.GetType().GetProperty(fieldname)
+             Select CType(prop.GetValue(r, Nothing), T)
    End Function
 
    <Extension()> Public Sub Remove(Of T)(ByRef array As T(), toRemove As T)
-      array = array.Where(Function(x) Not x.Equals(toRemove)).ToArray()
+      array = array.Where(Function(x) Not Object.Equals(x, toRemove)).ToArray()
    End Sub
 
    <Extension()>
