@@ -146,9 +146,10 @@ Partial Public Module TalroZoExtensions
             Return String.Empty
         End If
 
-        ' length is capped at the whole string's length and a negative length becomes 0;
-        ' startIndex is passed on as given. "abc" with 0 and 10 gives "abc".
-        Dim l As Integer = Math.Min(length, value.Length)
+        ' length is capped at what remains after startIndex and a negative length becomes 0;
+        ' a startIndex past the end gives an empty string. "abc" with 0 and 10 gives "abc".
+        If startIndex > value.Length Then Return String.Empty
+        Dim l As Integer = Math.Min(length, value.Length - startIndex)
         If l < 0 Then l = 0
         Return value.Substring(startIndex, l)
     End Function
@@ -307,7 +308,7 @@ Partial Public Module TalroZoExtensions
     Public Function TryFirstCell(Of T)(dr As IEnumerable(Of DataRow), column As String, ifCant As T) As T
         If dr.Count = 0 Then Return ifCant
         Dim r = dr.First
-        If r(column) Is Nothing Then Return ifCant
+        If Not r.Table.Columns.Contains(column) OrElse r.IsNull(column) Then Return ifCant
         Return CType(r(column), T)
     End Function
 
@@ -531,7 +532,13 @@ Partial Public Module TalroZoExtensions
         ' The bound is the last index, so the array holds exactly nFileLen bytes; an empty stream
         ' gives an empty array.
         Dim bytesImageArray(nFileLen - 1) As Byte
-        stream.Read(bytesImageArray, 0, nFileLen)
+        stream.Position = 0
+        Dim offset As Integer = 0
+        Do While offset < nFileLen
+            Dim n = stream.Read(bytesImageArray, offset, nFileLen - offset)
+            If n = 0 Then Exit Do
+            offset += n
+        Loop
         Return bytesImageArray
     End Function
 
@@ -968,6 +975,8 @@ Partial Public Module TalroZoExtensions
         replacements.Add(New Tuple(Of String, String)("&", "&amp;"))
         replacements.Add(New Tuple(Of String, String)("<", "&lt;"))
         replacements.Add(New Tuple(Of String, String)(">", "&gt;"))
+        replacements.Add(New Tuple(Of String, String)(Chr(34), "&quot;"))
+        replacements.Add(New Tuple(Of String, String)("'", "&#39;"))
         replacements.Add(New Tuple(Of String, String)(vbNewLine, "<br />"))
         ' Braces are doubled, so the text reads correctly only after a String.Format-style pass
         ' turns "{{" back into "{". Written out directly, it shows both braces.
@@ -1235,17 +1244,18 @@ Partial Public Module TalroZoExtensions
 
                 ' GDI+ needs the source stream open for the life of the image, so info is used
                 ' only inside this Using.
-                Dim info = Drawing.Image.FromStream(ms)
-                'fix rotation
-                TrySetCorrectImageRotation(info)
+                Using info = Drawing.Image.FromStream(ms)
+                    'fix rotation
+                    TrySetCorrectImageRotation(info)
 
-                ' A limit of 0 means no limit on that side. If no set limit is exceeded, the input
-                ' bytes are returned as given, so the rotation applied to info reaches the output
-                ' only through ResizeAs.
-                If (width > 0 AndAlso info.Width > width) OrElse
-                    (height > 0 AndAlso info.Height > height) Then
-                    image = info.ResizeAs(format, width, height)
-                End If
+                    ' A limit of 0 means no limit on that side. If no set limit is exceeded, the input
+                    ' bytes are returned as given, so the rotation applied to info reaches the output
+                    ' only through ResizeAs.
+                    If (width > 0 AndAlso info.Width > width) OrElse
+                        (height > 0 AndAlso info.Height > height) Then
+                        image = info.ResizeAs(format, width, height)
+                    End If
+                End Using
             End Using
 
         Catch
@@ -1271,9 +1281,10 @@ Partial Public Module TalroZoExtensions
 
             Using ms As New MemoryStream(image)
 
-                Dim info = Drawing.Image.FromStream(ms)
+                Using info = Drawing.Image.FromStream(ms)
 
-                image = info.DownsizeTo(maxWidth, maxHeight)
+                    image = info.DownsizeTo(maxWidth, maxHeight)
+                End Using
 
             End Using
 
@@ -1313,6 +1324,7 @@ Partial Public Module TalroZoExtensions
             If image.Width > maxWidth Then
                 res = image.ResizeAs(width:=maxWidth)
             End If
+            image.Dispose()
         ElseIf image.Height > maxHeight Then
             res = image.ResizeAs(height:=maxHeight)
         ElseIf image.Width > maxWidth Then
@@ -1339,7 +1351,8 @@ Partial Public Module TalroZoExtensions
 
         Try
             Using ms = New System.IO.MemoryStream(image)
-                System.Drawing.Image.FromStream(ms)
+                Using img = System.Drawing.Image.FromStream(ms)
+                End Using
             End Using
 
         Catch : Return False
@@ -1630,7 +1643,7 @@ Partial Public Module TalroZoExtensions
                 'Adiciona texto à lista
                 sections.Add(texto)
                 'Define o início da próxima consulta do texto (contempla o indicador de pontuação)
-                ultimoIndex += (1 + texto.Length)
+                ultimoIndex += texto.Length
             Else
                 'Caso não exista pontuação dentro do espaço máximo elegível
                 'Adiciona-se o texto máximo possível
