@@ -312,6 +312,7 @@ Public Class FaltasSumariosProfissional
             ' Em simultâneo, em cada marcação de falta, só pode existir uma interrupção letiva (não pontualidade) [!bug 10117]
             ' NÃO podem coexistir faltas de pontualidade e outros tipos de interrupção letiva [!bug 14517]
             If countNaoPontualidade > 1 Then Continue For
+            If countNaoPontualidade > 0 AndAlso countPontualidade > 0 Then Continue For
             If countNaoPontualidade = 0 And countPontualidade = 0 Then Continue For
 
             ' The list passed on keeps type 2 entries and any repeated types.
