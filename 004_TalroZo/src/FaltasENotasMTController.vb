@@ -242,7 +242,7 @@ Public Class FaltasENotasMTController
         Dim svc As New DadosExtraTurmaService
         config = svc.Get(Of ConfigTurmaAvaliacao)(idTurmaAtual)
 
-        LoadData()
+        LoadData(idDisciplina)
 
     End Sub
 
