@@ -57,7 +57,7 @@ Public Class FaltasMTInicialController
                     Continue For
                 End If
                 Dim idAluno As Integer = rowsMatricula.First.Try(DALENSINOBASICO.Matricula.Columns.Fk_Aluno, 0)
-                Resultado(idAluno) = rowsMatricula.Count
+                Resultado(idAluno) = If(Resultado.ContainsKey(idAluno), Resultado(idAluno), 0) + rowsMatricula.Count
             Next
         End If
         Return Resultado
