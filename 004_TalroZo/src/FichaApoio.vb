@@ -612,7 +612,7 @@ Public Class FichaApoioAluno
 
     Public Sub GravaRelatorio(idEpoca As Integer, idFicha As Integer, text As String, user As String, ip As String)
 
-        Dim rel As New DALENSINOBASICO.RelatoriosApoio(DaRelatorioApoio(idEpoca, idFicha, user, ip).Pk_Relatorio)
+        Dim rel As New DALENSINOBASICO.RelatoriosApoio(DaRelatorioApoio(idFicha, idEpoca, user, ip).Pk_Relatorio)
         rel.Texto = text
         rel.Save(UtilService.BuildBySubSonic(user, ip, 50))
     End Sub
