@@ -447,6 +447,12 @@ Public Module FicheiroPessoal
             End If
         Catch ex As Exception
             Return "false#" & ex.ToString
+        Finally
+            Try
+                client.Close()
+            Catch
+                client.Abort()
+            End Try
         End Try
     End Function
 
@@ -473,6 +479,8 @@ Public Module FicheiroPessoal
         ' in ListaErros.
         schema1 = XmlSchema.Read(FReader1, AddressOf ValidacaoXSD)
         schema2 = XmlSchema.Read(FReader2, AddressOf ValidacaoXSD)
+        FReader1.Close()
+        FReader2.Close()
 
         Dim settings As New XmlReaderSettings()
         settings.ValidationType = ValidationType.Schema
@@ -505,7 +513,7 @@ Public Module FicheiroPessoal
 
         ' LineNumber is 1-based, while lines() below is 0-based.
         Dim LinhaComErro As Integer = Reader.LineNumber()
-        Dim LineI As Integer = LinhaComErro
+        Dim LineI As Integer = 0
         If (LinhaComErro - 30) >= 0 Then
             LineI = LinhaComErro - 30
         End If
@@ -607,9 +615,9 @@ Public Module FicheiroPessoal
             If Trim(Dc.NIF_Funcionario) = "" Then
                 DtbRet.Rows.Add("DOCENTES SEM NIF", Dc.Numero_Processo, Dc.Nome_Funcionario, "")
             Else
-                ' CInt throws on a non-numeric NIF, and throws OverflowException above 2147483647.
-                ' Either way the whole check aborts.
-                If Not ValidaNIF(CInt(Dc.NIF_Funcionario)) Then DtbRet.Rows.Add("DOCENTES COM NIF INVÁLIDO", Dc.Numero_Processo, Dc.Nome_Funcionario, "")
+                ' ValidaNIF takes the text, so a NIF with a letter or other non-digit is reported as
+                ' invalid.
+                If Not ValidaNIF(Dc.NIF_Funcionario) Then DtbRet.Rows.Add("DOCENTES COM NIF INVÁLIDO", Dc.Numero_Processo, Dc.Nome_Funcionario, "")
             End If
             If Trim(Dc.Morada_Funcionario) = "" Then DtbRet.Rows.Add("DOCENTES SEM MORADA", Dc.Numero_Processo, Dc.Nome_Funcionario, "")
             ' More than 9 characters is invalid and an empty phone is accepted; anything else must
@@ -738,7 +746,7 @@ Public Module FicheiroPessoal
             If Trim(Nd.NIF_Funcionario) = "" Then
                 DtbRet.Rows.Add("FUNCIONÁRIOS SEM NIF", Nd.Numero_Processo, Nd.Nome_Funcionario, "")
             Else
-                If Not ValidaNIF(CInt(Nd.NIF_Funcionario)) Then DtbRet.Rows.Add("FUNCIONÁRIOS COM NIF INVÁLIDO", Nd.Numero_Processo, Nd.Nome_Funcionario, "")
+                If Not ValidaNIF(Nd.NIF_Funcionario) Then DtbRet.Rows.Add("FUNCIONÁRIOS COM NIF INVÁLIDO", Nd.Numero_Processo, Nd.Nome_Funcionario, "")
             End If
             If Trim(Nd.Morada_Funcionario) = "" Then DtbRet.Rows.Add("FUNCIONÁRIOS SEM MORADA", Nd.Numero_Processo, Nd.Nome_Funcionario, "")
             If Len(Nd.Telefone_Funcionario) > 9 Then

@@ -48,6 +48,12 @@ Namespace Pessoal
 
             Catch ex As Exception
                 Return "false#" & ex.ToString
+            Finally
+                Try
+                    Client.Close()
+                Catch
+                    Client.Abort()
+                End Try
             End Try
 
         End Function
@@ -391,6 +397,8 @@ Namespace Pessoal
             ' their line number comes from a reader not yet moved.
             esquema = XmlSchema.Read(sr, AddressOf ValidacaoXSD)
             esquema2 = XmlSchema.Read(sr2, AddressOf ValidacaoXSD)
+            sr.Close()
+            sr2.Close()
 
             ' Opções de Validações 
             Dim validador As New XmlReaderSettings
