@@ -98,6 +98,10 @@ Namespace Formacoes
                 ProcessoList.Add(CInt(dr.Item(Inscrico.Columns.Processo)))
             Next
 
+            If ProcessoList.Count = 0 Then
+                Return lista
+            End If
+
             ' Loads every class row for the applicants' process numbers in one query instead of
             ' one query per applicant.
             Dim AlunosTurmaCollection = GalmelioDal.DALFormacoes.DB.Select.From(AlunosTurma.Schema).Where(AlunosTurma.Columns.Processo).In(ProcessoList).ExecuteAsCollection(Of AlunosTurmaCollection)()
