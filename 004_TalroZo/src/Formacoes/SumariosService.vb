@@ -12,7 +12,7 @@ Public Class SumariosService
         Dim mysumarios As DALFormacoes.SumarioCollection
 
         ' Newest summaries first, by Data then HoraInicio.
-        mysumarios = New DALFormacoes.SumarioCollection().Where(DALFormacoes.Sumario.Columns.Fk_FormacaoModular_FModular, Fk_FModular).Load.OrderByDesc(DALFormacoes.Sumario.Columns.Data).OrderByDesc(DALFormacoes.Sumario.Columns.HoraInicio)
+        mysumarios = New DALFormacoes.SumarioCollection().Where(DALFormacoes.Sumario.Columns.Fk_FormacaoModular_FModular, Fk_FModular).OrderByDesc(DALFormacoes.Sumario.Columns.Data).OrderByDesc(DALFormacoes.Sumario.Columns.HoraInicio).Load
 
 
         ' Numbers count down so the oldest gets 1. With 5 summaries the first in the list is 5 and
