@@ -57,8 +57,8 @@ Partial Public Class AlunoService
     & "select m.id PK_Matricula, m.idaluno IDAluno, t.id IDTurma, t.Designacao NomeTurma, t.IdEscola IDEscola" & vbCrLf _
     & "from efa_turma t" & vbCrLf _
     & "join efa_matricula m on t.Id = m.IdTurma" & vbCrLf _
-    & "where t.IdEscola in (1) and t.Inicio >= CONVERT(DATETIME,'01-09-{0}',105)" & vbCrLf _
-    & "order by m.DataMatricula desc", AnoLectivo)
+    & "where t.IdEscola in ({1}) and t.Inicio >= CONVERT(DATETIME,'01-09-{0}',105)" & vbCrLf _
+    & "order by m.DataMatricula desc", AnoLectivo, String.Join(",", IDsEsc))
 
         Dim Results = SQL.Q(BdItem.InovarEFA, StrSQLAlunosEFA, SQL.EmptyParam)
         Dim IdentAlunos As Dictionary(Of Integer, IdentAluno) = EnsinoBasico.UtilService.DaIdentAlunos(Results.Distinct(Of Integer)("IDAluno"))
@@ -86,7 +86,7 @@ Partial Public Class AlunoService
             Dim IDEscolaAluno As Integer = _USU.TryGetValue(Of Integer)(rw("IDEscola"), 0)
             Dim NomeEscola As String = ""
             Dim Origem As String = "EFA"
-            Dim Escolagrup = LEscolasAgr.FirstOrDefault(Function(x) x.Fk_Escola = IDEscolaAluno)
+            Dim Escolagrup = LEscolasAgr.FirstOrDefault(Function(x) x.Pk_EscolaAgrupamento = IDEscolaAluno)
             If Not (Escolagrup Is Nothing) Then
                 NomeEscola = Escolagrup.NomeEscola
             End If
@@ -166,7 +166,7 @@ Partial Public Class AlunoService
             Dim NomeAno As String = ""
 
             Dim ANO As NomeAnoEscolar = Nothing
-            ANO = LNomeAnoEscolar.Find(Function(x) x.Pk_TipoAnoEscolar = IDAno)
+            ANO = LNomeAnoEscolar.Find(Function(x) x.Pk_NomeAnoEscolar = IDAno)
             If ANO IsNot Nothing Then
                 ' This strips the " ano" suffix, e.g. "10º ano" becomes "10º". Without a match
                 ' NomeAno stays empty.
