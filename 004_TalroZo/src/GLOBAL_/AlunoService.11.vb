@@ -294,10 +294,13 @@ Namespace GLOBAL_
         ''' </summary>
         Public Function DaDcAlunosPorIdsAlunos(LidsAlunos As List(Of Integer)) As Dictionary(Of Integer, DTOAlunos)
             Dim lRet As New Dictionary(Of Integer, DTOAlunos)
+            If LidsAlunos.Count = 0 Then
+                Return lRet
+            End If
             ' The base statement has no WHERE, which is why the IN clause can be appended as text.
             ' Adding filters or ordering to this builder would break the concatenation.
             Dim sQuery = DALIDENT.DB.Select().From(DALIDENT.IdentAluno.Schema).BuildSqlStatement()
-            ' With an empty list no WHERE is added, and every student in IdentAluno is loaded.
+            ' An empty list has already returned an empty result, so the WHERE is always added here.
             If LidsAlunos.Count > 0 Then
                 sQuery = sQuery & " Where " & DALIDENT.IdentAluno.Columns.Pk_IdentAluno & " IN " & UtilService.BuildIN(LidsAlunos, "")
             End If
