@@ -35,6 +35,7 @@ Partial Public Class AlunoService
             Dim itemPesquisa = "{0} *      {1}: {2}"
 
             resultadoPesquisa.AppendLine(Nome)
+            Dim tamanhoSemItens As Integer = resultadoPesquisa.Length
 
             If pesquisaNumerica Then
                 ' Select Case True stops at the first matching case, so a numeric term equal to
@@ -63,7 +64,8 @@ Partial Public Class AlunoService
                     Case serviceUtil.CInteger(NumSigo) = pesquisaInt
                         resultadoPesquisa.AppendFormat(itemPesquisa, vbCrLf, "Nº SIGO", NumSigo)
                 End Select
-            Else
+            End If
+            If Not pesquisaNumerica OrElse resultadoPesquisa.Length = tamanhoSemItens Then
                 ' Unlike the numeric branch, every text field is tested independently, so several
                 ' lines can be appended for one term.
                 Dim pesquisaNormList = NormComp2(pesquisa)
@@ -131,7 +133,7 @@ Partial Public Class AlunoService
             ' Guardian rows are searched for numeric terms as well as text terms, so a numeric
             ' term can list one field above plus any guardian matches.
             If noAgregado Then
-                ' Recomputed here because the earlier normalised term is scoped to the Else block.
+                ' Recomputed here because the earlier normalised term is scoped to the text search block.
                 Dim pesquisaNormList = NormComp2(pesquisa)
 
 
