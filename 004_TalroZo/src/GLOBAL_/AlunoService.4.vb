@@ -153,15 +153,16 @@ Namespace GLOBAL_
             Dim ListaEscolasAgrupamento = New DALIDENT.EscolasAgrupamentoCollection().Where(DALIDENT.EscolasAgrupamento.Columns.Pk_EscolaAgrupamento, Comparison.In, DataTables.Distinct(tListaIDsAnosPresencial, "Fk_Escola")).Load().ToList()
 
             For Each row As DataRow In tListaIDsAnosPresencial.Rows
-                ' The dictionary indexer throws KeyNotFoundException when an IDAno value has no
-                ' entry, so every value in the table needs a name.
-                Dim nomeAnoEscolaridade = ListaNomesAnosEscolaridade(DataRows.Try(row, "IDAno", 0))
+                ' An IDAno value with no entry in the dictionary, as on EFA rows, gives an empty
+                ' year name.
+                Dim idAnoLinha As Integer = DataRows.Try(row, "IDAno", 0)
+                Dim nomeAnoDesignacao As String = If(ListaNomesAnosEscolaridade.ContainsKey(idAnoLinha), ListaNomesAnosEscolaridade(idAnoLinha).Designacao, "")
                 Dim IdAluno As Integer = DataRows.Try(row, "Fk_Aluno", 0)
 
                 ' Field order here must match the indexes read after Split below (0 year name, 1
                 ' class, 2 IDTurma, 3 Fk_Escola, 4 Pk_Matricula, 5 AppItem), so a "#" inside any
                 ' value would shift every later field.
-                Dim designacao As String = nomeAnoEscolaridade.Designacao & "#" & DataRows.Try(row, "Turma") & "#" & DataRows.Try(row, "IDTurma", 0) & "#" & DataRows.Try(row, "Fk_Escola", 0) & "#" & DataRows.Try(row, "Pk_Matricula", 0) & "#" & DataRows.Try(row, "AppItem", 0)
+                Dim designacao As String = nomeAnoDesignacao & "#" & DataRows.Try(row, "Turma") & "#" & DataRows.Try(row, "IDTurma", 0) & "#" & DataRows.Try(row, "Fk_Escola", 0) & "#" & DataRows.Try(row, "Pk_Matricula", 0) & "#" & DataRows.Try(row, "AppItem", 0)
 
                 If ListaTurmasPorAluno.ContainsKey(IdAluno) Then
                     ListaTurmasPorAluno(IdAluno).Add(designacao)
@@ -354,7 +355,7 @@ Namespace GLOBAL_
                     End If
                 End If
 
-                Dim al = New DTOProcuraAlunos(EN.PK_Alunos, EN.Processo, NomeAluno, EN.Nome, "", "", AlunoNome, 0, 0)
+                Dim al = New DTOProcuraAlunos(EN.PK_Alunos, EN.Processo, EN.Nome, NomeAluno, "", "", AlunoNome, 0, 0)
 
                 dTOListAlunos.Add(al)
             Next
