@@ -65,9 +65,10 @@ Partial Public Class AlunoService
 
             Dim numProc As Integer = CInt(rAluno.Item("Numero"))
 
-            ' Loads any existing student with this process number. A rerun then overwrites that
-            ' record instead of adding a second one.
-            Dim objIdentAluno As New DALIDENT.IdentAluno(DALIDENT.IdentAluno.Columns.NumeroProcesso, numProc)
+            ' Loads any existing student of this school with this process number. A rerun then
+            ' overwrites that record instead of adding a second one.
+            Dim objIdentAluno As DALIDENT.IdentAluno = New DALIDENT.IdentAlunoCollection().Where(DALIDENT.IdentAluno.Columns.NumeroProcesso, numProc).Where(DALIDENT.IdentAluno.Columns.Fk_Escola, pkEscola).Load().FirstOrDefault()
+            If objIdentAluno Is Nothing Then objIdentAluno = New DALIDENT.IdentAluno()
             objIdentAluno.Nome = ut.TryGetValue(Of String)(rAluno.Item("NOME"), "")
             objIdentAluno.Pai = ut.TryGetValue(Of String)(rAluno.Item("PAI"), "")
             objIdentAluno.Mae = ut.TryGetValue(Of String)(rAluno.Item("MAE"), "")
@@ -189,8 +190,9 @@ Partial Public Class AlunoService
         Dim boletimVacinaCol As New DALIDENT.BoletimVacinaCollection
         For Each rAluno As DataRow In dtAluno.Rows
             Dim numProc As Integer = CInt(rAluno.Item("Numero"))
-            ' Reloaded by process number to pick up the primary key set by the save above.
-            Dim objAluno = New DALIDENT.IdentAluno(DALIDENT.IdentAluno.Columns.NumeroProcesso, numProc)
+            ' Reloaded by process number and school to pick up the primary key set by the save above.
+            Dim objAluno As DALIDENT.IdentAluno = New DALIDENT.IdentAlunoCollection().Where(DALIDENT.IdentAluno.Columns.NumeroProcesso, numProc).Where(DALIDENT.IdentAluno.Columns.Fk_Escola, pkEscola).Load().FirstOrDefault()
+            If objAluno Is Nothing Then objAluno = New DALIDENT.IdentAluno()
 
             'BOLETIM VACINAS
             Dim dsVacinas As DataSet = DALWINGA.DB.
