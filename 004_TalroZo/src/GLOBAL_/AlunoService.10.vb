@@ -52,13 +52,14 @@ Partial Public Class AlunoService
         Dim IDsEsc As List(Of Integer) = LEscolasAgr.Select(Function(x) x.Pk_EscolaAgrupamento).ToList()
 
         ' The date uses SQL Server style 105 (dd-mm-yyyy), so AnoLectivo 2023 gives 01-09-2023:
-        ' only classes starting on or after 1 September of that year are read.
+        ' only classes starting on or after 1 September of that year and before 1 September of
+        ' the next are read.
         Dim StrSQLAlunosEFA As String = String.Format("" _
     & "select m.id PK_Matricula, m.idaluno IDAluno, t.id IDTurma, t.Designacao NomeTurma, t.IdEscola IDEscola" & vbCrLf _
     & "from efa_turma t" & vbCrLf _
     & "join efa_matricula m on t.Id = m.IdTurma" & vbCrLf _
-    & "where t.IdEscola in ({1}) and t.Inicio >= CONVERT(DATETIME,'01-09-{0}',105)" & vbCrLf _
-    & "order by m.DataMatricula desc", AnoLectivo, String.Join(",", IDsEsc))
+    & "where t.IdEscola in ({1}) and t.Inicio >= CONVERT(DATETIME,'01-09-{0}',105) and t.Inicio < CONVERT(DATETIME,'01-09-{2}',105)" & vbCrLf _
+    & "order by m.DataMatricula desc", AnoLectivo, String.Join(",", IDsEsc), AnoLectivo + 1)
 
         Dim Results = SQL.Q(BdItem.InovarEFA, StrSQLAlunosEFA, SQL.EmptyParam)
         Dim IdentAlunos As Dictionary(Of Integer, IdentAluno) = EnsinoBasico.UtilService.DaIdentAlunos(Results.Distinct(Of Integer)("IDAluno"))

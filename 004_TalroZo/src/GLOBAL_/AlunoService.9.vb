@@ -232,8 +232,9 @@ Namespace GLOBAL_
             If ProcuraEFA AndAlso DadosMatriculaAlunoTurma.FK_Matricula = 0 Then
                 Dim QueryEFA As String = "select M.Id Pk_Matricula, T.Id Pk_Turma, Designacao from EFA_Matricula M join EFA_Turma T on M.IdTurma = T.Id "
                 ' Style 105 reads the date as dd-mm-yyyy. For AnoLectivo 2023 this gives
-                ' 01-09-2023, so only EFA enrolments starting on or after that day are returned.
-                QueryEFA &= "WHERE (Inicio >= CONVERT(DATETIME,'01-09-' + CONVERT(VARCHAR(11), @AnoLectivo),105)) AND (IdAluno = @IDAluno) "
+                ' 01-09-2023, so only EFA enrolments starting on or after that day and before
+                ' 01-09-2024 are returned.
+                QueryEFA &= "WHERE (Inicio >= CONVERT(DATETIME,'01-09-' + CONVERT(VARCHAR(11), @AnoLectivo),105)) AND (Inicio < CONVERT(DATETIME,'01-09-' + CONVERT(VARCHAR(11), @AnoLectivo + 1),105)) AND (IdAluno = @IDAluno) "
                 QueryEFA &= "ORDER BY Inicio DESC "
 
                 Dim dt As DataTable = SQL.Q(ConnString.SubsonicProviderHelpers.Efa, QueryEFA _
@@ -301,6 +302,8 @@ Namespace GLOBAL_
                     dicAgrupamentos.Add(CInt(row("PK_EscolaAgrupamento")), nomeEscola)
                 End If
             Next
+
+            If dicAgrupamentos.Count = 0 Then Return RESULT
 
             Dim lANos As List(Of DALIDENT.NomeAnoEscolar) = New DALIDENT.NomeAnoEscolarCollection().Load().GetList()
 
