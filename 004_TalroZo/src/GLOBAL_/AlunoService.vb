@@ -54,6 +54,7 @@ Namespace GLOBAL_
             ' Distinct keeps a student with several enrolments in the class from being looked up
             ' twice.
             Dim lsAlunos As List(Of Integer) = DALENSINOBASICO.DB.Select.From(Matricula.Schema).Where(Matricula.Columns.Fk_Turma).IsEqualTo(idTurma).ExecuteDataSet.Tables(0).Distinct(Matricula.Columns.Fk_Aluno)
+            If lsAlunos.Count = 0 Then Return ret
 
             Dim dt As DataTable = DALIDENT.DB.Select(IdentAluno.Columns.NumeroProcesso, IdentAluno.Columns.Nome).From(IdentAluno.Schema).Where(IdentAluno.Columns.Pk_IdentAluno).In(lsAlunos).ExecuteDataSet.Tables(0)
 
@@ -132,6 +133,7 @@ Namespace GLOBAL_
                 ' student of the school matching the pattern is returned.
                 If anoLectivo > 0 Then
                     lsAlunos = DALENSINOBASICO.DB.Select(Matricula.Columns.Fk_Aluno & " Fk_Aluno").From(Matricula.Schema).InnerJoin(Turma.Pk_TurmaColumn, Matricula.Fk_TurmaColumn).Where(Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo).ExecuteDataSet.Tables(0).Distinct(Of Integer)("Fk_Aluno")
+                    If lsAlunos.Count = 0 Then Return New List(Of DTOFotosAlunos)
                 End If
                 ' Letra is used as the LIKE pattern as given, so the caller must supply any
                 ' wildcards.
