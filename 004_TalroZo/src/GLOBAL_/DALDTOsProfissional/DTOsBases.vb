@@ -91,18 +91,18 @@ Namespace GLOBAL_.DALDTOsProfissional
             ' stays symmetric.
             If obj Is Nothing OrElse Not Me.GetType().Equals(obj.GetType()) Then Return False
             Dim tmp As DTOHabilitacaoNotasParaEquivalencia = DirectCast(obj, DTOHabilitacaoNotasParaEquivalencia)
-            ' Both sides must have DataNotaModulo set, because reading Value on an empty Nullable
-            ' throws. Under VB string comparison Nothing equals "", so a NotaObs of Nothing
+            ' DataNotaModulo is compared with Nullable.Equals, so an unset date equals only another
+            ' unset date. Under VB string comparison Nothing equals "", so a NotaObs of Nothing
             ' matches "" either way.
-            Return (PK_Curso = tmp.PK_Curso AndAlso CursoComAnoConclusao = tmp.CursoComAnoConclusao AndAlso PK_Disciplina = tmp.PK_Disciplina AndAlso Fk_ComponenteFormacao = tmp.Fk_ComponenteFormacao AndAlso Disciplina = tmp.Disciplina AndAlso PK_ModuloCurricular = tmp.PK_ModuloCurricular AndAlso Modulo = tmp.Modulo AndAlso Nota = tmp.Nota AndAlso DataNotaModulo.Value = tmp.DataNotaModulo.Value AndAlso NotaObs = If(tmp.NotaObs Is Nothing, "", tmp.NotaObs))
+            Return (PK_Curso = tmp.PK_Curso AndAlso CursoComAnoConclusao = tmp.CursoComAnoConclusao AndAlso PK_Disciplina = tmp.PK_Disciplina AndAlso Fk_ComponenteFormacao = tmp.Fk_ComponenteFormacao AndAlso Disciplina = tmp.Disciplina AndAlso PK_ModuloCurricular = tmp.PK_ModuloCurricular AndAlso Modulo = tmp.Modulo AndAlso Nota = tmp.Nota AndAlso Nullable.Equals(DataNotaModulo, tmp.DataNotaModulo) AndAlso NotaObs = If(tmp.NotaObs Is Nothing, "", tmp.NotaObs))
 
         End Function
         Public Overrides Function GetHashCode() As Integer
-            ' Every string field here must be non-Nothing, or GetHashCode throws.
+            ' A string field of Nothing hashes as "", matching how Equals compares strings.
             ' PK_ModuloCurricular is left out, so records differing only in it share a hash and
             ' Equals tells them apart. Equal integers cancel under Xor: PK_Curso 5 and
             ' PK_Disciplina 5 add 0.
-            Return PK_Curso Xor CursoComAnoConclusao.GetHashCode Xor PK_Disciplina Xor Fk_ComponenteFormacao Xor Disciplina.GetHashCode Xor Modulo.GetHashCode Xor Nota.GetHashCode Xor DataNotaModulo.GetHashCode Xor NotaObs.GetHashCode
+            Return PK_Curso Xor If(CursoComAnoConclusao, "").GetHashCode Xor PK_Disciplina Xor Fk_ComponenteFormacao Xor If(Disciplina, "").GetHashCode Xor If(Modulo, "").GetHashCode Xor If(Nota, "").GetHashCode Xor DataNotaModulo.GetHashCode Xor If(NotaObs, "").GetHashCode
         End Function
     End Class
 
