@@ -47,21 +47,21 @@ Namespace GLOBAL_.DALDTOsProfissional
         End Function
 
         Public Overrides Function GetHashCode() As Integer
-            ' Turma, Disciplina and Modulo must be set before hashing, because GetHashCode is
-            ' called on them directly. Xor ignores which field a value came from, so swapped ids
+            ' Turma, Disciplina and Modulo hash as empty strings when not set, matching Equals.
+            ' Xor ignores which field a value came from, so swapped ids
             ' hash alike; Equals still tells such objects apart.
             Return PK_Matricula Xor
         PK_LinhaMatricula Xor
         PK_LinhaMatriculaModulo Xor
         PK_Turma Xor
         FK_Ano Xor
-        Turma.GetHashCode() Xor
+        If(Turma, "").GetHashCode() Xor
         AnoLectivo Xor
         PK_Disciplina Xor
         Fk_ComponenteFormacao Xor
-        Disciplina.GetHashCode() Xor
+        If(Disciplina, "").GetHashCode() Xor
         PK_ModuloCurricular Xor
-        Modulo.GetHashCode Xor
+        If(Modulo, "").GetHashCode Xor
         CodigoInterno
 
         End Function
