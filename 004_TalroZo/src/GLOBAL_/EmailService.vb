@@ -91,7 +91,11 @@ Public Class EmailService
 
 
                 If Not String.IsNullOrWhiteSpace(configuracao.EmailResponderPara) Then
-                    SetReplyTo(configuracao.EmailResponderPara, configuracao.EmailRemetente)
+                    Try
+                        mail.ReplyToList.Add(New MailAddress(configuracao.EmailResponderPara, If(configuracao.EmailRemetente.NullOrEmpty, configuracao.EmailResponderPara, configuracao.EmailRemetente)))
+                    Catch ex As Exception
+                        Me.SetError(ex, "SetReplyTo({0}, {1})".FormatWith(configuracao.EmailResponderPara, configuracao.EmailRemetente))
+                    End Try
                 End If
 
                 For Each email As String In emailsTo
@@ -106,6 +110,14 @@ Public Class EmailService
                 mail.HeadersEncoding = Encoding.UTF8
                 mail.BodyEncoding = Encoding.UTF8
                 mail.IsBodyHtml = True
+
+                If attachements IsNot Nothing Then
+                    For Each fileName In attachements
+                        If Not String.IsNullOrWhiteSpace(fileName) Then
+                            mail.Attachments.Add(New Attachment(fileName))
+                        End If
+                    Next
+                End If
 
                 ' Each message gets a new Message-Id that carries the host of this client.
                 SetMessageId(mail, smtp)
@@ -339,6 +351,7 @@ Public Class EmailService
         End If
 
         'cleanup and send one by one
+        Dim ccList = Me.pMessage.CC.ToList()
         Me.pMessage.To.Clear()
         Me.pMessage.Bcc.Clear()
         If Not hasBcc Then
@@ -347,6 +360,7 @@ Public Class EmailService
                 Me.SetTo(toAddress)
                 ' SendSingle comes before AndAlso so that it still runs after an earlier failure.
                 success = Me.SendSingle AndAlso success
+                Me.pMessage.CC.Clear()
             Next
         Else
 
@@ -359,12 +373,18 @@ Public Class EmailService
                 For Each name In namesList
                     Me.SetTo(name)
                     success = Me.SendSingle AndAlso success
+                    Me.pMessage.CC.Clear()
                     If hasLargeList Then
                         Threading.Thread.Sleep(2000) 'if we have a lot to Bcc (30+) we want to sleep between each mail to avoid smtp rate limits
                     End If
                 Next
             Next
         End If
+
+        Me.pMessage.CC.Clear()
+        For Each ccAddress In ccList
+            Me.pMessage.CC.Add(ccAddress)
+        Next
 
         Return success
     End Function
