@@ -112,10 +112,9 @@ Public Class Entidade
                 If AnoLectivo = 0 Then
                     Me._Idade = UTI.CalculaIdade(CDate(row("Nascimento")), DateTime.Now)
                 Else
-                    ' CDate reads "01-09-<year>" in the current culture's date order. Under a
-                    ' day-first culture, AnoLectivo 2023 gives 1 September 2023, the date at which
-                    ' the age is taken.
-                    Me._Idade = UTI.CalculaIdade(CDate(row("Nascimento")), CDate("01-09-" & CStr(AnoLectivo)))
+                    ' The reference date is 1 September of AnoLectivo. AnoLectivo 2023 gives
+                    ' 1 September 2023, the date at which the age is taken.
+                    Me._Idade = UTI.CalculaIdade(CDate(row("Nascimento")), New DateTime(AnoLectivo, 9, 1))
                 End If
             End If
             ' Null text columns become "" and null numeric columns become 0 below, so the
@@ -309,7 +308,7 @@ Public Class Entidade
             ' The clause is added only when at least one student was found through a guardian, so
             ' no IN list without values is ever emitted.
             If (LIdsAlunos.Count > 0) Then
-                sql &= " OR (" & bdName & DALIDENT.IdentAluno.Pk_IdentAlunoColumn.QualifiedName & " IN " & UtilService.BuildIN(LIdsAlunos, "") & ") "
+                sql &= " OR (" & bdName & DALIDENT.IdentAluno.Fk_EscolaColumn.QualifiedName & " = " & IDEscola & " AND " & bdName & DALIDENT.IdentAluno.Pk_IdentAlunoColumn.QualifiedName & " IN " & UtilService.BuildIN(LIdsAlunos, "") & ") "
             End If
         End If
 
