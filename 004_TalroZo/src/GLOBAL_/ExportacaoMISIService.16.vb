@@ -68,8 +68,10 @@ Namespace GLOBAL_
                     'Este ciclo é relativo aos períodos: 1 , 2 e 3
                     For Periodo As Integer = 1 To 3
                         FiltroAux = "Fk_Matricula = " & IDMatricula & " AND Periodo = " & Periodo
+                        Dim DisciplinasVistas As New HashSet(Of Integer)
 
                         For Each drBasico_Disciplina In TabelaBasico1P.Select(FiltroAux)
+                            If Not DisciplinasVistas.Add(CInt(drBasico_Disciplina("FK_Disciplina"))) Then Continue For
                             ' Both keys are seeded with 0 so += never hits a missing key. The
                             ' query's IN (1, 4) guarantees that no other absence type reaches this
                             ' dictionary.
