@@ -19,7 +19,7 @@ Partial Public Class ExportacaoMISIService
     ''' </summary>
     Private Function VerificaTurmasAlunos(ByVal idProfessor As Integer, ByVal anoLectivo As Integer) As String
         Dim turmas As String = ""
-        Dim resultado = DALENSINOBASICO.DB.Select(DALENSINOBASICO.Turma.Columns.Designacao, DALENSINOBASICO.Turma.Columns.Fk_Ano).From(DALENSINOBASICO.Turma.Schema).InnerJoin(DALENSINOBASICO.OfertaCurricular.Fk_TurmaColumn, DALENSINOBASICO.Turma.Pk_TurmaColumn).InnerJoin(DALENSINOBASICO.OfertaTurno.Fk_OfertaCurricularColumn, DALENSINOBASICO.OfertaCurricular.Pk_OfertaCurricularColumn).InnerJoin(DALENSINOBASICO.OfertaProfessor.Fk_OfertaTurnoColumn, DALENSINOBASICO.OfertaTurno.Pk_OfertaTurnoColumn).Where(DALENSINOBASICO.OfertaProfessor.Columns.Fk_Professor).IsEqualTo(idProfessor).And(DALENSINOBASICO.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo).ExecuteDataSet().Tables(0)
+        Dim resultado = DALENSINOBASICO.DB.Select("DISTINCT " & DALENSINOBASICO.Turma.Columns.Designacao, DALENSINOBASICO.Turma.Columns.Fk_Ano).From(DALENSINOBASICO.Turma.Schema).InnerJoin(DALENSINOBASICO.OfertaCurricular.Fk_TurmaColumn, DALENSINOBASICO.Turma.Pk_TurmaColumn).InnerJoin(DALENSINOBASICO.OfertaTurno.Fk_OfertaCurricularColumn, DALENSINOBASICO.OfertaCurricular.Pk_OfertaCurricularColumn).InnerJoin(DALENSINOBASICO.OfertaProfessor.Fk_OfertaTurnoColumn, DALENSINOBASICO.OfertaTurno.Pk_OfertaTurnoColumn).Where(DALENSINOBASICO.OfertaProfessor.Columns.Fk_Professor).IsEqualTo(idProfessor).And(DALENSINOBASICO.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo).ExecuteDataSet().Tables(0)
         Dim resultadoTurmasAno = DataTables.Distinct(resultado, DALENSINOBASICO.Turma.Columns.Fk_Ano)
 
 
@@ -33,7 +33,8 @@ Partial Public Class ExportacaoMISIService
             ' A row without Fk_Ano is looked up as key 0.
             AnoTurmaNome = Anos.Find(Function(f) f.Pk_NomeAnoEscolar = DataRows.Try(l, DALENSINOBASICO.Turma.Columns.Fk_Ano, 0))
 
-            ' Entries are appended back to back, with no separator between classes.
+            ' Entries are separated by ", ".
+            If turmas <> "" Then turmas += ", "
             turmas += AnoTurmaNome.NomeAbreviadoParaTurma + " " + DataRows.Try(l, DALENSINOBASICO.Turma.Columns.Designacao, "")
 
         Next
