@@ -203,7 +203,7 @@ Namespace GLOBAL_
 
                     '--corrigido a 9/2/2019
                     'porque estava obter o N_Benef do aluno errado
-                    If MilaLia.Core.Extensions.Collections.Lists.IsIn(Al.Id_Servico_Social, {1, 2, 3, 4, 5}) And IsNumeric(Al.N_Benef) And Al.N_Benef.Length = 9 Then
+                    If MilaLia.Core.Extensions.Collections.Lists.IsIn(Al.Id_Servico_Social, {1, 2, 3, 4, 5}) AndAlso IsNumeric(Al.N_Benef) AndAlso Al.N_Benef.Length = 9 Then
                         Situacao_Aluno = Left(Al.N_Benef, 9)
                     End If
 
