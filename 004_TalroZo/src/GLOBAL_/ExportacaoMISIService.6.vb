@@ -563,7 +563,7 @@ Namespace GLOBAL_
             Dim dt As DataTable
             dt = GalmelioRecorrenteDAL.DAL.DB.Select( _
             SubsonicExtensions.Group(GalmelioRecorrenteDAL.DAL.Matricula.Fk_AlunoColumn, "FK_Aluno"), _
-           New Aggregate(GalmelioRecorrenteDAL.DAL.LinhaMatricula.Fk_SituacaoMatriculaColumn, "IDSituacao", AggregateFunction.Max), _
+           SubsonicExtensions.Group(GalmelioRecorrenteDAL.DAL.LinhaMatricula.Fk_SituacaoMatriculaColumn, "IDSituacao"), _
            New Aggregate(GalmelioRecorrenteDAL.DAL.LinhaMatricula.DataSituacaoColumn, "DataSituacao", AggregateFunction.Max), _
            New Aggregate(GalmelioRecorrenteDAL.DAL.Matricula.DataMatriculaColumn, "DataCriacao", AggregateFunction.Max), _
            New Aggregate(GalmelioRecorrenteDAL.DAL.Matricula.Pk_MatriculaColumn, AggregateFunction.Max)) _
