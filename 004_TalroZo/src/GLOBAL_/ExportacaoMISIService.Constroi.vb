@@ -235,7 +235,7 @@ Partial Public Class ExportacaoMISIService
                 Dim IDDisciplina As Integer = Rlinhas(RecorrenteDAL.Disciplina.Columns.Pk_Disciplina)
                 ' The option group is part of the grade match, so the same subject under different
                 ' option groups is matched separately.
-                Dim IDGrupoOpcao As Integer = Rlinhas(RecorrenteDAL.MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar)
+                Dim IDGrupoOpcao As Integer = Data.DataRows.Try(Rlinhas, RecorrenteDAL.MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar, 0)
                 Dim IDAluno As Integer = Rlinhas(RecorrenteDAL.Matricula.Columns.Fk_Aluno)
 
                 Dim CodigoDisciplina As String = "0"
