@@ -192,10 +192,10 @@ Public Class FaturacaoService
             dcTipoDocumentos.Add(valor, valor.GetDescription)
         Next
 
-        Dim dcIdAlunoUltimoAnoLetivoREG As Dictionary(Of Integer, Integer) = New Dictionary(Of Integer, Integer)
-        Dim dcIdAlunoUltimoAnoLetivoPROF As Dictionary(Of Integer, Integer) = GetDictIdAlunoUltimoAnoLetivoMatriculaREG()
+        Dim dcIdAlunoUltimoAnoLetivoREG As Dictionary(Of Integer, Integer) = GetDictIdAlunoUltimoAnoLetivoMatriculaREG()
+        Dim dcIdAlunoUltimoAnoLetivoPROF As Dictionary(Of Integer, Integer) = New Dictionary(Of Integer, Integer)
         If temProfissional Then
-            dcIdAlunoUltimoAnoLetivoREG = GetDictIdAlunoUltimoAnoLetivoMatriculaPROF()
+            dcIdAlunoUltimoAnoLetivoPROF = GetDictIdAlunoUltimoAnoLetivoMatriculaPROF()
         End If
 
         Dim retorno As New Dictionary(Of Integer, DadosAluno)
@@ -439,7 +439,7 @@ Public Class FaturacaoService
                 .Ano = anoDesignacao,
                 .AnoAbreviadoParaTurma = anoAB,
                 .SituacaoAbr = abrSituacao,
-                .DataSituacao = If(DateTime.Compare(dataSituacao, DateTime.MinValue) = 0, DateTime.MinValue, dataSituacao)
+                .DataSituacao = If(DateTime.Compare(dataSituacao, DateTime.MinValue) = 0, CType(Nothing, DateTime?), dataSituacao)
             }
         Next
 
