@@ -118,7 +118,7 @@ Namespace Pessoal
 
             Dim DT As DataTable = MilaLia.Core.SQL.Q(MilaLia.Core.[Shared].BdItem.Pessoal, SQL, Parameter("FKTipoFiltro", FKTipoFiltro))
             For Each R As DataRow In DT.Rows
-                LTipoFiltroValor.Add(New DTOPessoalFiltroValor(R.Try("FK_TipoFiltro", 0),
+                LTipoFiltroValor.Add(New DTOPessoalFiltroValor(R.Try(DALPESSOAL.D_TipoFiltroValore.Columns.Pk_TipoFiltroValore, 0),
                                                                R.Try("ColunaVis", False),
                                                                R.Try("ColunaPos", 0),
                                                                R.Try("ColunaCol", ""),

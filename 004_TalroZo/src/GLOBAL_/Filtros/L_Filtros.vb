@@ -322,7 +322,7 @@ Public Class FiltrosService
         strSQL &= "WHERE (" & DALIDENT.TipoFiltroValore.Fk_TipoFiltroColumn.QualifiedName & " = @p1) AND (" & DALIDENT.TipoFiltroValore.DeletedOnColumn.QualifiedName & " IS NULL) "
         Dim tempDT As DataTable = SQL.Q(BdItem.GLOBAL_, strSQL, SQL.Parameter("p1", FKTipoFiltro))
         For Each Item As DataRow In tempDT.Rows
-            tempList.Add(New DTOAlunosFiltroValor(Item.Try("FK_TipoFiltro", 0), Item.Try("ColunaVis", False), Item.Try("ColunaPos", 0), Item.Try("ColunaCol", ""), Item.Try("ColunaVal", ""), Item.Try("ColunaOp", 0), Item.Try("ColunaOrd", 0)))
+            tempList.Add(New DTOAlunosFiltroValor(Item.Try(DALIDENT.TipoFiltroValore.Columns.Pk_TipoFiltroValores, 0), Item.Try("ColunaVis", False), Item.Try("ColunaPos", 0), Item.Try("ColunaCol", ""), Item.Try("ColunaVal", ""), Item.Try("ColunaOp", 0), Item.Try("ColunaOrd", 0)))
         Next
         Return tempList
     End Function
