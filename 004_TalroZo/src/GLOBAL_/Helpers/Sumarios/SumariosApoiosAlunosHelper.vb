@@ -199,7 +199,7 @@ Namespace GLOBAL_.Helpers.Sumarios
 
             ' Each message is keyed to a flag saying whether it applies. Utils.BadDataResult turns
             ' this map into the list of reported errors.
-            erros("Não escreveu o sumário.") = mysum.DescricaoSumario.Trim = ""
+            erros("Não escreveu o sumário.") = String.IsNullOrWhiteSpace(mysum.DescricaoSumario)
             If mysum.DataSumario = Nothing OrElse String.IsNullOrWhiteSpace(mysum.HoraInicio) OrElse String.IsNullOrWhiteSpace(mysum.HoraTermo) Then
                 erros("Não selecionou o tempo.") = True
             Else
