@@ -87,7 +87,7 @@ Namespace GLOBAL_.Helpers.Sumarios
                         aux.DataSumario = Dia
                         aux.DataSumarioTexto = Dia.To_ddmmyyyy_ZeroPadded
                         aux.DataGravacao = Now
-                        aux.Fk_Professor = Me.FK_Professor
+                        aux.Fk_Professor = FK_Professor
                         aux.Fk_Disciplina = FK_Disciplina
                         aux.Grupo = g
                     Else
