@@ -123,6 +123,7 @@ Namespace GLOBAL_.Helpers.Sumarios
                 sumariosComValidacao.NumeroSumario = 0
                 sumariosComValidacao.FK_GrupoOpcaoDisciplinar = FK_GrupoOpcaoDisciplinar
                 sumariosComValidacao.FK_TipoDisciplina = FK_TipoDisciplina
+                sumariosComValidacao.Aplicacao = AplicacaoOrigem
 
                 ' The number is taken across all shift numbers of the lesson and replaces the 0
                 ' set above.
