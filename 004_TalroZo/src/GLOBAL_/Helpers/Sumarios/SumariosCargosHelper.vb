@@ -240,10 +240,14 @@ Public Class SumariosCargosHelper
                 ' An absence recorded for this teacher, date and time blocks the summary.
                 validacoes("Não é possível redigir o sumário na data e hora selecionados porque está marcado como falta.") = Not sPresencas.GetIfTeacherCanDoSummary(ResultadoDaCriacao.DataSumario.Date, ResultadoDaCriacao.HoraInicio, ResultadoDaCriacao.HoraTermo, 0, 0, ResultadoDaCriacao.FK_Turma, 0, 0, ResultadoDaCriacao.FK_Professor, "", ResultadoDaCriacao.FK_ActividadeNaoLectiva, ResultadoDaCriacao.Aplicacao)
 
-                Dim erroLimiteHoras = SumariosService.VerificaDataValidadeSumarioNaoLectivo(DataHoraInicio, DataInicioValidacao, DataTermoValidacao, ResultadoDaCriacao.PK_Sumario > 0, Me.NumeroMaximoDiasParaFazerSumarioNaoLetivo, Me.NumeroMaximoMinutosParaFazerSumarioNaoLetivo, Me.AnoLectivo).Message
-                ' An empty message is stored as a key with False, so a passing deadline check adds
-                ' no error.
-                validacoes(erroLimiteHoras) = Not String.IsNullOrEmpty(erroLimiteHoras)
+                ' New summaries already had the deadline checked, with extensions, in
+                ' ValidaEscritaDeSumario.
+                If Not Me.IgnorarRestricoesEscritaSumario AndAlso ResultadoDaCriacao.PK_Sumario > 0 Then
+                    Dim erroLimiteHoras = SumariosService.VerificaDataValidadeSumarioNaoLectivo(DataHoraInicio, DataInicioValidacao, DataTermoValidacao, ResultadoDaCriacao.PK_Sumario > 0, Me.NumeroMaximoDiasParaFazerSumarioNaoLetivo, Me.NumeroMaximoMinutosParaFazerSumarioNaoLetivo, Me.AnoLectivo).Message
+                    ' An empty message is stored as a key with False, so a passing deadline check adds
+                    ' no error.
+                    validacoes(erroLimiteHoras) = Not String.IsNullOrEmpty(erroLimiteHoras)
+                End If
             End If
         End If
 
