@@ -31,8 +31,8 @@ Friend Class HorarioAlunoService
         ' date.
         If dataInicio < mat.DataMatricula Then dataInicio = mat.DataMatricula
         ' The end becomes the situation date only when the enrolment is outside the enrolled
-        ' situations and that date is set. It is assigned, not compared with dataTermo.
-        If Not situacoesOkToInovarDate.Contains(mat.Fk_SituacaoDaMatricula) AndAlso mat.DataSituacaoDaMatriculaHasValue Then dataTermo = mat.DataSituacaoDaMatricula
+        ' situations and that date is set. It is assigned only when earlier than dataTermo.
+        If Not situacoesOkToInovarDate.Contains(mat.Fk_SituacaoDaMatricula) AndAlso mat.DataSituacaoDaMatriculaHasValue AndAlso mat.DataSituacaoDaMatricula < dataTermo Then dataTermo = mat.DataSituacaoDaMatricula
 
         Return Tuple.Create(Of Date, Date)(dataInicio, dataTermo)
     End Function
