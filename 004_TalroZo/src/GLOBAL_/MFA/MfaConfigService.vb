@@ -71,8 +71,7 @@ Public Class MfaConfigService
         '2. Obter os perfis configrados do utilizador e que estão na aplicação SAI
 
         Dim ListaFinalPerfisObrigatorios As List(Of Integer) = New List(Of Integer)
-        ' If the profile query fails, this is an empty list and no profile comes back as
-        ' mandatory.
+        ' If the profile query fails, the error is passed on to the caller.
         Dim perfisObrigatoriosDaAplicacao As IEnumerable(Of Integer) = GetAllPerfisDisponiveis(idAplicacao).Select(Function(x) x.Id)
         Dim perfisDaAplicacao As IEnumerable(Of Integer) = GetAllPerfisDisponiveis(idAplicacao).Select(Function(z) z.Id)
 
@@ -206,8 +205,8 @@ Public Class MfaConfigService
     End Function
 
     ''' <summary>
-    ''' The result is filtered to one application and sorted by name. It is an empty list when the
-    ''' query fails.
+    ''' The result is filtered to one application and sorted by name. A query error is passed on
+    ''' to the caller.
     ''' </summary>
     Public Shared Function GetAllPerfisDisponiveis(idAplicacao As Integer) As List(Of PerfilInfo)
         Dim listaPerfis As List(Of PerfilInfo) = New List(Of PerfilInfo)
@@ -233,6 +232,7 @@ Public Class MfaConfigService
                 End If
             Next
         Catch ex As Exception
+            Throw
         End Try
 
         Return listaPerfis
