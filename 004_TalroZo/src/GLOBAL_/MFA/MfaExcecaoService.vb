@@ -51,6 +51,7 @@ Namespace GLOBAL_.MFA
             Using db = UtilizadoresDataConnection.DBFactory.OpenDbConnection()
                 Dim now = DateTime.Now
                 Return db.FirstOrDefault(Of UtilizadorMfaExcecao)(Function(x) x.FK_Utilizador = idUtilizador AndAlso
+                    x.DataExpiracao > now AndAlso
                     x.DeletedOn = Nothing)
             End Using
         End Function
