@@ -117,7 +117,7 @@ Namespace GLOBAL_.MFA
                 ' Four random bytes are mapped to 100000..999999, so a returned code always has
                 ' six digits and never starts with zero. For example, 1234567 Mod 900000 = 334567,
                 ' plus 100000 gives 434567.
-                Dim value = Math.Abs(BitConverter.ToInt32(bytes, 0)) Mod 900000 + 100000
+                Dim value = Math.Abs(CLng(BitConverter.ToInt32(bytes, 0))) Mod 900000 + 100000
                 Return value.ToString()
             End Using
         End Function
@@ -129,7 +129,7 @@ Namespace GLOBAL_.MFA
         Public Function GetRemainingSeconds() As Integer
             ' Seconds since the Unix epoch in UTC. At 45 seconds into a period this returns 15. At
             ' an exact boundary it returns 30, so the range is 1 to 30.
-            Dim unixTimestamp As Long = CLng((DateTime.UtcNow - New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalSeconds)
+            Dim unixTimestamp As Long = CLng(Math.Floor((DateTime.UtcNow - New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalSeconds))
             Dim period As Integer = 30 ' TOTP standard period
             Return period - CInt(unixTimestamp Mod period)
         End Function
