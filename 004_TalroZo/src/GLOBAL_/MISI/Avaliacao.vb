@@ -28,9 +28,9 @@ Public Class Avaliacao
         ElseIf values.Item1 = -2 Then
             Return " {0} IS NULL ".FormatWith(column)
         End If
-        ' Example: column "Media" with Valores gives " (ISNUMERIC(Media) = 1 AND Media BETWEEN '0'
-        ' AND '20') ".
-        Return " (ISNUMERIC({0}) = 1 AND {0} BETWEEN '{1}' AND '{2}') ".FormatWith(column, values.Item1, values.Item2)
+        ' The value is compared as a number, read with a decimal comma or point; a value that
+        ' does not read as a number (e.g. "-") gives NULL and falls outside the range.
+        Return " (ISNUMERIC({0}) = 1 AND CASE WHEN ISNUMERIC(REPLACE({0}, ',', '.') + 'e0') = 1 THEN CAST(REPLACE({0}, ',', '.') AS FLOAT) END BETWEEN {1} AND {2}) ".FormatWith(column, values.Item1, values.Item2)
     End Function
 
     ''' <summary>
