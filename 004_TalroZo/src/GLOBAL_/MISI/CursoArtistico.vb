@@ -119,9 +119,9 @@ Public Class CursoArtistico
         Dim t As New DALENSINOBASICO.Turma(pkTurma)
 
         Dim Lista As List(Of CursoArtisticoDetalhes) = GetCursos(t.AnoLectivo)
-        ' Fallback entry; Nothing when the year's list has no code 99, and then both fallbacks
-        ' below return Nothing.
+        ' Fallback entry; taken from the pre-2015 list when the year's list has no code 99.
         Dim curso As CursoArtisticoDetalhes = Lista.Find(Function(x) x.CodCurso = 99)
+        If curso Is Nothing Then curso = GetCursos(2015 - 1).Find(Function(x) x.CodCurso = 99)
 
 
         If record Is Nothing Then
