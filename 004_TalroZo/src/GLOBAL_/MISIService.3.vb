@@ -28,11 +28,11 @@ Partial Public Class MISIService
                                 " join M_OfertaTurno on FK_OfertaTurno = PK_OfertaTurno" +
                                 " join M_OfertaCurricular c on FK_OfertaCurricular = PK_OfertaCurricular" +
                                 " join C_MatrizCurricular on c.FK_MatrizCurricular = PK_MatrizCurricular" +
-                                " join D_DisciplinaTurmaMISI m on PK_MatrizCurricular = c.FK_MatrizCurricular and PK_Turma = m.FK_Turma" +
+                                " join D_DisciplinaTurmaMISI m on m.FK_MatrizCurricular = c.FK_MatrizCurricular and PK_Turma = m.FK_Turma" +
                                 " join (select Fk_Turma, count(pk_ofertacurricular) Totalis from M_OfertaCurricular group by Fk_Turma) as DT on DT.FK_Turma = Pk_Turma" +
-                                " where AnoLectivo = @AnoLectivo and M_Matricula.ExportaAlunoMISI = 1 and m.ExportarParaMISI = 0" +
+                                " where AnoLectivo = @AnoLectivo and T.FK_Escola = @IDEscola and M_Matricula.ExportaAlunoMISI = 1 and m.ExportarParaMISI = 0" +
                                 " group by PK_Turma, FK_Escola, Designacao, FK_Ano, FK_Gestor, DT.Totalis" +
-                                " having count(distinct m.PK_DisciplinaTurmaMISI) = DT.Totalis", SQL.Parameter("AnoLectivo", AnoLectivo))
+                                " having count(distinct m.PK_DisciplinaTurmaMISI) = DT.Totalis", SQL.Parameter("AnoLectivo", AnoLectivo), SQL.Parameter("IDEscola", IDEscola))
 
         ' Year names are fetched once for every distinct year in the result, not once per row.
         Dim nomeAnoEscola = oIdent.DaListaNomeAnoEscolar(dt.Distinct(Turma.Columns.Fk_Ano))
