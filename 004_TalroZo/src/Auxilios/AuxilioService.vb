@@ -13,7 +13,7 @@ Namespace Auxilios
 Partial Public Class AuxilioService
 
 #Region "NOVO LAYOUT"
-    Private Shared _semaforo As Object
+    Private Shared _semaforo As New Object
     ''' <summary>
     ''' Moves every summary of the old class shift to the new shift and sets its subject to
     ''' idDisciplina, whatever subject it had before. Each row is stamped 'GALMELIO+AZ' with the

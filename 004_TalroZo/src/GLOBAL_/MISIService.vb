@@ -17,7 +17,7 @@ Partial Public Class MISIService
     ''' <summary>
     ''' Shared, so one lock object serialises this check across all instances of the service.
     ''' </summary>
-    Private Shared _semaforoVerificaDisciplinasMISI As Object
+    Private Shared _semaforoVerificaDisciplinasMISI As New Object
 
     ''' <summary>
     ''' Runs the MISI subject-record check for every class of the given school year in the school's
@@ -207,7 +207,7 @@ Partial Public Class MISIService
                         And(DisciplinaTurmaMISI.Columns.AppItem).IsEqualTo(AppItem.MilaLia).ExecuteDataSet
 
         For Each dr As DataRow In dsDisciplinasTurma.Tables(0).Rows
-            ListaUpdateMatizCurricular.Add(dr("FK_MatrizCurricular"))
+            ListaUpdateMatizCurricular.Add(dr.Try("FK_MatrizCurricular", 0))
         Next
         ' Grouping on all four columns returns each matrix and discipline pair once, even if the
         ' offer repeats it.
@@ -417,8 +417,8 @@ Partial Public Class MISIService
 
             Dim PK_DisciplinaTurmaMISI = dr.Try(DisciplinaTurmaMISI.Columns.Pk_DisciplinaTurmaMISI, 0)
             Dim Fk_Turma = dr.Try(DisciplinaTurmaMISI.Columns.Fk_Turma, 0)
-            Dim CodigoMISI = dr.Try(Of Boolean)(DisciplinaTurmaMISI.Columns.CodigoMISI, False)
-            Dim PodeMexerCodMISI = dr.Try(DisciplinaTurmaMISI.Columns.PodeMexerCodMISI, 0)
+            Dim CodigoMISI = dr.Try(DisciplinaTurmaMISI.Columns.CodigoMISI, 0)
+            Dim PodeMexerCodMISI = dr.Try(Of Boolean)(DisciplinaTurmaMISI.Columns.PodeMexerCodMISI, False)
             Dim ParametroDisciplinaMISI = dr.Try(Of String)(DisciplinaTurmaMISI.Columns.ParametroDisciplinaMISI, "")
             Dim Fk_MatrizCurricular = dr.Try(DisciplinaTurmaMISI.Columns.Fk_MatrizCurricular, 0)
             Dim ExportarParaMISI = dr.Try(Of Boolean)(DisciplinaTurmaMISI.Columns.ExportarParaMISI, False)
