@@ -15,6 +15,7 @@ Public Class ManuaisService
         Public Property Pk_ManualEscolar As Integer
         Public Property Titulo As String
         Public Property Fk_AnoEscolar As Integer
+        Public Property Fk_AnoEscolarRefer As Integer
         Public Property Editora As String
         Public Property Isbn As String
         Public Property Autores As String
@@ -62,6 +63,7 @@ Public Class ManuaisService
                  ManualEscolar.Columns.Codigo,
                  ManualEscolar.Columns.PrecoReferencia,
                  ManualEscolar.Columns.Disciplina,
+                 ManualEscolar.Columns.EstaDisponivel,
                  ManualEscolarAnoLetivo.Columns.Fk_AnoEscolar,
                  ManualEscolarAnoLetivo.Columns.Preco
                  ) _
@@ -78,12 +80,14 @@ Public Class ManuaisService
                     .Pk_ManualEscolar = DataRows.Try(Manual, ManualEscolar.Columns.Pk_ManualEscolar, 0),
                     .Titulo = DataRows.Try(Of String)(Manual, ManualEscolar.Columns.Titulo, ""),
                     .Fk_AnoEscolar = DataRows.Try(Manual, ManualEscolarAnoLetivo.Columns.Fk_AnoEscolar, 0),
+                    .Fk_AnoEscolarRefer = DataRows.Try(Manual, ManualEscolar.Columns.Fk_AnoEscolarRefer, 0),
                     .Editora = DataRows.Try(Of String)(Manual, ManualEscolar.Columns.Editora, ""),
                     .Isbn = DataRows.Try(Of String)(Manual, ManualEscolar.Columns.Isbn, ""),
                     .Autores = DataRows.Try(Of String)(Manual, ManualEscolar.Columns.Autores, ""),
                     .Codigo = DataRows.Try(Of String)(Manual, ManualEscolar.Columns.Codigo, ""),
                     .Preco = DataRows.Try(Of Double)(Manual, ManualEscolarAnoLetivo.Columns.Preco, 0),
                     .Disciplina = DataRows.Try(Of String)(Manual, ManualEscolar.Columns.Disciplina, ""),
+                    .Disponivel = DataRows.Try(Of Boolean)(Manual, ManualEscolar.Columns.EstaDisponivel, False),
                     .PrecoReferencia = DataRows.Try(Of Double)(Manual, ManualEscolar.Columns.PrecoReferencia)
                     }
             )
@@ -98,7 +102,7 @@ Public Class ManuaisService
         Dim manuaisDisp = From Manual In MansAl
                           Where dic.ContainsKey(Manual.Pk_ManualEscolar)
                           Select New Models.Manual With {
-                              .Fk_AnoEscolarRef = Manual.Fk_AnoEscolar,
+                              .Fk_AnoEscolarRef = Manual.Fk_AnoEscolarRefer,
                               .Fk_AnoEscolar = Manual.Fk_AnoEscolar,
                               .ID_ManualEscolarAnoLetivo = dic(Manual.Pk_ManualEscolar).Pk_ManualEscolarAnoLetivo,
                               .Disponivel = Manual.Disponivel,
@@ -139,6 +143,7 @@ Public Class ManuaisService
                     ManualEscolar.Columns.Codigo,
                     ManualEscolar.Columns.PrecoReferencia,
                     ManualEscolar.Columns.Disciplina,
+                    ManualEscolar.Columns.EstaDisponivel,
                     ManualEscolarAnoLetivo.Columns.Fk_AnoEscolar,
                     ManualEscolarAnoLetivo.Columns.Preco
                     ) _
@@ -151,14 +156,18 @@ Public Class ManuaisService
         ' HashManuaisAnosLetivos.
         Dim dicManAL = HashManuaisAnosLetivos(Manuais.Distinct(ManualEscolar.Columns.Pk_ManualEscolar))
 
+        Dim links = DB.Select().From(ManualEscolarAnoLetivo.Schema) _
+            .Where(ManualEscolarAnoLetivo.Columns.Fk_AnoEscolar).In(IDsAno) _
+            .ExecuteAsCollection(Of ManualEscolarAnoLetivoCollection)
+
         ' A repeated ID in IDsAno rebuilds and replaces its own list rather than raising a
         ' duplicate-key error.
         For Each ID In IDsAno
 
             ' Preco and PrecoStr use the manual's reference price here, not the per-year price
             ' used by the single-year overload; Ativo is filled only here.
-            Dic(ID) = (From Manual In Manuais
-                           Where dicManAL.ContainsKey(Manual.Pk_ManualEscolar) AndAlso Manual.Pk_ManualEscolar = ID
+            Dic(ID) = (From Manual In Manuais.GroupBy(Function(m) m.Pk_ManualEscolar).Select(Function(g) g.First())
+                           Where dicManAL.ContainsKey(Manual.Pk_ManualEscolar) AndAlso links.Any(Function(l) l.Fk_ManualEscolar = Manual.Pk_ManualEscolar AndAlso l.Fk_AnoEscolar = ID)
                            Select New Models.Manual With {
                               .Fk_AnoEscolarRef = Manual.Fk_AnoEscolarRefer,
                               .Disponivel = Manual.EstaDisponivel,
