@@ -98,7 +98,7 @@ Namespace GLOBAL_.Monitorizacao
                vbTab & vbTab & "SUM(CASE [max_size] " & _
                vbTab & vbTab & vbTab & "WHEN -1 THEN NULL " & _
                vbTab & vbTab & vbTab & "WHEN 268435456 THEN NULL " & _
-               vbTab & vbTab & vbTab & "ELSE [max_size] " & _
+               vbTab & vbTab & vbTab & "ELSE [max_size]/128 " & _
                vbTab & vbTab & "END) " & _
                "FROM sys.database_files GROUP BY type ORDER BY [Type]"
             Dim Query = SQL.Q(bd, stateCommand, SQL.EmptyParam)
