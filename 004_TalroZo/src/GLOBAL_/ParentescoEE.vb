@@ -73,7 +73,7 @@ Public NotInheritable Class ParentescoEE
 		Dim t As String = texto.Trim().ToLower()
 		If t = "pai" Then
 			Return 1
-		ElseIf t.StartsWith("m") Then
+		ElseIf t = "mãe" OrElse t = "mae" OrElse System.Text.Encoding.UTF8.GetString(System.Text.Encoding.Default.GetBytes(texto)).Trim().ToLower() = "mãe" Then
 			Return 2
 		Else
 			' The same input is re-encoded in the system default encoding and read back as UTF-8,
@@ -99,7 +99,7 @@ Public NotInheritable Class ParentescoEE
 				Return 15
 			ElseIf t.StartsWith("prim") Then
 				Return 11
-			ElseIf t = "próprio" OrElse t = "proprio" OrElse tUtf.StartsWith("pr") Then
+			ElseIf t = "próprio" OrElse t = "proprio" OrElse tUtf = "próprio" Then
 				Return 9
 			ElseIf t = "tutor" Then
 				Return 10
