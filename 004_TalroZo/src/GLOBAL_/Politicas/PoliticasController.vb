@@ -46,8 +46,8 @@ Namespace GLOBAL_.Politicas
 			NewModelPersistence.SerializeModel(Of Politicas)(_politicas, KEYPoliticas)
 #Enable Warning BC42016 ' Conversão implícita de "Politicas" para "Politicas"
 
-			' The auditor held at load time is compared with the current one, so messages go out
-			' only when the auditor changed since the last load.
+			' The auditor held at the last load or save is compared with the current one, so messages go out
+			' only when the auditor changed since the last load or save.
 			If FK_Utilizador_DPO_Original <> _politicas.FK_Utilizador_DPO Then
 				Dim objMensagensService As New Mensagens.MensagensService
 
@@ -72,6 +72,7 @@ Namespace GLOBAL_.Politicas
 					objMensagensService.EnviaMensagem(autor, {toUser}, NivelImportancia.Importante, texto,
 													  "Foi-lhe atribuída a competência de auditor de acessos a dados pessoais." & Environment.NewLine &
 													  "A partir desta data pode aceder à respetiva ferramenta, através do atalho ""RGPD"" que se encontra no cabeçalho do programa.", logID)
+				FK_Utilizador_DPO_Original = _politicas.FK_Utilizador_DPO
 			End If
 		End Sub
 
