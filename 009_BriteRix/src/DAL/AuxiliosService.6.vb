@@ -114,9 +114,8 @@ Partial Public Class AuxiliosService
 
             If GetListaTurmasCursosComAlunosMaisQueUmaOferta(IDT1, IDT2, IDT3, AnoLetivo).Count <> 0 Then
                 ' The course name is cut before its first "(", so "Curso A (N4)" becomes "Curso
-                ' A". The name must contain "(". Otherwise InStr gives 0, Mid receives a length of
-                ' -1 and throws.
-                Lista.Add(New DTOCursosOferecidos(Trim(Mid(NomeCurso, 1, InStr(NomeCurso, "(") - 1)), AnoLetivo1, AnoLetivo2, AnoLetivo3, IDCurso, IDT1, DesT1, IDT2, DesT2, IDT3, DesT3))
+                ' A". A name without "(" is kept whole.
+                Lista.Add(New DTOCursosOferecidos(Trim(Split(NomeCurso, "(")(0)), AnoLetivo1, AnoLetivo2, AnoLetivo3, IDCurso, IDT1, DesT1, IDT2, DesT2, IDT3, DesT3))
             End If
 
         Next
@@ -234,7 +233,7 @@ Partial Public Class AuxiliosService
             ' the candidate offering. Both are used only to read their NumeroOfertaCurso, so any
             ' group of either offering gives the same student list.
             If GetListaAlunosTurmasCursosComMaisQueUmaOferta(IDTurma1, IDT0, AnoLetivo).Count <> 0 Then
-                Lista.Add(New DTOCursosOferecidos(Trim(Mid(NomeCurso, 1, InStr(NomeCurso, "(") - 1)), AnoLetivo0, AnoLetivo1, AnoLetivo2, IDCurso, IDT0, DesT0, IDT1, DesT1, IDT2, DesT2))
+                Lista.Add(New DTOCursosOferecidos(Trim(Split(NomeCurso, "(")(0)), AnoLetivo0, AnoLetivo1, AnoLetivo2, IDCurso, IDT0, DesT0, IDT1, DesT1, IDT2, DesT2))
             End If
 
         Next

@@ -518,10 +518,9 @@ Public Class ImpressoesServiceNew
             End Select
 
             ' The text before the first "(" is kept, trimmed, and the year suffix is appended. For
-            ' example, "Electrónica (tipo)" with FK_Ano 15 becomes "Electrónica (11º Ano)". The
-            ' name must contain "(", because InStr returns 0 and Mid with a length of -1 throws.
-            ' Years other than 14, 15 and 16 get no suffix.
-            Dim TurmaDesignada As String = Trim(Mid(NomeTurma, 1, InStr(NomeTurma, "(", CompareMethod.Text) - 1)) & NomeDoCurso
+            ' example, "Electrónica (tipo)" with FK_Ano 15 becomes "Electrónica (11º Ano)". A
+            ' name without "(" is kept whole. Years other than 14, 15 and 16 get no suffix.
+            Dim TurmaDesignada As String = Trim(Split(NomeTurma, "(")(0)) & NomeDoCurso
 
             Certidao.Rows.Add(TurmaDesignada, NomeDisciplina, NomeAluno, MoradaAluno, CodigoPostalAluno, TelefoneAluno, EmailAluno, NomeEE, TelefoneEE)
 

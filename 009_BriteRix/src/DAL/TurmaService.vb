@@ -96,9 +96,8 @@ Partial Public Class TurmaService
             End If
 
             ' The course name is cut before its first "(" and trimmed, so "ABC (x)" gives "ABC". A
-            ' name without "(" makes InStr return 0, which gives Mid a length of -1, and Mid
-            ' throws.
-            NomeCursoFinal = Trim(Mid(CStr(DRTurmas("NomeCurso")), 1, InStr(CStr(DRTurmas("NomeCurso")), "(", CompareMethod.Text) - 1))
+            ' name without "(" is kept whole.
+            NomeCursoFinal = Trim(Split(CStr(DRTurmas("NomeCurso")), "(")(0))
 
             ListaTurmas.Add(New DTOTurmas(CInt(DRTurmas("PK_Turma")), NomeAno, CStr(DRTurmas("Turma")), _
                                           NomeCursoFinal, DirectorTurma, DirectorCurso, DiaAtendeDT, _
@@ -148,9 +147,9 @@ Partial Public Class TurmaService
             Dim IDEscolaAgrupamento As Integer = MilaLia.Core.Extensions.Data.DataRows.Try(Of Integer)(DRTurmas, "IDEscolaAgrupamento", 0)
 
             Dim NomeCurso As String = MilaLia.Core.Extensions.Data.DataRows.Try(Of String)(DRTurmas, "NomeCurso", "")
-            ' An empty NomeCurso, or one without "(", gives Mid the same length of -1 as in
+            ' An empty NomeCurso, or one without "(", is kept whole, as in
             ' DaListaTurmasDisponiveis.
-            Dim NomeCursoFinal As String = Trim(Mid(NomeCurso, 1, InStr(NomeCurso, "(", CompareMethod.Text) - 1))
+            Dim NomeCursoFinal As String = Trim(Split(NomeCurso, "(")(0))
 
             ListaTurmas.Add(New DTOTurmas(CInt(DRTurmas("PK_Turma")), NomeAno, MilaLia.Core.Extensions.Data.DataRows.Try(Of String)(DRTurmas, "Turma", ""), _
                                           NomeCursoFinal, DirectorTurma, DirectorCurso, DiaAtendeDT, _

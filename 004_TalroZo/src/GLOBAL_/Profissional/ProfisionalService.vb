@@ -824,6 +824,7 @@ Namespace GLOBAL_.Profissional
         Turma = value.Turma
         Turno = value.Turno
         PK_Sala = value.PK_Sala
+        Grupo = value.Grupo
         Return Me
 
       End Function
@@ -1081,7 +1082,9 @@ Namespace GLOBAL_.Profissional
         Dim DescricaoAno As String = BriteRix.DAL.UtilService.GetDescricaoAnoCurricular(MilaLia.Core.Extensions.[Data].DataRows.[Try](row, BriteRix.DAL.Turma.Columns.Fk_Ano, 0), AnoCurricular123)
         ' The course name keeps only the text before the first "(", trimmed. Example: "Curso X
         ' (Nível 4)" gives "Curso X".
-        Dim nomeCurso As String = Trim(Mid(MilaLia.Core.Extensions.[Data].DataRows.[Try](Of String)(row, "NomeCurso", ""), 1, InStr(MilaLia.Core.Extensions.[Data].DataRows.[Try](Of String)(row, "NomeCurso", ""), "(", CompareMethod.Text) - 1))
+        Dim nomeCursoCompleto As String = MilaLia.Core.Extensions.[Data].DataRows.[Try](Of String)(row, "NomeCurso", "")
+        Dim posParentese As Integer = InStr(nomeCursoCompleto, "(", CompareMethod.Text)
+        Dim nomeCurso As String = Trim(If(posParentese > 0, Mid(nomeCursoCompleto, 1, posParentese - 1), nomeCursoCompleto))
 
         Dim DTOT As New TalroZo.DALDTOs.DTOTurmas(MilaLia.Core.Extensions.[Data].DataRows.[Try](row, BriteRix.DAL.Turma.Columns.Pk_Turma, 0), FK_Ano, MilaLia.Core.Extensions.[Data].DataRows.[Try](row, BriteRix.DAL.Turma.Columns.Fk_EscolaAgrupamento, 0), MilaLia.Core.Extensions.[Data].DataRows.[Try](Of String)(row, BriteRix.DAL.Turma.Columns.Designacao, ""), DescricaoAno, "Prof - " & DescricaoAno, _
                                                      DescricaoEscola, _
