@@ -282,9 +282,9 @@ Namespace EnsinoBasico
                 logService.SetLog(codigoLogUpdateDataInicioApoio, stbLogContent.ToString, Nothing, "")
 
                 ' This runs only after the plans are saved and logged, and only for plans whose
-                ' start actually changed. It passes the school year's start and the new start date
-                ' as the range.
-                ApagaFaltasEntreDatas(lFichasParaGravar.Select(Function(x) x.Pk_FichaApoio), datasLimites.AnoLectivo, datasLimites.Inicio, novaDataInicio, user, ip)
+                ' start actually changed. It passes the school year's start and the day before the
+                ' new start date as the range.
+                ApagaFaltasEntreDatas(lFichasParaGravar.Select(Function(x) x.Pk_FichaApoio), datasLimites.AnoLectivo, datasLimites.Inicio, novaDataInicio.Date.AddDays(-1), user, ip)
             End If
 
         End Sub

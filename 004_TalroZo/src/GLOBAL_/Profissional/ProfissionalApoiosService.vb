@@ -33,6 +33,7 @@ Partial Public Class ProfissionalApoiosService
             queryFaltasApoio.And(SumarioFaltaApoioIndividual.Fk_DisciplinaColumn.QualifiedName).IsEqualTo(pkDisciplina)
         End If
         Dim dtFaltasApoios As DataTable = queryFaltasApoio.ExecuteDataSet.Tables(0)
+        If dtFaltasApoios.Rows.Count = 0 Then Return lDtos
         Dim idTemposLetivos As List(Of Integer) = dtFaltasApoios.Distinct(Of Integer)(SumarioApoioIndividual.Columns.Fk_TempoLectivo)
         Dim dtTemposLectivos As DataTable = DB.Select(
             AnoLectivoTempoLectivoTurma.Columns.Pk_AnoLectivoTempoLectivo,
@@ -431,8 +432,8 @@ Partial Public Class ProfissionalApoiosService
             Dim logService As New LogService
             logService.SaveLog(idTipoObjetoLog, ip, logBuilder.ToString, "", Nothing, user, 0)
             ' Runs only after the files are saved. It removes absences recorded from the start of
-            ' the school year up to the new start date for the changed files.
-            ApagaFaltasEntreDatas(fichasResult.Select(Function(x) x.Pk_FichaAlunoApoio), alComLimites.AnoLectivo, alComLimites.Inicio, novaDataInicio, user, ip)
+            ' the school year up to the day before the new start date for the changed files.
+            ApagaFaltasEntreDatas(fichasResult.Select(Function(x) x.Pk_FichaAlunoApoio), alComLimites.AnoLectivo, alComLimites.Inicio, novaDataInicio.Date.AddDays(-1), user, ip)
         End If
     End Sub
 
