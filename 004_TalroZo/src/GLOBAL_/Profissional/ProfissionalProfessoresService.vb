@@ -217,8 +217,10 @@ Namespace GLOBAL_.Profissional
             ' course directors already found through their turnos.
             Dim sqlDTDirCurso = BriteRix.DAL.DB.Select(New SubSonic.Aggregate(BriteRix.DAL.Turma.Fk_ProfessorDirectorCursoColumn, "IDProfessor", SubSonic.AggregateFunction.GroupBy)).
                         From(BriteRix.DAL.Turma.Schema).
-                        Where(BriteRix.DAL.Turma.Columns.AnoLectivo).IsEqualTo(dataInicio.Year).
-                        And(BriteRix.DAL.Turma.Columns.Fk_ProfessorDirectorCurso).NotIn(idsProfessores)
+                        Where(BriteRix.DAL.Turma.Columns.AnoLectivo).IsEqualTo(dataInicio.Year)
+            If idsProfessores.Any Then
+                sqlDTDirCurso.And(BriteRix.DAL.Turma.Columns.Fk_ProfessorDirectorCurso).NotIn(idsProfessores)
+            End If
             Dim dtDirCurso As DataTable = sqlDTDirCurso.ExecuteDataSet().Tables(0)
 
             idsProfessores.AddRange(dtDirCurso.Distinct("IDProfessor"))
