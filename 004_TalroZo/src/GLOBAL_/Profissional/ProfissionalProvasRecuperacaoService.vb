@@ -468,13 +468,15 @@ Namespace GLOBAL_.Profissional
                 result.Message = "Não foi possível enviar a notificação pretendida. " & vbCrLf & msg
             End If
 
-            ' The e-mail record is stored and linked to the exam whether or not the send failed.
+            ' The e-mail record is stored whether or not the send failed, and linked to the exam only when it succeeded.
             ' Its success flag and message come from result, and the recipients are kept as
             ' "student,guardian".
             Dim email = New DTOEmailEnviado(0, AppItem.Inovar.GetDescription, idTurma, 0, 0, DateTime.Now, emailEscola, String.Join(",", New String() {emailAluno, emailEE}), assunto, mensagem, "", result.IsValid, result.Message, New List(Of DTOAnexoEmail), 0)
             Dim idEmail As Int32 = emailService.GravaEmailEnviado(email, idUser, tipoUser, ip, user)
 
-            GravaIdEmailEnviado(idLinhaModulo, idEpoca, idEmail, user)
+            If result.IsValid Then
+                GravaIdEmailEnviado(idLinhaModulo, idEpoca, idEmail, user)
+            End If
 
             Dim emissor = New MensagemAlunoAppEmissor(idUser, "", 0, "")
             ' App messages are saved after the e-mail, and regardless of its result.
