@@ -745,6 +745,7 @@ Namespace GLOBAL_.Profissional
                                                   BriteRix.DAL.Turma.AnoLectivoColumn.QualifiedName & " = @anoLectivo",
                                                   BriteRix.DAL.MatrizCurricular.Fk_DisciplinaColumn.QualifiedName & " = @pkDisciplina",
                                                   BriteRix.DAL.GrupoAulasConjunta.GrupoColumn.QualifiedName & " > 0",
+                                                  BriteRix.DAL.ProfessorTurno.Fk_ProfessorColumn.QualifiedName & " = " & BriteRix.DAL.HorarioProfessore.Fk_ProfessorColumn.QualifiedName,
                                                   BriteRix.DAL.ProfessorTurno.ActivoColumn.QualifiedName & " <> 0"}),
                 MilaLia.Core.SQL.Parameter("dia", MilaLia.Core.Extensions.Dates.ToSqlDate(dia)),
                 MilaLia.Core.SQL.Parameter("tempoLectivo", tempoLectivo),

@@ -331,7 +331,7 @@ Public Class ProfissionalService
         Dim lista As List(Of BriteRix.DALDTOs.DTODirectorTurma) = New TurmaService().DaDadosDirectorTurma(idturma)
         ' Only the first director record is read. A HoraAtendimento shorter than six characters
         ' yields two empty strings.
-        If lista(0).HoraAtendimento.Length < 6 Then
+        If lista Is Nothing OrElse lista.Count = 0 OrElse lista(0).HoraAtendimento Is Nothing OrElse lista(0).HoraAtendimento.Length < 6 Then
             Return New Tuple(Of String, String)("", "")
         End If
         ' The first five characters are taken as the start time, and fim strips the words and
@@ -507,6 +507,7 @@ Public Class ProfissionalService
         Turma.AnoLectivoColumn.QualifiedName & " = " & anoLectivo,
         MatrizCurricular.Fk_DisciplinaColumn.QualifiedName & " = " & pkDisciplina,
         GrupoAulasConjunta.GrupoColumn.QualifiedName & " > 0",
+        BriteRix.DAL.ProfessorTurno.Fk_ProfessorColumn.QualifiedName & " = " & HorarioProfessore.Fk_ProfessorColumn.QualifiedName,
         BriteRix.DAL.ProfessorTurno.ActivoColumn.QualifiedName & " <> 0")
 
         Dim result As DataTable = Q(1, Query, EmptyParam)
