@@ -161,7 +161,7 @@ Namespace GLOBAL_
                             ' A class exported before is matched by ExternalID (the local class
                             ' ID) plus cycle. This check runs before the regime and name checks,
                             ' so a renamed local class still finds its server class.
-                            If A.ExternalID = CStr(IDTurma) And A.Ciclo.ID = Ciclo Then
+                            If A.ExternalID = CStr(IDTurma) AndAlso A.Ciclo IsNot Nothing AndAlso A.Ciclo.ID = Ciclo Then
                                 Return A          ' devolve a turma com aquele ID
                             End If
                         End If
@@ -202,6 +202,9 @@ Namespace GLOBAL_
             End If
             Dim IDTurmaSIGE As ResultOfInt64
             IDTurmaSIGE = ws.SalvarTurma(NovaTurma, True)
+            If Not IDTurmaSIGE.Ok Then
+                Return NovaTurma
+            End If
             ' The TurmasSige field is reloaded so that later rows in the same export find the
             ' class just created. The ListaTurmasSige argument still points to the list passed in.
             TurmasSige = DaListaTurmasSige(ws)
@@ -243,15 +246,15 @@ Namespace GLOBAL_
                 New Aggregate(DALEducacaoFormacaoAdultos.Curso.NiveisColumn, "Niveis", AggregateFunction.GroupBy),
                 New Aggregate(DALEducacaoFormacaoAdultos.Matricula.Fk_AlunoColumn, "IDAluno", AggregateFunction.GroupBy)
             ).From(DALEducacaoFormacaoAdultos.Curso.Schema).InnerJoin(DALEducacaoFormacaoAdultos.Turma.Fk_CursoColumn, DALEducacaoFormacaoAdultos.Curso.Pk_CursoColumn).InnerJoin(DALEducacaoFormacaoAdultos.Matricula.Fk_TurmaColumn, DALEducacaoFormacaoAdultos.Turma.Pk_TurmaColumn)
-            ' With IDAluno 0, every row of class IDTurma is exported. Otherwise the rows are all
-            ' EFA enrolments of that student in any class. Only students found in l, who are
+            ' With IDAluno 0, every row of class IDTurma is exported. Otherwise the rows are that
+            ' student's EFA enrolments in class IDTurma. Only students found in l, who are
             ' enrolled in IDTurma, pass the ident check below.
             If IDAluno = 0 Then
                 ' Exportação de alunos EFA por Turma
                 dtAlunos = s.Where(DALEducacaoFormacaoAdultos.Turma.Columns.Pk_Turma).IsEqualTo(IDTurma).ExecuteDataSet.Tables(0)
             Else
                 ' Exportação de um Aluno (Id= IDAluno)
-                dtAlunos = s.Where(DALEducacaoFormacaoAdultos.Matricula.Columns.Fk_Aluno).IsEqualTo(IDAluno).ExecuteDataSet.Tables(0)
+                dtAlunos = s.Where(DALEducacaoFormacaoAdultos.Matricula.Columns.Fk_Aluno).IsEqualTo(IDAluno).And(DALEducacaoFormacaoAdultos.Turma.Columns.Pk_Turma).IsEqualTo(IDTurma).ExecuteDataSet.Tables(0)
             End If
 
             Dim reg As New WSRegimeEnsino
@@ -1030,7 +1033,7 @@ Namespace GLOBAL_
                         ' Server names have "Escalão"/"Escalao" stripped before comparing. For
                         ' example, "Escalão A" becomes "A" and matches the input "A".
                         nome = Trim(Replace(Replace(s.Nome, "Escalão", ""), "Escalao", ""))
-                        If UCase(nome) = Trim(Escalao) Then
+                        If UCase(nome) = UCase(Trim(Escalao)) Then
                             Return s
                         End If
                     Next
@@ -1040,7 +1043,7 @@ Namespace GLOBAL_
                     For Each s In EscaloesSige
                         'Escalao
                         nome = Trim(Replace(Replace(s.Nome, "Escalão", ""), "Escalao", ""))
-                        If UCase(nome) = "NORMAL" Or UCase(nome) = "ORDINÁRIO" Or UCase(nome) = "ORDINARIO" And s.ID = IDEscalaoNormal Then
+                        If (UCase(nome) = "NORMAL" Or UCase(nome) = "ORDINÁRIO" Or UCase(nome) = "ORDINARIO") And s.ID = IDEscalaoNormal Then
                             Return s
                         End If
                     Next
@@ -1114,6 +1117,14 @@ Namespace GLOBAL_
             IDCicloBasico2 = GetCicloSige(Ciclos, {3, 103}.ToList)
             IDCicloBasico3 = GetCicloSige(Ciclos, {4, 104}.ToList)
             IDCicloProfissional1 = GetCicloSige(Ciclos, {5, 105}.ToList)
+
+            Dim IDGrupoAluno As Integer = 1
+            For Each G As WSUtilizadorGrupo In ws.GetAllGrupo()
+                If G.Tipo = UtilizadorGrupoTipos.aluno Then
+                    IDGrupoAluno = CInt(G.ID)
+                    Exit For
+                End If
+            Next
 
             Dim l As List(Of IdentAluno) = DaListaIdentificacoes(IDTurma)
             Dim total As Integer = 0
@@ -1253,10 +1264,8 @@ Namespace GLOBAL_
                         Dim IDUtilizador As ResultOfInt64
                         IDUtilizador = ws.SalvarUtilzador2(u)
                         If IDUtilizador.Ok Then 'se ocorrer uma excecao ws.salvarUtilizador retorna o resultado com a excecao, assim o condição pode validar o retorno
-                            ' This uses group 1 directly instead of the aluno group looked up in
-                            ' the other exports. The Async call is started and the method goes on
-                            ' without waiting for it.
-                            ws.AddGroupToUserAsync(IDUtilizador.Value, 1L)
+                            ' This uses the aluno group looked up above, as the other exports do.
+                            ws.AddGroupToUser(IDUtilizador.Value, IDGrupoAluno)
                             total = total + 1
 
                             Dim IDEscalao As Integer = 0
