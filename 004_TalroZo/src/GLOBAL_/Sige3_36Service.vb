@@ -99,7 +99,7 @@ Namespace GLOBAL_
                     If MISI = EscolaSige.IDMISI Then Return EscolaSige.ID
                 Next
             Catch ex As Exception
-
+                Throw
             End Try
             ' FIM ... Vai buscar lista de escolas MISI --> SIGE
 
@@ -1001,6 +1001,16 @@ Namespace GLOBAL_
 
             WSReg = DaRegimeTurmaNormal(ws)
 
+            Dim pIDGrupoAluno As Integer = 1
+            Dim pGrupos = ws.GetAllGrupo
+
+            For Each G As WSUtilizadorGrupo In pGrupos
+                If G.Tipo = UtilizadorGrupoTipos.aluno Then
+                    pIDGrupoAluno = G.ID
+                    Exit For
+                End If
+            Next
+
             For Each dr As DataRow In MatriculaDS.Tables(0).Rows
 
                 Dim TurmaAlunoSige As New WSTurma
@@ -1085,7 +1095,7 @@ Namespace GLOBAL_
                         Return Tuple.Create(Of Integer, String)(processosComErro, resSave.Message)
                     End If
 
-                    ws.AddGroupToUser(IDUser, 1)
+                    ws.AddGroupToUser(IDUser, pIDGrupoAluno)
                     processosComErro += 1
                     Dim IDEscSIGE As Integer = 0
                     If Not dr("EscalaoSASE") Is DBNull.Value Then
@@ -1496,7 +1506,7 @@ Namespace GLOBAL_
             Try
                 ws = (New SIGE3WebServiceConn.Sige3Connection).OpenConnection(url)
             Catch ex As Exception
-                Return Dic
+                Throw
             End Try
 
             Dim tms = ws.GetTotaisRefeicoesByDia(Dia).ToList

@@ -40,8 +40,8 @@ Namespace DAL
 
         ''' <summary>
         ''' Returns the SIGE establishment whose IDMISI equals the school code of the class. It
-        ''' returns 0 when the class has no school or the service call fails, and callers treat 0 as
-        ''' "leave the establishment unset".
+        ''' returns 0 when the class has no school or none matches, and callers treat 0 as "leave the
+        ''' establishment unset". A failed service call throws.
         ''' </summary>
         Private Function GetIDsEscolasMISI_SIGE(ws As SIGE3WebServiceSoap, IDTurma As Integer) As Integer
             Dim CodigoEscolaAgrupamento As Integer
@@ -68,7 +68,7 @@ Namespace DAL
                     End If
                 Next
             Catch ex As Exception
-
+                Throw
             End Try
 
 
