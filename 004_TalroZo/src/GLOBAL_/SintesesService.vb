@@ -94,7 +94,7 @@ Public Class SintesesService
       Else
          If isIntercalar Then
             ' The intercalar save takes no ip.
-            alunosSinteses.ForEach(Sub(i) _profService.GravaDadosEquipaPedagogicaIntercalar(i.IdMatricula, momento.Id,
+            alunosSinteses.ForEach(Sub(i) _profService.GravaDadosEquipaPedagogicaIntercalar(i.IdMatricula, periodoAtual,
                                                                    i.Sintese, True, "", user))
          Else
             alunosSinteses.ForEach(Sub(i) _profService.GravaDadosEquipaPedagogica(i.IdMatricula, momento.Id,
@@ -144,7 +144,7 @@ Public Class SintesesService
                                                                     momento.PeriodoClassico, idGrupoOpcaoDisciplinar).Item2
             Else
                Dim _repo = _matriculasService.DaSinteseDescritivaAluno(alunoNaTurma.FK_Matricula, idDisciplina,
-                                                                    momento.Id, idGrupoOpcaoDisciplinar)
+                                                                    momento.PeriodoClassico, idGrupoOpcaoDisciplinar)
                strSintese = If((_repo IsNot Nothing AndAlso _repo.Item2 IsNot Nothing), _repo.Item2, "")
             End If
 
@@ -318,8 +318,8 @@ Public Class SintesesService
          Dim idMatricula = item.IDMatricula
          Dim idLinMat = item.IDLinhaMatricula
 
-         ' If no intercalar record exists for this line, the code falls through to the ElseIf
-         ' below and loads period data when momento is set.
+         ' If no intercalar record exists for this line, the fields stay empty. Period data is
+         ' loaded below only for non-intercalar moments when momento is set.
          If isIntercalar AndAlso listaSintesesIntercalaresProf.Any(Function(x) x._FKLinhaMatricula = idLinMat) Then
 
             Dim sintes = listaSintesesIntercalaresProf.Find(Function(x) x._FKLinhaMatricula = idLinMat)
@@ -331,7 +331,7 @@ Public Class SintesesService
                strObservacoes = If(Not String.IsNullOrWhiteSpace(sintes._Observacoes), sintes._Observacoes, "")
             End If
 
-         ElseIf (momento IsNot Nothing) Then
+         ElseIf Not isIntercalar AndAlso (momento IsNot Nothing) Then
 
             ' Annual courses with PeriodoClassico above 0 keep one record per enrolment and
             ' discipline, with a column per period. Semesters, and annual with PeriodoClassico 0,
