@@ -226,7 +226,7 @@ Partial Public Class SumariosService
                                                         BriteRix.DAL.Disciplina.Columns.NomeExtenso & " Disciplina",
                                                         BriteRix.DAL.ProfessorSumario.Columns.DataSumario,
                                                         BriteRix.DAL.ProfessorSumario.Columns.DescricaoSumario,
-                                                        CStr(2) & " IdAplicacao") _
+                                                        CStr(1) & " IdAplicacao") _
                 .From(BriteRix.DAL.ProfessorSumario.Schema) _
                 .InnerJoin(BriteRix.DAL.Turma.Pk_TurmaColumn, BriteRix.DAL.ProfessorSumario.Fk_TurmaColumn) _
                 .InnerJoin(BriteRix.DAL.Disciplina.Pk_DisciplinaColumn, BriteRix.DAL.ProfessorSumario.Fk_DisciplinaColumn) _
@@ -244,7 +244,7 @@ Partial Public Class SumariosService
                                                         InovarDal.DALENSINOBASICO.Disciplina.Columns.NomeExtenso & " Disciplina",
                                                         InovarDal.DALENSINOBASICO.ProfessorSumario.Columns.DataSumario,
                                                         InovarDal.DALENSINOBASICO.ProfessorSumario.Columns.DescricaoSumario,
-                                                        CStr(1) & " IdAplicacao",
+                                                        CStr(2) & " IdAplicacao",
                                                         InovarDal.DALENSINOBASICO.ProfessorSumario.Columns.SumarioAulasConjuntas) _
                 .From(InovarDal.DALENSINOBASICO.ProfessorSumario.Schema) _
                 .InnerJoin(InovarDal.DALENSINOBASICO.Turma.Pk_TurmaColumn, InovarDal.DALENSINOBASICO.ProfessorSumario.Fk_TurmaColumn) _
