@@ -17,27 +17,27 @@ Public Class TipoIdentificacaoService
               .Abreviatura = "B.I."
           })
         l.Add(New Z_TipoIdentificacao() With {
-              .Pk_TipoIdentificacao = 1,
+              .Pk_TipoIdentificacao = 2,
               .Designacao = "Cédula Pessoal",
               .Abreviatura = "Ced."
           })
         l.Add(New Z_TipoIdentificacao() With {
-              .Pk_TipoIdentificacao = 1,
+              .Pk_TipoIdentificacao = 3,
               .Designacao = "Passaporte",
               .Abreviatura = "Pass."
           })
         l.Add(New Z_TipoIdentificacao() With {
-              .Pk_TipoIdentificacao = 1,
+              .Pk_TipoIdentificacao = 4,
               .Designacao = "Autorização Residência",
               .Abreviatura = "A.R."
           })
         l.Add(New Z_TipoIdentificacao() With {
-              .Pk_TipoIdentificacao = 1,
+              .Pk_TipoIdentificacao = 5,
               .Designacao = "Cartão Cidadão",
               .Abreviatura = "C.C."
           })
         l.Add(New Z_TipoIdentificacao() With {
-              .Pk_TipoIdentificacao = 1,
+              .Pk_TipoIdentificacao = 9,
               .Designacao = "Outro",
               .Abreviatura = ""
           })
