@@ -146,10 +146,7 @@ Namespace GLOBAL_
 
             CriaUsers(profs, user, ip, loginNIF)
 
-            NumeroLigacoes = profs.Count
-            If NumeroLigacoes = 0 Then
-                NumeroLigacoes = ligacoesUsers.Count
-            End If
+            NumeroLigacoes = profs.Count + ligacoesUsers.Count
 
             Try
                 docenteService.ApagaLigacaoUtilizadorProfessorAMais()
@@ -256,7 +253,7 @@ Namespace GLOBAL_
                         'utilizador existe e só tem um com o mesmo nome - associa
                         SetNameUser(indiceProfessores(nomeDocente).FirstOrDefault(), nomeDocente, user, ip)
                     Else
-                        SetNameUser(cf, cf, nomeDocente, email, user, ip)
+                        SetNameUser(cf, Membership.GeneratePassword(Math.Max(Membership.MinRequiredPasswordLength, 16), Membership.MinRequiredNonAlphanumericCharacters), nomeDocente, email, user, ip)
                     End If
                     Continue For
                 End If
@@ -402,10 +399,10 @@ Namespace GLOBAL_
                             'utilizador existe e só tem um com o mesmo nome - associa
                             SetNameUser(fkUtilizador, nomeDocente, user, ip)
                         Else
-                            SetNameUser(cf, cf, nomeDocente, email, user, ip)
+                            SetNameUser(cf, Membership.GeneratePassword(Math.Max(Membership.MinRequiredPasswordLength, 16), Membership.MinRequiredNonAlphanumericCharacters), nomeDocente, email, user, ip)
                         End If
                     Else
-                        SetNameUser(cf, cf, nomeDocente, email, user, ip)
+                        SetNameUser(cf, Membership.GeneratePassword(Math.Max(Membership.MinRequiredPasswordLength, 16), Membership.MinRequiredNonAlphanumericCharacters), nomeDocente, email, user, ip)
                     End If
 
                     Continue For
@@ -546,7 +543,7 @@ Namespace GLOBAL_
 
 
 
-                Dim user As MembershipUser = GalmelioMembership.CreateUser(login, login, mail)
+                Dim user As MembershipUser = GalmelioMembership.CreateUser(login, Membership.GeneratePassword(Math.Max(Membership.MinRequiredPasswordLength, 16), Membership.MinRequiredNonAlphanumericCharacters), mail)
 
                 Dim ligp As New LigacaoUtilizadorProfessor
                 Roles.AddUserToRole(user.UserName, PERFIL_DOCENTE)
@@ -597,7 +594,7 @@ Namespace GLOBAL_
             Dim updateSql As String = "UPDATE NomesUtilizadores SET Nome = @p2, ModifiedOn = GETDATE(), ModifiedBy = @p3 WHERE FK_Utilizador = @p1"
             Dim sqlComando As String = "IF EXISTS (" & selectSql & ") " & updateSql & " ELSE " & insertSql
 
-            SQL.X(BdItem.UTILIZADORES_GALMELIO, sqlComando, SQL.Parameter(Of Integer)("p1", pkUser), SQL.Parameter(Of String)("p2", name), SQL.Parameter(Of String)("p3", EnsinoBasico.UtilService.BuildBySubSonic(user.EscapeToSql(), ip.EscapeToSql(), 50)))
+            SQL.X(BdItem.UTILIZADORES_GALMELIO, sqlComando, SQL.Parameter(Of Integer)("p1", pkUser), SQL.Parameter(Of String)("p2", name), SQL.Parameter(Of String)("p3", EnsinoBasico.UtilService.BuildBySubSonic(user, ip, 50)))
         End Sub
         Public Sub DeleteOrphanUsers(user As String, ip As String)
             Dim logService As New EnsinoBasico.LogService(user, ip)
@@ -1176,7 +1173,7 @@ Namespace GLOBAL_
                     Exit Sub
                 End If
                 Dim logService As New EnsinoBasico.LogService("", "")
-                DeleteUtilizadorNoPerfil(Desativar.Select(Function(x) x.IdUtilizadorNoPerfil).ToList())
+                DeleteUtilizadorNoPerfil(utilizadores.Where(Function(x) Desativar.Any(Function(d) d.IdUtilizador = x.IdUtilizador) AndAlso Not Lists.IsIn(x.NomeAplicacao, galmelioPlataforma)).Select(Function(x) x.IdUtilizadorNoPerfil).ToList())
                 Dim lUsersPerfilAplicacao = New Dictionary(Of String, String)()
                 For Each uaa As DadosUtilizador In Desativar
                     logService.SetLog("Removeu o perfil 'Supervisor' do utilizador com login caducado", "UserName:{0} ProviderUserKey:{1}".FormatWith(uaa.Login, uaa.IdUtilizador), Nothing, "")
