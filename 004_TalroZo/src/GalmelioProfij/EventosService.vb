@@ -360,7 +360,7 @@ Public Class EventosService
     Private Function DaNotificacoes(dataInicio As DateTime, dataTermo As DateTime, idProfessor As Integer) As List(Of DTOEvento)
         Dim res As New List(Of DTOEvento)
         ' Rows flagged in Apagado or in ApagadoDestinatario are excluded; both flags must be 0.
-        Dim query As String = DALIDENT.DB.Select("DISTINCT " & DALIDENT.NotificacaoProfessor.Columns.Fk_ProfessorProfissional & " Fk_ProfessorProfissional", DALIDENT.NotificacaoProfessor.Columns.Fk_ProfessorAlunos & " Fk_ProfessorAlunos", DALIDENT.NotificacaoProfessor.Columns.Assunto & " Assunto", DALIDENT.NotificacaoProfessor.Columns.Notificacao & " Notificacao", DALIDENT.NotificacaoProfessor.Columns.Data & " Data").From(DALIDENT.NotificacaoProfessor.Schema).BuildSqlStatement() & " WHERE " & DALIDENT.NotificacaoProfessor.Columns.Data & " BETWEEN CONVERT(DATETIME, @dataInicio, 105) AND CONVERT(DATETIME, @dataTermo, 105) AND " & DALIDENT.NotificacaoProfessor.Columns.Apagado & " = 0 AND " & DALIDENT.NotificacaoProfessor.Columns.ApagadoDestinatario & " = 0"
+        Dim query As String = DALIDENT.DB.Select("DISTINCT " & DALIDENT.NotificacaoProfessor.Columns.Fk_ProfessorProfissional & " Fk_ProfessorProfissional", DALIDENT.NotificacaoProfessor.Columns.Fk_ProfessorAlunos & " Fk_ProfessorAlunos", DALIDENT.NotificacaoProfessor.Columns.Assunto & " Assunto", DALIDENT.NotificacaoProfessor.Columns.Notificacao & " Notificacao", DALIDENT.NotificacaoProfessor.Columns.Data & " Data").From(DALIDENT.NotificacaoProfessor.Schema).BuildSqlStatement() & " WHERE " & DALIDENT.NotificacaoProfessor.Columns.Data & " >= CONVERT(DATETIME, @dataInicio, 105) AND " & DALIDENT.NotificacaoProfessor.Columns.Data & " < DATEADD(DAY, 1, CONVERT(DATETIME, @dataTermo, 105)) AND " & DALIDENT.NotificacaoProfessor.Columns.Apagado & " = 0 AND " & DALIDENT.NotificacaoProfessor.Columns.ApagadoDestinatario & " = 0"
 
         ' With idProfessor 0 no recipient filter is added, and notifications of every professor in
         ' the window are returned.
@@ -369,8 +369,8 @@ Public Class EventosService
         End If
 
         Dim uService As New GLOBAL_.UtilService()
-        ' Both bounds are cut to midnight, so a notification timestamped after midnight on the end
-        ' day falls outside the BETWEEN range.
+        ' Both bounds are cut to midnight; the query ends before midnight of the day after
+        ' dataTermo, so the whole end day is included.
         Dim dt As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Ident, query, SQL.Parameter("dataInicio", dataInicio.Date), SQL.Parameter("dataTermo", dataTermo.Date), SQL.Parameter("idProfessor", idProfessor))
 
 

@@ -331,9 +331,10 @@ Public Class EventosService
         Dim sql As String = "SELECT *"
         sql += " FROM P_NotificacaoProfessor "
         sql += " WHERE " & NotificacaoProfessor.Columns.Fk_ProfessorDestinatarioProfissional & " = " & idProfessor
-        ' The time part is dropped from both ends, so the range runs from midnight to midnight.
-        sql += " AND " & NotificacaoProfessor.Columns.Data & " BETWEEN CONVERT(DATETIME, '" & dataInicio.Date & "', 105)"
-        sql += " AND CONVERT(DATETIME, '" & dataTermo.Date & "', 105) "
+        ' The time part is dropped from both ends; the range ends before midnight of the day after
+        ' dataTermo, so the whole end day is included.
+        sql += " AND " & NotificacaoProfessor.Columns.Data & " >= CONVERT(DATETIME, '" & dataInicio.Date & "', 105)"
+        sql += " AND " & NotificacaoProfessor.Columns.Data & " < DATEADD(DAY, 1, CONVERT(DATETIME, '" & dataTermo.Date & "', 105)) "
         sql += " AND " & NotificacaoProfessor.Columns.Apagado & " = 0 "
         sql += " AND " & NotificacaoProfessor.Columns.ApagadoDestinatario & " = 0 "
         Dim ignore As New UtilService
