@@ -215,7 +215,7 @@ Namespace InovarProfij
                 End If
 
                 ' IsModulo is False here, so Save_Horario sends this lesson to Horario.
-                lHorario.Add(New DTOHorarioProfij(rHorario.Try("Pk_Horario", 0), dia, HoraInicio, HoraTermo, NumeroTurno, "", Fk_Professor, Fk_Turma, Fk_Disciplina, Fk_GrupoOpcaoDisciplinar, Fk_ActividadeNaoLectiva, rHorario.Try("Pk_Sala", 0), DisciplinaSigla, Sala, dPkOfertaTurno, dPkOfertaCurricular, hashIdentProfs(Fk_Professor).Nome, rActividadeNaoLectiva.Actividade, Disciplina, False))
+                lHorario.Add(New DTOHorarioProfij(rHorario.Try("Pk_Horario", 0), dia, HoraInicio, HoraTermo, NumeroTurno, rHorario.Try(Of String)("GrupoApoio", ""), Fk_Professor, Fk_Turma, Fk_Disciplina, Fk_GrupoOpcaoDisciplinar, Fk_ActividadeNaoLectiva, rHorario.Try("Pk_Sala", 0), DisciplinaSigla, Sala, dPkOfertaTurno, dPkOfertaCurricular, hashIdentProfs(Fk_Professor).Nome, rActividadeNaoLectiva.Actividade, Disciplina, False))
             Next
 
             ' The tables are released once their rows have been copied into DTOs.
@@ -295,7 +295,7 @@ Namespace InovarProfij
 
                 ' Fk_Modulo goes in the FK_Disciplina slot and IsModulo is True.
                 ' Save_HorarioModulos maps it back to Fk_Modulo.
-                lHorario.Add(New DTOHorarioProfij(CInt(rHorario("Pk_HorarioModulos")), dia, HoraInicio, HoraTermo, NumeroTurno, "", Fk_Professor, Fk_Turma, Fk_Modulo, Fk_GrupoOpcaoModular, Fk_ActividadeNaoLectiva, rHorario.Try("Pk_Sala", 0), DisciplinaSigla, _
+                lHorario.Add(New DTOHorarioProfij(CInt(rHorario("Pk_HorarioModulos")), dia, HoraInicio, HoraTermo, NumeroTurno, rHorario.Try(Of String)("GrupoApoio", ""), Fk_Professor, Fk_Turma, Fk_Modulo, Fk_GrupoOpcaoModular, Fk_ActividadeNaoLectiva, rHorario.Try("Pk_Sala", 0), DisciplinaSigla, _
                                                     Sala, dPkOfertaTurnoModulo, dPkOfertaModular, hashIdentProfs(Fk_Professor).Nome, rActividadeNaoLectiva.Actividade, DisciplinaNome, True))
             Next
 
