@@ -179,6 +179,7 @@ Public Class ImportaAvaliacoesService
     Public Function DaListaDisciplinasAlunoComNotasParaEncerramentoAnoLectivo(idCurso As Integer, idAluno As Integer) As DTOHabilitacaoProfij
         Dim idNivel As Integer = GetIDNivelByIDCurso(idCurso)
         Dim lAnos As List(Of Integer) = GetListaIDsAnosNivel(idNivel)
+        lAnos.Sort()
 
         Dim lResult As New Dictionary(Of String, Double)
 
@@ -480,6 +481,7 @@ Public Class ImportaAvaliacoesService
                 Where(Curso.Columns.Codigo_Interno).IsEqualTo(idCursoInterno).
                 And(MatrizModular.Columns.Fk_Modulo).IsEqualTo(row(MatrizModular.Columns.Fk_Modulo)).
                 And(MatrizModular.Columns.CargaHorariaTotal).IsNotEqualTo(0).
+                And(Curso.Columns.CursoOficial).IsEqualTo(0).
                 ExecuteDataSet.Tables(0).FirstCell(Of Integer)(0)
 
             Dim dtDistribuicao As DataTable = DB.Select.From(DistribuicaoModular.Schema).Where(DistribuicaoModular.Columns.Fk_MatrizModular).IsEqualTo(idMatrizModular).And(DistribuicaoModular.Columns.Fk_Ano).In(lAnos).OrderAsc(DistribuicaoModular.Columns.Ordem).ExecuteDataSet.Tables(0)
@@ -712,6 +714,7 @@ Public Class ImportaAvaliacoesService
 
         Dim idNivel As Integer = GetIDNivelByIDCurso(idCurso)
         Dim lAnos As List(Of Integer) = GetListaIDsAnosNivel(idNivel)
+        lAnos.Sort()
         Dim utilsServ As New EnsinoBasico.UtilService
         Dim lIdModulos As List(Of Integer) = DB.Select(MatrizModular.Columns.Fk_Modulo).From(MatrizModular.Schema).Where(MatrizModular.Columns.Fk_Curso).IsEqualTo(idCurso).OrderAsc(MatrizModular.Columns.Ordem).ExecuteDataSet.Tables(0).Distinct(MatrizModular.Columns.Fk_Modulo)
         Dim col As DALMISI.Cursos_UfcdCollection = DALMISI.DB.Select().From(DALMISI.Cursos_Ufcd.Schema).Where(DALMISI.Cursos_Ufcd.Columns.Pk_Curso_Ufcd).In(lIdModulos).ExecuteAsCollection(Of DALMISI.Cursos_UfcdCollection)()
