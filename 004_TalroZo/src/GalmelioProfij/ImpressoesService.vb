@@ -116,6 +116,8 @@ Namespace InovarProfij
                     If sitM Is Nothing Then
                     Else
                         If sitLM Is Nothing Then
+                            values.Add(If(Not sitM.IdSituacao = 1, sitM.AbreviaturaSituacao, "--"))
+                            values.Add(If(Not sitM.IdSituacao = 1, sitM.AbreviaturaSituacao, "--"))
                             Continue For
                         End If
                         'Determina nos Slots horários ou não se o aluno está ativo ou não para aquela disciplinar ou dia.
