@@ -56,10 +56,10 @@ Partial Public Class ProfessorService
     End Function
 
     Public Function DaDatasLimiteProfessorActivoModulos(ByVal pkProfessor As Integer, ByVal pkTurma As Integer) As List(Of DateTime)
-        ' Grouping on both dates gives one row per distinct start and end pair among the teacher's
-        ' active module offers in this class.
-        Dim datas = DB.Select(New Aggregate(OfertaModuloProfessor.InicioColumn, "DataInicio", AggregateFunction.GroupBy),
-                              New Aggregate(OfertaModuloProfessor.FimColumn, "DataTermo", AggregateFunction.GroupBy)) _
+        ' The earliest start and the latest end among the teacher's active module offers in this
+        ' class are returned in a single row.
+        Dim datas = DB.Select(New Aggregate(OfertaModuloProfessor.InicioColumn, "DataInicio", AggregateFunction.Min),
+                              New Aggregate(OfertaModuloProfessor.FimColumn, "DataTermo", AggregateFunction.Max)) _
                        .From(OfertaModuloProfessor.Schema) _
                        .InnerJoin(OfertaTurnoModulo.Pk_OfertaTurnoModuloColumn, OfertaModuloProfessor.Fk_OfertaTurnoModuloColumn) _
                        .InnerJoin(OfertaModular.Pk_OfertaModularColumn, OfertaTurnoModulo.Fk_OfertaModularColumn) _
@@ -75,7 +75,7 @@ Partial Public Class ProfessorService
         If datas.Rows.Count = 0 Then Return dts
 
         Dim util = New GLOBAL_.UtilService()
-        ' Only the first grouped row is read, and the query sets no order. Now is passed as the
+        ' Only the single aggregated row is read. Now is passed as the
         ' fallback value for each date.
         dts(0) = util.TryGetValue(Of DateTime)(datas.Rows(0)("DataInicio"), Now)
         dts(1) = util.TryGetValue(Of DateTime)(datas.Rows(0)("DataTermo"), Now)
