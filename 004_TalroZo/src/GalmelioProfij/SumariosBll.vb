@@ -567,7 +567,7 @@ Namespace InovarProfij
             GalmelioDal.DALIMAGENS.DB.Delete().From(GalmelioDal.DALIMAGENS.DocumentosSumariosModulo.Schema).Where(GalmelioDal.DALIMAGENS.DocumentosSumariosModulo.Columns.Fk_Sumario).In(idsSumario).Execute()
 
             'Apagar Sumario
-            GalmelioDal.DALIDENT.DB.Delete().From(DALENSINOBASICO.ProfessorSumarioModulo.Schema).Where(DALENSINOBASICO.ProfessorSumarioModulo.Columns.Pk_ProfessorSumario).In(idsSumario).Execute()
+            DALENSINOBASICO.DB.Delete().From(DALENSINOBASICO.ProfessorSumarioModulo.Schema).Where(DALENSINOBASICO.ProfessorSumarioModulo.Columns.Pk_ProfessorSumario).In(idsSumario).Execute()
         End Sub
 
         ''' <summary>
@@ -620,7 +620,7 @@ Namespace InovarProfij
                     nSumario.DataSumario = sum.DataSumario.Date
                     nSumario.Fk_Modulo = sum.FK_Disciplina
                     nSumario.DescricaoSumario = sum.DescricaoSumario
-                    nSumario.DataGravacao = sum.DataSumario.Date
+                    nSumario.DataGravacao = sum.DataGravacao.Date
                     nSumario.SumarioAulasConjuntas = sum.SumarioAulasConjuntas
                     nSumario.HoraInicio = sum.HoraInicio
                     nSumario.HoraTermo = sum.HoraTermo
