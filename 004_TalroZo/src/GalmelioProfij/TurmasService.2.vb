@@ -216,7 +216,7 @@ Partial Public Class TurmasService
             pd.Inicio = p.Inicio
             pd.Fim = p.Fim
             pd.Activo = p.Activo
-            pd.Fk_ProfessorSubstitui = p.FK_ProfessorSubstitui.Value
+            If p.FK_ProfessorSubstitui.HasValue Then pd.Fk_ProfessorSubstitui = p.FK_ProfessorSubstitui.Value Else pd.Fk_ProfessorSubstituiHasValue = False
             collectionProfDisciplina.Add(pd)
 
             ' With the all-modules flag, an active teacher is also added to every shift of the
@@ -236,7 +236,7 @@ Partial Public Class TurmasService
                     pdc.Inicio = p.Inicio
                     pdc.Fim = p.Fim
                     pdc.Activo = True
-                    pdc.Fk_ProfessorSubstitui = p.FK_ProfessorSubstitui.Value
+                    If p.FK_ProfessorSubstitui.HasValue Then pdc.Fk_ProfessorSubstitui = p.FK_ProfessorSubstitui.Value
 
                     collectionProfDisciplinaComplemento.Add(pdc)
                 Next
