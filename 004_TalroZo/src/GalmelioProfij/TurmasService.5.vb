@@ -119,8 +119,8 @@ Partial Public Class TurmasService
                         DALENSINOBASICO.MatrizModular.Columns.Fk_GrupoOpcaoModular + " AS Fk_GrupoOpcaoModular") _
                                             .From(DALENSINOBASICO.OfertaTurnoModulo.Schema) _
                                             .InnerJoin(DALENSINOBASICO.OfertaModuloProfessor.Fk_OfertaTurnoModuloColumn, DALENSINOBASICO.OfertaTurnoModulo.Pk_OfertaTurnoModuloColumn) _
-                                            .InnerJoin(DALENSINOBASICO.MatrizModular.Pk_MatrizModularColumn, DALENSINOBASICO.OfertaTurnoModulo.Fk_OfertaModularColumn) _
-                                            .InnerJoin(DALENSINOBASICO.OfertaModular.Fk_MatrizModularColumn, DALENSINOBASICO.MatrizModular.Pk_MatrizModularColumn) _
+                                            .InnerJoin(DALENSINOBASICO.OfertaModular.Pk_OfertaModularColumn, DALENSINOBASICO.OfertaTurnoModulo.Fk_OfertaModularColumn) _
+                                            .InnerJoin(DALENSINOBASICO.MatrizModular.Pk_MatrizModularColumn, DALENSINOBASICO.OfertaModular.Fk_MatrizModularColumn) _
                                             .InnerJoin(DALENSINOBASICO.Turma.Pk_TurmaColumn, DALENSINOBASICO.OfertaModular.Fk_TurmaColumn) _
                                             .LeftOuterJoin(DALENSINOBASICO.GrupoAulasConjunta.Fk_OfertaProfessorColumn, DALENSINOBASICO.OfertaModuloProfessor.Pk_OfertaModuloProfessorColumn) _
                                             .BuildSqlStatement() & " WHERE " & DALENSINOBASICO.OfertaModuloProfessor.Columns.Fk_Professor & " = @idProfessor " &
@@ -188,7 +188,7 @@ Partial Public Class TurmasService
                     .Fk_Ano = CInt(row("Fk_Ano")),
                     .Designacao = CStr(row("Designacao")),
                     .Numero = CInt(row("Numero")),
-                    .Fk_GrupoOpcaoDisciplinar = CInt(row("Fk_GrupoOpcaoModular")),
+                    .Fk_GrupoOpcaoDisciplinar = row.Try(Of Integer)("Fk_GrupoOpcaoModular", 0),
                     .Pk_MatrizModular = CInt(row("Pk_MatrizModular"))}
 
             ' A row whose key is already present is skipped, so each class, module and offer shift
