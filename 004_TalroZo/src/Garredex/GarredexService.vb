@@ -141,8 +141,8 @@ Namespace Garredex
             If SubSistema.TemEfa Then
                 ' EFA assignments are selected by date overlap with the school year, not by
                 ' anolectivo. Each one counts as load 1.
-                Dim qryEfaModulos As String = $"select  Fk_Professor, Fk_Escola, 1 Carga from {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.m_turma join {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.M_ModuloTurma on Pk_Turma = Fk_Turma join {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.M_ProfessorModulo p on Pk_ModuloTurma = Fk_ModuloTurma where p.Inicio between @dataInicio and @dataFim or p.Fim between @dataInicio and @dataFim "
-                Dim qryEfaModularesUfcds As String = $"select  Fk_Professor, Fk_Escola, 1 Carga from {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.m_turma join {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.M_ModuloUfcdTurma on Pk_Turma = Fk_Turma join {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.M_ProfessorUfcd p on Pk_ModuloUfcdTurma = Fk_ModuloUfcdTurma where p.Inicio between @dataInicio and @dataFim or p.Fim between @dataInicio and @dataFim "
+                Dim qryEfaModulos As String = $"select  Fk_Professor, Fk_Escola, 1 Carga from {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.m_turma join {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.M_ModuloTurma on Pk_Turma = Fk_Turma join {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.M_ProfessorModulo p on Pk_ModuloTurma = Fk_ModuloTurma where p.Inicio between @dataInicio and @dataFim or p.Fim between @dataInicio and @dataFim or (p.Inicio < @dataInicio and p.Fim > @dataFim) "
+                Dim qryEfaModularesUfcds As String = $"select  Fk_Professor, Fk_Escola, 1 Carga from {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.m_turma join {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.M_ModuloUfcdTurma on Pk_Turma = Fk_Turma join {GalmelioDal.SubSonicHelper.DataBaseName.SubsonicProviderHelpers.Efa}.dbo.M_ProfessorUfcd p on Pk_ModuloUfcdTurma = Fk_ModuloUfcdTurma where p.Inicio between @dataInicio and @dataFim or p.Fim between @dataInicio and @dataFim or (p.Inicio < @dataInicio and p.Fim > @dataFim) "
                 queries.Add(qryEfaModulos)
                 queries.Add(qryEfaModularesUfcds)
             End If
@@ -154,7 +154,7 @@ Namespace Garredex
 
             ' Rows are grouped per teacher and school, so the same pair found in several
             ' subsystems adds up into one load figure before ranking.
-            Dim query As String = $"SELECT Fk_Professor , FK_Escola , SUM(Carga) Carga from({String.Join(" UNION ", queries)}) as D group by Fk_Professor , FK_Escola order by fk_professor, Carga DESC"
+            Dim query As String = $"SELECT Fk_Professor , FK_Escola , SUM(Carga) Carga from({String.Join(" UNION ALL ", queries)}) as D group by Fk_Professor , FK_Escola order by fk_professor, Carga DESC"
             Dim dt As DataTable = SQL.Q([Shared].BdItem.Ident, query, SQL.Parameter("anoLetivo", anoLetivo), SQL.Parameter("dataInicio", inicioAno.Date), SQL.Parameter("dataFim", fimAno.Date))
             Dim listaIdsDocentes As List(Of Integer) = New List(Of Integer)
             For Each row As DataRow In dt.Rows
@@ -367,7 +367,7 @@ Namespace Garredex
                 Case "A - UEE" : Return "NEEA"
                 Case "B - UEE" : Return "NEEB"
                 Case "SE - UEE" : Return "<S/D>"
-                Case "A - Erasmus" : Return "A - Erasmus"
+                Case "A - Erasmus" : Return "A"
                 Case "B - Erasmus" : Return "B"
                 Case "SE - Erasmus" : Return "<S/D>"
             End Select
