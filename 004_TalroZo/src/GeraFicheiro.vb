@@ -66,9 +66,12 @@ Public Module GeraFicheiro
         Doc.Save(CaminhoXML)
 
         ' The Boolean result is not used. Errors arrive through ListaErros and ListaErrosComXml.
-        Call ValidaXSDVersao2(CaminhoXML, FichStruct, FichGlobalTypes)
-        ' Closing releases the file handle before the XML file is deleted below.
-        Reader.Close()
+        Try
+            Call ValidaXSDVersao2(CaminhoXML, FichStruct, FichGlobalTypes)
+        Finally
+            ' Closing releases the file handle before the XML file is deleted below.
+            If Reader IsNot Nothing Then Reader.Close()
+        End Try
 
         If ListaErros.Count <> 0 Then
             result.Add(4, ListaErros)
@@ -159,8 +162,11 @@ Public Module GeraFicheiro
         CaminhoXML = Caminho & "\" & NomeFicheiro
         Doc.Save(CaminhoXML)
 
-        Call ValidaXSDVersao2(CaminhoXML, FichStruct, FichGlobalTypes)
-        Reader.Close()
+        Try
+            Call ValidaXSDVersao2(CaminhoXML, FichStruct, FichGlobalTypes)
+        Finally
+            If Reader IsNot Nothing Then Reader.Close()
+        End Try
 
         If ListaErros.Count <> 0 Then
             result.Add(4, ListaErros)
@@ -229,7 +235,14 @@ Public Module GeraFicheiro
         Dim Request As New ISIS.sendAlunos(Token, Ficheiro)
 
         Dim PortTrans As New ISIS.UploadSoapClient
-        Dim Response As ISIS.sendAlunos1 = PortTrans.SendAlunos(Request)
+        Dim Response As ISIS.sendAlunos1 = Nothing
+        Try
+            Response = PortTrans.SendAlunos(Request)
+            PortTrans.Close()
+        Catch
+            PortTrans.Abort()
+            Throw
+        End Try
         Dim ErrorDetail As String = Response.sendAlunosResult.errorDetail
         If ErrorDetail Is Nothing Then
             Return "true#"
@@ -267,8 +280,13 @@ Public Module GeraFicheiro
         Dim schemaStruct As New XmlSchema
         Dim schemaGlobal As New XmlSchema
 
-        schemaStruct = XmlSchema.Read(TReaderStruct, AddressOf ValidacaoXSD)
-        schemaGlobal = XmlSchema.Read(TReaderGlobal, AddressOf ValidacaoXSD)
+        Try
+            schemaStruct = XmlSchema.Read(TReaderStruct, AddressOf ValidacaoXSD)
+            schemaGlobal = XmlSchema.Read(TReaderGlobal, AddressOf ValidacaoXSD)
+        Finally
+            TReaderStruct.Close()
+            TReaderGlobal.Close()
+        End Try
 
         Dim ReaderSettings As New XmlReaderSettings()
 
