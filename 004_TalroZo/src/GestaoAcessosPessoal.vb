@@ -80,7 +80,7 @@ Public Class GestaoAcessosPessoal
         End If
 
         ' Also reached when the user's NomesUtilizadores name is empty.
-        If myName = "" Then myName = myUser.UserName
+        If myName = "" AndAlso myUser IsNot Nothing Then myName = myUser.UserName
 
         ' All records belong to one user, so the name found above is reused for each. Dates keep
         ' only the day, and a missing entry or exit shows as "--".
