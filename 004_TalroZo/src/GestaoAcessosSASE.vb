@@ -72,7 +72,7 @@ Public Class GestaoAcessosSASE
         End If
 
         ' When neither source gives a name, the membership user name is used.
-        If Utilizador = "" Then
+        If Utilizador = "" AndAlso Membership IsNot Nothing Then
             Utilizador = Membership.UserName
         End If
 
