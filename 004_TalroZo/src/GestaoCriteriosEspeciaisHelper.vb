@@ -72,6 +72,25 @@ Public Class GestaoCriteriosEspeciaisHelper
         Next
     End Sub
 
+    Private Shared Function IdsSinteses(coluna As String, valor As String, idcurso As Integer, anoletivo As Integer) As List(Of Integer)
+        Dim idt = DALENSINOBASICO.DB.Select(ProfessorSintesesAvaliacao.Columns.Pk_ProfessorSinteseAvaliacao) _
+            .From(ProfessorSintesesAvaliacao.Schema) _
+            .InnerJoin(ParametroCurriculoDisciplina.Pk_ParametroCurriculoDisciplinaColumn, ProfessorSintesesAvaliacao.Fk_ParametroCurriculoDisciplinaColumn) _
+            .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, ParametroCurriculoDisciplina.Fk_MatrizCurricularColumn) _
+            .Where(ParametroCurriculoDisciplina.Columns.AnoLectivoParametro).IsEqualTo(anoletivo) _
+            .And(coluna).IsEqualTo(valor) _
+            .And(MatrizCurricular.Columns.Fk_Curso).IsEqualTo(idcurso) _
+            .ExecuteDataSet().Tables(0)
+
+        Dim ids As New List(Of Integer)
+        For Each r As DataRow In idt.Rows
+            Dim i = r.Try(ProfessorSintesesAvaliacao.Columns.Pk_ProfessorSinteseAvaliacao, 0)
+            If i = 0 Then Continue For
+            ids.Add(i)
+        Next
+        Return ids
+    End Function
+
     Public Shared Function Save(l As List(Of EscalaCriterios)) As List(Of EscalaCriterios)
         ' Course and school year come from the first item, so all items are expected to share
         ' them.
@@ -84,8 +103,12 @@ Public Class GestaoCriteriosEspeciaisHelper
         Dim list = GetEquivalencias(curso, ano)
 
 
+        ' The grades to rename are all found before any is renamed, so a chain or a swap of values
+        ' renames each grade once.
+        Dim renames As New List(Of Tuple(Of List(Of Integer), String, String))
         For Each row In l
             Dim rowvar = row
+            If rowvar.Id = 0 Then Continue For
             ' Matched by Id: when the description changed, existing grades holding the old
             ' description are renamed.
             Dim pair = list.FirstOrDefault(Function(x) x.Id = rowvar.Id AndAlso x.Qualitativa <> rowvar.Qualitativa)
@@ -93,7 +116,7 @@ Public Class GestaoCriteriosEspeciaisHelper
                 Dim novo = rowvar.Qualitativa
                 Dim antigo = pair.Qualitativa
 
-                UpdateDescricao(novo, antigo, CInt(curso), CInt(ano))
+                renames.Add(Tuple.Create(IdsSinteses(ProfessorSintesesAvaliacao.Columns.NotaDescricao, antigo, CInt(curso), CInt(ano)), ProfessorSintesesAvaliacao.Columns.NotaDescricao, novo))
             End If
 
             ' The same applies to the abbreviation, which renames the grade value itself.
@@ -102,8 +125,16 @@ Public Class GestaoCriteriosEspeciaisHelper
                 Dim novo = rowvar.Abreviatura
                 Dim antigo = correcta.Abreviatura
 
-                UpdateAbreviatura(novo, antigo, CInt(curso), CInt(ano))
+                renames.Add(Tuple.Create(IdsSinteses(ProfessorSintesesAvaliacao.Columns.Nota, antigo, CInt(curso), CInt(ano)), ProfessorSintesesAvaliacao.Columns.Nota, novo))
             End If
+        Next
+
+        For Each renomeia In renames
+            For Each i In renomeia.Item1
+                Dim t As New ProfessorSintesesAvaliacao(i)
+                t.SetColumnValue(renomeia.Item2, renomeia.Item3)
+                t.Save()
+            Next
         Next
 
         For Each item In l
