@@ -522,7 +522,7 @@ SQL.EmptyParam
 
                 Dim anoEscolar As NomeAnoEscolar = anos.Find(Function(x) x.Pk_NomeAnoEscolar = idAnoReprovada)
 
-                reprovacoesPorNivel(anoEscolar.Fk_NivelEnsino) &= nreprovacoes - 1
+                reprovacoesPorNivel(anoEscolar.Fk_NivelEnsino) += nreprovacoes - 1
 
                 ' The second Select argument sorts by AnoLectivo, so the step below can drop
                 ' the latest school year.
