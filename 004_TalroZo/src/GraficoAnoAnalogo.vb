@@ -167,8 +167,8 @@ Public Class GraficoAnoAnalogo
     Private Function GetAnos() As List(Of DW.LevelEnum)
         If ListaAnos Is Nothing Then
             ' Only grades found in the current year's warehouse and between P3 and CEF_4 are
-            ' shown. Grades found only in past years are left out. The result is kept after
-            ' the first call.
+            ' shown. Grades found only in past years are left out. The result is kept until
+            ' UpdateSource refreshes the current year.
             ListaAnos = DecAno.GetLevels().Intersect(LevelsToShow).ToList()
         End If
 
@@ -187,6 +187,7 @@ Public Class GraficoAnoAnalogo
     Public Sub UpdateSource() Implements IResetable.UpdateSource
         WareHouse = DataWareHouseMemoryCache.GetWH(Me.AnoLetivo, Me.EscolaAcores, Me.NIFEscola)
         DecAno = New DataWareHouseAnoDec(WareHouse)
+        ListaAnos = Nothing
     End Sub
 
     Public Class AnoAnalogo

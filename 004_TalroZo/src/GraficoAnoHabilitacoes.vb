@@ -35,8 +35,7 @@ Partial Public Class GraficoAnoHabilitacoes
   End Function
 
   Private Function GetAnos() As List(Of LevelEnum)
-    ' This list is computed on the first call and kept afterwards. UpdateSource replaces DecAno
-    ' but leaves this list as it is.
+    ' This list is computed on the first call and kept until UpdateSource replaces DecAno.
     If ListaAnos Is Nothing Then ListaAnos = DecAno.GetLevels().Intersect(LevelsToShow).ToList()
     Return ListaAnos
   End Function
@@ -80,6 +79,7 @@ Partial Public Class GraficoAnoHabilitacoes
   Public Sub UpdateSource() Implements IResetable.UpdateSource
     WareHouse = DataWareHouseMemoryCache.GetWH(AnoLetivo, EscolaAcores, NIFEscola)
     DecAno = New DW.DataWareHouseAnoDec(WareHouse)
+    ListaAnos = Nothing
 
     IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
 

@@ -104,7 +104,7 @@ Partial Public Class GraficoTurmaHabilitacoes
 
         If ListaAnos Is Nothing Then
             ' Keeps only levels present in both lists, in DecAno's order, with duplicates dropped;
-            ' the result is cached after the first call.
+            ' the result is cached until UpdateSource.
             ListaAnos = DecAno.GetLevels.Intersect(LevelsToShow).ToList
         End If
         Return ListaAnos
@@ -161,6 +161,8 @@ Partial Public Class GraficoTurmaHabilitacoes
         WareHouse = DataWareHouseMemoryCache.GetWH(AnoLetivo, EscolaAcores, NIFEscola)
         DecAno = New DataWareHouseAnoDec(WareHouse)
         DecTurma = New DataWareHouseTurmaDec(WareHouse)
+        ListaAnos = Nothing
+        ListaDeTurmas = Nothing
 
         IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
 

@@ -69,8 +69,8 @@ Public Class GraficoAnoAse
     End Function
 
     ''' <summary>
-    ''' Computed once per instance. UpdateSource does not clear it, so Reset keeps the years
-    ''' found on the first call.
+    ''' Computed on first use and cleared by UpdateSource, so Reset rebuilds it from the current
+    ''' warehouse.
     ''' </summary>
     Private Function GetAnos() As List(Of LevelEnum)
         If (ListaAnos Is Nothing) Then
@@ -177,6 +177,7 @@ Public Class GraficoAnoAse
         WareHouse = DataWareHouseMemoryCache.GetWH(AnoLetivo, EscolaAcores, NIFEscola)
         ' Cria DWHAnoDec com alias de WareHouse
         DecAno = New DataWareHouseAnoDec(WareHouse)
+        ListaAnos = Nothing
         IntervalosNotasSecundarioDictionary = DataWareHouseV2.DataWareHouseLoaderV2.GetCorrespondenciaNotasAsDictionaryGama(False)
     End Sub
 
@@ -324,6 +325,7 @@ Partial Public Class GraficoAnoGlobalNivel
         ' Cria DWHAnoDec com alias de WareHouse
         DecAno = New DataWareHouseAnoDec(WareHouse)
         DecTurma = New DataWareHouseTurmaDec(WareHouse)
+        ListaAnos = Nothing
     End Sub
 
 End Class
