@@ -61,8 +61,8 @@ Public Class GraficoAnoDisciplinasNivel
 	End Sub
 
 	Public Function GetAnosNivel() As List(Of DW.LevelEnum)
-        ' Built once per instance. Reset and UpdateSource do not clear it, so it keeps the levels
-        ' from the first warehouse used.
+        ' Built on first use. UpdateSource alone does not clear it; Reset does, so it is rebuilt
+        ' from the current warehouse.
         If (ListaAnosNivel Is Nothing) Then
             ListaAnosNivel = DecTurma.GetLevelsByNivel.Intersect(LevelsToShow).ToList
         End If
@@ -83,7 +83,7 @@ Public Class GraficoAnoDisciplinasNivel
 	End Function
 
 	Public Function GetDisciplinasTurma(turma As DW.Entities.Classe) As List(Of String)
-		' Entries are filled one class at a time and survive Reset.
+		' Entries are filled one class at a time and are cleared by Reset.
 		If (ListaDeDisciplinasTurma IsNot Nothing AndAlso ListaDeDisciplinasTurma.ContainsKey(turma)) Then
 			Return ListaDeDisciplinasTurma(turma)
 		Else
@@ -167,6 +167,9 @@ Public Class GraficoAnoDisciplinasNivel
 		' The warehouse is rebuilt first, so Save recomputes from fresh data and overwrites the
 		' stored copy.
 		UpdateSource()
+		ListaAnosNivel = Nothing
+		ListaDeTurmas = Nothing
+		ListaDeDisciplinasTurma = Nothing
 		Save()
 	End Sub
 
