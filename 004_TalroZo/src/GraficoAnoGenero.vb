@@ -61,7 +61,7 @@ Public Class GraficoAnoGenero
 
 	Private Function GetAnos() As List(Of DW.LevelEnum)
 		If (ListaAnos Is Nothing) Then
-            ' Built once per instance and not cleared by Reset.
+            ' Built once per source and cleared when the source is updated.
             ListaAnos = DecAno.GetLevels.Intersect(LevelsToShow).ToList
         End If
 
@@ -113,6 +113,7 @@ Public Class GraficoAnoGenero
 	End Sub
 
 	Public Sub UpdateSource() Implements IResetable.UpdateSource
+		ListaAnos = Nothing
 		WareHouse = DataWareHouseMemoryCache.GetWH(AnoLetivo, EscolaAcores, NIFEscola)
 		DecAno = New DW.DataWareHouseAnoDec(WareHouse)
 	End Sub
