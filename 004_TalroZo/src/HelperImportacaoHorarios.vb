@@ -117,7 +117,7 @@ Public Class HelperImportacaoHorarios
             Dim temMaisQueUmturno As Boolean = (list.Distinct(Function(x) x.IDOfertaTurno).Count > 1)
 
             For Each item In list
-                item.MostraTipo = mostratem
+                item.MostraTipo = item.MostraTipo OrElse mostratem
                 item.TemMaisQueUmturno = temMaisQueUmturno
             Next
         Next
