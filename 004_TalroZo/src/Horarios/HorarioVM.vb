@@ -660,6 +660,7 @@ Public Class HorarioVM
                                            userName As String, IP As String) As Boolean
         Dim scv As New EnsinoBasico.HorariosService
         scv.GravarActividadesAtuaisDoProfessorParaOIntervaloEstipulado(pksHorarios, dataInicio, dataFim, pkProfessor, semanasAlternadas, substituir, anoLectivo, userName, IP, False, 0)
+        Return True
     End Function
 
     #End Region
