@@ -152,7 +152,7 @@ Namespace Importacao.MatriculaElectronica
 
 			' Aceita alguns nomes conhecidos, diretamente.
 			Dim nomeConhecido As String = filhos.FirstOrDefault(Function(f) NomesConhecidosTransferencia.Contains(f) OrElse NomesConhecidosEAE.Contains(f))
-			If nomeConhecido IsNot Nothing Then
+			If filhos.Count = 1 AndAlso nomeConhecido IsNot Nothing Then
 				Dim dosConhecidos = wrapper.SelectNodes(nomeConhecido).Cast(Of XmlElement)().ToList()
 				If dosConhecidos.Any() Then Return dosConhecidos
 			End If
