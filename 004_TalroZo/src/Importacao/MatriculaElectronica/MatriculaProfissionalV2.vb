@@ -112,7 +112,7 @@ Public Class MatriculaProfissionalV2
 
             Dim condicao = GetSQLPesquisaAlunoDocumentos(NumNif, NumDoc)
             If Not String.IsNullOrEmpty(condicao) Then
-                inovarAluno = DaDadosAlunoParaImportacaoMatriculasElectronicas(condicao, AnoLetivo, False)
+                inovarAluno = DaDadosAlunoParaImportacaoMatriculasElectronicas(condicao, AnoLetivo, anoCurricular123)
             End If
 
             Dim nome = Trim(alunoXml("NomeProprio").InnerText) & " " & Trim(alunoXml("Apelido").InnerText)

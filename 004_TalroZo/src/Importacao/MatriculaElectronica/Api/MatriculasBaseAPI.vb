@@ -82,7 +82,7 @@ Namespace Importacao.MatriculaElectronica.Api
 
                 If Not String.IsNullOrEmpty(pesquisaAluno) Then
 
-                    dadosAluno = DaDadosAlunoParaImportacaoMatriculasElectronicas(pesquisaAluno, AnoLetivo, False)
+                    dadosAluno = DaDadosAlunoParaImportacaoMatriculasElectronicas(pesquisaAluno, AnoLetivo, anoCurricular123)
 
                 End If
 
@@ -103,8 +103,6 @@ Namespace Importacao.MatriculaElectronica.Api
                     " AND " & DALIDENT.IdentAluno.Columns.Sexo & " = '" & Replace(dtoMatricula.Aluno_Sexo, "'", "''") & "'" &
                     " AND " & DALIDENT.IdentAluno.Columns.Nascimento & " = CONVERT(DATETIME, '" & Replace(dtoMatricula.Aluno_DataNascimento, "'", "''") & "', 105)"
 
-                    ' Only this second search passes anoCurricular123; the document search always
-                    ' passes False.
                     dadosAluno = DaDadosAlunoParaImportacaoMatriculasElectronicas(pesquisaAluno, AnoLetivo, anoCurricular123)
 
                 End If
