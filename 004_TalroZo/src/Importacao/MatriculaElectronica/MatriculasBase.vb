@@ -85,8 +85,8 @@ Namespace Importacao.MatriculaElectronica
                         m.Aluno_CodConcelho = TryGetInnerText(aluno("ConcelhoMorada"), "")
                         m.Aluno_NaturalidadePaisSigla = Trim(TryGetInnerText(aluno("Naturalidade"), ""))
                         m.Aluno_NacionalidadeSigla = Trim(TryGetInnerText(aluno("Nacionalidade"), ""))
-                        m.Aluno_CP3 = TrataCP4(TryGetInnerText(aluno("Cp3"), ""))
-                        m.Aluno_CP4 = TrataCP3(TryGetInnerText(aluno("Cp4"), ""))
+                        m.Aluno_CP3 = TrataCP3(TryGetInnerText(aluno("Cp3"), ""))
+                        m.Aluno_CP4 = TrataCP4(TryGetInnerText(aluno("Cp4"), ""))
                         m.Aluno_CPLocalidade = TryGetInnerText(aluno("LocalPostal"), "")
                         m.Aluno_Residencia = TrataMorada(aluno)
                         m.Aluno_Doc = aluno("NumDoc").InnerText
