@@ -62,7 +62,7 @@ Public Class MatriculasElectronicasTests
         Assert.Equal("000", MatriculasBaseBase.TrataCP3("1-2"))
         Assert.Equal("", MatriculasBaseBase.TrataCP3(""))
 
-        Assert.Equal("abcd", MatriculasBaseBase.TrataTexto("abcdefg", 5))
+        Assert.Equal("abcde", MatriculasBaseBase.TrataTexto("abcdefg", 5))
         Assert.Equal("abc", MatriculasBaseBase.TrataTexto("abc", 5))
 
         Dim aluno = Elemento("<Aluno><Morada> Rua A </Morada><NumPorta>12</NumPorta><AndarLado>2 Esq</AndarLado></Aluno>")

@@ -270,8 +270,8 @@ Namespace Importacao.MatriculaElectronica
                 ' Zero becomes 8 for a new student and stays 0 otherwise.
                 Return If(novoAluno, 8, 0)
             End If
-            Dim situacoes = {1, 2, 3, 4, 5, 6, 7, 8, 9}
-            ' Any value outside 1 to 9 becomes 8.
+            Dim situacoes = {1, 2, 3, 4, 5, 6, 7, 8, 9, 10}
+            ' Any value outside 1 to 10 becomes 8.
             If Not situacoes.Contains(id) Then Return 8
             Return If(id = 10, 9, id)
         End Function
@@ -289,7 +289,7 @@ Namespace Importacao.MatriculaElectronica
             If elmt("AndarLado") IsNot Nothing Then
                 s &= " " & elmt("AndarLado").InnerText
             End If
-            If String.IsNullOrWhiteSpace(s) Then Return s.Replace(vbCrLf, "")
+            If Not String.IsNullOrWhiteSpace(s) Then Return s.Replace(vbCrLf, "")
             Return s
         End Function
         Shared Function TryGetInnerText(elmt As Xml.XmlElement, ByVal dValue As String) As String
@@ -304,9 +304,9 @@ Namespace Importacao.MatriculaElectronica
             Return If(ChekENumero(cp3), cp3, "000")
         End Function
         Public Shared Function TrataTexto(texto As String, nrMaxChars As Int32) As String
-            ' Text longer than the limit is cut to nrMaxChars - 1 characters. For example, a limit
-            ' of 5 on "abcdefg" gives "abcd". A null texto throws here.
-            Return If(texto.Length <= nrMaxChars, texto, texto.Substring(0, nrMaxChars - 1))
+            ' Text longer than the limit is cut to nrMaxChars characters. For example, a limit
+            ' of 5 on "abcdefg" gives "abcde". A null texto throws here.
+            Return If(texto.Length <= nrMaxChars, texto, texto.Substring(0, nrMaxChars))
         End Function
         Public Shared Function ChekENumero(Valor As String) As Boolean
             Dim Campo() As String = {"1", "2", "3", "4", "5", "6", "7", "8", "9", "0"}
