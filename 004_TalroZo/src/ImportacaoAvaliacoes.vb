@@ -75,7 +75,7 @@ Public Class ImportacaoAvaliacoes
 
             ' When the date cannot be parsed, Data stays unset and the row is later skipped by
             ' IsDate.
-            If Date.TryParse(CStr(r(2)), dataAval) Then
+            If Date.TryParse(Convert.ToString(r(2)), dataAval) Then
                 dr.Data = dataAval.To_ddmmyyyy_ZeroPadded()
             End If
 
