@@ -295,7 +295,7 @@ seguinte:
         ' Only the listed categories get a Contrato element; for all others Ct stays Nothing and
         ' the element is left out, not written as nil.
         Select Case D.Codigo_CategoriaProf
-            Case "5", "6", "11", "12", "17", "18", "23", "242"
+            Case "5", "6", "11", "12", "17", "18", "23", "24"
                 Dim SC As String = ""
                 ' A missing start date still writes DataInicio, empty; DataFim appears only when
                 ' an end date exists.
