@@ -40,7 +40,7 @@ Public Class InovarDiretorHelper
       argumentsToAdd("bearer") = tk
       Dim uriSource = New Uri(source)
       Dim uri = uriSource.AddOrUpdateParameters(argumentsToAdd)
-      Return source & uri.Query
+      Return uriSource.GetLeftPart(UriPartial.Path) & uri.Query
    End Function
 
    Private Shared Sub RedirectToInovarDiretor(context As IContext, source As String)
