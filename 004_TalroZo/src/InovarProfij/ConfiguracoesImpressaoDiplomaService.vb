@@ -284,11 +284,10 @@ Namespace InovarProfij
         ''' </summary>
         Public Function ResetConfiguracoes(confDiploma As DTOConfiguracaoDiplomaProfij) As DTOConfiguracaoDiplomaProfij
 
-            ' With key 0 nothing is written and confDiploma comes back as given. Any edits it
-            ' carries are kept, so the caller does not get defaults back unless the dto already
-            ' held them.
+            ' With key 0 nothing is written and the configuration is read again, which gives the
+            ' defaults when no row is stored. Any edits confDiploma carries are discarded.
             If confDiploma.PKConfiguracaoImpressaoDiploma = 0 Then
-                Return confDiploma
+                Return GetConfigImpressaoDiploma()
             End If
 
             Dim helper As New DiplomaPrinterPositonsHelper
