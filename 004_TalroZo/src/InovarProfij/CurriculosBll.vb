@@ -69,10 +69,13 @@ Public Class CurriculosBll
                 Where(MatrizModular.Columns.Fk_Curso).IsEqualTo(pkCursoParaCopiar).
                 ExecuteAsCollection(Of MatrizModularCollection)()
 
-        Dim distribModular = DB.Select.From(DistribuicaoModular.Schema).
-            Where(DistribuicaoModular.Columns.Fk_MatrizModular).
-            In(oModulos.ToDataTable.Distinct(Of Integer)(MatrizModular.Columns.Pk_MatrizModular)).
-            ExecuteDataSet().Tables(0)
+        Dim distribModular As DataTable = Nothing
+        If oModulos.Count > 0 Then
+            distribModular = DB.Select.From(DistribuicaoModular.Schema).
+                Where(DistribuicaoModular.Columns.Fk_MatrizModular).
+                In(oModulos.ToDataTable.Distinct(Of Integer)(MatrizModular.Columns.Pk_MatrizModular)).
+                ExecuteDataSet().Tables(0)
+        End If
 
 
         Dim nDistribuicaoCurricular = New DistribuicaoCurricularCollection()
@@ -223,13 +226,15 @@ Public Class CurriculosBll
                 matrizUpdate.Ordem = drPreLoad.Ordem
                 listaMatrizDiscUpdate.Add(matrizUpdate)
                 '1 ano
-                If drPreLoad.Pk_DistribuicaoCurricular1Ano = 0 Then Continue For
-                Dim DistribuicaoUpdate As New DistribuicaoCurricular(drPreLoad.Pk_DistribuicaoCurricular1Ano)
-                DistribuicaoUpdate.CargaHoraria = drPreLoad.CargaHoraria1Ano
-                listaPreliminar.Add(DistribuicaoUpdate)
-                ' The key uses the matrix and year read from the stored distribution, not from the
-                ' DTO. If a key repeats, the last value written wins.
-                cargasDiscUpdate(DistribuicaoUpdate.Fk_MatrizCurricular & "#" & DistribuicaoUpdate.Fk_Ano) = drPreLoad.CargaHoraria1Ano
+                Dim DistribuicaoUpdate As DistribuicaoCurricular = Nothing
+                If drPreLoad.Pk_DistribuicaoCurricular1Ano <> 0 Then
+                    DistribuicaoUpdate = New DistribuicaoCurricular(drPreLoad.Pk_DistribuicaoCurricular1Ano)
+                    DistribuicaoUpdate.CargaHoraria = drPreLoad.CargaHoraria1Ano
+                    listaPreliminar.Add(DistribuicaoUpdate)
+                    ' The key uses the matrix and year read from the stored distribution, not from the
+                    ' DTO. If a key repeats, the last value written wins.
+                    cargasDiscUpdate(DistribuicaoUpdate.Fk_MatrizCurricular & "#" & DistribuicaoUpdate.Fk_Ano) = drPreLoad.CargaHoraria1Ano
+                End If
                 '2 ano
                 If drPreLoad.Pk_DistribuicaoCurricular2Ano = 0 Then
                     'nao existia onte... cria agora...
@@ -255,7 +260,7 @@ Public Class CurriculosBll
                 listaPreliminar.Add(DistribuicaoUpdate3)
                 cargasDiscUpdate(DistribuicaoUpdate3.Fk_MatrizCurricular & "#" & DistribuicaoUpdate3.Fk_Ano) = drPreLoad.CargaHoraria3Ano
                 'Agora actualizar tb a da 1 aqui
-                cargasDiscUpdate(DistribuicaoUpdate.Fk_MatrizCurricular & "#" & DistribuicaoUpdate.Fk_Ano) = drPreLoad.CargaHoraria1Ano
+                If DistribuicaoUpdate IsNot Nothing Then cargasDiscUpdate(DistribuicaoUpdate.Fk_MatrizCurricular & "#" & DistribuicaoUpdate.Fk_Ano) = drPreLoad.CargaHoraria1Ano
 
             Else 'Modulo
                 'ja so existe modulos que nao existem
@@ -483,7 +488,9 @@ Public Class CurriculosBll
         Next
 
         '2 apagar matriz
-        DB.Delete.From(DALENSINOBASICO.DistribuicaoModular.Schema).Where(DALENSINOBASICO.DistribuicaoModular.Columns.Fk_MatrizModular).In(nModulos).Execute()
+        If nModulos.Count > 0 Then
+            DB.Delete.From(DALENSINOBASICO.DistribuicaoModular.Schema).Where(DALENSINOBASICO.DistribuicaoModular.Columns.Fk_MatrizModular).In(nModulos).Execute()
+        End If
 
 
         ' This runs after the distributions that reference these matrix rows have been deleted.
