@@ -677,14 +677,14 @@ Public Class CurriculosService
             Dim pkAvaliacao As Integer = r("Fk_Avaliacao")
             Dim pkAlinea As Integer = r("Fk_Alinea")
 
-            Dim notaValor As String = ""
-            Dim notaDescricao As String = ""
+            Dim notaValor As String = svcUtil.TryGetValue(Of String)(r("ValorNota"), "")
+            Dim notaDescricao As String = svcUtil.TryGetValue(Of String)(r("DescricaoNota"), "")
 
             Dim alineaValor As String = ""
             Dim alineaDescricao As String = ""
 
-            ' A key absent from a lookup, 0 included, leaves value and description as empty
-            ' strings.
+            ' A key absent from a lookup, 0 included, keeps the row's own grade value and
+            ' description, or empty strings when it has none.
             If hashNotaQualitativa.ContainsKey(pkAvaliacao) Then
                 Dim notaObj As TabelaAvaliacaoQuantitativaQualitativa = hashNotaQualitativa(pkAvaliacao)
                 notaValor = notaObj.Valor
