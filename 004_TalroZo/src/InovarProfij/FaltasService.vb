@@ -78,8 +78,8 @@ Partial Public Class FaltasService
             For i = 1 To 3
                 injustificadas += UtilService.TryGetValue(drow("FI" & i), 0)
                 justificadas += UtilService.TryGetValue(drow("FJ" & i), 0)
-                dispensaMotivoSaude += UtilService.TryGetValue(drow("FM" & i), 0)
-                dispensaExtra += UtilService.TryGetValue(drow("FD" & i), 0)
+                If query2.Columns.Contains("FM" & i) Then dispensaMotivoSaude += UtilService.TryGetValue(drow("FM" & i), 0)
+                If query2.Columns.Contains("FD" & i) Then dispensaExtra += UtilService.TryGetValue(drow("FD" & i), 0)
 
             Next
 
