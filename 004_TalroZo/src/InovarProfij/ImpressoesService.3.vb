@@ -62,8 +62,8 @@ Partial Public Class ImpressoesService
                 Tables.OfertaTurno & " OT ON " & OfertaCurricular.Columns.Pk_OfertaCurricular & " = " & OfertaTurno.Columns.Fk_OfertaCurricular & " INNER JOIN " &
                 Tables.Disciplina & " ON MC." & colsOfertaCurricular(4) & " = " & colsOfertaCurricular(1) & " LEFT OUTER JOIN " &
                 Tables.OfertaProfessor & " OP ON " & colsOfertaCurricular(2) & " = OP." & OfertaProfessor.Columns.Fk_OfertaTurno & " LEFT OUTER JOIN " &
-                Tables.ProfessorSumario & " PS ON OC." & colsOfertaCurricular(3) & " = PS." & ProfessorSumario.Columns.Fk_Turma & " AND MC." & colsOfertaCurricular(4) & " = PS." & ProfessorSumario.Columns.Fk_Disciplina & " AND OP." & colsOfertaCurricular(5) & " = PS." & ProfessorSumario.Columns.Fk_Professor & " WHERE OC." &
-                colsOfertaCurricular(3) & " = @pkTurma  AND (" & colsOfertaCurricular(2) & " = PS." & colsOfertaCurricular(0) & " OR PS." & colsOfertaCurricular(0) & " = 0 OR PS." & colsOfertaCurricular(0) & " IS NULL) AND (PS." & colsOfertaCurricular(6) & " BETWEEN CONVERT(DATETIME, @dataInicio, 105) AND CONVERT(DATETIME, @dataTermo, 105) OR PS." & colsOfertaCurricular(6) & " IS NULL) AND PS." & ProfessorSumario.Columns.Fk_ProfessorQueFoiSubstituido & " = 0 GROUP BY " &
+                Tables.ProfessorSumario & " PS ON OC." & colsOfertaCurricular(3) & " = PS." & ProfessorSumario.Columns.Fk_Turma & " AND MC." & colsOfertaCurricular(4) & " = PS." & ProfessorSumario.Columns.Fk_Disciplina & " AND OP." & colsOfertaCurricular(5) & " = PS." & ProfessorSumario.Columns.Fk_Professor & " AND PS." & colsOfertaCurricular(6) & " BETWEEN CONVERT(DATETIME, @dataInicio, 105) AND CONVERT(DATETIME, @dataTermo, 105) AND PS." & ProfessorSumario.Columns.Fk_ProfessorQueFoiSubstituido & " = 0 WHERE OC." &
+                colsOfertaCurricular(3) & " = @pkTurma  AND (" & colsOfertaCurricular(2) & " = PS." & colsOfertaCurricular(0) & " OR PS." & colsOfertaCurricular(0) & " = 0 OR PS." & colsOfertaCurricular(0) & " IS NULL) GROUP BY " &
                 colsOfertaCurricular(1) & ", " & colsOfertaCurricular(7) & ", " & colsOfertaCurricular(8) & ", PS." & colsOfertaCurricular(0) & ", " & colsOfertaCurricular(2) & ", OP." & colsOfertaCurricular(5) & " ORDER BY " & colsOfertaCurricular(8) & ", PS." & colsOfertaCurricular(0) & ", OP." & colsOfertaCurricular(5)
 
         Dim utilSv As New Global.TalroZo.GLOBAL_.UtilService()
@@ -72,14 +72,14 @@ Partial Public Class ImpressoesService
 
         '------------------MODULO----------------------
         Dim sqlMod As String =
-                "SELECT COUNT(" & ProfessorSumarioModulo.Columns.Pk_ProfessorSumario & ") AS Tempos, PS." & colsOfertaModular(1) & " AS Pk_Disciplina, PS." & colsOfertaModular(0) & " AS Fk_OfertaTurno, " & colsOfertaModular(2) & " AS Pk_OfertaTurno, OP." & colsOfertaModular(5) & " AS FK_Professor FROM " &
+                "SELECT COUNT(" & ProfessorSumarioModulo.Columns.Pk_ProfessorSumario & ") AS Tempos, MC." & colsOfertaModular(1) & " AS Pk_Disciplina, PS." & colsOfertaModular(0) & " AS Fk_OfertaTurno, " & colsOfertaModular(2) & " AS Pk_OfertaTurno, OP." & colsOfertaModular(5) & " AS FK_Professor FROM " &
                 Tables.OfertaModular & " OC INNER JOIN " &
                 Tables.MatrizModular & " MC ON " & OfertaModular.Columns.Fk_MatrizModular & " = " & MatrizModular.Columns.Pk_MatrizModular & " INNER JOIN " &
                 Tables.OfertaTurnoModulo & " OT ON " & OfertaModular.Columns.Pk_OfertaModular & " = " & OfertaTurnoModulo.Columns.Fk_OfertaModular & " LEFT OUTER JOIN " &
                 Tables.OfertaModuloProfessor & " OP ON " & colsOfertaModular(2) & " = OP." & OfertaModuloProfessor.Columns.Fk_OfertaTurnoModulo & " LEFT OUTER JOIN " &
-                Tables.ProfessorSumarioModulo & " PS ON OC." & colsOfertaModular(3) & " = PS." & ProfessorSumarioModulo.Columns.Fk_Turma & " AND MC." & colsOfertaModular(4) & " = PS." & ProfessorSumarioModulo.Columns.Fk_Modulo & " AND OP." & colsOfertaModular(5) & " = PS." & ProfessorSumarioModulo.Columns.Fk_Professor & " WHERE OC." &
-                colsOfertaModular(3) & " = @pkTurma  AND (" & colsOfertaModular(2) & " = PS." & colsOfertaModular(0) & " OR PS." & colsOfertaModular(0) & " = 0 OR PS." & colsOfertaModular(0) & " IS NULL) AND (PS." & colsOfertaModular(6) & " BETWEEN @dataInicio AND @dataTermo OR PS." & colsOfertaModular(6) & " IS NULL) AND PS." & ProfessorSumarioModulo.Columns.Fk_ProfessorQueFoiSubstituido & " = 0 GROUP BY PS." &
-                colsOfertaModular(1) & ", " & colsOfertaModular(8) & ", PS." & colsOfertaModular(0) & ", " & colsOfertaModular(2) & ", OP." & colsOfertaModular(5) & " ORDER BY " & colsOfertaModular(8) & ", PS." & colsOfertaModular(1) & ", PS." & colsOfertaModular(0) & ", OP." & colsOfertaModular(5)
+                Tables.ProfessorSumarioModulo & " PS ON OC." & colsOfertaModular(3) & " = PS." & ProfessorSumarioModulo.Columns.Fk_Turma & " AND MC." & colsOfertaModular(4) & " = PS." & ProfessorSumarioModulo.Columns.Fk_Modulo & " AND OP." & colsOfertaModular(5) & " = PS." & ProfessorSumarioModulo.Columns.Fk_Professor & " AND PS." & colsOfertaModular(6) & " BETWEEN @dataInicio AND @dataTermo AND PS." & ProfessorSumarioModulo.Columns.Fk_ProfessorQueFoiSubstituido & " = 0 WHERE OC." &
+                colsOfertaModular(3) & " = @pkTurma  AND (" & colsOfertaModular(2) & " = PS." & colsOfertaModular(0) & " OR PS." & colsOfertaModular(0) & " = 0 OR PS." & colsOfertaModular(0) & " IS NULL) GROUP BY MC." &
+                colsOfertaModular(1) & ", " & colsOfertaModular(8) & ", PS." & colsOfertaModular(0) & ", " & colsOfertaModular(2) & ", OP." & colsOfertaModular(5) & " ORDER BY " & colsOfertaModular(8) & ", MC." & colsOfertaModular(1) & ", PS." & colsOfertaModular(0) & ", OP." & colsOfertaModular(5)
         ' Only the date part of each bound is passed, so the time of day is dropped from both ends
         ' of the BETWEEN range.
         Dim dtTemposSumariosAnuaisModular As DataTable = SQL.Q(ConnString.SubsonicProviderHelpers.Basico, sqlMod, SQL.Parameter("pkTurma", pkTurma), SQL.Parameter("dataInicio", dataInicio.Date), SQL.Parameter("dataTermo", dataTermo.Date))
@@ -114,10 +114,10 @@ Partial Public Class ImpressoesService
             Dim tempos As Integer = CType(row("Tempos"), Integer)
             Dim fk_Prof As Integer = utilSv.TryGetValue(Of Integer)(row("FK_Professor"), 0)
 
-            ' This key is shared by both loops, so a modular row with the same key as a curricular
-            ' row is skipped. The parts are joined without a separator: subject 5, 12 lessons,
-            ' shift 30 and teacher 7 give "512307".
-            Dim uniquerowAux As String = DataRows.Try(row, "PK_Disciplina", 0) & tempos & Fk_OfertaTurno & fk_Prof
+            ' Each loop prefixes its own keys, so modular and curricular rows never share a key.
+            ' The parts are joined with a separator: subject 5, 12 lessons,
+            ' shift 30 and teacher 7 give "C|5|12|30|7".
+            Dim uniquerowAux As String = "C|" & DataRows.Try(row, "PK_Disciplina", 0) & "|" & tempos & "|" & Fk_OfertaTurno & "|" & fk_Prof
 
             If disciplinasJaPercorridas.Contains(uniquerowAux) Then Continue For
 
@@ -143,7 +143,9 @@ Partial Public Class ImpressoesService
 
             Dim horas As Double = Math.Round((tempos * minutosTempoLectivo) / 60, 2)
 
-            dt.Rows.Add(row("NomeExtenso"), dictProfessores(fk_Prof).Nome, qntdTurno, tempos, horas)
+            ' Subject rows with no teacher identity record, e.g. a subject with no teacher, are left
+            ' out of the report.
+            If dictProfessores.ContainsKey(fk_Prof) Then dt.Rows.Add(row("NomeExtenso"), dictProfessores(fk_Prof).Nome, qntdTurno, tempos, horas)
 
         Next
 
@@ -152,7 +154,7 @@ Partial Public Class ImpressoesService
             Dim Fk_OfertaTurno As Integer = utilSv.TryGetValue(Of Integer)(row("FK_OfertaTurno"), row("PK_OfertaTurno"))
             Dim tempos As Integer = CType(row("Tempos"), Integer)
             Dim fk_Prof As Integer = utilSv.TryGetValue(Of Integer)(row("FK_Professor"), 0)
-            Dim uniquerowAux As String = DataRows.Try(row, "PK_Disciplina", 0) & tempos & Fk_OfertaTurno & fk_Prof
+            Dim uniquerowAux As String = "M|" & DataRows.Try(row, "PK_Disciplina", 0) & "|" & tempos & "|" & Fk_OfertaTurno & "|" & fk_Prof
             If disciplinasJaPercorridas.Contains(uniquerowAux) Then Continue For
 
             disciplinasJaPercorridas.Add(uniquerowAux)
