@@ -100,9 +100,13 @@ Partial Public Class ImpressoesService
                 Dim TotalHoras As Double = 0
                 '' Buscar a Situação da linha
                 Dim SituacaoLinha = lstSituacaoLinha.Find(Function(x) x.IdMatricula = itemAluno.FK_Matricula AndAlso x.IdDisciplina = d.Pk_Disciplina)
-                ' Skipping here adds no pair for this subject. The student's later subjects and
-                ' modules therefore land one pair further left than for other students.
-                If SituacaoLinha Is Nothing Then Continue For
+                ' A missing line situation still adds a 0 and 0 pair for this subject, so later
+                ' subjects and modules stay in the same columns as for other students.
+                If SituacaoLinha Is Nothing Then
+                    lrwAluno.Add("0")
+                    lrwAluno.Add("0")
+                    Continue For
+                End If
                 '' Verificar se a Data de Formação é maior que zero, se sim vamos comparar com a data do termo
                 Dim dataSitMatMenor = If(SituacaoLinha.DataSituacao.Year = 1900, situacaoMat.DataSituacao, SituacaoLinha.DataSituacao)
 
@@ -178,11 +182,11 @@ Partial Public Class ImpressoesService
                 If SituacaoLinhaModulo.IdSituacao <> 5 AndAlso
                 situacaoMat.IdSituacao = 1 Then
 
-                    Dim sqlAlunosTeorModulo = "SELECT COUNT(" & ProfessorSumarioModulo.Columns.Pk_ProfessorSumario & ") FROM " & Tables.ProfessorSumarioModulo & " WHERE " & ProfessorSumarioModulo.Columns.Fk_Turma & " = @pkTurma  AND " & ProfessorSumarioModulo.Columns.Fk_Modulo & " = @Pk_Disciplina  AND " & ProfessorSumarioModulo.Columns.DataSumario & " BETWEEN @dataInicio  AND @dataFim  AND " & ProfessorSumarioModulo.Columns.Fk_ProfessorQueFoiSubstituido & " = 0 " &
+                    Dim sqlAlunosTeorModulo = "SELECT COUNT(" & ProfessorSumarioModulo.Columns.Pk_ProfessorSumario & ") FROM " & Tables.ProfessorSumarioModulo & " WHERE " & ProfessorSumarioModulo.Columns.Fk_Turma & " = @pkTurma  AND " & ProfessorSumarioModulo.Columns.Fk_Modulo & " = @Pk_Disciplina  AND " & ProfessorSumarioModulo.Columns.DataSumario & " BETWEEN @dataInicio  AND @dataSumarioFim  AND " & ProfessorSumarioModulo.Columns.Fk_ProfessorQueFoiSubstituido & " = 0 " &
                                      "UNION ALL " &
                                      "SELECT COUNT(" & MatriculaFaltaModulo.Columns.Pk_MatriculaFaltaModulo & ") FROM " & Tables.MatriculaFaltaModulo & " JOIN " & Tables.LinhaMatriculaModulo & " ON " & MatriculaFaltaModulo.Columns.Fk_LinhaMatriculaModulo & " = " & LinhaMatriculaModulo.Columns.Pk_LinhaMatriculaModulo & " JOIN " & Tables.OfertaTurnoModulo & " ON " & LinhaMatriculaModulo.Columns.Fk_OfertaTurnoModulo & " = " & OfertaTurnoModulo.Columns.Pk_OfertaTurnoModulo & " JOIN " & Tables.OfertaModular & " ON " & OfertaTurnoModulo.Columns.Fk_OfertaModular & " = " & OfertaModular.Columns.Pk_OfertaModular & " JOIN " & Tables.MatrizModular & " ON " & OfertaModular.Columns.Fk_MatrizModular & " = " & MatrizModular.Columns.Pk_MatrizModular & " WHERE " & LinhaMatriculaModulo.Fk_MatriculaColumn.QualifiedName & " = @FK_Matricula  AND " & MatrizModular.Fk_ModuloColumn.QualifiedName & " = @Pk_Disciplina  AND " & MatriculaFaltaModulo.Columns.DataFalta & " BETWEEN @dataInicio AND @dataFim  AND " & OfertaTurnoModulo.Columns.Numero & " = 1"
 
-                    Dim rawSumario As DataTable = Q(SubsonicProviderHelpers.Basico, sqlAlunosTeorModulo, Parameter(Of Integer)("pkTurma", pkTurma), Parameter(Of Integer)("FK_Matricula", itemAluno.FK_Matricula), Parameter(Of Date)("dataInicio", dataInicio.Date), Parameter(Of Date)("dataFim", dataTermo.Date), Parameter(Of Integer)("Pk_Disciplina", v.Pk_Disciplina))
+                    Dim rawSumario As DataTable = Q(SubsonicProviderHelpers.Basico, sqlAlunosTeorModulo, Parameter(Of Integer)("pkTurma", pkTurma), Parameter(Of Integer)("FK_Matricula", itemAluno.FK_Matricula), Parameter(Of Date)("dataInicio", dataInicio.Date), Parameter(Of Date)("dataFim", dataTermo.Date), Parameter(Of Integer)("Pk_Disciplina", v.Pk_Disciplina), Parameter(Of Date)("dataSumarioFim", dataModTempSemFaltas.Date))
                     TotalFaltas = (CType(rawSumario.Rows(0)(0), Integer) - CType(rawSumario.Rows(1)(0), Integer))
                     TotalHoras = Math.Round((TotalFaltas * minTempoLect) / 60.0, 2)
 
