@@ -118,11 +118,13 @@ Partial Public Class ImpressoesService
                     Dim situacaoDaMatricula = situacoesDaMatricula.Find(Function(x) x.IdMatricula = aluno.FK_Matricula)
                     Dim situacaoDaLinhaMatricula = situacoesLinhaMatricula.Find(Function(x) x.IdMatricula = aluno.FK_Matricula AndAlso x.IdDisciplina = pk_disciplina AndAlso x.IdGrupoOpcaoDisciplinar = pk_grupo)
 
-                    ' When the enrolment has no situation, this subject adds no cell to the row.
+                    ' When the enrolment has no situation, this subject shows "--".
                     If situacaoDaMatricula Is Nothing Then
+                        lDados.Add("--")
                     Else
                         If situacaoDaLinhaMatricula Is Nothing Then
-                            ' A subject line with no situation also adds no cell.
+                            ' A subject line with no situation also shows "--".
+                            lDados.Add("--")
                             Continue For
                         End If
 
@@ -189,8 +191,9 @@ Partial Public Class ImpressoesService
 
                 Dim situacaoDaMatricula = situacoesDaMatricula.Find(Function(x) x.IdMatricula = aluno.FK_Matricula)
 
-                ' When the enrolment has no situation, this module adds no cell to the row.
+                ' When the enrolment has no situation, this module shows "--".
                 If situacaoDaMatricula Is Nothing Then
+                    lDados.Add("--")
                 Else
 
                     Dim linhaMatricula = aluno.FK_Matricula & "#" & mod1.Pk_Disciplina
