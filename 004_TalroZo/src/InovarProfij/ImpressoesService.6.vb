@@ -90,11 +90,13 @@ Partial Public Class ImpressoesService
                 'com a(s) disciplina(s) onde se registaram faltas
                 Dim SituacaoMatricula As EnsinoBasico.MatriculasNovoLayoutService.SituacaoDaMatricula = listSitMatDisc.Find(Function(x) x.IdMatricula = alunoTurma.FK_Matricula)
                 Dim SituacaoDisc As EnsinoBasico.MatriculasNovoLayoutService.SituacaoDaLinhaMatricula = listSitMatDisciplinas.Find(Function(x) x.IdDisciplina = disc.Pk_Disciplina AndAlso x.IdMatricula = alunoTurma.FK_Matricula)
-                ' When the enrolment has no status, no cells are added for this subject.
+                ' When the enrolment has no status, the four cells for this subject show "--".
                 If SituacaoMatricula Is Nothing Then
+                    lrowAluno.AddRange({"--", "--", "--", "--"})
                 Else
-                    ' When the enrolment has no line for this subject, no cells are added for it.
+                    ' When the enrolment has no line for this subject, its four cells show "--".
                     If SituacaoDisc Is Nothing Then
+                        lrowAluno.AddRange({"--", "--", "--", "--"})
                         Continue For
                     End If
 
@@ -114,8 +116,9 @@ Partial Public Class ImpressoesService
                         dictFaltas(2) = dtFaltasAluno.Select(dcr & " AND Fk_TipoFalta = 2").Sum(Function(x) x.Try("Faltas", 0))
                         dictFaltas(3) = dtFaltasAluno.Select(dcr & " AND Fk_TipoFalta = 3").Sum(Function(x) x.Try("Faltas", 0))
                         dictFaltas(4) = dtFaltasAluno.Select(dcr & " AND Fk_TipoFalta = 4").Sum(Function(x) x.Try("Faltas", 0))
-                        ' Medical absences are also counted as justified. For example, 2 justified
-                        ' and 1 medical show 3 in the justified cell and 1 in the medical cell.
+                        ' Types are 1 FI, 2 FM, 3 FD and 4 FJ, so the cells take types 4, 1, 2 and 3.
+                        ' Disciplinary absences also count as unjustified: 2 of type 1 and 1 of
+                        ' type 3 show 3 in the FI cell and 1 in the FD cell.
                         dictFaltas(1) += dictFaltas(3)
                         Dim faltasJ As Integer = dictFaltas(1)
                         Dim faltasI As Integer = dictFaltas(2)
@@ -149,6 +152,7 @@ Partial Public Class ImpressoesService
 
                 Dim SituacaoMatricula As EnsinoBasico.MatriculasNovoLayoutService.SituacaoDaMatricula = listSitMatDisc.Find(Function(x) x.IdMatricula = alunoTurma.FK_Matricula)
                 If SituacaoMatricula Is Nothing Then
+                    lrowAluno.AddRange({"--", "--", "--", "--"})
                 Else
                     ' A module starts with status 5, so a module with no entry under
                     ' "enrolment#module" shows no counts.
@@ -176,7 +180,7 @@ Partial Public Class ImpressoesService
                         dictFaltas(2) = dtFaltasAluno__.Select(dcr & " AND Fk_TipoFalta = 2").Sum(Function(x) x.Try("Faltas", 0))
                         dictFaltas(3) = dtFaltasAluno__.Select(dcr & " AND Fk_TipoFalta = 3").Sum(Function(x) x.Try("Faltas", 0))
                         dictFaltas(4) = dtFaltasAluno__.Select(dcr & " AND Fk_TipoFalta = 4").Sum(Function(x) x.Try("Faltas", 0))
-                        ' Medical absences are also counted as justified here, as they are for
+                        ' Disciplinary absences also count as unjustified here, as they do for
                         ' subjects.
                         dictFaltas(1) += dictFaltas(3)
                         Dim faltasJ As Integer = dictFaltas(1)
