@@ -123,11 +123,11 @@ Partial Public Class ImpressoesService
                     ' Each carried-over absence becomes one row dated at the start of the range:
                     ' type 1 for unjustified counts and type 4 for justified ones. A stored count
                     ' of 3 in period 2 therefore adds three rows to the totals.
-                    tblGrelhaFaltas.Rows.Add(dataInicio, 1, CStr(dr("Disciplina")), -1)
+                    tblGrelhaFaltas.Rows.Add(dataInicio, 1, CStr(dr("Disciplina")), "")
                 Next
                 Dim faltasJustificadas = _UtilService.TryGetValue(Of Integer)(dr("FJ" & p & "P"), 0)
                 For f = 1 To faltasJustificadas
-                    tblGrelhaFaltas.Rows.Add(dataInicio, 4, CStr(dr("Disciplina")), -1)
+                    tblGrelhaFaltas.Rows.Add(dataInicio, 4, CStr(dr("Disciplina")), "")
                 Next
             Next
         Next
