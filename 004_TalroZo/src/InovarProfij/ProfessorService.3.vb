@@ -303,9 +303,9 @@ Partial Public Class ProfessorService
                         avaliacaoDescricaoParam = avaliacaoTextoParam
                     End If
                 End If
-                ' Parameter rows carry the domain's grade description, not their own, in that
-                ' position, so each parameter shows its domain's grade.
-                lista.Add(New DTOSintesesParametrosDominiosAvaliacao(Pk_ProSinAvalParam, pkLinhaMatriculaNota, row.Try(ParametroCurriculoModulo.Columns.Pk_ParametroCurriculoModulo, 0), "  » " & row.Try(ParametroCurriculoModulo.Columns.Parametro), avaliacaoDescricaoParam, False, area.DescricaoArea, avaliacaoDescricao, avaliacaoPositivaParam, avaliacaoTextoParam, 0))
+                ' Parameter rows carry their own grade text and description, and, in the area
+                ' position, their domain's grade description.
+                lista.Add(New DTOSintesesParametrosDominiosAvaliacao(Pk_ProSinAvalParam, pkLinhaMatriculaNota, row.Try(ParametroCurriculoModulo.Columns.Pk_ParametroCurriculoModulo, 0), "  » " & row.Try(ParametroCurriculoModulo.Columns.Parametro), avaliacaoDescricaoParam, False, area.DescricaoArea, avaliacaoTextoParam, avaliacaoPositivaParam, avaliacaoDescricao, 0))
             Next
 
         Next
