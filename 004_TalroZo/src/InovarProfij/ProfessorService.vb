@@ -88,7 +88,7 @@ Namespace InovarProfij
             For Each row As DataRow In dtQuery.Rows
                 Dim key = CStr(row.Try("Fk_Turma", 0)) & "#" & CStr(row.Try("Fk_Modulo", 0))
                 If dic.ContainsKey(key) Then
-                    dic(key).Add(row.Try("Numero", 0))
+                    If Not dic(key).Contains(row.Try("Numero", 0)) Then dic(key).Add(row.Try("Numero", 0))
                 Else
                     dic(key) = {row.Try("Numero", 0)}.ToList()
                 End If
@@ -196,7 +196,7 @@ Namespace InovarProfij
                         numeroTurnosCadeira = CInt(rows2(0)("Turnos"))
                     End If
 
-                    ' Dic holds one number per query row, not per distinct shift. The all-shifts
+                    ' Dic holds one number per distinct shift. The all-shifts
                     ' entry is added only when that count equals the module's shift total, e.g.
                     ' shifts 1, 2 and 3 of a three-shift module give 3 = 3. It is stored with the
                     ' indexer under offer-shift 0, so each later row that qualifies overwrites it
