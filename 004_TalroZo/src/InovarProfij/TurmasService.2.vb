@@ -194,6 +194,10 @@ Partial Public Class TurmasService
 
             Dim _isComponenteCompl As Integer = 0
 
+            If Not dicModulos.ContainsKey(CInt(row("Fk_Modulo"))) Then
+                Continue For
+            End If
+
             Dim sigla = dicModulos(CInt(row("Fk_Modulo"))).Sigla
             Dim nomeDisciplina = dicModulos(CInt(row("Fk_Modulo"))).Ufcd
             ' An empty abbreviation is shown as "--".
@@ -282,7 +286,7 @@ Partial Public Class TurmasService
             End If
 
             ' Adicionar Novos Turnos
-            If dtoDisciplina.Turno = 1 Then
+            If dtoDisciplina.Turno = 1 AndAlso Not temQGerar Then
                 Dim t = DALENSINOBASICO.DB.Select().From(DALENSINOBASICO.OfertaTurno.Schema) _
                     .Where(DALENSINOBASICO.OfertaTurno.Columns.Fk_OfertaCurricular).IsEqualTo(oOfertaCurricular.Pk_OfertaCurricular) _
                     .And(DALENSINOBASICO.OfertaTurno.Columns.Numero).IsEqualTo(1) _
