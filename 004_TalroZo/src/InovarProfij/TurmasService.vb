@@ -86,8 +86,8 @@ Namespace InovarProfij
                   .Where(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(pkTurma) _
                   .ExecuteDataSet().Tables(0)
 
-            Dim NivelEnsino As Integer = DataRows.Try(oDataTable(0), "Fk_NivelEnsino", 0)
-            Dim anoLectivo As Integer = DataRows.Try(oDataTable(0), "AnoLectivo", 0)
+            Dim NivelEnsino As Integer = DataRows.Try(oDataTable.Rows(0), "Fk_NivelEnsino", 0)
+            Dim anoLectivo As Integer = DataRows.Try(oDataTable.Rows(0), "AnoLectivo", 0)
 
             ' The span covers as many years as the level has year names. For example, AnoLectivo 5
             ' with 3 year names gives "5 - 7". A level with no year names gives an end one below
