@@ -96,7 +96,7 @@ Partial Public Class InstrumentosDeAvaliacao
         situacao = DataRows.Try(aluMatrs.First(), BriteRix.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula, 0)
         dataSituacao = DataRows.Try(Of Date)(aluMatrs.First(), BriteRix.DAL.LinhaMatricula.Columns.DataSituacao, dataSituacao)
 
-        situacaoNome = apvz(situacao)
+        situacaoNome = apvz.Try(situacao, "")
       End If
 
       apwa.Add(New AlunoParaResultados With {
