@@ -36,10 +36,11 @@ Public Class IntervalosNotasEstatisticaService
     End Function
 
     Private Shared Function GetEmptyConfigGraficosSecundario(app As AppItem) As List(Of DTOConfiguracaoGraficos)
-        ' Builds five bands with keys 1 to 5, each given its kind from its position. Inicio and
-        ' Fim keep their default values.
+        ' Builds five new bands for the given application, each given its kind from its position 1 to 5.
+        ' Inicio and Fim keep their default values.
         Return Enumerable.Range(1, 5).Select(Function(x) New DTOConfiguracaoGraficos() With {
-                                             .PK_ConfiguracaoGraficos = x,
+                                             .PK_ConfiguracaoGraficos = 0,
+                                             .AplicacaoOrigem = app,
                                              .TipoSucesso = GetTipoSucesso(x)
                                              }).ToList
     End Function
