@@ -254,18 +254,19 @@ Public Class LoaderHelpers
         If Not SubSistema.TemProfissional(False) Then Return New List(Of LoaderHelperDataStructs.AulasApoio)
 
         ' Support summaries are reached through FichaAlunoApoio rows that match on discipline,
-        ' teacher and group. The year filter is the AnoLectivo column, not a date range on the
-        ' summary.
-        Dim s = DAL.DB.Select("count(" & DAL.SumarioApoioIndividual.Columns.Pk_SumarioApoioIndividual & ") Total ",
+        ' teacher and group. The year filter is the AnoLectivo column together with a date range
+        ' on the summary.
+        Dim u As New GLOBAL_.UtilService
+        Dim s = DAL.DB.Select("count(distinct " & DAL.SumarioApoioIndividual.Columns.Pk_SumarioApoioIndividual & ") Total ",
                   DAL.Disciplina.Columns.NomeExtenso & " Disciplina ",
                   DAL.Disciplina.Columns.Pk_Disciplina & " Fk_Disciplina ",
                   DAL.SumarioApoioIndividual.Columns.Fk_Professor & " Fk_Professor ",
                   DAL.SumarioApoioIndividual.GrupoColumn.QualifiedName & " Grupo "
                   ) _
-         .From(DAL.FichaAlunoApoio.Schema).BuildSqlStatement & " join " & DAL.Tables.SumarioApoioIndividual & " on " & DAL.FichaAlunoApoio.Fk_DisciplinaColumn.QualifiedName & " = " & DAL.SumarioApoioIndividual.Fk_DisciplinaColumn.QualifiedName & " and " & DAL.FichaAlunoApoio.Fk_ProfessorApoioColumn.QualifiedName & " = " & DAL.SumarioApoioIndividual.Fk_ProfessorColumn.QualifiedName & " and " & DAL.FichaAlunoApoio.GrupoColumn.QualifiedName & " = " & DAL.SumarioApoioIndividual.GrupoColumn.QualifiedName & " join " & DAL.Tables.Disciplina & " on " & DAL.Disciplina.Pk_DisciplinaColumn.QualifiedName & " = " & DAL.SumarioApoioIndividual.Fk_DisciplinaColumn.QualifiedName & " where " & DAL.FichaAlunoApoio.Columns.AnoLectivo & " = @anoLetivo " _
+         .From(DAL.FichaAlunoApoio.Schema).BuildSqlStatement & " join " & DAL.Tables.SumarioApoioIndividual & " on " & DAL.FichaAlunoApoio.Fk_DisciplinaColumn.QualifiedName & " = " & DAL.SumarioApoioIndividual.Fk_DisciplinaColumn.QualifiedName & " and " & DAL.FichaAlunoApoio.Fk_ProfessorApoioColumn.QualifiedName & " = " & DAL.SumarioApoioIndividual.Fk_ProfessorColumn.QualifiedName & " and " & DAL.FichaAlunoApoio.GrupoColumn.QualifiedName & " = " & DAL.SumarioApoioIndividual.GrupoColumn.QualifiedName & " join " & DAL.Tables.Disciplina & " on " & DAL.Disciplina.Pk_DisciplinaColumn.QualifiedName & " = " & DAL.SumarioApoioIndividual.Fk_DisciplinaColumn.QualifiedName & " where " & DAL.FichaAlunoApoio.Columns.AnoLectivo & " = @anoLetivo and " & u.SQLIsBetweenParam(DAL.SumarioApoioIndividual.DataSumarioColumn.QualifiedName, "inicio", "fim") _
          & " group by " & DAL.Disciplina.NomeExtensoColumn.QualifiedName & " , " & DAL.SumarioApoioIndividual.Fk_ProfessorColumn.QualifiedName & " , " & DAL.SumarioApoioIndividual.GrupoColumn.QualifiedName & " , " & DAL.Disciplina.Pk_DisciplinaColumn.QualifiedName
 
-        Dim t = SQL.Q(ConnString.SubsonicProviderHelpers.Profissional, s, SQL.Parameter("anoLetivo", anoLetivo))
+        Dim t = SQL.Q(ConnString.SubsonicProviderHelpers.Profissional, s, SQL.Parameter("anoLetivo", anoLetivo), SQL.Parameter("inicio", New DateTime(anoLetivo, 9, 1)), SQL.Parameter("fim", New DateTime(anoLetivo + 1, 8, 31)))
         For Each row As DataRow In t.Rows
             l.Add(New LoaderHelperDataStructs.AulasApoio With {
                   .Total = row.Try("Total", 0),
