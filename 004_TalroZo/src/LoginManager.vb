@@ -37,6 +37,7 @@ Public Class LoginManager
         dados.Login = login
         dados.SaltedHash = PasswordHash
         dados.Save(Left(EnderecoIP + "-Consulta2015", 50))
+        Return True
     End Function
 
     ''' <summary>
