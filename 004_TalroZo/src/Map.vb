@@ -25,7 +25,7 @@ Class Map
     Public Shared Function Bool(ByVal idMisi As String) As Boolean
         If idMisi.NullOrEmpty() Then
             Return False
-        ElseIf {"true", "1", "sim", "verdade", "yes"}.Contains(idMisi) Then
+        ElseIf {"true", "1", "sim", "verdade", "yes"}.Contains(idMisi.ToLowerInvariant()) Then
             Return True
         Else
             Return False
