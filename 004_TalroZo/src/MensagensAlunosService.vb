@@ -512,8 +512,8 @@ Public Class MensagensAlunosService
             Dim dtEE As DataTable = SQL.Q(BdItem.Idents, Query2, SQL.EmptyParam)
 
             ' This loop runs once per enrolment row, so a pupil with two enrolments in the year
-            ' appears twice. Unlike GetDestinatariosQuePodem, every relation row becomes a
-            ' recipient here, whatever its RecebeMenssagens flags say.
+            ' appears twice. As in GetDestinatariosQuePodem, a relation row becomes a recipient
+            ' only if at least one of its RecebeMenssagens flags is set.
             For Each aa As DataRow In dt.Rows
                 Dim idd = aa.Try(MatriculaEBTable.Columns.Fk_Aluno, 0)
                 Dim idEE = aa.Try(MatriculaEBTable.Columns.Fk_EncarregadoEducacao, 0)
@@ -523,9 +523,8 @@ Public Class MensagensAlunosService
 
                 Dim drs = dtIdAlunos.Select(IdentAluno.Columns.Pk_IdentAluno & " = " & idd)
 
-                ' Pupils with no external-user relation are left out completely. Every entry that
-                ' is added therefore has at least one recipient, which is why IsEnabled is set to
-                ' True without checking.
+                ' Pupils with no external-user relation are left out completely. IsEnabled is False
+                ' when none of the relations accepts messages.
                 If drs.Length = 0 Then Continue For
 
                 Dim drsEE = dtEE.Select(EncarregadoEducacao.Columns.Pk_EncarregadoEducacao & " = " & idEE)
@@ -541,6 +540,7 @@ Public Class MensagensAlunosService
                 For Each dr As DataRow In drs
                     Dim rec_MSG As Boolean = dr.Try(Of Boolean)(RelacaoUtilizadorExternoAluno.Columns.RecebeMenssagens, False)
                     Dim rec_MSG_C As Boolean = dr.Try(Of Boolean)(RelacaoUtilizadorExternoAluno.Columns.RecebeMensagensConsulta, False)
+                    If Not rec_MSG AndAlso Not rec_MSG_C Then Continue For
                     Dim login As String = dr.Try(DALIDENT.UtilizadorExterno.Columns.Login)
                     Dim idParentesco As Integer = dr.Try(Parentesco.Columns.Pk_Parentesco, 0)
                     Dim descParentesco = dr.Try(Parentesco.Columns.Descricao)
@@ -563,7 +563,7 @@ Public Class MensagensAlunosService
                 al.IdMatricula = aa.Try(MatriculaEBTable.Columns.Pk_Matricula, 0)
                 ' Order numbers are not available from this query, so every entry gets 0.
                 al.NumeroOrdem = 0
-                al.IsEnabled = True
+                al.IsEnabled = destinatarios.Any
                 al.Destinatarios = destinatarios
                 Dim descAno As String = dictAnos.Try(famanoTurma, "")
                 al.Escola = dictEscolas.Try(idEscola, "")
@@ -645,6 +645,7 @@ Public Class MensagensAlunosService
                 For Each d In drs
                     Dim rec_MSG As Boolean = d.Try(Of Boolean)(RelacaoUtilizadorExternoAluno.Columns.RecebeMenssagens, False)
                     Dim rec_MSG_C As Boolean = d.Try(Of Boolean)(RelacaoUtilizadorExternoAluno.Columns.RecebeMensagensConsulta, False)
+                    If Not rec_MSG AndAlso Not rec_MSG_C Then Continue For
                     Dim login As String = d.Try(DALIDENT.UtilizadorExterno.Columns.Login)
                     Dim idParentesco As Integer = d.Try(Parentesco.Columns.Pk_Parentesco, 0)
                     Dim descParentesco = d.Try(Parentesco.Columns.Descricao)
@@ -661,7 +662,7 @@ Public Class MensagensAlunosService
                 al.Processo = drs.First().Try(IdentAluno.Columns.NumeroProcesso, 0)
                 al.IdMatricula = dr.Try(Prof.Matricula.Columns.Pk_Matricula, 0)
                 al.NumeroOrdem = 0
-                al.IsEnabled = True
+                al.IsEnabled = destinatarios.Any
                 al.Destinatarios = destinatarios
                 Dim desAno As String = ""
                 ' Fk_Ano values 14, 15 and 16 map to the labels shown. Any other value leaves the
