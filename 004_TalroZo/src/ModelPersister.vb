@@ -1,4 +1,5 @@
 Imports System.Collections.Generic
+Imports System.Globalization
 Imports ServiceStack.Text
 Imports MilaLia.Core.Shared
 Imports MilaLia.Core
@@ -182,7 +183,7 @@ Public Class ModelPersister
   Private Shared Function IsFresherThan(ByVal key As String, ByVal validity As Date) As Boolean
     Dim dt = SQL.Q(BdItem.ProvanceCsfImagens, tooOldQuery.FormatWith(DataStoreName, KeySuplement),
                    SQL.Parameter("key", key),
-                   SQL.Parameter("validity", validity.To_yyyymmdd_ZeroPadded()))
+                   SQL.Parameter("validity", validity.ToString("yyyyMMdd HH:mm:ss.fff", CultureInfo.InvariantCulture)))
     ' No matching row gives the default 0, which means not fresher.
     Return dt.FirstCell(0) > 0
   End Function
@@ -207,7 +208,7 @@ Public Class ModelPersister
   Private Shared Function Load(Of T)(ByVal validity As Date) As Dictionary(Of String, String)
     Dim dt = SQL.Q(BdItem.ProvanceCsfImagens, loadFresherQuery.FormatWith(PkField, ModelField, DataStoreName, TypeField, ModifiedOn),
       SQL.Parameter("p1", GetType(T).Name),
-      SQL.Parameter("p2", validity.To_yyyymmdd_ZeroPadded()))
+      SQL.Parameter("p2", validity.ToString("yyyyMMdd HH:mm:ss.fff", CultureInfo.InvariantCulture)))
     Return dt.ToDictionary(Of String, String)()
   End Function
 
@@ -215,7 +216,7 @@ Public Class ModelPersister
   Private Shared Function Load(Of T)(ByVal key As String, ByVal validity As Date) As Dictionary(Of String, String)
     Dim dt = SQL.Q(BdItem.ProvanceCsfImagens, loadFresherQueryByKey.FormatWith(PkField, ModelField, DataStoreName, TypeField, ModifiedOn, KeySuplement),
       SQL.Parameter("@p1", GetType(T).Name),
-      SQL.Parameter("@p2", validity.To_yyyymmdd_ZeroPadded()),
+      SQL.Parameter("@p2", validity.ToString("yyyyMMdd HH:mm:ss.fff", CultureInfo.InvariantCulture)),
       SQL.Parameter("@p3", key))
     Return dt.ToDictionary(Of String, String)()
   End Function

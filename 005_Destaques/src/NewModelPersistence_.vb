@@ -117,7 +117,7 @@ Public Class NewModelPersistence_
 
     Private Function IsFresherThan(ByVal key As String, ByVal validity As Date) As Boolean
         Dim pKey As New SqlParameter("@key", key)
-        Dim pValidity As New SqlParameter("@data", validity.To_yyyymmdd_ZeroPadded)
+        Dim pValidity As New SqlParameter("@data", validity.ToString("yyyyMMdd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture))
         Return SQL.Q(cnn, tooOldQuery.FormatWith(DataStoreName, PkField), pKey, pValidity).FirstCell(0) > 0
     End Function
 

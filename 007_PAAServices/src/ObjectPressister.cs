@@ -177,9 +177,8 @@ namespace PAAServices
             //@key
 
             var p1 = new SqlParameter("@key", key);
-            // The cutoff is passed as a day-resolution string, so time of day in validity is
-            // dropped.
-            var p2 = new SqlParameter("@data", validity.To_yyyymmdd_ZeroPadded());
+            // The cutoff is passed as a string with its date and time of day.
+            var p2 = new SqlParameter("@data", validity.ToString("yyyyMMdd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture));
 
             DataTable dt = SQL.Q(Instancia.Administracao, tooOldQuery.FormatWith(DataStoreName, PkField), p1, p2);
 

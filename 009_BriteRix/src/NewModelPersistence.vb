@@ -117,12 +117,12 @@ Public Class NewModelPersistence
     End Function
 
     ''' <summary>
-    ''' validity goes into the query as the quoted text from To_yyyymmdd_ZeroPadded.
+    ''' validity goes into the query as quoted text with its date and time of day.
     ''' </summary>
     Private Shared Function IsFresherThan(ByVal key As String, ByVal validity As Date) As Boolean
         'Query
         'ReSharper disable once SpecifyACultureInStringConversionExplicitly
-        Return MilaLia.Core.Extensions.Data.DataTables.FirstCell(Of Integer)(SQL.Q(BdItem.Identificacao, NewModelPersistence.tooOldQuery.FormatWith(NewModelPersistence.DataStoreName, NewModelPersistence.PkField, key.EscapeToSql, validity.To_yyyymmdd_ZeroPadded)), 0) > 0
+        Return MilaLia.Core.Extensions.Data.DataTables.FirstCell(Of Integer)(SQL.Q(BdItem.Identificacao, NewModelPersistence.tooOldQuery.FormatWith(NewModelPersistence.DataStoreName, NewModelPersistence.PkField, key.EscapeToSql, validity.ToString("yyyyMMdd HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture))), 0) > 0
     End Function
 
     ''' <summary>
