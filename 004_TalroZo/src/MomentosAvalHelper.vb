@@ -28,17 +28,17 @@ Public Class MomentosAvalHelper
 
             ' Only non-intercalar periods whose short name matches exactly are considered.
             Dim primeiroSemestre = periodos.FirstOrDefault(Function(x) x.DesignacaoCurta = "1.º S" AndAlso Not x.Intercalar)
-            ' A PeriodoClassico of 0 falls back to a fixed value: S1 and T1 to 1, T2 to 2, T3
+            ' A missing period or a PeriodoClassico of 0 falls back to a fixed value: S1 and T1 to 1, T2 to 2, T3
             ' to 8. For example, a "3.º T" with 0 maps T3 to 8.
-            equivalencias(DW.PeriodsOrgEnum.S1) = CType(If(primeiroSemestre.PeriodoClassico = 0, 1, primeiroSemestre.PeriodoClassico), DW.PeriodsEnum)
+            equivalencias(DW.PeriodsOrgEnum.S1) = CType(If(primeiroSemestre Is Nothing OrElse primeiroSemestre.PeriodoClassico = 0, 1, primeiroSemestre.PeriodoClassico), DW.PeriodsEnum)
 
             Dim primeiroTrimestre = periodos.FirstOrDefault(Function(x) x.DesignacaoCurta = "1.º T" AndAlso Not x.Intercalar)
             Dim segundoTrimestre = periodos.FirstOrDefault(Function(x) x.DesignacaoCurta = "2.º T" AndAlso Not x.Intercalar)
             Dim terceiroTrimestre = periodos.FirstOrDefault(Function(x) x.DesignacaoCurta = "3.º T" AndAlso Not x.Intercalar)
 
-            equivalencias(DW.PeriodsOrgEnum.T1) = CType(If(primeiroTrimestre.PeriodoClassico = 0, 1, primeiroTrimestre.PeriodoClassico), DW.PeriodsEnum)
-            equivalencias(DW.PeriodsOrgEnum.T2) = CType(If(segundoTrimestre.PeriodoClassico = 0, 2, segundoTrimestre.PeriodoClassico), DW.PeriodsEnum)
-            equivalencias(DW.PeriodsOrgEnum.T3) = CType(If(terceiroTrimestre.PeriodoClassico = 0, 8, terceiroTrimestre.PeriodoClassico), DW.PeriodsEnum)
+            equivalencias(DW.PeriodsOrgEnum.T1) = CType(If(primeiroTrimestre Is Nothing OrElse primeiroTrimestre.PeriodoClassico = 0, 1, primeiroTrimestre.PeriodoClassico), DW.PeriodsEnum)
+            equivalencias(DW.PeriodsOrgEnum.T2) = CType(If(segundoTrimestre Is Nothing OrElse segundoTrimestre.PeriodoClassico = 0, 2, segundoTrimestre.PeriodoClassico), DW.PeriodsEnum)
+            equivalencias(DW.PeriodsOrgEnum.T3) = CType(If(terceiroTrimestre Is Nothing OrElse terceiroTrimestre.PeriodoClassico = 0, 8, terceiroTrimestre.PeriodoClassico), DW.PeriodsEnum)
         Else
             equivalencias(DW.PeriodsOrgEnum.P1) = DW.PeriodsEnum.P1
             equivalencias(DW.PeriodsOrgEnum.P2) = DW.PeriodsEnum.P2
