@@ -240,9 +240,9 @@ Public Class ExportacaoMunicipioService
             a._NEE = If(dr.Try("AlunoComNEE", False) = True, "S", "N")
             a._AnoEscolaridade = dr.Try("Ano", "")
             a._CodigoAgrupamento = CodigoAgrupamento
-            ' Find returns the first match. When no row has that Fk_Escola, _CodigoEscola is not
-            ' assigned for this student.
-            Dim esa As DALIDENT.EscolasAgrupamento = lstE.Find(Function(x) x.Fk_Escola = aita)
+            ' Find returns the first match. When no row has that school-in-group key, _CodigoEscola
+            ' is not assigned for this student.
+            Dim esa As DALIDENT.EscolasAgrupamento = lstE.Find(Function(x) x.Pk_EscolaAgrupamento = aita)
             If esa IsNot Nothing Then
                 a._CodigoEscola = esa.CodigoEscola
             End If
