@@ -58,9 +58,11 @@ Public Class MunicipioAECService
         ' query per teacher.
         Dim linhas = (From l In myData Where l.FK_Professor = p.IdProfessor Select l.PK_LinhaMatricula).Distinct
 
-        ' Absences are filtered only by enrollment line and type, not by the report's date range.
+        ' Absences are filtered by enrollment line, type and the report's date range.
         ' Each absence record counts as one regardless of its length.
-        Dim faltas = SQL.Q(BdItem.Galmelio, "select fk_linhamatricula, datafalta, horainicio, horatermo from m_matriculafalta where fk_linhamatricula in (" & linhas.ToCsv & ") and fk_tipofalta in (1, 4)", SQL.EmptyParam).ToTypedList(Of Falta)()
+        Dim faltas = SQL.Q(BdItem.Galmelio, "select fk_linhamatricula, datafalta, horainicio, horatermo from m_matriculafalta where fk_linhamatricula in (" & linhas.ToCsv & ") and fk_tipofalta in (1, 4) and datafalta between @myInicio and @myFim",
+                           SQL.Parameter("myInicio", myInicio.Date),
+                           SQL.Parameter("myFim", myFim.Date)).ToTypedList(Of Falta)()
 
         ' The year lookup reloads every time this method runs, which is once per teacher from
         ' GetExcel.
