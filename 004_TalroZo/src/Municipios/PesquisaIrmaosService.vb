@@ -45,9 +45,9 @@ Namespace Municipios
                                 "where AnoLectivo = " & anoLetivo & " and FK_SituacaoDaMatricula = 1 and M_Turma.FK_Escola = " & codEscolaInt & " and ({0}) "
 
 
-            Dim sqlNumIdeeApelidoPai As String = " i.NFiscalMAE = " & numIdeeInt & " or i.NFiscalPAI = " & numIdeeInt & " or CONVERT(varchar(200), i.DocIdent_Mae) COLLATE Cyrillic_General_CI_AI like '" & NumIDEEAux.StripAccents().Replace("'", "''") & "%' or CONVERT(varchar(200), i.DocIdent_Pai) COLLATE Cyrillic_General_CI_AI like '" & NumIDEEAux.StripAccents().Replace("'", "''") & "%'"
-            Dim sqlApelido As String = " CONVERT(varchar(500), i.Nome) COLLATE Cyrillic_General_CI_AI like '%" & apelido.Trim().StripAccents().Replace("'", "''") & "%'"
-            Dim sqlFamiliaApelido As String = " CONVERT(varchar(500), i.PAI) COLLATE Cyrillic_General_CI_AI like '%" & apelidoPai.Trim().StripAccents().Replace("'", "''") & "%' or CONVERT(varchar(500), i.MAE) COLLATE Cyrillic_General_CI_AI like '%" & apelidoMae.Trim().StripAccents().Replace("'", "''") & "%'"
+            Dim sqlNumIdeeApelidoPai As String = If(String.IsNullOrWhiteSpace(numIDEE), " 1 = 0", " i.NFiscalMAE = " & numIdeeInt & " or i.NFiscalPAI = " & numIdeeInt & " or CONVERT(varchar(200), i.DocIdent_Mae) COLLATE Cyrillic_General_CI_AI like '" & NumIDEEAux.StripAccents().Replace("'", "''") & "%' or CONVERT(varchar(200), i.DocIdent_Pai) COLLATE Cyrillic_General_CI_AI like '" & NumIDEEAux.StripAccents().Replace("'", "''") & "%'")
+            Dim sqlApelido As String = If(String.IsNullOrWhiteSpace(apelido), " 1 = 0", " CONVERT(varchar(500), i.Nome) COLLATE Cyrillic_General_CI_AI like '%" & apelido.Trim().StripAccents().Replace("'", "''") & "%'")
+            Dim sqlFamiliaApelido As String = " " & If(String.IsNullOrWhiteSpace(apelidoPai), "1 = 0", "CONVERT(varchar(500), i.PAI) COLLATE Cyrillic_General_CI_AI like '%" & apelidoPai.Trim().StripAccents().Replace("'", "''") & "%'") & " or " & If(String.IsNullOrWhiteSpace(apelidoMae), "1 = 0", "CONVERT(varchar(500), i.MAE) COLLATE Cyrillic_General_CI_AI like '%" & apelidoMae.Trim().StripAccents().Replace("'", "''") & "%'")
 
             dtIdeeIdList = Q([Shared].BdItem.Aluno, sql.FormatWith(sqlNumIdeeApelidoPai))
             dtApelidoList = Q([Shared].BdItem.Aluno, sql.FormatWith(sqlApelido))
@@ -55,6 +55,7 @@ Namespace Municipios
 
             dtIdeeIdList.Merge(dtApelidoList)
             dtIdeeIdList.Merge(dtFamiliaApelidoList)
+            dtIdeeIdList = dtIdeeIdList.DefaultView.ToTable(True)
 
             Dim studentList As List(Of Irmao) = New List(Of Irmao)
             For Each dr As DataRow In dtIdeeIdList.Rows
