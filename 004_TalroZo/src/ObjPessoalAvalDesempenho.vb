@@ -158,23 +158,23 @@ Public Class ObjPessoalAvalDesempenho
                         pmsc.DeletedOnHasValue = False
                         pmsc.DeletedBy = ""
                         pmsc.Save(UtilizadorLOG)
+
+                        For Each avMobilEscDoc In AvalDesempenhoMobilEscDocumXML
+                            ' ############# IMAGENS/DOCUMENTOS de MOBILIDADES
+                            Dim cDocam As New DALIMAGENS.Pessoal_AvaliacaoDesempenho
+                            cDocam = cDocam.FromXML(avMobilEscDoc)
+
+                            If cDocam.Fk_PessoalAvalDesempMobilizaEsc = pkOldPessoalAvalDesempMobilEsc Then
+                                'for id avaliacao and new 
+                                cDocam.Fk_PessoalAvalDesempMobilizaEsc = pmsc.Pk_PessoalAvalDesempenhoMobilizaEsc
+
+                                cDocam.DeletedOnHasValue = False
+                                cDocam.DeletedBy = ""
+                                cDocam.Save(UtilizadorLOG)
+                            End If
+
+                        Next
                     End If
-
-                    For Each avMobilEscDoc In AvalDesempenhoMobilEscDocumXML
-                        ' ############# IMAGENS/DOCUMENTOS de MOBILIDADES
-                        Dim cDocam As New DALIMAGENS.Pessoal_AvaliacaoDesempenho
-                        cDocam = cDocam.FromXML(avMobilEscDoc)
-
-                        If cDocam.Fk_PessoalAvalDesempMobilizaEsc = pkOldPessoalAvalDesempMobilEsc Then
-                            'for id avaliacao and new 
-                            cDocam.Fk_PessoalAvalDesempMobilizaEsc = pmsc.Pk_PessoalAvalDesempenhoMobilizaEsc
-
-                            cDocam.DeletedOnHasValue = False
-                            cDocam.DeletedBy = ""
-                            cDocam.Save(UtilizadorLOG)
-                        End If
-
-                    Next
                 Next
             End If
 
