@@ -121,6 +121,7 @@ Public Class ObjPessoal
 
             ' Documents whose Fk_Pessoal is not the source key are skipped.
             If objPessoalDocumentosPessoal.Fk_Pessoal = IdAntigo Then
+                objPessoalDocumentosPessoal.Pk_DocumentosPessoal = 0
                 objPessoalDocumentosPessoal.Fk_Pessoal = objPessoal.Pk_Pessoal
                 objPessoalDocumentosPessoal.Save(UtilizadorLOG)
             End If
