@@ -23,6 +23,9 @@ Public Class OrdenacaoDisciplinas
         Dim lstCursoAssociados = New MatrizCurricularCollection().Where(MatrizCurricular.Columns.Fk_Curso, pkCurso).Load().GetList()
         Dim lstTipoDisciplina = New CorrespondenciaTipoDisciplinasSecundarioCollection().Where(CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_MatrizCurricular, Comparison.In, (From x In lstCursoAssociados Select x.Pk_MatrizCurricular).ToList()).Load().GetList()
         Dim oCursoOficial = GalmelioDal.DALENSINOBASICO.DB.Select().From(Curso.Schema).Where(Curso.Columns.Codigo_Interno).IsEqualTo(oCurso.Codigo_Interno).And(Curso.Columns.CursoOficial).IsEqualTo(1).ExecuteAsCollection(Of CursoCollection)().FirstOrDefault
+        If oCursoOficial Is Nothing Then
+            Return selecoes
+        End If
 
         Dim lstCursoAssociadosOficiais = New MatrizCurricularCollection().Where(MatrizCurricular.Columns.Fk_Curso, oCursoOficial.Pk_Curso).Load().GetList()
         Dim lstTipoDisciplinaOficiais = New CorrespondenciaTipoDisciplinasSecundarioCollection().Where(CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_MatrizCurricular, Comparison.In, (From x In lstCursoAssociadosOficiais Select x.Pk_MatrizCurricular).ToList()).Load().GetList()
