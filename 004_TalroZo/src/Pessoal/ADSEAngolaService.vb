@@ -144,7 +144,7 @@ Public Class ADSEAngolaService
                 End If
             Next
             ' One line per FF111 salary row. The same person's FF123 and FF242 amounts are folded
-            ' into that line.
+            ' into the first such line.
             For Each rows As DataRow In DTG.Select("Fk_Pessoal = " & CodigosPessoal.Item(k) & "")
                 Dim Vencimento_RemuneracaoSujeitaADSEFF111 As Double = 0
                 Dim Vencimento_DescontoADSEFF111 As Double = 0
@@ -176,13 +176,14 @@ Public Class ADSEAngolaService
                 Vencimento_RemuneracaoSujeitaADSEFF111 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rows, "Remuneracao", 0R))
                 Vencimento_DescontoADSEFF111 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rows, "ValorDesconto", 0R))
                 Vencimento_ValorPagoEntidadeEmpregadoraFF111 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rows, "ValorEntidade", 0R))
-                ' The values are assigned, not added. If the person has several FF123 rows, the
-                ' amounts from the last row are kept.
+                ' The values are added. FF123 rows already folded into an earlier line are
+                ' skipped.
                 If DTG2.Select("FK_Pessoal = " & CodigosPessoal.Item(k) & "").Count <> 0 Then
                     For Each rowsFF124 As DataRow In DTG2.Select("FK_Pessoal = " & CodigosPessoal.Item(k) & "")
-                        Vencimento_RemuneracaoSujeitaADSEFF124 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF124, "Remuneracao", 0R))
-                        Vencimento_DescontoADSEFF124 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF124, "ValorDesconto", 0R))
-                        Vencimento_ValorPagoEntidadeEmpregadoraFF124 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF124, "ValorEntidade", 0R))
+                        If CodigosVencimentoJaInseridoFF123.Contains(CInt(rowsFF124("Pk_Vencimento"))) Then Continue For
+                        Vencimento_RemuneracaoSujeitaADSEFF124 += CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF124, "Remuneracao", 0R))
+                        Vencimento_DescontoADSEFF124 += CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF124, "ValorDesconto", 0R))
+                        Vencimento_ValorPagoEntidadeEmpregadoraFF124 += CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF124, "ValorEntidade", 0R))
                         ' Records this salary so the separate FF123 pass below does not emit it
                         ' again.
                         CodigosVencimentoJaInseridoFF123.Add(CInt(rowsFF124("Pk_Vencimento")))
@@ -191,9 +192,10 @@ Public Class ADSEAngolaService
 
                 If DTG3.Select("FK_Pessoal = " & CodigosPessoal.Item(k) & "").Count <> 0 Then
                     For Each rowsFF242 As DataRow In DTG3.Select("FK_Pessoal = " & CodigosPessoal.Item(k) & "")
-                        Vencimento_RemuneracaoSujeitaADSEFF242 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF242, "Remuneracao", 0R))
-                        Vencimento_DescontoADSEFF242 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF242, "ValorDesconto", 0R))
-                        Vencimento_ValorPagoEntidadeEmpregadoraFF242 = CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF242, "ValorEntidade", 0R))
+                        If CodigosVencimentoJaInseridoFF242.Contains(CInt(rowsFF242("Pk_Vencimento"))) Then Continue For
+                        Vencimento_RemuneracaoSujeitaADSEFF242 += CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF242, "Remuneracao", 0R))
+                        Vencimento_DescontoADSEFF242 += CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF242, "ValorDesconto", 0R))
+                        Vencimento_ValorPagoEntidadeEmpregadoraFF242 += CDbl(MilaLia.Core.Extensions.Data.DataRows.Try(rowsFF242, "ValorEntidade", 0R))
                         ' Records this salary so the separate FF242 pass below does not emit it
                         ' again.
                         CodigosVencimentoJaInseridoFF242.Add(CInt(rowsFF242("Pk_Vencimento")))
