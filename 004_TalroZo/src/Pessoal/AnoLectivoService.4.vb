@@ -223,7 +223,7 @@ Namespace Pessoal
             UpdatePosRemunTabelaEscaloes("16", "TÉCNICO SUPERIOR", 1, UtilizadorLOG)
 
             ' 1385.99 is the amount given to position 16 of TÉCNICO SUPERIOR above.
-            UpdateValoresTabelaEscaloes("12", "16", 290, 350, "TÉCNICO SUPERIOR", 1385.99, UtilizadorLOG, 2023)
+            UpdateValoresTabelaEscaloes("12", "16", 290, 350, "TÉCNICO SUPERIOR", 1385.99, UtilizadorLOG, 2024)
 
         End Sub
 #End Region
