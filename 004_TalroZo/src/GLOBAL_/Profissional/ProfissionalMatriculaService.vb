@@ -321,7 +321,7 @@ Public Class ProfissionalMatriculaService
                                  BriteRix.DALIDENT.IdentAluno.Columns.NumeroProcesso,
                                  BriteRix.DALIDENT.IdentAluno.Columns.Nascimento) _
                             .From(BriteRix.DALIDENT.IdentAluno.Schema).BuildSqlStatement
-            sSQL &= " Where " & BriteRix.DALIDENT.IdentAluno.Columns.Pk_IdentAluno & " IN " & UtilService.BuildIN(pksAlunos, "")
+            sSQL &= " Where " & BriteRix.DALIDENT.IdentAluno.Columns.Pk_IdentAluno & " IN " & UtilService.BuildIN(idsAlunos, "")
             sSQL &= " AND " & BriteRix.DALIDENT.IdentAluno.Columns.Nascimento & "<= @ano"
 
             dt.Merge(MilaLia.Core.SQL.Q(BdItem.Ident, sSQL, MilaLia.Core.SQL.Parameter("ano", ano.ToSqlDate)))
