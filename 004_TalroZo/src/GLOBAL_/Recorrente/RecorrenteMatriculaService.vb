@@ -276,7 +276,7 @@ Public Class RecorrenteMatriculaService
                 From(InovarDal.DALIDENT.IdentAluno.Schema).
             BuildSqlStatement()
 
-            sqlText += " Where " & InovarDal.DALIDENT.IdentAluno.Columns.Pk_IdentAluno & " IN " & UtilService.BuildIN(pksAlunos, "")
+            sqlText += " Where " & InovarDal.DALIDENT.IdentAluno.Columns.Pk_IdentAluno & " IN " & UtilService.BuildIN(pks, "")
             sqlText += " AND " & InovarDal.DALIDENT.IdentAluno.Columns.Nascimento & "<= @ano"
 
             ' The cutoff goes in as the @ano parameter, formatted by ToSqlDate.
