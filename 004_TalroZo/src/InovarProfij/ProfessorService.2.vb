@@ -79,7 +79,7 @@ Namespace InovarProfij
                 Dim nomeChave = r.Try(Of Integer)("Fk_Turma", 0) & "#" & r.Try(Of Integer)("Fk_Disciplina", 0)
 
                 If DicTurnosProfessor.ContainsKey(nomeChave) = True Then
-                    DicTurnosProfessor(nomeChave).Add(r.Try(Of Integer)("Numero", 0))
+                    If Not DicTurnosProfessor(nomeChave).Contains(r.Try(Of Integer)("Numero", 0)) Then DicTurnosProfessor(nomeChave).Add(r.Try(Of Integer)("Numero", 0))
                 Else
                     DicTurnosProfessor(nomeChave) = New List(Of Integer) From {r.Try(Of Integer)("Numero", 0)}
                 End If
