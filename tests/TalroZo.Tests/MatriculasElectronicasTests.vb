@@ -43,6 +43,14 @@ Public Class MatriculasElectronicasTests
         Assert.Contains("('13') para o aluno 'Ana Sousa' (IdMatricula 77)", anoDesconhecido.Message)
     End Sub
 
+    <Fact>
+    Public Sub AMatriculaHoldingRegularAndTransferApplicationsStopsTheRead()
+        Dim misto = Assert.Throws(Of InvalidOperationException)(Function() Ler(
+            "<ListaMatriculas><Matricula><Matricula_V2><IdMatricula>1</IdMatricula></Matricula_V2>" &
+            "<MatriculaT_V2><IdMatricula>2</IdMatricula></MatriculaT_V2></Matricula></ListaMatriculas>"))
+        Assert.Contains("[Matricula_V2, MatriculaT_V2]", misto.Message)
+    End Sub
+
     Private Shared Function Ler(xml As String) As ImportadorMatriculasFicheiro.ResultadoImportacao2026
         Using s As New MemoryStream(Encoding.UTF8.GetBytes(xml))
             Return ImportadorMatriculasFicheiro.Ler(s, 5)
