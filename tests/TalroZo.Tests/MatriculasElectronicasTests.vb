@@ -81,6 +81,13 @@ Public Class MatriculasElectronicasTests
     End Sub
 
     <Fact>
+    Public Sub EmploymentCode10BecomesNineAndAddressLineBreaksAreDropped()
+        Assert.Equal(9, MatriculasBaseBase.TrataSituacaoEmprego(10, False))
+        Dim aluno = Elemento("<Aluno><Morada>Rua A</Morada><NumPorta>12" & vbCrLf & "</NumPorta></Aluno>")
+        Assert.Equal("Rua A N.12", MatriculasBaseBase.TrataMorada(aluno))
+    End Sub
+
+    <Fact>
     Public Sub TheConsentsGivenBecomeTheirCodesInTheMappingsOrder()
         Dim candidatura = Elemento("<Matricula_V2><Consentimentos><ConsentimentoC>sim</ConsentimentoC>" &
                                    "<ConsentimentoA>true</ConsentimentoA><ConsentimentoB>não</ConsentimentoB></Consentimentos></Matricula_V2>")
