@@ -207,6 +207,9 @@ Public Class PeriodosLetivosConfiguraveisService
                 For Each periodoDaTurma In config.Periodos.Where(Function(x) Not x.Intercalar)
                     Dim idBase = periodoDaTurma.Id
                     Dim periodoFromBase As GalmelioDal.IdentOrmModel.OrganizacaoPeriodo = listMomentosDaOrg.FirstOrDefault(Function(x) x.Id = idBase)
+                    If periodoFromBase Is Nothing Then
+                        Continue For
+                    End If
                     periodoDaTurma.PeriodoClassico = periodoFromBase.PeriodoClassico
                     periodoDaTurma.Interrupcoes = periodoFromBase.Interrupcoes
                     ' Start and end dates are only overwritten when asked; PeriodoClassico and
