@@ -58,6 +58,7 @@ Namespace Pessoal
             Dim TabelaDesatualizada As DateTime
             Dim PK_Escalao As Integer = 0
             Dim PodeApagarEscalao As Boolean = True
+            Dim EscaloesApagar As New Dictionary(Of Integer, Boolean)
 
             Dim sSql As String = "SELECT Escaloes.PK_Escaloes, Escaloes.Escalao, Escaloes.Indice, Escaloes.Anos, Escaloes.Vencimento, PessoalEscaloes.DataAlteracao, PessoalEscaloes.PK_PessoalEscaloes "
             sSql = sSql & "FROM Escaloes INNER JOIN "
@@ -77,7 +78,8 @@ Namespace Pessoal
                 TabelaDesatualizada = TabelaDesatualizada.Date
                 ' A null DataAlteracao falls back to 1900-01-01, so any real change date on a
                 ' linked row keeps the step. The step is retired only when no linked row has one.
-                If TabelaDesatualizada.Year > 1900 Then PodeApagarEscalao = False
+                If Not EscaloesApagar.ContainsKey(PK_Escalao) Then EscaloesApagar(PK_Escalao) = True
+                If TabelaDesatualizada.Year > 1900 Then EscaloesApagar(PK_Escalao) = False
                 ' Negating IDEscalao detaches each staff link from the step and keeps the original
                 ' id, which negating again restores. Every matching link is detached, whether or
                 ' not the step itself is retired.
@@ -85,12 +87,16 @@ Namespace Pessoal
                 SQL.X(SubsonicProviderHelpers.Pessoal, sSql, SQL.Parameter("UtilizadorLOG", UtilizadorLOG), SQL.Parameter("PkPessoalEscaloes", Row.Try("PK_PessoalEscaloes", 0)))
             Next
 
-            If (PodeApagarEscalao = True) Then
-                ' Negating IDGrupoEscalao takes the step out of the GrupoEscalao join these
-                ' queries use. PK_Escalao holds the step from the last row read.
-                sSql = "UPDATE Escaloes SET IDGrupoEscalao = -1 * IDGrupoEscalao WHERE (PK_Escaloes = @PKEscalao) "
-                SQL.X(SubsonicProviderHelpers.Pessoal, sSql, SQL.Parameter("PKEscalao", PK_Escalao))
-            End If
+            For Each Escalao As KeyValuePair(Of Integer, Boolean) In EscaloesApagar
+                PK_Escalao = Escalao.Key
+                PodeApagarEscalao = Escalao.Value
+                If (PodeApagarEscalao = True) Then
+                    ' Negating IDGrupoEscalao takes the step out of the GrupoEscalao join these
+                    ' queries use. PK_Escalao holds each matching step in turn.
+                    sSql = "UPDATE Escaloes SET IDGrupoEscalao = -1 * IDGrupoEscalao WHERE (PK_Escaloes = @PKEscalao) "
+                    SQL.X(SubsonicProviderHelpers.Pessoal, sSql, SQL.Parameter("PKEscalao", PK_Escalao))
+                End If
+            Next
         End Sub
 #End Region
 
@@ -261,15 +267,22 @@ Namespace Pessoal
                     oTabFeriado.FeriadoMunicipal = False
                     oTabFeriado.FeriadoFixo = True
 
-                    ' Moveable dates are corrected only for 2019, matching the description
-                    ' case-insensitively. In other years every copied holiday keeps last year's
-                    ' day and month.
+                    ' Moveable dates are corrected from the Easter date of the year, matching the
+                    ' description case-insensitively.
                     Select Case Ano
                         Case 2019
                             If UCase(oTabFeriado.Descricao) = UCase("Sexta-Feira Santa") Then
                                 oTabFeriado.DataFeriado = New DateTime(Ano, 4, 19).Date
                             ElseIf UCase(oTabFeriado.Descricao) = UCase("Corpo de Deus") Then
                                 oTabFeriado.DataFeriado = New DateTime(Ano, 6, 20).Date
+                            End If
+                        Case Else
+                            If UCase(oTabFeriado.Descricao) = UCase("Sexta-Feira Santa") Then
+                                oTabFeriado.DataFeriado = DataPascoa(Ano).AddDays(-2).Date
+                            ElseIf UCase(oTabFeriado.Descricao) = UCase("Páscoa") Then
+                                oTabFeriado.DataFeriado = DataPascoa(Ano).Date
+                            ElseIf UCase(oTabFeriado.Descricao) = UCase("Corpo de Deus") Then
+                                oTabFeriado.DataFeriado = DataPascoa(Ano).AddDays(60).Date
                             End If
                     End Select
 
@@ -282,6 +295,24 @@ Namespace Pessoal
             ObjTabelaFeriados.BatchSave(UtilizadorLOG)
         End Sub
 
+
+        Private Function DataPascoa(ByVal Ano As Integer) As DateTime
+            Dim a As Integer = Ano Mod 19
+            Dim b As Integer = Ano \ 100
+            Dim c As Integer = Ano Mod 100
+            Dim d As Integer = b \ 4
+            Dim e As Integer = b Mod 4
+            Dim f As Integer = (b + 8) \ 25
+            Dim g As Integer = (b - f + 1) \ 3
+            Dim h As Integer = (19 * a + b - d - g + 15) Mod 30
+            Dim i As Integer = c \ 4
+            Dim k As Integer = c Mod 4
+            Dim l As Integer = (32 + 2 * e + 2 * i - h - k) Mod 7
+            Dim m As Integer = (a + 11 * h + 22 * l) \ 451
+            Dim mes As Integer = (h + l - 7 * m + 114) \ 31
+            Dim dia As Integer = ((h + l - 7 * m + 114) Mod 31) + 1
+            Return New DateTime(Ano, mes, dia)
+        End Function
 
         Public Sub ActualizaTabelaFeriasPorAno(ByVal Ano As Integer, ByVal LogUtilizadorIP As String)
             Dim AnoLectivo As String
