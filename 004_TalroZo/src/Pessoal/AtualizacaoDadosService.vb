@@ -33,7 +33,7 @@ Namespace Pessoal
             Else
                 strSQL &= "WHERE (" & DALPESSOAL.D_AtualizacaoDado.DeletedOnColumn.QualifiedName & " IS NULL) AND (" & DALPESSOAL.D_AtualizacaoDado.Fk_PessoalColumn.QualifiedName & " = @FKPessoal) "
                 If DataSubmissao.Year > 1900 Then
-                    strSQL &= "AND (" & DALPESSOAL.D_AtualizacaoDado.DataSubmissaoColumn.QualifiedName & " = @DataSubmissao)"
+                    strSQL &= "AND (" & DALPESSOAL.D_AtualizacaoDado.DataSubmissaoColumn.QualifiedName & " >= @DataSubmissao) AND (" & DALPESSOAL.D_AtualizacaoDado.DataSubmissaoColumn.QualifiedName & " < DATEADD(day, 1, @DataSubmissao))"
                 End If
             End If
             ' All three parameters are always sent, even when the SQL does not use them. Only the
@@ -276,18 +276,17 @@ Namespace Pessoal
                     End If
 
                     'Agora os campos na tabela PessoalSubsidioFamiliar
+                    ' Each child record key gets its own UPDATE, holding only the fields of the
+                    ' details that point at that record.
+                    Dim FilhoPK As Integer = 0
+                    For Each FilhoPK In LdtoCampos.Where(Function(x) x._PKAtualizaDadosDetail > 0 And x._TabelaBD = "PessoalSubsidioFamiliar").Select(Function(x) x._PKRegistoDaTabelaBD).Distinct().ToList()
                     strSQL = "UPDATE PessoalSubsidioFamiliar SET "
-                    ' Both lists are emptied, so parameter numbering restarts at @Valor0 for the
-                    ' second UPDATE.
+                    ' Both lists are emptied, so parameter numbering restarts at @Valor0 for each
+                    ' child UPDATE.
                     SQLWheres.Clear()
                     SQLParams.Clear()
 
-                    ' FilhoPK ends up as the record key of the last matching detail, and every
-                    ' PessoalSubsidioFamiliar field in this approval is written to that one row.
-                    ' Details that point at different child records are therefore all applied to
-                    ' the last one.
-                    Dim FilhoPK As Integer = 0
-                    For Each Atualizacao In LdtoCampos.Where(Function(x) x._PKAtualizaDadosDetail > 0 And x._TabelaBD = "PessoalSubsidioFamiliar")
+                    For Each Atualizacao In LdtoCampos.Where(Function(x) x._PKAtualizaDadosDetail > 0 And x._TabelaBD = "PessoalSubsidioFamiliar" And x._PKRegistoDaTabelaBD = FilhoPK)
                         FilhoPK = Atualizacao._PKRegistoDaTabelaBD
                         '——— Boolean ———
                         Select Case Atualizacao._TipoCampoBD
@@ -341,6 +340,7 @@ Namespace Pessoal
                         strSQL &= SQLWheres.ToCsv & ", ModifiedON = GETDATE(), ModifiedBY = @UtilizadorLOG WHERE (PK_PessoalSubsidioFamiliar = @PKSubFamiliar) "
                         SQL.X(BdItem.INOVAR, strSQL, SQL.Parameter("UtilizadorLOG", UtilizadorLOG), New SqlParameter() {SQL.Parameter("PKSubFamiliar", FilhoPK)}.Concat(SQLParams).ToArray)
                     End If
+                    Next
 
                     ' A detail with key -999 marks a training change. It never reaches the two
                     ' UPDATE loops, because they only take keys above 0. LAnexosFormac must not be
@@ -472,7 +472,7 @@ Namespace Pessoal
             ' nothing is saved.
             If PKAtualizacaoDados = 0 Then Exit Sub
             For Each Detail In LDto
-                Dim Q As New DALPESSOAL.D_AtualizacaoDadosDetelhe(0)
+                Dim Q As New DALPESSOAL.D_AtualizacaoDadosDetelhe(If(Detail._PKAtualizaDadosDetail > 0, Detail._PKAtualizaDadosDetail, 0))
                 Q.Fk_AtualizacaoDados = PKAtualizacaoDados
                 Q.DescricaoCampo = Detail._DescricaoCampo
                 Q.TabelaBD = Detail._TabelaBD
