@@ -148,6 +148,7 @@ Namespace Pessoal
                 ' loop above, so this must run after that loop.
                 BancService.ApagaFicheiroBanco(ID_FicheiroBanco, TAGLOg)
                 BancService.CalculaValoresFicheiroBanco(IDEscola, Ano, Mes, LogUtilizadorIP)
+                If ID_FicheiroBanco <> 0 Then BancService.RepoeDadosFicheiroBanco(IDEscola, Ano, Mes, ReferenciaEscolaBanco, NIBEscola, DataTransferencia, LogUtilizadorIP)
 
                 Dim UtilVen As New UtilVencimentosFolhas
                 'Folha Descontos

@@ -56,5 +56,18 @@ Partial Public Class BancosService
         FicheiroBanco.Delete(IDFicheiroBanco)
     End Sub
 
+    ''' <summary>
+    ''' Writes the school's bank reference, NIB and transfer date, read from the month's bank file
+    ''' before ApagaFicheiroBanco, back onto the file CalculaValoresFicheiroBanco made again.
+    ''' </summary>
+    Public Sub RepoeDadosFicheiroBanco(ByVal IDEscola As Integer, ByVal Ano As Integer, ByVal Mes As Integer, ByVal ReferenciaEscolaBanco As String, ByVal NIBEscola As String, ByVal DataTransferencia As Date, ByVal Utilizador As String)
+        Dim FBNovo As New FicheiroBanco(DaIDFicheiroBanco(IDEscola, Ano, Mes))
+        If FBNovo.IsNew Then Exit Sub
+        FBNovo.ReferenciaEscolaBanco = ReferenciaEscolaBanco
+        FBNovo.NIBEscola = NIBEscola
+        FBNovo.DataTransferencia = DataTransferencia
+        FBNovo.Save(Utilizador)
+    End Sub
+
 End Class
 End Namespace
