@@ -69,10 +69,10 @@ Namespace Pessoal
                     SQL.X(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, query, SQL.Parameter("CodigoInterno", If(Docente, "D630", "ND730")))
                 End If
                 ' Caso os valores sejam iguais apaga o registo dos abonos e acerta valores
-                If System.Math.Round(Ferias, 2) = ValorTotal Then
+                If Not Retroativo AndAlso System.Math.Round(Ferias, 2) = ValorTotal Then
                     query = "DELETE FROM VencimentosAbonos WHERE (PK_VencimentoAbono = @PK_VencimentoAbono)"
                     SQL.X(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, query, SQL.Parameter("PK_VencimentoAbono", dr.Try("PK_VencimentoAbono", 0)))
-                Else
+                ElseIf Not Retroativo Then
                     query = "UPDATE VencimentosAbonos SET Valor = @Valor WHERE (PK_VencimentoAbono = @PK_VencimentoAbono)"
                     SQL.X(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, query, SQL.Parameter("Valor", Replace(System.Math.Round(ValorTotal - Ferias, 2), ",", ".")), SQL.Parameter("PK_VencimentoAbono", dr.Try("PK_VencimentoAbono", 0)))
                 End If
