@@ -129,9 +129,9 @@ Namespace Pessoal
 
                     VencService.SaveVencimento(1, Log, Docente, True, NovoSubVenc, False, LogUtilizadorIP, TemMultiMoeda, False, NIFEscola, False, 0.0)
 
-                    ' This message contains no " ## ". The helpers below only read log entries
-                    ' that have one.
-                    TGS.SaveRegistoLOG(Ano, UCase(Log), "Recalculou_vencimento_PK:" & NovoSubVenc.Vencimentos_DadosFunc.PK_Vencimento & " Nome:" & NovoSubVenc.Vencimentos_DadosFunc.Nome_Pessoal, Nothing, LogUtilizadorIP)
+                    ' This message separates the record id from the name with " ## ". The helpers
+                    ' below only read log entries that have one.
+                    TGS.SaveRegistoLOG(Ano, UCase(Log), "Recalculou_vencimento_PK:" & NovoSubVenc.Vencimentos_DadosFunc.PK_Vencimento & " ## Nome:" & NovoSubVenc.Vencimentos_DadosFunc.Nome_Pessoal, Nothing, LogUtilizadorIP)
                 Else
                     'Não vai gravar 
                     'So calcula o IRS e se houve alteração adiciona na lista
