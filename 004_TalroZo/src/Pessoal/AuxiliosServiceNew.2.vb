@@ -333,7 +333,7 @@ Namespace Pessoal
                                     diferencaSubsidioRefeicao = UtilService.Arredonda(tempValor, 2)
                                 Else
                                     tempValor = UtilService.Arredonda(tempDias * valorSR_Ano, 2)
-                                    diferencaSubsidioRefeicao = UtilService.Arredonda(tempValor - abonoSubsidioRefeicao2.Valor_Abono, 2)
+                                    diferencaSubsidioRefeicao = UtilService.Arredonda(tempValor - If(abonoSubsidioRefeicao2 Is Nothing, 0.0, abonoSubsidioRefeicao2.Valor_Abono), 2)
                                 End If
                             End If
 
