@@ -129,6 +129,7 @@ Namespace Pessoal
                     If _PKVencimentoMesn <> 0 Then
 
                         Dim _Vencimento_i As DTOVencimento = VencimentSRV.DaVencimentoFuncionario(1, IdPessoal, Ano, i, 0, 0, 0, True, "", _PKVencimentoMesn, "", _multiMoeda, 0, False, 0, "", False)
+                        If _Vencimento_i IsNot Nothing Then
                         Dim _desconto_IRS_mes As DTOVencimentoDesconto = (From x As DTOVencimentoDesconto In _Vencimento_i.Vencimentos_Descontos Where x.Tipo_Desconto = 5).FirstOrDefault
                         If _desconto_IRS_mes IsNot Nothing Then
                             _retroactivos_mes = _desconto_IRS_mes.Valor_Desconto
@@ -187,6 +188,7 @@ Namespace Pessoal
                             Dim _TotalDescontosIRS As Double = _IRSMensal + _desconto_IRS.DTO_DescIRS.Desconto_Pensoes + _desconto_IRS.DTO_DescIRS._DescontoRescisao + _desconto_IRS.DTO_DescIRS._DescontoSubFerias + _desconto_IRS.DTO_DescIRS._DescontoSubNatal + _desconto_IRS.DTO_DescIRS._DescontoTrabSuplementar + _desconto_IRS.DTO_DescIRS._DescontoTrabSuplementarAA
                             _retroactivos_IRS_diferenca = _TotalDescontosIRS
 
+                        End If
                         End If
                     End If
 
@@ -313,7 +315,7 @@ Namespace Pessoal
                                                                                         _FinanciamentoO, _ActividadeO, _horasSemanais, True, "", _Venc._FKVencimentoParaCorrigir, "", _multiMoeda, -1, False, 0, NIFEscola, False)
                 ' Nothing is written if the service returned a different payslip from the one
                 ' requested.
-                If _Vencimento.Vencimentos_DadosFunc.PK_Vencimento <> _Venc._FKVencimentoParaCorrigir Then
+                If _Vencimento Is Nothing OrElse _Vencimento.Vencimentos_DadosFunc.PK_Vencimento <> _Venc._FKVencimentoParaCorrigir Then
                     Continue For
                 End If
 
@@ -334,6 +336,7 @@ Namespace Pessoal
                         _itemRetroactivoMesI.Sinal_Positivo = False
                     Else
                         _itemRetroactivoMesI.Valor_Fixo = fixavalor
+                        _itemRetroactivoMesI.Sinal_Positivo = True
                     End If
 
                     'EDITAR IRS
