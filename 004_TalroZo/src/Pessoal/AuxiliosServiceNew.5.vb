@@ -64,7 +64,7 @@ Partial Public Class AuxiliosServiceNew
                                                           Parameter("Ano", Ano), Parameter("Mes", Mes))
 
         ' Each employee is handled once. When an employee has several matching rows, only the
-        ' first is used below.
+        ' first, with rows that have fractional days placed ahead, is used below.
         Dim LFuncionarios As List(Of Integer) = DTBVenc.ColumnAsList("FK_Pessoal").Distinct().ToList()
         Dim NumFuncionarios = LFuncionarios.Count
 
@@ -75,7 +75,7 @@ Partial Public Class AuxiliosServiceNew
 
         For Each idfunc In LFuncionarios
 
-            Dim rResult = DTBVenc.Select("FK_Pessoal = " & idfunc & "")
+            Dim rResult = DTBVenc.Select("FK_Pessoal = " & idfunc & "").OrderBy(Function(x) If(Math.Truncate(x.Try("NumeroDias", 0.0)) <> x.Try("NumeroDias", 0.0), 0, 1)).ToArray()
             ' This key is the query row's own line. It is kept apart from the code 58 line found
             ' in the loaded pay and returned as the last constructor argument.
             Dim _pk_rubrica As Integer = rResult(0).Try("PK_VencimentoDescontoCGA", 0)
@@ -194,20 +194,22 @@ Partial Public Class AuxiliosServiceNew
             If PBar IsNot Nothing Then PBar.ReportProgress(IProcessa, linha.Numero_Processo & " - " & linha.Nome_Beneficiario & " (" & IProcessa & " de " & NCount & ")")
             IProcessa += 1
 
-            ' This key, the row from the query, is deleted next. The row loaded afterwards uses
-            ' the other key carried in the line.
+            ' This key, the row from the query, is deleted once the line to update is found,
+            ' unless it is that same line. The line to update uses the other key carried in the line.
             Dim _pk_rubrica As Integer = linha._Contribuicao123
 
             'ASTERISTICO 2020 - DUAS TABELAS COM AS RUBRICAS DE CGA -----------------------
             'APAGAR A LINHA DE VENCIMENTO CGA
             Dim SQL As String = "DELETE FROM VencimentosDescontosCGA WHERE PK_VencimentoDescontoCGA = @PKLinha58 "
-            X(ConnString.SubsonicProviderHelpers.Pessoal, SQL, Parameter("PKLinha58", _pk_rubrica))
 
             'GRAVAR DADOS VENCIMENTO CGA -------------------------------------------------------------
             Dim RubricaCGA As New VencimentosDescontosCGA(linha.PK_FicheiroCGAValor)
-            ' If the line to update no longer exists, the employee is skipped. The row above stays
+            ' If the line to update no longer exists, the employee is skipped. Nothing is
             ' deleted, and this employee does not count towards the rebuild.
             If RubricaCGA.IsNew Then Continue For
+            If _pk_rubrica <> linha.PK_FicheiroCGAValor Then
+                X(ConnString.SubsonicProviderHelpers.Pessoal, SQL, Parameter("PKLinha58", _pk_rubrica))
+            End If
 
             RubricaCGA.NumeroDias = linha.Numero_Dias
             RubricaCGA.Remuneracao = linha.Remuneracao_Final
@@ -366,7 +368,7 @@ Partial Public Class AuxiliosServiceNew
                 Dim RF As DTORequisicaoFundos = RedService.DaDadosRequisicaoFundos(1, Ano, r.Try("Mes", 0), r.Try("FonteFinanciamento", 0), True, NomeLOG,
                                                                                    r.Try("NumeroRequisicao", 0))
                 'gravar
-                RedService.GravaRequisicaoFundos(1, Ano, Mes, RF.Fonte_Financiamento, RF.Numero_Requisicao, RF.Observacoes_Requisicao,
+                RedService.GravaRequisicaoFundos(1, Ano, r.Try("Mes", 0), RF.Fonte_Financiamento, RF.Numero_Requisicao, RF.Observacoes_Requisicao,
                                                  RF.ReqFundos_Rubricas, NomeLOG)
 
 
@@ -387,7 +389,7 @@ Partial Public Class AuxiliosServiceNew
                 ' Also read after the delete, like the fund requests above.
                 Dim PAV As DTOPlanoAplicacaoVerbas = RedService.DaDadosPlanoAplicacaoVerbas(1, Ano, r.Try("Mes", 0), r.Try("FonteFinanciamento", 0))
                 'gravar
-                RedService.GravaPlanoAplicacaoVebas(1, Ano, Mes, PAV.Fonte_Financiamento, PAV.AplicacaoVerbas_Rubricas, NomeLOG)
+                RedService.GravaPlanoAplicacaoVebas(1, Ano, r.Try("Mes", 0), PAV.Fonte_Financiamento, PAV.AplicacaoVerbas_Rubricas, NomeLOG)
 
             Next
 
