@@ -441,9 +441,13 @@ Partial Public Class AuxiliosServiceNew
             If Valor_PossivelSender <= 0 Then
                 Continue For
             End If
-            ' The line carries the refund amount instead of the salary amount.
-            PaySepa.Valor_Receber = Valor_PossivelSender
-            ListaLinhasParaPagamento.Add(PaySepa)
+            ' The line carries the refund amount, summed across payslips, instead of the salary amount.
+            If ListaLinhasParaPagamento.Contains(PaySepa) Then
+                PaySepa.Valor_Receber = UtilService.Arredonda(PaySepa.Valor_Receber + Valor_PossivelSender, 2)
+            Else
+                PaySepa.Valor_Receber = Valor_PossivelSender
+                ListaLinhasParaPagamento.Add(PaySepa)
+            End If
         Next
 
         ' The name stays "" when no line qualifies. V2 checks it before attaching a file.
