@@ -164,7 +164,7 @@ Namespace Pessoal
                 Dim DocenteStr As String = drVenc(0).Try("Docente", "")
                 Dim FonteFin As Integer = drVenc(0).Try("FonteFinanciamento", 0)
 
-                Dim TaxaCalculada As Double = 0.0
+                Dim TaxaCalculada As Double = Double.MaxValue
 
                 'VencimentosDescontosIRS
                 Dim vdi As DALPESSOAL.VencimentosDescontosIR = New DALPESSOAL.VencimentosDescontosIR(DALPESSOAL.VencimentosDescontosIR.Columns.Fk_Vencimento, x._PKVencimento)
