@@ -123,12 +123,12 @@ Namespace Pessoal
             ' Columns are positional. Rows.Add below must supply values in exactly this order.
             DtRes.AcceptChanges()
 
-            Dim strsql As String = "SELECT FK_Pessoal, Vencimentos.PK_Vencimento, Pessoal.NUMPROC, Pessoal.NOME, Vencimentos.Actividade, Vencimentos.FonteFinanciamento, Pessoal.Docente, Pessoal.CF "
+            Dim strsql As String = "SELECT DISTINCT FK_Pessoal, Vencimentos.PK_Vencimento, Pessoal.NUMPROC, Pessoal.NOME, Vencimentos.Actividade, Vencimentos.FonteFinanciamento, Pessoal.Docente, Pessoal.CF "
             strsql &= "FROM VencimentosAbonos INNER JOIN "
             strsql &= "Vencimentos ON VencimentosAbonos.FK_Vencimento = Vencimentos.PK_Vencimento INNER JOIN "
             strsql &= "Pessoal ON Vencimentos.FK_Pessoal = Pessoal.PK_Pessoal INNER JOIN "
             strsql &= "TabelaRubricas ON VencimentosAbonos.FK_Abono = TabelaRubricas.Pk_TabelaRubrica "
-            ' The result has one row per matching allowance line, not one row per salary.
+            ' DISTINCT gives one row per salary, even when it has several matching allowance lines.
             strsql &= "WHERE (VencimentosAbonos.Valor <> 0) AND (Vencimentos.Ano = @Ano) AND (Vencimentos.Mes = @Mes) AND (TabelaRubricas.TipoAbono = 44) "
 
             Dim DTVenc As DataTable = SQL.Q(BdItem.Pessoal, strsql, SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes))
@@ -360,7 +360,7 @@ Namespace Pessoal
             Dim Anexos As String = Nothing
             ' Placeholders in order: school name, NIF, the empty extra info, the application
             ' revision number, and the list lines.
-            Dim mensagem As String = "<b>{0} ({1})</b> <br /><br /> {2} <br /><br /> r{3} <br /><br />  {4} ".FormatWith(dtEscola.NomeEscola, dtEscola.Nif, infoxtra, My.Application.Info.Version.Revision, String.Join(vbNewLine, LstRes))
+            Dim mensagem As String = "<b>{0} ({1})</b> <br /><br /> {2} <br /><br /> r{3} <br /><br />  {4} ".FormatWith(dtEscola.NomeEscola, dtEscola.Nif, infoxtra, My.Application.Info.Version.Revision, String.Join("<br />", LstRes))
 
             Dim Dest As String = "alertas.vencimentos@suporte.example"
 
