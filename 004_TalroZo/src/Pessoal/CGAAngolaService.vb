@@ -134,10 +134,10 @@ Public Class CGAAngolaService
                 End If
             Next
 
-            ' Each FF111 row gives one line, carrying that employee's FF123 and FF242 amounts. If
-            ' an employee has several FF123 or FF242 rows, only the values from the last row are
-            ' kept. Every one of those rows is still marked as used, so the loops below will not
-            ' write it again.
+            ' Each FF111 row gives one line, and the employee's FF123 and FF242 amounts are added
+            ' to the first of those lines only. If an employee has several FF123 or FF242 rows,
+            ' their values are summed. Every one of those rows is marked as used, so the loops
+            ' below will not write it again.
             For Each Linha111 As DataRow In DTDescontosPessoal111.Select("Fk_Pessoal = " & ListPessoal(i) & "")
                 Dim RemuneracaoFF111_152, RemuneracaoFF111_147, EntidadePatronal, RemuneracaoFF242_152, RemuneracaoFF242_147, EntidadePatronal242 As Double
 
@@ -160,7 +160,7 @@ Public Class CGAAngolaService
                 EntidadePatronal123 = 0
                 ' The CGA rate is read again from each merged FF123 or FF242 row. The last one
                 ' read wins: FF242 over FF123, and FF123 over FF111.
-                PercentagemCGA = Producao.Arredonda(DataRows.Try(Of Double)(Linha111, "EntidadePatronalCGA", 0) / 100, 2)
+                PercentagemCGA = Producao.Arredonda(DataRows.Try(Of Double)(Linha111, "EntidadePatronalCGA", 0), 2) / 100
 
 
                 ' Remuneracao is never null or zero here, because the query filters on the same
@@ -172,28 +172,32 @@ Public Class CGAAngolaService
 
                 If DTDescontosPessoal123.Select("FK_Pessoal = " & ListPessoal(i) & "").Length <> 0 Then
                     For Each Linha123 As DataRow In DTDescontosPessoal123.Select("FK_Pessoal = " & ListPessoal(i) & "")
-                        RemuneracaoFF123_152 = DataRows.Try(Of Double)(Linha123, "Remuneracao", 0)
-                        RemuneracaoFF123_147 = DataRows.Try(Of Double)(Linha123, "Desconto", 0)
-                        EntidadePatronal123 = DataRows.Try(Of Double)(Linha123, "EntidadePatronal", 0)
+                        If Not ListPessoalDescontos123.Contains(Linha123("Pk_Vencimento")) Then
+                        RemuneracaoFF123_152 += DataRows.Try(Of Double)(Linha123, "Remuneracao", 0)
+                        RemuneracaoFF123_147 += DataRows.Try(Of Double)(Linha123, "Desconto", 0)
+                        EntidadePatronal123 += DataRows.Try(Of Double)(Linha123, "EntidadePatronal", 0)
 
                         'Percentagem CGA
-                        PercentagemCGA = Producao.Arredonda(DataRows.Try(Of Double)(Linha123, "EntidadePatronalCGA", 0) / 100, 2)
+                        PercentagemCGA = Producao.Arredonda(DataRows.Try(Of Double)(Linha123, "EntidadePatronalCGA", 0), 2) / 100
 
                         ListPessoalDescontos123.Add(Linha123("Pk_Vencimento"))
+                        End If
 
                     Next
                 End If
 
                 If DTDescontosPessoal242.Select("FK_Pessoal = " & ListPessoal(i) & " ").Length <> 0 Then
                     For Each Linha242 As DataRow In DTDescontosPessoal242.Select("FK_Pessoal = " & ListPessoal(i) & "")
-                        RemuneracaoFF242_152 = DataRows.Try(Of Double)(Linha242, "Remuneracao", 0)
-                        RemuneracaoFF242_147 = DataRows.Try(Of Double)(Linha242, "Desconto", 0)
-                        EntidadePatronal242 = DataRows.Try(Of Double)(Linha242, "EntidadePatronal", 0)
+                        If Not ListPessoalDescontos242.Contains(Linha242("Pk_Vencimento")) Then
+                        RemuneracaoFF242_152 += DataRows.Try(Of Double)(Linha242, "Remuneracao", 0)
+                        RemuneracaoFF242_147 += DataRows.Try(Of Double)(Linha242, "Desconto", 0)
+                        EntidadePatronal242 += DataRows.Try(Of Double)(Linha242, "EntidadePatronal", 0)
 
                         'Percentagem CGA
-                        PercentagemCGA = Producao.Arredonda(DataRows.Try(Of Double)(Linha242, "EntidadePatronalCGA", 0) / 100, 2)
+                        PercentagemCGA = Producao.Arredonda(DataRows.Try(Of Double)(Linha242, "EntidadePatronalCGA", 0), 2) / 100
 
                         ListPessoalDescontos242.Add(Linha242("Pk_Vencimento"))
+                        End If
 
                     Next
                 End If
