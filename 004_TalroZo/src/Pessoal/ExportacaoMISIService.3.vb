@@ -138,15 +138,15 @@ Partial Public Class ExportacaoMISIService
             CriaLinha(xmlDoc, cabecalho, "EmailResponsavel", "", True, True)
         End If
 
-        ' Only whether the responsible's phone is filled is tested; the digits written come from
-        ' the school record. An empty phone is sent as nine zeros, and the fax works the same way.
+        ' The digits written come from the responsible's phone. An empty phone is sent as nine
+        ' zeros, and the fax works the same way.
         If Telefone_Responsavel <> "" Then
-            CriaLinha(xmlDoc, cabecalho, "TelefoneResponsavel", UtilService.VerificaTamanhoCampo(UtilService.RetiraLetrasDosNumeros(objEscola.Telefone), 9), False, True)
+            CriaLinha(xmlDoc, cabecalho, "TelefoneResponsavel", UtilService.VerificaTamanhoCampo(UtilService.RetiraLetrasDosNumeros(Telefone_Responsavel), 9), False, True)
         Else
             CriaLinha(xmlDoc, cabecalho, "TelefoneResponsavel", "000000000", False, True)
         End If
         If Fax_Responsavel <> "" Then
-            CriaLinha(xmlDoc, cabecalho, "FaxResponsavel", UtilService.VerificaTamanhoCampo(UtilService.RetiraLetrasDosNumeros(objEscola.Fax), 9), False, True)
+            CriaLinha(xmlDoc, cabecalho, "FaxResponsavel", UtilService.VerificaTamanhoCampo(UtilService.RetiraLetrasDosNumeros(Fax_Responsavel), 9), False, True)
         Else
             CriaLinha(xmlDoc, cabecalho, "FaxResponsavel", "000000000", True, True)
         End If
@@ -985,7 +985,7 @@ Partial Public Class ExportacaoMISIService
             System.IO.File.Delete(NovoficheiroZip)
 
             Try
-                Zip.Compress(Caminho, NomeFicheiro, Replace(NomeFicheiro, "xml", "zip"), "ZIP_PASSWORD_PLACEHOLDER")
+                Zip.Compress(Caminho, NomeFicheiro, NomeFicheiro.Replace(".xml", ".zip"), "ZIP_PASSWORD_PLACEHOLDER")
             Catch ex As Exception
                 listaAuxEms.Add("Erro ao Compactar o Ficheiro")
                 If Not dic.ContainsKey(3) Then

@@ -865,8 +865,7 @@ Namespace Pessoal
                 Return ListaDeErros
             End If
 
-            ' NomeFicheiro should contain "xml" only in its extension. This line replaces ".xml",
-            ' while the Compress call replaces every "xml", and both must name the same zip.
+            ' This line and the Compress call both replace ".xml", so they name the same zip.
             Dim FicheiroComp = Path.Combine(Caminho, NomeFicheiro.Replace(".xml", ".zip"))
 
             ' Removes a previous archive. File.Delete does nothing if the file is absent, but it
@@ -876,7 +875,7 @@ Namespace Pessoal
 
             Try
                 ' If compression fails, key 3 is returned and the XML file is left on disk.
-                Zip.Compress(Caminho, NomeFicheiro, Replace(NomeFicheiro, "xml", "zip"), "<ZIP_PASSWORD>")
+                Zip.Compress(Caminho, NomeFicheiro, NomeFicheiro.Replace(".xml", ".zip"), "<ZIP_PASSWORD>")
 
             Catch ex As Exception
                 Identificadores.Add("Erro ao Compactar o Ficheiro")
