@@ -132,13 +132,13 @@ Namespace Pessoal
                 CriaLinha(Doc, Elemento, "EmailResponsavel", "", True, True)
             End If
             If TelResponsavel <> "" Then
-                CriaLinha(Doc, Elemento, "TelefoneResponsavel", VerificaTamanhoCampo(RetiraLetrasDosNumeros(TabEntidade.Telefone), 9), False, True)
+                CriaLinha(Doc, Elemento, "TelefoneResponsavel", VerificaTamanhoCampo(RetiraLetrasDosNumeros(TelResponsavel), 9), False, True)
             Else
                 ' Nine zeros fill the nine-digit field when no number is given.
                 CriaLinha(Doc, Elemento, "TelefoneResponsavel", "000000000", False, True)
             End If
             If FAxResponsavel <> "" Then
-                CriaLinha(Doc, Elemento, "FaxResponsavel", VerificaTamanhoCampo(RetiraLetrasDosNumeros(TabEntidade.Fax), 9), False, True)
+                CriaLinha(Doc, Elemento, "FaxResponsavel", VerificaTamanhoCampo(RetiraLetrasDosNumeros(FAxResponsavel), 9), False, True)
             Else
                 CriaLinha(Doc, Elemento, "FaxResponsavel", "000000000", True, True)
             End If
