@@ -256,8 +256,8 @@ Namespace Pessoal
 
             'Protecção Social
             SQL = "select XX.processo, XX.Nome, XX.Tipo, XX.Observacoes from (SELECT NUMPROC AS Processo, Pessoal.Nome, 'FUNCIONÁRIOS/DOCENTES SEM PROTECÇÃO SOCIAL' AS Tipo,'' As Observacoes,  SUM(CASE WHEN (Descontos.TipoDesconto IN (4, 12, 60)) THEN 1 ELSE 0 END) AS TT "
-            SQL = SQL & "FROM PessoalDescontos INNER JOIN "
-            SQL = SQL & "Pessoal ON PessoalDescontos.FK_Pessoal = Pessoal.Pk_Pessoal INNER JOIN "
+            SQL = SQL & "FROM Pessoal LEFT OUTER JOIN "
+            SQL = SQL & "PessoalDescontos ON PessoalDescontos.FK_Pessoal = Pessoal.Pk_Pessoal LEFT OUTER JOIN "
             SQL = SQL & "Descontos ON PessoalDescontos.FK_Desconto = Descontos.ID "
             SQL = SQL & "WHERE (Deleted = 0) AND (ExportarME <> 0)  "
             SQL = SQL & "group by Pessoal.NUMPROC, Pessoal.NOME) AS XX "
