@@ -48,7 +48,7 @@ Partial Public Class ExportacoesService
 
                        el_sub = New XElement("Amt")
                        el_sub_sub = New XElement("InstdAmt")
-                       el_sub_sub.Add(New XAttribute("Ccy", "EUR"))
+                       el_sub_sub.Add(New XAttribute("Ccy", Moeda))
                        ' The amount always uses "." as the decimal mark, whatever SeparadorDecimal
                        ' is.
                        el_sub_sub.Add(Replace(UtilService.ColocaZerosNasCasasDecimais(t.Valor_Receber, SeparadorDecimal), ",", "."))
@@ -96,6 +96,7 @@ Partial Public Class ExportacoesService
     ''' </summary>
     Private Function ValidaXSD_SemGlobalTypes(ByVal XMLPath As String, ByVal FichStruct As String) As Boolean
         Dim VXSD As Boolean
+        Dim nErrosAntes As Integer = ListaErros.Count
 
         Reader = New XmlTextReader(XMLPath)
         ' Nothing external, such as a DTD, is fetched while reading.
@@ -103,7 +104,11 @@ Partial Public Class ExportacoesService
         Dim schemaReader As New StreamReader(FichStruct)
         Dim schema As New XmlSchema
         Dim schema01 As New XmlSchema
-        schema = System.Xml.Schema.XmlSchema.Read(schemaReader, AddressOf ValidacaoXSD)
+        Try
+            schema = System.Xml.Schema.XmlSchema.Read(schemaReader, AddressOf ValidacaoXSD)
+        Finally
+            schemaReader.Close()
+        End Try
 
         Dim filterSettings As New XmlReaderSettings
         filterSettings.ValidationType = ValidationType.Schema
@@ -112,15 +117,22 @@ Partial Public Class ExportacoesService
         AddHandler filterSettings.ValidationEventHandler, AddressOf ValidacaoXSD
 
 
-        Dim validatingReader As XmlReader = XmlReader.Create(Reader, filterSettings)
-        While validatingReader.Read()
-            ' Stops reading once 20 errors with context exist; the handler also ignores further
-            ' errors.
-            If ListaErrosComXml.Count = 20 Then
-                Exit While
-            End If
-        End While
+        Dim validatingReader As XmlReader = Nothing
+        Try
+            validatingReader = XmlReader.Create(Reader, filterSettings)
+            While validatingReader.Read()
+                ' Stops reading once 20 errors with context exist; the handler also ignores further
+                ' errors.
+                If ListaErrosComXml.Count = 20 Then
+                    Exit While
+                End If
+            End While
+        Finally
+            If validatingReader IsNot Nothing Then validatingReader.Close()
+            Reader.Close()
+        End Try
 
+        VXSD = (ListaErros.Count = nErrosAntes)
         Return VXSD
     End Function
 
