@@ -245,7 +245,7 @@ Namespace Pessoal
         ''' <summary>
         ''' The amount is _ValorReceberAtual plus _ValorDescontos, and the currency is always EUR.
         ''' InstrId joins the file ID, "id" and _FKPessoal, so it is unique within the file only
-        ''' when each employee appears once. No EndToEndId is written. Nm is cut to 70 characters
+        ''' when each employee appears once. EndToEndId repeats InstrId. Nm is cut to 70 characters
         ''' and Ustrd to 140.
         ''' </summary>
         Public Function CreateTxLines(idFicheiro As String, ByVal tx As List(Of TalroZo.DALDTOs.DTOLinhaFicheiroBanco), ByVal SeparadorDecimal As String) As List(Of XElement)
@@ -257,10 +257,11 @@ Namespace Pessoal
             tx.ForEach(Sub(tl)
                            Dim Vencimento As String = UtilService.ColocaZerosNasCasasDecimais(tl._ValorReceberAtual + tl._ValorDescontos, SeparadorDecimal)
 
-                           t.Add(New XElement(XName.Get("DrctDbtTxInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
+                           t.Add(New XElement(XName.Get("CdtTrfTxInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                      New XElement(XName.Get("PmtId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                        New XElement(XName.Get("InstrId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), idFicheiro & "id" & tl._FKPessoal)), _
-                                     New XElement(XName.Get("InstdAmt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), New XAttribute(XName.Get("Ccy"), "EUR"), Replace(Vencimento, ",", ".")), _
+                                        New XElement(XName.Get("InstrId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), idFicheiro & "id" & tl._FKPessoal), _
+                                        New XElement(XName.Get("EndToEndId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), idFicheiro & "id" & tl._FKPessoal)), _
+                                     New XElement(XName.Get("Amt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), New XElement(XName.Get("InstdAmt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), New XAttribute(XName.Get("Ccy"), "EUR"), Replace(Vencimento, ",", "."))), _
                                      New XElement(XName.Get("CdtrAgt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                         New XElement(XName.Get("FinInstnId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                   New XElement(XName.Get("BIC", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
@@ -290,11 +291,11 @@ Namespace Pessoal
             tx.ForEach(Sub(tl)
                            Dim Vencimento As String = UtilService.ColocaZerosNasCasasDecimais(tl._ValorReceberAtual + tl._ValorDescontos, SeparadorDecimal)
 
-                           t.Add(New XElement(XName.Get("DrctDbtTxInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
+                           t.Add(New XElement(XName.Get("CdtTrfTxInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                         New XElement(XName.Get("PmtId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                         New XElement(XName.Get("InstrId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), idFicheiro & tl._FKPessoal), New XElement(XName.Get("EndToEndId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), idFicheiro & tl._FKPessoal)), _
-                                        New XElement(XName.Get("InstdAmt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                          New XAttribute(XName.Get("Ccy"), "EUR"), Replace(Vencimento, ",", ".")), _
+                                        New XElement(XName.Get("Amt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), New XElement(XName.Get("InstdAmt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
+                                          New XAttribute(XName.Get("Ccy"), "EUR"), Replace(Vencimento, ",", "."))), _
                                         New XElement(XName.Get("CdtrAgt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                 New XElement(XName.Get("FinInstnId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                   New XElement(XName.Get("BIC", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), tl._BICSWIFTFuncionario))), _
@@ -324,12 +325,12 @@ Namespace Pessoal
                            ' comma is turned into a dot below, the same way as CtrlSum.
                            Dim ValorReceber As String = UtilService.ColocaZerosNasCasasDecimais(tl._ValorReceber, SeparadorDecimal)
 
-                           t.Add(New XElement(XName.Get("DrctDbtTxInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
+                           t.Add(New XElement(XName.Get("CdtTrfTxInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                         New XElement(XName.Get("PmtId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                         New XElement(XName.Get("InstrId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), idFicheiro & tl._FKPessoal), _
                                         New XElement(XName.Get("EndToEndId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), idFicheiro & tl._FKPessoal)), _
-                                        New XElement(XName.Get("InstdAmt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                          New XAttribute(XName.Get("Ccy"), tl._Moeda), Replace(ValorReceber, ",", ".")), _
+                                        New XElement(XName.Get("Amt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), New XElement(XName.Get("InstdAmt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
+                                          New XAttribute(XName.Get("Ccy"), tl._Moeda), Replace(ValorReceber, ",", "."))), _
                                         New XElement(XName.Get("CdtrAgt", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                 New XElement(XName.Get("FinInstnId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                   New XElement(XName.Get("BIC", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), tl._BICSWIFTFuncionario))), _
