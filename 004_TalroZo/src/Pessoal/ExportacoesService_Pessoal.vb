@@ -49,7 +49,7 @@ Partial Public Class ExportacoesService
 
         '''''''''''''''''''''''' Mantenho esta Query devido aos vencimentos ligados a projectos e que possuem abonos em vencimentos extra. ''''''''''''''''''''' 
         ' Apenas se justifica pelo motivo justificado anteriormente (retroactivos contabilísticos, ao longo do período), mas não é uma prática correcta.
-        strSql = strSql & "UNION " & _
+        strSql = strSql & "UNION ALL " & _
                  "SELECT FolhasVencimentos.FonteFinanciamento, TabelaRubricas.ClassificacaoEconomica, sum(FolhaVencDescRubVencExtra.ValorExtra) AS Valor " & _
                  "FROM FolhaVencDescRubVencExtra INNER JOIN " & _
                  "Pessoal ON FolhaVencDescRubVencExtra.FK_Pessoal = Pessoal.PK_Pessoal INNER JOIN " & _
@@ -65,7 +65,7 @@ Partial Public Class ExportacoesService
         strSql = strSql & "group by TabelaRubricas.ClassificacaoEconomica, FolhasVencimentos.FonteFinanciamento "
 
         ' Ano and PKPessoal are passed as parameters, while the months are written into the SQL
-        ' text by BuildIN. UNION drops rows that repeat in all three columns of the first branch.
+        ' text by BuildIN. UNION ALL keeps rows that repeat in all three columns of the first branch.
         Dim Dt = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, strSql, SQL.Parameter(Of Integer)("Ano", Ano), New SqlClient.SqlParameter() {SQL.Parameter(Of Integer)("PKPessoal", PKPessoal)})
 
         ' Se existir alguma remuneração
@@ -256,22 +256,22 @@ Partial Public Class ExportacoesService
             If LF.AnoMes_Referencia = "" Then
                 ' Não existem remunerações. A linha poderá ser inválida.
             Else
-                ' TaxaEntidade is overwritten by every SS line that has a reference period. The
-                ' rate of the last such line is then applied to all six totals below, whatever its
-                ' year or funding source. Example: Taxa_Entidade 23.75 gives 0.2375.
+                ' TaxaEntidade is overwritten by every SS line that has a reference period. Each
+                ' line's amounts are multiplied by that line's own rate before being added to the
+                ' totals below. Example: Taxa_Entidade 23.75 gives 0.2375.
                 TaxaEntidade = LF.Taxa_Entidade / 100
 
                 If CInt(Mid(LF.AnoMes_Referencia, 1, 4)) < Ano Then
                     ' Only "-" in Sinal_Remuneracao negates the amount. Any other value, including
                     ' empty, adds it.
-                    If LF.Fonte_Financiamento.Contains(FFService.GetFF_111(Ano)) Then FFFNT111Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_111
-                    If LF.Fonte_Financiamento.Contains(FFService.GetFF_123(Ano, Mes)) Then FFFNT123Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_123
-                    If LF.Fonte_Financiamento.Contains(UtilVencimentosService.GetFF242(Ano)) Then FFFNT242Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_242
+                    If LF.Fonte_Financiamento.Contains(FFService.GetFF_111(Ano)) Then FFFNT111Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_111 * TaxaEntidade
+                    If LF.Fonte_Financiamento.Contains(FFService.GetFF_123(Ano, Mes)) Then FFFNT123Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_123 * TaxaEntidade
+                    If LF.Fonte_Financiamento.Contains(UtilVencimentosService.GetFF242(Ano)) Then FFFNT242Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_242 * TaxaEntidade
 
                 Else
-                    If LF.Fonte_Financiamento.Contains(FFService.GetFF_111(Ano)) Then FFCNT111Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_111
-                    If LF.Fonte_Financiamento.Contains(FFService.GetFF_123(Ano, Mes)) Then FFCNT123Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_123
-                    If LF.Fonte_Financiamento.Contains(UtilVencimentosService.GetFF242(Ano)) Then FFCNT242Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_242
+                    If LF.Fonte_Financiamento.Contains(FFService.GetFF_111(Ano)) Then FFCNT111Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_111 * TaxaEntidade
+                    If LF.Fonte_Financiamento.Contains(FFService.GetFF_123(Ano, Mes)) Then FFCNT123Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_123 * TaxaEntidade
+                    If LF.Fonte_Financiamento.Contains(UtilVencimentosService.GetFF242(Ano)) Then FFCNT242Dsc += If(LF.Sinal_Remuneracao = "-", -1, 1) * LF.Remuneracao_242 * TaxaEntidade
 
                 End If
 
@@ -281,14 +281,14 @@ Partial Public Class ExportacoesService
 
         ' Se o trabalhador estiver em falta injustificada, nao inclui linhas a zeros ou com valores negativos.
         ' Se estiver de acordo com a Tx a 0%, nao inclui.
-        If Arredonda(FFCNT111Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubEmprego, 1, 6), Mid(RubEmprego, 7, 2), Mid(RubEmprego, 9, 2), Arredonda(FFCNT111Dsc * TaxaEntidade, 2), FFService.GetFF_111(Ano)))  ' Rubrica e valor
-        If Arredonda(FFCNT123Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubEmprego, 1, 6), Mid(RubEmprego, 7, 2), Mid(RubEmprego, 9, 2), Arredonda(FFCNT123Dsc * TaxaEntidade, 2), FFService.GetFF_123(Ano, Mes)))  ' Rubrica e valor
-        If Arredonda(FFCNT242Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubEmprego, 1, 6), Mid(RubEmprego, 7, 2), Mid(RubEmprego, 9, 2), Arredonda(FFCNT242Dsc * TaxaEntidade, 2), UtilVencimentosService.GetFF242(Ano)))  ' Rubrica e valor
+        If Arredonda(FFCNT111Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubEmprego, 1, 6), Mid(RubEmprego, 7, 2), Mid(RubEmprego, 9, 2), Arredonda(FFCNT111Dsc, 2), FFService.GetFF_111(Ano)))  ' Rubrica e valor
+        If Arredonda(FFCNT123Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubEmprego, 1, 6), Mid(RubEmprego, 7, 2), Mid(RubEmprego, 9, 2), Arredonda(FFCNT123Dsc, 2), FFService.GetFF_123(Ano, Mes)))  ' Rubrica e valor
+        If Arredonda(FFCNT242Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubEmprego, 1, 6), Mid(RubEmprego, 7, 2), Mid(RubEmprego, 9, 2), Arredonda(FFCNT242Dsc, 2), UtilVencimentosService.GetFF242(Ano)))  ' Rubrica e valor
 
         ' Se o trabalhador estiver em falta injustificada, nao inclui linhas a zeros ou com valores negativos.
-        If Arredonda(FFFNT111Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubPatronal, 1, 6), Mid(RubPatronal, 7, 2), Mid(RubPatronal, 9, 2), Arredonda(FFFNT111Dsc * TaxaEntidade, 2), FFService.GetFF_111(Ano)))    ' Rubrica e valor
-        If Arredonda(FFFNT123Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubPatronal, 1, 6), Mid(RubPatronal, 7, 2), Mid(RubPatronal, 9, 2), Arredonda(FFFNT123Dsc * TaxaEntidade, 2), FFService.GetFF_123(Ano, Mes)))    ' Rubrica e valor
-        If Arredonda(FFFNT242Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubPatronal, 1, 6), Mid(RubPatronal, 7, 2), Mid(RubPatronal, 9, 2), Arredonda(FFFNT242Dsc * TaxaEntidade, 2), UtilVencimentosService.GetFF242(Ano)))    ' Rubrica e valor
+        If Arredonda(FFFNT111Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubPatronal, 1, 6), Mid(RubPatronal, 7, 2), Mid(RubPatronal, 9, 2), Arredonda(FFFNT111Dsc, 2), FFService.GetFF_111(Ano)))    ' Rubrica e valor
+        If Arredonda(FFFNT123Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubPatronal, 1, 6), Mid(RubPatronal, 7, 2), Mid(RubPatronal, 9, 2), Arredonda(FFFNT123Dsc, 2), FFService.GetFF_123(Ano, Mes)))    ' Rubrica e valor
+        If Arredonda(FFFNT242Dsc, 2) <> 0 Then Lista.Add(New DTOExpPessoalMISIVencimento(0, Mid(RubPatronal, 1, 6), Mid(RubPatronal, 7, 2), Mid(RubPatronal, 9, 2), Arredonda(FFFNT242Dsc, 2), UtilVencimentosService.GetFF242(Ano)))    ' Rubrica e valor
 
         Return Lista
     End Function
