@@ -199,9 +199,9 @@ Partial Public Class FaltasService
         StrSQL += "Faltas ON FaltasFuncionarios.ID_Falta = Faltas.PK_Falta "
         StrSQL += "WHERE (Faltas.Letra IN " & UtilService.BuildIN(ListaFaltasAnoAnterior) & ") AND (FaltasFuncionarios.ID_Funcionario = @FKPessoal) AND (FaltasFuncionarios.Data_Falta BETWEEN @D1AA AND @D2AA) "
         StrSQL += "AND (ISNULL(FaltasFuncionarios.Tempo, 0) > 0) "
-        ' UNION merges rows that have the same Tempo and Data_Falta, so two such records appear
-        ' once in the detail.
-        StrSQL += "UNION "
+        ' UNION ALL keeps rows that have the same Tempo and Data_Falta, so each record appears
+        ' in the detail.
+        StrSQL += "UNION ALL "
         StrSQL += "SELECT FaltasFuncionarios.Tempo AS Total, FaltasFuncionarios.Data_Falta "
         StrSQL += "From FaltasFuncionarios INNER JOIN "
         StrSQL += "Faltas ON FaltasFuncionarios.ID_Falta = Faltas.PK_Falta "
