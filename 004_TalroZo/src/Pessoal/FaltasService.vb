@@ -372,7 +372,7 @@ Partial Public Class FaltasService
             grupoComunicao = DaUltimoGrupoComunicacao() + 1
         End If
         For i As Integer = 0 To ListaDias.Count - 1
-            GravaComunicacaoFalta(PKComunicacao, grupoComunicao, PKPessoal, ListaDias(i).Date, Tempos, TemposLectivosFalta, SegFaltaDia, comFalta.MotivoFalta, Horas, MeioDia, Autorizacao, Nothing, False, 0, LogUtilizadorIP, ObservacoesAutorizacao, ObservacoesComunicacao)
+            GravaComunicacaoFalta(PKComunicacao, grupoComunicao, PKPessoal, ListaDias(i).Date, Tempos, TemposLectivosFalta, SegFaltaDia, Motivo, Horas, MeioDia, Autorizacao, Nothing, False, 0, LogUtilizadorIP, ObservacoesAutorizacao, ObservacoesComunicacao)
         Next
     End Sub
 
