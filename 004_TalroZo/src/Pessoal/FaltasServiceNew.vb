@@ -357,7 +357,7 @@ Public Class FaltasServiceNew
         sCampos &= Tables.FaltasFuncionario & " ON " & Falta.Pk_FaltaColumn.QualifiedName & " = " & FaltasFuncionario.Id_FaltaColumn.QualifiedName & " "
         sCampos &= "WHERE (" & FaltasFuncionario.Id_FuncionarioColumn.QualifiedName & " = @FKPessoal) AND (" & util.SQLIsBetweenParam(FaltasFuncionario.Data_FaltaColumn.QualifiedName, "DataInicio", "DataFim") & ") AND (" &
             Falta.CodMEColumn.QualifiedName & " IN (1, 8, 9, 10, 11, 19)) "
-        sCampos &= "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ", 0) = 0 OR isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ", 0) = 0 OR isnull(" &
+        sCampos &= "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ", 0) = 0 AND isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ", 0) = 0 AND isnull(" &
                                 FaltasFuncionario.MeioDiaColumn.QualifiedName & ", 0) = 0)) "
         sCampos &= "ORDER BY " & FaltasFuncionario.Data_FaltaColumn.QualifiedName & " DESC "
         ' Earlier records run from DataInicio to the day before the new marking, newest first.
@@ -439,7 +439,7 @@ Public Class FaltasServiceNew
         sCampos &= Tables.FaltasFuncionario & " ON " & Falta.Pk_FaltaColumn.QualifiedName & " = " & FaltasFuncionario.Id_FaltaColumn.QualifiedName & " "
         sCampos &= "WHERE (" & FaltasFuncionario.Id_FuncionarioColumn.QualifiedName & " = @FKPessoal) AND (" & util.SQLIsBetweenParam(FaltasFuncionario.Data_FaltaColumn.QualifiedName, "DataInicio", "DataFim") & ") AND (" &
             Falta.CodMEColumn.QualifiedName & " IN (12)) "
-        sCampos &= "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ", 0) = 0 OR isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ", 0) = 0 OR isnull(" &
+        sCampos &= "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ", 0) = 0 AND isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ", 0) = 0 AND isnull(" &
                                 FaltasFuncionario.MeioDiaColumn.QualifiedName & ", 0) = 0)) "
         sCampos &= "ORDER BY " & FaltasFuncionario.Data_FaltaColumn.QualifiedName & " DESC "
 
@@ -655,8 +655,9 @@ Public Class FaltasServiceNew
             Dim dTHoras As Double = dr.Try(Of Double)("THoras", 0)
             Dim iTMeioDia As Integer = dr.Try("TMeioDia", 0)
 
-            iTTempos += (7 * iTFaltas)
-            If (Not Docente) Then
+            If (Docente) Then
+                iTTempos += (7 * iTFaltas)
+            Else
                 dTHoras += (7 * iTFaltas)
                 dTHoras += (3.5 * iTMeioDia)
             End If
@@ -693,7 +694,7 @@ Public Class FaltasServiceNew
         shtmpSQL &= "WHERE (" & FaltasFuncionario.Id_FuncionarioColumn.QualifiedName & " = @FKPessoal) AND (" &
             util.SQLIsBetweenParam(FaltasFuncionario.Data_FaltaColumn.QualifiedName, "DataInicio", "DataFim") & ") AND (" &
             Falta.LetraColumn.QualifiedName & " = 'F123') "
-        shtmpSQL &= "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ", 0) = 0 OR isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ", 0) = 0 OR isnull(" &
+        shtmpSQL &= "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ", 0) = 0 AND isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ", 0) = 0 AND isnull(" &
                                 FaltasFuncionario.MeioDiaColumn.QualifiedName & ", 0) = 0)) "
         shtmpSQL &= "ORDER BY " & FaltasFuncionario.Data_FaltaColumn.QualifiedName & " DESC "
 
@@ -761,7 +762,7 @@ Public Class FaltasServiceNew
         sCampos &= Tables.FaltasFuncionario & " ON " & Falta.Pk_FaltaColumn.QualifiedName & " = " & FaltasFuncionario.Id_FaltaColumn.QualifiedName & " "
         sCampos &= "WHERE (" & FaltasFuncionario.Id_FuncionarioColumn.QualifiedName & " = @FKPessoal) AND (" & util.SQLIsBetweenParam(FaltasFuncionario.Data_FaltaColumn.QualifiedName, "DataInicio", "DataFim") & ") AND (" &
             Falta.LetraColumn.QualifiedName & " = 'F129') "
-        sCampos &= "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ", 0) = 0 OR isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ", 0) = 0 OR isnull(" &
+        sCampos &= "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ", 0) = 0 AND isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ", 0) = 0 AND isnull(" &
                                 FaltasFuncionario.MeioDiaColumn.QualifiedName & ", 0) = 0)) "
         sCampos &= "ORDER BY " & FaltasFuncionario.Data_FaltaColumn.QualifiedName & " DESC "
         Dim dtPesquisa As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, sCampos, SQL.Parameter(Of Integer)("FKPessoal", FKPessoal), SQL.Parameter(Of Date)("DataInicio", DataInicio.Date), SQL.Parameter(Of Date)("DataFim", DataFim.Date))
