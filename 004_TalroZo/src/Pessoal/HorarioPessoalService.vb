@@ -263,9 +263,12 @@ Namespace Pessoal
             If weekSource.Count = 0 Then Exit Sub
 
             Dim semanaimpar = False
-            ' Holidays are loaded only for the year of dataInicioCopia. Holiday days in the period
+            ' Holidays are loaded for every year from dataInicioCopia to dataTermoCopia. Holiday days in the period
             ' were already deleted by the caller, so they end up with no entries.
-            Dim listaFeriados As List(Of DALDTOsPESSOAL.DTOFeriado) = New TabelasGeraisService().GetListaFeriados(dataInicioCopia.Year)
+            Dim listaFeriados As New List(Of DALDTOsPESSOAL.DTOFeriado)
+            For ano = dataInicioCopia.Year To dataTermoCopia.Year
+                listaFeriados.AddRange(New TabelasGeraisService().GetListaFeriados(ano))
+            Next
 
             Dim comentario = "Copiou Horário DiaInicio:" & dataInicioCopia.To_ddmmyyyy_ZeroPadded & "; DiaFim:" & dataTermoCopia.To_ddmmyyyy_ZeroPadded & "; SemanasAlternadas:" & semanasAlternadas & ""
             ' The copy is logged under the end date's year, while the delete logs use the start
