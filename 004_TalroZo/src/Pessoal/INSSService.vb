@@ -83,7 +83,7 @@ Namespace Pessoal
 
             If DS.Tables(0).Rows.Count <> 0 Then
                 If DS.Tables(0).Rows(0).Item(0) IsNot DBNull.Value Then
-                    Data = DS.Tables(0).Rows(0).Item(0)
+                    Data = To_ddmmyyyyhhmmss(CDate(DS.Tables(0).Rows(0).Item(0)))
                 End If
             End If
 
@@ -701,7 +701,7 @@ Namespace Pessoal
                     DataEventoStr = ColocaValoresParaPreencheString_Esquerda(DataEventoStr, 8, "0")
                 End If
                 ' Observations are capped at 4000 characters.
-                Dim ObservacoesStr As String = Mid(F._Observacoes, 1, 4000)
+                Dim ObservacoesStr As String = Replace(Replace(Replace(Mid(F._Observacoes, 1, 4000), ";", ","), vbCr, " "), vbLf, " ")
 
                 ' -- compõe a linha
                 Linha = NumeroINSSEntidade & ";" & NumeroDiasStr & ";" & ValorRemuneracaoStr & ";" & ValorComisaoBonusStr & ";" & ValorSubFeriasStr & ";" & TipoEventoStr & ";" & DataEventoStr & ";" & ObservacoesStr
