@@ -101,10 +101,9 @@ Namespace Pessoal
         Private Function GetTotalContribuicoesSindicatoFicheiroMensalIRS(ByVal FKPessoal As Integer, ByVal Mes As Integer, ByVal Ano As Integer) As Double
             Dim D_Ret As Double
 
-            ' Unlike the other four readers, this selects the raw column instead of a SUM, so only
-            ' the first matching row is read. Other rows for the same person and month are not
-            ' counted, and no rows gives 0.
-            Dim D_Read As DataSet = DB.Select(FicheiroIRSValore.Columns.QuotizacaoSindicatos).From(FicheiroIR.Schema).InnerJoin(FicheiroIRSValore.Fk_FicheiroIRSColumn, FicheiroIR.Pk_FicheiroIRSColumn).Where(FicheiroIR.Columns.Ano).IsEqualTo(Ano).And(FicheiroIRSValore.Columns.Fk_Pessoal).IsEqualTo(FKPessoal).And(FicheiroIR.Columns.Mes).IsEqualTo(Mes).ExecuteDataSet
+            ' Like the other four readers, this sums every matching row for the same person and
+            ' month, and no rows gives 0.
+            Dim D_Read As DataSet = DB.Select("SUM(" & FicheiroIRSValore.Columns.QuotizacaoSindicatos & ") AS Total ").From(FicheiroIR.Schema).InnerJoin(FicheiroIRSValore.Fk_FicheiroIRSColumn, FicheiroIR.Pk_FicheiroIRSColumn).Where(FicheiroIR.Columns.Ano).IsEqualTo(Ano).And(FicheiroIRSValore.Columns.Fk_Pessoal).IsEqualTo(FKPessoal).And(FicheiroIR.Columns.Mes).IsEqualTo(Mes).ExecuteDataSet
             If D_Read.Tables(0).Rows.Count <> 0 Then
                 If Not (D_Read.Tables(0).Rows(0)(0) Is System.DBNull.Value) Then
                     D_Ret = Math.Round(CDbl(D_Read.Tables(0).Rows(0)(0)), 2)
