@@ -103,7 +103,9 @@ Namespace Pessoal
             Dim _DSDocumentos As DataSet = DB.Select().
                                 From(DocumentosPessoal.Schema).
                                 Where(DocumentosPessoal.Columns.Fk_Pessoal).IsEqualTo(FKPessoal).
-                                And(DocumentosPessoal.Columns.Fk_TipoCategoriaDocumento).NotIn(DT_NoList).
+                                AndExpression(DocumentosPessoal.Columns.Fk_TipoCategoriaDocumento).NotIn(DT_NoList).
+                                Or(DocumentosPessoal.Columns.Fk_TipoCategoriaDocumento).IsNull().
+                                CloseExpression().
                                 OrderDesc(DocumentosPessoal.Columns.DataDocumento).
                                 ExecuteDataSet()
 
