@@ -56,14 +56,17 @@ Public Class ImpressoesAngolaService
 			Dim TaxaFuncionario As Double = 0
 			Dim NISS As String = ""
 
+			Dim LerINSS As Action(Of Integer) = Sub(FKPessoalINSS As Integer)
+			TaxaFuncionario = 0
+			NISS = ""
 			TextoSql = "SELECT FicheiroINSSValores.TaxaFuncionario, FicheiroINSSValores.NumeroINSS "
 			TextoSql &= "From FicheiroINSSValores INNER JOIN "
 			TextoSql &= "FicheiroINSS ON FicheiroINSSValores.FK_FicheiroINSS = FicheiroINSS.PK_FicheiroINSS "
 			TextoSql &= "WHERE  (FicheiroINSS.Ano = @Ano) AND (FicheiroINSS.Mes = @Mes) AND (FicheiroINSSValores.FK_Pessoal = @FKPessoal)"
 
-			' The INSS rate and number come from the monthly INSS file for the staff member in the
-			' PKPessoal argument. They are read once and shown on every record's rows.
-			Dim dtINSS = SQL.Q(BdItem.Pessoal, TextoSql, SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes), SQL.Parameter("FKPessoal", PKPessoal))
+			' The INSS rate and number come from the monthly INSS file for the given staff member.
+			' They are read again for each record's staff member.
+			Dim dtINSS = SQL.Q(BdItem.Pessoal, TextoSql, SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes), SQL.Parameter("FKPessoal", FKPessoalINSS))
 			If dtINSS.Rows.Count > 0 Then
 				TaxaFuncionario = dtINSS.Rows(0).[Try]("TaxaFuncionario", 0.0)
 				NISS = dtINSS.Rows(0).[Try]("NumeroINSS", "")
@@ -77,7 +80,7 @@ Public Class ImpressoesAngolaService
 				TextoSql &= "Descontos ON PessoalDescontos.FK_Desconto = Descontos.PK_Desconto "
 				TextoSql &= "WHERE (Descontos.TipoDesconto = 80) AND (PessoalDescontos.FK_Pessoal = @FKPessoal) "
 
-				Dim dtDescontoINSS = SQL.Q(BdItem.Pessoal, TextoSql, SQL.Parameter("FKPessoal", PKPessoal))
+				Dim dtDescontoINSS = SQL.Q(BdItem.Pessoal, TextoSql, SQL.Parameter("FKPessoal", FKPessoalINSS))
 				If dtDescontoINSS.Rows.Count > 0 Then
 					TaxaFuncionario = dtDescontoINSS.Rows(0).[Try]("ValorPercentagem", 0.0)
 					If Trim(NISS) = "" Then
@@ -86,8 +89,12 @@ Public Class ImpressoesAngolaService
 				End If
 
 			End If
+			End Sub
+			LerINSS(PKPessoal)
 
 			Dim QuantidadeHoras As Double = 0
+			Dim LerHorasExtras As Action(Of Integer) = Sub(FKPessoalHoras As Integer)
+			QuantidadeHoras = 0
 			' Only the first row is used. The total is rounded to 2 decimals and shown on earnings
 			' coded ND280 or D210.
 			TextoSql = "SELECT VencimentosHorasExtraordinarias.Horas1D + VencimentosHorasExtraordinarias.Horas2D + VencimentosHorasExtraordinarias.Valor2D + VencimentosHorasExtraordinarias.Horas1N + VencimentosHorasExtraordinarias.Horas2N AS Total "
@@ -95,10 +102,12 @@ Public Class ImpressoesAngolaService
 			TextoSql &= "Vencimentos ON VencimentosHorasExtraordinarias.FK_Vencimento = Vencimentos.PK_Vencimento "
 			TextoSql &= "WHERE (Vencimentos.FK_Pessoal = @FKPessoal) AND (Vencimentos.Ano = @Ano) AND (Vencimentos.Mes = @Mes)"
 
-			Dim dtHorasExtras = SQL.Q(BdItem.Pessoal, TextoSql, SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes), SQL.Parameter("FKPessoal", PKPessoal))
+			Dim dtHorasExtras = SQL.Q(BdItem.Pessoal, TextoSql, SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes), SQL.Parameter("FKPessoal", FKPessoalHoras))
 			If dtHorasExtras.Rows.Count > 0 Then
 				QuantidadeHoras = TalroZo.GLOBAL_.UtilService.Arredonda(dtHorasExtras.Rows(0).[Try]("Total", 0.0), 2)
 			End If
+			End Sub
+			LerHorasExtras(PKPessoal)
 
 			' The category on the salary record is used when it is non-empty, otherwise the staff
 			' category. Both branches use the same collation so the CASE has one result collation.
@@ -188,6 +197,7 @@ Public Class ImpressoesAngolaService
 			'Fim Taxas IRS
 
 			Dim listaPks As New List(Of Integer)
+			Dim PKPessoalFiltro As Integer = PKPessoal
 			listaPks = Tabela.Tables(0).Distinct("Pk_Vencimento").ToList()
 
 			' A key that matches no row, so the loop runs once and adds nothing. The result stays
@@ -211,6 +221,12 @@ Public Class ImpressoesAngolaService
 					tableDesc.Add(rowAbono)
 					PKPessoal = rowAbono.[Try]("PK_Pessoal", 0)
 				Next
+
+				Dim linhaRegisto As DataRow = Tabela.Tables(0).Select("PK_Vencimento = " & listaPks(i)).FirstOrDefault
+				If linhaRegisto IsNot Nothing Then
+					LerINSS(linhaRegisto.[Try]("PK_Pessoal", 0))
+					LerHorasExtras(linhaRegisto.[Try]("PK_Pessoal", 0))
+				End If
 
 				Dim Nome As String = ""
 				Dim CF As String = ""
@@ -408,6 +424,7 @@ Public Class ImpressoesAngolaService
 
 				' The extra columns go on the copy so that dataT keeps its 19 columns. The
 				' positional Rows.Add calls depend on that order.
+				Dim registosAnteriores As DataTable = DataTableComplementar
 				DataTableComplementar = dataT.Copy
 				DataTableComplementar.Columns.Add("MesTexto", GetType(String))
 				DataTableComplementar.Columns.Add("FF", GetType(String))
@@ -420,11 +437,11 @@ Public Class ImpressoesAngolaService
 				Next
 
 				DataTableComplementar.AcceptChanges()
+				registosAnteriores.Merge(DataTableComplementar)
+				DataTableComplementar = registosAnteriores
 			Next
 
 			'FIM MTS
-
-			If DataTableComplementar.Rows.Count = 0 Then
 
 				s = DALPESSOAL.DB.Select(
 					DALPESSOAL.Vencimento.Columns.Pk_Vencimento,
@@ -448,7 +465,7 @@ Public Class ImpressoesAngolaService
 				' Excludes salary records already printed from earnings, using the list filled in
 				' the main loop.
 				s &= " WHERE (" & DALPESSOAL.Vencimento.Columns.Fk_Escola & " = @IDEscola) AND (" & DALPESSOAL.Vencimento.Columns.Ano & " = @Ano) AND (" & DALPESSOAL.Vencimento.Columns.Mes & " = @Mes) AND (" & DALPESSOAL.Vencimento.Columns.Pk_Vencimento & " NOT IN " & BuildIN(ListaVencimentos, "") & ") "
-				If PKPessoal <> 0 Then
+				If PKPessoalFiltro <> 0 Then
 					s &= "AND (" & DALPESSOAL.Vencimento.Columns.Fk_Pessoal & " = @PKPessoal) "
 				End If
 				If FF <> 0 Then
@@ -464,6 +481,7 @@ Public Class ImpressoesAngolaService
 
 					Dim PKVencimento As Integer = rowVenc.[Try]("PK_Vencimento", 0)
 					Dim PKPessoalVenc As Integer = rowVenc.[Try]("PK_Pessoal", 0)
+					LerINSS(PKPessoalVenc)
 
 					Dim Nome As String = objUtilService.TryGetValue(rowVenc("Nome"), "")
 					Dim CF As String = objUtilService.TryGetValue(rowVenc("CF"), "")
@@ -520,7 +538,7 @@ Public Class ImpressoesAngolaService
 					Dim VTaxaHelper As Double = 0
 					Dim VTaxaHelperVenc As String = ""
 
-					Dim rowHelp = tabelaTaxas.Tables(0).Select("CF = " & CF).FirstOrDefault
+					Dim rowHelp = If(CF <> "" AndAlso Not CF Like "*[!0-9]*", tabelaTaxas.Tables(0).Select("CF = '" & CF & "'").FirstOrDefault, Nothing)
 
 					If rowHelp IsNot Nothing Then
 						Dim VencTaxa As Double = rowHelp.[Try](Of Double)("Taxa", 0.0)
@@ -540,15 +558,16 @@ Public Class ImpressoesAngolaService
 						VTaxaHelperVenc = CStr(Math.Round(VTaxaHelper * 100, 2)) & " %"
 					End If
 
-					' dataT is not cleared between staff in this branch. Each copy holds every row
-					' added so far, and the last copy is the full result. Padding only adds rows
-					' while the table still has fewer than four.
+					' dataT is cleared for each staff member in this branch, and each copy is
+					' merged into the result. Padding brings each staff member to four rows.
+					dataT.Rows.Clear()
 					dataT.Rows.Add(Nome, CF, Indice, VencimentoBase, "", 0, "", 0, TotalReceber, Observacoes, NumProc, HorarioSemanal, VencimentoHorario, Categoria, Iban, situacaoFiscal, VTaxaHelperVenc, PKPessoalVenc, PKVencimento)
 
 					For x As Integer = dataT.Rows.Count To 3
 						dataT.Rows.Add(Nome, CF, Indice, VencimentoBase, "", 0, "", 0, 0, "", NumProc, HorarioSemanal, VencimentoHorario, Categoria, Iban, situacaoFiscal, VTaxaHelperVenc, PKPessoalVenc, PKVencimento)
 					Next
 
+					Dim linhasAnteriores As DataTable = DataTableComplementar
 					DataTableComplementar = dataT.Copy
 					DataTableComplementar.Columns.Add("MesTexto", GetType(String))
 					DataTableComplementar.Columns.Add("FF", GetType(String))
@@ -561,10 +580,10 @@ Public Class ImpressoesAngolaService
 					Next
 
 					DataTableComplementar.AcceptChanges()
+					linhasAnteriores.Merge(DataTableComplementar)
+					DataTableComplementar = linhasAnteriores
 
 				Next
-
-			End If
 
 			'ALTERO A CATEGORIA PRESTADOR DE SERVIÇO PARA NÃO TER VENCIMENTO BASE MAS PRESTAÇÃO DE SERVIÇO E SÓ E EXECUTADO SE LA HA REGISTOS
 			For Each myRowScat As DataRow In DataTableComplementar.Select("Categoria = 'Prestadores de Serviço'")
