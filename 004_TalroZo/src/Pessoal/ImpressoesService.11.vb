@@ -521,9 +521,7 @@ Partial Public Class ImpressoesService
                     Dim HorasVerba3_Horas_NaoDocente_anterior As Tuple(Of Integer, Double) = PessoalService.GetConversionHorasToDias_NaoDocente_V2(HorasDescontosFerias_Record, AnoCivil)
                     Dim HorasVerba3_Horas_NaoDocente_currentYearFerias As Tuple(Of Integer, Double) = PessoalService.GetConversionHorasToDias_NaoDocente_V2(HorasFeriasAnoAnterior_Record, AnoCivil)
 
-                    FeriasGozar_Tempos += HorasVerba3_Horas_NaoDocente_verba3.Item2
-                    FeriasGozar_Tempos += HorasVerba3_Horas_NaoDocente_anterior.Item2
-                    FeriasGozar_Tempos += HorasVerba3_Horas_NaoDocente_currentYearFerias.Item2
+                    FeriasGozar_Tempos += PessoalService.GetConversionHorasToDias_NaoDocente_V2(HorasVerba3_Record + HorasDescontosFerias_Record + HorasFeriasAnoAnterior_Record, AnoCivil).Item2
                 Else
                     HorasVerba3_DiasRecord += PessoalService.GetConversionHorasToDias_NaoDocente(HorasVerba3_Record, AnoCivil)
                     HorasDescontosFerias_DiasRecord += PessoalService.GetConversionHorasToDias_NaoDocente(HorasDescontosFerias_Record, AnoCivil)
