@@ -75,7 +75,7 @@ Namespace Pessoal
                 ' Key order sets column order. Keys are added as types are first met, and the
                 ' ORDER BY on Ordem decides that. For other types, the header is the name on the
                 ' first row met.
-                If Not dctDesc.ContainsKey(CInt(drTaxa("TipoDesconto"))) Then
+                If Not dctDesc.ContainsKey(CInt(drTaxa("TipoDesconto"))) And dctDesc.Count < 20 Then
                     dctDesc.Add(CInt(drTaxa("TipoDesconto")), Desconto)
                 End If
 
