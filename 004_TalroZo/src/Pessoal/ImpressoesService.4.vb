@@ -572,7 +572,7 @@ Partial Public Class ImpressoesService
                 ' The rate is looked up by fiscal number, and the rate query groups by it. So
                 ' every record of that person in the month shares the highest rates found among
                 ' those records.
-                Dim rows = _dsTaxaIRS.Tables(0).Select("CF = " & _CF & "").FirstOrDefault
+                Dim rows = If(Trim(_CF) = "", Nothing, _dsTaxaIRS.Tables(0).Select("CF = " & _CF & "").FirstOrDefault)
                 If rows IsNot Nothing Then
                     Dim _valorTaxa As Double = DataRows.Try(Of Double)(rows, "Taxa", CDbl(0))
                     _TaxaEfetivaPercentagem = DataRows.Try(Of Double)(rows, "TaxaEfetivaMensal", CDbl(0))
@@ -838,6 +838,8 @@ Partial Public Class ImpressoesService
 
         For Each _row As DataRow In _DataSetNoSF.Tables(0).Rows
 
+            _DataTable.Rows.Clear()
+
             Dim PK_Vencimento As Integer = DataRows.Try(_row, "PK_Vencimento", 0)
             Dim PK_Pessoal As Integer = DataRows.Try(_row, "PK_Pessoal", 0)
             Dim _Nome As String = Util.TryGetValue(_row.Item("Nome"), "")
@@ -924,7 +926,7 @@ Partial Public Class ImpressoesService
             ' Here _TaxaIRS holds the limit or applied rate. That is the same value the first pass
             ' writes to the TxIRS column, not the monthly effective rate.
             Dim _TaxaIRS As String = ""
-            Dim rows = _dsTaxaIRS.Tables(0).Select("CF = " & _CF & "").FirstOrDefault
+            Dim rows = If(Trim(_CF) = "", Nothing, _dsTaxaIRS.Tables(0).Select("CF = " & _CF & "").FirstOrDefault)
             If rows IsNot Nothing Then
                 Dim _valorTaxa As Double = DataRows.Try(Of Double)(rows, "Taxa", CDbl(0))
                 ' Limite

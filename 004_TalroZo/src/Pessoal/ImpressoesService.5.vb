@@ -543,7 +543,7 @@ Namespace Pessoal
 
                     ' This matches the single grouped row for this Cf. With no match, both rates
                     ' stay 0 and their labels stay empty.
-                    Dim rowTaxaEfetivaMensal As DataRow = dsTaxaEfetivaMensal.Tables(0).Select("CF = " & ds_Cf & "").FirstOrDefault
+                    Dim rowTaxaEfetivaMensal As DataRow = If(Trim(ds_Cf) = "", Nothing, dsTaxaEfetivaMensal.Tables(0).Select("CF = " & ds_Cf & "").FirstOrDefault)
 
                     If rowTaxaEfetivaMensal IsNot Nothing Then
                         Dim taxaIRS = rowTaxaEfetivaMensal.[Try](Of Double)("Taxa", 0)
@@ -873,7 +873,7 @@ Namespace Pessoal
 
                 ' Only the record rate is shown here. TaxaIRSDescontos, the 2021 cut-off and the
                 ' monthly effective rate are not applied.
-                Dim rowTaxaCategorias As DataRow = dsTaxaEfetivaMensal.Tables(0).Select("CF = " & DS_Cf & "").FirstOrDefault
+                Dim rowTaxaCategorias As DataRow = If(Trim(DS_Cf) = "", Nothing, dsTaxaEfetivaMensal.Tables(0).Select("CF = " & DS_Cf & "").FirstOrDefault)
 
                 If rowTaxaCategorias IsNot Nothing Then
                     Dim Taxa As Double = UtilService.TryGetValue(Of Double)(rowTaxaCategorias("Taxa"), 0)
