@@ -531,7 +531,7 @@ Namespace Pessoal
 
                     ' Seeded banks are matched by the plain name stored as NomeBanco. Any other
                     ' bank is matched by the code read back from the account: characters 5 to 8
-                    ' for a PT50 IBAN and the first four otherwise.
+                    ' of the IBAN, as when the code was taken.
                     Select Case key
                         Case "-99991"
                             If (NomeBanco = "BIM") Then
@@ -562,7 +562,7 @@ Namespace Pessoal
                                     dtPreenchida.Rows.Add(DataRows.Try(rs, "NomeFuncionario", ""), dictBancos(key), NumeroConta, UtilService.Arredonda(DataRows.Try(rs, "Importancia", 0.0), 2), 0, 0, 0)
                                 End If
                             Else
-                                If (Mid(Trim(NumeroConta), 1, 4) = key) Then
+                                If (Mid(Trim(NumeroConta), 5, 4) = key) Then
                                     valorBanco = valorBanco + DataRows.Try(rs, "Importancia", 0.0)
 
                                     dtPreenchida.Rows.Add(DataRows.Try(rs, "NomeFuncionario", ""), dictBancos(key), NumeroConta, UtilService.Arredonda(DataRows.Try(rs, "Importancia", 0.0), 2), 0, 0, 0)
