@@ -31,9 +31,9 @@ Namespace Pessoal
 
             Dim colPessoal As New DALPESSOAL.PessoalCollection
 
-            ' DISTINCT merges value rows that are identical in every selected column before they
-            ' are summed.
-            Dim ds As DataSet = DB.Select("DISTINCT " & FicheiroIRSValore.Columns.Fk_Pessoal, FicheiroIRSValore.Columns.TipoRendimento, FicheiroIR.Columns.Mes,
+            ' Every value row is kept, so rows that are identical in every selected column are
+            ' all summed.
+            Dim ds As DataSet = DB.Select(FicheiroIRSValore.Columns.Fk_Pessoal, FicheiroIRSValore.Columns.TipoRendimento, FicheiroIR.Columns.Mes,
                                           FicheiroIRSValore.Columns.ValorAnosAnteriores, FicheiroIRSValore.Columns.RendimentosAno,
                                           FicheiroIRSValore.Columns.RetencaoAno, FicheiroIRSValore.Columns.DescontoIRSSupl,
                                           FicheiroIRSValore.Columns.ContribuicoesADSE, FicheiroIRSValore.Columns.ContribuicoesCGA,
@@ -184,8 +184,8 @@ Namespace Pessoal
         End Function
 
         ''' <summary>
-        ''' Builds one single-row table per line, keyed by "name#NIF#street postcode". Two lines
-        ''' with the same key make Dictionary.Add throw.
+        ''' Builds one table per key, with one row per line, keyed by "name#NIF#street postcode".
+        ''' Lines with the same key add their row to the table already under that key.
         ''' </summary>
         Public Function ImprimirMapa031c(ByVal L As List(Of DTOLinhaFicheiroIRS)) As Dictionary(Of String, DataTable)
             Dim r As New Dictionary(Of String, DataTable)
@@ -223,7 +223,12 @@ Namespace Pessoal
                 ' CampoExtra3 is always "TRIBUTÁVEL". The extra IRS goes into Taxa_IRS.
                 DTIR.Rows.Add(0, LIRS.Rendimentos_Ano, LIRS.Retencao_Ano, 0, LIRS.Desconto_IRSSuplementar, LIRS.Contribuicao_Final, LIRS._ContribuicoesFacultativas, 0, 0, LIRS.AnosAnteriores_Valor, 0, LIRS.Tipo_Rendimento, "TRIBUTÁVEL", 0)
                 DTIR.AcceptChanges()
-                r.Add(RazaoSocial & "#" & NIF & "#" & Rua & " " & CodigoPostal, DTIR)
+                Dim Chave As String = RazaoSocial & "#" & NIF & "#" & Rua & " " & CodigoPostal
+                If r.ContainsKey(Chave) Then
+                    r(Chave).ImportRow(DTIR.Rows(0))
+                Else
+                    r.Add(Chave, DTIR)
+                End If
             Next
 
             Return r
