@@ -136,6 +136,7 @@ Namespace Pessoal
                 DB.Select("DISTINCT " & DALPESSOAL.Pessoal.Columns.Nome, _
                           CodigosGrupo.Columns.CodGrupo & " AS GR", _
                           Me_Acesso.Columns.Abreviatura & " AS Sigla", _
+                          DALPESSOAL.Pessoal.Columns.Indice, _
                           DALPESSOAL.Pessoal.Columns.Numproc).From(DALPESSOAL.Pessoal.Schema) _
                          .InnerJoin(PessoalTempoServico.Fk_PessoalColumn, DALPESSOAL.Pessoal.Pk_PessoalColumn) _
                          .LeftOuterJoin(CodigosGrupo.Pk_CodigoGrupoColumn, PessoalTempoServico.Fk_GrupoColumn) _
@@ -159,7 +160,7 @@ Namespace Pessoal
                     Sigla = CStr(r("SIGLA"))
                 End If
 
-                Indice = US.TryGetValue(Of Integer)(r("NumProc"), 0)
+                Indice = US.TryGetValue(Of Integer)(r("Indice"), 0)
 
                 Mapa.Rows.Add(
                     r("Nome"), GR, Sigla, _
