@@ -110,10 +110,10 @@ Namespace Pessoal
                             Row2(VencimentosDescontosIR.Columns.DescontoPensoes) = MilaLia.Core.Extensions.Data.DataRows.[Try](Of Double)(Row2, VencimentosDescontosIR.Columns.DescontoPensoes, 0) + MilaLia.Core.Extensions.Data.DataRows.[Try](Of Double)(Row2, VencimentosDescontosIR.Columns.DescontoPensoesAA, 0)
 
                         End If
-                        ' Zeroed for the matched rows in both modes. This keeps earlier-year
-                        ' withholding out of the A map's IRS sum, including for staff who fall
-                        ' into the H map.
-                        Row2(VencimentosDescontosIR.Columns.DescontoAnosAnteriores) = 0
+                        ' Zeroed for the matched rows in both modes, once the earlier-year
+                        ' pension amount has been counted as pension withholding. Earlier-year
+                        ' regular withholding stays in the IRS sum.
+                        Row2(VencimentosDescontosIR.Columns.DescontoPensoesAA) = 0
                     Next
                 Next
 
