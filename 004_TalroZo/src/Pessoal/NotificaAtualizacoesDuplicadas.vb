@@ -24,7 +24,7 @@ Public Class NotificaAtualizacoesDuplicadas
         strSql += " GROUP BY SubsidioRefeicao"
         ' GROUP BY returns one row per distinct meal allowance that differs from 4.77, with NULL
         ' read as 0; only the first row's value reaches the report.
-        strSql += " HAVING (SubsidioRefeicao <> 4.77) "
+        strSql += " HAVING (SubsidioRefeicao IS NULL OR SubsidioRefeicao <> 4.77) "
         dt = SQL.Q(GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, strSql)
         If dt.Rows.Count > 0 Then problemas = "Sub. Ref: " & dt.Rows(0)("SubsidioRefeicao")
 
@@ -32,7 +32,7 @@ Public Class NotificaAtualizacoesDuplicadas
         strSql = "SELECT CASE WHEN (Coef_D_1Diurno IS NULL) THEN 0 ELSE Coef_D_1Diurno END AS Coef_D_1Diurno FROM TabelaDadosGeraisVencimentos"
         ' Same pattern as the meal allowance check: only values other than 1.125 come back, and
         ' only the first one is reported.
-        strSql += " WHERE (FK_Escola = 1) AND (AnoCivil = 2017) GROUP BY Coef_D_1Diurno HAVING (Coef_D_1Diurno <> 1.125) "
+        strSql += " WHERE (FK_Escola = 1) AND (AnoCivil = 2017) GROUP BY Coef_D_1Diurno HAVING (Coef_D_1Diurno IS NULL OR Coef_D_1Diurno <> 1.125) "
         dt = SQL.Q(GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, strSql)
         If dt.Rows.Count > 0 Then
             problemas += vbCrLf & "Coef. Horas Extras: " & dt.Rows(0)("Coef_D_1Diurno")
@@ -89,7 +89,7 @@ Public Class NotificaAtualizacoesDuplicadas
         dadosEscola = escolaService.DaDadosEscola(1)
 
         Dim emailInterno As New EmailService
-        mensagem = "<b>{0} ({1})</b> <br /><br /> {2} <br /><br /> r{3}".FormatWith(dadosEscola._NomeEscola, dadosEscola.NIF_Escola, body, My.Application.Info.Version.Revision)
+        mensagem = "<b>{0} ({1})</b> <br /><br /> {2} <br /><br /> r{3}".FormatWith(dadosEscola._NomeEscola, dadosEscola.NIF_Escola, body.Replace(vbCrLf, "<br />"), My.Application.Info.Version.Revision)
 
         Dim smtp As String = "smtp.mailgun.org"
         Dim utilizador As String = "info@mail.empresa.example"
