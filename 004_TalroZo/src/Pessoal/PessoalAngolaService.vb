@@ -201,7 +201,7 @@ Namespace Pessoal
                 '03 - Trabalhador pertencente ao Quadro da região
                 '05 - Trabalhador colocado em regime de termo nas escolas
                 If Not vinc.IsNew Then
-                    Return (vinc.CodVinc.IsIn(10020, 10030, 10400))
+                    Return (vinc.CodVinc.IsIn(10020, 10030, 10050))
                 Else
                     Return False
                 End If
