@@ -239,7 +239,7 @@ Partial Public Class PessoalMunicipiosService
         Query &= "ORDER BY Pessoal.NUMPROC, FaltasFuncionarios.Data_Falta, Faltas.Descr"
 
         '#6294 permitir acesso a partir de Agosto de 2023 - data do log
-        Dim DataFim2 As Date = New Date(DataFim.Year, DataFim.Month, DataFim.Day, 23, 0, 0)
+        Dim DataFim2 As Date = New Date(DataFim.Year, DataFim.Month, DataFim.Day, 23, 59, 59)
         Dim DTFaultasAT As DataTable = SQL.Q(BdItem.Galmelio_Pessoal, Query, SQL.Parameter("DataInicio", DataInicio.Date), SQL.Parameter("DataFim", DataFim.Date), SQL.Parameter("DataFim2", DataFim2))
 
         Dim LPKsFaltasUpdate As New List(Of Integer)
