@@ -32,10 +32,10 @@ Partial Public Class PessoalMunicipiosService
             q &= "AND (" & Util.SQLIsBetweenParam(DALPESSOAL.FaltasApagada.DataApagadaColumn.QualifiedName, "DataInicio", "DataFim2") & ") "
         End If
 
-        ' The end of the deletion window is the last day at 23:00:00. For example, a DataFim of 15
-        ' Mar 14:30 gives 15 Mar 23:00:00, so deletions made after 23:00 that day fall outside the
+        ' The end of the deletion window is the last day at 23:59:59. For example, a DataFim of 15
+        ' Mar 14:30 gives 15 Mar 23:59:59, so deletions made at any time that day fall inside the
         ' second branch.
-        Dim DataFim2 = New Date(DataFim.Year, DataFim.Month, DataFim.Day, 23, 0, 0)
+        Dim DataFim2 = New Date(DataFim.Year, DataFim.Month, DataFim.Day, 23, 59, 59)
         ' DataInicio and DataFim are passed at midnight, so the first branch matches DataFalta
         ' only up to 00:00 of the last day.
         Dim Dt As DataTable = MilaLia.Core.SQL.Q(BdItem.DadosPessoal, q, SQL.Parameter("DataInicio", DataInicio.Date), SQL.Parameter("DataFim", DataFim.Date), SQL.Parameter("DataFim2", DataFim2))
@@ -228,8 +228,8 @@ Partial Public Class PessoalMunicipiosService
         ' the query.
         Q &= "ORDER BY Pessoal.NUMPROC, FaltasFuncionarios.Data_Falta, Faltas.Descr"
 
-        Dim DataFim2 = New Date(DataFim.Year, DataFim.Month, DataFim.Day, 23, 0, 0)
-        Dim Dt As DataTable = MilaLia.Core.SQL.Q(BdItem.DadosPessoal, Q, SQL.Parameter("DataInicio", DataInicio.Date), SQL.Parameter("DataFim", DataFim.Date), SQL.Parameter("DataFim2", DataFim2.Date))
+        Dim DataFim2 = New Date(DataFim.Year, DataFim.Month, DataFim.Day, 23, 59, 59)
+        Dim Dt As DataTable = MilaLia.Core.SQL.Q(BdItem.DadosPessoal, Q, SQL.Parameter("DataInicio", DataInicio.Date), SQL.Parameter("DataFim", DataFim.Date), SQL.Parameter("DataFim2", DataFim2))
 
         Dim LpksFaltasFunc As New List(Of Integer)
         Dim LFKComunicFalta As New List(Of Integer)
