@@ -93,7 +93,7 @@ Partial Public Class PessoalMunicipiosService
     End Function
     ''' <summary>
     ''' Lists approved absences for the given staff and dates, then marks every listed absence as
-    ''' exported.
+    ''' exported when AtualizarRegistoFalta is True.
     ''' </summary>
     Public Function GetFaltasParaMunicipio(ByVal LPKSFunc As List(Of Integer), ByVal DataInicio As Date, ByVal DataFim As Date, ByVal AtualizarRegistoFalta As Boolean) As DataTable
         Dim UtilServ As New UtilService
@@ -162,7 +162,7 @@ Partial Public Class PessoalMunicipiosService
 
         ' Every approved row returned here is marked at once, before the caller sends anything;
         ' rows skipped as not approved stay unmarked.
-        If LPKsFaltasUpdate.Count > 0 Then
+        If AtualizarRegistoFalta AndAlso LPKsFaltasUpdate.Count > 0 Then
 
             ' The export flag holds a number built from today's date with the dashes removed, e.g.
             ' 18-09-2024 becomes 18092024, not a MunicipioExpFaltasLOG key; any non-zero value

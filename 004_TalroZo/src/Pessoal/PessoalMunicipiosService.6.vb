@@ -18,7 +18,7 @@ Partial Public Class PessoalMunicipiosService
 #Region "Funções verificar Faltas ELO MUNICIPIO"
     ''' <summary>
     ''' Builds one export line per approved absence run or partial-day absence of the given
-    ''' employees within DataInicio..DataFim, and marks the exported rows. Returns an empty list
+    ''' employees within DataInicio..DataFim, and marks the exported rows when AtualizarRegistoFalta is True. Returns an empty list
     ''' when LFuncs is empty.
     ''' </summary>
     Function GetFaltasParaMunicipio_ELO(LFuncs As List(Of DTOListaPessoal), DataInicio As DateTime, DataFim As DateTime, AtualizarRegistoFalta As Boolean) As List(Of String)
@@ -85,7 +85,7 @@ Partial Public Class PessoalMunicipiosService
                         aaa(key) = _DataFalta.Date
                     Else
                         Dim newkey = _LetraFalta & "##" & _DataFalta.To_ddmmyyyy_ZeroPadded
-                        aaa.Add(newkey, _DataFalta.Date)
+                        aaa(newkey) = _DataFalta.Date
                         LastFaltaDia = _DataFalta.Date
                     End If
                 Else
@@ -149,7 +149,7 @@ Partial Public Class PessoalMunicipiosService
         Next
 
         ' registo no campo FK_MunicipioExpFaltasLOG
-        If LxIDs.Count > 0 Then
+        If AtualizarRegistoFalta AndAlso LxIDs.Count > 0 Then
             ' Today's date with the "-" separators removed, converted to Integer. The conversion
             ' drops a leading zero.
             Dim Filtro As Integer = Replace(DateTime.Now.Date.To_ddmmyyyy_ZeroPadded, "-", "")
