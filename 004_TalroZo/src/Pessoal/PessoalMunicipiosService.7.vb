@@ -233,9 +233,8 @@ Namespace Pessoal
 
             Dim oReq As New ApiSigeAssiduidadeRequest
             oReq.De = DiaDe.Date
-            ' The end bound is 23:50:00 on DiaAte, not the end of the day. Records stamped after
-            ' 23:50 on the last day fall outside the request. DiaDe is cut to midnight.
-            oReq.Ate = New Date(DiaAte.Year, DiaAte.Month, DiaAte.Day, 23, 50, 0)
+            ' The end bound is 23:59:59 on DiaAte, the end of the day. DiaDe is cut to midnight.
+            oReq.Ate = New Date(DiaAte.Year, DiaAte.Month, DiaAte.Day, 23, 59, 59)
 
             ' CType to Integer throws if a NIF is not numeric, so one bad NIF stops the whole
             ' call. Distinct sends each NIF once. A NIF of "0" is still sent, but the loop below
