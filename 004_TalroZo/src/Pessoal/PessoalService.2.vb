@@ -140,9 +140,8 @@ Partial Public Class PessoalService
     End Function
     Public Function VerificaDocentedoQuadroEQuadroQZP(IDCategoria As Integer) As Boolean
         Select Case IDCategoria
-            ' This is not the union of the two lists below: QZP categories 183, 264, 270 and 278
-            ' fall outside these ranges, while 182, 263, 269, 277, 340 and 341 are inside.
-            Case 180 To 182, 261 To 263, 267 To 269, 275 To 277, 281 To 286, 292 To 297, 338 To 341
+            ' This is the union of the quadro list above and the QZP list below.
+            Case 180 To 183, 261 To 264, 267 To 270, 275 To 278, 281 To 286, 292 To 297, 338 To 341
                 Return True
         End Select
         Return False
