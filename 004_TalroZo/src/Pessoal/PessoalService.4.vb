@@ -141,11 +141,16 @@ Namespace Pessoal
                             Dim sSQLNome As String = "INSERT INTO NomesUtilizadores (FK_Utilizador, Nome, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) "
                             sSQLNome &= "VALUES (@IDUtil, @Nome, GETDATE(), @user, GETDATE(), @user)"
 
+                            Dim dtNomeExiste As DataTable = SQL.Q(BdItem.Administration, "SELECT PK_NomeUtilizador FROM NomesUtilizadores WHERE (FK_Utilizador = @IDUtil)",
+                                                                  SQL.Parameter("IDUtil", PKUtilizador))
+
                             ' CreatedBy and ModifiedBy are capped at 50 characters.
-                            SQL.X(SubSonicHelper.ConnString.SubsonicProviderHelpers.BuildConnectionUtilizadores(), sSQLNome,
-                                  SQL.Parameter("IDUtil", PKUtilizador),
-                                  SQL.Parameter("Nome", Nome),
-                                  SQL.Parameter("user", Mid("INOVAR-PESSOAL-" & LogUtilizadorIP, 1, 50)))
+                            If dtNomeExiste.Rows.Count = 0 Then
+                                SQL.X(SubSonicHelper.ConnString.SubsonicProviderHelpers.BuildConnectionUtilizadores(), sSQLNome,
+                                      SQL.Parameter("IDUtil", PKUtilizador),
+                                      SQL.Parameter("Nome", Nome),
+                                      SQL.Parameter("user", Mid("INOVAR-PESSOAL-" & LogUtilizadorIP, 1, 50)))
+                            End If
                         End If
                     End If 'NewFk_Professor <> 0
                 End If 'If (Not lstProfessores.Exists(Function(x) x.NumeroIdentificacao = NIF))
