@@ -230,7 +230,7 @@ Namespace Pessoal
                                 New Aggregate(DALPESSOAL.Pessoal.EmailInstitucionalColumn, "EmailInstitut", AggregateFunction.GroupBy),
                                 New Aggregate(DALPESSOAL.Pessoal.ActivoColumn, "Activo", AggregateFunction.GroupBy),
                                 New Aggregate(DALPESSOAL.Pessoal.DeletedColumn, AggregateFunction.GroupBy),
-                                New Aggregate(DALPESSOAL.FaltasFuncionario.DataDeferidoColumn, AggregateFunction.GroupBy)
+                                New Aggregate(DALPESSOAL.FaltasFuncionario.DataDeferidoColumn, AggregateFunction.Max)
                                 ).From(DALPESSOAL.Pessoal.Schema).
                                 InnerJoin(DALPESSOAL.FaltasFuncionario.Id_FuncionarioColumn, DALPESSOAL.Pessoal.Pk_PessoalColumn).
                                 Where(DALPESSOAL.Pessoal.Columns.Activo).IsEqualTo(1).
