@@ -139,11 +139,11 @@ Partial Public Class PessoalService
   Dim serviceTabGer As New TabelasGeraisService
   serviceTabGer.SaveRegistoLOG(Now.Year, "APAGOU FUNCIONARIO", "Apagou o Funcionário PK:" & IDFuncionario & " Nome:" & fun.Nome & " Processo:" & fun.Numproc & "", Nothing, LogUtilizadorIP)
 
-  ' Fk_TabelaUtilizadores already holds the negated value at this point, and that value is what
-  ' the profile lookup below receives.
+  ' Fk_TabelaUtilizadores already holds the negated value at this point, so the profile lookup
+  ' below receives it negated back to the value it had before this call.
   If fun.Fk_TabelaUtilizadoresHasValue AndAlso fun.Fk_TabelaUtilizadores <> 0 Then
 
-   Dim ListPKsUtilizadorNoPerfil As List(Of Integer) = getPKsUtilizadorNoPerfilDaAplicacao(fun.Fk_TabelaUtilizadores, "GestPessoalAcores")
+   Dim ListPKsUtilizadorNoPerfil As List(Of Integer) = getPKsUtilizadorNoPerfilDaAplicacao(-1 * fun.Fk_TabelaUtilizadores, "GestPessoalAcores")
 
    Dim strUpdateIDTabUtiliz As String = ""
 
