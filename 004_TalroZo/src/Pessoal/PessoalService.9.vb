@@ -290,7 +290,7 @@ Namespace Pessoal
                 Try
                     ' "S" gives the teaching profile and any other value gives the non-teaching
                     ' one; both inserts set PodeApagar to 1. An exception skips only this row.
-                    If Trim(row("Docente")) = "S" Then
+                    If Trim(Data.DataRows.Try(Of String)(row, "Docente", "")) = "S" Then
                         SqlTexto = "INSERT INTO UtilizadorNoPerfil (FK_Utilizador, FK_PerfilDaAplicacao, PodeApagar) VALUES (@IDUtil, @IDPerfilAplicaoPessoalDocente, 1)"
                         SQL.X(SubSonicHelper.ConnString.SubsonicProviderHelpers.BuildConnectionUtilizadores(), SqlTexto, SQL.Parameter("IDUtil", IDUtil), SQL.Parameter("IDPerfilAplicaoPessoalDocente", IDPerfilAplicaoPessoalDocente))
                     Else
