@@ -40,6 +40,7 @@ Public Class ProfissionalService
             C.CodCurso = CodigoCurso
             C.Curso = NomeCurso
             C.Save("CreateCursoMISI - " & UtilizadorLOG)
+            Return C.Id
         Else
             Return C.Id
         End If
@@ -390,7 +391,7 @@ Public Class ProfissionalService
         Dim SQL As String = "SELECT Pk_Matricula FROM M_Matricula WHERE (FK_Turma = " & IDTurma & ") AND (AlunoPIEF <> 0) GROUP BY PK_Matricula"
         Dim Dt As DataTable = SQL_.Q(ConnString.SubsonicProviderHelpers.Basico, SQL, SQL_.EmptyParam)
         If Dt.Rows.Count <> 0 Then
-            If IsDBNull(Dt.Rows(0).Item("PK_Matricula")) = False Then
+            If IsDBNull(Dt.Rows(0).Item("PK_Matricula")) Then
                 Return DesignacaoPorDefeito
             Else
                 Return "PIEFEB_" & Ano & "_" & NomeT
