@@ -155,15 +155,19 @@ Public Class SegSocialAngolaService
                 ' FF242 records get separate lines.
                 If DS_FF123.Tables(0).Select("FK_Pessoal = " & L_Pessoal(i) & "").Length <> 0 Then
                     For Each D_Row2 As DataRow In DS_FF123.Tables(0).Select("FK_Pessoal = " & L_Pessoal(i) & "")
-                        _Vencimento_Adicional = Data.DataRows.Try(D_Row2, "ValorAbono", 0.0)
-                        L_IDVencimento_FF123.Add(D_Row2("Pk_Vencimento"))
+                        If Not L_IDVencimento_FF123.Contains(D_Row2("Pk_Vencimento")) Then
+                            _Vencimento_Adicional += Data.DataRows.Try(D_Row2, "ValorAbono", 0.0)
+                            L_IDVencimento_FF123.Add(D_Row2("Pk_Vencimento"))
+                        End If
                     Next
                 End If
 
                 If DS_FF242.Tables(0).Select("FK_Pessoal = " & L_Pessoal(i) & "").Length <> 0 Then
                     For Each D_Row2 As DataRow In DS_FF242.Tables(0).Select("FK_Pessoal = " & L_Pessoal(i) & "")
-                        _SubsidioCadaTrabalhador_Normal = Data.DataRows.Try(D_Row2, "ValorAbono", 0.0)
-                        L_IDVencimento_FF242.Add(D_Row2("Pk_Vencimento"))
+                        If Not L_IDVencimento_FF242.Contains(D_Row2("Pk_Vencimento")) Then
+                            _SubsidioCadaTrabalhador_Normal += Data.DataRows.Try(D_Row2, "ValorAbono", 0.0)
+                            L_IDVencimento_FF242.Add(D_Row2("Pk_Vencimento"))
+                        End If
                     Next
                 End If
 
