@@ -207,11 +207,9 @@ Public Class SegurosService
 
         For Each DtoFol As DALDTOs.DTOLinhaFicheiroSeguros In L
             If DcNumDias.ContainsKey(DtoFol.FK_Pessoal & "#" & DtoFol.FK_Vencimento) = True Then
+                ' Only recorded here; the days are subtracted once, in the loop over every line
+                ' below.
                 DtoFol.DiasDescontar = DcNumDias.Item(DtoFol.FK_Pessoal & "#" & DtoFol.FK_Vencimento)
-                ' 30 days minus 4 gives 26. If more days are deducted than the line has, the
-                ' result is negative and the day sign becomes "-".
-                DtoFol.Numero_Dias = System.Math.Round(DtoFol.Numero_Dias - DtoFol.DiasDescontar, 1)
-                If DtoFol.Numero_Dias < 0 Then DtoFol.SinalDias = "-"
             End If
         Next
 
@@ -786,9 +784,9 @@ Public Class SegurosService
         If InsereLOG Then
             Dim DtoFS As New DALVENC.FicheiroSeguro(IDFicheiroSeguros)
             If DtoFSV.IsNew Then
-                InsereRegistoFicheiroSegurosValoresLOG("GRAVOU (Novo Registo)", DtoFS.Ano, DtoFS.Mes, IDFicheiroSeguros, 0, L.FK_Pessoal, L.Nome_Beneficiario, L.Numero_SS, L.Numero_Processo, "", "", "", 0, 0, 0, L.AnoMes_Referencia, L.Sigla_NaturezaRemun, L.Sinal_Remuneracao, L.Numero_Dias, L.Remuneracao_Final, L.Taxa_Funcionario, Utilizador)
+                InsereRegistoFicheiroSegurosValoresLOG("GRAVOU (Novo Registo)", DtoFS.Ano, DtoFS.Mes, IDFicheiroSeguros, 0, L.FK_Pessoal, L.Nome_Beneficiario, L.Numero_SS, L.Numero_Processo, "", "", "", 0, 0, 0, L.AnoMes_Referencia, L.Sigla_NaturezaRemun, L.Sinal_Remuneracao, L.Numero_Dias, L.Remuneracao_Final, L.Taxa_Funcionario, LogUtilizadorIP)
             Else
-                InsereRegistoFicheiroSegurosValoresLOG("GRAVOU (Editar Registo)", DtoFS.Ano, DtoFS.Mes, IDFicheiroSeguros, DtoFSV.Pk_FicheiroSegurosValores, DtoFSV.Fk_Pessoal, DtoFSV.NomeBeneficiario, DtoFSV.NumeroSS, DtoFSV.NumeroProcesso, DtoFSV.MesReferencia, DtoFSV.Natureza, DtoFSV.Sinal, DtoFSV.NumeroDias, DtoFSV.Remuneracao, DtoFSV.TaxaFuncionario, L.AnoMes_Referencia, L.Sigla_NaturezaRemun, L.Sinal_Remuneracao, L.Numero_Dias, L.Remuneracao_Final, L.Taxa_Funcionario, Utilizador)
+                InsereRegistoFicheiroSegurosValoresLOG("GRAVOU (Editar Registo)", DtoFS.Ano, DtoFS.Mes, IDFicheiroSeguros, DtoFSV.Pk_FicheiroSegurosValores, DtoFSV.Fk_Pessoal, DtoFSV.NomeBeneficiario, DtoFSV.NumeroSS, DtoFSV.NumeroProcesso, DtoFSV.MesReferencia, DtoFSV.Natureza, DtoFSV.Sinal, DtoFSV.NumeroDias, DtoFSV.Remuneracao, DtoFSV.TaxaFuncionario, L.AnoMes_Referencia, L.Sigla_NaturezaRemun, L.Sinal_Remuneracao, L.Numero_Dias, L.Remuneracao_Final, L.Taxa_Funcionario, LogUtilizadorIP)
             End If
         End If
 
