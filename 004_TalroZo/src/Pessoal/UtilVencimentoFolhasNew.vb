@@ -251,7 +251,7 @@ Public Class UtilVencimentoFolhasNew
 			DalAlt.Ano = DalVenc.Ano
 			DalAlt.Mes = DalVenc.Mes
 			DalAlt.VencimentoBaseAnterior = DalVenc.VencimentoBase
-			DalAlt.VencimentoBaseAnterior = DalVenc.VencimentoHorario
+			DalAlt.VencimentoHorarioAnterior = DalVenc.VencimentoHorario
 			DalAlt.TotalAbonosAnterior = DalVenc.TotalAbonos
 			DalAlt.TotalDescontosAnterior = DalVenc.TotalDescontos
 			DalAlt.TotalReceberAnterior = DalVenc.TotalReceber
