@@ -155,7 +155,7 @@ Namespace Pessoal
                 sqlFaltas = sqlFaltas & "then 3.5 else isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ",0) end AS Horas "
                 sqlFaltas = sqlFaltas & "FROM " & DALPESSOAL.Tables.FaltasFuncionario & " INNER JOIN "
                 sqlFaltas = sqlFaltas & DALPESSOAL.Tables.Falta & " ON " & FaltasFuncionario.Id_FaltaColumn.QualifiedName & " = " & Falta.Pk_FaltaColumn.QualifiedName & " "
-                sqlFaltas = sqlFaltas & "WHERE (" & FaltasFuncionario.Columns.Id_Funcionario & " = @PKPessoal) AND (" & FaltasFuncionario.Columns.Id_Falta & " IN " + qFerias + ") AND (" & UtilServices.SQLIsBetweenParam(FaltasFuncionario.Columns.Data_Falta, "@DataInicio", "@DataFim") & ") "
+                sqlFaltas = sqlFaltas & "WHERE (" & FaltasFuncionario.Columns.Id_Funcionario & " = @PKPessoal) AND (" & FaltasFuncionario.Columns.Id_Falta & " IN " + qFerias + ") AND (" & UtilServices.SQLIsBetweenParam(FaltasFuncionario.Columns.Data_Falta, "@DataInicio", "@DataFimFerias") & ") "
                 sqlFaltas = sqlFaltas & "AND ((isnull(" & FaltasFuncionario.TempoColumn.QualifiedName & ",0) >0) OR (isnull(" & FaltasFuncionario.HorasColumn.QualifiedName & ",0) > 0) OR (isnull(" & FaltasFuncionario.MeioDiaColumn.QualifiedName & ",0) <> 0)) "
                 If IDVencimentoOpcional < -1 Then
                     sqlFaltas = sqlFaltas & " AND (" & FaltasFuncionario.Columns.Fk_Vencimento & " = @IDVencimentoOpcional) "
