@@ -48,8 +48,8 @@ Partial Public Class UtilVencimentosFaltasService
             ' The window covers the four months before the salary month, ending on that month's
             ' last day. For example, Mes = 3 runs from 1 November of the previous year to the last
             ' day of February. The salary month itself is never included.
-            DataInicio = DateAdd(DateInterval.Month, -4, UtilService.CDateMinha("01-" & sMes & "-" & Ano))
-            DataFim = DateAdd(DateInterval.Day, -1, UtilService.CDateMinha("01-" & sMes & "-" & Ano))
+            DataInicio = DateAdd(DateInterval.Month, -4, UtilService.CDateMinha("01-" & sMes & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
+            DataFim = DateAdd(DateInterval.Day, -1, UtilService.CDateMinha("01-" & sMes & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
             '################################################################################################
             '**OBTER PKVENCIMENTO PARA ÚLTIMO DIA DO MÊS
@@ -253,8 +253,8 @@ Partial Public Class UtilVencimentosFaltasService
             Dim sMes As String = Mes
             If Mes < 10 Then sMes = "0" & Mes
 
-            DataInicio = DateAdd(DateInterval.Month, -4, UtilService.CDateMinha("01-" & sMes & "-" & Ano))
-            DataFim = DateAdd(DateInterval.Day, -1, UtilService.CDateMinha("01-" & sMes & "-" & Ano))
+            DataInicio = DateAdd(DateInterval.Month, -4, UtilService.CDateMinha("01-" & sMes & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
+            DataFim = DateAdd(DateInterval.Day, -1, UtilService.CDateMinha("01-" & sMes & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
             '################################################################################################
             '**OBTER PKVENCIMENTO PARA ÚLTIMO DIA DO MÊS

@@ -40,8 +40,8 @@ Namespace Pessoal
                 ' The window is the four months before Mes. For Mes 3 and Ano 2024 it runs from
                 ' 01-11-2023 to 29-02-2024, the last day of the previous month. The query parses
                 ' these strings with style 105 (dd-mm-yyyy), so their text form must match that.
-                DataInicio = DateAdd(DateInterval.Month, -4, GLOBAL_.UtilService.CDateMinha("01" & "-" & AuxMes & "-" & Ano))
-                DataFim = DateAdd(DateInterval.Day, -1, GLOBAL_.UtilService.CDateMinha("01" & "-" & AuxMes & "-" & Ano))
+                DataInicio = DateAdd(DateInterval.Month, -4, GLOBAL_.UtilService.CDateMinha("01" & "-" & AuxMes & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
+                DataFim = DateAdd(DateInterval.Day, -1, GLOBAL_.UtilService.CDateMinha("01" & "-" & AuxMes & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
                 Dim PKVencimentoOutraFF As Integer
                 PKVencimentoOutraFF = UtilVencSvc.DaPKVencimento(IDEscola, PKPessoal, Ano, Mes)

@@ -278,9 +278,9 @@ Partial Public Class UtilVencimentosFaltasService
             ' The window starts one month before 1 January of Ano, that is 1 December of the
             ' previous year, and ends the day before the 1st of Mes. For Mes 1 it covers December
             ' only.
-            DataInicio = DateAdd(DateInterval.Month, -1, CDateMinha("01-01-" & Ano))
+            DataInicio = DateAdd(DateInterval.Month, -1, CDateMinha("01-01-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
-            DataFim = DateAdd(DateInterval.Day, -1, CDateMinha("01-" & If(Mes < 10, "0", "") & Mes & "-" & Ano))
+            DataFim = DateAdd(DateInterval.Day, -1, CDateMinha("01-" & If(Mes < 10, "0", "") & Mes & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
             'As faltas de Doença serão descontadas a dois dias: S| e F até que a soma dos dias atinja 12 no ano, sendo que a 13º já fica a 100% de desconto
             'Condições que no momento do cálculo do desconto terá que validar:
@@ -372,11 +372,11 @@ Partial Public Class UtilVencimentosFaltasService
             'No método antigo identificado como DoençaAntigo, o primeiro dia de desconto é calculado consoante o mês anterior fosse de férias. 
             'Agora A partir de 2008/09/03 o primeiro dia é o primeiro de cada mês.
 
-            DataInicio = DateAdd(DateInterval.Month, -4, CDateMinha("01-" & MesStr & "-" & Ano))
+            DataInicio = DateAdd(DateInterval.Month, -4, CDateMinha("01-" & MesStr & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
             ' Same four-month window as for work accidents, kept as strings for the style 105
             ' conversion in the query.
-            DataFim = DateAdd(DateInterval.Day, -1, CDateMinha("01-" & MesStr & "-" & Ano))
+            DataFim = DateAdd(DateInterval.Day, -1, CDateMinha("01-" & MesStr & "-" & Ano)).ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
 
             'As faltas de Doença serão descontadas a dois dias: S| e F até que a soma dos dias atinja 12 no ano, sendo que a 13º já fica a 100% de desconto
