@@ -181,9 +181,9 @@ Partial Public Class UtilVencimentosFaltasService
             Else
                 If ContaTemposDoenca > 0 Then
                     If Trim(Deduz_Prest) = "" Then
-                        Deduz_Prest = "Desconta " & ContaTemposDoenca & " tempo(s) " & ListaMesesFaltasDescontarDoenca & " por Doença"
+                        Deduz_Prest = "Desconta " & ContaTemposDoenca & " " & NomeTempos & " " & ListaMesesFaltasDescontarDoenca & " por Doença"
                     Else
-                        Deduz_Prest = Deduz_Prest & "; Desconta " & ContaTemposDoenca & " tempo(s) " & ListaMesesFaltasDescontarDoenca & " por Doença"
+                        Deduz_Prest = Deduz_Prest & "; Desconta " & ContaTemposDoenca & " " & NomeTempos & " " & ListaMesesFaltasDescontarDoenca & " por Doença"
                     End If
                 End If
             End If
@@ -255,7 +255,7 @@ Partial Public Class UtilVencimentosFaltasService
 
             If Trim(Deduz_Prest) = "" Then
                 Deduz_Prest = TextoBase
-            Else
+            ElseIf TextoBase <> "" Then
                 Deduz_Prest = Deduz_Prest & "; " & TextoBase
             End If
         End If
