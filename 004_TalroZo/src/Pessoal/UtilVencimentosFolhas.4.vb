@@ -398,7 +398,7 @@ Namespace Pessoal
                         SQL.Parameter("IDVinculo", IDVinculo)
                         })
 
-                ' Unlike FolhaUnica, this sums Valor per Processo and name. These rows have no
+                ' Unlike FolhaUnica, this sums Valor per Processo, name and activity. These rows have no
                 ' Taxa or Tributavel columns.
                 Case Else
 
@@ -406,7 +406,7 @@ Namespace Pessoal
                     New Aggregate(GalmelioDal.DALPESSOAL.Pessoal.NumprocColumn, "Processo", AggregateFunction.GroupBy),
                     New Aggregate(Vencimento.NomeColumn, "Nome", AggregateFunction.GroupBy),
                      New Aggregate(VencimentosAbono.ValorColumn, "Valor", AggregateFunction.Sum),
-                    New Aggregate(Vencimento.ActividadeColumn, "Actividade", AggregateFunction.Sum)) _
+                    New Aggregate(Vencimento.ActividadeColumn, "Actividade", AggregateFunction.GroupBy)) _
                     .From(VencimentosAbono.Schema) _
                     .InnerJoin(Vencimento.Pk_VencimentoColumn, VencimentosAbono.Fk_VencimentoColumn) _
                     .InnerJoin(GalmelioDal.DALPESSOAL.Pessoal.Pk_PessoalColumn, Vencimento.Fk_PessoalColumn) _
