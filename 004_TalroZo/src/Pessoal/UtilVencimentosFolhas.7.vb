@@ -5,12 +5,11 @@ Imports MilaLia.Core.Extensions
 Namespace Pessoal
 Partial Public Class UtilVencimentosFolhas
     ''' <summary>
-    ''' Ascending order with the first row taken gives the earliest CreatedOn among the given keys,
-    ''' not the latest.
+    ''' Descending order with the first row taken gives the latest CreatedOn among the given keys.
     ''' </summary>
     Function DaUltimaDataCriacaoGuiasVencimentos(LPKS As List(Of Integer)) As String
         Dim SRet = ""
-        Dim DTRes = DB.Select(GuiasVencimento.Columns.CreatedOn).From(GalmelioDal.DALPESSOAL.GuiasVencimento.Schema).Where(GuiasVencimento.Columns.Pk_GuiaVencimento).In(LPKS).OrderAsc(GuiasVencimento.Columns.CreatedOn).ExecuteDataSet()
+        Dim DTRes = DB.Select(GuiasVencimento.Columns.CreatedOn).From(GalmelioDal.DALPESSOAL.GuiasVencimento.Schema).Where(GuiasVencimento.Columns.Pk_GuiaVencimento).In(LPKS).OrderDesc(GuiasVencimento.Columns.CreatedOn).ExecuteDataSet()
 
         ' An empty string comes back when no key matches or the first CreatedOn is null.
         If DTRes.Tables(0).Rows.Count <> 0 Then
@@ -167,28 +166,30 @@ Partial Public Class UtilVencimentosFolhas
             If PkFolhaDescricao = 0 Or PkFolhaDescricaoRubrica = 0 Then
                 Continue For
             End If
-            ' The sheet total takes the full correction even when no item branch below matches, so
-            ' the total and the items can then disagree.
+            ' The sheet total takes the full correction; when no item below can take it, Activ192Valor
+            ' does, as before the cutoff, so the total and the items agree.
             ValorFolha = ValorFolha + ValorAcerto
             If ValorAcerto < 0.0 Then
                 If FolhaAposFicheiro Then
                     'Se o valor a acertar vier negativo, tira ao valor da primeira rubrica com valor. Ordem: Activ190Valor, Activ191Valor, Activ192Valor, Activ197Valor, Activ198Valor, Activ199Valor            
-                    If Activ190Valor > 0.0 AndAlso Activ190Valor >= (Activ190Valor + ValorAcerto) Then
+                    If Activ190Valor > 0.0 AndAlso (Activ190Valor + ValorAcerto) >= 0.0 Then
                         Activ190Valor = Activ190Valor + ValorAcerto
-                    ElseIf Activ191Valor > 0.0 AndAlso Activ191Valor >= (Activ191Valor + ValorAcerto) Then
+                    ElseIf Activ191Valor > 0.0 AndAlso (Activ191Valor + ValorAcerto) >= 0.0 Then
                         Activ191Valor = Activ191Valor + ValorAcerto
-                    ElseIf Activ192Valor > 0.0 AndAlso Activ192Valor >= (Activ192Valor + ValorAcerto) Then
+                    ElseIf Activ192Valor > 0.0 AndAlso (Activ192Valor + ValorAcerto) >= 0.0 Then
                         Activ192Valor = Activ192Valor + ValorAcerto
-                    ElseIf Activ197Valor > 0.0 AndAlso Activ197Valor >= (Activ197Valor + ValorAcerto) Then
+                    ElseIf Activ197Valor > 0.0 AndAlso (Activ197Valor + ValorAcerto) >= 0.0 Then
                         Activ197Valor = Activ197Valor + ValorAcerto
-                    ElseIf Activ198Valor > 0.0 AndAlso Activ198Valor >= (Activ198Valor + ValorAcerto) Then
+                    ElseIf Activ198Valor > 0.0 AndAlso (Activ198Valor + ValorAcerto) >= 0.0 Then
                         Activ198Valor = Activ198Valor + ValorAcerto
-                    ElseIf Activ199Valor > 0.0 AndAlso Activ199Valor >= (Activ199Valor + ValorAcerto) Then
+                    ElseIf Activ199Valor > 0.0 AndAlso (Activ199Valor + ValorAcerto) >= 0.0 Then
                         Activ199Valor = Activ199Valor + ValorAcerto
-                    ElseIf Activ957Valor > 0.0 AndAlso Activ957Valor >= (Activ957Valor + ValorAcerto) Then
+                    ElseIf Activ957Valor > 0.0 AndAlso (Activ957Valor + ValorAcerto) >= 0.0 Then
                         Activ957Valor = Activ957Valor + ValorAcerto
-                    ElseIf Activ519Valor > 0.0 AndAlso Activ519Valor >= (Activ519Valor + ValorAcerto) Then
+                    ElseIf Activ519Valor > 0.0 AndAlso (Activ519Valor + ValorAcerto) >= 0.0 Then
                         Activ519Valor = Activ519Valor + ValorAcerto
+                    Else
+                        Activ192Valor = Activ192Valor + ValorAcerto
                     End If
 
                 Else
@@ -218,6 +219,8 @@ Partial Public Class UtilVencimentosFolhas
                         Activ957Valor = Activ957Valor + ValorAcerto
                     ElseIf Activ519Valor > ValorAcerto Then
                         Activ519Valor = Activ519Valor + ValorAcerto
+                    Else
+                        Activ192Valor = Activ192Valor + ValorAcerto
                     End If
                 Else
                     Activ192Valor = Activ192Valor + ValorAcerto
