@@ -467,6 +467,7 @@ Namespace Pessoal
 
                 'recalcular
                 oServBancos.CalculaValoresFicheiroBanco(IDEscola, Ano, MesFevereiro, LogUtilizadorIP)
+                If IDFichBanco <> 0 Then oServBancos.RepoeDadosFicheiroBanco(IDEscola, Ano, MesFevereiro, ReferenciaEscolaBanco, NIBEscola, DataTransf, LogUtilizadorIP)
 
                 Dim oUtilServiceVencimento As New UtilVencimentosFolhas
                 Dim ListaDescontosVencimento_DTOGuia As List(Of DTOGuiaDescontoVencimento) = Nothing

@@ -173,6 +173,7 @@ Namespace Pessoal
                 ' saved.
                 BService.ApagaFicheiroBanco(FK_FicheiroBanco, Log)
                 BService.CalculaValoresFicheiroBanco(IDEscola, Ano, Mes, LogUtilizadorIP)
+                If FK_FicheiroBanco <> 0 Then BService.RepoeDadosFicheiroBanco(IDEscola, Ano, Mes, REScola, NIBEscola, DataTransferencia, LogUtilizadorIP)
 
 
                 Dim UtilService2 = New UtilVencimentosFolhas

@@ -216,6 +216,7 @@ Namespace Pessoal
                 BancosService.ApagaFicheiroBanco(IDFicheiroBanco, NomeOperacao)
 
                 BancosService.CalculaValoresFicheiroBanco(IDEscola, Ano, MesFevereiro, LogUtilizadorIP)
+                If IDFicheiroBanco <> 0 Then BancosService.RepoeDadosFicheiroBanco(IDEscola, Ano, MesFevereiro, ReferenciaEnt, NIBEscola, Dt_Transferencia, LogUtilizadorIP)
             End If
 
             Return ListaDebug

@@ -439,6 +439,7 @@ Partial Public Class UtilVencimentosFolhas
         End With
         BancosService.ApagaFicheiroBanco(IDFicheiroBanco, Utilizador)
         BancosService.CalculaValoresFicheiroBanco(IDEscola, Ano, Mes, Mid(Utilizador, 1, 50))
+        If Not IDFicheiroBanco = 0 Then BancosService.RepoeDadosFicheiroBanco(IDEscola, Ano, Mes, ReferenciaEscolaBanco, NIBEscola, DataTransferencia, Mid(Utilizador, 1, 50))
 
         'FICHEIRO DO IRS
         If Ano >= 2013 Then
