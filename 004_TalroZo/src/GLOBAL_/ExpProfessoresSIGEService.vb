@@ -382,6 +382,8 @@ Namespace GLOBAL_
                 If Not cp Is Nothing Then
                     If cp.Codigo IsNot DBNull.Value Then
                         StrCodPostal = cp.Codigo & "#"
+                    Else
+                        StrCodPostal = "#"
                     End If
 
                     If cp.CP3 IsNot DBNull.Value Then
@@ -457,7 +459,7 @@ Namespace GLOBAL_
 
                     ' Packs the fields into the NomeReduzido slot that the export methods split on
                     ' "#".
-                    Dim StrDadosSIGE = StrDataNasc & "#" & StrCodPostal & "#" & StrMorada & "#" & StrSexo
+                    Dim StrDadosSIGE = StrDataNasc & "#" & If(StrCodPostal = "", "##", StrCodPostal) & "#" & StrMorada & "#" & StrSexo
 
                     LDocentes.Add(New DTOProfessores(r.Nome, StrDadosSIGE, CStr(r.Cf), r.EmailInstitucional, 0, r.Numproc, r.TelemovelInstitucional, r.NumeroIdentificacao, False, r.Pk_Pessoal, False, r.Numproc, ""))
                 Next
@@ -494,7 +496,7 @@ Namespace GLOBAL_
                     Dim StrMorada = r.Morada
                     Dim StrSexo = r.Sexo
 
-                    Dim StrDadosSIGE = StrDataNasc & "#" & StrCodPostal & "#" & StrMorada & "#" & StrSexo
+                    Dim StrDadosSIGE = StrDataNasc & "#" & If(StrCodPostal = "", "##", StrCodPostal) & "#" & StrMorada & "#" & StrSexo
 
                     LNDocentes.Add(New DTOProfessores(r.Nome, StrDadosSIGE, CStr(r.Cf), r.EmailInstitucional, 0, r.Numproc, r.TelemovelInstitucional, r.NumeroIdentificacao, False, r.Pk_Pessoal, False, r.Numproc, ""))
                 Next
@@ -610,14 +612,14 @@ Namespace GLOBAL_
                     sigeUtil.ExternalID = NovoExternalID
                     ws.SalvarUtilzador2(sigeUtil)
                 Catch ex As Exception
-                    p1 = "ENVIO FUNCIONARIO PARA SIGE - EXTERNAL_ID (ERRO)"
+                    Dim p1Erro = "ENVIO FUNCIONARIO PARA SIGE - EXTERNAL_ID (ERRO)"
 
                     If ProgramaInovarPessoal Then
                         Dim tibll As New TalroZo.Pessoal.TabelasGeraisService
-                        tibll.SaveRegistoLOG(Date.Now.Year, p1, p & vbCrLf & "-> Erro: " & vbCrLf & ex.ToString(), Nothing, UtilizadorLOG)
+                        tibll.SaveRegistoLOG(Date.Now.Year, p1Erro, p & vbCrLf & "-> Erro: " & vbCrLf & ex.ToString(), Nothing, UtilizadorLOG)
                     Else
                         Dim gestData As New TalroZo.EnsinoBasico.LogService(UtilizadorLOG, "")
-                        gestData.SetLog(p1, p & vbCrLf & "-> Erro: " & vbCrLf & ex.ToString(), Nothing, "")
+                        gestData.SetLog(p1Erro, p & vbCrLf & "-> Erro: " & vbCrLf & ex.ToString(), Nothing, "")
                     End If
                 End Try
             Next

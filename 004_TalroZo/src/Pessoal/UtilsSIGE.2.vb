@@ -141,10 +141,10 @@ Namespace Pessoal
                         _sige.SalvarUtilzador2(_utilizadorPrimavera)
                     End If
                 Catch ex As Exception
-                    tipoLog = "ENVIO FUNCIONARIO PARA SIGE - EXTERNAL_ID (ERRO)"
+                    Dim tipoLogErro As String = "ENVIO FUNCIONARIO PARA SIGE - EXTERNAL_ID (ERRO)"
 
                     Dim _gCMD As New TabelasGeraisService
-                    _gCMD.SaveRegistoLOG(Now.Year, tipoLog, registoLog & vbNewLine & "-> Erro: " & vbNewLine & ex.ToString, Nothing, UtilizadorLOG)
+                    _gCMD.SaveRegistoLOG(Now.Year, tipoLogErro, registoLog & vbNewLine & "-> Erro: " & vbNewLine & ex.ToString, Nothing, UtilizadorLOG)
                 End Try
             Next
         End Sub
@@ -204,7 +204,7 @@ Namespace Pessoal
                         ' part#address#sex. The postal part itself holds code#CP3#locality, so
                         ' with a postal code the string reads "<date>#1234#567#X#<address>#M". The
                         ' export functions unpack it by position.
-                        Dim strNomeReduzido As String = DtNascimento & "#" & strCodigoPostal & "#" & morada & "#" & sexo
+                        Dim strNomeReduzido As String = DtNascimento & "#" & If(strCodigoPostal = "", "##", strCodigoPostal) & "#" & morada & "#" & sexo
 
                         dtosListaDocentes.Add(New DTOProfessores(p.Nome, strNomeReduzido, CStr(p.Cf), p.Email, 0, p.Numproc, p.Telemovel, p.DescrIdentificacao, False, p.Pk_Pessoal, False))
                     End If
@@ -248,7 +248,7 @@ Namespace Pessoal
                         Dim morada As String = p.Morada
                         Dim sexo As String = p.Sexo
 
-                        Dim strNomeReduzido As String = DtNascimento & "#" & strCodigoPostal & "#" & morada & "#" & sexo
+                        Dim strNomeReduzido As String = DtNascimento & "#" & If(strCodigoPostal = "", "##", strCodigoPostal) & "#" & morada & "#" & sexo
 
                         dtosListaDocentes.Add(New DTOProfessores(p.Nome, strNomeReduzido, CStr(p.Cf), p.Email, 0, p.Numproc, p.Telemovel, p.DescrIdentificacao, False, p.Pk_Pessoal, False))
                     End If
@@ -566,6 +566,8 @@ Namespace Pessoal
                 If _cp IsNot Nothing Then
                     If _cp.Codigo IsNot DBNull.Value Then
                         _strCodigoPostal = _cp.Codigo & "#"
+                    Else
+                        _strCodigoPostal = "#"
                     End If
 
                     ' A missing CP3 still adds its '#', so the locality stays in the third
@@ -690,9 +692,8 @@ Namespace Pessoal
             Dim _ReqSIGE As New UnicardRestService.RequestAcessos
             _ReqSIGE.ExternalIDS = LCriterioIDSIGE
             _ReqSIGE.De = DiaInicio.Date
-            ' The request ends at 23:50:00 on the last day. Records after that time on the last
-            ' day are not fetched.
-            _ReqSIGE.Ate = New Date(DiaFim.Year, DiaFim.Month, DiaFim.Day, 23, 50, 0)
+            ' The request ends at 23:59:59 on the last day, so the whole last day is fetched.
+            _ReqSIGE.Ate = New Date(DiaFim.Year, DiaFim.Month, DiaFim.Day, 23, 59, 59)
             _ReqSIGE.IDsPontosDeAcesso = LIDPontosAcessoSIGE
 
             Dim LResultadoAcessosSIGE As List(Of UnicardRestService.ApiAcesso) = UnicardRestService.DaAcessos(BaseURI, _ReqSIGE)
@@ -705,7 +706,7 @@ Namespace Pessoal
             Dim _cntProcesso As Integer = 1
             ' The loop covers both ends of the range. For example, from the 1st to the 3rd gives
             ' DateDiff 2 and iterations 0 to 2, which is three days.
-            For _diaAtual As Long = 0 To _totalDiasAExportar
+            For _diaAtual As Long = 0 To DateDiff(DateInterval.Day, DiaInicio.Date, DiaFim.Date)
                 _cntProcesso += 1
 
                 Dim _gsql As New TalroZo.GLOBAL_.UtilService
@@ -1011,7 +1012,7 @@ Namespace Pessoal
 
                     Dim _HoraInserir As String = If(_dia.Hour < 10, "0", "") & _dia.Hour & ":" & If(_dia.Minute < 10, "0", "") & _dia.Minute & ":" & If(_dia.Second < 10, "0", "") & _dia.Second
 
-                    If LDatasFalhou.Exists(Function(x) x.Dia = _dia AndAlso x.HoraInicio = _HoraInserir) = False Then
+                    If LDatasFalhou.Exists(Function(x) x.Dia = _dia.Date AndAlso x.HoraInicio = _HoraInserir) = False Then
                         ' The key -99999 marks a raw punch row. The access point and direction
                         ' fill both halves of GrupoApoio.
                         Dim _dtoHAuxRelatorio As New DTOHorarioDocenteConjunto(-99999, _dia.Date, _HoraInserir, _HoraInserir, -1, _PontoAcesso & "##**" & _PontoAcesso, FKPessoal, 0, 0, 0, 0, 0, "", "", 0, 0, _HoraInserir, "", "", 0, "", 0)

@@ -78,8 +78,8 @@ Namespace Pessoal
       Dim r As UnicardRestService.RequestAcessos = New UnicardRestService.RequestAcessos
       r.ExternalIDS = LExternalIDs
       r.De = DiaInicio.Date
-      ' The request ends at 23:50 on the last day, so swipes after that time are not fetched.
-      r.Ate = New Date(DiaFim.Year, DiaFim.Month, DiaFim.Day, 23, 50, 0)
+      ' The request ends at 23:59:59 on the last day, so the whole last day is fetched.
+      r.Ate = New Date(DiaFim.Year, DiaFim.Month, DiaFim.Day, 23, 59, 59)
       r.IDsPontosDeAcesso = LIDsPontos
 
       ' One request covers the whole range; the swipes are split by day inside the loop.
@@ -671,7 +671,7 @@ Namespace Pessoal
         Dim r As UnicardRestService.RequestAcessos = New UnicardRestService.RequestAcessos
         r.ExternalIDS = LCFs
         r.De = DiaInicio.Date
-        r.Ate = New Date(DiaFim.Year, DiaFim.Month, DiaFim.Day, 23, 50, 0)
+        r.Ate = New Date(DiaFim.Year, DiaFim.Month, DiaFim.Day, 23, 59, 59)
         r.IDsPontosDeAcesso = LIDsPontos
 
         'QUERYS
