@@ -56,6 +56,7 @@ Namespace Pessoal
             If PBar IsNot Nothing Then PBar.ReportProgress(1, "A abrir ligação ao SIGE", "A abrir ligação ao SIGE")
             Dim _sige As SIGE3WebServiceSoapClient = New Sige3Connection().OpenConnection(WebsServURL)
 
+            Try
             If PBar IsNot Nothing Then PBar.ReportProgress(2, "A obter utilizadores do SIGE", "A obter utilizadores do SIGE")
             ' Non-teaching staff are fetched first and teachers are appended, so the result lists
             ' funcionario users before professor users.
@@ -87,6 +88,13 @@ Namespace Pessoal
                 lUtilizadoresSIGE.Add(New DtoUtilizadorSIGE(u.ID, u.ExternalID, u.Processo, u.Nome, u.NContribuinte, u.CardNumber, _tipo, _temPlano))
 
             Next
+            Finally
+                Try
+                    _sige.Close()
+                Catch
+                    _sige.Abort()
+                End Try
+            End Try
 
             Return lUtilizadoresSIGE
         End Function

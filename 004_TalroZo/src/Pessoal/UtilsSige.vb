@@ -31,6 +31,7 @@ Namespace Pessoal
         Return L
       End Try
 
+      Try
       If PBar IsNot Nothing Then PBar.ReportProgress(2, "A obter utilizadores do SIGE", "A obter utilizadores do SIGE")
       Dim LUtilizadores As List(Of Sige3ws36.WSUtilizador) = C.GetAllUtilizadorByTipo(Sige3ws36.UtilizadorTipos.funcionario).ToList
       LUtilizadores.AddRange(C.GetAllUtilizadorByTipo(Sige3ws36.UtilizadorTipos.professor).ToList)
@@ -44,6 +45,13 @@ Namespace Pessoal
         L.Add(New DtoUtilizadorSIGE(u.ID, u.ExternalID, u.Processo, u.Nome, u.NContribuinte, u.CardNumber, stipo))
 
       Next
+      Finally
+        Try
+          C.Close()
+        Catch
+          C.Abort()
+        End Try
+      End Try
 
       Return L
     End Function
@@ -96,7 +104,7 @@ Namespace Pessoal
 
       If PBar IsNot Nothing Then PBar.SetMinMax(1, NumDaysDif + 1)
       Dim ContDias As Integer = 1
-      For i As Long = 0 To NumDaysDif
+      For i As Long = 0 To DateDiff(DateInterval.Day, DiaInicio.Date, DiaFim.Date)
         ContDias += 1
 
         'APAGAR REGISTOS DE ACESSOS DO DIA
