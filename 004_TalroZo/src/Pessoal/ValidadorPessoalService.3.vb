@@ -322,11 +322,11 @@ Partial Public Class ValidadorPessoalService
                                    InovarDal.DALPESSOAL.Tables.Pessoal & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Nome & ", " & _
                                     InovarDal.DALPESSOAL.Tables.Pessoal & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Docente & " "
 
-        ' The outer query inner-joins PessoalDesconto, so an employee with no discount rows at all
-        ' never reaches this list. Only employees who hold some other discount, but neither code 2
-        ' nor 21, are reported.
+        ' The outer query right-outer-joins PessoalDesconto, so an employee with no discount rows
+        ' at all still reaches this list. Employees who hold neither code 2 nor 21 are reported,
+        ' whether or not they hold other discounts.
         sqlCommand &= "FROM " & InovarDal.DALPESSOAL.Tables.PessoalDesconto & _
-                    " INNER JOIN " & InovarDal.DALPESSOAL.Tables.Pessoal & _
+                    " RIGHT OUTER JOIN " & InovarDal.DALPESSOAL.Tables.Pessoal & _
                     " ON " & InovarDal.DALPESSOAL.Tables.PessoalDesconto & "." & InovarDal.DALPESSOAL.PessoalDesconto.Columns.Fk_Pessoal & " = " & InovarDal.DALPESSOAL.Tables.Pessoal & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Pk_Pessoal & " "
 
         ' Vinculo values 7 and 12 are left out. NOT IN is never true when Vinculo is NULL, so
@@ -392,7 +392,7 @@ Partial Public Class ValidadorPessoalService
 
     ''' <summary>
     ''' Lists active, not deleted employees with discount code 21 whose beneficiary number is
-    ''' shorter than 11 characters or holds a non-numeric character. The number is checked after
+    ''' not 11 characters long or holds a non-numeric character. The number is checked after
     ''' dots are removed and spaces trimmed.
     ''' </summary>
     Private Function Check_NumSSInvalido(ByVal IDEscola As Integer) As List(Of DALDTOsPESSOAL.DTOValidadorPessoalDadosFunc)
@@ -458,9 +458,9 @@ Partial Public Class ValidadorPessoalService
             ' number stays "" and is flagged as too short.
             If Not dataRow.Item("NumBeneficiario") Is DBNull.Value Then numBenef = Trim(Replace(CStr(dataRow.Item("NumBeneficiario")), ".", "")) 'podem vir em formato XX.XXXX.X num. de beneficiário
 
-            ' Only lengths under 11 are rejected here. A number of 11 or more characters goes on
-            ' to the per-character check, so 12 digits are accepted.
-            If Len(numBenef) < 11 Then
+            ' Any length other than 11 is rejected here. A number of exactly 11 characters goes on
+            ' to the per-character check.
+            If Len(numBenef) <> 11 Then
                 resultado.Add(New DALDTOsPESSOAL.DTOValidadorPessoalDadosFunc(
                     idPessoal,
                     numProcessoDocente,
