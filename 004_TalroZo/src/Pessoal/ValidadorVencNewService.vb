@@ -169,7 +169,7 @@ Public Class ValidadorVencNewService
         Dim DT_VencimentosMesAnterior As DataTable = SQL.Q(GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, Query, SQL.Parameter(Of Integer)("IDEscola", IDEscola), SQL.Parameter(Of Integer)("AnoAnterior", AnoAnterior), SQL.Parameter(Of Integer)("MesAnterior", MesAnterior))
         ' The previous month drives the loop, so employees who appear only in the selected month
         ' are never compared.
-        Dim ListaFuncionarios As List(Of Integer) = DT_VencimentosMesAnterior.ColumnAsList("PK_Pessoal")
+        Dim ListaFuncionarios As List(Of Integer) = DT_VencimentosMesAnterior.ColumnAsList("PK_Pessoal").Distinct.ToList
 
         'Mes selecionado
         Query = "SELECT MIN(" & DALPESSOAL.Vencimento.Pk_VencimentoColumn.QualifiedName & ") AS PK_Vencimento, " & DALPESSOAL.Pessoal.Pk_PessoalColumn.QualifiedName & ", " & DALPESSOAL.Pessoal.NumprocColumn.QualifiedName & ", " & DALPESSOAL.Pessoal.NomeColumn.QualifiedName & ", " & DALPESSOAL.Pessoal.DocenteColumn.QualifiedName & ", " & DALPESSOAL.Vencimento.VencimentoBaseColumn.QualifiedName & "  "
@@ -938,8 +938,9 @@ Public Class ValidadorVencNewService
         Query = "SELECT " & DALPESSOAL.Vencimento.Fk_PessoalColumn.QualifiedName & ", " & DALPESSOAL.Vencimento.IndiceColumn.QualifiedName & " "
         Query &= "FROM " & DALPESSOAL.Tables.Vencimento & " "
         Query &= "WHERE (" & DALPESSOAL.Vencimento.AnoColumn.QualifiedName & " = @Ano) AND (" & DALPESSOAL.Vencimento.MesColumn.QualifiedName & " = @Mes) AND (" & DALPESSOAL.Vencimento.Fk_EscolaColumn.QualifiedName & " = @IDEscola) "
-        ' The previous month is taken as Mes - 1 in the same year.
-        Dim DT_MesAnterior As DataTable = SQL.Q(GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, Query, SQL.Parameter(Of Integer)("Ano", Ano), SQL.Parameter(Of Integer)("Mes", Mes - 1), SQL.Parameter(Of Integer)("IDEscola", IDEscola))
+        ' The previous month is taken as Mes - 1 in the same year; January uses December of the
+        ' year before.
+        Dim DT_MesAnterior As DataTable = SQL.Q(GalmelioDal.SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, Query, SQL.Parameter(Of Integer)("Ano", If(Mes = 1, Ano - 1, Ano)), SQL.Parameter(Of Integer)("Mes", If(Mes = 1, 12, Mes - 1)), SQL.Parameter(Of Integer)("IDEscola", IDEscola))
 
         Query = "SELECT " & DALPESSOAL.PessoalEscalo.IDFuncionarioColumn.QualifiedName & ", MAX(" & DALPESSOAL.PessoalEscalo.DataAlteracaoColumn.QualifiedName & ") AS DataEscalao "
         Query &= "FROM " & DALPESSOAL.Tables.PessoalEscalo & " "
@@ -1065,8 +1066,8 @@ Public Class ValidadorVencNewService
                 ' rubric row.
                 Dim ListaAbonosFolhas As List(Of DTOVencimentoAbono) = UtilVencService.GetValoresAbonosFolhaVencimentosComFuncionarios(IDEscola, Ano, Mes_Requisicao, Fonte_Financiamento, Row_Folha.Try("FK_Vinculo", 0), Row_Folha.Try("FolhaVencimentosUnica", False), PK_Rubrica, False, False, False, True, New List(Of String))
                 ListaAbonosFolhas.AddRange(UtilVencimentosNew.GetValoresFolhaVencDescrRubrVencimentosExtra(Row_Folha.Try("PK_FolhasVencimentosDescricaoRubricas", 0), Ano, NIFEscola))
-                TotalAbono_REFolhas = Row_Folha.Try("Activ190Valor", 0.0) + Row_Folha.Try("Activ191Valor", 0.0) + Row_Folha.Try("Activ192Valor", 0.0) + Row_Folha.Try("Activ197Valor", 0.0) + Row_Folha.Try("Activ198Valor", 0.0) + Row_Folha.Try("Activ199Valor", 0.0) + Row_Folha.Try("Activ957Valor", 0.0) + Row_Folha.Try("Activ519Valor", 0.0)
-                TotalAbono_Funcionarios = ListaAbonosFolhas.Sum(Function(x) x.Valor_Abono)
+                TotalAbono_REFolhas += Row_Folha.Try("Activ190Valor", 0.0) + Row_Folha.Try("Activ191Valor", 0.0) + Row_Folha.Try("Activ192Valor", 0.0) + Row_Folha.Try("Activ197Valor", 0.0) + Row_Folha.Try("Activ198Valor", 0.0) + Row_Folha.Try("Activ199Valor", 0.0) + Row_Folha.Try("Activ957Valor", 0.0) + Row_Folha.Try("Activ519Valor", 0.0)
+                TotalAbono_Funcionarios += ListaAbonosFolhas.Sum(Function(x) x.Valor_Abono)
             Next
             ' Listed when no sheet row exists for the requisition, or its activity columns add up
             ' to zero. The requisition number goes in the name field because there is no employee.
