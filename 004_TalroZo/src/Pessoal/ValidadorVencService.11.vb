@@ -322,8 +322,11 @@ Namespace Pessoal
 
                     Dim DrAnoAnterior As DataRow()
                     ' Employee details are taken from this employee's rows in the selected month,
-                    ' not the previous one.
+                    ' or from the previous month's rows when the selected month has none.
                     DrAnoAnterior = dtMesActual.Select("PK_Pessoal = " & ListaIDsFunc(i) & "")
+                    If DrAnoAnterior.Length = 0 Then
+                        DrAnoAnterior = DtDesctsActuais
+                    End If
 
                     For x As Integer = 0 To DrAnoAnterior.Length - 1
                         Dim dr As DataRow = DrAnoAnterior(x)
@@ -354,9 +357,8 @@ Namespace Pessoal
                         Exit For
                     Next
 
-                    ' If the employee has no nonzero discount at all in the selected month, no row
-                    ' is found and PkFunc stays 0. No entry is added, even though discounts
-                    ' disappeared.
+                    ' PkFunc stays 0 only when no row with an employee id was found, and then no
+                    ' entry is added.
                     If PkFunc <> 0 Then
                         ' The amount slots are all 0 here. The last argument carries the list of
                         ' missing discount names instead of a type label.
