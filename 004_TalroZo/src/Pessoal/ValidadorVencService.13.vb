@@ -172,20 +172,14 @@ Partial Public Class ValidadorVencService
                                                      SQL.Parameter("Mes", Mes)
                                                      })
 
-        ' Different groups can share the same MIN payslip. The list makes sure each payslip is
-        ' checked and reported only once, and the first row read for it wins.
+        ' Different groups can share the same MIN payslip. Every row is checked, and the list
+        ' makes sure each payslip is reported only once.
         Dim vencimentos As New List(Of Integer)()
 
         For Each dr As DataRow In Dt.Rows
 
             Dim Docente As Boolean = False
             Dim PK_Vencimento As Integer = dr.Try("Pk_Vencimento", 0)
-
-            If (vencimentos.Contains(PK_Vencimento)) Then
-                Continue For
-            Else
-                vencimentos.Add(PK_Vencimento)
-            End If
 
             Dim EntidadePatronal As Double = dr.Try(Of Double)("TotalEntidade", 0)
             Dim Remuneracao As Double = dr.Try(Of Double)("TotalRemun", 0)
@@ -223,7 +217,10 @@ Partial Public Class ValidadorVencService
                         End Select
                     End If
 
-                    listaRetorno.Add(New DTOValidadorDadosFunc(PK_Vencimento, PK_Pessoal, Numproc, Nome, Docente, 0.0, 0.0, 0.0, ""))
+                    If Not vencimentos.Contains(PK_Vencimento) Then
+                        vencimentos.Add(PK_Vencimento)
+                        listaRetorno.Add(New DTOValidadorDadosFunc(PK_Vencimento, PK_Pessoal, Numproc, Nome, Docente, 0.0, 0.0, 0.0, ""))
+                    End If
 
                 End If
             End If
