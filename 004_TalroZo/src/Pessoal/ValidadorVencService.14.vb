@@ -111,7 +111,7 @@ Partial Public Class ValidadorVencService
         'Remuneracao Abonos (TipoAbono 3)
         QueryString = "SELECT MIN(" & DALPESSOAL.Vencimento.Pk_VencimentoColumn.QualifiedName & ") AS PK_Vencimento, " & DALPESSOAL.Pessoal.Pk_PessoalColumn.QualifiedName & ", " & DALPESSOAL.Pessoal.NumprocColumn.QualifiedName & ", " & DALPESSOAL.Pessoal.NomeColumn.QualifiedName & ", " & DALPESSOAL.Pessoal.DocenteColumn.QualifiedName & ", "
         ' Totals the type 3 allowance values per person for the same school, year and month. It is
-        ' grouped like the code-32 query so its PK_Vencimento can be matched against it.
+        ' grouped like the code-32 query so its rows can be matched against it per person.
         QueryString &= "SUM(VencimentosAbonos.Valor) AS TotalAbono "
         QueryString &= "FROM  VencimentosAbonos INNER JOIN "
         QueryString &= "Vencimentos ON VencimentosAbonos.FK_Vencimento = Vencimentos.PK_Vencimento INNER JOIN "
@@ -131,11 +131,10 @@ Partial Public Class ValidadorVencService
             ' below, so they are compared on equal terms.
             Dim TotalRemuneracaoCGA = UtilService.Arredonda(drCGA.Try(Of Double)("TotalCGA", 0), 2)
             Dim TotalRemuneracaoAbonoCGA As Double = 0.0
-            ' Pairs the code-32 total with the allowance total through PK_Vencimento. Both queries
-            ' take it as the person's lowest record key for the month. PKVencimento is an Integer,
-            ' so the filter text is a plain number. DataTable.Select returns an empty array when
-            ' nothing matches.
-            Dim dr As DataRow() = dtResultAbono.Select("PK_Vencimento = " & PKVencimento & "")
+            ' Pairs the code-32 total with the allowance total through the person key, which both
+            ' queries group by. The key is an Integer, so the filter text is a plain number.
+            ' DataTable.Select returns an empty array when nothing matches.
+            Dim dr As DataRow() = dtResultAbono.Select("Pk_Pessoal = " & drCGA.Try("Pk_Pessoal", 0) & "")
 
             If dr IsNot Nothing AndAlso dr.Count > 0 Then
                 TotalRemuneracaoAbonoCGA = UtilService.Arredonda(dr(0).Try(Of Double)("TotalAbono", 0), 2)
