@@ -101,11 +101,10 @@ Partial Public Class ValidadorVencService
 
 		query &= "WHERE (" & Vencimento.Fk_EscolaColumn.QualifiedName & " = @IDEscola) AND (" & Vencimento.AnoColumn.QualifiedName & " = @Ano) AND (" & Vencimento.MesColumn.QualifiedName & " = @Mes) "
 
-		' Only rows whose pension IRS sum is nonzero come back. A payslip with no pension IRS is
-		' never looked at, even if its normal IRS split disagrees.
+		' Only rows whose pension IRS sum or normal IRS sum is nonzero come back.
 		query &= "AND (((" & VencimentosDescontosIR.ValorTributavelPensoesColumn.QualifiedName & " + " & VencimentosDescontosIR.DescontoPensoesColumn.QualifiedName & ")" &
 					 " <> 0) OR " &
-					 "((" & VencimentosDescontosIR.ValorTributavelPensoesColumn.QualifiedName & "  + " & VencimentosDescontosIR.DescontoPensoesColumn.QualifiedName & ") <> 0))  "
+					 "((" & VencimentosDescontosIR.ValorTributavelCorrenteAnoColumn.QualifiedName & "  + " & VencimentosDescontosIR.DescontoCorrenteAnoColumn.QualifiedName & ") <> 0))  "
 		query &= "ORDER BY " & InovarDal.DALPESSOAL.Pessoal.NomeColumn.QualifiedName & " "
 
 		Dim dt As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, query, SQL.Parameter("IDEscola", IDEscola), SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes))
@@ -257,7 +256,7 @@ Partial Public Class ValidadorVencService
                         InovarDal.DALPESSOAL.Pessoal.NomeColumn.QualifiedName & ", " &
                         InovarDal.DALPESSOAL.Pessoal.DocenteColumn.QualifiedName & ", " &
                         Vencimento.ActividadeColumn.QualifiedName & ", " &
-                        VencimentosAbono.ValorColumn.QualifiedName & " "
+                        "SUM(" & VencimentosAbono.ValorColumn.QualifiedName & ") AS Valor "
 
     query &= "FROM " & Tables.VencimentosAbono & " INNER JOIN "
     query &= Tables.Vencimento & " ON " & VencimentosAbono.Fk_VencimentoColumn.QualifiedName & " = " & Vencimento.Pk_VencimentoColumn.QualifiedName & " INNER JOIN "
@@ -269,17 +268,15 @@ Partial Public Class ValidadorVencService
     ' never reported.
     query &= "AND (" & TabelaRubrica.RetroactivoColumn.QualifiedName & " = 0) AND (" & TabelaRubrica.TipoAbonoColumn.QualifiedName & " = 18) AND (" & VencimentosAbono.ValorColumn.QualifiedName & " <> 0) "
 
-    ' Grouping on every selected column folds identical rows into one. A payslip with two type-18
-    ' entries of different values still gives two rows, and each one is compared with the whole
-    ' recalculated sum.
+    ' Grouping on every selected column except the value gives one row per payslip, whose
+    ' type-18 entries are summed and compared with the whole recalculated sum.
     query &= "GROUP BY " & Vencimento.Pk_VencimentoColumn.QualifiedName & ", " &
            Tables.Pessoal & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ",  " &
            Vencimento.Columns.FonteFinanciamento & ", " &
            InovarDal.DALPESSOAL.Pessoal.NumprocColumn.QualifiedName & ", " &
            Tables.Pessoal & "." & InovarDal.DALPESSOAL.Pessoal.Columns.Nome & ", " &
            InovarDal.DALPESSOAL.Pessoal.DocenteColumn.QualifiedName & ", " &
-           Vencimento.ActividadeColumn.QualifiedName & ", " &
-           VencimentosAbono.ValorColumn.QualifiedName & " "
+           Vencimento.ActividadeColumn.QualifiedName & " "
 
     Dim dt As DataTable = SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, query, SQL.Parameter("IDEscola", IDEscola), SQL.Parameter("Ano", Ano), SQL.Parameter("Mes", Mes))
 
