@@ -89,12 +89,20 @@ Partial Public Class ValidadorVencService
         Dim Util As New Global_.UtilService
 
         ' The join to the CGA detail table repeats each discount row once per detail row, so
-        ' SUM(DISTINCT) keeps those repeats out of the total; separate discount lines with equal
-        ' amounts are counted once as well.
+        ' TotalDesconto is taken from a subquery over the discount lines of the same person and
+        ' funding source, where each line is counted once.
         Dim SQL As String = "SELECT MIN(" & DALPESSOAL.Vencimento.Pk_VencimentoColumn.QualifiedName & ") AS PK_Vencimento, " &
                             DALPESSOAL.Pessoal.Pk_PessoalColumn.QualifiedName & ", " & DALPESSOAL.Pessoal.NumprocColumn.QualifiedName & ", " &
                             DALPESSOAL.Pessoal.NomeColumn.QualifiedName & ", " & DALPESSOAL.Pessoal.DocenteColumn.QualifiedName & ", " &
-                            "ROUND(SUM(DISTINCT " & DALPESSOAL.VencimentosDesconto.ValorColumn.QualifiedName & "), 2) AS TotalDesconto, " &
+                            "(SELECT ROUND(SUM(vd." & DALPESSOAL.VencimentosDesconto.Columns.Valor & "), 2) FROM " & Tables.VencimentosDesconto & " vd INNER JOIN " &
+                            Tables.Vencimento & " v ON vd." & DALPESSOAL.VencimentosDesconto.Columns.Fk_Vencimento & " = v." & DALPESSOAL.Vencimento.Columns.Pk_Vencimento & " INNER JOIN " &
+                            Tables.Desconto & " d ON vd." & DALPESSOAL.VencimentosDesconto.Columns.Fk_Desconto & " = d." & DALPESSOAL.Desconto.Columns.Pk_Desconto & " " &
+                            "WHERE (v." & DALPESSOAL.Vencimento.Columns.Fk_Pessoal & " = " & DALPESSOAL.Pessoal.Pk_PessoalColumn.QualifiedName & ") AND " &
+                            "((v." & DALPESSOAL.Vencimento.Columns.FonteFinanciamento & " = " & DALPESSOAL.Vencimento.FonteFinanciamentoColumn.QualifiedName & ") OR (v." & DALPESSOAL.Vencimento.Columns.FonteFinanciamento & " IS NULL AND " & DALPESSOAL.Vencimento.FonteFinanciamentoColumn.QualifiedName & " IS NULL)) AND " &
+                            "(v." & DALPESSOAL.Vencimento.Columns.Fk_Escola & " = @IDEscola) AND (v." & DALPESSOAL.Vencimento.Columns.Ano & " = @Ano) AND (v." & DALPESSOAL.Vencimento.Columns.Mes & " = @Mes) AND " &
+                            "(d." & DALPESSOAL.Desconto.Columns.TipoDesconto & " = 4) AND " &
+                            "EXISTS (SELECT 1 FROM " & Tables.VencimentosDescontosCGA & " c INNER JOIN " & Tables.CodigosSituacaoCGA & " s ON c." & DALPESSOAL.VencimentosDescontosCGA.Columns.Fk_CodigoSituacaoCGA & " = s." & DALPESSOAL.CodigosSituacaoCGA.Columns.Pk_CodigoSituacaoCGA & " " &
+                            "WHERE (c." & DALPESSOAL.VencimentosDescontosCGA.Columns.Fk_Vencimento & " = v." & DALPESSOAL.Vencimento.Columns.Pk_Vencimento & ") AND (s." & DALPESSOAL.CodigosSituacaoCGA.Columns.Tipo & " = 'P'))) AS TotalDesconto, " &
                             "ROUND(SUM(CASE WHEN (" & DALPESSOAL.CodigosSituacaoCGA.CodigoColumn.QualifiedName & " = '81') "
 
         ' Rows whose situation code is '81' add Remuneracao instead of Desconto, so TotalCGA mixes
