@@ -209,10 +209,9 @@ Namespace Pessoal
             ' never compared, whatever its TotalAbonos.
             SQLstring += "INNER JOIN " & DALPESSOAL.Tables.VencimentosAbono & " ON " & DALPESSOAL.VencimentosAbono.Columns.Fk_Vencimento & " = " & DALPESSOAL.Vencimento.Columns.Pk_Vencimento & " "
             SQLstring += "WHERE (" & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Fk_Escola & " = @IDEscola) AND (" & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Ano & " = @Ano) AND (" & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Mes & " = @Mes)  "
-            ' Groups are per person and FonteFinanciamento. The comparison only holds while a
-            ' group has at most one record. With two records, MAX keeps only the larger header
-            ' while the line sum covers both records, so the group is listed.
-            SQLstring += "GROUP BY " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & ", " & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.FonteFinanciamento & " "
+            ' Groups are per Vencimento record, person and FonteFinanciamento, so MAX of the
+            ' header and the line sum always cover the same single record.
+            SQLstring += "GROUP BY " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & ", " & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.FonteFinanciamento & ", " & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Pk_Vencimento & " "
 
             Dim dt As DataTable = Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, SQLstring, Core.SQL.Parameter("IDEscola", IDEscola),
                                         Core.SQL.Parameter("Ano", Ano), Core.SQL.Parameter("Mes", Mes))
@@ -278,7 +277,7 @@ Namespace Pessoal
 
             ' This has the same shape as the abono check. MAX takes the header total because the
             ' join to VencimentosDesconto repeats it once per line, SUM adds the line values, and
-            ' there is one group per person and FonteFinanciamento.
+            ' there is one group per Vencimento record, person and FonteFinanciamento.
             Dim SQLstring As String = "SELECT MIN(" & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Pk_Vencimento & ") AS PK_Vencimento, " & _
                                       DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " & _
                                       DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " & _
@@ -292,7 +291,7 @@ Namespace Pessoal
             ' Records without discount lines drop out of the inner join and are never compared.
             SQLstring += "INNER JOIN " & DALPESSOAL.Tables.VencimentosDesconto & " ON " & DALPESSOAL.VencimentosDesconto.Columns.Fk_Vencimento & " = " & DALPESSOAL.Vencimento.Columns.Pk_Vencimento & " "
             SQLstring += "WHERE (" & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Fk_Escola & " = @IDEscola) AND (" & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Ano & " = @Ano) AND (" & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Mes & " = @Mes)  "
-            SQLstring += "GROUP BY " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & ", " & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.FonteFinanciamento & " "
+            SQLstring += "GROUP BY " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Pk_Pessoal & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Numproc & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Nome & ", " & DALPESSOAL.Tables.Pessoal & "." & DALPESSOAL.Pessoal.Columns.Docente & ", " & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.FonteFinanciamento & ", " & DALPESSOAL.Tables.Vencimento & "." & DALPESSOAL.Vencimento.Columns.Pk_Vencimento & " "
 
             Dim dt As DataTable = Core.SQL.Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Pessoal, SQLstring, Core.SQL.Parameter("IDEscola", IDEscola),
                                         Core.SQL.Parameter("Ano", Ano), Core.SQL.Parameter("Mes", Mes))
