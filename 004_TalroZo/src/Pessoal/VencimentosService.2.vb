@@ -481,7 +481,7 @@ Partial Public Class VencimentosService
         Dim ValorVencBasePrnt As Double = DTOVenc_Func.Vencimentos_DadosFunc.Vencimento_Horario
 
         If BitMudouIndice AndAlso Not pcAutoPadraoIndiceDTO Is Nothing Then
-            ValorVencBasePrnt = UtilService.Arredonda(ValorVencBasePrnt - pcAutoPadraoIndiceDTO._ValorAlteracaoParaVencimento, 2)
+            ValorVencBasePrnt = UtilService.Arredonda(ValorVencBasePrnt - pcAutoPadraoIndiceDTO._ValorAlteracaoParaVencimentoHorario, 2)
         End If
 
         Dim DicVencParental As Dictionary(Of DTOVencParentalidade, List(Of DTOVencimentoAbono))
