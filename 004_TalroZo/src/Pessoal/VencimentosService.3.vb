@@ -87,7 +87,7 @@ Partial Public Class VencimentosService
          RegAltVenc.Ano = DTOV.Ano_Vencimento
          RegAltVenc.Mes = DTOV.Mes_Vencimento
          RegAltVenc.VencimentoBaseAnterior = Venc.VencimentoBase
-         RegAltVenc.VencimentoBaseAnterior = Venc.VencimentoHorario
+         RegAltVenc.VencimentoHorarioAnterior = Venc.VencimentoHorario
          RegAltVenc.TotalAbonosAnterior = Venc.TotalAbonos
          RegAltVenc.TotalDescontosAnterior = Venc.TotalDescontos
          RegAltVenc.TotalReceberAnterior = Venc.TotalReceber
@@ -109,7 +109,7 @@ Partial Public Class VencimentosService
          RegAltVenc.Ano = DTOV.Ano_Vencimento
          RegAltVenc.Mes = DTOV.Mes_Vencimento
          RegAltVenc.VencimentoBaseAnterior = 0
-         RegAltVenc.VencimentoBaseAnterior = 0
+         RegAltVenc.VencimentoHorarioAnterior = 0
          RegAltVenc.TotalAbonosAnterior = 0
          RegAltVenc.TotalDescontosAnterior = 0
          RegAltVenc.TotalReceberAnterior = 0

@@ -251,6 +251,17 @@ Namespace DALPESSOAL
 				colvarPk_VencimentosAlteraco.IsReadOnly = False
 				schema.Columns.Add(colvarPk_VencimentosAlteraco)
 
+				Dim colvarVencimentoHorarioAnterior As New TableSchema.TableColumn(schema)
+				colvarVencimentoHorarioAnterior.ColumnName = "VencimentoHorarioAnterior"
+				colvarVencimentoHorarioAnterior.DataType = DbType.Double
+				colvarVencimentoHorarioAnterior.MaxLength = 0
+				colvarVencimentoHorarioAnterior.AutoIncrement = False
+				colvarVencimentoHorarioAnterior.IsNullable = True
+				colvarVencimentoHorarioAnterior.IsPrimaryKey = False
+				colvarVencimentoHorarioAnterior.IsForeignKey = False
+				colvarVencimentoHorarioAnterior.IsReadOnly = False
+				schema.Columns.Add(colvarVencimentoHorarioAnterior)
+
 				BaseSchema = schema
 				DataService.Providers("SubSonicProviderPessoal").AddSchema("VencimentosAlteracoes", schema)
 			End If
@@ -573,6 +584,36 @@ Namespace DALPESSOAL
 			End Set
 		End Property
 
+		<XmlAttribute("VencimentoHorarioAnterior")> _
+		Public Property VencimentoHorarioAnterior() As Double
+			Get
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorarioAnterior)
+				If columnValue Is Nothing Then
+					Return 0
+				Else
+					Return columnValue.Value
+				End If
+			End Get
+			Set(ByVal value As Double)
+				SetColumnValue(Columns.VencimentoHorarioAnterior, value)
+			End Set
+		End Property
+
+		<XmlIgnore()> _
+		Public Property VencimentoHorarioAnteriorHasValue() As Boolean
+			Get
+				Return GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorarioAnterior) IsNot Nothing
+			End Get
+			Set(ByVal value As Boolean)
+				Dim columnValue As Nullable(Of Double) = GetColumnValue(Of Nullable(Of Double))(Columns.VencimentoHorarioAnterior)
+				If Not value Then
+					SetColumnValue(Columns.VencimentoHorarioAnterior, Nothing)
+				ElseIf columnValue Is Nothing Then
+					SetColumnValue(Columns.VencimentoHorarioAnterior, 0)
+				End If
+			End Set
+		End Property
+
 		<XmlAttribute("TotalAbonosActual")> _
 		Public Property TotalAbonosActual() As Double
 			Get
@@ -839,6 +880,7 @@ Namespace DALPESSOAL
 			Public Shared ObservacoesActual As String = "ObservacoesActual"
 			Public Shared GravouSemRecalcularDesc As String = "GravouSemRecalcularDesc"
 			Public Shared Pk_VencimentosAlteraco As String = "PK_VencimentosAlteraco"
+			Public Shared VencimentoHorarioAnterior As String = "VencimentoHorarioAnterior"
 		End Structure
 #End Region
 	End Class
