@@ -189,9 +189,8 @@ Partial Public Class VencimentosService
                 If horarios.Horario_FF111 <> 0 Then FFAAprocessar = FFService.GetFF_111(DTOV.Ano_Vencimento)
                 If horarios.Horario_FF123 <> 0 Then FFAAprocessar = FFService.GetFF_123(DTOV.Ano_Vencimento, DTOV.Mes_Vencimento)
             Else
-                ' Returns before the accumulated IRS notes below, so a slip whose source is none
-                ' of 111, 123 or 242 never gets them when the second-source check is on.
-                Return idVencimento
+                ' No second source is processed for a slip whose source is none of 111, 123 or 242.
+                FFAAprocessar = 0
             End If
             If FFAAprocessar <> 0 Then
 
@@ -263,12 +262,12 @@ Partial Public Class VencimentosService
                                                     ValorRemuneracaoNovo_123var = Arredonda(.Vencimentos_Base * .Horario_FF123 / .Horario_Completo, 2)
                                                     ValorRemuneracaoNovo_242var = Arredonda(.Vencimentos_Base * .Horario_FF242 / .Horario_Completo, 2)
 
-                                                    ' The 123 share is left out of the compared pay.
+                                                    ' The 123 share is included in the compared pay.
                                                     ' Example: base 1500, full schedule 35, FF111 20,
                                                     ' FF123 10, FF242 0. The hours total 30, not 35, so
                                                     ' 111 = 857.14, 123 = 428.57, 242 = 0 and
-                                                    ' Remuneracao = 857.14.
-                                                    Remuneracao = ValorRemuneracaoNovo + ValorRemuneracaoNovo_242var
+                                                    ' Remuneracao = 1285.71.
+                                                    Remuneracao = ValorRemuneracaoNovo + ValorRemuneracaoNovo_123var + ValorRemuneracaoNovo_242var
                                                 End If
                                             End If
 
