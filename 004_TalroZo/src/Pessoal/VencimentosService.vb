@@ -241,117 +241,63 @@ Partial Public Class VencimentosService
                         Dim _TributavelA23AA As Double = 0.00
                         Dim _TributavelCalculoIRSRetroativos As Double = 0.00
 
-                        If vdIR.ValorTributavelPensoesHasValue Then
-                            _FValorTributavelPensoes = vdIR.ValorTributavelPensoes
-                            If vdIR.TaxaAplicadaPensoesHasValue Then _FTaxaPensoes = vdIR.TaxaAplicadaPensoes
-                        End If
-                        If vdIR.DescontoPensoesHasValue Then
-                            _FDescontoPensoes = vdIR.DescontoPensoes
-                            If vdIR.AcertoRetroativosHasValue Then _AcertoRetroativos = vdIR.AcertoRetroativos
-                        End If
-                        If vdIR.AcertoRetroativosPensoesHasValue Then
-                            _AcertoRetroativosPensoes = vdIR.AcertoRetroativosPensoes
-                            If vdIR.TributavelRescicaoHasValue Then _FTributavelRescicao = vdIR.TributavelRescicao
-                        End If
-                        If vdIR.TaxalRescicaoHasValue Then
-                            _FTaxaRescisao = vdIR.TaxalRescicao
-                            If vdIR.TotalRescicaoHasValue Then _FTotalRescisao = vdIR.TotalRescicao
-                        End If
-                        If vdIR.TributavelSubFeriasHasValue Then
-                            _TributavelSubFerias = vdIR.TributavelSubFerias
-                            If vdIR.DescontoSubFeriasHasValue Then _DescontoSubFerias = vdIR.DescontoSubFerias
-                        End If
-                        If vdIR.TaxaAplicadaSubFeriasHasValue Then
-                            _TaxaAplicadaSubFerias = vdIR.TaxaAplicadaSubFerias
-                            If vdIR.TributavelSubNatalHasValue Then _TributavelSubNatal = vdIR.TributavelSubNatal
-                        End If
-                        If vdIR.DescontoSubNatalHasValue Then
-                            _DescontoSubNatal = vdIR.DescontoSubNatal
-                            If vdIR.TaxaAplicadaSubNatalHasValue Then _TaxaAplicadaSubNatal = vdIR.TaxaAplicadaSubNatal
-                        End If
-                        If vdIR.TributavelTrabSuplementarHasValue Then
-                            _TributavelTrabSuplementar = vdIR.TributavelTrabSuplementar
-                            If vdIR.DescontoTrabSuplementarHasValue Then _DescontoTrabSuplementar = vdIR.DescontoTrabSuplementar
-                        End If
-                        If vdIR.TaxaTrabSuplementarHasValue Then
-                            _TaxaTrabSuplementar = vdIR.TaxaTrabSuplementar
-                            If vdIR.TributavelTrabSuplementarAAHasValue Then _TributavelTrabSuplementarAA = vdIR.TributavelTrabSuplementarAA
-                        End If
-                        If vdIR.DescontoTrabSuplementarAAHasValue Then
-                            _DescontoTrabSuplementarAA = vdIR.DescontoTrabSuplementarAA
-                            If vdIR.TaxaTrabSuplementarAAHasValue Then _TaxaTrabSuplementarAA = vdIR.TaxaTrabSuplementarAA
-                        End If
-                        If vdIR.CategoriaA23HasValue Then
-                            _CategoriaA23 = vdIR.CategoriaA23
-                            If vdIR.CategoriaA68TributavelHasValue Then _CategoriaA68Tributavel = vdIR.CategoriaA68Tributavel
-                        End If
-                        If vdIR.CategoriaA68DescontoHasValue Then
-                            _CategoriaA68Desconto = vdIR.CategoriaA68Desconto
-                            If vdIR.CategoriaA68TaxaHasValue Then _CategoriaA68Taxa = vdIR.CategoriaA68Taxa
-                        End If
+                        If vdIR.ValorTributavelPensoesHasValue Then _FValorTributavelPensoes = vdIR.ValorTributavelPensoes
+                        If vdIR.TaxaAplicadaPensoesHasValue Then _FTaxaPensoes = vdIR.TaxaAplicadaPensoes
+                        If vdIR.DescontoPensoesHasValue Then _FDescontoPensoes = vdIR.DescontoPensoes
+                        If vdIR.AcertoRetroativosHasValue Then _AcertoRetroativos = vdIR.AcertoRetroativos
+                        If vdIR.AcertoRetroativosPensoesHasValue Then _AcertoRetroativosPensoes = vdIR.AcertoRetroativosPensoes
+                        If vdIR.TributavelRescicaoHasValue Then _FTributavelRescicao = vdIR.TributavelRescicao
+                        If vdIR.TaxalRescicaoHasValue Then _FTaxaRescisao = vdIR.TaxalRescicao
+                        If vdIR.TotalRescicaoHasValue Then _FTotalRescisao = vdIR.TotalRescicao
+                        If vdIR.TributavelSubFeriasHasValue Then _TributavelSubFerias = vdIR.TributavelSubFerias
+                        If vdIR.DescontoSubFeriasHasValue Then _DescontoSubFerias = vdIR.DescontoSubFerias
+                        If vdIR.TaxaAplicadaSubFeriasHasValue Then _TaxaAplicadaSubFerias = vdIR.TaxaAplicadaSubFerias
+                        If vdIR.TributavelSubNatalHasValue Then _TributavelSubNatal = vdIR.TributavelSubNatal
+                        If vdIR.DescontoSubNatalHasValue Then _DescontoSubNatal = vdIR.DescontoSubNatal
+                        If vdIR.TaxaAplicadaSubNatalHasValue Then _TaxaAplicadaSubNatal = vdIR.TaxaAplicadaSubNatal
+                        If vdIR.TributavelTrabSuplementarHasValue Then _TributavelTrabSuplementar = vdIR.TributavelTrabSuplementar
+                        If vdIR.DescontoTrabSuplementarHasValue Then _DescontoTrabSuplementar = vdIR.DescontoTrabSuplementar
+                        If vdIR.TaxaTrabSuplementarHasValue Then _TaxaTrabSuplementar = vdIR.TaxaTrabSuplementar
+                        If vdIR.TributavelTrabSuplementarAAHasValue Then _TributavelTrabSuplementarAA = vdIR.TributavelTrabSuplementarAA
+                        If vdIR.DescontoTrabSuplementarAAHasValue Then _DescontoTrabSuplementarAA = vdIR.DescontoTrabSuplementarAA
+                        If vdIR.TaxaTrabSuplementarAAHasValue Then _TaxaTrabSuplementarAA = vdIR.TaxaTrabSuplementarAA
+                        If vdIR.CategoriaA23HasValue Then _CategoriaA23 = vdIR.CategoriaA23
+                        If vdIR.CategoriaA68TributavelHasValue Then _CategoriaA68Tributavel = vdIR.CategoriaA68Tributavel
+                        If vdIR.CategoriaA68DescontoHasValue Then _CategoriaA68Desconto = vdIR.CategoriaA68Desconto
+                        If vdIR.CategoriaA68TaxaHasValue Then _CategoriaA68Taxa = vdIR.CategoriaA68Taxa
 
                         ' String fields are tested against DBNull.Value, while numeric fields use
                         ' their HasValue flags.
-                        If vdIR.FTaxaTributavel IsNot DBNull.Value Then
-                            _FTaxaTributavel = vdIR.FTaxaTributavel
-                            If vdIR.FTaxaFerias IsNot DBNull.Value Then _FTaxaFerias = vdIR.FTaxaFerias
-                        End If
-                        If vdIR.FTaxaNatal IsNot DBNull.Value Then
-                            _FTaxaNatal = vdIR.FTaxaNatal
-                            If vdIR.FTaxaPensoes IsNot DBNull.Value Then _FTaxaPensoes_ = vdIR.FTaxaPensoes
-                        End If
-                        If vdIR.FTaxaRescisao IsNot DBNull.Value Then
-                            _FTaxaRescisao_ = vdIR.FTaxaRescisao
-                            If vdIR.FTaxaTrabSupl IsNot DBNull.Value Then _FTaxaTrabSupl = vdIR.FTaxaTrabSupl
-                        End If
-                        If vdIR.FTaxaA68 IsNot DBNull.Value Then
-                            _FTaxaA68 = vdIR.FTaxaA68
-                            If vdIR.FTaxaTributavelAA IsNot DBNull.Value Then _FTaxaTributavelAA = vdIR.FTaxaTributavelAA
-                        End If
-                        If vdIR.FTaxaTrabSuplAA IsNot DBNull.Value Then
-                            _FTaxaTrabSuplAA = vdIR.FTaxaTrabSuplAA
-                            If vdIR.TributavelFeriasAAHasValue Then _TributavelFeriasAA = vdIR.TributavelFeriasAA
-                        End If
-                        If vdIR.DescontoFeriasAAHasValue Then
-                            _DescontoFeriasAA = vdIR.DescontoFeriasAA
-                            If vdIR.TaxaAplicadaFeriasAAHasValue Then _TaxaAplicadaFeriasAA = vdIR.TaxaAplicadaFeriasAA
-                        End If
-                        If vdIR.FTaxaFeriasAA IsNot DBNull.Value Then
-                            _FTaxaFeriasAA = vdIR.FTaxaFeriasAA
-                            If vdIR.TributavelNatalAAHasValue Then _TributavelNatalAA = vdIR.TributavelNatalAA
-                        End If
-                        If vdIR.DescontoNatalAAHasValue Then
-                            _DescontoNatalAA = vdIR.DescontoNatalAA
-                            If vdIR.TaxaAplicadaNatalAAHasValue Then _TaxaAplicadaNatalAA = vdIR.TaxaAplicadaNatalAA
-                        End If
-                        If vdIR.FTaxaNatalAA IsNot DBNull.Value Then
-                            _FTaxaNatalAA = vdIR.FTaxaNatalAA
-                            If vdIR.TributavelPensoesAAHasValue Then _TributavelPensoesAA = vdIR.TributavelPensoesAA
-                        End If
-                        If vdIR.DescontoPensoesAAHasValue Then
-                            _DescontoPensoesAA = vdIR.DescontoPensoesAA
-                            If vdIR.TaxaAplicadaPensoesAAHasValue Then _TaxaAplicadaPensoesAA = vdIR.TaxaAplicadaPensoesAA
-                        End If
-                        If vdIR.FTaxaPensoesAA IsNot DBNull.Value Then
-                            _FTaxaPensoesAA = vdIR.FTaxaPensoesAA
-                            If vdIR.TributavelRescisaoAAHasValue Then _TributavelRescisaoAA = vdIR.TributavelRescisaoAA
-                        End If
-                        If vdIR.DescontoRescisaoAAHasValue Then
-                            _DescontoRescisaoAA = vdIR.DescontoRescisaoAA
-                            If vdIR.TaxaAplicadaRescisaoAAHasValue Then _TaxaAplicadaRescisaoAA = vdIR.TaxaAplicadaRescisaoAA
-                        End If
-                        If vdIR.FTaxaRescisaoAA IsNot DBNull.Value Then
-                            _FTaxaRescisaoAA = vdIR.FTaxaRescisaoAA
-                            If vdIR.TributavelA68AAHasValue Then _TributavelA68AA = vdIR.TributavelA68AA
-                        End If
-                        If vdIR.DescontoA68AAHasValue Then
-                            _DescontoA68AA = vdIR.DescontoA68AA
-                            If vdIR.TaxaAplicadaA68AAHasValue Then _TaxaAplicadaA68AA = vdIR.TaxaAplicadaA68AA
-                        End If
-                        If vdIR.FTaxaA68AA IsNot DBNull.Value Then
-                            _FTaxaA68AA = vdIR.FTaxaA68AA
-                            If vdIR.TributavelA23AAHasValue Then _TributavelA23AA = vdIR.TributavelA23AA
-                        End If
+                        If vdIR.FTaxaTributavel IsNot DBNull.Value Then _FTaxaTributavel = vdIR.FTaxaTributavel
+                        If vdIR.FTaxaFerias IsNot DBNull.Value Then _FTaxaFerias = vdIR.FTaxaFerias
+                        If vdIR.FTaxaNatal IsNot DBNull.Value Then _FTaxaNatal = vdIR.FTaxaNatal
+                        If vdIR.FTaxaPensoes IsNot DBNull.Value Then _FTaxaPensoes_ = vdIR.FTaxaPensoes
+                        If vdIR.FTaxaRescisao IsNot DBNull.Value Then _FTaxaRescisao_ = vdIR.FTaxaRescisao
+                        If vdIR.FTaxaTrabSupl IsNot DBNull.Value Then _FTaxaTrabSupl = vdIR.FTaxaTrabSupl
+                        If vdIR.FTaxaA68 IsNot DBNull.Value Then _FTaxaA68 = vdIR.FTaxaA68
+                        If vdIR.FTaxaTributavelAA IsNot DBNull.Value Then _FTaxaTributavelAA = vdIR.FTaxaTributavelAA
+                        If vdIR.FTaxaTrabSuplAA IsNot DBNull.Value Then _FTaxaTrabSuplAA = vdIR.FTaxaTrabSuplAA
+                        If vdIR.TributavelFeriasAAHasValue Then _TributavelFeriasAA = vdIR.TributavelFeriasAA
+                        If vdIR.DescontoFeriasAAHasValue Then _DescontoFeriasAA = vdIR.DescontoFeriasAA
+                        If vdIR.TaxaAplicadaFeriasAAHasValue Then _TaxaAplicadaFeriasAA = vdIR.TaxaAplicadaFeriasAA
+                        If vdIR.FTaxaFeriasAA IsNot DBNull.Value Then _FTaxaFeriasAA = vdIR.FTaxaFeriasAA
+                        If vdIR.TributavelNatalAAHasValue Then _TributavelNatalAA = vdIR.TributavelNatalAA
+                        If vdIR.DescontoNatalAAHasValue Then _DescontoNatalAA = vdIR.DescontoNatalAA
+                        If vdIR.TaxaAplicadaNatalAAHasValue Then _TaxaAplicadaNatalAA = vdIR.TaxaAplicadaNatalAA
+                        If vdIR.FTaxaNatalAA IsNot DBNull.Value Then _FTaxaNatalAA = vdIR.FTaxaNatalAA
+                        If vdIR.TributavelPensoesAAHasValue Then _TributavelPensoesAA = vdIR.TributavelPensoesAA
+                        If vdIR.DescontoPensoesAAHasValue Then _DescontoPensoesAA = vdIR.DescontoPensoesAA
+                        If vdIR.TaxaAplicadaPensoesAAHasValue Then _TaxaAplicadaPensoesAA = vdIR.TaxaAplicadaPensoesAA
+                        If vdIR.FTaxaPensoesAA IsNot DBNull.Value Then _FTaxaPensoesAA = vdIR.FTaxaPensoesAA
+                        If vdIR.TributavelRescisaoAAHasValue Then _TributavelRescisaoAA = vdIR.TributavelRescisaoAA
+                        If vdIR.DescontoRescisaoAAHasValue Then _DescontoRescisaoAA = vdIR.DescontoRescisaoAA
+                        If vdIR.TaxaAplicadaRescisaoAAHasValue Then _TaxaAplicadaRescisaoAA = vdIR.TaxaAplicadaRescisaoAA
+                        If vdIR.FTaxaRescisaoAA IsNot DBNull.Value Then _FTaxaRescisaoAA = vdIR.FTaxaRescisaoAA
+                        If vdIR.TributavelA68AAHasValue Then _TributavelA68AA = vdIR.TributavelA68AA
+                        If vdIR.DescontoA68AAHasValue Then _DescontoA68AA = vdIR.DescontoA68AA
+                        If vdIR.TaxaAplicadaA68AAHasValue Then _TaxaAplicadaA68AA = vdIR.TaxaAplicadaA68AA
+                        If vdIR.FTaxaA68AA IsNot DBNull.Value Then _FTaxaA68AA = vdIR.FTaxaA68AA
+                        If vdIR.TributavelA23AAHasValue Then _TributavelA23AA = vdIR.TributavelA23AA
                         If vdIR.TributavelCalculoIRSRetroativosHasValue Then
                             _TributavelCalculoIRSRetroativos = vdIR.TributavelCalculoIRSRetroativos
                         End If
