@@ -1699,6 +1699,7 @@ Public Class VencimentosServiceNew2
     ''' </summary>
     Public Sub SaveVencimento_RubricaPrincipal_Retroativos(PkVencimentoBase As Integer, DTRP As DTOVencRubricaPrincipal, LogUtilizadorIP As String)
         '1ro Os meses do ano
+        If Not DTRP.Tabela_Retroactivos Is Nothing Then
         For Each DTR As DTOVencBaseRetroactivo In DTRP.Tabela_Retroactivos
             Dim DalR As New VencimentosBaseRetroactivo(DTR.PK_VencBaseRetroactivo)
             DalR.Fk_VencimentoBase = PkVencimentoBase
@@ -1751,6 +1752,7 @@ Public Class VencimentosServiceNew2
 
             DalR.Save(LogUtilizadorIP)
         Next
+        End If
 
         'Fazer os saves dos possíveis Retroativos de Alterações Posteriores à Remuneração
         If DTRP._LRetroativosAltPosRemun Is Nothing = False Then
