@@ -72,7 +72,7 @@ Public Class ProcessoNEE
         _temNecessidadesComunicacional = If(processo.TemNecessidadesComunicacionalHasValue, processo.TemNecessidadesComunicacional, False)
         _necessidadeConfirmada = If(processo.NecessidadeConfirmadaHasValue, processo.NecessidadeConfirmada, False)
         _temConcordanciaEE = If(processo.TemConcordanciaEEHasValue, processo.TemConcordanciaEE, False)
-        _medidasAdoptarElaboradoPor = utils.TryGetValue(Of String)(processo.MedidasAdoptar, "")
+        _medidasAdoptarElaboradoPor = utils.TryGetValue(Of String)(processo.MedidasAdoptarElaboradoPor, "")
         _condenadorId = utils.TryGetValue(Of Integer)(processo.CondenadorId, 0)
         _razoesNecessidade = utils.TryGetValue(Of String)(processo.RazoesNecessidade, "")
         _dataConcordanciaEE = utils.TryGetValue(Of String)(processo.DataConcordanciaEE, "")
@@ -209,7 +209,7 @@ Public Class ProcessoNEE
     Public Sub AdicionaAlteraFactoresDT(ByVal idLinhasProcesso As Integer, ByVal idFactor As Integer, ByVal qualificacao As Integer, ByVal utilizador As String, ByVal ip As String)
         Dim linhas As DALENSINOBASICO.LinhasProcessoNEE = New DALENSINOBASICO.LinhasProcessoNEE(idLinhasProcesso)
         Dim aprovado = True
-        Dim linhasBkp As DALENSINOBASICO.LinhasProcessoNEE = linhas
+        Dim linhasBkp As DALENSINOBASICO.LinhasProcessoNEE = New DALENSINOBASICO.LinhasProcessoNEE(idLinhasProcesso)
         linhas.Fk_ProcessoNEE = _idProcesso
         linhas.Qualificacao = qualificacao
         linhas.QualificacaoDirectorTurma = qualificacao
@@ -240,7 +240,7 @@ Public Class ProcessoNEE
     ''' </summary>
     Public Sub AdicionaAlteraFactoresD(ByVal idLinhasProcesso As Integer, ByVal idFactor As Integer, ByVal qualificacao As Integer, ByVal utilizador As String, ByVal ip As String)
         Dim linhas As DALENSINOBASICO.LinhasProcessoNEE = New DALENSINOBASICO.LinhasProcessoNEE(idLinhasProcesso)
-        Dim linhasBkp As DALENSINOBASICO.LinhasProcessoNEE = linhas
+        Dim linhasBkp As DALENSINOBASICO.LinhasProcessoNEE = New DALENSINOBASICO.LinhasProcessoNEE(idLinhasProcesso)
         linhas.Fk_ProcessoNEE = _idProcesso
         linhas.Qualificacao = qualificacao
         linhas.Fk_Factor = idFactor
