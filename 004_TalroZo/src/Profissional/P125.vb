@@ -86,9 +86,9 @@ Namespace Profissional
             Dim i = 0
 
             ' This takes one class per year, from the year of the first summary up to anoLetivo,
-            ' and reads idsTurmas(i) by position. The number of years in that range must not
-            ' exceed the number of entries in idsTurmas, or the indexer throws.
-            For n = datas.DataInicioCicloFormativo.Year To Me.anoLetivo
+            ' and reads idsTurmas(i) by position. The start year is raised when needed so that the
+            ' number of years never exceeds the number of entries in idsTurmas.
+            For n = Math.Max(datas.DataInicioCicloFormativo.Year, Me.anoLetivo - idsTurmas.Count + 1) To Me.anoLetivo
                 Dim tempIdTurma = idsTurmas(i)
                 Dim tempTurma As New Turma(tempIdTurma)
 
@@ -179,7 +179,7 @@ Namespace Profissional
             ' month.
             Dim dataInicio = If(Me.isInicioAnoLetivoAlunosFrequentar, datas.DataInicioAnoLetivo, datas.DataInicioCicloFormativo)
 
-            Dim numeroDeHorasLeccionadas = impressoesService.ImprimirRelacaoHorasLeccionadas(Me.idTurma, dataInicio, datas.DataFimMesSelecionado, valorFormulaParaMinutosTempoLetivo(Me.anoLetivo), False, False, False).Distinct("Tempo").Sum()
+            Dim numeroDeHorasLeccionadas = impressoesService.ImprimirRelacaoHorasLeccionadas(Me.idTurma, dataInicio, datas.DataFimMesSelecionado, valorFormulaParaMinutosTempoLetivo(Me.anoLetivo), False, False, False).ColumnAsList(Of Double)("Tempo").Sum()
 
 
             Dim resultadoMapa071b = impressoesService.ImprimirMapa071b(Me.idEscola, listDisciplinasInBuiltQuery, Me.idTurma, dataInicio, datas.DataFimMesSelecionado, Me.idsTurmas, Me.sumariosPorHoraInicioFim, True)
@@ -578,7 +578,7 @@ Namespace Profissional
             Dim modulosPorValidar = disciplinasModulos_Por_Autorizar.OrderBy(Function(x) x.Key).Select(Function(x)
                                                                                                             Return String.Format("{0} {1}", x.Key, If(x.Value Is Nothing, "", String.Join(", ", x.Value)))
                                                                                                         End Function).ToList()
-            Return New Relatorios.Profissional.P125_Sybenia.Formula("N.º de módulos por validar notas", Nothing, disciplinasModulos_Por_Autorizar.Values.Count.ToString(), If(modulosPorValidar Is Nothing, "", String.Join("; ", modulosPorValidar)))
+            Return New Relatorios.Profissional.P125_Sybenia.Formula("N.º de módulos por validar notas", Nothing, disciplinasModulos_Por_Autorizar.Values.Sum(Function(x) x.Count).ToString(), If(modulosPorValidar Is Nothing, "", String.Join("; ", modulosPorValidar)))
         End Function
 
         Private Function GetTaxaAprovacaoModular(maisBaixa As Boolean) As Relatorios.Profissional.P125_Sybenia.Formula
@@ -697,7 +697,7 @@ Namespace Profissional
                                                                                            datas.DataFimMesSelecionado, PautasNotas.Count > 0, configOrdemNaturalModulos,
                                                                                            False, False, Me.alunosTurma)
 
-            Dim ResultadoPauta = impressoesService.ImprimirPautaAvaliacaoPeriodica_014f(listDisciplinasInBuiltQuery, PautasNotas, idsTurmas, datas.DataInicioCicloFormativo, previsaoPauta,
+            Dim ResultadoPauta = impressoesService.ImprimirPautaAvaliacaoPeriodica_014f(listDisciplinasInBuiltQuery, PautasNotas, idsTurmas, datas.DataInicioCicloFormativo, datas.DataFimMesSelecionado,
                                                                                        configOrdemNaturalModulos, idEscola, ordenarPautaAlfabeticamente, True, New List(Of Integer), False, False, idTurma, Me.alunosTurma, False, True)
 
             Dim dictionary_IDAluno_To_Notas = New Dictionary(Of Integer, List(Of Double))
