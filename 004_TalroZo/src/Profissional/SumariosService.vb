@@ -710,7 +710,7 @@ Public Class SumariosService
 
             dtTL.Merge(DB.Select(DAL.LinhaMatriculaFaltum.Columns.Pk_LinhaMatriculaFalta, DAL.LinhaMatriculaFaltum.Columns.DataFalta, DAL.TempoTipoFaltum.Columns.Pk_TempoTipoFalta, DAL.TempoTipoFaltum.Columns.Fk_TipoFalta, DAL.TempoTipoFaltum.Columns.Tempo, DAL.LinhaMatriculaFaltum.Columns.Fk_LinhaMatricula, DAL.TempoTipoFaltum.Columns.Fk_MotivoJustificacaoFalta, DAL.TempoTipoFaltum.Columns.HoraInicio, DAL.TempoTipoFaltum.Columns.HoraTermo).From(LinhaMatriculaFaltum.Schema) _
                      .InnerJoin(TempoTipoFaltum.Fk_LinhaMatriculaFaltaColumn, LinhaMatriculaFaltum.Pk_LinhaMatriculaFaltaColumn) _
-                   .Where(LinhaMatriculaFaltum.Columns.DataFalta).In(datas) _
+                   .Where(LinhaMatriculaFaltum.Columns.DataFalta).In(listDatas) _
                    .And(LinhaMatriculaFaltum.Columns.Fk_LinhaMatricula).In(idsAlunos) _
                    .And(TempoTipoFaltum.Columns.Tempo).IsEqualTo(anoLectivTempoLectivoTurma.Tempo) _
                    .And(TempoTipoFaltum.Columns.HoraInicio).IsEqualTo(schedule.HoraInicio) _
@@ -736,10 +736,10 @@ Public Class SumariosService
             fAluno.TipoPrograma = "ALUNOS: ApagaSumariosEntreDatas"
             If IsDBNull(lin(TempoTipoFaltum.Columns.Fk_MotivoJustificacaoFalta)) Then
                 fAluno.Fk_MotivoJustificacaoFaltaHasValue = False
+                fAluno.Fk_MotivoJustificacaoFalta = 0
             Else
                 fAluno.Fk_MotivoJustificacaoFalta = lin.Try(DAL.TempoTipoFaltum.Columns.Fk_MotivoJustificacaoFalta, 0)
             End If
-            fAluno.Fk_MotivoJustificacaoFalta = 0
             fAluno.HoraInicio = lin.Try(DAL.TempoTipoFaltum.Columns.HoraInicio, "")
             fAluno.HoraTermo = lin.Try(DAL.TempoTipoFaltum.Columns.HoraTermo, "")
             falta.Add(fAluno)
