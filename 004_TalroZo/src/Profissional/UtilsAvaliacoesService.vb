@@ -23,7 +23,7 @@ Namespace Profissional
             Dim _ImportacaoProposta As New ImportacaoPropostum(PKImportacaoPropostaErrada)
 
             If _ImportacaoProposta.IsNew Then Return
-            If _ImportacaoProposta.Fk_MomentoProposta <> FKMomentoErrado AndAlso _ImportacaoProposta.PropostaIntercalar <> IntercalarErrada Then Return
+            If _ImportacaoProposta.Fk_MomentoProposta <> FKMomentoErrado OrElse _ImportacaoProposta.PropostaIntercalar <> IntercalarErrada Then Return
 
             Dim StrSQL As String = "SELECT " & ImportacaoPropostum.Pk_ImportacaoPropostaColumn.QualifiedName & " "
             StrSQL &= "FROM " & Tables.ImportacaoPropostum & " "
@@ -110,7 +110,7 @@ Namespace Profissional
         Public Sub SaveLinhaMatriculaModuloHistorico_ImpProposta(LPKLinhaMatriculaModuloHistorico As List(Of Integer), Criterios As Boolean, UtilizadorLog As String)
             For Each PK_LMMH As Integer In LPKLinhaMatriculaModuloHistorico
                 Dim _LMMHistoricoExistente As New LinhaMatricModuloHistorico(PK_LMMH)
-                If _LMMHistoricoExistente.IsNew Then Return
+                If _LMMHistoricoExistente.IsNew Then Continue For
 
                 ' This always inserts a new row with NotaTipoProposta False, so it is returned by
                 ' reads with Propostas False. The source row is not soft deleted, and NotaObs is
