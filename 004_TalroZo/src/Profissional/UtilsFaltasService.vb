@@ -194,7 +194,7 @@ Namespace Profissional
                             Dim rowsAluno As DataRow() = dtLista.Select("PK_IdentAluno = " & alunoLM.FK_Aluno & "")
                             ' The name comes from the IdentPEI database, not the Profissional one
                             ' queried above.
-                            Dim NomeAluno As String = rowsAluno(0).Try(Of String)("Nome", "")
+                            Dim NomeAluno As String = If(rowsAluno.Length > 0, rowsAluno(0).Try(Of String)("Nome", ""), "")
 
                             ' The text uses Nome_Aluno from the DTO, while EnviaSMS receives the
                             ' name read from IdentPEI.
