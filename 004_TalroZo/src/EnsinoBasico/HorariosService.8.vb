@@ -49,11 +49,11 @@ Namespace EnsinoBasico
                 ' the same width. The four tests cover the new slot's start or end falling inside
                 ' an existing slot, and an existing slot's start or end falling inside the new
                 ' one. Together they catch partial overlap and containment in either direction.
-                ' BETWEEN is inclusive, so a slot ending 0900 clashes with one starting 0900.
-                query += "@HoraInicio BETWEEN REPLACE(" & InovarDal.DALIDENT.Horario.HoraInicioColumn.QualifiedName & ", ':', '') AND REPLACE(" & InovarDal.DALIDENT.Horario.HoraTermoColumn.QualifiedName & ", ':', '')) "
-                query += "OR (@HoraTermo BETWEEN REPLACE(" & InovarDal.DALIDENT.Horario.HoraInicioColumn.QualifiedName & ", ':', '') AND REPLACE(" & InovarDal.DALIDENT.Horario.HoraTermoColumn.QualifiedName & ", ':', '')) "
-                query += "OR (REPLACE(" & InovarDal.DALIDENT.Horario.HoraInicioColumn.QualifiedName & ", ':', '') BETWEEN @HoraInicio AND @HoraTermo) "
-                query += "OR (REPLACE(" & InovarDal.DALIDENT.Horario.HoraTermoColumn.QualifiedName & ", ':', '') BETWEEN @HoraInicio AND @HoraTermo) "
+                ' A slot ending 0900 does not clash with one starting 0900.
+                query += "@HoraInicio >= REPLACE(" & InovarDal.DALIDENT.Horario.HoraInicioColumn.QualifiedName & ", ':', '') AND @HoraInicio < REPLACE(" & InovarDal.DALIDENT.Horario.HoraTermoColumn.QualifiedName & ", ':', '')) "
+                query += "OR (@HoraTermo > REPLACE(" & InovarDal.DALIDENT.Horario.HoraInicioColumn.QualifiedName & ", ':', '') AND @HoraTermo <= REPLACE(" & InovarDal.DALIDENT.Horario.HoraTermoColumn.QualifiedName & ", ':', '')) "
+                query += "OR (REPLACE(" & InovarDal.DALIDENT.Horario.HoraInicioColumn.QualifiedName & ", ':', '') >= @HoraInicio AND REPLACE(" & InovarDal.DALIDENT.Horario.HoraInicioColumn.QualifiedName & ", ':', '') < @HoraTermo) "
+                query += "OR (REPLACE(" & InovarDal.DALIDENT.Horario.HoraTermoColumn.QualifiedName & ", ':', '') > @HoraInicio AND REPLACE(" & InovarDal.DALIDENT.Horario.HoraTermoColumn.QualifiedName & ", ':', '') <= @HoraTermo) "
                 query += ") AND "
 
                 ' Slots of the class being checked are never reported, and neither are slots with

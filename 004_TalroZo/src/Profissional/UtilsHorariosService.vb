@@ -39,12 +39,12 @@ Namespace Profissional
             ' slot, the new end does, or a booked start or end falls inside the new slot.
             SQL &= "WHERE (" & HorarioData.DataColumn.QualifiedName & " = @Dia) AND (" & HorarioProfessore.Fk_ProfessorColumn.QualifiedName & " = @pkD) AND "
             ' Times are compared as text with the colons removed, so "10:30" becomes "1030".
-            ' BETWEEN includes both ends, so a lesson ending at 10:30 clashes with one starting at
+            ' A lesson ending at 10:30 does not clash with one starting at
             ' 10:30.
-            SQL &= "((@HoraInicio BETWEEN REPLACE(" & HorarioData.HoraInicioColumn.QualifiedName & ", ':', '') AND REPLACE(" & HorarioData.HoraTermoColumn.QualifiedName & ", ':', '')) "
-            SQL &= "OR (@HoraTermo BETWEEN REPLACE(" & HorarioData.HoraInicioColumn.QualifiedName & ", ':', '') AND REPLACE(" & HorarioData.HoraTermoColumn.QualifiedName & ", ':', '')) "
-            SQL &= "OR (REPLACE(" & HorarioData.HoraInicioColumn.QualifiedName & ", ':', '') BETWEEN @HoraInicio AND @HoraTermo) "
-            SQL &= "OR (REPLACE(" & HorarioData.HoraTermoColumn.QualifiedName & ", ':', '') BETWEEN @HoraInicio AND @HoraTermo) "
+            SQL &= "((@HoraInicio >= REPLACE(" & HorarioData.HoraInicioColumn.QualifiedName & ", ':', '') AND @HoraInicio < REPLACE(" & HorarioData.HoraTermoColumn.QualifiedName & ", ':', '')) "
+            SQL &= "OR (@HoraTermo > REPLACE(" & HorarioData.HoraInicioColumn.QualifiedName & ", ':', '') AND @HoraTermo <= REPLACE(" & HorarioData.HoraTermoColumn.QualifiedName & ", ':', '')) "
+            SQL &= "OR (REPLACE(" & HorarioData.HoraInicioColumn.QualifiedName & ", ':', '') >= @HoraInicio AND REPLACE(" & HorarioData.HoraInicioColumn.QualifiedName & ", ':', '') < @HoraTermo) "
+            SQL &= "OR (REPLACE(" & HorarioData.HoraTermoColumn.QualifiedName & ", ':', '') > @HoraInicio AND REPLACE(" & HorarioData.HoraTermoColumn.QualifiedName & ", ':', '') <= @HoraTermo) "
             SQL &= ") AND "
             ' Slots of the offering being checked are left out, so a lesson does not clash with
             ' its own timetable.
