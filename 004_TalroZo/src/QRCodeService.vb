@@ -121,7 +121,12 @@ Public Class QRCodeService
 
     Public Shared Function GenerateBase64ToImageSrc(base64 As String) As String
         ' Wraps Base64 text from GenerateBase64 so it can be used directly as an img src.
-        Return String.Format("data:image/gif;base64,{0}", base64)
+        Dim mediaType As String = "gif"
+        If base64 IsNot Nothing Then
+            If base64.StartsWith("iVBORw0KGgo", StringComparison.Ordinal) Then mediaType = "png"
+            If base64.StartsWith("/9j/", StringComparison.Ordinal) Then mediaType = "jpeg"
+        End If
+        Return String.Format("data:image/{0};base64,{1}", mediaType, base64)
     End Function
 
     ''' <summary>
@@ -133,8 +138,10 @@ Public Class QRCodeService
 
         Try
             Using ms As New MemoryStream(bytes)
-                Dim bmp = New Bitmap(ms)
-                Return bmp
+                Using src As New Bitmap(ms)
+                    Dim bmp = New Bitmap(src)
+                    Return bmp
+                End Using
             End Using
         Catch ex As Exception
             Return Nothing
