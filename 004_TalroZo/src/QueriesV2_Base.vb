@@ -18,7 +18,7 @@ Public Class QueriesV2_Base
         ' columns comparable with columns from other databases.
         Dim str As String = "select distinct '{1}' + cast(PK_IdentAluno as varchar) [sourcedId], " &
                 "SUBSTRING(Nome, 1,isnull(nullif(CHARINDEX(' ', Nome) - 1,-1),LEN(nome))) COLLATE database_default [givenName]," &
-                 If(fullLastName, "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),LEN(nome)),LEN(nome)) COLLATE database_default [familyName],", "REVERSE(CAST('<a>'+REPLACE(REVERSE(Nome),' ','</a><a>')+'</a>' as xml).value('/a[1]','nvarchar(max)')) COLLATE database_default [familyName], ")
+                 If(fullLastName, "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),1),LEN(nome)) COLLATE database_default [familyName],", "REVERSE(CAST('<a>'+REPLACE(REVERSE(Nome),' ','</a><a>')+'</a>' as xml).value('/a[1]','nvarchar(max)')) COLLATE database_default [familyName], ")
         ' Commas are stripped from the e-mail. With the institutional option, the normal EMAIL is
         ' used only when EmailInstitucional is null or empty. The fragment ends after the email
         ' column, so the caller must append FROM and any filters.

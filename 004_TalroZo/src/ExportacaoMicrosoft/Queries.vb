@@ -28,7 +28,7 @@ Public Class Queries
                     "SUBSTRING(Nome, 1,isnull(nullif(CHARINDEX(' ', Nome) - 1,-1),LEN(nome))) COLLATE database_default [First Name],"
         If fullLastName Then
             ' Everything after the first space: "Ana Maria Silva" gives "Maria Silva".
-            query &= "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),LEN(nome)),LEN(nome)) COLLATE database_default [Last Name],"
+            query &= "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),1),LEN(nome)) COLLATE database_default [Last Name],"
         Else
             ' Splits the reversed name into XML elements at spaces and reverses the first one
             ' back, which yields the last word: "Ana Maria Silva" gives "Silva".
@@ -178,7 +178,7 @@ Public Class Queries
             "cast(T.Fk_Escola as varchar) [School SIS ID], " &
             "SUBSTRING(Nome, 1,isnull(nullif(CHARINDEX(' ', Nome) - 1,-1),LEN(nome))) [First Name],"
         If fullLastName Then
-            sql &= "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),LEN(nome)),LEN(nome)) [Last Name],"
+            sql &= "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),1),LEN(nome)) [Last Name],"
         Else
             sql &= "REVERSE(CAST('<a>'+REPLACE(REVERSE(Nome),' ','</a><a>')+'</a>' as xml).value('/a[1]','nvarchar(max)')) [Last Name], "
         End If
@@ -210,7 +210,7 @@ Public Class Queries
             "cast(T.Fk_EscolaAgrupamento as varchar) [School SIS ID], " &
                 "SUBSTRING(Nome, 1,isnull(nullif(CHARINDEX(' ', Nome) - 1,-1),LEN(nome))) [First Name],"
         If fullLastName Then
-            sql &= "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),LEN(nome)),LEN(nome)) [Last Name],"
+            sql &= "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),1),LEN(nome)) [Last Name],"
         Else
             sql &= "REVERSE(CAST('<a>'+REPLACE(REVERSE(Nome),' ','</a><a>')+'</a>' as xml).value('/a[1]','nvarchar(max)')) [Last Name], "
         End If

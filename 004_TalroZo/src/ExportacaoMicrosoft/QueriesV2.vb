@@ -70,7 +70,7 @@ Public Class QueriesV2
 
         If fullLastName Then
             ' Takes everything after the first space, so "Ana Maria Silva" gives "Maria Silva".
-            baseQuery = baseQuery & "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),LEN(nome)),LEN(nome)) COLLATE database_default [familyName],"
+            baseQuery = baseQuery & "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),1),LEN(nome)) COLLATE database_default [familyName],"
         Else
             ' Takes the last word only. The reversed name is split on spaces into XML elements,
             ' the first one is read and reversed back, so "Ana Maria Silva" gives "Silva".
@@ -84,7 +84,7 @@ Public Class QueriesV2
             Dim StaffQuery As String = "select distinct '{1}' + cast(PK_Pessoal as varchar) [sourcedId], SUBSTRING(Nome, 1,isnull(nullif(CHARINDEX(' ', Nome) - 1,-1),LEN(nome))) COLLATE database_default [givenName], "
 
             If fullLastName Then
-                StaffQuery = StaffQuery & "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),LEN(nome)),LEN(nome)) COLLATE database_default [familyName],"
+                StaffQuery = StaffQuery & "SUBSTRING(Nome, isnull(nullif(CHARINDEX(' ', Nome) + 1,+1),1),LEN(nome)) COLLATE database_default [familyName],"
             Else
                 StaffQuery = StaffQuery & "REVERSE(CAST('<a>'+REPLACE(REVERSE(Nome),' ','</a><a>')+'</a>' as xml).value('/a[1]','nvarchar(max)')) COLLATE database_default [familyName], "
             End If
