@@ -22,7 +22,7 @@ Public Class QQuestionario
         ' Names are compared untrimmed here, unlike GetSeccao.
         Dim s = Seccoes.FirstOrDefault(Function(x) (x.Nome = seccaoPergunta.Nome))
         If s Is Nothing Then
-            s = AddSeccao(pergunta.Seccao, seccaoPergunta.Ordem)
+            s = AddSeccao(seccaoPergunta.Nome, seccaoPergunta.Ordem)
         End If
         ' An existing section takes the caller's Ordem, overwriting its own.
         s.Ordem = seccaoPergunta.Ordem
