@@ -290,7 +290,7 @@ Public Class ConfigurarReagendamentoAulas
 
                     Else
 
-                        If dataOrigem.IsBetween(periodosAnolectivos(1).Item1, periodosAnolectivos(3).Item2) = False AndAlso dataDestino.IsBetween(periodosAnolectivos(1).Item1, periodosAnolectivos(3).Item2) = False Then
+                        If dataOrigem.Date.IsBetween(periodosAnolectivos(1).Item1.Date, periodosAnolectivos(3).Item2.Date) = False AndAlso dataDestino.Date.IsBetween(periodosAnolectivos(1).Item1.Date, periodosAnolectivos(3).Item2.Date) = False Then
                             l.Add("O reagendamento deve ser feito dentro do ano letivo.")
                         End If
                     End If
