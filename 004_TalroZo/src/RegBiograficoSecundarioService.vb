@@ -429,10 +429,13 @@ Public Class RegBiograficoSecundarioService
                     'adicionar as notas
                     FTotaisOK = DataRows.Try(rowDadosAluno, "FT", 0)
 
-                    ' This skips the three period grades, the internal and external exam grades
-                    ' and the situation codes for this enrolment. Exam rows from dtDiscENE can
-                    ' still fill the final columns below.
+                    ' This shows "--" for the three period grades and skips the internal and
+                    ' external exam grades and the situation codes for this enrolment. Exam rows
+                    ' from dtDiscENE can still fill the final columns below.
                     If matricula.naoSujeitoAvaliacao Then
+                        newRow.Add("--")
+                        newRow.Add("--")
+                        newRow.Add("--")
                         Continue For
                     End If
 
