@@ -111,7 +111,7 @@ Public Class RegistoBiograficoService
 
         ' The first-year average is always listed, even when no disciplines were found.
         res.Medias.Add(New RegistoBiografico.MediasAnos With {.Ano = 1, .Media = habilitacoes.MediaAno1})
-        If dicAnos.Count = 2 Then
+        If dicAnos.Count >= 2 Then
             res.Medias.Add(New RegistoBiografico.MediasAnos With {.Ano = 2, .Media = habilitacoes.MediaAno2})
         End If
 
@@ -170,8 +170,8 @@ Public Class RegistoBiograficoService
             Dim cargahorariaStr As String = If(cargaHoraria = 0, "", cargaHoraria.ToString)
             Dim aDar As String = If(podeDar = 0, "", podeDar.ToString)
             ' Every module year is looked up in dicAnos, which is built from discipline years
-            ' only. A module year absent from the disciplines raises KeyNotFoundException.
-            res.Modulos.Add(New RegistoBiografico.LinhasModulos(m.Nome, m.Categoria, m.Nota3, cargahorariaStr, aDar, dicAnos(m.IDAno), dicAnoAnoLetivo.Try(m.IDAno, 0)))
+            ' only. A module year absent from the disciplines gets year number 0.
+            res.Modulos.Add(New RegistoBiografico.LinhasModulos(m.Nome, m.Categoria, m.Nota3, cargahorariaStr, aDar, dicAnos.Try(m.IDAno, 0), dicAnoAnoLetivo.Try(m.IDAno, 0)))
 
         Next
 
@@ -241,7 +241,7 @@ Public Class RegistoBiograficoService
 
         Dim idsDisciplinas As IEnumerable(Of Integer) = linhasHab.Select(Function(x) x.Fk_Disciplina).Distinct()
 
-        Dim dicLinhasHab As Dictionary(Of String, LinhaHabilitacaoDisciplina) = linhasHab.ToDictionary(Function(x) x.Fk_Disciplina & "#" & x.Fk_AnoEscolar, Function(y) y)
+        Dim dicLinhasHab As Dictionary(Of String, LinhaHabilitacaoDisciplina) = linhasHab.GroupBy(Function(x) x.Fk_Disciplina & "#" & x.Fk_AnoEscolar).ToDictionary(Function(g) g.Key, Function(g) g.First())
 
         Dim DAnos As IEnumerable(Of Integer) = linhasHab.Select(Function(x) x.Fk_AnoEscolar).Distinct()
 
