@@ -275,7 +275,7 @@ Public Class RenovacaoMatriculaProVoc
 
         If temProf Then
 
-            Dim dtProfissional As DataTable = EnsinoBasicoDAL.DB.Select("DISTINCT " & ProfissionalDAL.Turma.Columns.Pk_Turma, ProfissionalDAL.Turma.Columns.Fk_Ano, ProfissionalDAL.Turma.Columns.Designacao) _
+            Dim dtProfissional As DataTable = ProfissionalDAL.DB.Select("DISTINCT " & ProfissionalDAL.Turma.Columns.Pk_Turma, ProfissionalDAL.Turma.Columns.Fk_Ano, ProfissionalDAL.Turma.Columns.Designacao) _
               .From(ProfissionalDAL.Curso.Schema) _
               .InnerJoin(ProfissionalDAL.MatrizCurricular.Fk_CursoColumn, ProfissionalDAL.Curso.Pk_CursoColumn) _
               .InnerJoin(ProfissionalDAL.DistribuicaoCurricular.Fk_MatrizCurricularColumn, ProfissionalDAL.MatrizCurricular.Pk_MatrizCurricularColumn) _
