@@ -60,7 +60,7 @@ Public Class RepositorioAvaliacoes
             ' On a rejected send, the server's item list is returned when it has items; otherwise
             ' the sent list is returned so the caller still sees what was sent.
             If Not validation.IsValid Then
-                If validation.ResultObject Is Nothing OrElse Not validation.ResultObject.Data.Any() Then
+                If validation.ResultObject Is Nothing OrElse validation.ResultObject.Data Is Nothing OrElse Not validation.ResultObject.Data.Any() Then
                     Return ApiResponses(Of List(Of RepositorioAvaliacoesModel)).FromError(toSend, validation.Message)
                 Else
                     Return ApiResponses(Of List(Of RepositorioAvaliacoesModel)).FromError(validation.ResultObject.Data, validation.Message)
