@@ -14,7 +14,7 @@ Public Class AlineasService
 
         ' Only criteria with PodeApagar = 1 are listed, so fixed criteria such as the
         ' merit-scholarship one never appear here.
-        Dt = DB.Select.From(Alinea.Schema).Where(Alinea.Columns.PodeApagar).IsEqualTo(1).OrderAsc(Alinea.Columns.DescricaoAlinea).ExecuteDataSet
+        Dt = DB.Select.From(Alinea.Schema).Where(Alinea.Columns.PodeApagar).IsEqualTo(1).And(Alinea.Columns.Fk_Escola).IsEqualTo(IDEscola).OrderAsc(Alinea.Columns.DescricaoAlinea).ExecuteDataSet
 
         For Each R As DataRow In Dt.Tables(0).Rows
 
