@@ -148,7 +148,7 @@ Namespace SASE
 
             Next
 
-            valorTotalSeguroEscolar = ValorBenemeritas + ValorCruzVermelha + ValorMedCruzVermelha + ValorSindic + ValorSeguradoraRc + ValorSeguradoraAa + valorSeguroEscolarPrimario
+            valorTotalSeguroEscolar = ValorBenemeritas + ValorCruzVermelha + ValorMedCruzVermelha + ValorSindic + ValorSeguradoraRc + ValorSeguradoraAa + valorSeguroEscolarPrimario + valorSeguroEscolarVerde
 
             Dim DTOSeguro As New DTOAnaliseFinanceiraSeguroEscolar(pk_AnaliseFinanceiraSeguroEscolar, IdAnaliseFinanceira, "", ValorSeguradoraAa, ValorBenemeritas, ValorCruzVermelha, ValorMedCruzVermelha, ValorSindic, ValorSeguradoraRc, valorSeguroEscolarPrimario, valorSeguroEscolarVerde, valorTotalSeguroEscolar)
 
