@@ -67,7 +67,7 @@ Namespace SASE
                     If {4, 5}.Contains(piFkSector) Then piFkSector = 2
                     If {24, 25}.Contains(piFkSector) Then piFkSector = 10
                     If Not dic.ContainsKey(piFkSector) Then
-                        dic.Add(piTipoSector, pValor)
+                        dic.Add(piFkSector, pValor)
                     Else
                         ' The total is rounded to 2 decimals after every addition, e.g. 10.25 +
                         ' 5.10 gives 15.35 before the next row is added.
@@ -690,10 +690,15 @@ Namespace SASE
             End With
         End Sub
         Public Function CreateNovoAno_TabelaAnoEconomico(ByVal IDEscola As Integer, ByVal NovoAno As Integer) As Integer
-            ' The lookup matches on the year alone; Fk_Escola is not part of the condition.
-            Dim AE As New DALSASE.AnoEconomico(DALSASE.AnoEconomico.Columns.AnoEconomicoX, NovoAno)
-            If Not AE.IsNew Then
+            ' The lookup matches on the year and the school.
+            Dim PKAnoExistente As Integer = DB.Select(DALSASE.AnoEconomico.Columns.Pk_AnoEconomico) _
+                .From(DALSASE.AnoEconomico.Schema) _
+                .Where(DALSASE.AnoEconomico.Columns.AnoEconomicoX).IsEqualTo(NovoAno) _
+                .And(DALSASE.AnoEconomico.Columns.Fk_Escola).IsEqualTo(IDEscola) _
+                .ExecuteScalar(Of Integer)()
+            If PKAnoExistente <> 0 Then
                 'Já existe esse Ano Economico
+                Return PKAnoExistente
             Else
                 Dim NovoAE As New DALSASE.AnoEconomico(0)
                 NovoAE.Fk_Escola = IDEscola
@@ -707,9 +712,7 @@ Namespace SASE
                 NovoAE.Save("Novo Ano " & NovoAno & "")
                 Return NovoAE.Pk_AnoEconomico
             End If
-            ' When a row for NovoAno already exists, 0 is returned instead of its key, and
-            ' CreateNovoAnoEconomico passes that 0 on to the month, saldo, trimester and balance
-            ' steps.
+            ' When a row for NovoAno already exists for the school, its key is returned above.
             Return 0
         End Function
         Public Sub CreateNovoAno_TabelaAnoEconomicoMes(ByVal PKNovoAno As Integer, ByVal NovoAno As Integer)
@@ -732,8 +735,12 @@ Namespace SASE
             ' by UpdateSaldosIniciais_NovoAno.
             If Not ANSI.IsNew Then Exit Sub
             Dim PKAEAnterior As Integer = 0
-            Dim AE As New DALSASE.AnoEconomico(DALSASE.AnoEconomico.Columns.AnoEconomicoX, AnoAnterior)
-            PKAEAnterior = AE.Pk_AnoEconomico
+            Dim IDEscolaNovoAno = (New DALSASE.AnoEconomico(PKNovoAno)).Fk_Escola
+            PKAEAnterior = DB.Select(DALSASE.AnoEconomico.Columns.Pk_AnoEconomico) _
+                .From(DALSASE.AnoEconomico.Schema) _
+                .Where(DALSASE.AnoEconomico.Columns.AnoEconomicoX).IsEqualTo(AnoAnterior) _
+                .And(DALSASE.AnoEconomico.Columns.Fk_Escola).IsEqualTo(IDEscolaNovoAno) _
+                .ExecuteScalar(Of Integer)()
             Dim UT As New TalroZo.GLOBAL_.UtilService
             Dim ds As DataSet = DB.Select.From(DALSASE.AnoEconomicoSaldoInicial.Schema).Where(DALSASE.AnoEconomicoSaldoInicial.Columns.Fk_AnoEconomico).IsEqualTo(PKAEAnterior).ExecuteDataSet
             For Each dr As DataRow In ds.Tables(0).Rows
