@@ -102,7 +102,7 @@ Namespace SASE
 
                 ' A communication error is recorded and only this student is skipped. The loop
                 ' carries on with the rest.
-                If (Fichas.ErroComunicacao <> "") Then
+                If (Fichas IsNot Nothing AndAlso Fichas.ErroComunicacao <> "") Then
                     lStrRes.Add(Fichas.ErroComunicacao)
                     Continue For
                 End If
