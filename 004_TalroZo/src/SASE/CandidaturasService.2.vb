@@ -481,9 +481,9 @@ Namespace SASE
                     Dim turma = New BriteRix.DAL.Turma(CType(drCandidaturas("IDTurma"), Integer))
 
                     If Not turma.IsNew Then
-                        ' Unlike the branch above, an empty ListaIDsCicloEnsino matches no class
-                        ' here, so every found vocational class gets -1.
-                        If ListaIDsCicloEnsino.Contains(daUtil.DaIDNivelEnsinoPeloIDAno(turma.Fk_Ano)) Then
+                        ' As in the branch above, an empty ListaIDsCicloEnsino means no filter, so
+                        ' every found vocational class counts.
+                        If ListaIDsCicloEnsino.Count = 0 OrElse ListaIDsCicloEnsino.Contains(daUtil.DaIDNivelEnsinoPeloIDAno(turma.Fk_Ano)) Then
                             ' Vocational classes report their grouping school, while basic classes
                             ' report Fk_Escola.
                             IDEscolaEnsino = turma.Fk_EscolaAgrupamento
@@ -492,11 +492,14 @@ Namespace SASE
                             IDEscolaEnsino = -1
                         End If
                     Else
-                        ' An id not found in the vocational table adds school 0 "<Sem Escola>",
-                        ' even when the basic-education branch already found a real school for
-                        ' that id.
-                        IDEscolaEnsino = 0
-                        NomeEscola = "<Sem Escola>"
+                        ' An id not found in the vocational table adds school 0 "<Sem Escola>"
+                        ' only when the basic-education branch did not already handle that id.
+                        If UsaGalmelioAlunos Then
+                            IDEscolaEnsino = -1
+                        Else
+                            IDEscolaEnsino = 0
+                            NomeEscola = "<Sem Escola>"
+                        End If
                     End If
                     If Not ListaEscolasCandidaturas.Contains(IDEscolaEnsino) And IDEscolaEnsino <> -1 Then
                         ListaEscolas.Add(New TalroZo.DALDTOs.DTOGenericoComboBoxListas(IDEscolaEnsino, NomeEscola))
