@@ -358,13 +358,13 @@ Partial Public Class CandidaturasService
                     MatriculaInovarEfa = drw("MatriculaInovarEFA")
                 End If
 
-                ' Here the row values are passed as read, without the DataRows.Try defaults used
-                ' in the filtered list.
-                LC.Add(New DTOCandidatura(drw("PK_Candidatura"), drw("FK_Matricula"), drw("FK_Aluno"), aluno.NumeroProcesso, aluno.Nome, IDEscolaAgrup, NomeEscola, drw("FK_Ano"), NomeAno, drw("FK_Turma"), drw("FK_Ano"), NomeTurma,
-                                               IDNivelEnsino, drw("Repetente"), drw("FK_Escalao"), EscalaoS, drw("MudouEscalaoManual"), drw("ValorCapitacao"),
-                                               drw("NumeroElementosAgregado"), drw("FichaIncompleta"), drw("ALunoNEE"), drw("EmprestimoLivros"),
-                                               drw("SemLivros"), drw("Institucionalizado"), drw("RSI"), drw("TemIrmaos"),
-                                               drw("Observacoes"), drw("AnoLectivo"), NaoAtribuirAse, EscAbonoFamilia, NFiscal, MatriculaInovar, MatriculaInovarProfissional, MatriculaInovarEfa, DataNascimento.Date))
+                ' Columns read through DataRows.Try fall back to 0, False or "" when null, as in
+                ' the filtered list.
+                LC.Add(New DTOCandidatura(drw("PK_Candidatura"), drw("FK_Matricula"), drw("FK_Aluno"), aluno.NumeroProcesso, aluno.Nome, IDEscolaAgrup, NomeEscola, DataRows.Try(drw, "FK_Ano", 0), NomeAno, DataRows.Try(drw, "FK_Turma", 0), DataRows.Try(drw, "FK_Ano", 0), NomeTurma,
+                                               IDNivelEnsino, DataRows.Try(Of Boolean)(drw, "Repetente", False), DataRows.Try(drw, "FK_Escalao", 0), EscalaoS, DataRows.Try(Of Boolean)(drw, "MudouEscalaoManual", False), DataRows.Try(Of Double)(drw, "ValorCapitacao", 0),
+                                               DataRows.Try(drw, "NumeroElementosAgregado", 0), DataRows.Try(Of Boolean)(drw, "FichaIncompleta", False), DataRows.Try(Of Boolean)(drw, "ALunoNEE", False), DataRows.Try(Of Boolean)(drw, "EmprestimoLivros", False),
+                                               DataRows.Try(Of Boolean)(drw, "SemLivros", False), DataRows.Try(Of Boolean)(drw, "Institucionalizado", False), DataRows.Try(Of Boolean)(drw, "RSI", False), DataRows.Try(Of Boolean)(drw, "TemIrmaos", False),
+                                               DataRows.Try(Of String)(drw, "Observacoes", ""), DataRows.Try(drw, "AnoLectivo", 0), NaoAtribuirAse, EscAbonoFamilia, NFiscal, MatriculaInovar, MatriculaInovarProfissional, MatriculaInovarEfa, DataNascimento.Date))
             End If
         Next
 
