@@ -74,10 +74,10 @@ Partial Public Class CandidaturasService
                     Dim MyT As New BriteRix.DAL.Turma(FKTurma)
                     If Not MyT.IsNew Then
                         NomeTurma = MyT.Designacao
+                        FKAno = MyT.Fk_Ano
                     End If
                     FKEscola = servicoEscola.DaIDEscolaAgrupamentoSede(Data.DataRows.Try(row, "FK_Escola", 0))
                     NomeEscola = servicoEscola.DaNomeEscolaAgrupamentoSede(FKEscola)
-                    FKAno = MyT.Fk_Ano
                 End If
             Else
                 ' Without a class id, the free-text class name is used and the school stays 0 with
@@ -185,9 +185,9 @@ Partial Public Class CandidaturasService
                 .Where(CandidaturasLog.Columns.Fk_Aluno).IsEqualTo(FKAluno) _
                 .And(CandidaturasLog.Columns.AnoLectivo).IsEqualTo(AnoLetivo) _
                 .OrderDesc(CandidaturasLog.Columns.CreatedOn).ExecuteDataSet.Tables(0)
-        ' When the student has no log rows for the year, the method returns here, and the search
-        ' for manual tier changes below is skipped, including for FKCandidaturaAtual.
-        If dados.Rows.Count = 0 Then
+        ' When the student has no log rows for the year and there is no current candidature, the
+        ' method returns here, and the search for manual tier changes below is skipped.
+        If dados.Rows.Count = 0 AndAlso FKCandidaturaAtual = 0 Then
             Return l
         End If
 
