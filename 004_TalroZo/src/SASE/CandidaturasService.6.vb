@@ -196,8 +196,12 @@ Namespace SASE
         End Function
 
         Public Sub ActualizaCampoAlunoRepetente(ByVal idaluno As Integer, ByVal repete As Boolean, ByVal UtilizadorLOG As String)
-            ' Loads a single record by student key with no school-year filter.
-            Dim Cand As New DALSASE.Candidatura("Fk_Aluno", idaluno)
+            ' Loads the student's most recent candidatura; nothing is saved when there is none.
+            Dim dt As DataSet = DALSASE.DB.Select(DALSASE.Candidatura.Columns.Pk_Candidatura).From(DALSASE.Candidatura.Schema) _
+                 .Where(DALSASE.Candidatura.Columns.Fk_Aluno).IsEqualTo(idaluno) _
+                 .OrderDesc(DALSASE.Candidatura.Columns.AnoLectivo).ExecuteDataSet()
+            If dt.Tables(0).Rows.Count = 0 OrElse dt.Tables(0).Rows(0)(0) Is DBNull.Value Then Exit Sub
+            Dim Cand As New DALSASE.Candidatura(CInt(dt.Tables(0).Rows(0)(0)))
             Cand.Repetente = repete
             Cand.Save(UtilizadorLOG)
         End Sub
