@@ -28,7 +28,7 @@ Partial Public Class CandidaturasService
             If ajao.EscalaoAbonoFamiliaHasValue Then
                 vEAF = ajao.EscalaoAbonoFamilia
             End If
-            _Log2.SaveLogAlteracaoEscalaoAse(ajao.EscalaoAse, ajao.EscalaoAbonoFamilia, vEscAse, vEAF, ajao, EnderecoIP, User, "8C9EDED2-BE85-40FE-9F22-5CF7966EE0CC", True)
+            _Log2.SaveLogAlteracaoEscalaoAse(ajao.EscalaoAse, ajao.EscalaoAbonoFamilia, "", vEAF, ajao, EnderecoIP, User, "8C9EDED2-BE85-40FE-9F22-5CF7966EE0CC", True)
             ' Only the bracket text is cleared; EscalaoAbonoFamilia stays as it was.
             ajao.EscalaoAse = ""
             ajao.Save(User2Log)
@@ -68,7 +68,7 @@ Partial Public Class CandidaturasService
         Dim EscaloesCalculados As New Dictionary(Of Integer, String)
         Dim MatriculasRep As New List(Of String)
 
-        Dim _LogService As New TalroZo.EnsinoBasico.LogService(Utilizador, "")
+        Dim _LogService As New TalroZo.EnsinoBasico.LogService(Utilizador, EnderecoIP)
 
         Dim MudarEscalao As Boolean = True
 
