@@ -450,9 +450,9 @@ Partial Public Class CandidaturasService
                 C.Fk_Ano = IDAno
                 C.NomeTurma = NomeTurma
                 C.Fk_Escalao = IDescalao
-                C.AlunoNEE = instit
-                C.Rsi = AlunoNEE
-                C.Institucionalizado = backRedList
+                C.AlunoNEE = AlunoNEE
+                C.Rsi = backRedList
+                C.Institucionalizado = instit
                 C.ValorCapitacao = Capita
                 C.Save("AUXILIO CRIAR CANDIDATURAS FICHEIRO CSV")
                 ' Runs after Save so that the new Pk_Candidatura can be passed to link the
