@@ -264,12 +264,12 @@ Partial Public Class EncargosService
         ' AnoEconomico is sent as a parameter. The authorisation date comparison comes from
         ' SQLDateEqual and is embedded in the SQL text. Commitments whose total with VAT is 0 are
         ' excluded.
-        sql += "WHERE " & "(" & Encargo.Columns.AnoEconomico & " = @AnoEconomico) AND " & "(" & Encargo.Columns.ValorTotalComIva & " <> 0) AND " & "(" & UtilService.SQLDateEqual(Encargo.Columns.DataAutorizacaoPagam, DataAutor) & ") "
+        sql += "WHERE " & "(" & Encargo.Columns.Fk_Escola & " = @IDEscola) AND " & "(" & Encargo.Columns.AnoEconomico & " = @AnoEconomico) AND " & "(" & Encargo.Columns.ValorTotalComIva & " <> 0) AND " & "(" & UtilService.SQLDateEqual(Encargo.Columns.DataAutorizacaoPagam, DataAutor) & ") "
         ' Rows come back in ascending commitment number order, unlike the descending date and
         ' number order used by GetEncargo.
         sql += "Order BY " & Encargo.Columns.NumeroDeCompromisso
 
-        Dim dt = Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Sase, sql, Parameter("AnoEconomico", AnoEconomico))
+        Dim dt = Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Sase, sql, Parameter("AnoEconomico", AnoEconomico), Parameter("IDEscola", IDEscola))
         ' Null dates are read as 1900-01-01 and compared against this value to choose a
         ' placeholder. For example, a null DataPagamento becomes "---", a null DataFatura becomes
         ' "", and a null DataRDF becomes "--".
