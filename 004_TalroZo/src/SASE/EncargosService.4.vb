@@ -37,6 +37,7 @@ Namespace SASE
                 ' A null column reads as 0.
                 fkFornClassEcon(0) = dr.Try(Encargo.Columns.Fk_Fornecedor, 0)
                 fkFornClassEcon(1) = dr.Try(Encargo.Columns.Fk_ClEconomica, 0)
+                Exit For
             Next
 
             Return fkFornClassEcon
@@ -137,8 +138,8 @@ Namespace SASE
 
             ' "6" is the account class whose new entries are matched against the existing ones.
             Check_CorrigeFolioLancamentosPOC_Encargo(NovosLancamentos, ContasPOC_ExistentesEncargo, "6")
-            SrvComunicacao.GravaLancamentoContasPOC(0, IdEncargo, NovosLancamentos, 1, Enc.AnoEconomico, DescricaoLancamento, UtilizadorLOG)
-            SrvComunicacao.ProcessaGuardaContasAnaliticaEncargo(1, Enc.AnoEconomico, IdEncargo, Enc.Fk_Setor, NovosLancamentos, DataLancamento, UtilizadorLOG)
+            SrvComunicacao.GravaLancamentoContasPOC(0, IdEncargo, NovosLancamentos, Enc.Fk_Escola, Enc.AnoEconomico, DescricaoLancamento, UtilizadorLOG)
+            SrvComunicacao.ProcessaGuardaContasAnaliticaEncargo(Enc.Fk_Escola, Enc.AnoEconomico, IdEncargo, Enc.Fk_Setor, NovosLancamentos, DataLancamento, UtilizadorLOG)
 
             Dim dtAutPag As Date = GetDataLancamentoPOCAutorizacaoPagamento(Enc.Pk_Encargo)
             ' Payment authorisation entries are rebuilt only when an RDFAUT entry exists and the
@@ -223,7 +224,7 @@ Namespace SASE
             ' Off-budget entries are built from the charge's supplier and amount only. No analytic
             ' or payment authorisation entries are rebuilt here.
             Dim NovosLancamentos As List(Of DTOLancamentoContaPOC) = SrvComunicacao.CreateLancamentoPOC_Encargos_ExtraOrcamentalContab(Enc.AnoEconomico, Enc.Fk_Escola, IdEncargo, DataLancamento, Enc.Fk_Fornecedor, Valor, DescricaoLancamento)
-            SrvComunicacao.GravaLancamentoContasPOC(0, IdEncargo, NovosLancamentos, 1, Enc.AnoEconomico, DescricaoLancamento, UtilizadorLOG)
+            SrvComunicacao.GravaLancamentoContasPOC(0, IdEncargo, NovosLancamentos, Enc.Fk_Escola, Enc.AnoEconomico, DescricaoLancamento, UtilizadorLOG)
         End Sub
 
         Public Function checkEncargoJaEstornado(ByVal FKEncargo As Integer) As Boolean
@@ -285,6 +286,14 @@ Namespace SASE
                 Catch ex As Exception
                     Dim GalmelioSRV As New AuxiliosGalmelioService
                     GalmelioSRV.SaveLog("ESTORNOU ENCARGO - ERRO SIGE", PKEncargo, "", "Estornou o Encargo PK:" & PKEncargo & " com para o erro:" & ex.ToString & "", AnoEconomico, "", UtilizadorLOG)
+                Finally
+                    If Ws3 IsNot Nothing Then
+                        Try
+                            Ws3.Close()
+                        Catch
+                            Ws3.Abort()
+                        End Try
+                    End If
                 End Try
 
             End If
