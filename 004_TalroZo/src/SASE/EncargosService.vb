@@ -24,6 +24,19 @@ Namespace SASE
                 NumeroRDF = Encargo.NumeroRDF
             End If
             Dim anoEconomico = Encargo.AnoEconomico
+            ' Accounting is informed only from economic year 2016 and only when the school has
+            ' accounting. Its entries are cancelled before any local data is cleared, and nothing
+            ' is changed locally when that cancellation does not succeed.
+            If anoEconomico >= 2016 And TemContabilidade = True Then
+                Dim ResultadoOperacao As Boolean
+                Dim ComunicacaoContabilidadeService As New ComunicacaoContabilidadeService
+                ' Cancels the accounting entries of this commitment for the listed origins, using
+                ' DataPOC as the entry date.
+                ResultadoOperacao = ComunicacaoContabilidadeService.CancelLancamentoPOC_EncargosContabilidade(idEncargo, New List(Of String) From {OrigemLancamento.RDF, OrigemLancamento.RDFTRANSFARM, OrigemLancamento.RDFLIBERTMONT, OrigemLancamento.RDFAUT, OrigemLancamento.RDFRELNEC, OrigemLancamento.ANALITICA, ContabilidadeDAL.OrigemLancamento.COMPROMENCERRAMENTOREQ.NomeReduzido, ContabilidadeDAL.OrigemLancamento.COMPROMENCERRAMENTO.NomeReduzido}, LogUtilizadorIP, DataPOC)
+                If Not ResultadoOperacao Then
+                    Return False
+                End If
+            End If
             '15-11-2012 alteração. anula logica comprometidos
 
             Encargo.CodigoRDF = ""
@@ -95,7 +108,6 @@ Namespace SASE
             ' accounting.
             If anoEconomico >= 2016 And TemContabilidade = True Then
                 Dim EncargosBL As New ContabilidadeDAL.DAL.EncargosService
-                Dim ResultadoOperacao As Boolean
 
                 ' This runs after the fields were cleared above, so accounting receives zero
                 ' supplier, economic class, totals, folio and reversal. NumExtraO and the initial
@@ -103,10 +115,6 @@ Namespace SASE
                 EncargosBL.UpdateDadosEncargoDoSase(idEncargo, NumeroCompromisso, 0, 0, Encargo.Fk_Fornecedor, Encargo.Fk_ClEconomica,
                                    Encargo.ValorTotalSemIva, Encargo.ValorTotalIva, Encargo.ValorTotalComIva, Encargo.Fk_Folio,
                                    Encargo.Fk_EncargoEstornado, Encargo.NumExtraO, Encargo.ValorTotalComIvaInicial, Encargo.ValorTotalIvaInicial, Encargo.ValorTotalSemIvaInicial, LogUtilizadorIP)
-                Dim ComunicacaoContabilidadeService As New ComunicacaoContabilidadeService
-                ' Cancels the accounting entries of this commitment for the listed origins, using
-                ' DataPOC as the entry date.
-                ResultadoOperacao = ComunicacaoContabilidadeService.CancelLancamentoPOC_EncargosContabilidade(idEncargo, New List(Of String) From {OrigemLancamento.RDF, OrigemLancamento.RDFTRANSFARM, OrigemLancamento.RDFLIBERTMONT, OrigemLancamento.RDFAUT, OrigemLancamento.RDFRELNEC, OrigemLancamento.ANALITICA, ContabilidadeDAL.OrigemLancamento.COMPROMENCERRAMENTOREQ.NomeReduzido, ContabilidadeDAL.OrigemLancamento.COMPROMENCERRAMENTO.NomeReduzido}, LogUtilizadorIP, DataPOC)
             End If
 
             Dim BS As New BolsaMeritoService
