@@ -449,11 +449,9 @@ Namespace SASE
             Dim listEncargos As New List(Of DTOEncargo)
             For Each p As DTOFolhaCofrePagamentoEncargo In dPagamentos
 
-                ' Passing ndoc - 1 through the given-number branch of Get_NumDoc returns ndoc
-                ' again. It also shifts later numbers by one, giving this line its own slot. When
-                ' ndoc - 1 is 0 the automatic branch is taken instead, and when it is 1 the result
-                ' is 1.
-                ndoc = Get_NumDoc(data, pkEscola, ndoc - 1, pkTipo, UsaProgramaContabilidade, UtilizadorLOG)
+                ' Existing numbers from ndoc onwards are shifted by one, giving this line its own
+                ' slot at ndoc, right after the header or the previous line.
+                Set_NDocFowardReleasing(ndoc, If(pkTipo = 1, 2, 1), pkEscola, data.Year, UtilizadorLOG)
                 Dim mov2 As New FolhaCofreMovimento()
                 mov2.DescricaoMovimento = p.Descricao
                 mov2.Fk_FolhaCofreMovimento = fkFolhaMov
