@@ -739,6 +739,9 @@ Namespace SASE
                     ' children are not looked up.
                     Set_EncargoPorPagar(_mov.Pk_FolhaCofreMovimento, False, user)
                 Next
+                Set_EncargoPorPagar(mov.Fk_FolhaCofreMovimento, False, user)
+                FolhaCofreEntrada.Delete(FolhaCofreEntrada.Columns.Fk_FolhaCofreMovimento, mov.Fk_FolhaCofreMovimento)
+                ReconciliacaoBancariaMovimento.Delete(ReconciliacaoBancariaMovimento.Columns.Fk_FolhaCofreMovimento, mov.Fk_FolhaCofreMovimento)
 
                 Dim Log As New FolhaCofreMovimento(mov.Fk_FolhaCofreMovimento)
                 If Not Log.IsNew Then
@@ -746,12 +749,9 @@ Namespace SASE
                 End If
                 FolhaCofreMovimento.Delete(mov.Fk_FolhaCofreMovimento)
 
-                ' Only one child row is loaded here, so the log gets a single entry for the group
-                ' even though the next line deletes all the children.
-                Dim Log1 As New FolhaCofreMovimento(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, mov.Fk_FolhaCofreMovimento)
-                If Not Log1.IsNew Then
-                    GeraLog(Log1, anoeconomico, user)
-                End If
+                For Each _mov As FolhaCofreMovimento In CollectionMov
+                    GeraLog(_mov, anoeconomico, user)
+                Next
                 FolhaCofreMovimento.Delete(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, mov.Fk_FolhaCofreMovimento)
 
             End If
@@ -760,10 +760,9 @@ Namespace SASE
 
             FolhaCofreEntrada.Delete(FolhaCofreEntrada.Columns.Fk_FolhaCofreMovimento, pk)
             ReconciliacaoBancariaMovimento.Delete(ReconciliacaoBancariaMovimento.Columns.Fk_FolhaCofreMovimento, pk)
-            Dim Log2 As New FolhaCofreMovimento(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, pk)
-            If Not Log2.IsNew Then
-                GeraLog(Log2, anoeconomico, user)
-            End If
+            For Each _mov As FolhaCofreMovimento In New FolhaCofreMovimentoCollection().Where(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, pk).Load()
+                GeraLog(_mov, anoeconomico, user)
+            Next
             FolhaCofreMovimento.Delete(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, pk)
             FolhaCofreMovimento.Delete(pk)
 

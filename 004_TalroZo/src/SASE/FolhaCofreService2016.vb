@@ -402,11 +402,16 @@ Public Class FolhaCofreService2016
             Dim FolhaCofreMovimentoCol As New FolhaCofreMovimentoCollection
             FolhaCofreMovimentoCol.Where(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, prm.Fk_FolhaCofreMovimento).Load()
 
-            ' The charges of every sibling are handled before anything is deleted, while the
-            ' group's movement rows still exist.
+            ' The charges of the parent and every sibling are handled before anything is deleted,
+            ' while the group's movement rows still exist.
             For Each row As FolhaCofreMovimento In FolhaCofreMovimentoCol
                 ServiceSase.Set_EncargoPorPagar(row.Pk_FolhaCofreMovimento, False, user)
             Next
+            ServiceSase.Set_EncargoPorPagar(prm.Fk_FolhaCofreMovimento, False, user)
+
+            ActiveRecord(Of FolhaCofreEntrada).Delete(FolhaCofreEntrada.Columns.Fk_FolhaCofreMovimento, prm.Fk_FolhaCofreMovimento)
+
+            ActiveRecord(Of ReconciliacaoBancariaMovimento).Delete(ReconciliacaoBancariaMovimento.Columns.Fk_FolhaCofreMovimento, prm.Fk_FolhaCofreMovimento)
 
             Dim prm3 As New DALSASE.FolhaCofreMovimento(prm.Fk_FolhaCofreMovimento)
             If prm3.IsNew = False Then ServiceSase.GeraLog(prm3, anoeconomico, user)
@@ -415,8 +420,9 @@ Public Class FolhaCofreService2016
             ' every sibling below, pk itself included.
             ActiveRecord(Of FolhaCofreMovimento).Delete(prm.Fk_FolhaCofreMovimento)
 
-            Dim prm4 As New DALSASE.FolhaCofreMovimento(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, prm.Fk_FolhaCofreMovimento)
-            If prm4.IsNew = False Then ServiceSase.GeraLog(prm4, anoeconomico, user)
+            For Each row As FolhaCofreMovimento In FolhaCofreMovimentoCol
+                ServiceSase.GeraLog(row, anoeconomico, user)
+            Next
 
             ActiveRecord(Of FolhaCofreMovimento).Delete(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, prm.Fk_FolhaCofreMovimento)
         End If
@@ -426,8 +432,9 @@ Public Class FolhaCofreService2016
 
         ActiveRecord(Of ReconciliacaoBancariaMovimento).Delete(ReconciliacaoBancariaMovimento.Columns.Fk_FolhaCofreMovimento, pk)
 
-        Dim prm2 As New DALSASE.FolhaCofreMovimento(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, pk)
-        If prm2.IsNew = False Then ServiceSase.GeraLog(prm2, anoeconomico, user)
+        For Each row As FolhaCofreMovimento In New FolhaCofreMovimentoCollection().Where(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, pk).Load()
+            ServiceSase.GeraLog(row, anoeconomico, user)
+        Next
         ActiveRecord(Of FolhaCofreMovimento).Delete(FolhaCofreMovimento.Columns.Fk_FolhaCofreMovimento, pk)
 
         ' For a top-level movement this is the only delete of the row itself. For a child it was
