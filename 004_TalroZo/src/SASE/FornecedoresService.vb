@@ -62,7 +62,7 @@ Public Class FornecedoresService
             ' Locality is CP4 and CP3 joined: "1000" and "001" give "1000 - 001". With no postal
             ' code row both parts are empty and the locality is " - ".
             Dim dtofornec As New DALDTOs.DTOFornecedor(0, "A", True, myaluno.Nome, myaluno.NFiscal, myaluno.Residencia, myaluno.Id_Codigo_Postal, codigo.CP4, codigo.CP3, codigo.CP4 + " - " + codigo.CP3, myaluno.Nib, myaluno.Telemovel, myaluno.TELEFONE1, myaluno.Fax, myaluno.Email, "", "", "", "", "", "", myaluno.Pk_IdentAluno, "")
-            Return rs.SaveFornecedor(dtofornec, 1, UTilizadorLOG, usaContabilidade).PK_Fornecedor
+            Return rs.SaveFornecedor(dtofornec, IdEscola, UTilizadorLOG, usaContabilidade).PK_Fornecedor
         End If
         Return resultfornecedor
     End Function
