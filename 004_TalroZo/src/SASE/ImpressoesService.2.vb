@@ -369,14 +369,14 @@ Partial Public Class ImpressoesService
                                           detArop.ApoliceVeiculo,
                                           detArop.Observacoes,
                                           detArop.Testemunha1Nome,
-                                          detArop.Testemunha1Profissao,
                                           detArop.Testemunha1Endereco,
+                                          detArop.Testemunha1Profissao,
                                           detArop.Testemunha2Nome,
-                                          detArop.Testemunha2Profissao,
                                           detArop.Testemunha2Endereco,
+                                          detArop.Testemunha2Profissao,
                                           detArop.Testemunha3Nome,
-                                          detArop.Testemunha3Profissao,
                                           detArop.Testemunha3Endereco,
+                                          detArop.Testemunha3Profissao,
                                           detArop.TipoLesao,
                                           viewSinistro.Sinistro.Hospital})
 
