@@ -150,6 +150,7 @@ Partial Public Class ImpressoesService
                     ' example, 10 passes where 3 of the pupils are aged 12 or more give Ano7 = 7
                     ' and Ano7Maior12 = 3.
                     bano7 -= bano7mais12
+                    btot = bano1 + bano2 + bano3 + bano4 + bano5 + bano6 + bano7 + bano8 + bano9 + bano10 + bano11 + bano12
 
                     dtRetorno.Rows.Add(New Object() {ntipopasse, freguesia.Value.Freguesia, nlocalentrada,
                                                      bano1, bano2, bano3, bano4, bano5, bano6,
