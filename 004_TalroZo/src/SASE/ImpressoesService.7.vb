@@ -144,7 +144,7 @@ Partial Public Class ImpressoesService
         'Tratar Alunos..
         Dim lsenhasAlunos As List(Of DTORefeitorioSenha) = lsenhas.FindAll(Function(x) x.Tipo_Registo = "A")
 
-        Dim niveisdeensino As List(Of Integer) = lsenhas.Select(Function(x) x.FK_NivelEnsino).Distinct().ToList()
+        Dim niveisdeensino As List(Of Integer) = lsenhasAlunos.Select(Function(x) x.FK_NivelEnsino).Distinct().ToList()
 
         'Para cada nivel de ensino
         'Para ordem escaloes ...
@@ -161,7 +161,7 @@ Partial Public Class ImpressoesService
             ' First throws if a level id on a ticket has no match in the loaded NivelEnsino
             ' records.
             Dim niveldeensinodt As DALMISI.NivelEnsino = NiveisdeEnsinoSubSonic.Where(Function(x) x.NivelEnsino_Id = niveldeensino).First()
-            InsereSenhasAlunosDT(lsenhas, niveldeensino, niveldeensinodt.Designacao, dtsaidasenhas, AnoLetivo)
+            InsereSenhasAlunosDT(lsenhasAlunos, niveldeensino, niveldeensinodt.Designacao, dtsaidasenhas, AnoLetivo)
         Next
 
         'Tratar outr
