@@ -207,6 +207,10 @@ Namespace SASE
             Dim NmatriculasCT1 As New DataTable
             NmatriculasCT1.Merge(DT_Nmatriculasbasico)
             NmatriculasCT1.Merge(DT_Nmatriculasprofissional)
+            If NmatriculasCT1.Columns.Count = 0 Then
+                NmatriculasCT1.Columns.Add("NMatriculas", GetType(Integer))
+                NmatriculasCT1.Columns.Add("FK_Ano", GetType(Integer))
+            End If
 
             ' Map from integer keys to lists of escalão ids for this school year. It is passed
             ' unchanged to every count.
