@@ -124,8 +124,8 @@ Namespace SASE
 
                 If Not UBound(tokens) < 5 Then Var_diaEfeito = Replace(tokens(5), "Dia:", "")
 
-                If UBound(tokens) >= 7 AndAlso tokens(7).StartsWith("OBS:") Then Var_obs = Replace(tokens(7), "OBS:", "")
-                If Not UBound(tokens) < 8 Then Var_obs = Replace(tokens(8), "OBS:", "")
+                If UBound(tokens) >= 7 AndAlso tokens(7).StartsWith("OBS:") Then Var_obs = Replace(String.Join(" ", tokens, 7, tokens.Length - 7), "OBS:", "", 1, 1)
+                If Not UBound(tokens) < 8 AndAlso Not tokens(7).StartsWith("OBS:") Then Var_obs = Replace(String.Join(" ", tokens, 8, tokens.Length - 8), "OBS:", "", 1, 1)
 
                 If Not Dict_prd.ContainsKey(Var_prdInovar) Then
                     Dim Vprd As DataRow() = dt_Produtos.Select("PK_Produto = " & Var_prdInovar & "")
