@@ -114,7 +114,7 @@ Public Class ReconciliacaoBancariaService
                        " Where " + DALSASE.FolhaCofrePrincipal.Columns.Fk_Escola + " = @pkEscola" +
                        " AND ( " + DALSASE.FolhaCofreMovimento.Columns.MovimentoBancarioDebito + " <> 0 OR " + DALSASE.FolhaCofreMovimento.Columns.MovimentoBancarioCredito + " <> 0) " & " AND (" + DALSASE.FolhaCofrePrincipal.Columns.Data + " <= CONVERT(DATETIME,@DiaParaFiltro,105)) " +
                        " AND ((MONTH(" + DALSASE.FolhaCofreMovimento.Columns.DataMovimento + ") > @mes AND YEAR(" + DALSASE.FolhaCofreMovimento.Columns.DataMovimento & ") >= @anoEconomico) " &
-                       " OR (MONTH(" + DALSASE.FolhaCofreMovimento.Columns.DataMovimento + ") < @mes and YEAR(" + DALSASE.FolhaCofreMovimento.Columns.DataMovimento & ") > @anoEconomico)) " &
+                       " OR (MONTH(" + DALSASE.FolhaCofreMovimento.Columns.DataMovimento + ") <= @mes and YEAR(" + DALSASE.FolhaCofreMovimento.Columns.DataMovimento & ") > @anoEconomico)) " &
                        " Order By " & DALSASE.FolhaCofrePrincipal.Columns.Data & " , " & DALSASE.FolhaCofreMovimento.Columns.NumDoc & " "
 
         Dim UTILSERV As New GLOBAL_.UtilService
@@ -245,7 +245,8 @@ Public Class ReconciliacaoBancariaService
                     anoEconomicoAnterior = AnoEconomico
 
             End Select
-            dtDeposito = DALSASE.DB.Select(DALSASE.ReconciliacaoBancariaDeposito.Columns.Pk_ReconciliacaoBancariaDeposito, DALSASE.ReconciliacaoBancariaDeposito.Columns.Deposito, DALSASE.ReconciliacaoBancariaDeposito.Columns.Valor, DALSASE.ReconciliacaoBancariaDeposito.Columns.Fk_ReconciliacaoBancaria).From(DALSASE.ReconciliacaoBancariaDeposito.Schema).InnerJoin(DALSASE.ReconciliacaoBancarium.Pk_ReconciliacaoBancariaColumn, DALSASE.ReconciliacaoBancariaDeposito.Fk_ReconciliacaoBancariaColumn).Where(DALSASE.ReconciliacaoBancarium.Columns.AnoEconomico).IsEqualTo(anoEconomicoAnterior).And(DALSASE.ReconciliacaoBancarium.Columns.Mes).IsEqualTo(mesAnterior).OrderAsc(DALSASE.ReconciliacaoBancariaDeposito.Columns.Pk_ReconciliacaoBancariaDeposito).ExecuteDataSet().Tables(0)
+            Dim reconcAtual As New DALSASE.ReconciliacaoBancarium(PKReconcilicacao)
+            dtDeposito = DALSASE.DB.Select(DALSASE.ReconciliacaoBancariaDeposito.Columns.Pk_ReconciliacaoBancariaDeposito, DALSASE.ReconciliacaoBancariaDeposito.Columns.Deposito, DALSASE.ReconciliacaoBancariaDeposito.Columns.Valor, DALSASE.ReconciliacaoBancariaDeposito.Columns.Fk_ReconciliacaoBancaria).From(DALSASE.ReconciliacaoBancariaDeposito.Schema).InnerJoin(DALSASE.ReconciliacaoBancarium.Pk_ReconciliacaoBancariaColumn, DALSASE.ReconciliacaoBancariaDeposito.Fk_ReconciliacaoBancariaColumn).Where(DALSASE.ReconciliacaoBancarium.Columns.AnoEconomico).IsEqualTo(anoEconomicoAnterior).And(DALSASE.ReconciliacaoBancarium.Columns.Mes).IsEqualTo(mesAnterior).And(DALSASE.ReconciliacaoBancarium.Columns.Fk_Escola).IsEqualTo(reconcAtual.Fk_Escola).OrderAsc(DALSASE.ReconciliacaoBancariaDeposito.Columns.Pk_ReconciliacaoBancariaDeposito).ExecuteDataSet().Tables(0)
             dtDeposito.UnNullify()
             For Each dr As DataRow In dtDeposito.Rows
                 ldtos.Add(New DALDTOsSASE.DTOReconciliacaoBancariaDeposito(0, PKReconcilicacao, CStr(dr("Deposito")), CDbl(0)))
