@@ -122,6 +122,7 @@ Namespace SASE
                 tId = SaveTipoEmenta(IDEscola, R, UtilizadorLOG)
 
                 Dim l As New List(Of Integer)
+                l.Add(0)
                 For Each tp As DTOTipoEmentaTipoPrato In R.Tipo_Pratos
                     Dim ETP As New TipoEmentaTipoPrato(tp.PK_TipoEmentaTipoPrato)
                     ETP.Fk_TipoEmenta = tId
@@ -352,7 +353,7 @@ Namespace SASE
 
                 ' A zero key means no stock withdrawal is linked yet, so a new one is built with
                 ' its date, store, product and exit type. An existing withdrawal only gets its
-                ' stock snapshot, quantity and value rewritten.
+                ' product, stock snapshot, quantity and value rewritten.
                 If PS2.Pk_ProdutoSaida = 0 Then
                     PS2.AnoEconomico = anoEconomico
                     PS2.Fk_ProdutoConfiguracao = DTO.FK_ProdutoConfiguracao
@@ -367,6 +368,7 @@ Namespace SASE
                     PS2.StockAtual = If(dicStocks.ContainsKey(DTO.FK_ProdutoConfiguracao), dicStocks(DTO.FK_ProdutoConfiguracao), 0)
                     PS2.ValorTotalSaida = DTO.Preco_Final
                 Else
+                    PS2.Fk_ProdutoConfiguracao = DTO.FK_ProdutoConfiguracao
                     PS2.StockAtual = If(dicStocks.ContainsKey(DTO.FK_ProdutoConfiguracao), dicStocks(DTO.FK_ProdutoConfiguracao), 0)
                     PS2.QuantidadeSaida = DTO.Quantidade_Usada
                     PS2.ValorTotalSaida = DTO.Preco_Final
