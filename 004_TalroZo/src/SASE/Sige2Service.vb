@@ -391,7 +391,7 @@ Public Class Sige2Service
             'BUSCA SENHAS REFERENTE A REFEICAO E GRAVA
             GetAndSaveSenhasSige(PKRefeicaoDia, IDEscola, AnoLetivo, DAnos, DSAlunos, Dia, PeriodoID, TituloRefeicao, UtilizadorLOG)
             Dim ListaPratos As List(Of DTORefeitorioPrato) = RefServ.GetPratosRefeicaoSige(PKRefeicaoDia)
-            Dim DTORS As List(Of DTORefeitorioSenha) = RefServ.GetRefeitorioSenhasSige(PKRefeicaoDia, AnoLetivo, CDate(Dia), IDEscolaAgrup)
+            Dim DTORS As List(Of DTORefeitorioSenha) = RefServ.GetRefeitorioSenhasSige(PKRefeicaoDia, AnoLetivo, DiaData, IDEscolaAgrup)
             Dim DTORDUpdateSenhas As DTORefeitorioDia = RefServ.GetValoresMultasRefeicaoSige(PKRefeicaoDia)
             Dim TotaldaRefeicao As Double = 0
             Dim CustoMedio As Double = 0
@@ -804,12 +804,12 @@ Public Class Sige2Service
         'Seleciona as vendas do produto no Sige2 para sincronizar
         sSQL = "SELECT LinhaProduto.ProdutoID AS IDProduto, Recibo.Data, SUM(LinhaProduto.Qtd) AS SaidasQT, SUM(Recibo.Valor) AS ValorRecibo, Produto.Stock "
         sSQL &= "FROM Recibo INNER JOIN LinhaProduto ON Recibo.ReciboID = LinhaProduto.ReciboID INNER JOIN Produto ON LinhaProduto.ProdutoID = Produto.ProdutoID "
-        sSQL &= "WHERE (Recibo.Data BETWEEN CONVERT(DATETIME, @DataInicio, 105) AND CONVERT(DATETIME, @DataFim, 105)) AND (LinhaProduto.ProdutoID = @FKProdutoSige) "
+        sSQL &= "WHERE (Recibo.Data >= CONVERT(DATETIME, @DataInicio, 105) AND Recibo.Data < CONVERT(DATETIME, @DataFim, 105)) AND (LinhaProduto.ProdutoID = @FKProdutoSige) "
         sSQL &= "GROUP BY LinhaProduto.ProdutoID, Recibo.Data, Produto.Stock "
         sSQL &= "ORDER BY Recibo.Data"
-        ' The sales window is widened by one day on each side. For 01-03 to 31-03 the query reads
-        ' receipts from the last day of February up to 01-04.
-        Dim DT As DataTable = SQL.Q(SubsonicProviderHelpers.Sige, sSQL, SQL.Parameter(Of Date)("DataInicio", DateAdd(DateInterval.Day, -1, DataInicio).Date), _
+        ' The sales window covers whole days. For 01-03 to 31-03 the query reads receipts from
+        ' 01-03 up to, but not including, 01-04.
+        Dim DT As DataTable = SQL.Q(SubsonicProviderHelpers.Sige, sSQL, SQL.Parameter(Of Date)("DataInicio", DataInicio.Date), _
                                     SQL.Parameter(Of Date)("DataFim", DateAdd(DateInterval.Day, 1, DataFim).Date), _
                                     SQL.Parameter(Of Integer)("FKProdutoSige", IDProdutoSige2))
         'copiar os movimentos obtidos para o programa
