@@ -27,6 +27,7 @@ Namespace SIGE3WebServiceConn
 			If varMinDif >= 10 Then wsS3OpenConnectionTime = Now
 
 			If wsS3 Is Nothing OrElse varMinDif >= 10 Then
+                CloseClient(wsS3)
                 wsS3 = New Sige3ws36.SIGE3WebServiceSoapClient
                 ' The URL is applied only when a client is built, so a different URL passed to a
                 ' cached client has no effect until the next renewal.
@@ -51,6 +52,7 @@ Namespace SIGE3WebServiceConn
             Catch ex As Exception
                 ' The replacement client carries no token header and keeps the default security
                 ' mode.
+                CloseClient(wsS3)
                 wsS3 = New Sige3ws36.SIGE3WebServiceSoapClient
 				wsS3.Endpoint.Address = New EndpointAddress(URL)
 			End Try
@@ -70,6 +72,7 @@ Namespace SIGE3WebServiceConn
 			If varMinDif >= 10 Then wsS3OpenConnectionTime_Mun = Now
 
 			If wsS3_Mun Is Nothing OrElse varMinDif >= 10 Then
+                CloseClient(wsS3_Mun)
                 wsS3_Mun = New Sige3ws36.SIGE3WebServiceSoapClient
                 wsS3_Mun.Endpoint.Address = New EndpointAddress(URL)
 			End If
@@ -86,6 +89,7 @@ Namespace SIGE3WebServiceConn
                 property_.Headers.Item("token") = SigeAutentication.GenerateToken(utilizador, passe)
                 OperationContext.Current.OutgoingMessageProperties.Add(HttpRequestMessageProperty.Name, property_)
             Catch ex As Exception
+                CloseClient(wsS3_Mun)
                 wsS3_Mun = New Sige3ws36.SIGE3WebServiceSoapClient
                 wsS3_Mun.Endpoint.Address = New EndpointAddress(URL)
             End Try
@@ -96,10 +100,20 @@ Namespace SIGE3WebServiceConn
 		Public Sub CloseConnection()
             ' Clearing the client makes the next OpenConnection build a new one. The open time is
             ' not reset.
+            CloseClient(wsS3)
             If wsS3 IsNot Nothing Then wsS3 = Nothing
 		End Sub
 		Public Sub CloseConnection_Mun()
+            CloseClient(wsS3_Mun)
             If wsS3_Mun IsNot Nothing Then wsS3_Mun = Nothing
         End Sub
+		Private Shared Sub CloseClient(ByVal client As Sige3ws36.SIGE3WebServiceSoapClient)
+			If client Is Nothing Then Return
+			Try
+				client.Close()
+			Catch
+				client.Abort()
+			End Try
+		End Sub
 	End Class
 End Namespace
