@@ -36,10 +36,12 @@ Public Class SIOEFichaConversor
         If String.IsNullOrWhiteSpace(valor) Then Return Nothing
         Dim v As Decimal
         ' The current culture is tried first and wins whenever it accepts the text. The
-        ' invariant culture only sees strings the current one rejected. NumberStyles.Any also
-        ' admits group separators, currency symbols and exponents.
-        If Decimal.TryParse(valor, NumberStyles.Any, CultureInfo.CurrentCulture, v) Then Return v
-        If Decimal.TryParse(valor, NumberStyles.Any, CultureInfo.InvariantCulture, v) Then Return v
+        ' invariant culture only sees strings the current one rejected. Group separators are
+        ' not admitted; currency symbols and exponents are. Last, a grouped amount that also
+        ' carries the current decimal mark, as "N2" writes 1234.5, is read in the current culture.
+        If Decimal.TryParse(valor, NumberStyles.Any And Not NumberStyles.AllowThousands, CultureInfo.CurrentCulture, v) Then Return v
+        If Decimal.TryParse(valor, NumberStyles.Any And Not NumberStyles.AllowThousands, CultureInfo.InvariantCulture, v) Then Return v
+        If valor.Contains(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) AndAlso Decimal.TryParse(valor, NumberStyles.Any, CultureInfo.CurrentCulture, v) Then Return v
         Return Nothing
     End Function
 
