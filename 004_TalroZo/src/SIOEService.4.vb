@@ -113,13 +113,13 @@ Partial Public Class SIOEService
     Private Shared Function GetHashSuplementosOutrosAbonos(idsPessoal As List(Of Integer), ano As Integer, meses As List(Of Integer), idEscola As Integer) As Dictionary(Of Integer, SuplementosOutrosAbonosHelper)
         Dim result = New Dictionary(Of Integer, SuplementosOutrosAbonosHelper)
 
-        ' No month column is selected under DISTINCT, so the same classification and amount in two
-        ' of the months collapse into one row. The second branch unpivots the four retroactive
+        ' Every allowance row is kept, so the same classification and amount in two of the months
+        ' yield two rows. The second branch unpivots the four retroactive
         ' amounts so each nonzero one is its own row, marked by IsRetroativoVB = 1, CodCargo 0 and
         ' an empty classification. Cargo is the most recent assignment by DataInicio, earlier
         ' DataTermo on a tie; without one CodCargo is NULL.
         Dim sqlTemplate$ = "
-            SELECT DISTINCT
+            SELECT
                    P.PK_Pessoal,
                    P.Cf AS NIF,
                    P.Nacionalidade,
@@ -431,9 +431,9 @@ Partial Public Class SIOEService
         ' versao 25/26 - soma ao mês
         Dim filtroMes = $"AND Mes IN ({String.Join(", ", meses)})"
 
-        ' Both aggregates are joined with INNER JOIN, so a worker appears only with nonzero
-        ' overtime pay and at least one overtime hours row in the months. Either one alone leaves
-        ' the worker out of the result. Each figure is summed over all the months, e.g. 10 hours
+        ' Pay is joined with INNER JOIN and hours with LEFT JOIN, so a worker appears only with
+        ' nonzero overtime pay in the months; with no hours rows the hours are read as 0.
+        ' Each figure is summed over all the months, e.g. 10 hours
         ' in month 1 and 5 in month 2 give 15.
         Dim sqlQuery = $"
             SELECT
@@ -459,7 +459,7 @@ Partial Public Class SIOEService
                     V.FK_Pessoal
             ) VA
                 ON P.PK_Pessoal = VA.FK_Pessoal
-            INNER JOIN (
+            LEFT JOIN (
                 SELECT
                     V.FK_Pessoal,
                     SUM(
