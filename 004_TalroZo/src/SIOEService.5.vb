@@ -293,6 +293,9 @@ Partial Public Class SIOEService
             ' / 22 = 17.5. Equal values keep 35.
             Dim horarioSemanalEscola As Double = 35
             If (horarioSemanal.GetValueOrDefault() <> horarioCompleto.GetValueOrDefault()) Then
+                If (horarioCompleto.GetValueOrDefault() = 0) Then
+                    Return 0
+                End If
                 horarioSemanalEscola = (horarioSemanal.GetValueOrDefault() * horarioSemanalEscola) / horarioCompleto.GetValueOrDefault()
             End If
             Return horarioSemanalEscola
@@ -337,7 +340,7 @@ Partial Public Class SIOEService
             ' scaled by the paid/due ratio. For example, 500 paid of 1000 due gives 15 days,
             ' and CInt rounds half to even.
             Dim totalDias As Integer = 30
-            If (remuneracaoBaseDevida.GetValueOrDefault(0) <> remuneracaoBaseEfetivamentePaga.GetValueOrDefault(0)) Then
+            If (remuneracaoBaseDevida.GetValueOrDefault(0) <> remuneracaoBaseEfetivamentePaga.GetValueOrDefault(0) AndAlso remuneracaoBaseDevida.GetValueOrDefault(0) <> 0) Then
                 totalDias = CInt(remuneracaoBaseEfetivamentePaga.GetValueOrDefault(0) * totalDias / remuneracaoBaseDevida.GetValueOrDefault(0))
             End If
 
@@ -374,7 +377,7 @@ Partial Public Class SIOEService
             ElseIf (dataEntradaEscolaProfissional.Value.Date < New Date(ano, mes, Date.DaysInMonth(ano, mes))) Then
                 Return dataEntradaEscolaProfissional
             End If
-            Return Me.EscolaAnterior.DataInicio
+            Return Me.EscolaAnterior?.DataInicio
         End Function
         Public Class AlteracaoEntidadeOrigem
             Public Property Escola As String
@@ -397,7 +400,7 @@ Partial Public Class SIOEService
     Partial Public Class MotivoRemuneracaPagaInferiorDevidaHelper
         Private Shared Letras_AcidentesTrabalho As New List(Of String) From {"F12", "F13", "F34"}
         Private Shared Letras_Doenca As New List(Of String) From {"F1", "F2", "F5", "F8", "F9", "F10", "F11", "F15", "F97", "F98", "F99", "F123"}
-        Private Shared Letras_Parentalidade As New List(Of String) From {"F6", "F7", "F14", "F16", "F17", "F18", "19", "F21", "F22", "F23", "F25", "F26", "F27", "F28", "F68", "F70", "F71", "F72", "F90", "F91", "F92", "F93", "F96", "F100", "F101", "F102", "F125", "F127", "F126"}
+        Private Shared Letras_Parentalidade As New List(Of String) From {"F6", "F7", "F14", "F16", "F17", "F18", "F19", "F21", "F22", "F23", "F25", "F26", "F27", "F28", "F68", "F70", "F71", "F72", "F90", "F91", "F92", "F93", "F96", "F100", "F101", "F102", "F125", "F127", "F126"}
         Public Sub New()
             Me.Linhas = New List(Of RemuneracoesHorasModel.MotivoRemuneracaPagaInferiorDevidaModel)
         End Sub
