@@ -223,7 +223,7 @@ Partial Public Class SIOEService
             ElseIf CE_SubsidioTrabalhoNoturno.Contains(classificacaoEconomica) Then
                 tipoSuplementoAbono = "Trabalho noturno"
                 caraterRegular = "Não"
-            ElseIf CE_OutrosAbonosNumerarioOuEspecie.Contains(classificacaoEconomica) OrElse CE_OutrosAbonosNumerarioOuEspecie_MesesRetroativos.Contains(classificacaoEconomica) Then
+            ElseIf CE_OutrosAbonosNumerarioOuEspecie.Contains(classificacaoEconomica) OrElse CE_OutrosAbonosNumerarioOuEspecie_MesesRetroativos.Contains(classificacaoEconomica) OrElse CE_BolsasEstagiarios.Contains(classificacaoEconomica) OrElse CE_AcrescimoRemuneratorioOrientadoresCooperantes.Contains(classificacaoEconomica) Then
                 tipoSuplementoAbono = "Outros"
                 caraterRegular = "Não"
             End If
