@@ -28,4 +28,24 @@ Public Class UtilVencimentosFaltasServiceTests
         Assert.Equal({True, True, False}, NaoDocente.Select(Function(f) f.PassouTempos_ADias).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub ANonTeachersSickTimesReadAsHoursAndAnUnnamedReductionAddsNoSeparator()
+        Dim V As New DTOVencimento(1, 2025, 3)
+        V.Vencimento_RubricaPrincipal = New DTOVencRubricaPrincipal With {.Tabela_TipoFaltas = New List(Of DTOVencBaseTipoFalta)}
+        V.Vencimento_SubRefeicao = Vazio(Of DTOVencSubsidioRefeicao)()
+        V.Vencimento_Doenca = Vazio(Of DTOVencDoenca)()
+        V.Vencimento_Doenca.Tempos_Doenca = 3
+        V.Vencimento_Doenca.ListaFaltas_Doenca = New List(Of DTOVencimentoFaltasDescontar)
+        V.Vencimentos_DadosFunc = Vazio(Of DTOVencimentosDadosFunc)()
+        ' Rent relief is no longer named from 2025, so it brings no text.
+        V.Vencimentos_DadosFunc._TipoReducaoTaxaIRS = "CRED_HABIT"
+        Call (New UtilVencimentosFaltasService).ColocaFaltasNasObservacoes(V, False, False)
+        Assert.Equal("Desconta 3 hora(s)  por Doença", V.Vencimentos_DadosFunc.Observacoes_Vencimento)
+    End Sub
+
+    ''' <summary>A DTO whose constructors all take its every field, left empty.</summary>
+    Private Shared Function Vazio(Of T)() As T
+        Return DirectCast(System.Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(T)), T)
+    End Function
+
 End Class
