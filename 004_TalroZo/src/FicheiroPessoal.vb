@@ -465,7 +465,7 @@ Public Module FicheiroPessoal
     ''' in ListaErros.
     ''' </summary>
     Private Function ValidaXSDVersao(ByVal XMLPath As String, ByVal FichStruct As String, ByVal FichGlobalTypes As String) As Boolean
-        Dim validated As Boolean = False
+        Dim validated As Boolean = True
         ' Kept at module level because ValidacaoXSD reads its current line number. The callers
         ' close it after validation.
         Reader = New XmlTextReader(XMLPath)
@@ -490,6 +490,7 @@ Public Module FicheiroPessoal
         ' With a handler attached, schema errors are reported as events and reading goes on;
         ' without it, the first error would throw and stop validation.
         AddHandler settings.ValidationEventHandler, AddressOf ValidacaoXSD
+        AddHandler settings.ValidationEventHandler, Sub(s, e) validated = False
         Dim validatingReader As XmlReader = XmlReader.Create(Reader, settings)
 
         ' Validation happens only as the reader advances, so the whole document must be read for

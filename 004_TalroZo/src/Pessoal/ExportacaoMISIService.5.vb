@@ -298,41 +298,41 @@ Namespace Pessoal
                         If IsDBNull(.Item("ValorHora")) = False Then
                             ' Math.Round without a mode rounds midpoints to even. Joining Doubles
                             ' with & uses the current culture's decimal separator.
-                            ValorIndice = Math.Round(.Try("ValorHora", 0), 2)
+                            ValorIndice = Math.Round(.Try(Of Double)("ValorHora", 0), 2)
                         End If
 
 
                         If IsDBNull(.Item("Iliquido")) = False Then
-                            IliquidoC = Math.Round(.Try("Iliquido", 0), 2)
+                            IliquidoC = Math.Round(.Try(Of Double)("Iliquido", 0), 2)
                         End If
 
 
                         If IsDBNull(.Item("Refeicao")) = False Then
-                            RefeicaoC = Math.Round(.Try("Refeicao", 0), 2)
+                            RefeicaoC = Math.Round(.Try(Of Double)("Refeicao", 0), 2)
                         End If
 
                         If IsDBNull(.Item("Natal")) = False Then
-                            NatalC = Math.Round(.Try("Natal", 0), 2)
+                            NatalC = Math.Round(.Try(Of Double)("Natal", 0), 2)
                         End If
 
                         If IsDBNull(.Item("Ferias")) = False Then
-                            FeriasC = Math.Round(.Try("Ferias", 0), 2)
+                            FeriasC = Math.Round(.Try(Of Double)("Ferias", 0), 2)
                         End If
 
                         If IsDBNull(.Item("SS")) = False Then
-                            SocialC = Math.Round(.Try("SS", 0), 2)
+                            SocialC = Math.Round(.Try(Of Double)("SS", 0), 2)
                         End If
 
                         If IsDBNull(.Item("CGA")) = False Then
-                            CGAC = Math.Round(.Try("CGA", 0), 2)
+                            CGAC = Math.Round(.Try(Of Double)("CGA", 0), 2)
                         End If
 
                         If IsDBNull(.Item("Religiosa")) = False Then
-                            CaixaReligC = Math.Round(.Try("Religiosa", 0), 2)
+                            CaixaReligC = Math.Round(.Try(Of Double)("Religiosa", 0), 2)
                         End If
 
                         If IsDBNull(.Item("Seguro")) = False Then
-                            SeguroC = Math.Round(.Try("Seguro", 0), 2)
+                            SeguroC = Math.Round(.Try(Of Double)("Seguro", 0), 2)
                         End If
 
                         ' Field order: flag, highest hourly rate, gross, meal, Christmas, holiday,
@@ -385,7 +385,7 @@ Namespace Pessoal
             ' loop further down reads to the end so every validation error reaches the handler.
             Reader = New XmlTextReader(XMLPath)
             Reader.XmlResolver = Nothing
-            Dim esquemaOk As Boolean
+            Dim esquemaOk As Boolean = True
 
             Dim sr As New StreamReader(FichStruct)
             Dim sr2 As New StreamReader(FichGlobalTypes)
@@ -412,6 +412,7 @@ Namespace Pessoal
 
             ' Para capturar os erros da validação
             AddHandler validador.ValidationEventHandler, AddressOf ValidacaoXSD
+            AddHandler validador.ValidationEventHandler, Sub(s, e) esquemaOk = False
 
             ' Cria XmlReader já previamente validado
             Dim leitor As XmlReader = XmlReader.Create(Reader, validador)
