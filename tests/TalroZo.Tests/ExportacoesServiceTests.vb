@@ -1,4 +1,5 @@
 Imports TalroZo.DALDTOs
+Imports TalroZo.DALDTOsPESSOAL
 Imports TalroZo.Pessoal
 
 ''' <summary>The staff exports (Pessoal.ExportacoesService): the Social Security file's records of one rate.</summary>
@@ -54,6 +55,28 @@ Public Class ExportacoesServiceTests
         ' Lines that come to nothing make no file.
         Linhas.ForEach(Sub(l) l.Valor_Receber = 0)
         Assert.Null((New ExportacoesService).BuildXml_SEPA_DGT_Byte(2024, 3, "Escola", "PT50078100000000000000001", "IGCPPTPL", #3/25/2024#, Linhas, Xml, Xsd, "DGT1", "12", 1, "ID2"))
+    End Sub
+
+    <Fact>
+    Public Sub TheAngolanTreasuryFilesLinesAreCreditTransfersWithAnEndToEndIdAndTheAmountInAmt()
+        Dim Linha As New DTOLinhaFicheiroBancoMultiMoeda(0, 0, 7, 70, "Ana", "", "AO06000000000000000000001", "BAIAAOLU", "", "", "AOA", 1000.5, False, 1000.5)
+        Dim Ns As XNamespace = "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"
+
+        Dim Tx = (New ExportacoesService).CreateTxLines_DGT_Angola("DGT1", New List(Of DTOLinhaFicheiroBancoMultiMoeda) From {Linha}, ".").Single()
+
+        Assert.Equal(Ns + "CdtTrfTxInf", Tx.Name)
+        Assert.Equal("DGT17", Tx.Element(Ns + "PmtId").Element(Ns + "EndToEndId").Value)
+        Dim Montante = Tx.Element(Ns + "Amt").Element(Ns + "InstdAmt")
+        Assert.Equal("AOA:1000.50", Montante.Attribute("Ccy").Value & ":" & Montante.Value)
+    End Sub
+
+    <Fact>
+    Public Sub AMultiCurrencyTransferStatesItsOwnCurrency()
+        Dim Linha As New DTOLinhaFicheiroBancoMultiMoeda(0, 0, 7, 70, "Ana", "", "AO06000000000000000000001", "BAIAAOLU", "", "", "AOA", 250, False, 250)
+
+        Dim Tx = (New ExportacoesService).CreateTxLines_MultiMoeda("F12", "AOA", New List(Of DTOLinhaFicheiroBancoMultiMoeda) From {Linha}, ".").Single()
+
+        Assert.Equal("AOA", Tx.Element("Amt").Element("InstdAmt").Attribute("Ccy").Value)
     End Sub
 
 End Class
