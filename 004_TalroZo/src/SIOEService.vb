@@ -67,7 +67,7 @@ Partial Public Class SIOEService
                   New Cell(habLit.GetDescricaoGrupo(), 1, BackColor, AlignHori, AlignVert, FontSize, True),
                   New Cell(habLit.DataObtencao, 1, BackColor, AlignHori, AlignVert, FontSize, True)
               }
-        excel.AddRow(row.ToArray, BackColor)
+        excel.AddRow(row.ToArray, FontSize)
       Next
 
     Next
@@ -118,7 +118,7 @@ Partial Public Class SIOEService
                   New Cell(protecao.GetDescricaoRegimeReformaProtecaoSocialAplicado(), 1, BackColor, AlignHori, AlignVert, FontSize, True),
                   New Cell(protecao.NumeroBeneficiario, 1, BackColor, AlignHori, AlignVert, FontSize, True)
               }
-        excel.AddRow(row.ToArray, BackColor)
+        excel.AddRow(row.ToArray, FontSize)
       Next
 
     Next
@@ -170,7 +170,7 @@ Partial Public Class SIOEService
             New Cell(suplementosOutrosAbonos.CaraterRegular, 1, BackColor, AlignHori, AlignVert, FontSize, True),
             New Cell(suplementosOutrosAbonos.ValorSuplementoAbono, 1, BackColor, AlignHori, AlignVert, FontSize, True)
             }
-        excel.AddRow(row.ToArray, BackColor)
+        excel.AddRow(row.ToArray, FontSize)
       Next
 
     Next
@@ -220,7 +220,7 @@ Partial Public Class SIOEService
             New Cell(motivo.GetNIF(), 1, BackColor, AlignHori, AlignVert, FontSize, True),
             New Cell(motivo.Motivo, 1, BackColor, AlignHori, AlignVert, FontSize, True)
             }
-        excel.AddRow(row.ToArray, BackColor)
+        excel.AddRow(row.ToArray, FontSize)
       Next
 
     Next
