@@ -121,6 +121,7 @@ Public Class SIOESyncProxy
     Public Shared Function ObtemWsdl(usarAmbienteProducao As Boolean, Optional enderecoTeste As String = Nothing) As String
         ' A given enderecoTeste replaces the environment address; "?wsdl" is appended either way.
         Dim baseUri As String = If(enderecoTeste, GetEndereco(SERVICO_PRIVADO, usarAmbienteProducao).Uri.ToString())
+        _certificadoRecusado = Nothing
         Try
             Dim wsdlRequest As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(baseUri & "?wsdl")
             wsdlRequest.Timeout = 60000  ' 60 sec
