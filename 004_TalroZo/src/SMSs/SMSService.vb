@@ -31,7 +31,7 @@ Public Class SMSService
         End If
 
         For i As Int32 = 0 To linhas.Count - 1
-            If sms.Length + linhas(i).Length > 160 Then
+            If sms.Length + linhas(i).Length > 160 AndAlso sms.Length > cabecalho.Length Then
                 Dim result As RequestResult = EnviaSMS(destinatario, sms)
                 If Not result.Success Then Return result
 
