@@ -85,7 +85,7 @@ Public Class SaidaTrabalhadorService
                 New PrettyXLSX.Cell(movimentoSIOE.Designacao, 1, style, h, v, font_size_dados, True)
             }
 
-            excel.AddRow(valuesToAdd.ToArray, style)
+            excel.AddRow(valuesToAdd.ToArray, font_size_dados)
         Next
     End Sub
 
