@@ -235,7 +235,7 @@ Public Class AO1
                                 ' Periodo1 branches do not test it, so column 1 is always set from
                                 ' that moment.
                                 Dim devePreencher As Boolean = momento.PeriodoClassico <= periodo.PeriodoClassico
-                                Dim pAval = proposta.Avaliacoes.FirstOrDefault(Function(k) k.Periodo.Id = momento.Id)
+                                Dim pAval = proposta.Avaliacoes?.FirstOrDefault(Function(k) k.Periodo.Id = momento.Id)
                                 Dim notaProposta As String = If(pAval IsNot Nothing, pAval.NotaProposta, "")
 
                                 If tipoPeriodo = IdentOrmModel.Organizacao.TipoOrganizacao.Trimestral Then
