@@ -173,7 +173,8 @@ Partial Public Class AvaliacaoService
          .BuildSqlStatement()
         ' WHERE applies here because this statement has no grouping; situation 5 lines are always
         ' excluded.
-        sqlText &= " WHERE " & LinhaMatricula.Columns.Fk_Matricula & " = @pkMatricula AND " & OfertaCurricular.Fk_TurmaColumn.QualifiedName & " = @pkTurma AND " & LinhaMatricula.Columns.Fk_SituacaoMatricula & " <> 5 "
+        sqlText &= " WHERE " & LinhaMatricula.Columns.Fk_Matricula & " = @pkMatricula AND " & OfertaCurricular.Fk_TurmaColumn.QualifiedName & " = @pkTurma AND " & LinhaMatricula.Columns.Fk_SituacaoMatricula & " <> 5 " &
+               "AND " & Matricula.Columns.Fk_Nivel & " = " & DistribuicaoCurricular.Fk_AnoColumn.QualifiedName & " "
         ' With the default True, only lines in situation 1 or 8 on enrolments in situation 1 or 6
         ' are listed.
         If verificarSituacao Then
