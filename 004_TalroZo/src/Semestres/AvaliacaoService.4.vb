@@ -44,7 +44,8 @@ Partial Public Class AvaliacaoService
         ' addition whose subject or enrolment row is missing.
         Dim tableAC As DataTable = DALENSINOBASICO.DB.Select(DALENSINOBASICO.Matricula.Fk_AlunoColumn.QualifiedName & " FkAluno", DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_TipoAvaliacao,
                                               DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Pk_AdicaoCurriculoAluno, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_SituacaoMatricula,
-                                              DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina, DALENSINOBASICO.Disciplina.Columns.NomeExtenso
+                                              DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina, DALENSINOBASICO.Disciplina.Columns.NomeExtenso,
+                                              DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_Avaliacao
                                               ).From(DALENSINOBASICO.Disciplina.Schema).
             InnerJoin(DALENSINOBASICO.AdicaoCurriculoAluno.Fk_DisciplinaColumn, DALENSINOBASICO.Disciplina.Pk_DisciplinaColumn).
             InnerJoin(DALENSINOBASICO.Matricula.Pk_MatriculaColumn, DALENSINOBASICO.AdicaoCurriculoAluno.Fk_MatriculaColumn).
@@ -181,7 +182,7 @@ Partial Public Class AvaliacaoService
                                                        tuplaSituacaoRow.Item2, tuplaSituacaoRow.Item1, _
                                                        pkAnoSituacaoAtual, _
                                                        tupleSituacaoAtual.Item2, tupleSituacaoAtual.Item1, notaE1F1, notaE2F1, aceder, matricula.AdmitidoExameCasosEspeciais)
-            P.NomeDisciplina = [Try](row, "NomeExtenso")
+            P.NomeDisciplina = nomeDisciplina
             P.NotaCIF = CIF
             P.NotaFinal = notaFinal
             P.NotaCFD = CFD
@@ -200,7 +201,7 @@ Partial Public Class AvaliacaoService
         Dim util2 As New GLOBAL_.UtilService
 
         For Each row As DataRow In tableAC.Rows
-            Dim pkDisciplina As Integer = [Try](row, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_Disciplina, 0)
+            Dim pkDisciplina As Integer = [Try](row, DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina, 0)
             Dim situacao = [Try](row, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_SituacaoMatricula, 1)
             Dim tupleSitucaoMatricula As Tuple(Of String, String) = GetAbreviaturaEDescricaoSituacao(situacao, hashSituacoes)
             Dim HAbilnota10 As String = ""
