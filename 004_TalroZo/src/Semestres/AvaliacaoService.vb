@@ -90,7 +90,7 @@ Partial Public Class AvaliacaoService
             Next
         Else
 
-            Dim totaisFaltasTotal = GetTotaisFaltas(pkTurma, fimLimitePeriodo, inicioLimitePeriodo, Nothing, Nothing, False)
+            Dim totaisFaltasTotal = GetTotaisFaltas(pkTurma, fimLimitePeriodo, inicioLimitePeriodo, idMatricula, Nothing, False)
 
             For Each periodo In periodos
 
