@@ -108,7 +108,8 @@ Public Class CalculadorDePrevistasSemestre
             Dim lLinhasAux = lLinhasMatricula.Where(Function(l) l.Fk_OfertaTurno = idOfertaTurno).Select(Function(l) l.Pk_LinhaMatricula).Distinct()
 
             Dim lAux = allPrevistas.Where(Function(p) lLinhasAux.Contains(p.Fk_LinhaMatricula) And p.Periodo = periodo).Select(Function(p) p.AulasPrevistas).Distinct()
-            Dim val = previstasSemestral.FirstOrDefault(Function(x) x.IdOfertaTurno = idOfertaTurno).Contagem
+            Dim prevSemestral = previstasSemestral.FirstOrDefault(Function(x) x.IdOfertaTurno = idOfertaTurno)
+            Dim val = If(prevSemestral Is Nothing, 0, prevSemestral.Contagem)
             If lAux.Any() Then
                 If lAux.Count() > 1 Then
                     lPrevistas(idOfertaTurno) = False
