@@ -157,8 +157,8 @@ Namespace Semestres.Consulta
                 Me.NotaSegundoTrimestre = n2t
                 Me.NotaTerceiroTrimestre = n3t
                 Me.NotaQuartoTrimestre = n4t
-                Me.NotaPrimeiroSemestre = n1p
-                Me.NotaSegundoSemestre = n2p
+                Me.NotaPrimeiroSemestre = n1s
+                Me.NotaSegundoSemestre = n2s
                 Me.CIF = cif
                 Me.NotaExame1 = nexame1
                 Me.NotaExame2 = nexame2
