@@ -128,7 +128,7 @@ Namespace Semestres.Criterios
             Dim notaNaBaseCem5casas = Math.Round(notaNaBaseCem, 5)
             ' A zero sum means no level has a start set, so no level is matched and only the mark
             ' is shown.
-            Dim inicios As Double = config.Niveis.Where(Function(x) Not x.Inicio Is Nothing).Sum(Function(x) CType(x.Inicio, Double))
+            Dim inicios As Double = If(config Is Nothing, 0.0, config.Niveis.Where(Function(x) Not x.Inicio Is Nothing).Sum(Function(x) CType(x.Inicio, Double)))
             If inicios <> 0 Then
                 ' Highest start first, so the first level whose start is at or below the mark
                 ' wins. With starts 0, 50, 70 and 90, a mark of 72.3 maps to the level starting at
