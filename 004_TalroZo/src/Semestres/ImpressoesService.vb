@@ -158,11 +158,10 @@ Namespace Semestres
                         item.NotaInterna = objAval.NotaFantasia
                     End If
                     Dim objAlinea As MilaLia.Avaliacoes.V3.Avaliacao = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString AndAlso x.Disciplina = lDisciplinaZ)
-                    ' The sub-grade is looked up by id and group whenever the student has
-                    ' articulated teaching, even after an exact match. For other students this
-                    ' happens only when the exact match failed and the pair occurs exactly once in
-                    ' the validation list.
-                    If m.AlunoComEnsinoArticulado OrElse (objAlinea Is Nothing AndAlso lDisciplinasValidacao.CountW(Function(x) x.IdDisciplina = ld.IdDisciplina And x.IdGrupo = ld.IdGrupo) = 1) Then
+                    ' The sub-grade is looked up by id and group only for students with
+                    ' articulated teaching, when the exact match failed and the pair occurs
+                    ' exactly once in the validation list.
+                    If m.AlunoComEnsinoArticulado AndAlso objAlinea Is Nothing AndAlso lDisciplinasValidacao.CountW(Function(x) x.IdDisciplina = ld.IdDisciplina And x.IdGrupo = ld.IdGrupo) = 1 Then
                         objAlinea = objsAval.FirstOrDefault(Function(x) x.Actividade = TiposDeAvaliacaoAPI.AvaliacaoAlinea.ToString AndAlso x.Disciplina.FromJson(Of Semestres.DTODisciplina).IsEqual(ld.IdDisciplina, ld.IdGrupo))
                     End If
                     ' Only a numeric value can key TabelaAvaliacaoAlinea. Otherwise Fk_Alinea
