@@ -219,6 +219,7 @@ or
             ' A new API instance for each class; its grade batch is sent only after every row of
             ' the class is read.
             Dim apiService As New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic("", "", 255), AppItem.NOTUMWEB)
+            Dim linhasMigradas As New HashSet(Of Integer)
 
             Dim avaliacoesInsert = New List(Of MilaLia.Avaliacoes.V3.Avaliacao)
 
@@ -236,6 +237,7 @@ or
                 ' The key for this line's old intercalar syntheses, which are read further down.
                 Dim idLinhaMatriculaNota As Integer = DataRows.Try(drw, "PK_LinhaMatriculaNotasIntercalares", 0)
                 Dim idLinhaMatricula As Integer = DataRows.Try(drw, "FK_LinhaMatricula", 0)
+                Dim primeiraLinha As Boolean = linhasMigradas.Add(idLinhaMatriculaNota)
 
 
                 ' These column names must match the ones the template selected for the same term
@@ -267,10 +269,11 @@ or
 
                 Dim disciplina As New DTODisciplina(idDisciplinaBase, IDGrupoOpcaoDisciplinar, IdTipoDisciplina)
 
+                If primeiraLinha Then
                 Dim at As New MilaLia.Avaliacoes.V3.Avaliacao
-                ' Every row adds both a proposal record and a grade record, even when only one of
-                ' them, or neither, holds a value. The row may have been kept for its synthesis
-                ' alone.
+                ' Every note line adds both a proposal record and a grade record, even when only
+                ' one of them, or neither, holds a value. The line may have been kept for its
+                ' synthesis alone.
                 at.Actividade = TiposDeAvaliacaoAPI.Proposta.ToString
                 at.Aluno = idAluno.ToString
                 at.Ano = idNivel.ToString
@@ -321,12 +324,12 @@ or
                 atDescritiva.Actividade = 2
                 atDescritiva.Momento = idPeriodo
                 atDescritiva.Descricao = adNota
-                ' Descriptive notes are written at once, one call per row. Grades and syntheses
+                ' Descriptive notes are written at once, one call per note line. Grades and syntheses
                 ' wait for the class's batch saves after the loop.
                 apiService.GravarAvaliacaoDescritiva(atDescritiva, True)
 
                 ' A null alinea reads as 0 and adds no record. Otherwise NotaValor holds the
-                ' alinea Id and NotaDescricao its Valor, which costs one read per row.
+                ' alinea Id and NotaDescricao its Valor, which costs one read per note line.
                 If idAlinea > 0 Then
                     Dim ta = New TabelaAvaliacaoAlinea(idAlinea)
 
@@ -345,6 +348,7 @@ or
                     av.Professor = ""
                     av.Turma = idTurma
                     avaliacoesInsert.Add(av)
+                End If
                 End If
 
                 ' The target note line is looked up by FK_LinhaMatricula in LinhaMatriculaNota,
@@ -370,10 +374,10 @@ or
                 End If
 
 
-                ' One query per row. Each old intercalar line synthesis is copied with the new
-                ' period Id onto the end-of-term note line.
-                Dim scLinhaSinteses = New ProfessorSintesesAvaliacaoIntercalarCollection().Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares, idLinhaMatriculaNota).Load().GetList()
-                If ln.Pk_LinhaMatriculaNota Then
+                ' One query per row. Each old intercalar line synthesis of term numPeriodo is copied
+                ' with the new period Id onto the end-of-term note line.
+                Dim scLinhaSinteses = New ProfessorSintesesAvaliacaoIntercalarCollection().Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares, idLinhaMatriculaNota).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo, numPeriodo).Load().GetList()
+                If primeiraLinha AndAlso ln.Pk_LinhaMatriculaNota Then
                     For Each spl As ProfessorSintesesAvaliacaoIntercalar In scLinhaSinteses
                         Dim spnew As New ProfessorSintesesAvaliacao()
                         spnew.Fk_LinhaMatriculaNota = ln.Pk_LinhaMatriculaNota
@@ -572,6 +576,7 @@ or
 
 
             Dim apiService As New MilaLia.Avaliacoes.V3.API(EnsinoBasico.UtilService.BuildBySubSonic("", "", 255), AppItem.NOTUMWEB)
+            Dim linhasMigradas As New HashSet(Of Integer)
 
             Dim avaliacoesInsert = New List(Of MilaLia.Avaliacoes.V3.Avaliacao)
 
@@ -587,6 +592,7 @@ or
 
 
                 Dim idLinhaMatriculaNota As Integer = DataRows.Try(drw, "PK_LinhaMatriculaNota", 0)
+                Dim primeiraLinha As Boolean = linhasMigradas.Add(idLinhaMatriculaNota)
                 Dim idLinhaMatricula As Integer = DataRows.Try(drw, "FK_LinhaMatricula", 0)
 
 
@@ -622,6 +628,7 @@ or
 
                 Dim disciplina As New DTODisciplina(idDisciplinaBase, IDGrupoOpcaoDisciplinar, IdTipoDisciplina)
 
+                If primeiraLinha Then
                 Dim at As New MilaLia.Avaliacoes.V3.Avaliacao
                 at.Actividade = TiposDeAvaliacaoAPI.Proposta.ToString
                 at.Aluno = idAluno.ToString
@@ -691,6 +698,7 @@ or
                     av.Turma = idTurma
                     avaliacoesInsert.Add(av)
                 End If
+                End If
 
                 Dim ln As New LinhaMatriculaNota(LinhaMatriculaNota.Columns.Fk_LinhaMatricula, idLinhaMatricula)
                 ' The copy keeps the original's values and changes only the note line and Periodo.
@@ -711,11 +719,11 @@ or
                 End If
 
 
-                ' The lookup filters only by note line, not by Periodo, and reads the same
-                ' collection type it then adds to. Syntheses of every term for that line are
-                ' therefore copied into the new period, not only those of numPeriodo.
-                Dim scLinhaSinteses = New ProfessorSintesesAvaliacaoCollection().Where(ProfessorSintesesAvaliacao.Columns.Fk_LinhaMatriculaNota, idLinhaMatriculaNota).Load().GetList()
-                If ln.Pk_LinhaMatriculaNota Then
+                ' The lookup filters by note line and by the old term number in Periodo, and reads
+                ' the same collection type it then adds to. Only syntheses of numPeriodo for that
+                ' line are copied into the new period.
+                Dim scLinhaSinteses = New ProfessorSintesesAvaliacaoCollection().Where(ProfessorSintesesAvaliacao.Columns.Fk_LinhaMatriculaNota, idLinhaMatriculaNota).Where(ProfessorSintesesAvaliacao.Columns.Periodo, numPeriodo).Load().GetList()
+                If primeiraLinha AndAlso ln.Pk_LinhaMatriculaNota Then
                     For Each spl As ProfessorSintesesAvaliacao In scLinhaSinteses
                         Dim spnew As New ProfessorSintesesAvaliacao()
                         spnew.Fk_LinhaMatriculaNota = ln.Pk_LinhaMatriculaNota
