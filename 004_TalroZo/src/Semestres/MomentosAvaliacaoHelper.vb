@@ -336,7 +336,13 @@ Public Class MomentosAvaliacaoHelper
 
     Public Shared Function GetInicioFimMomentoAtivo(idTurma As Integer, app As AppItem) As Tuple(Of Date, Date)
         Dim config As ConfigTurmaAvaliacaoSemestres = DadosExtraTurmaFactory.GetService(app).Get(Of ConfigTurmaAvaliacaoSemestres)(idTurma)
+        If config Is Nothing Then
+            Return Tuple.Create(Of Date, Date)(Nothing, Nothing)
+        End If
         Dim momento As OrganizacaoPeriodo = OrganizacaoFactory.GetPeriodoAtivo(config.IdOrganizacao)
+        If momento Is Nothing Then
+            Return Tuple.Create(Of Date, Date)(Nothing, Nothing)
+        End If
 
         Return Tuple.Create(momento.Inicio, momento.Fim)
 
@@ -349,9 +355,8 @@ Public Class MomentosAvaliacaoHelper
         Dim momentosQueContam As List(Of OrganizacaoPeriodo) =
             periodos.Where(Function(x) x.Intercalar = False AndAlso x.Inicio.Year > 1900).OrderBy(Function(x) x.Inicio).ToList()
 
-        ' This takes the first period in list order that starts after the active one, so it
-        ' depends on how Periodos is ordered.
-        Dim momentoCorrente As OrganizacaoPeriodo = periodos.Find(Function(x) x.Inicio > periodoAtivo.Inicio)
+        ' This takes the nearest main period that starts after the active one.
+        Dim momentoCorrente As OrganizacaoPeriodo = momentosQueContam.Find(Function(x) x.Inicio > periodoAtivo.Inicio)
 
         If momentoCorrente IsNot Nothing Then
             Return Tuple.Create(periodoAtivo.Inicio, momentoCorrente.Inicio.AddDays(-1))
@@ -366,7 +371,7 @@ Public Class MomentosAvaliacaoHelper
 
         Dim config As ConfigTurmaAvaliacaoSemestres = DadosExtraTurmaFactory.GetService(app).Get(Of ConfigTurmaAvaliacaoSemestres)(idTurma)
         ' Returns Nothing rather than a tuple when the class has no periods.
-        If config.Periodos Is Nothing OrElse config.Periodos.Any = False Then
+        If config Is Nothing OrElse config.Periodos Is Nothing OrElse config.Periodos.Any = False Then
             Return Nothing
         End If
 
@@ -376,7 +381,7 @@ Public Class MomentosAvaliacaoHelper
     Public Shared Function GetInicioMomentoAtivoFimProximo(idTurma As Integer, app As AppItem) As Tuple(Of Date, Date)
 
         Dim config As ConfigTurmaAvaliacaoSemestres = DadosExtraTurmaFactory.GetService(app).Get(Of ConfigTurmaAvaliacaoSemestres)(idTurma)
-        If config.Periodos Is Nothing OrElse config.Periodos.Any = False Then
+        If config Is Nothing OrElse config.Periodos Is Nothing OrElse config.Periodos.Any = False Then
             Return Nothing
         End If
 
@@ -405,6 +410,9 @@ Public Class MomentosAvaliacaoHelper
 
     Public Shared Function GetAllMomentosPrincipais(idTurma As Integer, app As AppItem) As List(Of OrganizacaoPeriodo)
         Dim cfigT As ConfigTurmaAvaliacaoSemestres = DadosExtraTurmaFactory.GetService(app).Get(Of ConfigTurmaAvaliacaoSemestres)(idTurma)
+        If cfigT Is Nothing Then
+            Return New List(Of OrganizacaoPeriodo)
+        End If
         Return cfigT.Periodos.FindAll(Function(x) x.Intercalar = False)
     End Function
 
@@ -412,6 +420,9 @@ Public Class MomentosAvaliacaoHelper
         Dim cfigT As ConfigTurmaAvaliacaoSemestres = DadosExtraTurmaFactory.GetService(app).Get(Of ConfigTurmaAvaliacaoSemestres)(idTurma)
         ' Unlike GetAllMomentosPrincipais, this keeps intercalar moments; it filters only on
         ' having an end date.
+        If cfigT Is Nothing Then
+            Return New List(Of OrganizacaoPeriodo)
+        End If
         Return cfigT.Periodos.FindAll(Function(x) x.TemDataFim)
     End Function
 
@@ -512,9 +523,9 @@ Public Class MomentosAvaliacaoHelper
         Dim momentosQueContam As List(Of OrganizacaoPeriodo) =
             cfig.Periodos.Where(Function(x) x.Intercalar = False AndAlso x.Inicio.Year > 1900).OrderBy(Function(x) x.Inicio).ToList()
 
-        ' Same rule as GetInicioMomentoAtivoFimProximo: the day before the next period in list
-        ' order, otherwise 31 August.
-        Dim momentoCorrente As OrganizacaoPeriodo = cfig.Periodos.Find(Function(x) x.Inicio > periodoAtivo.Inicio)
+        ' Same rule as GetInicioMomentoAtivoFimProximo: the day before the next main period by
+        ' start date, otherwise 31 August.
+        Dim momentoCorrente As OrganizacaoPeriodo = momentosQueContam.Find(Function(x) x.Inicio > periodoAtivo.Inicio)
 
         If momentoCorrente IsNot Nothing Then
             Return momentoCorrente.Inicio.AddDays(-1)
