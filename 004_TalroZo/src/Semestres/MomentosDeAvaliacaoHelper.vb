@@ -714,7 +714,7 @@ Namespace Semestres
             If pProximo IsNot Nothing Then
                 fim = pProximo.Fim
             Else
-                fim = New Date(pProximo.Fim.Year, 8, 31)
+                fim = DateTime.MinValue
             End If
             Return New Tuple(Of Date, Date)(inicio, fim)
 
