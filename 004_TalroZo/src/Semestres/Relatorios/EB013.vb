@@ -191,13 +191,13 @@ Public Class EB013
             Next
 
             If comFaltasTotais Then
+                rowData.Add(FI)
                 rowData.Add(FT)
-                rowData.Add(FJ)
             Else
                 ' Zero is shown as "--" only in this mode; total mode writes the numbers as they
                 ' are.
-                rowData.Add(If(FT = 0, "--", FT))
                 rowData.Add(If(FI = 0, "--", FI))
+                rowData.Add(If(FJ = 0, "--", FJ))
             End If
 
             Dim s As String = ""
@@ -399,11 +399,11 @@ Public Class EB013
             Next
 
             If comFaltasTotais Then
+                rowData.Add(FI)
                 rowData.Add(FT)
-                rowData.Add(FJ)
             Else
-                rowData.Add(If(FT = 0, "--", FT))
                 rowData.Add(If(FI = 0, "--", FI))
+                rowData.Add(If(FJ = 0, "--", FJ))
             End If
 
             Dim DataSituacao As DateTime = DataRows.Try(Row, "DataSituacao", New DateTime(1900, 1, 1))
