@@ -895,7 +895,7 @@ Namespace Semestres.Relatorios
 
                             If ava.ValorNota <> "" Then ' RESULTADO INTEIRO
                                 cif = ava.ValorNota
-                                If Not IsNumeric(ava.ValorNota) AndAlso Not lLegendaNotas.Contains(ava.ValorNota) Then lLegendaNotas.Add(ava.ValorNota & " » " & ava.DescricaoNota)
+                                If Not IsNumeric(ava.ValorNota) AndAlso Not lLegendaNotas.Contains(ava.ValorNota & " » " & ava.DescricaoNota) Then lLegendaNotas.Add(ava.ValorNota & " » " & ava.DescricaoNota)
                             ElseIf Not comAlineasSeparadas AndAlso idAlinea <> 0 Then
                                 cif = ava.ValorAlinea
                                 lLegenda.Add(ava.ValorAlinea & " » " & ava.DescricaoAlinea)
