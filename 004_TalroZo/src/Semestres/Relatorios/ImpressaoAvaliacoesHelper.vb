@@ -34,8 +34,8 @@ Namespace Semestres.Relatorios
             '---------------------------------------------------------------------------------------------
             'Vamos ver se existe Disciplina HERANÇA
 
-            Dim qDiscsEquiv As SqlQuery = DALENSINOBASICO.DB.Select(New Aggregate(LinhaMatriculaNota.Pk_LinhaMatriculaNotaColumn, "Pk_LinhaMatriculaNota", AggregateFunction.Var),
-                                                                    New Aggregate(MatrizCurricular.Fk_DisciplinaColumn, "Fk_Disciplina", AggregateFunction.Var),
+            Dim qDiscsEquiv As SqlQuery = DALENSINOBASICO.DB.Select(New Aggregate(LinhaMatriculaNota.Pk_LinhaMatriculaNotaColumn, "Pk_LinhaMatriculaNota", AggregateFunction.Max),
+                                                                    New Aggregate(MatrizCurricular.Fk_DisciplinaColumn, "Fk_Disciplina", AggregateFunction.GroupBy),
                                                                     SubsonicExtensions.Group(MatrizCurricular.Fk_GrupoOpcaoDisciplinarColumn, "FK_GrupoOpcaoDisciplinar"),
                                                                     SubsonicExtensions.Group(CorrespondenciaTipoDisciplinasSecundario.Fk_TipoDisciplinaColumn, "Fk_TipoDisciplina")).
                 From(LinhaMatricula.Schema).
