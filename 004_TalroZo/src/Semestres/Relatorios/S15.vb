@@ -98,7 +98,7 @@ Namespace Semestres.Relatorios
 
                         alineas.Add(sinteseAtual.FK_Alinea)
                         strAlia &= "; " & sinteseAtual.Valor & " » " & sinteseAtual.Descricao
-                    ElseIf sinteseAtual.FK_Alinea <> 0 Then
+                    ElseIf sinteseAtual.IsNota And sinteseAtual.FK_Alinea <> 0 Then
                         'Adicionar à variável global para futura impressão 
                         'Esta parte do IF trata apenas de notas tipo M, I, S, Bom, Muito Bom,... 
                         alineas.Add(sinteseAtual.FK_Alinea)
@@ -216,7 +216,7 @@ Namespace Semestres.Relatorios
                 For Each parametro As DALDTOs.DTOParametroCurriculoDisciplinaAvaliacao In lstParametros.FindAll(Function(x) x.PK_LinhaMatriculaNota = sinteseAtual.PK_LinhaMatriculaNota)
                     ' Nota3P repeats the displayed grade, and every parameter row repeats the
                     ' subject's totals.
-                    dtNotas.Rows.Add(oDiscip.NomeExtenso, notaStr, parametro.Area, parametro.Parametro, parametro.Nota, sinteseAtual.Sintese, aulasPrevistas, aulasDadas, aulasAssistidas, aFaltasJustificadas, aFaltasInjustificadas, aFaltasTotal, notaStr, util.CDouble(strCIF), strSIT, parametro.NotaArea)
+                    dtNotas.Rows.Add(oDiscip.NomeExtenso, notaStr, parametro.Area, parametro.Parametro, parametro.Nota, sinteseAtual.Sintese, aulasPrevistas, aulasDadas, aulasAssistidas, aFaltasJustificadas, aFaltasInjustificadas, aFaltasTotal, notaStr, If(IsNumeric(strCIF), util.CDouble(strCIF).ToString(), strCIF), strSIT, parametro.NotaArea)
                     temParametros = True
                 Next
 
@@ -239,7 +239,7 @@ Namespace Semestres.Relatorios
                     End Select
                 End If
 
-                dtNotas.Rows.Add(oDiscip.NomeExtenso, notaStr, "", "", "", sinteseAtual.Sintese, aulasPrevistas, aulasDadas, aulasAssistidas, aFaltasJustificadas, aFaltasInjustificadas, aFaltasTotal, notaStr, util.CDouble(strCIF), strSIT, "")
+                dtNotas.Rows.Add(oDiscip.NomeExtenso, notaStr, "", "", "", sinteseAtual.Sintese, aulasPrevistas, aulasDadas, aulasAssistidas, aFaltasJustificadas, aFaltasInjustificadas, aFaltasTotal, notaStr, If(IsNumeric(strCIF), util.CDouble(strCIF).ToString(), strCIF), strSIT, "")
             Next
 
             dtNotas.AcceptChanges()
