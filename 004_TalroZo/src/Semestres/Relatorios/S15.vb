@@ -152,7 +152,7 @@ Namespace Semestres.Relatorios
 
                 'Situação Final
                 Dim sinteseSec As LinhaMatriculaNotasSecundario = New LinhaMatriculaNotasSecundario(LinhaMatriculaNotasSecundario.Columns.Fk_LinhaMatriculaNotas, sinteseAtual.PK_LinhaMatriculaNota)
-                If sinteseSec IsNot Nothing Then
+                If sinteseSec IsNot Nothing AndAlso sinteseSec.IsLoaded() Then
                     ' The CIF defaults to the stored value; cases P and 2 replace it with "-".
                     strCIF = sinteseSec.Nota_Cif.ToString
                     Select Case sinteseSec.Fk_Avaliacao

@@ -120,7 +120,7 @@ Namespace Semestres.Relatorios
                 Dim linhamat = New LinhaMatricula(linha.Fk_LinhaMatricula)
 
                 Dim notassec = New LinhaMatriculaNotasSecundario(LinhaMatriculaNotasSecundario.Columns.Fk_LinhaMatriculaNotas, AvaliacaoQual.PK_LinhaMatriculaNota)
-                If notassec IsNot Nothing Then
+                If notassec IsNot Nothing AndAlso notassec.IsLoaded() Then
 
                     csif = notassec.Nota_Cif.ToString()
                     ccfd = If(notassec.Nota_Cfd = "", "-", notassec.Nota_Cfd)
@@ -195,11 +195,11 @@ Namespace Semestres.Relatorios
                 ' when the grade line has no parameters.
                 For Each paramAval In resParamAval.FindAll(Function(x) x.PK_LinhaMatriculaNota = AvaliacaoQual.PK_LinhaMatriculaNota)
                     ' Nota3P repeats the displayed grade, including the AM, TR or EF codes.
-                    dt.Rows.Add({objDisc.NomeExtenso, strAvalQualitativa, paramAval.Area, paramAval.Parametro, paramAval.Nota, AvaliacaoQual.Sintese, APrev, ADad, AAssist, FJ, FI, FT, strAvalQualitativa, serv.CDouble(csif), csit, ccfd, cex})
+                    dt.Rows.Add({objDisc.NomeExtenso, strAvalQualitativa, paramAval.Area, paramAval.Parametro, paramAval.Nota, AvaliacaoQual.Sintese, APrev, ADad, AAssist, FJ, FI, FT, strAvalQualitativa, csif, csit, ccfd, cex})
                     disciplinaComAlinea = True
                 Next
                 If disciplinaComAlinea Then Continue For
-                dt.Rows.Add({objDisc.NomeExtenso, strAvalQualitativa, "", "", "", AvaliacaoQual.Sintese, APrev, ADad, AAssist, FJ, FI, FT, strAvalQualitativa, serv.CDouble(csif), csit, ccfd, cex})
+                dt.Rows.Add({objDisc.NomeExtenso, strAvalQualitativa, "", "", "", AvaliacaoQual.Sintese, APrev, ADad, AAssist, FJ, FI, FT, strAvalQualitativa, csif, csit, ccfd, cex})
             Next
 
             dt.AcceptChanges()

@@ -140,7 +140,7 @@ Namespace Semestres.Relatorios
                 Dim csif As String = "-"
                 Dim csit As String = "-"
                 Dim notassec = New LinhaMatriculaNotasSecundario(LinhaMatriculaNotasSecundario.Columns.Fk_LinhaMatriculaNotas, AvaliacaoQual.PK_LinhaMatriculaNota)
-                If notassec IsNot Nothing Then
+                If notassec IsNot Nothing AndAlso notassec.IsLoaded() Then
 
                     csif = notassec.Nota_Cif.ToString()
 

@@ -96,7 +96,7 @@ Public Class S16ex
             Dim hnc As New LinhaMatriculaNota(nota.PK_LinhaMatriculaNota)
             Dim lm As New LinhaMatricula(hnc.Fk_LinhaMatricula)
             Dim ht As New LinhaMatriculaNotasSecundario(DALENSINOBASICO.LinhaMatriculaNotasSecundario.Columns.Fk_LinhaMatriculaNotas, nota.PK_LinhaMatriculaNota)
-            If ht IsNot Nothing Then
+            If ht IsNot Nothing AndAlso ht.IsLoaded() Then
                 cif = ht.Nota_Cif.ToString
                 cfd = If(ht.Nota_Cfd Is Nothing, "", ht.Nota_Cfd.ToString)
                 iefp = ht.Nota_Ce_1_1.ToString
