@@ -194,12 +194,12 @@ Namespace Semestres.Relatorios
                 For Each objParamAval In resParamAval.FindAll(Function(x) x.PK_LinhaMatriculaNota = AvaliacaoQual.PK_LinhaMatriculaNota)
                     ' Classif_Disc and Nota3P both take the displayed grade. Classificacao holds
                     ' the parameter grade and Classif_Dominio the domain grade.
-                    dt.Rows.Add({APrev, ADad, AAssist, FJ, FI, FT, objDisc.NomeExtenso, AvaliacaoQual.Sintese, objParamAval.Area, objParamAval.Parametro, strAvalQualitativa, objParamAval.Nota, strAvalQualitativa, serv.CDouble(csif), csit, objParamAval.NotaArea})
+                    dt.Rows.Add({APrev, ADad, AAssist, FJ, FI, FT, objDisc.NomeExtenso, AvaliacaoQual.Sintese, objParamAval.Area, objParamAval.Parametro, strAvalQualitativa, objParamAval.Nota, strAvalQualitativa, If(csif = "-", DBNull.Value, CObj(serv.CDouble(csif))), csit, objParamAval.NotaArea})
                     disciplinaComAlinea = True
                 Next
                 If disciplinaComAlinea Then Continue For
                 ' Domain, parameter and both grade-detail fields stay empty in this single row.
-                dt.Rows.Add({APrev, ADad, AAssist, FJ, FI, FT, objDisc.NomeExtenso, AvaliacaoQual.Sintese, "", "", strAvalQualitativa, "", strAvalQualitativa, serv.CDouble(csif), csit, ""})
+                dt.Rows.Add({APrev, ADad, AAssist, FJ, FI, FT, objDisc.NomeExtenso, AvaliacaoQual.Sintese, "", "", strAvalQualitativa, "", strAvalQualitativa, If(csif = "-", DBNull.Value, CObj(serv.CDouble(csif))), csit, ""})
             Next
             dt.AcceptChanges()
 
