@@ -173,14 +173,14 @@ Public Class S16ex
                 ' The array order must match the column order defined above. Classif_Disc and
                 ' Classificacao both receive the final text in son, and iefp goes to the EX
                 ' column.
-                dtImp.Rows.Add(New Object() {ap, ad, aa, fj, fin, ft, disc.NomeExtenso, nota.Sintese, par.Area, par.Parametro, son, par.Nota, son, helper.CDouble(cif), ex, cfd, iefp})
+                dtImp.Rows.Add(New Object() {ap, ad, aa, fj, fin, ft, disc.NomeExtenso, nota.Sintese, par.Area, par.Parametro, son, par.Nota, son, If(IsNumeric(cif), CObj(helper.CDouble(cif)), DBNull.Value), ex, cfd, iefp})
                 flagTemParametro = True
             Next
             ' A discipline with no parameter still gets one row, with blank area and parameter.
             ' Otherwise there is one row per parameter, each repeating the attendance and grade
             ' data.
             If flagTemParametro = False Then
-                dtImp.Rows.Add(New Object() {ap, ad, aa, fj, fin, ft, disc.NomeExtenso, nota.Sintese, "", "", son, "", son, helper.CDouble(cif), ex, cfd, iefp})
+                dtImp.Rows.Add(New Object() {ap, ad, aa, fj, fin, ft, disc.NomeExtenso, nota.Sintese, "", "", son, "", son, If(IsNumeric(cif), CObj(helper.CDouble(cif)), DBNull.Value), ex, cfd, iefp})
             End If
 
         Next
