@@ -66,7 +66,7 @@ Public Class SintesesService
         parametroCurriculoDisciplinaIds.Add(-1)
 
         Dim professorSinteseDominiosCol As ProfessorSintesesDominiosAvaliacaoCollection = DB.Select.From(ProfessorSintesesDominiosAvaliacao.Schema).
-                                                                                                                           Where(ProfessorSintesesDominiosAvaliacao.Columns.Fk_LinhaMatriculaNota).In(linhasMaticulaNota.Values).
+                                                                                                                           Where(ProfessorSintesesDominiosAvaliacao.Columns.Fk_LinhaMatriculaNota).In(linhasMaticulaNota.Values.Concat({-1})).
                                                                                                                            And(ProfessorSintesesDominiosAvaliacao.Columns.Periodo).In(periodos).
                                                                                                                            And(ProfessorSintesesDominiosAvaliacao.Columns.Fk_AreaParametroCurriculoDisciplina).In(parametroCurriculoDisciplinaIds).
                                                                                                                            ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoCollection)
@@ -91,7 +91,7 @@ Public Class SintesesService
         parametroCurriculoDisciplinaIdsList.Add(-1)
 
         Dim professorNotasCol As ProfessorSintesesAvaliacaoCollection = DB.Select.From(ProfessorSintesesAvaliacao.Schema).
-                                                                                 Where(ProfessorSintesesAvaliacao.Columns.Fk_LinhaMatriculaNota).In(linhasMaticulaNota.Values).
+                                                                                 Where(ProfessorSintesesAvaliacao.Columns.Fk_LinhaMatriculaNota).In(linhasMaticulaNota.Values.Concat({-1})).
                                                                                  And(ProfessorSintesesAvaliacao.Columns.Periodo).In(periodos).
                                                                                  And(ProfessorSintesesAvaliacao.Columns.Fk_ParametroCurriculoDisciplina).In(parametroCurriculoDisciplinaIdsList).
                                                                                  OrderDesc(ProfessorSintesesAvaliacao.Columns.NotaDescricao).
@@ -245,9 +245,11 @@ Public Class SintesesService
         Dim professorService As New EnsinoSecundario.ProfessorService
 
         For Each disciplina As DTODisciplinaAluno In disciplinas
-            ' Every discipline's offering must have a matrix row. Unlike the basic path, there is
-            ' no ContainsKey check, so the indexer throws for an offering the join above did not
-            ' return.
+            ' As in the basic path, an offering the join above did not return has no matrix row.
+            ' It is skipped, and no grade record is created for it.
+            If Not matrizesCorricularesIDs.ContainsKey(disciplina.Pk_OfertaTurno) Then
+                Continue For
+            End If
             Dim pKMatriz As Integer = matrizesCorricularesIDs(disciplina.Pk_OfertaTurno)
             Dim correspondencia As New CorrespondenciaTipoDisciplinasSecundario(CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_MatrizCurricular, pKMatriz)
             ' Keyed by offering, so two disciplines sharing an offering keep the domains of the
@@ -269,7 +271,7 @@ Public Class SintesesService
         parametroCurriculoDisciplinaIds.Add(-1)
 
         Dim professorSinteseDominiosCol As ProfessorSintesesDominiosAvaliacaoCollection = DB.Select.From(ProfessorSintesesDominiosAvaliacao.Schema).
-                                                                                                                           Where(ProfessorSintesesDominiosAvaliacao.Columns.Fk_LinhaMatriculaNota).In(linhasMaticulaNota.Values).
+                                                                                                                           Where(ProfessorSintesesDominiosAvaliacao.Columns.Fk_LinhaMatriculaNota).In(linhasMaticulaNota.Values.Concat({-1})).
                                                                                                                            And(ProfessorSintesesDominiosAvaliacao.Columns.Periodo).In(periodos).
                                                                                                                            And(ProfessorSintesesDominiosAvaliacao.Columns.Fk_AreaParametroCurriculoDisciplina).In(parametroCurriculoDisciplinaIds).
                                                                                                                            ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoCollection)
@@ -293,7 +295,7 @@ Public Class SintesesService
         ' Secondary parameter keys are matched against the Fk_ParametroCurriculoDisciplina column,
         ' so that column holds ParametroSecundario keys for these years.
         Dim professorNotasCol As ProfessorSintesesAvaliacaoCollection = DB.Select.From(ProfessorSintesesAvaliacao.Schema).
-                                                                                 Where(ProfessorSintesesAvaliacao.Columns.Fk_LinhaMatriculaNota).In(linhasMaticulaNota.Values).
+                                                                                 Where(ProfessorSintesesAvaliacao.Columns.Fk_LinhaMatriculaNota).In(linhasMaticulaNota.Values.Concat({-1})).
                                                                                  And(ProfessorSintesesAvaliacao.Columns.Periodo).In(periodos).
                                                                                  And(ProfessorSintesesAvaliacao.Columns.Fk_ParametroCurriculoDisciplina).In(parametroCurriculoDisciplinaIdsList).
                                                                                  OrderDesc(ProfessorSintesesAvaliacao.Columns.NotaDescricao).
@@ -312,8 +314,10 @@ Public Class SintesesService
                 Dim pkOfertaTurno As Int32 = disciplina.Pk_OfertaTurno
                 Dim pkLinhaMatricula As Int32 = disciplina.Pk_LinhaMatricula
 
-                ' No ContainsKey check is needed: the loop above set an entry for every
-                ' discipline's offering.
+                ' Offerings skipped in the loop above have no entry and are skipped here too.
+                If Not parametrosDominiosdict.ContainsKey(pkOfertaTurno) Then
+                    Continue For
+                End If
                 Dim parametrosDominios As List(Of DTOAreasParametrosCurriculos) = parametrosDominiosdict(pkOfertaTurno)
                 Dim pkDisciplina As Integer = disciplina.Pk_Disciplina
                 Dim pkGrupo As Integer = disciplina.Fk_GrupoOpcaoDisciplinar
