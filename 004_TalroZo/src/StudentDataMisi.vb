@@ -66,12 +66,14 @@ Public Class StudentDataMisi
 
         ' Parent fields read only direct children of Pai and Mae, while guardian fields below
         ' search at any depth.
+        Pai_Parentesco = X...<Pai>.<Parentesco>.Value
         Pai_Nacionalidade = X...<Pai>.<Nacionalidade>.Value
         Pai_Naturalidade = X...<Pai>.<Naturalidade>.Value
         Pai_FormacaoAcademica = X...<Pai>.<FormacaoAcademica>.Value
         Pai_Profissao = X...<Pai>.<Profissao>.Value
         Pai_SituacaoEmprego = X...<Pai>.<SituacaoEmprego>.Value
 
+        Mae_Parentesco = X...<Mae>.<Parentesco>.Value
         Mae_Nacionalidade = X...<Mae>.<Nacionalidade>.Value
         Mae_Naturalidade = X...<Mae>.<Naturalidade>.Value
         Mae_FormacaoAcademica = X...<Mae>.<FormacaoAcademica>.Value
