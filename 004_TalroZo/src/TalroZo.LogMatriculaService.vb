@@ -431,7 +431,7 @@ Public Class LogMatriculaService
         If atual.EscalaoEIniciativas <> escalaoEIniciativas Then lista.Add(String.Format("Escalão e iniciativas {0}", TextoDePara(atual.EscalaoEIniciativas, escalaoEIniciativas)))
         If atual.UsaTransporte <> (Transporte = 1) Then lista.Add(String.Format("Usa transporte escolar {0}", TrataBoolValues(atual.UsaTransporte, Transporte = 1)))
         If atual.Zona <> zona Then lista.Add(String.Format("Zona {0}", TextoDePara(atual.Zona.ToString, zona.ToString)))
-        If atual.Fk_ContratoME <> contratoME Then lista.Add(String.Format("Tipo contrato ME {0}", TextoDePara(TrataTipoContratoProfissionalMEMISI(atual.Fk_ContratoME), TrataTipoContratoME(contratoME))))
+        If atual.Fk_ContratoME <> contratoME Then lista.Add(String.Format("Tipo contrato ME {0}", TextoDePara(TrataTipoContratoProfissionalMEMISI(atual.Fk_ContratoME), TrataTipoContratoProfissionalMEMISI(contratoME))))
         If atual.IDRegime_Patrocinio <> idRegime_Patrocinio Then lista.Add(String.Format("Regime {0}", TextoDePara(TrataRegimePatrocinio(atual.IDRegime_Patrocinio), TrataRegimePatrocinio(idRegime_Patrocinio))))
         If atual.EscolaEnsinoRegular_Patrocinio <> Escola_Patrocinio Then lista.Add(String.Format("Escola Ens. Regular {0}", TextoDePara(atual.EscolaEnsinoRegular_Patrocinio, Escola_Patrocinio)))
         If atual.Grau_Patrocinio <> grau_Patrocinio Then lista.Add(String.Format("Grau {0}", TextoDePara(atual.Grau_Patrocinio, grau_Patrocinio.ToString)))
