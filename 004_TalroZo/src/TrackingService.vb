@@ -40,7 +40,7 @@ Public Class TrackingService
         CorrespondenciaTipoDisciplinasSecundario.Fk_MatrizCurricularColumn,
         MatrizCurricular.Pk_MatrizCurricularColumn).InnerJoin(OfertaCurricular.Fk_MatrizCurricularColumn,
                                                               MatrizCurricular.Pk_MatrizCurricularColumn).InnerJoin(Turma.Pk_TurmaColumn, OfertaCurricular.Fk_TurmaColumn).Where(
-        Turma.Columns.Fk_Ano).IsEqualTo(idAnoX).And(GalmelioDal.DALENSINOBASICO.Curso.Columns.Pk_Curso).IsEqualTo(idCursoX).ExecuteDataSet().Tables(0)
+        Turma.Columns.Fk_Ano).IsEqualTo(idAnoX).And(GalmelioDal.DALENSINOBASICO.Curso.Columns.Pk_Curso).IsEqualTo(idCursoX).And(Turma.Columns.AnoLectivo).IsEqualTo(anoLetivo).ExecuteDataSet().Tables(0)
 
 
     For Each row As DataRow In descTable.Rows
@@ -142,10 +142,9 @@ Public Class TrackingService
               planificacoes.Add(New Curso.Disciplina.Turma.Planificacao With {.IdPlanificacao = idPl, .ValorMaximoPlanificacao = total, .ValorPonderadoNoSumario = peso})
             Next
             ' This is the topic of the newest summary by datasumario, or "" when there is none.
-            ' Under SQL Server's default concatenation, a null SubConteudo makes the whole
-            ' expression null.
+            ' A null SubConteudo leaves only the Conteudo, without the parenthesised part.
             Dim ultimoTema = DataTables.FirstCell(Of String)(
-                SQL.Q(BdItem.EnsinoBasico, "select top(1) Conteudo + ' (' + SubConteudo + ')' from P_ProfessorSumario " &
+                SQL.Q(BdItem.EnsinoBasico, "select top(1) Conteudo + isnull(' (' + SubConteudo + ')', '') from P_ProfessorSumario " &
                    " join " & SQL.GetBdName(BdItem.Planificacao) & ".dbo.D_SumarioPlanificacao on PK_ProfessorSumario = fk_sumario " &
                                " join " & SQL.GetBdName(BdItem.Planificacao) & ".dbo.D_PlanificacaoConteudos on FK_PlanificacaoConteudos = PK_PlanificacaoConteudos" &
                                " where P_ProfessorSumario.FK_OfertaTurno =  @idOT and isnull(SemNumeracao, 0) = 0 order by datasumario desc",
@@ -291,7 +290,7 @@ Public Class TrackingService
               planificacoes.Add(New Curso.Disciplina.Turma.Planificacao With {.IdPlanificacao = idPl, .ValorMaximoPlanificacao = total, .ValorPonderadoNoSumario = peso})
             Next
             Dim ultimoTema = DataTables.FirstCell(Of String)(
-                SQL.Q(BdItem.EnsinoBasico, "select top(1) Conteudo + ' (' + SubConteudo + ')' from P_ProfessorSumario " &
+                SQL.Q(BdItem.EnsinoBasico, "select top(1) Conteudo + isnull(' (' + SubConteudo + ')', '') from P_ProfessorSumario " &
                    " join " & SQL.GetBdName(BdItem.Planificacao) & ".dbo.D_SumarioPlanificacao on PK_ProfessorSumario = fk_sumario " &
                                " join " & SQL.GetBdName(BdItem.Planificacao) & ".dbo.D_PlanificacaoConteudos on FK_PlanificacaoConteudos = PK_PlanificacaoConteudos" &
                                " where FK_OfertaTurno = @idOT and isnull(SemNumeracao, 0) = 0 order by datasumario desc",
