@@ -103,7 +103,7 @@ Public Module UtilXml
                     TempTexto = Replace(CasasDecimais(0), Centena, "") & "." & CasasDecimais(1) & "0"
 
                 Case 2
-                    TempTexto = Replace(Valor, Centena, "")
+                    TempTexto = Replace(CasasDecimais(0), Centena, "") & "." & CasasDecimais(1)
 
                 Case Else
                     TempTexto = Replace(CasasDecimais(0), Centena, "") & "." & Mid(CasasDecimais(1), 1, 2)
