@@ -128,7 +128,11 @@ Partial Public Class UtilzadoresService
         Dim c1 = New TaskFactory(Of List(Of MatriculaTurmaCursoEE))
         ' Both continuations append their rows to the same ListaOrig, one from current
         ' enrolments and one from historical enrolments.
-        Dim ac = New Action(Of Task(Of List(Of MatriculaTurmaCursoEE)))(Sub(x) ListaOrig.AddRange(x.Result))
+        Dim ac = New Action(Of Task(Of List(Of MatriculaTurmaCursoEE)))(Sub(x)
+                                                                            SyncLock ListaOrig
+                                                                                ListaOrig.AddRange(x.Result)
+                                                                            End SyncLock
+                                                                        End Sub)
 
         t.Add(c1.StartNew(Function() UtilService.DaListaAlunosMatriculadosECurso(anoLectivo, AnoCurricular123, fkEscola, fkCurso)).ContinueWith(ac))
         t.Add(c1.StartNew(Function() UtilService.DaListaAlunosMatriculadosHistoricoECurso(anoLectivo, AnoCurricular123, fkEscola, fkCurso)).ContinueWith(ac))
@@ -140,9 +144,8 @@ Partial Public Class UtilzadoresService
             Throw ex.InnerExceptions.FirstOrDefault
         End Try
 
-        ' This query is deferred and not distinct. A student with several enrolment rows is
-        ' visited once per row in the loop below, so each of that student's accounts is added
-        ' once per row.
+        ' This query is deferred and not distinct. The loop below takes Distinct of it, so a
+        ' student with several enrolment rows is visited once.
         Dim ProcessosComErro = From t1 In ListaOrig Select t1.FK_Aluno
 
 
@@ -172,7 +175,7 @@ Partial Public Class UtilzadoresService
                                        .ExecuteTypedList(Of PermissoesAcessoExternoDoAluno))
         Next
 
-        Parallel.ForEach(ProcessosComErro, Sub(processo)
+        Parallel.ForEach(ProcessosComErro.Distinct, Sub(processo)
                                                ' The year comes from the student's first row in
                                                ' ListaOrig. That order depends on which of the two
                                                ' loads finished first, because each continuation
