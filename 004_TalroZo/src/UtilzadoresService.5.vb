@@ -53,6 +53,9 @@ Partial Public Class UtilzadoresService
                    E_EE,
                    OutroDocIdent)
 
+            MyClass.PodeAcederFacturacaoConsulta = Permissoes.PodeAcederFacturacaoConsulta
+            MyClass.PodeAcederFacturacaoApp = Permissoes.PodeAcederFacturacaoApp
+
         End Sub
 
         Public Sub New(NumeroProcesso As Integer, NomeAluno As String, NomeTurmaExtenso As String, NIF As Integer, EMail As String, FK_Utilizador As Integer, FK_Ligacao As Integer, FK_Parentesco As Integer,
