@@ -224,7 +224,11 @@ Partial Public Class UtilzadoresService
         For Each processo In alunos
             AssociaAcessoAoAluno(email, processo.Parentesco, processo.EE, processo.Processo, user, ip)
         Next
-        Return GetUserDataByLogin(email).PermissoesAlunos
+        Dim userApp = GetUserDataByLogin(email)
+        If (userApp Is Nothing) Then
+            Return New List(Of UserData)
+        End If
+        Return userApp.PermissoesAlunos
     End Function
 
     Public Shared Sub AssociaAcessoAoAluno(email As String, parentesco As Integer, isEE As Boolean, processo As Integer, user As String, ip As String)
