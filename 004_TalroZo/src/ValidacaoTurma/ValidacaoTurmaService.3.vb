@@ -116,7 +116,7 @@ Namespace ValidacaoTurma
                     ' A record is created only with exactly one main subject and exactly two
                     ' options. Otherwise this family is left untouched for the student. More than
                     ' one family block can run for the same student.
-                    If lHabDiscSec.Count = 1 And lHabDiscOpcao.Count = 2 Then
+                    If lHabDiscSec.Count = 1 And lHabDiscOpcao.Count = 2 And lHabDiscTipo2.Count > 0 Then
                         CriaHabilitacao(278, idAluno, lHabDiscTipo2(0), lHabDiscSec(0), lHabDiscOpcao, lHabDiscTipo56, hs.CodigoInternoCurso)
                     End If
                 End If
@@ -127,7 +127,7 @@ Namespace ValidacaoTurma
                     Dim lHabDiscOpcao = lHabDisc.FindAll(Function(x) x.Fk_Disciplina.IsIn(disciplinasProf))
                     Dim lHabDiscTipo56 = lHabDisc.FindAll(Function(x) x.Fk_TipoDisciplina.IsIn(5, 6))
 
-                    If lHabDiscProf.Count = 1 And lHabDiscOpcao.Count = 2 Then
+                    If lHabDiscProf.Count = 1 And lHabDiscOpcao.Count = 2 And lHabDiscTipo2.Count > 0 Then
                         CriaHabilitacao(279, idAluno, lHabDiscTipo2(0), lHabDiscProf(0), lHabDiscOpcao, lHabDiscTipo56, hs.CodigoInternoCurso)
                     End If
 
@@ -139,7 +139,7 @@ Namespace ValidacaoTurma
                     Dim lHabDiscOpcao = lHabDisc.FindAll(Function(x) x.Fk_Disciplina.IsIn(disciplinasTec))
                     Dim lHabDiscTipo56 = lHabDisc.FindAll(Function(x) x.Fk_TipoDisciplina.IsIn(5, 6))
 
-                    If lHabDiscTec.Count = 1 And lHabDiscOpcao.Count = 2 Then
+                    If lHabDiscTec.Count = 1 And lHabDiscOpcao.Count = 2 And lHabDiscTipo2.Count > 0 Then
                         CriaHabilitacao(280, idAluno, lHabDiscTipo2(0), lHabDiscTec(0), lHabDiscOpcao, lHabDiscTipo56, hs.CodigoInternoCurso)
                     End If
 
@@ -151,7 +151,7 @@ Namespace ValidacaoTurma
                     Dim lHabDiscOpcao = lHabDisc.FindAll(Function(x) x.Fk_Disciplina.IsIn(disciplinasRec))
                     Dim lHabDiscTipo56 = lHabDisc.FindAll(Function(x) x.Fk_TipoDisciplina.IsIn(5, 6))
 
-                    If lHabDiscRec.Count = 1 And lHabDiscOpcao.Count = 2 Then
+                    If lHabDiscRec.Count = 1 And lHabDiscOpcao.Count = 2 And lHabDiscTipo2.Count > 0 Then
                         CriaHabilitacao(281, idAluno, lHabDiscTipo2(0), lHabDiscRec(0), lHabDiscOpcao, lHabDiscTipo56, hs.CodigoInternoCurso)
                     End If
 
@@ -295,6 +295,8 @@ Namespace ValidacaoTurma
             ' Records created by CriaHabilitacao store the official course key.
             Dim cursoEquivalente = New Curso(cursoTurma.PK_Curso)
             Dim dbCurso = InovarDal.DALENSINOBASICO.DB.Select().From(Curso.Schema).Where(Curso.Columns.Codigo_Interno).IsEqualTo(cursoEquivalente.Codigo_Interno).And(Curso.Columns.CursoOficial).IsNotEqualTo(0).ExecuteAsCollection(Of CursoCollection)().FirstOrDefault
+
+            If dbCurso Is Nothing Then Return 0
 
             Return dbCurso.Pk_Curso
         End Function
