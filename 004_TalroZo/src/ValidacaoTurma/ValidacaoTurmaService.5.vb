@@ -25,7 +25,7 @@ Namespace ValidacaoTurma
                                                              AndAlso x.NotaExame = "" AndAlso x.Cif = 0)
             For Each notaDisc As HabilitacoesSecundarioNota In listaDiscComProblema
                 Dim idHabilitacao As Integer = notaDisc.Fk_HabilitacoesSecundario
-                Dim habilitacao As HabilitacoesSecundario = listaHabilitacoes.Find(Function(x) x.Fk_Curriculo = idHabilitacao)
+                Dim habilitacao As HabilitacoesSecundario = listaHabilitacoes.Find(Function(x) x.Pk_HabilitacoesSecundario = idHabilitacao)
                 Dim ident As IdentAluno = identificacoes.Find(Function(x) x.Pk_IdentAluno = habilitacao.Fk_Aluno)
 
                 ' Only one record is made per student, however many disciplines are missing
@@ -245,7 +245,7 @@ Namespace ValidacaoTurma
                     hsnovo.NotaExame = exame
                     hsnovo.NotaFinal = notaFinal
                     hsnovo.DataConclusao = dataConc
-                    hsnovo.Conclusao = ""
+                    hsnovo.Conclusao = conclusao
                     hsnovo.Fk_GrupoOpcaoDisciplinar = idGO
                     hsnovo.Fk_TipoDisciplina = idTipo
                     hsnovo.Cif = CDbl(cif)
