@@ -77,7 +77,7 @@ Public Class FicheirosDB
             .ParameterName = "@modifiedby"
         }
 
-        SQL.X(conn, "update Ficheiros set Ficheiro = @filee Where Nome = @nome", filebytes, New SqlParameter() {filename, modifiedo, modifiedby})
+        SQL.X(conn, "update Ficheiros set Ficheiro = @filee, ModifiedOn = @modifiedon, ModifiedBy = @modifiedby Where Nome = @nome", filebytes, New SqlParameter() {filename, modifiedo, modifiedby})
 
 
     End Sub
@@ -145,9 +145,7 @@ Public Class FicheirosDB
         Try
             Using fs As New FileStream(strFilePath, FileMode.Open,
                FileAccess.Read)
-                Dim img As Image
-
-                img = Image.FromStream(fs)
+                Using img As Image = Image.FromStream(fs)
 
                 Dim width As Integer = 220
                 Dim height As Integer = 100
@@ -172,6 +170,7 @@ Public Class FicheirosDB
                     InsertImagem(key, myFileContent, "", DateTime.Now)
 
                 End If
+                End Using
 
 
             End Using
