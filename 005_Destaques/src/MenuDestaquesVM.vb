@@ -144,6 +144,7 @@ Public Class MenuDestaquesVM
         Return ByteToImage(s.Get(key))
     End Function
     Private Function ByteToImage(b As Byte()) As Image
+        If b Is Nothing OrElse b.Length = 0 Then Return Nothing
         ' The stream stays open because a Bitmap built from a stream keeps reading from it.
         Dim stream = New MemoryStream(b)
         Return New Bitmap(stream)
