@@ -98,15 +98,15 @@ Public Class NewModelPersistence_
     End Sub
     Private Sub Update(ByVal key As String, ByVal value As String)
         Dim pKey As New SqlParameter("@key", key)
-        ' The value passes through EscapeToSql before binding, both here and in Insert; keep
+        ' The value is bound as is, both here and in Insert; keep
         ' the two consistent.
-        Dim pValue As New SqlParameter("@value", value.EscapeToSql)
+        Dim pValue As New SqlParameter("@value", value)
         SQL.X(cnn, updateQuery.FormatWith(DataStoreName, PkField), pKey, pValue)
     End Sub
 
     Private Sub Insert(ByVal key As String, ByVal value As String)
         Dim pKey As New SqlParameter("@key", key)
-        Dim pValue As New SqlParameter("@value", value.EscapeToSql)
+        Dim pValue As New SqlParameter("@value", value)
         SQL.X(cnn, insertQuery.FormatWith(DataStoreName), pKey, pValue)
     End Sub
 
