@@ -3,12 +3,12 @@ Imports Gizmox.WebGUI.Forms
 Public Class Utils
     Public Shared Function GetPhysicalWebPath(ByRef myForm As Control) As String
         ' Removes the doubled backslash that appears when MapPath already ends in "\": "C:\site\"
-        ' & "\" becomes "C:\site\". Every doubled backslash is replaced, including a UNC prefix.
-        Return (Replace(myForm.Context.Server.MapPath(myForm.Context.HttpContext.Request.ApplicationPath) & "\", "\\", "\"))
+        ' & "\" becomes "C:\site\". Only the trailing backslash is normalised, so a UNC prefix is kept.
+        Return (myForm.Context.Server.MapPath(myForm.Context.HttpContext.Request.ApplicationPath).TrimEnd("\"c) & "\")
     End Function
 
     Public Shared Function GetPhysicalWebPath(ByRef context As System.Web.HttpContext) As String
-        Return (Replace(context.Server.MapPath(context.Request.ApplicationPath) & "\", "\\", "\"))
+        Return (context.Server.MapPath(context.Request.ApplicationPath).TrimEnd("\"c) & "\")
     End Function
 
     Public Shared Function GetPhysicalWebPathPastaTemporaria(ByRef myForm As Control, Optional IDUtilizador As Integer = 0) As String
@@ -16,8 +16,7 @@ Public Class Utils
     End Function
     Public Shared Function GetPhysicalWebPathPastaTemporaria(ByRef context As System.Web.HttpContext, Optional IDUtilizador As Integer = 0) As String
         Dim s As String = context.Server.MapPath(context.Request.ApplicationPath)
-        s = s & "\"
-        s = Replace(s, "\\", "\")
+        s = s.TrimEnd("\"c) & "\"
         ' 0 means the shared Temp folder; any other value means a per-user subfolder. Both are
         ' created on demand, and the result always ends with "\".
         If IDUtilizador <> 0 Then
@@ -35,7 +34,7 @@ Public Class Utils
 
     Public Shared Function GetPhysicalWebPathNewTemp(ByRef myForm As Control) As String
         ' A new GUID subfolder on every call, returned with a trailing "\" and not created here.
-        Return Replace(GetPhysicalWebPathPastaTemporaria(myForm, 0) & "\" & Guid.NewGuid.ToString & "\", "\\", "\")
+        Return GetPhysicalWebPathPastaTemporaria(myForm, 0) & Guid.NewGuid.ToString & "\"
     End Function
 
     Public Shared Function GetPhysicalPath(ByRef myForm As Control, myFolder As String, myFilename As String, Optional myCustomRootPath As String = Nothing) As String
