@@ -18,12 +18,13 @@ Partial Public Class WarningOnDirty : Implements IDisposable
     Private gEnableControlWhenPainted As Boolean
 
     Public Sub SetWarningControl(ctrl As Control)
+        CleanWarningControl()
         Me.gCtrl = ctrl
         ' Captured once here. Every reset restores exactly this value, so template changes made
         ' after this call are lost on reset.
         gWOriginalStyle = ctrl.CustomTemplate
-        ' Any click on the warning control clears the dirty state. Calling this again with another
-        ' control leaves the first handler attached.
+        ' Any click on the warning control clears the dirty state. Calling this again detaches the
+        ' handler from the previous control first.
         AddHandler ctrl.Click, AddressOf PaintWarningControlToOriginalColor
     End Sub
 
