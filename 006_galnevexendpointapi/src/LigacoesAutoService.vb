@@ -28,6 +28,7 @@ Public Class LigacoesAutoService
         If lig IsNot Nothing Then lEnderecos = lig.lEnderecos
 
         Dim lAppId As New List(Of Int32)
+        Dim bNovaChave As Boolean = False
         For Each itemApp As Core.Shared.AppItem In [Enum].GetValues(GetType(Core.Shared.AppItem))
             lAppId.Add(itemApp)
 
@@ -40,6 +41,7 @@ Public Class LigacoesAutoService
 
             Dim newEnd = lEnderecos.FirstOrDefault(Function(x) x.AppId = itemApp)
             If newEnd Is Nothing Then
+                bNovaChave = True
                 lEnderecos.Add(New Endereco() With {
                     .AppId = itemApp,
                     .AppName = itemApp.GetDescription,
@@ -57,6 +59,7 @@ Public Class LigacoesAutoService
         Dim lig2 = New LigacoesAutomaticas With {
             .lEnderecos = lEnderecos
         }
+        If bNovaChave Then mp.Set(BuildKey(app), Newtonsoft.Json.JsonConvert.SerializeObject(lig2))
 
         Return lig2
     End Function
