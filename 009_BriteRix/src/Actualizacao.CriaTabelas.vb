@@ -502,7 +502,7 @@ Partial Public Class Actualizacoes_Funcoes
                     ' as text, and the fourth is a numeric range from IPParte_IV_Inicio to
                     ' IPParte_IV_Fim. Here 0 to 255 covers every value of the last octet. IPFixo
                     ' is set to 1, and the row belongs to school 1.
-                    Sql = "INSERT INTO D_GamaIPs (FK_Escola, IPParte_I_II_III, IPParte_IV_Inicio, IPParte_IV_Fim, IPFixo, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) VALUES (1, '127.0.0', 0, 255, 1, CONVERT(DATETIME,'" & DateTime.Now & "',105), 'INOVAR-MIRETEC', CONVERT(DATETIME,'" & DateTime.Now & "',105), 'INOVAR-MIRETEC')"
+                    Sql = "INSERT INTO D_GamaIPs (FK_Escola, IPParte_I_II_III, IPParte_IV_Inicio, IPParte_IV_Fim, IPFixo, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) VALUES (1, '127.0.0', 0, 255, 1, CONVERT(DATETIME,'" & DateTime.Now.ToString("dd-MM-yyyy") & "',105), 'INOVAR-MIRETEC', CONVERT(DATETIME,'" & DateTime.Now.ToString("dd-MM-yyyy") & "',105), 'INOVAR-MIRETEC')"
                     ExecuteSQL(DataService.GetInstance(NomeProvider).DefaultConnectionString, Sql)
 
                 Case "H_HorarioDatas"
