@@ -919,6 +919,7 @@ Public Class Actualizacoes_Excel
                 Else
                     MsgBox(ex.ToString)
                 End If
+                Exit Sub
             Finally
                 conter.Dispose()
 
@@ -1091,6 +1092,7 @@ Public Class Actualizacoes_Excel
                 Else
                     MsgBox(ex.ToString)
                 End If
+                Exit Sub
             Finally
                 conter.Dispose()
             End Try 'DESATIVADO A PEDIDO. Para reactivar, remover a linha do IF antes do TRY, e a linha do END IF a seguir ao FINALLY
