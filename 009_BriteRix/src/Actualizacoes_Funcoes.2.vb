@@ -373,13 +373,13 @@ Partial Public Class Actualizacoes_Funcoes
                                 If Linha.Item("EscolaPrivada") IsNot DBNull.Value Then
                                     If CBool(Linha.Item("EscolaPrivada")) Then
                                         Dim MISIP As EscolasPrivadoMISI = New EscolasPrivadoMISI(CInt(Linha.Item("FK_EscolaMISI")))
-                                        ' The UPDATE has no WHERE, so every D_Escola row receives
-                                        ' this code. With several distinct pairs, the last pair
-                                        ' processed decides the final value.
-                                        SQL = "UPDATE D_Escola SET CodigoEscola = " & MISIP.Codigo & " "
+                                        ' The UPDATE is limited to the D_Escola rows with this
+                                        ' (FK_EscolaMISI, EscolaPrivada) pair, so each school
+                                        ' receives its own code.
+                                        SQL = "UPDATE D_Escola SET CodigoEscola = " & MISIP.Codigo & " WHERE (FK_EscolaMISI = " & CInt(Linha.Item("FK_EscolaMISI")) & ") AND (EscolaPrivada = 1) "
                                     Else
                                         Dim MISI As EscolasMISI = New EscolasMISI(CInt(Linha.Item("FK_EscolaMISI")))
-                                        SQL = "UPDATE D_Escola SET CodigoEscola = " & MISI.Cod_Escola & " "
+                                        SQL = "UPDATE D_Escola SET CodigoEscola = " & MISI.Cod_Escola & " WHERE (FK_EscolaMISI = " & CInt(Linha.Item("FK_EscolaMISI")) & ") AND (EscolaPrivada = 0) "
                                     End If
                                     ExecuteSQL(DataService.GetInstance(NomeProvider).DefaultConnectionString, SQL)
                                 End If
