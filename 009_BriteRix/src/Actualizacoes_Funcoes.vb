@@ -11,8 +11,11 @@ Partial Public Class Actualizacoes_Funcoes
         Dim Conn As New System.Data.SqlClient.SqlConnection(connectionString)
         Dim Cmd As New System.Data.SqlClient.SqlCommand(query, Conn)
         Conn.Open()
-        Cmd.ExecuteNonQuery()
-        Conn.Close()
+        Try
+            Cmd.ExecuteNonQuery()
+        Finally
+            Conn.Close()
+        End Try
     End Sub
 
 
@@ -24,8 +27,11 @@ Partial Public Class Actualizacoes_Funcoes
         ' CommandTimeout is in seconds, and 0 waits without limit.
         Cmd.CommandTimeout = TimeOut
 
-        Cmd.ExecuteNonQuery()
-        Conn.Close()
+        Try
+            Cmd.ExecuteNonQuery()
+        Finally
+            Conn.Close()
+        End Try
     End Sub
 
     Public Shared Sub AlteraEstruturaCampo(ByVal Campo As String, ByVal Tabela As String, ByVal Tamanho As String, ByVal NomeProvider As String)
