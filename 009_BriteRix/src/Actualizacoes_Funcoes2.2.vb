@@ -170,11 +170,11 @@ Partial Public Class Actualizacoes_Funcoes2
 
         Try
 
-            ' The check uses ID, but the insert does not set PK_Perfil, so the new row's key comes
-            ' from the database and not from ID.
+            ' The check uses ID, and the insert sets PK_Perfil to ID so the same check finds the
+            ' new row on later calls.
             If Actualizacoes_Funcoes.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, SQL).Tables(0).Rows.Count = 0 Then
 
-                SQL = "INSERT INTO RM_Perfil (Designacao) VALUES ('" & Replace(Perfil, "'", "''") & "') "
+                SQL = "SET IDENTITY_INSERT RM_Perfil ON; INSERT INTO RM_Perfil (PK_Perfil, Designacao) VALUES (" & ID & ", '" & Replace(Perfil, "'", "''") & "'); SET IDENTITY_INSERT RM_Perfil OFF; "
 
                 Actualizacoes_Funcoes.ExecuteSQL(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, SQL)
 
