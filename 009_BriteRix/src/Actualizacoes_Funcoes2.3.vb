@@ -44,18 +44,13 @@ Partial Public Class Actualizacoes_Funcoes2
 
 
                 sSQL = "INSERT INTO C_MatrizCurricular "
+                ' The new row's key is returned by the insert itself.
+                sSQL &= "OUTPUT INSERTED.PK_MatrizCurricular AS Ultimo "
                 ' Only FK_Curso is replaced. The copy keeps the source rows' CreatedOn, CreatedBy,
                 ' ModifiedOn and ModifiedBy.
                 sSQL &= "SELECT " & IDNovoCurso & " AS FK_Curso, Ordem, CargaHorariaTotal, FK_Disciplina, FK_GrupoOpcaoDisciplinar, FK_ComponenteFormacao, TemAvaliacaoExterna, FK_TipoAvaliacao, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy "
                 sSQL &= "FROM C_MatrizCurricular "
                 sSQL &= "WHERE (PK_MatrizCurricular = " & CInt(drSource("PK_MatrizCurricular")) & ")"
-                Actualizacoes_Funcoes.ExecuteSQL(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sSQL)
-
-
-                ' The new row's key is read as the highest key in the whole table. This relies on
-                ' the insert above being the latest row added to C_MatrizCurricular at this point.
-                sSQL = "SELECT MAX(PK_MatrizCurricular) AS Ultimo "
-                sSQL &= "FROM C_MatrizCurricular "
 
                 ID = 0
                 Dim DSAux As DataSet
