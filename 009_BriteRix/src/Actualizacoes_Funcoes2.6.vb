@@ -14,7 +14,7 @@ Partial Public Class Actualizacoes_Funcoes2
         ' literals.
         SQL = "SELECT MAX(PK_ModuloCurricular) AS ID FROM C_ModuloCurricular WHERE (Numero = " & NumeroModulo & ") AND (Codigo = '" & Replace(CodigoModulo, "'", "''") & "') AND (Designacao = '" & Replace(NomeModulo, "'", "''") & "') "
         dados = Actualizacoes_Funcoes.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, SQL)
-        If dados.Tables(0).Rows.Count <> 0 Then
+        If dados.Tables(0).Rows.Count <> 0 AndAlso Not IsDBNull(dados.Tables(0).Rows(0).Item(0)) Then
             Return CInt(dados.Tables(0).Rows(0).Item(0))
         Else
             Return IDModDefeito
