@@ -44,20 +44,19 @@ Partial Public Class Actualizacoes_Funcoes2
     ''' </summary>
     Public Shared Sub ColocaAnoLectivoInicioFimContratoCurso(ByVal NomeProvider As String)
         Dim objds As System.Data.DataSet
-        Dim StrSQL As String = "SELECT C_CursoContratoFormacao.FK_Curso, MIN(M_Turma.AnoLectivo) AS AnoLect "
-        ' The minimum is taken per course across every school with a contract for it, not per
-        ' school.
+        Dim StrSQL As String = "SELECT C_CursoContratoFormacao.FK_Curso, C_CursoContratoFormacao.FK_Escola, MIN(M_Turma.AnoLectivo) AS AnoLect "
+        ' The minimum is taken per course and per school.
         StrSQL = StrSQL & "FROM M_Turma INNER JOIN M_OfertaCurricular ON M_Turma.PK_Turma = M_OfertaCurricular.FK_Turma INNER JOIN C_DistribuicaoCurricular ON M_OfertaCurricular.FK_DistribuicaoCurricular = C_DistribuicaoCurricular.PK_DistribuicaoCurricular INNER JOIN C_MatrizCurricular ON C_DistribuicaoCurricular.FK_MatrizCurricular = C_MatrizCurricular.PK_MatrizCurricular INNER JOIN C_CursoContratoFormacao ON C_MatrizCurricular.FK_Curso = C_CursoContratoFormacao.FK_Curso AND M_OfertaCurricular.FK_Escola = C_CursoContratoFormacao.FK_Escola "
-        StrSQL = StrSQL & "GROUP BY C_CursoContratoFormacao.FK_Curso "
+        StrSQL = StrSQL & "GROUP BY C_CursoContratoFormacao.FK_Curso, C_CursoContratoFormacao.FK_Escola "
 
-        objds = Actualizacoes_Funcoes.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, StrSQL)
+        objds = Actualizacoes_Funcoes.GetDataSet(DataService.GetInstance(NomeProvider).DefaultConnectionString, StrSQL)
         For Each objRow As System.Data.DataRow In objds.Tables(0).Rows
-            ' The WHERE filters on FK_Curso alone, so every contract row for the course gets the
-            ' same years. For example, an earliest AnoLectivo of 2010 sets start 2010 and end
+            ' The WHERE filters on FK_Curso and FK_Escola, so each contract row gets the years of
+            ' its own school. For example, an earliest AnoLectivo of 2010 sets start 2010 and end
             ' 2012.
-            StrSQL = "UPDATE C_CursoContratoFormacao SET AnoLectivoInicio = " & CInt(objRow.Item("AnoLect")) & ", AnoLectivoFim = " & CInt(objRow.Item("AnoLect")) + 2 & " WHERE (FK_Curso = " & CInt(objRow.Item("FK_Curso")) & ") "
+            StrSQL = "UPDATE C_CursoContratoFormacao SET AnoLectivoInicio = " & CInt(objRow.Item("AnoLect")) & ", AnoLectivoFim = " & CInt(objRow.Item("AnoLect")) + 2 & " WHERE (FK_Curso = " & CInt(objRow.Item("FK_Curso")) & ") AND (FK_Escola = " & CInt(objRow.Item("FK_Escola")) & ") "
 
-            Actualizacoes_Funcoes.ExecuteSQL(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, StrSQL)
+            Actualizacoes_Funcoes.ExecuteSQL(DataService.GetInstance(NomeProvider).DefaultConnectionString, StrSQL)
         Next
     End Sub
     ''' <summary>
@@ -85,7 +84,7 @@ Partial Public Class Actualizacoes_Funcoes2
                     StrSQL1 = "INSERT INTO C_ModuloCurricular ( Numero, Codigo, Designacao, CargaHoraria, NaoEditavel, FK_Escola, CreatedOn, CreatedBy, ModifiedOn, ModifiedBy) "
                     ' Only the date is stored, with no time. Style 105 matches the dd-MM-yyyy text
                     ' built here.
-                    StrSQL1 = StrSQL1 & "VALUES (" & Numero & ", '" & Replace(Codigo, "'", "''") & "', '" & Replace(Designacao, "'", "''") & "', " & CargaHoraria & ", " & NaoEditavel & ", NULL, CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC', CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC') "
+                    StrSQL1 = StrSQL1 & "VALUES (" & Numero & ", '" & Replace(Codigo, "'", "''") & "', '" & Replace(Designacao, "'", "''") & "', " & CargaHoraria.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & NaoEditavel & ", NULL, CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC', CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC') "
                     Actualizacoes_Funcoes.ExecuteSQL(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, StrSQL1)
 
                     ' The lookup query runs again to read back the new ID. This only works if the
@@ -93,9 +92,11 @@ Partial Public Class Actualizacoes_Funcoes2
                     IDModulo1 = CInt(Actualizacoes_Funcoes.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, StrSQL2).Tables(0).Rows(0).Item(0))
 
                     InsereModuloNasOfertas(IDModulo1, IDMatriz, Numero, CargaHoraria, False)
+                Else
+                    InsereModuloComMatriz(IDMatriz, Numero, Codigo, Designacao, CargaHoraria, NaoEditavel, CInt(objds.Tables(0).Rows(0).Item(0)))
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
         Else
             ' Attaches an existing module only when the matrix has no link to it yet, so repeated
@@ -148,7 +149,7 @@ Partial Public Class Actualizacoes_Funcoes2
             ' When the flag is True, Ordem and CargaHoraria take Numero and the given load. When
             ' it is False, both are stored as 0 and only Numero is kept.
             If ColocaCargaHorariaDistribuicaoModulo = True Then
-                StrSQL1 = StrSQL1 & "VALUES (" & CInt(objRow.Item("PK_OfertaCurricular")) & ", " & IDModulo & ", " & Numero & ", NULL, " & Numero & ", " & CargaHoraria & ", CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC', CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC') "
+                StrSQL1 = StrSQL1 & "VALUES (" & CInt(objRow.Item("PK_OfertaCurricular")) & ", " & IDModulo & ", " & Numero & ", NULL, " & Numero & ", " & CargaHoraria.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC', CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC') "
             Else
                 StrSQL1 = StrSQL1 & "VALUES (" & CInt(objRow.Item("PK_OfertaCurricular")) & ", " & IDModulo & ", 0, NULL, " & Numero & ", 0, CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC', CONVERT(DATETIME, '" & Date.Now.ToString("dd-MM-yyyy") & "', 105), 'MIRETEC') "
             End If
