@@ -373,7 +373,7 @@ Partial Public Class Actualizacoes_Funcoes3
         If ds.Tables(0).Rows.Count = 0 Then
             ' Single quotes in Sigla and Descricao are doubled, so a value such as "d'aluno" stays
             ' inside the SQL literal.
-            strSQL = "INSERT INTO D_SituacaoMatricula (Abreviatura, Descricao) VALUES ('" & Replace(Sigla, "'", "''") & "', '" & Replace(Descricao, "'", "''") & "')"
+            strSQL = "SET IDENTITY_INSERT D_SituacaoMatricula ON; INSERT INTO D_SituacaoMatricula (PK_SituacaoMatricula, Abreviatura, Descricao) VALUES (" & IDSituacao & ", '" & Replace(Sigla, "'", "''") & "', '" & Replace(Descricao, "'", "''") & "'); SET IDENTITY_INSERT D_SituacaoMatricula OFF"
             Actualizacoes_Funcoes.ExecuteSQL(SubSonic.DataService.GetInstance(NomeProvider).DefaultConnectionString, strSQL)
 
             ' This link row is inserted after the status row and always uses FK_NivelEnsino 2.
