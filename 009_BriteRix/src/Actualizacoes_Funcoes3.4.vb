@@ -391,6 +391,8 @@ Partial Public Class Actualizacoes_Funcoes3
                 If iModulo = numVezesModulos Then
                     If TemposTotalModulo <> cargaDisciplina Then
                         horasModulo = Math.Round(cargaDisciplina - TemposTotalModulo, 0)
+                    Else
+                        horasModulo = 0
                     End If
                 End If
 
