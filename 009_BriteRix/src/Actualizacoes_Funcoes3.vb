@@ -47,6 +47,12 @@ Partial Public Class Actualizacoes_Funcoes3
             Exit Sub
         End If
 
+        Select Case IDCurso
+            Case 5263, 5264, 5239
+            Case Else
+                Exit Sub
+        End Select
+
         SQLAUX = "SELECT * FROM C_MatrizCurricular WHERE (FK_Curso = " & IDCurso & ") AND (Ordem >= " & Ordem & ") ORDER BY Ordem"
         DS = Actualizacoes_Funcoes.GetDataSet(DataService.GetInstance(NomeProvider).DefaultConnectionString, SQLAUX)
 
