@@ -75,7 +75,7 @@ Partial Public Class Actualizacoes_Funcoes
         ' The module must be created before the lookup on the next line, or
         ' DaIDModuloPeloCodigoInterno(5109) has no record to find. The 2060 to 2078 run skips
         ' 2075; position 16 takes this new code 5109 instead.
-        CriaNovoModuloCurricular(16, "16", "Metodologia Projectual", 30, 5109)
+        CriaNovoModuloCurricular(16, "16", "Metodologia Projectual", 35, 5109)
         Actualizacoes_Funcoes2.InsereModuloComMatriz(90, 16, "", "", 35, 1, Actualizacoes_Funcoes2.DaIDModuloPeloCodigoInterno(5109))
         ' The run picks up again at 2076 for position 17, so codes and positions are offset by one
         ' from here to 19.
