@@ -305,11 +305,12 @@ Public Class Actualizacoes_MISI
         _DT_1 = Actualizacoes_Funcoes.GetDataSet(DataService.GetInstance(NomeProvider).DefaultConnectionString, script_1).Tables(0)
 
         For Each _DataRow_1 As System.Data.DataRow In _DT_1.Rows
-            ' Nome must contain " (". Otherwise InStr returns 0, the length becomes -1 and Mid
-            ' throws, which ends the whole loop. A NULL Nome also throws at CStr. Example:
+            ' A NULL Nome is skipped. A Nome without " (" is looked up whole. Example:
             ' "Electrónica (Nível 2)" gives "Electrónica", which is looked up as
             ' "ELECTRÓNICA".
-            Dim nomeCurso As String = Trim(Mid(CStr(_DataRow_1("Nome")), 1, InStr(CStr(_DataRow_1("Nome")), " (", CompareMethod.Text) - 1))
+            If IsDBNull(_DataRow_1("Nome")) Then Continue For
+            Dim posParentese As Integer = InStr(CStr(_DataRow_1("Nome")), " (", CompareMethod.Text)
+            Dim nomeCurso As String = Trim(If(posParentese > 0, Mid(CStr(_DataRow_1("Nome")), 1, posParentese - 1), CStr(_DataRow_1("Nome"))))
             ' Apostrophes are doubled here, so names that contain one are matched as written.
             ' ORDER BY makes the lowest CodigoMISI win when one description carries several
             ' codes.
@@ -935,8 +936,8 @@ Public Class Actualizacoes_MISI
 
             Dim linha As String
 
-            ' Lines are split on CR, and CR and LF are then stripped from the name, so both CR
-            ' and CRLF endings give the same names.
+            ' Lines are split on CR, and LF is then stripped from the code and CR and LF from
+            ' the name, so both CR and CRLF endings give the same codes and names.
             For Each linha In lista.Split(vbCr)
                 If Trim(linha) = "" Then Continue For
                 Dim delimitador_tabelas = linha.Split(";"c)
@@ -944,7 +945,7 @@ Public Class Actualizacoes_MISI
                 If delimitador_tabelas.Length > 1 Then
                     ' faz o try catch para ignorar erros
                     Try
-                        Valor_1 = delimitador_tabelas(0) ' Codigo da RUA
+                        Valor_1 = Replace(delimitador_tabelas(0), Chr(10), "") ' Codigo da RUA
                         Valor_2 = Trim(Replace(Replace(delimitador_tabelas(1), Chr(10), ""), Chr(13), "")) ' Descricao da RUA
                         If Trim(Valor_1) = "" Then Exit Try
 
