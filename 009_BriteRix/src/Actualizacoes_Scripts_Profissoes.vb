@@ -156,13 +156,13 @@ Partial Public Class Actualizacoes_Scripts_Profissoes
 
                 ConstSql = "UPDATE D_ProfissaoMISI SET CodProf = '" & Replace(CStr(DRel("CodProfNovo")), "'", "''") & "', Profissao = '" & Replace(CStr(DRel("NomeProfNovo")), "'", "''") & "' WHERE (PK_ProfissaoMISI = " & CInt(DrP("PK_ProfissaoMISI")) & ")"
                 Actualizacoes_Funcoes.ExecuteSQL(DataService.GetInstance(NomeProvider).DefaultConnectionString, ConstSql)
+                DrP("CodProf") = DRel("CodProfNovo")
 
             Next
         Next
 
         For Each Drtmp As DataRow In DsTabelaProfissoes.Tables(0).Rows
-            ' The check compares against the codes as they were read before the remapping above,
-            ' not against the updated values.
+            ' The check compares against the codes as updated by the remapping above.
             If DsProfissoes.Tables(0).Select("CodProf = '" & CStr(Drtmp("CodProf")) & "'").Length = 0 Then
                 ConstSql = "INSERT INTO D_ProfissaoMISI (CodProf, Profissao, Classe_id, IDWingaN, IDWingaT) "
                 ConstSql = ConstSql & "VALUES ('" & Replace(CStr(Drtmp("CodProf")), "'", "''") & "', '" _
