@@ -1618,6 +1618,8 @@ Partial Public Class ActualizacaoService
                 Actualizacoes_Funcoes2.RectificaCodigoOrdemModulo("SubSonicProvider", 2692, "5", 5)
                 Actualizacoes_Funcoes2.RectificaCodigoOrdemModulo("SubSonicProvider", 2693, "4", 4)
 
+                GravaVersaoWeb(IDEscola, "2012.026")
+
             End If
 
 
@@ -2006,6 +2008,7 @@ Partial Public Class ActualizacaoService
             If CheckVersaoBDJaExiste(1, "2012.121") = False Then
                 Actualizacoes_Funcoes2.CorrigeTextoModulo("Sensibilização Ambiental", 0, VersaoWeb, 3243)
                 Actualizacoes_Funcoes3.CriaNovoCursoTecnicoDesignGrafico_Zaltarix("SubSonicProvider")
+                GravaVersaoWeb(IDEscola, "2012.121")
             End If
 
             If CheckVersaoBDJaExiste(1, "2012.131") = False Then
@@ -2407,19 +2410,17 @@ Partial Public Class ActualizacaoService
                     ' connection's ANSI null-default setting, unlike the columns above that say
                     ' NULL.
                     Actualizacoes_Funcoes.CriaCampo("IBAN", "i_identaluno", "varchar(50)", "SubSonicProviderIdentificacao")
-                    ' AtualizaIban runs only in the pass that creates the IBAN column. If it
-                    ' throws after the column was created, the tag stays unrecorded and the block
-                    ' reruns. But the column now exists, so the backfill is skipped on that and
-                    ' every later run.
-                    Actualizacoes_Funcoes3.AtualizaIban(Connection)
                 End If
+                ' AtualizaIban runs whenever the block runs. If it throws after the column was
+                ' created, the tag stays unrecorded and the backfill is tried again on the next run.
+                Actualizacoes_Funcoes3.AtualizaIban(Connection)
                 If Actualizacoes_Funcoes.VerificaExisteCampoTabela("i_identaluno", "SWIFT_BIC", "SubSonicProviderIdentificacao") = False Then
                     Actualizacoes_Funcoes.CriaCampo("SWIFT_BIC", "i_identaluno", "varchar(50)", "SubSonicProviderIdentificacao")
-                    ' This follows the IBAN rule: the SWIFT_BIC backfill is tied to the run that
-                    ' creates the column and is not retried once the column exists.
-                    Actualizacoes_Funcoes3.AtualizaSwift(Connection)
                 End If
-                ' The tag is recorded after both column checks, whether or not the backfills ran.
+                ' This follows the IBAN rule: the SWIFT_BIC backfill is retried while the tag is
+                ' unrecorded.
+                Actualizacoes_Funcoes3.AtualizaSwift(Connection)
+                ' The tag is recorded after both column checks and both backfills.
                 GravaVersaoWeb(IDEscola, "2012.218")
             End If
 
