@@ -114,7 +114,7 @@ Namespace DAL
 
       SQL = "SELECT Versao " & _
             "FROM D_Versao " & _
-            "WHERE (Versao = " & Versao & ") " & _
+            "WHERE (CAST(REPLACE(Versao, '.', '') AS INT) = " & Versao & ") " & _
             "AND (FK_Escola = " & IDEscola & ") " & _
             "GROUP BY Versao"
       Dim qh As New QueryCommand(SQL, "SubSonicProvider")
@@ -422,6 +422,8 @@ Namespace DAL
         Return True
       Catch ex As Exception
         Return False
+      Finally
+        Log.Dispose()
       End Try
     End Function
 
