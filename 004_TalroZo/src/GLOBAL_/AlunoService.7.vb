@@ -299,7 +299,7 @@ Partial Public Class AlunoService
         ' Like matches only what Descricao itself contains, and wildcards count only if the caller
         ' supplies them. Only the first match is used.
         Dim DsVacina As DataSet = DALIDENT.DB.Select().From(TipoVacina.Schema).Where(TipoVacina.Columns.Vacina).Like(Descricao).ExecuteDataSet()
-        ' Rows(0) throws when no vaccine type matches.
+        If DsVacina.Tables(0).Rows.Count = 0 Then Return False
         Dim Obrigatoria As Boolean = CBool(DsVacina.Tables(0).Rows(0)("Obrigatoria"))
         If Obrigatoria Then
             Return True

@@ -37,7 +37,7 @@ Public Class AlunoService
         Catch ex As Exception
             Try
                 Dim Ds As DataSet = ServicoUtil.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, Query)
-                Return DataService.GetInstance("SubSonicProviderEnsinoBasico").DefaultConnectionString
+                Return DataService.GetInstance("SubSonicProvider").DefaultConnectionString
             Catch ex2 As Exception
                 Return ""
             End Try
@@ -493,6 +493,7 @@ Public Class AlunoService
         If Descricao = "" Then Return False
         Dim Ds As DataSet
         Ds = DB.Select().From(TipoVacina.Schema).Where(TipoVacina.Columns.Vacina).Like(Descricao).ExecuteDataSet
+        If Ds.Tables(0).Rows.Count = 0 Then Return False
         If CBool(Ds.Tables(0).Rows(0).Item("Obrigatoria")) = True Then Return True
         Return False
     End Function
@@ -742,6 +743,7 @@ Public Class AlunoService
         Dim Ds As DataSet
         Ds = DB.Select(EncarregadoEducacao.Columns.Email).From(EncarregadoEducacao.Schema).InnerJoin(Matricula.EncarregadoEducacaoColumn, EncarregadoEducacao.Pk_EncarregadoEducacaoColumn).Where(Matricula.Columns.Pk_Matricula).IsEqualTo(IDMatricula).ExecuteDataSet
         If Ds.Tables(0).Rows.Count = 0 Then Return ""
+        If Ds.Tables(0).Rows(0).Item(0) Is System.DBNull.Value Then Return ""
         Return CStr(Ds.Tables(0).Rows(0).Item(0))
     End Function
 
@@ -826,7 +828,7 @@ Public Class AlunoService
             Dim PASSAPORTE As String = ""
             I = I + 1
 
-            Dim A As New IdentAluno(IdentAluno.Columns.NumeroProcesso, Drw("Numero"))
+            Dim A As New IdentAluno(DaIdAlunoPeloProcesso(CInt(Drw("Numero")), IDEscola))
 
             If Drw("NOME") Is System.DBNull.Value Then
                 A.Nome = ""
@@ -1297,7 +1299,10 @@ Public Class AlunoService
             DSVacinas = DB.Select().From(Ident_Boletim.Schema).Where(Ident_Boletim.Columns.Id_Aluno).IsEqualTo(A.NumeroProcesso).ExecuteDataSet
 
             For Each Dvac As DataRow In DSVacinas.Tables(0).Rows
-                Dim B As New BoletimVacina(BoletimVacina.Columns.Id_Aluno, A.Pk_IdentAluno)
+                Dim DsBol As DataSet = DALIDENT.DB.Select(BoletimVacina.Columns.Pk_BoletimVacina).From(BoletimVacina.Schema).Where(BoletimVacina.Columns.Id_Aluno).IsEqualTo(A.Pk_IdentAluno).And(BoletimVacina.Columns.Id_Vacina).IsEqualTo(Dvac("ID_Vacina")).ExecuteDataSet
+                Dim IDBol As Integer = 0
+                If DsBol.Tables(0).Rows.Count <> 0 Then IDBol = CInt(DsBol.Tables(0).Rows(0).Item(0))
+                Dim B As New BoletimVacina(IDBol)
                 B.Id_Aluno = A.Pk_IdentAluno
                 B.Id_Vacina = Dvac("ID_Vacina")
 
@@ -1825,7 +1830,7 @@ Public Class AlunoService
 
 #Region "Gravação comum"
 
-    Private lockObj As New Object
+    Private Shared lockObj As New Object
 
     Public Function GravaAluno(ByVal AlunoIdent As IdentAluno, ByVal IDEscola As Integer, ByVal NovoAluno As Boolean, ByVal UtilizadorLog As String) As IdentAluno
         SyncLock lockObj
@@ -2217,8 +2222,8 @@ Public Class AlunoService
 
             If DIC.ContainsKey(AnoEscolar) Then nomeAno = DIC.Item(AnoEscolar)(1)
             If DicEscolas.ContainsKey(FKEscola) Then nomeEscolaMatricula = DicEscolas.Item(FKEscola)
-            If DIC.ContainsKey(IDNivelEscolar) Then
-                If Niveis.ContainsKey(DIC.Item(IDNivelEscolar)(0)) Then nomeNivel = Niveis.Item(DIC.Item(IDNivelEscolar)(0))
+            If DIC.ContainsKey(AnoEscolar) Then
+                If Niveis.ContainsKey(CInt(DIC.Item(AnoEscolar)(0))) Then nomeNivel = Niveis.Item(CInt(DIC.Item(AnoEscolar)(0)))
             End If
 
             lPercurso.Add(New DTOPercursoEscolarAluno(0, pkAluno, IDNivelEscolar, nomeNivel, AnoEscolar, nomeAno, AnoLectivoBasico, NomeAnoLectivo, nomeEscolaMatricula, False, FKTurma, IDMatriculaBasico, ServicoUtil.TryGetValue(DrwLinhasMatricula("TransitaAno"), False)))
