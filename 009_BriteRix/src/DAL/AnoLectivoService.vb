@@ -274,7 +274,7 @@ Namespace DAL
         DSTempoLectivo.Tables(0).Rows.Add(0, IDAnoLectivo, 6, "12:35", "13:20")
         DSTempoLectivo.Tables(0).Rows.Add(0, IDAnoLectivo, 7, "13:25", "14:10")
         DSTempoLectivo.Tables(0).Rows.Add(0, IDAnoLectivo, 8, "14:10", "14:55")
-        DSTempoLectivo.Tables(0).Rows.Add(0, IDAnoLectivo, 9, "15:05", "15:55")
+        DSTempoLectivo.Tables(0).Rows.Add(0, IDAnoLectivo, 9, "15:05", "15:50")
         DSTempoLectivo.Tables(0).Rows.Add(0, IDAnoLectivo, 10, "15:50", "16:35")
         DSTempoLectivo.Tables(0).Rows.Add(0, IDAnoLectivo, 11, "16:50", "17:35")
         DSTempoLectivo.Tables(0).Rows.Add(0, IDAnoLectivo, 12, "17:35", "18:20")
