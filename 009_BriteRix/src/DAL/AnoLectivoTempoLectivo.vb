@@ -29,7 +29,7 @@ Public Class AnoLectivoTempoLectivoCollection
                     Dim val As Object = pi.GetValue(item, Nothing)
                     Select Case w.Comparison
 	                    Case Comparison.Equals
-		                    If Not val.Equals(w.ParameterValue) Then
+		                    If Not Object.Equals(val, w.ParameterValue) Then
                                 bRemove = true
     	                    End If
                     End Select
