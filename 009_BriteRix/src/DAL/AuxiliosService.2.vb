@@ -77,7 +77,7 @@ Partial Public Class AuxiliosService
 
         ' Style 105 reads dd-mm-yyyy. The dates come from ToShortDateString, so the thread culture
         ' must give day-month-year order for SQL Server to read them.
-        Sql = Sql & "WHERE(M_Turma.AnoLectivo = " & AnoLetivo & ") AND (M_LinhaMatriculaModulo.DataNota BETWEEN CONVERT(DATETIME,'" & DataInicio & "',105) AND CONVERT(DATETIME,'" & DataFim & "',105)) "
+        Sql = Sql & "WHERE(M_Turma.AnoLectivo = " & AnoLetivo & ") AND (M_LinhaMatriculaModulo.DataNota >= CONVERT(DATETIME,'" & DataInicio & "',105) AND M_LinhaMatriculaModulo.DataNota < DATEADD(day, 1, CONVERT(DATETIME,'" & DataFim & "',105))) "
 
         ' GROUP BY without aggregates removes duplicate rows produced by the joins. Two identical
         ' grades for the same module and date collapse into one row.
