@@ -137,7 +137,7 @@ Partial Public Class AuxiliosService
             FKA = mapTemp.Fk_Aluno
             FKT = mapTemp.Fk_Turma
             FKPO = mapTemp.Fk_ProfessorOrientador
-            ' The summaries go to the first enrolment found with the same class, supervisor,
+            ' The summaries go to the first other enrolment found with the same class, supervisor,
             ' student and project.
             PL = DB.Select({MatriculaAlunoPAP.Columns.Pk_MatriculaAlunoPAP}) _
               .From(MatriculaAlunoPAP.Schema) _
@@ -145,6 +145,7 @@ Partial Public Class AuxiliosService
               .And(MatriculaAlunoPAP.Columns.Fk_ProfessorOrientador).IsEqualTo(FKPO) _
               .And(MatriculaAlunoPAP.Columns.Fk_Aluno).IsEqualTo(FKA) _
               .And(MatriculaAlunoPAP.Columns.Projecto).IsEqualTo(mapTemp.Projecto) _
+              .And(MatriculaAlunoPAP.Columns.Pk_MatriculaAlunoPAP).IsNotEqualTo(LPKs(i)) _
               .ExecuteDataSet.Tables(0).FirstCell(Of Integer)(0)
             ' A zero key counts as False, so summaries stay put when no enrolment key comes back.
             If PL Then
