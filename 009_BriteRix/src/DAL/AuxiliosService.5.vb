@@ -112,7 +112,7 @@ SAI:
 
         UtilService.ExecuteSQL(connectionStringFinal, SQL)
 
-        SQL = "SELECT PK_professor FROM P_Professor WHERE (NumeroContribuinte = '" & Replace(NIF, "'", "''") & "') GROUP BY PK_Professor"
+        SQL = "SELECT MAX(PK_Professor) FROM P_Professor WHERE (NumeroContribuinte = '" & Replace(NIF, "'", "''") & "')"
         Dim DS As DataSet = Util.GetDataSet(connectionStringFinal, SQL)
 
         If DS.Tables(0).Rows.Count = 0 Then
@@ -171,9 +171,9 @@ SAI:
             Exit Sub
         End If
 
-        SQL = "SELECT PK_Utilizador FROM Utilizador WHERE (Login = '" & Replace(Login, "'", "''") & "') GROUP BY PK_Utilizador"
+        SQL = "SELECT PK_Utilizador FROM RM_Utilizador WHERE (Login = '" & Replace(Login, "'", "''") & "') GROUP BY PK_Utilizador"
 
-        Dim DS1 As DataSet = Util.GetDataSet(connectionStringUtilFinal, SQL)
+        Dim DS1 As DataSet = Util.GetDataSet(connectionStringFinal, SQL)
 
         If DS1.Tables(0).Rows.Count <> 0 Then
             Exit Sub
