@@ -86,7 +86,7 @@ Partial Public Class AuxiliosService
             Return DT
 
         Catch ex As Exception
-            Return DT
+            Throw
         End Try
 
 
@@ -199,10 +199,10 @@ Partial Public Class AuxiliosService
             If i = DS.Tables(0).Rows.Count Then
                 If i = 1 Then
                     Return True
+                Else
+                    'RESTANTES UTILIZADORES
+                    Return ProcurouLigacaoAProfessor
                 End If
-            Else
-                'RESTANTES UTILIZADORES
-                Return ProcurouLigacaoAProfessor
             End If
             'PODE SER O ÚLTIMO... MAS TEM RELAÇÃO COM PROFESSOR
             Dim PKUtilizador As Integer = R.Item("FK_Utilizador")
