@@ -52,10 +52,11 @@ Public Class CargaHorariaSemanalDocenteService
                             inicioPeriodos,
                             inicioTermo)
 
-        ' Find returns Date.MinValue when the week has no Monday or no Saturday. The lesson query
-        ' then matches nothing or an inverted range. Sunday is never counted.
-        Dim startDate = daysLst.Find(Function(x) x.DayOfWeek = DayOfWeek.Monday)
-        Dim endDate = daysLst.Find(Function(x) x.DayOfWeek = DayOfWeek.Saturday)
+        ' The range runs from the Monday to the Saturday of the week of the first non-Sunday day
+        ' in the list, even when either of those days is a holiday. Sunday is never counted.
+        Dim refDay = daysLst.Find(Function(x) x.DayOfWeek <> DayOfWeek.Sunday)
+        Dim startDate = refDay.AddDays(DayOfWeek.Monday - refDay.DayOfWeek)
+        Dim endDate = startDate.AddDays(5)
 
         RecalculaCargaHorariaSemanalDocente(pkProfessor,
                                             anoLectivo,
@@ -122,6 +123,8 @@ Public Class CargaHorariaSemanalDocenteService
                                                 ByVal anoLectivo As Integer) As List(Of DTODisciplinaProfessorParaCargaHorariaSemanal)
 
         Dim lst = Get_DisciplinasDocenteComCarga(pkProfessor, anoLectivo)
+
+        If lst.Count = 0 Then Return lst
 
         Dim turmas = From dtd In lst Select dtd.FK_Turma
         Dim dist = From dtd In lst Select dtd.FK_OfertaTurno
