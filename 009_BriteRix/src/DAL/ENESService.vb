@@ -36,8 +36,9 @@ Public Class ENESService
 
 
             ' Each grouped student id is expected to have an identification record loaded above;
-            ' ident is used without a check.
+            ' a student without one is skipped, as in the export.
             Dim ident = listaAlunos.Find(Function(x) x.Pk_IdentAluno = idAluno)
+            If ident Is Nothing Then Continue For
 
             Dim tipodoc = New UtilService().DaTipoIdentificacao(ident.Id_TipoDocIdent, True)
             Dim nInterno As NumeroInternoENE = CarregaNInterno(idAluno, AnoLectivo)
