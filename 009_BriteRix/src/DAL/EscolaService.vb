@@ -603,6 +603,7 @@ Public Class EscolaService
                 ea = e.Pk_EscolaAgrupamento
             End If
         Catch ex As Exception
+            Throw
 
         End Try
         Return ea
