@@ -13,6 +13,7 @@ Public Class ExpProfessoresSIGEService
     ''' </summary>
     Public Function ExportacaoDocentesSIGE3(lDocentes As List(Of DTOProfessores), PrefixoSige As String, url As String, docente As Boolean) As List(Of String)
         Dim wsClient As New Sige3ws36.SIGE3WebServiceSoapClient
+        Try
         wsClient.Endpoint.Address = New ServiceModel.EndpointAddress(url)
         Try
             ' This call serves only to test the connection; if it fails, nothing is sent.
@@ -97,6 +98,17 @@ Public Class ExpProfessoresSIGEService
             End If
         Next
         Return lErro
+        Finally
+            If wsClient.State = ServiceModel.CommunicationState.Faulted Then
+                wsClient.Abort()
+            Else
+                Try
+                    wsClient.Close()
+                Catch
+                    wsClient.Abort()
+                End Try
+            End If
+        End Try
     End Function
 
 End Class
