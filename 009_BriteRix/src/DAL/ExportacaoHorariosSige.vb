@@ -352,6 +352,8 @@ Public Class ExportacaoHorariosSige
         Dim ErrosNaExportacao As String = ""
 
         Dim srvT As New TurmaService
+        ' Students whose SIGE timetable was already cleared in this run.
+        Dim AlunosApagados As New HashSet(Of Integer)
 
         ' Second phase: write per class. An exception inside one class is recorded and the next
         ' class continues.
@@ -398,11 +400,14 @@ Public Class ExportacaoHorariosSige
                     End If
 
                     '---Apaga os horários que o Aluno tem---'
-                    Dim resApagarHor = ws.ApagarHorarioByUtilizador(CStr(Aluno.FK_Aluno))
-                    ' Deletion precedes any save. A failure here returns only this message and
-                    ' drops the messages already gathered for earlier classes.
-                    If Not resApagarHor.Ok Then
-                        Return "Erro SIGE:" & NomeTurma & " - " & resApagarHor.Message & vbCrLf
+                    If Not AlunosApagados.Contains(Aluno.FK_Aluno) Then
+                        Dim resApagarHor = ws.ApagarHorarioByUtilizador(CStr(Aluno.FK_Aluno))
+                        ' Deletion precedes any save. A failure here returns only this message and
+                        ' drops the messages already gathered for earlier classes.
+                        If Not resApagarHor.Ok Then
+                            Return "Erro SIGE:" & NomeTurma & " - " & resApagarHor.Message & vbCrLf
+                        End If
+                        AlunosApagados.Add(Aluno.FK_Aluno)
                     End If
 
 
@@ -429,9 +434,9 @@ Public Class ExportacaoHorariosSige
                             If Not dicTempos.ContainsKey(H.Tempo) Then Continue For
 
                             Horas = Split(dicTempos(H.Tempo), "#")
-                            ' A period with no start time is skipped the same way, for all later
+                            ' A period with no start or end time is skipped the same way, for all later
                             ' days of the row.
-                            If Trim(Horas(0)) = "" Then Continue For
+                            If Trim(Horas(0)) = "" OrElse Trim(Horas(1)) = "" Then Continue For
 
                             ' Times are expected as "HH:mm", e.g. "08:15" -> {"08", "15"}. Seconds
                             ' are not used.
@@ -475,7 +480,7 @@ Public Class ExportacaoHorariosSige
 
                             Horas = Split(dicTempos(H.Tempo), "#")
 
-                            If Trim(Horas(0)) = "" Then Continue For
+                            If Trim(Horas(0)) = "" OrElse Trim(Horas(1)) = "" Then Continue For
 
                             Inicio = Split(Horas(0), ":")
                             Termo = Split(Horas(1), ":")
@@ -513,7 +518,7 @@ Public Class ExportacaoHorariosSige
 
                             Horas = Split(dicTempos(H.Tempo), "#")
 
-                            If Trim(Horas(0)) = "" Then Continue For
+                            If Trim(Horas(0)) = "" OrElse Trim(Horas(1)) = "" Then Continue For
 
                             Inicio = Split(Horas(0), ":")
                             Termo = Split(Horas(1), ":")
@@ -551,7 +556,7 @@ Public Class ExportacaoHorariosSige
 
                             Horas = Split(dicTempos(H.Tempo), "#")
 
-                            If Trim(Horas(0)) = "" Then Continue For
+                            If Trim(Horas(0)) = "" OrElse Trim(Horas(1)) = "" Then Continue For
 
                             Inicio = Split(Horas(0), ":")
                             Termo = Split(Horas(1), ":")
@@ -589,7 +594,7 @@ Public Class ExportacaoHorariosSige
 
                             Horas = Split(dicTempos(H.Tempo), "#")
 
-                            If Trim(Horas(0)) = "" Then Continue For
+                            If Trim(Horas(0)) = "" OrElse Trim(Horas(1)) = "" Then Continue For
 
                             Inicio = Split(Horas(0), ":")
                             Termo = Split(Horas(1), ":")
@@ -629,7 +634,7 @@ Public Class ExportacaoHorariosSige
 
                             Horas = Split(dicTempos(H.Tempo), "#")
 
-                            If Trim(Horas(0)) = "" Then Continue For
+                            If Trim(Horas(0)) = "" OrElse Trim(Horas(1)) = "" Then Continue For
 
                             Inicio = Split(Horas(0), ":")
                             Termo = Split(Horas(1), ":")
