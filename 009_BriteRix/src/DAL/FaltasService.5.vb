@@ -320,10 +320,12 @@ Namespace DAL
 
                     For Each dto_alunomf_modulo As DTOAssiduidadeMatriculaModulo In lstDTOAssiduidadeMatriculaModuloAlunos.Where(Function(v) v.PK_Modulo = dtoCarga.PK_Modulo)
 
-                        ' Every student with a row for this module is listed. The flag is set once
+                        ' Students are listed from half the module's limit on. The flag is set once
                         ' Total_Faltas reaches the module's full Maximo_Faltas, e.g. 6 of 6.
                         FaltaJustificada = If(dto_alunomf_modulo.Total_Faltas >= dtoCarga.Maximo_Faltas, True, False)
-                        lstalunos_tudo.Add(New DTOAlunoDisciplinasLimiteFaltas(dto_alunomf_modulo.PK_Aluno, FaltaJustificada, False))
+                        If dto_alunomf_modulo.Total_Faltas >= maxFalta Then
+                            lstalunos_tudo.Add(New DTOAlunoDisciplinasLimiteFaltas(dto_alunomf_modulo.PK_Aluno, FaltaJustificada, False))
+                        End If
 
                     Next
                 Next
