@@ -92,7 +92,7 @@ Partial Public Class FaltasService
         sql &= "INNER JOIN " & Tables.DistribuicaoModulo & " ON " & ProfessorSumario.Fk_DistribuicaoModuloColumn.QualifiedName & " = " & DistribuicaoModulo.Pk_DistribuicaoModuloColumn.QualifiedName & " "
         ' The dates are turned into text and read back with style 105 (dd-mm-yyyy), so that text
         ' must be in day-month-year order.
-        sql &= "WHERE (" & Turma.Columns.NumeroOfertaCurso & " = " & Turma.NumeroOfertaCurso & ") AND (" & ProfessorSumario.Columns.Fk_Disciplina & " = " & FKDisciplina & ") AND (" & ProfessorSumario.Columns.Fk_OfertaTurno & " IN " & ListaOfertaTurno & ") AND (" & ProfessorSumario.Columns.DataSumario & " BETWEEN CONVERT(DATETIME,'" & DataInicioAnoLectivo & "',105) AND CONVERT(DATETIME,'" & DataFimAnoLectivo & "',105)) "
+        sql &= "WHERE (" & Turma.Columns.NumeroOfertaCurso & " = " & Turma.NumeroOfertaCurso & ") AND (" & ProfessorSumario.Columns.Fk_Disciplina & " = " & FKDisciplina & ") AND (" & ProfessorSumario.Columns.Fk_OfertaTurno & " IN " & ListaOfertaTurno & ") AND (" & ProfessorSumario.Columns.DataSumario & " BETWEEN CONVERT(DATETIME,'" & DataInicioAnoLectivo.ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture) & "',105) AND CONVERT(DATETIME,'" & DataFimAnoLectivo.ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture) & "',105)) "
         ' Grouping by the summary key makes each lesson one row, so counting rows below counts
         ' lessons.
         sql &= "GROUP BY " & ProfessorSumario.Columns.Pk_ProfessorSumario & ", " & ProfessorSumario.Columns.Fk_DistribuicaoModulo & ", " & ProfessorSumario.Columns.Fk_OfertaTurno & ", " & DistribuicaoModulo.Fk_ModuloCurricularColumn.QualifiedName & " "
