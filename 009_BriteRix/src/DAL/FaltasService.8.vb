@@ -103,9 +103,9 @@ Partial Public Class FaltasService
         strSQL = "SELECT " & ProfessorSumario.Columns.Pk_ProfessorSumario & ", " & ProfessorSumario.Columns.Fk_DistribuicaoModulo & ", " & ProfessorSumario.Columns.Fk_OfertaTurno & ", " & DistribuicaoModulo.Fk_ModuloCurricularColumn.QualifiedName & " "
         strSQL &= "FROM " & Tables.ProfessorSumario & " INNER JOIN " & Tables.Turma & " ON " & ProfessorSumario.Fk_TurmaColumn.QualifiedName & " = " & Turma.Pk_TurmaColumn.QualifiedName & " "
         strSQL &= "INNER JOIN " & Tables.DistribuicaoModulo & " ON " & ProfessorSumario.Fk_DistribuicaoModuloColumn.QualifiedName & " = " & DistribuicaoModulo.Pk_DistribuicaoModuloColumn.QualifiedName & " "
-        ' The dates are written as text and parsed with style 105 (day-month-year). This relies on
-        ' the current culture rendering dates day first.
-        strSQL &= "WHERE (" & Turma.Columns.NumeroOfertaCurso & " = " & oTurma.NumeroOfertaCurso & ") AND (" & ProfessorSumario.Columns.Fk_Disciplina & " = " & FKDisciplina & ") AND (" & ProfessorSumario.Columns.Fk_OfertaTurno & " IN " & inClause & ") AND (" & ProfessorSumario.Columns.DataSumario & " BETWEEN CONVERT(DATETIME,'" & dataInicio & "',105) AND CONVERT(DATETIME,'" & dataFim & "',105)) "
+        ' The dates are written as text and parsed with style 105 (day-month-year). They are
+        ' formatted explicitly as dd-MM-yyyy, independent of the current culture.
+        strSQL &= "WHERE (" & Turma.Columns.NumeroOfertaCurso & " = " & oTurma.NumeroOfertaCurso & ") AND (" & ProfessorSumario.Columns.Fk_Disciplina & " = " & FKDisciplina & ") AND (" & ProfessorSumario.Columns.Fk_OfertaTurno & " IN " & inClause & ") AND (" & ProfessorSumario.Columns.DataSumario & " BETWEEN CONVERT(DATETIME,'" & dataInicio.ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture) & "',105) AND CONVERT(DATETIME,'" & dataFim.ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture) & "',105)) "
         ' Grouping on the summary key leaves one row per summary, so joins cannot inflate the
         ' count.
         strSQL &= "GROUP BY " & ProfessorSumario.Columns.Pk_ProfessorSumario & ", " & ProfessorSumario.Columns.Fk_DistribuicaoModulo & ", " & ProfessorSumario.Columns.Fk_OfertaTurno & ", " & DistribuicaoModulo.Fk_ModuloCurricularColumn.QualifiedName & " "
