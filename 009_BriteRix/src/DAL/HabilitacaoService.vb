@@ -85,9 +85,15 @@ Partial Public Class HabilitacaoService
 
             ' Turmas arrive in ascending Pk_Turma order. Only those up to IDTurma are stored, but
             ' index advances on every row, so each stored turma sits in the slot of its position
-            ' and any later slots stay 0.
+            ' and any later slots stay 0. Once the three slots are full, the oldest stored turma
+            ' is dropped, so the latest three up to IDTurma are kept.
             If CInt(lDRTurma("IDTurma")) <= IDTurma Then
-                LTurma(index) = CInt(lDRTurma("IDTurma"))
+                If index < LTurma.Count Then
+                    LTurma(index) = CInt(lDRTurma("IDTurma"))
+                Else
+                    LTurma.RemoveAt(0)
+                    LTurma.Add(CInt(lDRTurma("IDTurma")))
+                End If
             End If
             index += 1
         Next
@@ -348,6 +354,9 @@ Partial Public Class HabilitacaoService
 
         For Each l As DTODisciplinasHabilitacoes In Lista
             LM = New LinhaMatricula(l.PK_LinhaMatricula)
+            If LM.IsNew Then
+                Continue For
+            End If
             LM.ClassificacaoFinal = l.ClassificacaoFinal
             LM.Save(UtilizadorLOG)
         Next
