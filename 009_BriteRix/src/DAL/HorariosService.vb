@@ -326,7 +326,7 @@ Partial Public Class HorariosService
             Dim verificaDisciplinaTurno As String = r("IDDisciplina") & IDComponente
 
             ' Verifica a coluna IDOFERTATURNO e se tem horario ou nao
-            If dsDT.Tables(0).Select("IDDisciplina = " & CInt(r("IDDisciplina")) & " AND IDComponenteFormacao = " & IDComponente & "").Length > 1 Then
+            If dsDT.Tables(0).Select("IDDisciplina = " & CInt(r("IDDisciplina")) & " AND ISNULL(IDComponenteFormacao, 0) = " & IDComponente & "").Length > 1 Then
                 If Not LDiscAdd.Contains(verificaDisciplinaTurno) Then
                     LDiscAdd.Add(verificaDisciplinaTurno)
                     DisciplinaTurnoCabecalho = r("Nome") & " (T. Turnos)" & DisciplinaComFormTec
@@ -421,11 +421,11 @@ Partial Public Class HorariosService
             Dim lDatasdaSemana As List(Of Date) = _UtilService.DaDatasSemana(UtilService.CDateMinha(DataInicio), True)
             For i As Integer = 0 To lDatasdaSemana.Count - 1
                 If lDatasdaSemana(i).DayOfWeek = DayOfWeek.Saturday Then
-                    ' Only a DataInicio whose week ends before the template's following Monday
-                    ' pulls the start back to the Monday of that week. Example: template Saturday
-                    ' 12 gives Monday 14; DataInicio Thursday 17 has Saturday 19, 21 is not before
-                    ' 14, so the start stays 14 and the day loop skips 14–16.
-                    If lDatasdaSemana(i).AddDays(2) < dataFinalCorrecta Then
+                    ' A DataInicio in a week other than the template's own moves the start to the
+                    ' Monday of that week. Example: template Saturday 12 gives Monday 14;
+                    ' DataInicio Thursday 17 is in the week of 14, so the start stays 14 and the
+                    ' day loop skips 14–16.
+                    If lDatasdaSemana(i).AddDays(2) <> dataFinalCorrecta Then
                         dataFinalCorrecta = (From d As Date In lDatasdaSemana Where d.DayOfWeek = DayOfWeek.Monday Select d).FirstOrDefault.Date
                         Exit For
                     Else
@@ -441,10 +441,12 @@ Partial Public Class HorariosService
             ' toggle in only one of them breaks that pairing.
             ApagaRegistosNoIntervaloSemanasAlternadas(dataFinalCorrecta, DataFim, listaOriginal(0).FK_Turma, IP, Utilizador)
         Else
-            ' Deletion covers every day from dataFinalCorrecta to DataFim, including days the loop
-            ' below skips (before DataInicio, outside the year's periods, holidays); those days
-            ' are left with no entries.
-            ApagaRegistosApartirDe(dataFinalCorrecta, DataFim, listaOriginal(0).FK_Turma, IP, Utilizador)
+            ' Deletion covers every day from dataFinalCorrecta, or from a later DataInicio, to
+            ' DataFim, including days the loop below skips (outside the year's periods, holidays);
+            ' those days are left with no entries.
+            Dim dataApagar As Date = dataFinalCorrecta
+            If Not DataInicio = "" AndAlso UtilService.CDateMinha(DataInicio).Date > dataApagar Then dataApagar = UtilService.CDateMinha(DataInicio).Date
+            ApagaRegistosApartirDe(dataApagar, DataFim, listaOriginal(0).FK_Turma, IP, Utilizador)
         End If
 
         For i As Integer = 0 To DateDiff(DateInterval.Day, dataFinalCorrecta, DataFim)
@@ -611,7 +613,7 @@ Partial Public Class HorariosService
     ''' <remarks></remarks>
     Public Sub ApagaRegistoDia(ByVal data As Date, ByVal idTurma As Integer, ByVal NomeFicheiro As String, ByVal Ficheiro As Byte(), ByVal Utilizador As String, ByVal IP As String)
         Dim _LOG As New LogService
-        _LOG.SaveLog("APAGOU HORÁRIOS", IP, "Apagou Horário do dia (" & data.ToShortDateString & ") da Turma (" & idTurma & ")", NomeFicheiro, Nothing, Utilizador)
+        _LOG.SaveLog("APAGOU HORÁRIOS", IP, "Apagou Horário do dia (" & data.ToShortDateString & ") da Turma (" & idTurma & ")", NomeFicheiro, Ficheiro, Utilizador)
 
         DB.Delete().From(HorarioData.Schema).Where(HorarioData.Columns.Fk_Turma).IsEqualTo(idTurma).And(HorarioData.Columns.Data).IsEqualTo(data).Execute()
     End Sub
@@ -634,7 +636,7 @@ Partial Public Class HorariosService
         For i As Integer = 0 To DateDiff(DateInterval.Day, dataInicio, DataFim)
             Dim data As Date = DateAdd(DateInterval.Day, i, dataInicio)
             If data.DayOfWeek = Dia Then
-                _LOG.SaveLog("APAGOU HORÁRIOS", IP, "Apagou Horário do dia (" & data.ToShortDateString & ") da Turma (" & idTurma & ")", NomeFicheiro, Nothing, Utilizador)
+                _LOG.SaveLog("APAGOU HORÁRIOS", IP, "Apagou Horário do dia (" & data.ToShortDateString & ") da Turma (" & idTurma & ")", NomeFicheiro, Ficheiro, Utilizador)
                 DB.Delete().From(HorarioData.Schema).Where(HorarioData.Columns.Fk_Turma).IsEqualTo(idTurma).And(HorarioData.Columns.Data).IsEqualTo(data).Execute()
             End If
         Next
