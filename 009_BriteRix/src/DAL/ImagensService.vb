@@ -129,6 +129,7 @@ Public Class ImagensService
 
     Public Sub GravaDescricaoSumario(ByVal IDDocumentoSumario As Integer, ByVal Descricao As String, Optional ByVal UserIP As String = "")
         Dim DBFicheiro As New DocumentosSumariosProfissional(IDDocumentoSumario)
+        If DBFicheiro.IsNew Then Exit Sub
         DBFicheiro.Descricao = Descricao
         DBFicheiro.Save(UserIP)
     End Sub
