@@ -404,7 +404,7 @@ Partial Public Class ImpressoesService
                     End If
 
                     If P2DataInicio2 <> "" And P2DataFim2 <> "" Then
-                        If UtilService.CDateMinha(CStr(FaltasAno2("Data"))).Date >= UtilService.CDateMinha(P2DataInicio2) And UtilService.CDateMinha(CStr(FaltasAno2("Data"))).Date <= UtilService.CDateMinha(P2DataFim2).Date Then
+                        If UtilService.CDateMinha(CStr(FaltasAno2("Data"))).Date >= UtilService.CDateMinha(P2DataInicio2).Date And UtilService.CDateMinha(CStr(FaltasAno2("Data"))).Date <= UtilService.CDateMinha(P2DataFim2).Date Then
                             Total2PeriodoAno2 = Total2PeriodoAno2 + 1
 
                         End If
