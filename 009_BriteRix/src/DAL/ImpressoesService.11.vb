@@ -204,7 +204,7 @@ Partial Public Class ImpressoesService
                 End If
             End If
 
-            TempoDict = DictTempoPeriodos(rowS("Pk_AnoLectivoTempoLectivo"))
+            If DictTempoPeriodos.TryGetValue(PkTempoLectivo, TempoDict) Then
 
             ' Absences are matched here by offering and period number only. The day is checked
             ' separately below.
@@ -236,6 +236,7 @@ Partial Public Class ImpressoesService
                 End If
 
             Next 'RowAluno
+            End If
 
             Dim ListaNomeDisc As String = rowS.Item("NomeDisciplina")
 
@@ -265,11 +266,11 @@ Partial Public Class ImpressoesService
                 End If
             End If
 
-            Dim NumModulo As String = rowS.Item("Codigo")
+            Dim NumModulo As String = If(IsDBNull(rowS.Item("Codigo")), "", CStr(rowS.Item("Codigo")))
 
             ' Unless natural order is requested, the module code is replaced by the distribution's
             ' Ordem, cached per distribution.
-            If Not OrdemNaturalModulos Then
+            If Not OrdemNaturalModulos AndAlso Not IsDBNull(rowS("Fk_DistribuicaoModulo")) Then
 
                 If Not DistModuloO.ContainsKey(rowS("Fk_DistribuicaoModulo")) Then
 
