@@ -154,10 +154,10 @@ Partial Public Class ImpressoesService
             End If
 
             Dim IDModulo As String
-            IDModulo = DataRowDataSet("Codigo")
+            IDModulo = DataRowDataSet.Try(Of String)("Codigo", "")
             ' By default the curricular module code is shown. When OrdemNaturalModulos is False,
             ' the module's order within its distribution is shown instead.
-            If Not OrdemNaturalModulos Then
+            If Not OrdemNaturalModulos AndAlso Not IsDBNull(DataRowDataSet("Fk_DistribuicaoModulo")) Then
                 Dim DM As New DistribuicaoModulo(CInt(DataRowDataSet("Fk_DistribuicaoModulo")))
                 IDModulo = DM.Ordem
             End If
