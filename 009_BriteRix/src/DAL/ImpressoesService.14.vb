@@ -310,9 +310,9 @@ Namespace DAL
                                     Next
                                     If IncluirFaltasRecuperadas Then
                                         Dim HorasRecuperadasDia = 0
-                                        ' No date filter here: all recovered hours of the student
-                                        ' are subtracted from this one day's absence count.
-                                        For Each mr As DTOMedidasCorretivasRecuperacao In (From a In ListMedidas Where a.fkMatricula = IDMatricula)
+                                        ' Only the student's recovered hours dated on this day are
+                                        ' subtracted from this one day's absence count.
+                                        For Each mr As DTOMedidasCorretivasRecuperacao In (From a In ListMedidas Where a.fkMatricula = IDMatricula AndAlso a.DataMomento.Date = UtilService.CDateMinha(DataDia).Date)
                                             HorasRecuperadasDia = HorasRecuperadasDia + mr.RecupFaltas_Injust + mr.RecupFaltas_Justificadas
                                         Next
                                         NumeroFaltasMatricula = NumeroFaltasMatricula - HorasRecuperadasDia
