@@ -129,9 +129,9 @@ Partial Public Class ImpressoesService
             ' Only grades above 9 are loaded, or modules in situation 4 or 5 whatever their grade.
             ' The same filter appears in both branches.
             sqlstr = sqlstr & "WHERE (" & OfertaCurricular.Columns.Fk_Turma & " In " & ColocaVirgulas & ") AND ((" & LinhaMatriculaModulo.Columns.Nota & " > 9)  OR (" & LinhaMatriculaModulo.Columns.Fk_SituacaoModulo & " IN (4, 5))) "
-            ' Rows come newest grade first. The loop over dtlista later keeps the value of the
+            ' Rows come oldest grade first. The loop over dtlista later keeps the value of the
             ' last row that matches a module.
-            sqlstr = sqlstr & "ORDER BY " & Classes.Tables.LinhaMatriculaModulo & "." & LinhaMatriculaModulo.Columns.DataNota & " DESC"
+            sqlstr = sqlstr & "ORDER BY " & Classes.Tables.LinhaMatriculaModulo & "." & LinhaMatriculaModulo.Columns.DataNota & " ASC"
         Else
 
             sqlstr = DB.Select(LinhaMatriculaModulo.Columns.Nota, DistribuicaoModulo.Columns.Fk_ModuloCurricular, OfertaCurricular.Columns.Fk_Turma, LinhaMatriculaModulo.Columns.DataNota, MatrizCurricular.Columns.Fk_Disciplina, MatrizCurricular.Columns.Fk_ComponenteFormacao, LinhaMatricula.Columns.Fk_Matricula, Matricula.Columns.Fk_Aluno, DistribuicaoModulo.CargaHorariaColumn.QualifiedName, LinhaMatriculaModulo.Columns.Fk_SituacaoModulo) _
@@ -144,7 +144,7 @@ Partial Public Class ImpressoesService
     .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, DistribuicaoCurricular.Fk_MatrizCurricularColumn) _
                              .BuildSqlStatement()
             sqlstr = sqlstr & "WHERE (" & OfertaCurricular.Columns.Fk_Turma & " In " & ColocaVirgulas & ") AND ((" & LinhaMatriculaModulo.Columns.Nota & " > 9) OR (" & LinhaMatriculaModulo.Columns.Fk_SituacaoModulo & " IN (4, 5))) "
-            sqlstr = sqlstr & "ORDER BY " & Classes.Tables.LinhaMatriculaModulo & "." & LinhaMatriculaModulo.Columns.DataNota & " DESC"
+            sqlstr = sqlstr & "ORDER BY " & Classes.Tables.LinhaMatriculaModulo & "." & LinhaMatriculaModulo.Columns.DataNota & " ASC"
         End If
         ListaDadosModulos = ServicoUtil.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sqlstr)
 
