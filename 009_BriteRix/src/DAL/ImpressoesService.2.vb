@@ -429,10 +429,9 @@ Namespace DAL
                 dt.Rows.Add(DisciplinaProfessor, NomeProfessor, PkProfessor, rowProfSum("Turno"), NumSumariosDadosComOuSemProfessor, HorasFormacaoDadas, PkCurso)
                 dt.AcceptChanges()
 
-                ' Only the second and later rows for the same discipline and teacher pair add a
-                ' line for summaries recorded with shift 0. A pair taught in a single shift never
-                ' gets that line, and each further shift of the same pair adds it again.
-                If ListDisciplinasProfessores.Contains(DisciplinaGroupProfessor) = True Then
+                ' Only the first row for each discipline and teacher pair adds a line for
+                ' summaries recorded with shift 0, so that line appears once per pair.
+                If ListDisciplinasProfessores.Contains(DisciplinaGroupProfessor) = False Then
 
                     ds = DB.Select().From(ProfessorSumario.Schema).Where(ProfessorSumario.Columns.Fk_Turma).IsEqualTo(IDTurma).
                                                                        And(ProfessorSumario.Columns.Fk_Disciplina).IsEqualTo(rowProfSum("PKDisciplina")).
@@ -463,7 +462,7 @@ Namespace DAL
                 End If
 
                 ' The pair is recorded after its own row, so the shift 0 check above only fires
-                ' from the second occurrence onward.
+                ' on the first occurrence.
                 ListDisciplinasProfessores.Add(DisciplinaGroupProfessor)
 
             Next

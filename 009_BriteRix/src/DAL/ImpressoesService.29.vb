@@ -428,10 +428,10 @@ Namespace DAL
                 tabelaFinal.AcceptChanges()
 
 
-                ' This is true only from the second row with the same discipline, teacher and
-                ' oferta onward, because the key is added after this check. Those rows also add
-                ' the summaries recorded without a shift.
-                If (listaDisciplinas.Contains(auxDisciplina)) Then
+                ' This is true only for the first row with the same discipline, teacher and
+                ' oferta, because the key is added after this check. That row also adds the
+                ' summaries recorded without a shift.
+                If Not listaDisciplinas.Contains(auxDisciplina) Then
                     'obter o Numnero de aulas Leccionadas
                     DsSumarios = (DB.Select() _
                         .From(ProfessorSumario.Schema) _
