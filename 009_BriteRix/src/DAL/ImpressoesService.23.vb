@@ -137,11 +137,11 @@ Namespace DAL
 
 
             'Consultar Turmas FCT (FCT-Orientador da FCT)
-            DS = DB.Select(New Aggregate(Turma.Pk_TurmaColumn, "IDTurma", AggregateFunction.GroupBy), New Aggregate(Turma.DesignacaoColumn, "NomeTurma", AggregateFunction.GroupBy), New Aggregate(Turma.Fk_AnoColumn, "IDAno", AggregateFunction.GroupBy), New Aggregate(MatriculaAlunoFCT.Fk_ProfessorOrientadorColumn, AggregateFunction.GroupBy)).From(MatriculaAlunoFCT.Schema).InnerJoin(Turma.Pk_TurmaColumn, MatriculaAlunoFCT.Fk_TurmaColumn).Where(MatriculaAlunoFCT.Columns.Fk_ProfessorOrientador).IsEqualTo(IDProfessor).ExecuteDataSet
+            DS = DB.Select(New Aggregate(Turma.Pk_TurmaColumn, "IDTurma", AggregateFunction.GroupBy), New Aggregate(Turma.DesignacaoColumn, "NomeTurma", AggregateFunction.GroupBy), New Aggregate(Turma.Fk_AnoColumn, "IDAno", AggregateFunction.GroupBy), New Aggregate(Turma.AnoLectivoColumn, "AnoLectivo", AggregateFunction.GroupBy), New Aggregate(MatriculaAlunoFCT.Fk_ProfessorOrientadorColumn, AggregateFunction.GroupBy)).From(MatriculaAlunoFCT.Schema).InnerJoin(Turma.Pk_TurmaColumn, MatriculaAlunoFCT.Fk_TurmaColumn).Where(MatriculaAlunoFCT.Columns.Fk_ProfessorOrientador).IsEqualTo(IDProfessor).ExecuteDataSet
 
             ' The query groups by class and supervisor, so each class appears once however many of
             ' its students this teacher supervises.
-            For Each Matricula As DataRow In DS.Tables(0).Rows
+            For Each Matricula As DataRow In DS.Tables(0).Select("AnoLectivo = " & AnoLectivo & "")
                 Dim aValores As New List(Of String)
                 Dim Turma As String = ""
                 Dim ValorFormulaHora As Double = ServicoUtil.DaValorFormulaParaMinutosTempoLectivo(CInt(Matricula("IDTurma")), ValoresFormulasDaEscola, 0.0)
@@ -180,12 +180,12 @@ Namespace DAL
 
 
             'Consultar Turmas PAP (PAP-Orientador da PAP)
-            DS = DB.Select(New Aggregate(Turma.Pk_TurmaColumn, "IDTurma", AggregateFunction.GroupBy), New Aggregate(Turma.DesignacaoColumn, "NomeTurma", AggregateFunction.GroupBy), New Aggregate(Turma.Fk_AnoColumn, "IDAno", AggregateFunction.GroupBy), New Aggregate(MatriculaAlunoPAP.Fk_ProfessorOrientadorColumn, AggregateFunction.GroupBy)).From(MatriculaAlunoPAP.Schema).InnerJoin(Turma.Pk_TurmaColumn, MatriculaAlunoPAP.Fk_TurmaColumn).Where(MatriculaAlunoPAP.Columns.Fk_ProfessorOrientador).IsEqualTo(IDProfessor).ExecuteDataSet
+            DS = DB.Select(New Aggregate(Turma.Pk_TurmaColumn, "IDTurma", AggregateFunction.GroupBy), New Aggregate(Turma.DesignacaoColumn, "NomeTurma", AggregateFunction.GroupBy), New Aggregate(Turma.Fk_AnoColumn, "IDAno", AggregateFunction.GroupBy), New Aggregate(Turma.AnoLectivoColumn, "AnoLectivo", AggregateFunction.GroupBy), New Aggregate(MatriculaAlunoPAP.Fk_ProfessorOrientadorColumn, AggregateFunction.GroupBy)).From(MatriculaAlunoPAP.Schema).InnerJoin(Turma.Pk_TurmaColumn, MatriculaAlunoPAP.Fk_TurmaColumn).Where(MatriculaAlunoPAP.Columns.Fk_ProfessorOrientador).IsEqualTo(IDProfessor).ExecuteDataSet
 
 
             ' The query groups by class and supervisor, so each class appears once however many of
             ' its students this teacher supervises.
-            For Each Matricula As DataRow In DS.Tables(0).Rows
+            For Each Matricula As DataRow In DS.Tables(0).Select("AnoLectivo = " & AnoLectivo & "")
                 Dim aValores As New List(Of String)
                 Dim Turma As String = ""
 
