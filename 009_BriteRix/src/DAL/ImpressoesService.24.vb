@@ -254,6 +254,9 @@ Partial Public Class ImpressoesService
                 End Select
 
                 dProfessor = list_prof.Find(Function(t) t.Pk_Professor = IDProfessor)
+                If dProfessor Is Nothing Then
+                    Continue For
+                End If
 
                 dr_result.Add(If(Trim(dProfessor.NomeReduzido) = "", ServicoUtil.DaNomeReduzido(dProfessor.Nome), dProfessor.NomeReduzido))
                 dr_result.Add(strTurma)
@@ -319,6 +322,9 @@ Partial Public Class ImpressoesService
                 End Select
 
                 dProfessor = list_prof.Find(Function(t) t.Pk_Professor = IDProfessor)
+                If dProfessor Is Nothing Then
+                    Continue For
+                End If
 
                 dr_result.Add(If(Trim(dProfessor.NomeReduzido) = "", ServicoUtil.DaNomeReduzido(dProfessor.Nome), dProfessor.NomeReduzido))
                 dr_result.Add(strTurma)
