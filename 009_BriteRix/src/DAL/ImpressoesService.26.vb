@@ -137,8 +137,7 @@ Partial Public Class ImpressoesService
 
             ' Pads the list to exactly seven slots, one per module column pair. Three modules
             ' found gives 3 to 6, so four blank slots are added. With eight or more distinct
-            ' modules nothing is added, the value array outgrows the 18 columns and Rows.Add
-            ' throws.
+            ' modules nothing is added, and only the first seven are printed in the row.
             For i1 = ListaModulos.Count To 6
                 ListaModulos.Add("")
             Next
@@ -174,8 +173,10 @@ Partial Public Class ImpressoesService
 
                     End If
 
-                    ListaLinhaValores.Add(If(ListaModulos(i) = "", "0", CStr(NlinhasMultiplicado)))
-                    ListaLinhaValores.Add(ListaModulos(i))
+                    If i < 7 Then
+                        ListaLinhaValores.Add(If(ListaModulos(i) = "", "0", CStr(NlinhasMultiplicado)))
+                        ListaLinhaValores.Add(ListaModulos(i))
+                    End If
                 Next
                 ListaLinhaValores.Add(Math.Round(TotalTempoCurso, 2))
                 ' Discipline 323 is never printed. The same discipline is excluded from the direct
