@@ -39,9 +39,9 @@ Namespace DAL
             Dim ListaIDsTurmas2 As List(Of Integer) = ({Turma1}).ToList
 
             Dim Turma As New Turma(IDTurma)
-            ' Fk_Ano 16 adds only the third class, not the second, so the per-subject status
-            ' lookup then covers the first and third classes.
-            If Turma.Fk_Ano = 15 Then ListaIDsTurmas2.Add(ListaIDsTurmasTecnologica(1))
+            ' Fk_Ano 16 adds the second and third classes, so the per-subject status
+            ' lookup then covers all three classes.
+            If Turma.Fk_Ano = 15 OrElse Turma.Fk_Ano = 16 Then ListaIDsTurmas2.Add(ListaIDsTurmasTecnologica(1))
             If Turma.Fk_Ano = 16 Then
                 ListaIDsTurmas2.Add(ListaIDsTurmasTecnologica(2))
                 ListaAverbamentos = ServicoUtil.GetListaValoresAverbamento(0)
