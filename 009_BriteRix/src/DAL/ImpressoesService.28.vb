@@ -308,8 +308,10 @@ Partial Public Class ImpressoesService
                 ' Keeps the course name up to and including the space before " (A Partir", matched
                 ' case-insensitively. For "Gestão (A Partir ...)", InStr gives 7 and Mid returns
                 ' "Gestão " with its trailing space. If the marker is absent, InStr gives 0 and
-                ' the course name becomes "".
-                sNomeCurso = Mid(rwResultado.Try(Of String)("NomeCurso", ""), 1, InStr(rwResultado.Try(Of String)("NomeCurso", ""), " (A Partir", CompareMethod.Text))
+                ' the whole course name is kept.
+                Dim iPosMarca As Integer = InStr(rwResultado.Try(Of String)("NomeCurso", ""), " (A Partir", CompareMethod.Text)
+                sNomeCurso = rwResultado.Try(Of String)("NomeCurso", "")
+                If iPosMarca > 0 Then sNomeCurso = Mid(sNomeCurso, 1, iPosMarca)
 
                 '' definição da designação da turma
                 '' - formatada <ANO>(codigo do ano) <DESIGNACAO>
