@@ -495,10 +495,10 @@ Namespace DAL
                 tabelaGrandeTurno = ServicoTurma.DaListaDisciplinasTurmaDataTable(listadrepete(i), ValorFormulaParaMinutosTempoLectivo)
 
                 Dim rowDisci101 As System.Data.DataRow
-                ' Matching is by the Disciplina column and the oferta ID, and every match is set
-                ' to Turno -1.
+                ' Matching is by the discipline name, held in the Professor column, and the oferta
+                ' ID, and every match is set to Turno -1.
                 For Each rowDisci101 In tabelaGrandeTurno.Select("Turno = '1'")
-                    For Each rowDisc102 As Data.DataRow In tabelaFinal.Select("Disciplina = '" & CStr(rowDisci101("NomeExtenso")) & "' and IDOfertaCurricular = " & CInt(rowDisci101("Pk_OfertaCurricular")) & "")
+                    For Each rowDisc102 As Data.DataRow In tabelaFinal.Select("Professor = '" & CStr(rowDisci101("NomeExtenso")) & "' and IDOfertaCurricular = " & CInt(rowDisci101("Pk_OfertaCurricular")) & "")
                         rowDisc102("Turno") = -1
                         rowDisc102.AcceptChanges()
                     Next
