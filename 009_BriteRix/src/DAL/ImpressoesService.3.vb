@@ -165,7 +165,7 @@ Partial Public Class ImpressoesService
 
             CFID = DD("IDOfertaCurricular")
 
-            Disce = CStr(DD("PKDisciplina")) & "#" & CStr(DD("FK_Professor"))
+            Disce = CStr(DD("PKDisciplina")) & "#" & CStr(DD("FK_Professor")) & "#" & CStr(DD("PKTurma"))
 
             ds = DB.Select() _
             .From(ProfessorSumario.Schema) _
@@ -211,10 +211,10 @@ Partial Public Class ImpressoesService
             ' A row is added for every grouped offer, even when it has no summaries in the range.
             dt.Rows.Add(CompFormacao, pn, DD("FK_Professor"), DD("Turno"), numSumarios, valorTurmaAtual, CFID, CInt(DD("PKTurma")))
             dt.AcceptChanges()
-            ' LA holds "disciplina#professor" keys already seen. Only a repeat of the pair also
-            ' counts summaries stored with Fk_OfertaTurno = 0, so the first occurrence never adds
-            ' a shift-0 row.
-            If LA.Contains(Disce) Then
+            ' LA holds "disciplina#professor#turma" keys already seen. Only the first occurrence of
+            ' the pair in a class also counts summaries stored with Fk_OfertaTurno = 0, so that row
+            ' is added once per pair and class.
+            If Not LA.Contains(Disce) Then
 
                 ds = DB.Select() _
                 .From(ProfessorSumario.Schema) _
