@@ -206,9 +206,9 @@ Namespace DAL
               nomeReduzido = p.NomeReduzido
             End If
           End If
-          nome = nomeReduzido & "#" & row("NomeExtenso") & "#" & row("Designacao")
+          nome = codProfessor & "#" & nomeReduzido & "#" & row("NomeExtenso") & "#" & row("Designacao")
           ' dsProfs has one row per professor, date and shift. This key stops a professor's rows
-          ' being emitted again for each later date. The key is short name, subject and component.
+          ' being emitted again for each later date. The key is trainer id, short name, subject and component.
           If Not lID.Contains(nome) Then  '## Garantia que não inclui a mesma linha duas vezes
             For Each key As Integer In dicPK_OfertaTurno.Keys
               ' The key 0 is always taken. Any other shift offer is taken only when ProfessorTurno
@@ -224,7 +224,7 @@ Namespace DAL
                 totalTempos1 = 0 : totalTempos2 = 0 : totalTempos3 = 0 : totalTempos4 = 0 : totalTempos5 = 0 : totalTempos6 = 0 : totalTempos7 = 0 : totalTempos8 = 0 : totalTempos9 = 0 : totalTempos10 = 0 : totalTempos11 = 0 : TOTALGERAL = 0 : TOTALGERALHORAS = 0
                 '#####
                 Dim data As DateTime
-                For Each rowSumario As DataRow In dsProfs.Tables(0).Select("Fk_Professor = " & codProfessor & " AND FK_OfertaTurno = " & key & "")
+                For Each rowSumario As DataRow In dsProfs.Tables(0).Select("Fk_Professor = " & codProfessor & " AND ISNULL(FK_OfertaTurno, 0) = " & key & "")
                   ' A date that falls in none of the eleven windows, such as August or outside the
                   ' optional limits, is not counted anywhere.
                   data = UtilService.CDateMinha(rowSumario("DataSumario"))
