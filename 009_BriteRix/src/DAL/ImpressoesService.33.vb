@@ -288,9 +288,9 @@ Partial Public Class ImpressoesService
             Dim Processo As Integer
             Dim lstListaMapa As List(Of String)
 
-            ' When OrdemNumeroProcesso is True this column takes the class order number, otherwise
-            ' the process number.
-            Processo = If(OrdemNumeroProcesso = True, Aluno.NumOrdem, Aluno.Processo)
+            ' When OrdemNumeroProcesso is True this column takes the process number, otherwise
+            ' the class order number.
+            Processo = If(OrdemNumeroProcesso = True, Aluno.Processo, Aluno.NumOrdem)
 
             lstListaMapa = New List(Of String)
 
