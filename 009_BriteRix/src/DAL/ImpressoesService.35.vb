@@ -40,14 +40,13 @@ Namespace DAL
                     Dis.Add(countDis, LAuxDis)
                     LDis = New List(Of String)
                     countDis += 1
-                Else
-                    LDis.Add(val)
                 End If
+                LDis.Add(val)
             Next
 
             ' Guarantees at least one page even when the class has no subjects, so the table
             ' carrying the overall totals is still produced.
-            If Dis.Count = 0 OrElse LDis.Count < 11 Then
+            If Dis.Count = 0 OrElse LDis.Count > 0 Then
                 Dis.Add(countDis, LDis)
             End If
 
@@ -124,10 +123,9 @@ Namespace DAL
                 & ProfessorSumario.DataSumarioColumn.QualifiedName & ", " _
                 & ProfessorSumario.Fk_TurmaColumn.QualifiedName & " "
 
-            ' UNION, not UNION ALL: a row that comes out identical from both halves (same count,
-            ' subject, student, date and class) is kept once, so those lessons are counted only
-            ' once.
-            SQL &= "UNION "
+            ' UNION ALL: a row that comes out identical from both halves (same count, subject,
+            ' student, date and class) is kept from each half, so all those lessons are counted.
+            SQL &= "UNION ALL "
 
             SQL &= "SELECT COUNT(" & ProfessorSumario.Pk_ProfessorSumarioColumn.QualifiedName & ") AS Tempos, " _
                 & DistribuicaoCurricular.Fk_MatrizCurricularColumn.QualifiedName & ", " _
@@ -222,9 +220,9 @@ Namespace DAL
             SQL &= "GROUP BY " & Matricula.Fk_AlunoColumn.QualifiedName & ", " _
                 & EstatutoAlunoMedidasCorrectiva.Fk_MatrizCurricularColumn.QualifiedName & " "
 
-            ' UNION drops duplicate rows here as well. If both tables give the same student,
-            ' subject, TJ and TI, only one of those rows is added to the recovered total.
-            SQL &= "UNION "
+            ' UNION ALL keeps every row here as well. If both tables give the same student,
+            ' subject, TJ and TI, both rows are added to the recovered total.
+            SQL &= "UNION ALL "
 
             SQL &= "SELECT " & Matricula.Fk_AlunoColumn.QualifiedName & ", " _
                 & EstatutoAlunoProvasRecuperacao.Fk_MatrizCurricularColumn.QualifiedName & ", SUM(" _
