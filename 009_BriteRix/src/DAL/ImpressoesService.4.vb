@@ -199,6 +199,7 @@ Partial Public Class ImpressoesService
                     Dim IDlinhaMatric As Integer
 
                     Dim TotalMinutosFaltas As Integer = 0
+                    Dim TempoLectivoTotalAnos As Integer = 0
 
                     Dim situacaoFinal As Boolean = False
 
@@ -393,11 +394,13 @@ Partial Public Class ImpressoesService
                                 End If
                                 ' The result is rounded to 2 decimals before it is added to
                                 ' TotalH.
-                                TempoLectivoDisciplinaMin = Math.Round(TempoLectivoDisciplina * tempoTeorico, 2)
+                                TempoLectivoDisciplinaMin += Math.Round(TempoLectivoDisciplina * tempoTeorico, 2)
+                                TempoLectivoTotalAnos += TempoLectivoDisciplina
 
                             End If
                         Next
                     End If
+                    TempoLectivoDisciplina = TempoLectivoTotalAnos
 
                     ' T and H are appended in that order to match the T{n}/H{n} column pairs.
                     horasDisciplina.Add(CDbl(TempoLectivoDisciplina))
