@@ -31,7 +31,7 @@ Namespace DAL
             For i As Integer = 1 To 16
                 tabela_final.Columns.Add("C" & i & "", GetType(Integer))
                 tabela_final.Columns.Add("A" & i & "", GetType(Integer))
-                tabela_final.Columns.Add("M" & i & "", GetType(Integer))
+                tabela_final.Columns.Add("M" & i & "", GetType(Double))
             Next
             tabela_final.Columns.Add("TotalC", GetType(Integer))
             tabela_final.Columns.Add("TotalA", GetType(Integer))
