@@ -96,13 +96,13 @@ Namespace DAL
 
             'Percorre todas disciplinas encontradas para saber o total de faltas necessário para cada uma e recuperadas
             For j As Integer = 0 To lstDisciplinas.Count - 1
-                Dim TotalFaltasJunto As Integer = ds.Tables(0).Select("Disciplina = '" & lstDisciplinas(j) & "'").Length
-                Dim FaltasInjustificadas As Integer = ds.Tables(0).Select("Disciplina = '" & lstDisciplinas(j) & "' AND Falta = 'I'").Length
+                Dim TotalFaltasJunto As Integer = ds.Tables(0).Select("Disciplina = '" & lstDisciplinas(j).Replace("'", "''") & "'").Length
+                Dim FaltasInjustificadas As Integer = ds.Tables(0).Select("Disciplina = '" & lstDisciplinas(j).Replace("'", "''") & "' AND Falta = 'I'").Length
 
                 Dim FaltasRecupera As Integer = 0
                 Dim DiasFaltas As String = ""
                 If IncluirFaltasRecupera Then
-                    Dim drsFaltas() As DataRow = ds.Tables(0).Select("Disciplina = '" & lstDisciplinas(j) & "'")
+                    Dim drsFaltas() As DataRow = ds.Tables(0).Select("Disciplina = '" & lstDisciplinas(j).Replace("'", "''") & "'")
                     If drsFaltas.Count > 0 Then
                         ' The first row's matrix stands for the whole subject. It is recorded so
                         ' that the leftover pass below does not add that matrix again.
@@ -117,7 +117,7 @@ Namespace DAL
                 ' appear on its module rows instead.
                 If Not SeparaPorModulos Then
                     'Traz detalhe das faltas apenas se não houver divisão por disciplina/modulo
-                    For Each drFaltas In ds.Tables(0).Select("Disciplina = '" & lstDisciplinas(j) & "'")
+                    For Each drFaltas In ds.Tables(0).Select("Disciplina = '" & lstDisciplinas(j).Replace("'", "''") & "'")
                         If Trim(DiasFaltas) = "" Then
                             ' Entries look like date[letter] and are joined by " ; ", e.g. two
                             ' absences give "date[I] ; date[J]".
