@@ -26,9 +26,9 @@ Namespace DAL
 				Dim item As Log = Me(i)
 				For Each where As [Where] In wheres
 					Dim compare As Boolean = False
-					' ColumnName is looked up as a property name on the item, so it has to match a
-					' public property exactly, case included.
-					Dim myPi As System.Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName)
+					' ColumnName is looked up as a public property name on the item, ignoring case,
+					' so database column names such as "IP" and "PK_Log" also match.
+					Dim myPi As System.Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName, System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
 					If myPi.CanRead Then
 						Dim val As Object = myPi.GetValue(item, Nothing)
 						Select Case where.Comparison
@@ -36,7 +36,7 @@ Namespace DAL
                                 ' Uses the Equals of the property value, so the types must match
                                 ' as well: an Integer 5 compared with a Long 5 is unequal, and the
                                 ' item is removed.
-                                If Not val.Equals(where.ParameterValue) Then
+                                If Not Object.Equals(val, where.ParameterValue) Then
                                     compare = True
                                 End If
                         End Select
