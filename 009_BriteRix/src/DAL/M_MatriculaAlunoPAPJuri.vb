@@ -33,7 +33,7 @@ Namespace DAL
                                 ' Where value, so after Filter only items equal to every Equals
                                 ' condition remain. Conditions with any other Comparison never
                                 ' remove anything.
-                                If (Not val.Equals(test.ParameterValue)) Then
+                                If (Not Object.Equals(val, test.ParameterValue)) Then
                                     isMatch = True
                                 End If
                         End Select
