@@ -32,7 +32,7 @@ Namespace DAL
                             Case Comparison.Equals
                                 ' Both the value and the type must match, because the comparison
                                 ' uses the value's own Equals method.
-                                If Not val.Equals(where.ParameterValue) Then
+                                If Not Object.Equals(val, where.ParameterValue) Then
                                     compare = True
                                 End If
                         End Select
