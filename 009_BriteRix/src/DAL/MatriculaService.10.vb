@@ -177,7 +177,7 @@ Partial Public Class MatriculaService
         Dim matric As New Matricula(IDMatricula)
 
         ' A null grade level comes back as an empty string.
-        If matric.EscalaoAse IsNot DBNull.Value Then
+        If matric.EscalaoAse IsNot Nothing Then
             Return matric.EscalaoAse
         Else
             Return ""
@@ -212,6 +212,9 @@ Partial Public Class MatriculaService
             Next
         End If
 
+        If ListaIDModulos.Count = 0 Then
+            Return ListaLinhas
+        End If
         dt = DB.Select(LinhaMatriculaModulo.Columns.Fk_LinhaMatricula).From(LinhaMatriculaModulo.Schema).Where(LinhaMatriculaModulo.Columns.Fk_DistribuicaoModulo).In(ListaIDModulos) _
             .And(LinhaMatriculaModulo.Columns.Nota).IsNotEqualTo(0).ExecuteDataSet()
         Dim drr As DataRow
