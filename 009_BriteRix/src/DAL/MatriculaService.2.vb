@@ -19,6 +19,7 @@ Partial Public Class MatriculaService
         DtTable.Columns.Add("ID", GetType(Integer))
         DtTable.Columns.Add("Situacao", GetType(String))
         DtTable.AcceptChanges()
+        If LSit.Count = 0 Then Return DtTable
 
         Dim Dr As DataRow
         Dim ds As DataSet = DB.Select(SituacaoMatricula.Columns.Pk_SituacaoMatricula, _
