@@ -139,8 +139,8 @@ Namespace DAL
             'Se a nota do aluno a transitar para o ano lectivo actual estiver vazia, temos de a ir buscar
             If QueryDSmedia.Tables(0).Rows.Count <> 0 Then
                 ' A grade of 0 counts as empty and starts the search in earlier school years. Only
-                ' the first row is checked, and it must hold a number.
-                If CDbl(QueryDSmedia.Tables(0).Rows(0).Item("Nota")) = 0 Then
+                ' the first row is checked, and a NULL grade counts as empty too.
+                If QueryDSmedia.Tables(0).Rows(0).Item("Nota") Is DBNull.Value OrElse CDbl(QueryDSmedia.Tables(0).Rows(0).Item("Nota")) = 0 Then
                     Ano = QueryDSmedia.Tables(0).Rows(0).Item("AnoLectivo")
                     NumOferta = QueryDSmedia.Tables(0).Rows(0).Item("NumeroOfertaCurso")
                     Escola = QueryDSmedia.Tables(0).Rows(0).Item("FK_Escola")
@@ -167,7 +167,7 @@ Namespace DAL
                                      .And(Matricula.Columns.Fk_Aluno).IsEqualTo(FK_Aluno) _
                                      .And(DistribuicaoModulo.Columns.Fk_ModuloCurricular).IsEqualTo(IDModulo).ExecuteDataSet
 
-                            If QueryDSmediaAnterior.Tables(0).Rows.Count > 0 AndAlso CDbl(QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota")) <> 0 Then
+                            If QueryDSmediaAnterior.Tables(0).Rows.Count > 0 AndAlso QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota") IsNot DBNull.Value AndAlso CDbl(QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota")) <> 0 Then
                                 ' The line is switched only when the earlier grade is non-zero.
                                 ' Otherwise the current line's rows are returned, grade 0
                                 ' included.
@@ -189,7 +189,7 @@ Namespace DAL
                                      .And(Matricula.Columns.Fk_Aluno).IsEqualTo(FK_Aluno) _
                                      .And(DistribuicaoModulo.Columns.Fk_ModuloCurricular).IsEqualTo(IDModulo).ExecuteDataSet
 
-                            If QueryDSmediaAnterior.Tables(0).Rows.Count = 0 OrElse CDbl(QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota")) = 0 Then
+                            If QueryDSmediaAnterior.Tables(0).Rows.Count = 0 OrElse QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota") Is DBNull.Value OrElse CDbl(QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota")) = 0 Then
                                 'se não encontrou nota para o 12º ano então procuramos a nota do anterior
                                 'mas como no 12ª ano pode também transitar com duas disciplinas em atraso então é possível a nota corresponder ao 3ºano no 12º ano ( o número da matricula e o mesmo do 1º ano, ano corrente menos 2 anos )
 
@@ -206,7 +206,7 @@ Namespace DAL
                                          .And(Matricula.Columns.Fk_Aluno).IsEqualTo(FK_Aluno) _
                                          .And(DistribuicaoModulo.Columns.Fk_ModuloCurricular).IsEqualTo(IDModulo).ExecuteDataSet
 
-                                If QueryDSmediaAnterior.Tables(0).Rows.Count > 0 AndAlso CDbl(QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota")) <> 0 Then
+                                If QueryDSmediaAnterior.Tables(0).Rows.Count > 0 AndAlso QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota") IsNot DBNull.Value AndAlso CDbl(QueryDSmediaAnterior.Tables(0).Rows(0).Item("Nota")) <> 0 Then
                                     FKLinhaMatricula = QueryDSmediaAnterior.Tables(0).Rows(0).Item("Pk_LinhaMatricula")
                                 End If
 
@@ -444,7 +444,8 @@ Namespace DAL
 
                 'Se foi atribuida nota então pode haver disciplinas em çatraso para actualizar a nota
                 If item.Nota <> 0 Then VerificaGravaNotaModuloDisciplinasAtrasadas(LinhaMatModEmcausa.Fk_LinhaMatricula,
-                                                                                   item.Pk_LinhaMatriculaModulo, item.Nota, item.DataNota)
+                                                                                   item.Pk_LinhaMatriculaModulo, item.Nota,
+                                                                                   If(item.DataNota Is DBNull.Value OrElse item.DataNota = "  -  -", "", item.DataNota))
 
             Next
         End Sub
