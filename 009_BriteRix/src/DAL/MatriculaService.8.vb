@@ -338,13 +338,15 @@ Partial Public Class MatriculaService
         .InnerJoin(LinhaMatricula.Pk_LinhaMatriculaColumn, LinhaMatriculaModulo.Fk_LinhaMatriculaColumn) _
         .InnerJoin(DistribuicaoCurricular.Pk_DistribuicaoCurricularColumn, OfertaCurricular.Fk_DistribuicaoCurricularColumn) _
         .InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, DistribuicaoCurricular.Fk_MatrizCurricularColumn) _
+        .InnerJoin(ModuloCurricular.Pk_ModuloCurricularColumn, DistribuicaoModulo.Fk_ModuloCurricularColumn) _
         .BuildSqlStatement()
 
             ' A module row qualifies when its grade is above 9 or its module status id is 4. A
-            ' Nota of 9.5 is kept, but 9 is dropped unless its status is 4. No ORDER BY is
-            ' applied, so row order is not fixed.
+            ' Nota of 9.5 is kept, but 9 is dropped unless its status is 4. Rows are ordered by
+            ' module number.
             SQLstring = SQLstring & " WHERE (" & MatrizCurricular.Columns.Fk_Disciplina & " = " & IDDisciplina & ") AND (" & _
                  MatrizCurricular.Columns.Fk_ComponenteFormacao & " = " & IDComponenteFormacao & ") AND (" & OfertaCurricular.Columns.Fk_Turma & " In " & UtilService.BuildIN(LIDTurmas, "") & ") AND (" & LinhaMatricula.Columns.Fk_Matricula & " In " & UtilService.BuildIN(LIDMatriculasTodas, "") & ") AND ((" & LinhaMatriculaModulo.Columns.Nota & " > 9) OR (" & LinhaMatriculaModulo.Columns.Fk_SituacaoModulo & " = 4)) "
+            SQLstring = SQLstring & "ORDER BY " & Tables.ModuloCurricular & "." & ModuloCurricular.Columns.Numero & " "
         Else
             SQLstring = DB.Select(LinhaMatriculaModulo.Columns.Nota, DistribuicaoModulo.Columns.Fk_ModuloCurricular, OfertaCurricular.Columns.Fk_Turma, LinhaMatriculaModulo.Columns.DataNota, LinhaMatriculaModulo.Columns.Fk_SituacaoModulo).From(OfertaCurricular.Schema).InnerJoin(DistribuicaoModulo.Fk_OfertaCurricularColumn, OfertaCurricular.Pk_OfertaCurricularColumn) _
         .InnerJoin(LinhaMatriculaModulo.Fk_DistribuicaoModuloColumn, DistribuicaoModulo.Pk_DistribuicaoModuloColumn) _
