@@ -208,7 +208,7 @@ Partial Public Class MatriculaService
                        UCase(LinhaNome(1)) <> "DO" Then
                         NomeAbreviado = LinhaNome(0) & " " & LinhaNome(1) & " " & LinhaNome(UBound(LinhaNome))
                     Else
-                        NomeAbreviado = LinhaNome(0) & " " & LinhaNome(2) & " " & LinhaNome(UBound(LinhaNome))
+                        NomeAbreviado = LinhaNome(0) & " " & LinhaNome(2) & If(UBound(LinhaNome) > 2, " " & LinhaNome(UBound(LinhaNome)), "")
                     End If
             End Select
 
