@@ -34,7 +34,7 @@ Namespace DAL
                             Case Comparison.Equals  
                                 ' Only Equals constraints remove items. Any other comparison keeps
                                 ' the item.
-                                shouldDelete = Not ob.Equals(constraint.ParameterValue)                                  
+                                shouldDelete = Not System.Object.Equals(ob, constraint.ParameterValue)                                  
                         End Select  
                         If shouldDelete then  
                             Me.remove(item)  
