@@ -40,7 +40,7 @@ Namespace DAL
                         Select Case where.Comparison
 						
                             Case SubSonic.Comparison.Equals 
-                                If Not val.Equals(where.ParameterValue) Then
+                                If Not Object.Equals(val, where.ParameterValue) Then
                                     bRemoveIt = True
                                 End If
                            End Select
