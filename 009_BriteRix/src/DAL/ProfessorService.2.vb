@@ -72,7 +72,7 @@ Namespace DAL
             ' were already found through shifts.
             cq = DB.Select(New Aggregate(Turma.Fk_ProfessorDirectorCursoColumn, "IDProfessor", AggregateFunction.GroupBy)).From(Turma.Schema)
             cq = cq.Where(Turma.Columns.AnoLectivo).IsEqualTo(AnoLectivo)
-            cq = cq.And(Turma.Columns.Fk_ProfessorDirectorCurso).NotIn(loProfessores)
+            cq = cq.And(Turma.Columns.Fk_ProfessorDirectorCurso).NotIn(If(loProfessores.Count = 0, New Integer() {0}.ToList(), loProfessores))
 
             ProfessoresDirectoresTurmaSemTurno = cq.ExecuteDataSet.Tables(0)
 
@@ -90,7 +90,7 @@ Namespace DAL
             ' leaving out those already collected.
             cq = DB.Select(New Aggregate(FichaAlunoApoio.Fk_ProfessorApoioColumn, "IDProfessor", AggregateFunction.GroupBy)).From(FichaAlunoApoio.Schema)
             cq = cq.Where(FichaAlunoApoio.Columns.AnoLectivo).IsEqualTo(AnoLectivo)
-            cq = cq.And(FichaAlunoApoio.Columns.Fk_ProfessorApoio).NotIn(loProfessores)
+            cq = cq.And(FichaAlunoApoio.Columns.Fk_ProfessorApoio).NotIn(If(loProfessores.Count = 0, New Integer() {0}.ToList(), loProfessores))
 
             ProfessoresApoioSemTurno = cq.ExecuteDataSet.Tables(0)
 
@@ -242,6 +242,7 @@ Namespace DAL
                 ' This overload passes the year label as its own field and leaves the class name
                 ' unchanged. The DataSet overloads write the label into the name instead.
                 loTurmas.Add(New DTOTurmas(CInt(dr("IDTurma")), designacao, CStr(dr("Turma")), "", 0, 0, 0, 0, CInt(dr("AnoLectivo")), 0))
+                designacao = ""
 
             Next
 
@@ -295,6 +296,7 @@ Namespace DAL
                 ' original value. The returned DataSet then reports no pending changes, so it
                 ' cannot be written back as an update of the class name.
                 dr.AcceptChanges()
+                designacao = ""
 
             Next
 
@@ -347,6 +349,7 @@ Namespace DAL
 
                 dr("Turma") = designacao & CStr(dr("Turma"))
                 dr.AcceptChanges()
+                designacao = ""
 
             Next
 
@@ -398,6 +401,7 @@ Namespace DAL
 
                 dr("Turma") = designacao & CStr(dr("Turma"))
                 dr.AcceptChanges()
+                designacao = ""
 
             Next
 
@@ -464,6 +468,7 @@ Namespace DAL
 
                 dr("Turma") = designacao & CStr(dr("Turma"))
                 dr.AcceptChanges()
+                designacao = ""
 
             Next
 
