@@ -266,6 +266,7 @@ Partial Public Class ProfessorService
         For Each drp As DataRow In DtQuery.Rows
             ' A row with a null teacher ID gives 0 here.
             Dim IDProfessor As Integer = drp.Try("IDProfessor", 0)
+            If Lista.Contains(IDProfessor) Then Continue For
             Dim Prof As Professor
             Prof = DtProf.Find(Function(t) t.PK_Professor = IDProfessor)
             Dt.Rows.Add(IDProfessor, Prof.Nome)
@@ -275,19 +276,22 @@ Partial Public Class ProfessorService
         ' Lista already holds every ID added from the class-director query, so NotIn keeps course
         ' directors who are also class directors from being listed twice. The FCT and PAP queries
         ' below use the same rule with the growing list.
-        ds = DB.Select(New Aggregate(Turma.Fk_ProfessorDirectorCursoColumn, "IDProfessor", AggregateFunction.GroupBy), _
+        Dim QueryDC As SqlQuery = DB.Select(New Aggregate(Turma.Fk_ProfessorDirectorCursoColumn, "IDProfessor", AggregateFunction.GroupBy), _
                              New Aggregate(Turma.Fk_ProfessorDirectorCursoColumn, AggregateFunction.GroupBy), _
                               New Aggregate(Turma.Pk_TurmaColumn, AggregateFunction.GroupBy), _
                               New Aggregate(SumarioDTurmaDCurso.TipoSumarioColumn, AggregateFunction.GroupBy)) _
                             .From(Turma.Schema) _
                             .InnerJoin(SumarioDTurmaDCurso.Fk_ProfessorColumn, Turma.Fk_ProfessorDirectorCursoColumn) _
                             .Where(Turma.Columns.AnoLectivo).IsEqualTo(AnoLectivo) _
-                            .And(SumarioDTurmaDCurso.Columns.TipoSumario).IsEqualTo("DC") _
-                            .And(Turma.Fk_ProfessorDirectorCursoColumn).NotIn(Lista) _
-                             .ExecuteDataSet()
+                            .And(SumarioDTurmaDCurso.Columns.TipoSumario).IsEqualTo("DC")
+        If Lista.Count <> 0 Then
+            QueryDC = QueryDC.And(Turma.Fk_ProfessorDirectorCursoColumn).NotIn(Lista)
+        End If
+        ds = QueryDC.ExecuteDataSet()
         DtQuery = ds.Tables(0)
         For Each drp As DataRow In DtQuery.Rows
             Dim IDProfessor As Integer = drp.Try("IDProfessor", 0)
+            If Lista.Contains(IDProfessor) Then Continue For
             Dim Prof As Professor
             Prof = DtProf.Find(Function(t) t.PK_Professor = IDProfessor)
             Dt.Rows.Add(IDProfessor, Prof.Nome)
@@ -303,7 +307,7 @@ Partial Public Class ProfessorService
                              .InnerJoin(SumarioOrientadorAluno.Fk_MatriculaAlunoFCTColumn, MatriculaAlunoFCT.Pk_MatriculaAlunoFCTColumn) _
                              .Where(Turma.Columns.AnoLectivo).IsEqualTo(AnoLectivo) _
                              .And(SumarioOrientadorAluno.Columns.TipoSumario).IsEqualTo("FCT") _
-                             .And(MatriculaAlunoFCT.Columns.Fk_ProfessorOrientador).NotIn(Lista) _
+                             .And(MatriculaAlunoFCT.Columns.Fk_ProfessorOrientador).NotIn(If(Lista.Count = 0, New Integer() {0}.ToList(), Lista)) _
                              .ExecuteDataSet()
         DtQuery = ds.Tables(0)
         For Each drp As DataRow In DtQuery.Rows
@@ -323,7 +327,7 @@ Partial Public Class ProfessorService
                             .InnerJoin(SumarioOrientadorAluno.Fk_MatriculaAlunoFCTColumn, MatriculaAlunoPAP.Pk_MatriculaAlunoPAPColumn) _
                              .Where(Turma.Columns.AnoLectivo).IsEqualTo(AnoLectivo) _
                             .And(SumarioOrientadorAluno.Columns.TipoSumario).IsEqualTo("PAP") _
-                             .And(MatriculaAlunoPAP.Columns.Fk_ProfessorOrientador).NotIn(Lista) _
+                             .And(MatriculaAlunoPAP.Columns.Fk_ProfessorOrientador).NotIn(If(Lista.Count = 0, New Integer() {0}.ToList(), Lista)) _
                               .ExecuteDataSet()
         DtQuery = ds.Tables(0)
         For Each drp As DataRow In DtQuery.Rows
@@ -348,13 +352,13 @@ Partial Public Class ProfessorService
         Dim Ds As New DataSet
         Dim sql As String = "SELECT COUNT(" & SumarioDTurmaDCurso.Columns.Pk_SumarioDTurmaDCurso & ") AS Total "
         sql = sql & "FROM " & Tables.SumarioDTurmaDCurso & " INNER JOIN " & Tables.Turma
-        ' The join is on the teacher, not on the record's class, so a record counts only while
-        ' IDProfessor is class director of IDTurma.
+        ' The join is on the teacher, so a record counts only while IDProfessor is class director
+        ' of IDTurma; the record's own class must be IDTurma too.
         sql = sql & " ON " & Tables.SumarioDTurmaDCurso & "." & SumarioDTurmaDCurso.Columns.Fk_Professor & " = " & Tables.Turma & "." & Turma.Columns.Fk_ProfessorDirectorTurma & " "
         ' Ano, Mes, IDProfessor and IDTurma are Integers, so they go into the text as plain
         ' numbers. Mes is compared with MONTH(), so 3 counts records dated in March of Ano.
         sql = sql & "WHERE (YEAR(" & SumarioDTurmaDCurso.Columns.DataSumario & ") = " & Ano & ") AND (MONTH(" & SumarioDTurmaDCurso.Columns.DataSumario & ") = " & Mes & ") AND (" & SumarioDTurmaDCurso.Columns.Fk_Professor _
-            & " = " & IDProfessor & ") AND (" & SumarioDTurmaDCurso.Columns.TipoSumario & " = 'DT') AND (" & Turma.Columns.Pk_Turma & " = " & IDTurma & ") "
+            & " = " & IDProfessor & ") AND (" & SumarioDTurmaDCurso.Columns.TipoSumario & " = 'DT') AND (" & Turma.Columns.Pk_Turma & " = " & IDTurma & ") AND (" & Tables.SumarioDTurmaDCurso & "." & SumarioDTurmaDCurso.Columns.Fk_Turma & " = " & IDTurma & ") "
         ' The connection string comes from the "SubSonicProvider" provider, so this raw query
         ' reads the same database as the DB.Select queries in this class.
         Ds = ServicoUtil.GetDataSet(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
@@ -371,10 +375,10 @@ Partial Public Class ProfessorService
         Dim sql As String = "SELECT COUNT(" & SumarioDTurmaDCurso.Columns.Pk_SumarioDTurmaDCurso & ") AS Total "
         sql = sql & "FROM " & Tables.SumarioDTurmaDCurso & " INNER JOIN " & Tables.Turma
         ' The join is on the course-director column, so a record counts only while IDProfessor is
-        ' course director of IDTurma.
+        ' course director of IDTurma; the record's own class must be IDTurma too.
         sql = sql & " ON " & Tables.SumarioDTurmaDCurso & "." & SumarioDTurmaDCurso.Columns.Fk_Professor & " = " & Tables.Turma & "." & Turma.Columns.Fk_ProfessorDirectorCurso & " "
         sql = sql & "WHERE (YEAR(" & SumarioDTurmaDCurso.Columns.DataSumario & ") = " & Ano & ") AND (MONTH(" & SumarioDTurmaDCurso.Columns.DataSumario & ") = " & Mes & ") AND (" & SumarioDTurmaDCurso.Columns.Fk_Professor _
-            & " = " & IDProfessor & ") AND (" & SumarioDTurmaDCurso.Columns.TipoSumario & " = 'DC') AND (" & Turma.Columns.Pk_Turma & " = " & IDTurma & ") "
+            & " = " & IDProfessor & ") AND (" & SumarioDTurmaDCurso.Columns.TipoSumario & " = 'DC') AND (" & Turma.Columns.Pk_Turma & " = " & IDTurma & ") AND (" & Tables.SumarioDTurmaDCurso & "." & SumarioDTurmaDCurso.Columns.Fk_Turma & " = " & IDTurma & ") "
         Ds = ServicoUtil.GetDataSet(SubSonic.DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
         If Ds.Tables(0).Rows.Count <> 0 Then
             Return CInt(Ds.Tables(0).Rows(0).Item(0))
