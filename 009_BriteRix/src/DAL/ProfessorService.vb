@@ -39,6 +39,7 @@ Partial Public Class ProfessorService
 
         lst = New ProfessorCollection() _
            .Where(Professor.Columns.Apagado, 0) _
+           .Where(Professor.Columns.Fk_Escola, IDEscola) _
             .Load()
 
         For Each objProfessorSQL In lst
@@ -425,8 +426,7 @@ Partial Public Class ProfessorService
                 .InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, ProfessorTurno.Fk_OfertaTurnoColumn) _
                 .InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn) _
                 .InnerJoin(Turma.Pk_TurmaColumn, OfertaCurricular.Fk_TurmaColumn) _
-            .Where(ProfessorTurno.Columns.Fk_Professor).In(lstProfessorSQL.Distinct(Professor.Columns.Pk_Professor)) _
-            .And(Turma.Columns.AnoLectivo).IsEqualTo(AnoLectivo) _
+            .Where(Turma.Columns.AnoLectivo).IsEqualTo(AnoLectivo) _
             .ExecuteDataSet.Tables(0)
 
         Dim lstUsedProf As List(Of Integer) = ds.Distinct("IDProfessor").ToList
