@@ -707,7 +707,7 @@ Partial Public Class ProfessorWebServise
                     NumeroModuloS = CStr(dr("Codigo"))
                 End If
             Else
-                Dim moduloD As New DistribuicaoModulo(CInt(dr("Fk_DistribuicaoModulo")))
+                Dim moduloD As New DistribuicaoModulo(dr.Try("Fk_DistribuicaoModulo", 0))
                 NumeroModuloS = CStr(moduloD.Ordem)
             End If
             Dim horaInicio As String = ""
@@ -839,7 +839,7 @@ Partial Public Class ProfessorWebServise
                     NumeroModuloS = CStr(dr("Codigo"))
                 End If
             Else
-                Dim moduloD As New DistribuicaoModulo(CInt(dr("Fk_DistribuicaoModulo")))
+                Dim moduloD As New DistribuicaoModulo(dr.Try("Fk_DistribuicaoModulo", 0))
                 NumeroModuloS = CStr(moduloD.Ordem)
             End If
 
@@ -1196,6 +1196,8 @@ Partial Public Class ProfessorWebServise
             End If
         Next
 
+        ' -1 keeps the In list non-empty when the professor directs no course.
+        If ListaIDTurma.Count = 0 Then ListaIDTurma.Add(-1)
         ds = New DataSet
         ds = DB.Select(New SubSonic.Aggregate(Curso.NomeColumn, "NomeCurso", SubSonic.AggregateFunction.GroupBy), _
                        New SubSonic.Aggregate(Curso.Pk_CursoColumn, "IDCurso", SubSonic.AggregateFunction.GroupBy), _
