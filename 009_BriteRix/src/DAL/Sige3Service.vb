@@ -646,7 +646,7 @@ Namespace DAL
                         ' Removes both spellings of the word so a service tier named "Escalão A"
                         ' compares as "A".
                         Dim nome As String = Trim(Replace(Replace(ESC.Nome, "Escalão", ""), "Escalao", ""))
-                        If UCase(nome) = Trim(Escalao) Then
+                        If UCase(nome) = UCase(Trim(Escalao)) Then
                             Return ESC
                         End If
 
@@ -658,7 +658,7 @@ Namespace DAL
                         Dim nome As String = Trim(Replace(Replace(ESC.Nome, "Escalão", ""), "Escalao", ""))
 
                         'NORMAL/ORDINÁRIO
-                        If UCase(nome) = "NORMAL" Or UCase(nome) = "ORDINÁRIO" Or UCase(nome) = "ORDINARIO" And ESC.ID = idEscalaoSige Then
+                        If (UCase(nome) = "NORMAL" Or UCase(nome) = "ORDINÁRIO" Or UCase(nome) = "ORDINARIO") And ESC.ID = idEscalaoSige Then
                             Return ESC
                         End If
                     Next
