@@ -15,6 +15,14 @@ Namespace DAL
         Private TurmasSige As List(Of WSTurma)
         Private EscaloesSige As List(Of WSEscalao)
 
+        Private Sub FechaCliente(ws As SIGE3WebServiceSoapClient)
+            Try
+                ws.Close()
+            Catch ex As Exception
+                ws.Abort()
+            End Try
+        End Sub
+
         Private Sub SincronizaExternalID(ws As SIGE3WebServiceSoap, ExternalID As String, Processo As Integer)
             Try
                 ws.ActualizarChaveUtilizador(Processo, ExternalID)
@@ -46,6 +54,7 @@ Namespace DAL
         Private Function GetIDsEscolasMISI_SIGE(ws As SIGE3WebServiceSoap, IDTurma As Integer) As Integer
             Dim CodigoEscolaAgrupamento As Integer
             Dim IDEscolaSige As Integer
+            Dim TemCodigoEscola As Boolean = False
 
             Dim Tur As New Turma(IDTurma)
             If Tur.Fk_EscolaAgrupamentoHasValue = False Then
@@ -56,10 +65,14 @@ Namespace DAL
                 If objEscola.CodigoEscola IsNot Nothing Then
                     If IsNumeric(objEscola.CodigoEscola) Then
                         CodigoEscolaAgrupamento = objEscola.CodigoEscola
+                        TemCodigoEscola = True
                     End If
                 End If
             End If
 
+            If TemCodigoEscola = False Then
+                Return 0
+            End If
             Try
                 For Each EstabSIGE As WSEstablecimento In ws.GetAllEstablecimento()
                     If CodigoEscolaAgrupamento = EstabSIGE.IDMISI Then
@@ -153,28 +166,28 @@ Namespace DAL
                 Case "A"
                     For Each EscalaoSige In EscaloesSige
                         Dim NomProgramEsc As String = Trim(Replace(Replace(EscalaoSige.Nome, "Escalão", ""), "Escalao", ""))
-                        If UCase(NomProgramEsc) = Trim(Escalao) Then
+                        If UCase(NomProgramEsc) = UCase(Trim(Escalao)) Then
                             Return EscalaoSige
                         End If
                     Next
                 Case "B"
                     For Each EscalaoSige In EscaloesSige
                         Dim NomProgramEsc As String = Trim(Replace(Replace(EscalaoSige.Nome, "Escalão", ""), "Escalao", ""))
-                        If UCase(NomProgramEsc) = Trim(Escalao) Then
+                        If UCase(NomProgramEsc) = UCase(Trim(Escalao)) Then
                             Return EscalaoSige
                         End If
                     Next
                 Case "C"
                     For Each EscalaoSige In EscaloesSige
                         Dim NomProgramEsc As String = Trim(Replace(Replace(EscalaoSige.Nome, "Escalão", ""), "Escalao", ""))
-                        If UCase(NomProgramEsc) = Trim(Escalao) Then
+                        If UCase(NomProgramEsc) = UCase(Trim(Escalao)) Then
                             Return EscalaoSige
                         End If
                     Next
                 Case "POPHA", "POPHB", "POPH A", "POPH B"
                     For Each EscalaoSige In EscaloesSige
                         Dim NomProgramEsc As String = Trim(Replace(Replace(EscalaoSige.Nome, "Escalão", ""), "Escalao", ""))
-                        If UCase(NomProgramEsc) = Trim(Escalao) Then
+                        If UCase(NomProgramEsc) = UCase(Trim(Escalao)) Then
                             Return EscalaoSige
                         End If
                     Next
@@ -490,6 +503,10 @@ Namespace DAL
                     UtilizadorSIGE.EstablecimentoID = IDEscolaSige
                 End If
                 Dim resultcode As BriteRix.Sige3ws36.ResultOfInt64 = ws.SalvarUtilzador2(UtilizadorSIGE)
+                If resultcode.Ok = False Then
+                    FechaCliente(ws)
+                    Return result
+                End If
 
                 ws.AddGroupToUser(resultcode.Value, IDGrupoAlunos)
 
@@ -519,6 +536,7 @@ Namespace DAL
 
             End If
 
+            FechaCliente(ws)
             Return result
         End Function
 
@@ -745,6 +763,7 @@ Namespace DAL
                 ' One log entry per class, written even when some students failed.
                 objUtilService.GravaLOGSige(T.PK_Turma, Tur.AnoLectivo, "ACTUALIZAR ALUNOS E TURMAS", Utilizador, EnderecoIP)
             Next
+            FechaCliente(ws)
             Return Tuple.Create(Of Integer, String)(result, strErros)
         End Function
 
