@@ -18,14 +18,14 @@ Public Class VersaoWebCollection
             For Each col As SubSonic.Where In wheres
                 Dim remove As Boolean = False
                 ' Each condition is matched against a property whose name equals the condition's
-                ' column name.
-                Dim pi As Reflection.PropertyInfo = item.GetType().GetProperty(col.ColumnName)
-                If pi.CanRead Then
+                ' column name, ignoring case.
+                Dim pi As Reflection.PropertyInfo = item.GetType().GetProperty(col.ColumnName, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance)
+                If pi IsNot Nothing AndAlso pi.CanRead Then
                     Dim value As Object = pi.GetValue(item, Nothing)
                     ' Only equality conditions can remove an item; other comparisons keep it.
                     Select Case col.Comparison
                         Case SubSonic.Comparison.Equals
-                            If Not value.Equals(col.ParameterValue) Then
+                            If Not Object.Equals(value, col.ParameterValue) Then
                                 remove = True
                             End If
                     End Select
