@@ -38,7 +38,7 @@ Namespace DALGESTREC
                             Case SubSonic.Comparison.Equals
                             ' Boxed values must match in type too: an Integer 5 does not equal a
                             ' Long 5.
-                            If Not value.Equals(where.ParameterValue) Then
+                            If Not Object.Equals(value, where.ParameterValue) Then
                                 remove = True
                                 
                             End If
