@@ -32,7 +32,7 @@ Public Class Ident_BoletimCollection
                     Dim itemValue As Object = propInfo.GetValue(item, Nothing)
                     Select Case field.Comparison
                         Case Comparison.Equals
-                            isMatch = itemValue.Equals(field.ParameterValue)
+                            isMatch = Object.Equals(itemValue, field.ParameterValue)
                             Exit Select
                     End Select
 
