@@ -27,10 +27,9 @@ Namespace DALGESTREC
                 Dim item As UtilVencimento = Me(i)
                 For Each where As Where In Me.wheres
                     Dim remove As Boolean = False
-                    ' ColumnName must match a public property name exactly, including case.
-                    ' Otherwise GetProperty returns Nothing.
-                    Dim pi As System.Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName)
-                    If pi.CanRead Then
+                    ' ColumnName is matched to a public property name ignoring case.
+                    Dim pi As System.Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName, System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.IgnoreCase)
+                    If pi IsNot Nothing AndAlso pi.CanRead Then
                         Dim value As Object = pi.GetValue(item, Nothing)
                         ' Only Equals criteria can remove an item. An item is kept under any other
                         ' comparison.

@@ -26,9 +26,9 @@ Public Class Ident_BoletimCollection
 
             For Each field As Where In wheres
                 Dim isMatch As Boolean = True
-                Dim propInfo As System.Reflection.PropertyInfo = item.GetType().GetProperty(field.ColumnName)
+                Dim propInfo As System.Reflection.PropertyInfo = item.GetType().GetProperty(field.ColumnName, System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.IgnoreCase)
 
-                If propInfo.CanRead Then
+                If propInfo IsNot Nothing AndAlso propInfo.CanRead Then
                     Dim itemValue As Object = propInfo.GetValue(item, Nothing)
                     Select Case field.Comparison
                         Case Comparison.Equals
