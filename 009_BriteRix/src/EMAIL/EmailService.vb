@@ -92,7 +92,7 @@ Public Class EmailService
             Dim login = Get_Login(loginSMTP)
 
             Dim emailFrom = emailDe
-            If servidorSMTP.Trim = SMTPServer.Office365.GetDescription() Then emailFrom = loginSMTP
+            If Trim(servidorSMTP) = SMTPServer.Office365.GetDescription() Then emailFrom = loginSMTP
 
             Using client As New SmtpClient(smtp)
 
@@ -178,10 +178,10 @@ Public Class EmailService
             client.DeliveryMethod = SmtpDeliveryMethod.Network
             client.Credentials = New Net.NetworkCredential(login, Get_Pass(passwSMTP))
 
-            Dim footer = vbNewLine & vbNewLine & vbNewLine
+            Dim footer = "<br />" & "<br />" & "<br />"
             footer += "_____________________________________________________________________"
-            footer += vbNewLine & "Esta mensagem foi enviada automaticamente e o endereço de e-mail associado não é válido para resposta, "
-            footer += vbNewLine & "pelo que as mensagens enviadas para este endereço de e-mail não serão processadas."
+            footer += "<br />" & "Esta mensagem foi enviada automaticamente e o endereço de e-mail associado não é válido para resposta, "
+            footer += "<br />" & "pelo que as mensagens enviadas para este endereço de e-mail não serão processadas."
 
             Dim message As New System.Net.Mail.MailMessage(emailFrom, emailPara, assunto, mensagem & footer)
 
@@ -418,7 +418,7 @@ Public Class EmailService
         Next
 
         '## Programa que envia a convocatoria para os Profs.
-        Return SendEmail(smtp, login, pass, "Reunião Conselho de Turma", director.Email, director.Email, texto, ssl, porta.ToString(), emailsProfsTurma)
+        Return SendEmail(smtp, login, pass, "Reunião Conselho de Turma", director.Email, director.Email, texto, ssl, porta, emailsProfsTurma)
     End Function
 
 End Class
