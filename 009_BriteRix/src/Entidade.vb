@@ -349,6 +349,7 @@ Public Class Entidade
         s = s & "OR ([" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.Cedula & " LIKE @Procura) "
         s = s & "OR ([" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.Passaporte & " LIKE @Procura) "
         s = s & "OR ([" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.Nib & " LIKE @Procura) "
+        s = s & "OR ([" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.OutroDocIdent & " LIKE @Procura) "
         s = s & "OR ([" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.NArquivoMorto & " LIKE @Procura)) "
         s = s & "GROUP BY [" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.Pk_IdentAluno & " "
         Dim cmd As QueryCommand = New QueryCommand(s, "SubSonicProviderIdentificacao")
