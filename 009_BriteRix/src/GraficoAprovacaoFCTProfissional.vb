@@ -86,8 +86,10 @@ Public Class GraficoAprovacaoFCTProfissional
                 .Value
 
         If myModel Is Nothing Then
-            myModel = New GraficoAprovacaoFCTProfissional(anoLetivo)
-            myModel.Refresh()
+            Refresh(anoLetivo)
+            myModel = ModelPersister.GetModels(Of GraficoAprovacaoFCTProfissional)(GenerateKey(anoLetivo)) _
+                .FirstOrDefault _
+                .Value
         End If
 
         Return myModel
