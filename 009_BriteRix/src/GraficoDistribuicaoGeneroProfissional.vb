@@ -26,6 +26,7 @@ Public Class GraficoDistribuicaoGeneroProfissional
         If model Is Nothing Then
             model = New GraficoDistribuicaoGeneroProfissional(anoLetivo)
             model.Refresh()
+            model = ModelPersister.GetModels(Of GraficoDistribuicaoGeneroProfissional)(GenerateKey(anoLetivo)).FirstOrDefault.Value
         End If
         Return model
     End Function
