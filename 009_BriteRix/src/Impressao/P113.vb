@@ -94,6 +94,13 @@ Public Class P113
     End Sub
 
     Private Sub HashIDAlunoNomeAluno(ByVal l As IEnumerable(Of Integer))
+        If Not l.Any() Then
+            Dim vazia As New DataTable
+            vazia.Columns.Add("NumProcesso")
+            vazia.Columns.Add(IdentAluno.Columns.Nome)
+            Me.AlunosEnvolvidos = vazia
+            Return
+        End If
         ' NumeroProcesso is aliased to NumProcesso, which is the column name the report reads.
         Me.AlunosEnvolvidos = DALIDENT.DB.Select(String.Concat(IdentAluno.Columns.NumeroProcesso, " NumProcesso"), IdentAluno.Columns.Nome).From(IdentAluno.Schema).Where(IdentAluno.Columns.Pk_IdentAluno).In(l).ExecuteDataSet.Tables(0)
     End Sub
