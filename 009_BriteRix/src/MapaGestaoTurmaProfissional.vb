@@ -28,6 +28,7 @@ Partial Public Class MapaGestaoTurmaProfissional
         If model Is Nothing Then
             model = New MapaGestaoTurmaProfissional(anoLetivo)
             model.Refresh()
+            model = ModelPersister.GetModels(Of MapaGestaoTurmaProfissional)(GenerateKey(anoLetivo)).FirstOrDefault.Value
         End If
 
         Return model
@@ -90,7 +91,7 @@ Partial Public Class MapaGestaoTurmaProfissional
                         ' Cells are appended in the same discipline and module order as the
                         ' columns.
                         Dim notaEncontrada = moduloAtual.Notas.FirstOrDefault(Function(x) x.Aluno = id_aluno)
-                        If notaEncontrada IsNot Nothing Then notasAluno.Add(notaEncontrada.Nota)
+                        If notaEncontrada IsNot Nothing Then notasAluno.Add(notaEncontrada.Nota) Else notasAluno.Add("")
 
                     Next
                 Next
@@ -300,7 +301,7 @@ Partial Public Class MapaGestaoTurmaProfissional
                         Dim treated_row = row
                         ' Componente and Curso are overwritten by each row, so the last row read
                         ' sets them.
-                        disciplinaHead.Componente = row("Componente")
+                        disciplinaHead.Componente = If(row.IsNull("Componente"), Nothing, CStr(row("Componente")))
                         Dim situacao As Object = row("SituacaoDisciplina")
                         lineLookup.Curso = treated_row("Curriculo")
                         ' The first row of a module creates it with its first grade. Later rows
