@@ -91,6 +91,7 @@ Public MustInherit Class BdMapBase
     Protected Sub UpdateToSnapshot(data As String)
         Dim ser As String = Q(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, _
                               qSelect.FormatWith(table_name, (MasterKey + "#" + data).Replace("'", "''"))).FirstCell(Of String)("")
+        If String.IsNullOrEmpty(ser) Then Return
         Try
             D = ser.Deserialize(Of Dictionary(Of String, String))()
         Catch ex As Exception
