@@ -51,7 +51,7 @@ Public Class OfertaTurno
                 Return x
             End If
         Else
-            Dim keyRoot As String = turmaOut & "," & disciplinaOut & "," & tipo
+            Dim keyRoot As String = turmaOut & "," & disciplinaOut & "," & tipo & ","
             For Each k In ofertas.Keys
                 If k.StartsWith(keyRoot) Then
                     x.Add(ofertas(k))
