@@ -135,10 +135,11 @@ Public Class Utilizadores
             End If
 
             Dim FKProfessor As Integer = RegistoProf.Pk_Professor
-            ' A professor with no user gets a history entry only, and no id remap.
+            ' A professor with no user gets a history entry, and an id remap only when matched.
             Dim RegistoUtilizador As DAL.Utilizador = ExistingUsers.Find(Function(x) x.Fk_Professor = FKProfessor)
             If RegistoUtilizador Is Nothing Then
                 lHistoria.Add(New Historico(RegistoProf.Pk_Professor, 0, "", "", "", "", "Professor sem utilizador", 0, 0, "Profissional", "", RegistoProf.Nome, u.TryGetValue(RegistoProf.Email, "")))
+                If ProfExiste IsNot Nothing Then equivalenciaProfessores(RegistoProf.Pk_Professor) = ProfExiste.Pk_Professor
                 Continue For
             End If
             Dim RelacoesUtilizadoresPerfis As List(Of DAL.UtilizadorEmPerfil) = Perfis.FindAll(Function(x) x.Fk_Utilizador = RegistoUtilizador.Pk_Utilizador)
