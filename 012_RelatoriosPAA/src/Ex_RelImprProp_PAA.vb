@@ -41,10 +41,11 @@ Public Class Ex_RelImprProp_PAA
 
             ' The list must be filled before this call, because an() builds the report data from
             ' it. WriteAllBytes replaces any existing file at this path.
-            System.IO.File.WriteAllBytes("C:\Users\Dev\Desktop\relatorio.pdf", layout.LayoutRepor(dataSource.an(GrupoObjetos, layout.Orientacao_folha_Landscape), layout))
+            Dim caminhoRelatorio As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), "relatorio.pdf")
+            System.IO.File.WriteAllBytes(caminhoRelatorio, layout.LayoutRepor(dataSource.an(GrupoObjetos, layout.Orientacao_folha_Landscape), layout))
 
             ' Runs only after the PDF is written, so the default program opens the finished file.
-            System.Diagnostics.Process.Start("C:\Users\Dev\Desktop\relatorio.pdf")
+            System.Diagnostics.Process.Start(caminhoRelatorio)
 
         Catch ex As Exception
             Return Nothing
@@ -64,11 +65,13 @@ Public Class Ex_RelImprProp_PAA
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "Feminino", .Valor = "17"})
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "Masculino", .Valor = "11"})
         Questao.Titulo = "Distribuição por Género"
+        GrupoObjeto.Itens.Add(Questao)
 
 
         Questao = New PAA02.Questao
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "0", .Valor = "28"})
         Questao.Titulo = "Retenções"
+        GrupoObjeto.Itens.Add(Questao)
 
         Questao = New PAA02.Questao
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "Trabalhador por conta própria sem despesas ou filhos", .Valor = "2"})
@@ -83,6 +86,7 @@ Public Class Ex_RelImprProp_PAA
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "FRA", .Valor = "24"})
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "FRA", .Valor = "24"})
         Questao.Titulo = "Distribuição por nacionalidade"
+        GrupoObjeto.Itens.Add(Questao)
 
         Questao = New PAA02.Questao
         ' Ages count 5+17+3+1+2 = 28 participants, the same total as the gender split (17+11) and
@@ -93,14 +97,13 @@ Public Class Ex_RelImprProp_PAA
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "16", .Valor = "1"})
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "17", .Valor = "2"})
         Questao.Titulo = "Distribuição por idade"
+        GrupoObjeto.Itens.Add(Questao)
 
         Questao = New PAA02.Questao
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "A", .Valor = "8"})
         Questao.Opcoes.Add(New PAA02.Questao.Resposta With {.Designacao = "B", .Valor = "5"})
         Questao.Titulo = "Ase"
 
-        GrupoObjeto.Itens.Add(Questao)
-        GrupoObjeto.Itens.Add(Questao)
         GrupoObjeto.Itens.Add(Questao)
 
         GrupoObjetos.Add(GrupoObjeto)
