@@ -211,7 +211,7 @@ Partial Class relatorio
         Me.txtTituloRelatorio.Style.Padding.Right = Telerik.Reporting.Drawing.Unit.Point(1R)
         Me.txtTituloRelatorio.Style.TextAlign = Telerik.Reporting.Drawing.HorizontalAlign.Left
         Me.txtTituloRelatorio.Style.VerticalAlign = Telerik.Reporting.Drawing.VerticalAlign.Middle
-        Me.txtTituloRelatorio.Value = "=Simulação de uma Sessão na Assembleia da" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "República"
+        Me.txtTituloRelatorio.Value = "Simulação de uma Sessão na Assembleia da" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "República"
         '
         'txtestadoProposta
         '
