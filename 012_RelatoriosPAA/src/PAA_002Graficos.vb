@@ -207,7 +207,7 @@ Partial Public Class PAA_002Graficos
         series1.ArrangeMode = GraphSeriesArrangeMode.Stacked100
         series1.LegendItem.Value = "=Fields.FieldName"
         ' The label shows the total, not the percentage.
-        series1.DataPointLabel = "=Fields.TotalField"
+        series1.DataPointLabel = "=sum(Fields.TotalField)"
 
         ' Add the series to the graph.
         graph.Series.Add(series1)

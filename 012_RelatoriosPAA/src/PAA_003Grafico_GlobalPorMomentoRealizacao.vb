@@ -206,8 +206,8 @@ Partial Public Class PAA_003Grafico_GlobalPorMomentoRealizacao
         }
 
         barSeries1.LegendItem.Value = "=Fields.FieldName"
-        ' The slice label shows the raw TotalField, not the percentage.
-        barSeries1.DataPointLabel = "=Fields.TotalField"
+        ' The slice label shows the total, not the percentage.
+        barSeries1.DataPointLabel = "=sum(Fields.TotalField)"
         graph.Series.Add(barSeries1)
 
         ' Create color palette
