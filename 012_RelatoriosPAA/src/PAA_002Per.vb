@@ -139,7 +139,7 @@ Partial Public Class PAA_002Per
                 txt_valor.Multiline = True
                 txt_valor.Size = New SizeU(New Unit(coluna.Tamanho, UnitType.Cm), Unit.Cm(1.2699999809265137))
 
-                Me.Table1.Body.SetCellContent(LinhaActual, colunaActual, txt_valor, 0, 0)
+                Me.Table1.Body.SetCellContent(LinhaActual, colunaActual, txt_valor, 1, 1)
                 Table1.Items.AddRange(New Telerik.Reporting.ReportItemBase() {txt_valor})
                 colunaActual += 1
             Next
