@@ -124,4 +124,29 @@ Public Class SemestresTests
         Assert.Equal({3, 4, 7}, {fi, fj, ft})
     End Sub
 
+    Private Shared Function Periodo(id As Integer, inicio As Date, fim As Date, Optional intercalar As Boolean = False) As InovarDal.IdentOrmModel.OrganizacaoPeriodo
+        Return New InovarDal.IdentOrmModel.OrganizacaoPeriodo With {.Id = id, .Inicio = inicio, .Fim = fim, .Intercalar = intercalar}
+    End Function
+
+    <Fact>
+    Public Sub TheActiveMomentRunsToTheDayBeforeTheNextMainPeriodNotAnIntercalarOne()
+        Dim primeiro = Periodo(1, #9/16/2024#, #1/31/2025#)
+        Dim periodos = New List(Of InovarDal.IdentOrmModel.OrganizacaoPeriodo) From {primeiro, Periodo(7, #11/4/2024#, #11/8/2024#, True), Periodo(2, #2/3/2025#, #6/20/2025#)}
+
+        Dim r = MomentosAvaliacaoHelper.GetInicioMomentoAtivoFimProximo(primeiro, periodos)
+
+        Assert.Equal(#9/16/2024#, r.Item1)
+        Assert.Equal(#2/2/2025#, r.Item2)
+    End Sub
+
+    <Fact>
+    Public Sub ALastPeriodThatIsNotListedLeavesTheRangeWithoutAnEnd()
+        Dim periodos = {Periodo(1, #9/16/2024#, #1/31/2025#), Periodo(2, #2/3/2025#, #6/20/2025#)}
+
+        Dim r = MomentosDeAvaliacaoHelper.GetDatasMinMax(periodos, 1, 99)
+
+        Assert.Equal(#9/16/2024#, r.Item1)
+        Assert.Equal(Date.MinValue, r.Item2)
+    End Sub
+
 End Class
