@@ -192,5 +192,20 @@ Public Class UtilServiceTests
         Assert.Equal(2.0, UtilService.Arredonda(2.0, 2, True))
     End Sub
 
+    <Fact>
+    Public Sub TwoDecimalPlacesUnderACommaCultureAreWrittenWithAPoint()
+        Dim antes = Threading.Thread.CurrentThread.CurrentCulture
+        Dim c = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+        c.NumberFormat.NumberDecimalSeparator = ","
+        c.NumberFormat.NumberGroupSeparator = "."
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = c
+            Assert.Equal("1234.56", UtilService.ColocaZerosNasCasasDecimais("1.234,56"))
+            Assert.Equal("1234.50", UtilService.ColocaZerosNasCasasDecimais("1.234,5"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = antes
+        End Try
+    End Sub
+
 
 End Class
