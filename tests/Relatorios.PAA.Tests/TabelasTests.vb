@@ -93,6 +93,20 @@ Public Class TabelasTests
     End Sub
 
     <Fact>
+    Public Sub Run_time_table_cells_each_span_one_row_and_one_column()
+        Dim r As New PAA_002Per()
+        r.setToReport(New PAA_002Per.Formula With {.Tabela = New PAA_002Per.Table With {
+            .DefColunas = New List(Of PAA_002Per.ConfColumns) From {
+                New PAA_002Per.ConfColumns With {.Posicao = 0, .Titulo = "Período", .Tamanho = 3, .Name = "colP"}},
+            .Linhas = New List(Of PAA_002Per.Row) From {
+                New PAA_002Per.Row With {.PosicaoLinha = 0, .Celulas = New List(Of PAA_002Per.Cell) From {
+                    New PAA_002Per.Cell With {.PosicaoColuna = 0, .Conteudo = "1.º"}}}}}})
+
+        Dim celula = r.Table1.Body(0, 0)
+        Assert.Equal({1, 1}, {celula.RowSpan, celula.ColumnSpan})
+    End Sub
+
+    <Fact>
     Public Sub Run_time_table_without_rows_hides_the_report_unless_it_has_notes()
         Dim vazio As New PAA_002Per()
         vazio.setToReport(New PAA_002Per.Formula With {.Tabela = New PAA_002Per.Table})
