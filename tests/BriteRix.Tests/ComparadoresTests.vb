@@ -64,6 +64,18 @@ Public Class ComparadoresTests
     End Sub
 
     <Fact>
+    Public Sub SubjectsOfTheSummaryMenuWithTheSameOrderAndShiftKindCompareEqualBothWays()
+        Dim disciplina = Function(ordem As Integer, turno As Integer) New DTODisciplinasProfessorMenuSumariosWeb(ordem, "D" & ordem, turno, ordem & "_" & turno, 1, ordem)
+        Dim comparador As New ComparadorDTODisciplinasTurmaMenuSumario()
+        Dim semTurno = disciplina(2, 0)
+
+        Assert.Equal(0, comparador.Compare(semTurno, semTurno))
+        Assert.Equal(0, comparador.Compare(semTurno, disciplina(2, 0)))
+        Assert.Equal(0, comparador.Compare(disciplina(0, 5), disciplina(0, 7)))
+        Assert.Equal(0, comparador.Compare(disciplina(0, 7), disciplina(0, 5)))
+    End Sub
+
+    <Fact>
     Public Sub EventsGoFromTheLatestDayAndTimeSlotBack()
         Dim evento = Function(dia As Integer, tempo As Integer) New DTOEvento(New Date(2024, 3, dia), tempo, dia & "/" & tempo, UtilService.ClassesEventos.Falta, "")
         Dim eventos = {evento(4, 1), evento(5, 2), evento(5, 3), evento(3, 9)}

@@ -63,6 +63,19 @@ Public Class EstatisticasTests
     End Sub
 
     <Fact>
+    Public Sub AStudentWithoutAGradeInAModuleGetsAnEmptyCellAndKeepsTheLaterGradesInTheirColumns()
+        ' The form ModelPersister keeps the class map in (JSON), as Load reads it back.
+        Dim json = "{""AnoLetivo"":2023,""Dados"":[{""Turma"":""(1) A"",""Curso"":""Informática"",""Disciplinas"":[{""Disciplina"":""MAT"",""Modulos"":[" &
+            "{""Modulo"":""M1"",""Notas"":[{""Aluno"":""Ana"",""Nota"":""12""},{""Aluno"":""Rui"",""Nota"":""14""}]}," &
+            "{""Modulo"":""M2"",""Notas"":[{""Aluno"":""Ana"",""Nota"":""15""}]}," &
+            "{""Modulo"":""M3"",""Notas"":[{""Aluno"":""Ana"",""Nota"":""10""},{""Aluno"":""Rui"",""Nota"":""16""}]}]}]}]}"
+        Dim mapa = JsonSerializer.DeserializeFromString(Of MapaGestaoTurmaProfissional)(json)
+
+        Dim rui = mapa.ToReportPorTurma()("(1) A").Rows(1)
+        Assert.Equal({"Rui", "14", "", "16"}, rui.ItemArray)
+    End Sub
+
+    <Fact>
     Public Sub TheFctAndPapBandsAreSharesOfTheClass()
         Dim t As New GraficoAprovacaoFCTProfissional.FCTPorCursoTurma With {
             .ContagemDeNotasFCT = New Dictionary(Of String, Integer) From {{"10-13", 3}, {"14-17", 1}, {"18-20", 0}},
