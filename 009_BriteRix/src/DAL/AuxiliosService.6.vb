@@ -229,10 +229,10 @@ Partial Public Class AuxiliosService
 
             Next
 
-            ' Only the first-year groups decide the match: IDTurma1 from the source and IDT0 from
-            ' the candidate offering. Both are used only to read their NumeroOfertaCurso, so any
-            ' group of either offering gives the same student list.
-            If GetListaAlunosTurmasCursosComMaisQueUmaOferta(IDTurma1, IDT0, AnoLetivo).Count <> 0 Then
+            ' The first nonzero group of each side decides the match: IDTurma1 to IDTurma3 from the
+            ' source and IDT0 to IDT2 from the candidate offering. Both are used only to read their
+            ' NumeroOfertaCurso, so any group of either offering gives the same student list.
+            If GetListaAlunosTurmasCursosComMaisQueUmaOferta(If(IDTurma1 <> 0, IDTurma1, If(IDTurma2 <> 0, IDTurma2, IDTurma3)), If(IDT0 <> 0, IDT0, If(IDT1 <> 0, IDT1, IDT2)), AnoLetivo).Count <> 0 Then
                 Lista.Add(New DTOCursosOferecidos(Trim(Split(NomeCurso, "(")(0)), AnoLetivo0, AnoLetivo1, AnoLetivo2, IDCurso, IDT0, DesT0, IDT1, DesT1, IDT2, DesT2))
             End If
 
