@@ -239,8 +239,8 @@ Public Class EventosService
                     " ON " & MatriculaComportamentoAluno.Columns.Fk_Matricula & " = " & Matricula.Columns.Pk_Matricula & _
                     " INNER JOIN " & Tables.Disciplina & _
                     " ON " & MatriculaComportamentoAluno.Columns.Fk_Disciplina & " = " & Disciplina.Columns.Pk_Disciplina & _
-            " WHERE " & MatriculaComportamentoAluno.Columns.Data & " BETWEEN CONVERT(DATETIME, '" & dataInicio & "', 105)" & _
-                    " AND CONVERT(DATETIME, '" & dataTermo & "', 105) AND " & MatriculaComportamentoAluno.Columns.Fk_Turma & " = " & pkTurma
+            " WHERE " & MatriculaComportamentoAluno.Columns.Data & " BETWEEN CONVERT(DATETIME, '" & dataInicio.ToString("dd-MM-yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', 105)" & _
+                    " AND CONVERT(DATETIME, '" & dataTermo.ToString("dd-MM-yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', 105) AND " & MatriculaComportamentoAluno.Columns.Fk_Turma & " = " & pkTurma
         ' Here only positive ids filter. The absence query accepts any nonzero id.
         If pkAluno > 0 Then
             sql &= " AND " & Matricula.Columns.Fk_Aluno & " = " & pkAluno
@@ -298,8 +298,8 @@ Public Class EventosService
                         ProfessorAgenda.Columns.HoraTermo & " AS HoraTermo" & _
             " FROM " & Tables.ProfessorAgenda & " INNER JOIN " & Tables.Disciplina & _
                     " ON " & ProfessorAgenda.Columns.Fk_Disciplina & " = " & Disciplina.Columns.Pk_Disciplina & _
-            " WHERE " & ProfessorAgenda.Columns.Data & " BETWEEN CONVERT(DATETIME, '" & dataInicio & "', 105)" & _
-                    " AND CONVERT(DATETIME, '" & dataTermo & "', 105) AND " & ProfessorAgenda.Columns.Fk_Turma & " = " & pkTurma
+            " WHERE " & ProfessorAgenda.Columns.Data & " BETWEEN CONVERT(DATETIME, '" & dataInicio.ToString("dd-MM-yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', 105)" & _
+                    " AND CONVERT(DATETIME, '" & dataTermo.ToString("dd-MM-yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', 105) AND " & ProfessorAgenda.Columns.Fk_Turma & " = " & pkTurma
 
         If PkOfertaCurricular > 0 Then
             sql &= " AND " & Disciplina.Columns.Pk_Disciplina & " = " & cs.DaIDDisciplinaPelaOfertaCurricular(PkOfertaCurricular)
@@ -333,8 +333,8 @@ Public Class EventosService
         sql += " WHERE " & NotificacaoProfessor.Columns.Fk_ProfessorDestinatarioProfissional & " = " & idProfessor
         ' The time part is dropped from both ends; the range ends before midnight of the day after
         ' dataTermo, so the whole end day is included.
-        sql += " AND " & NotificacaoProfessor.Columns.Data & " >= CONVERT(DATETIME, '" & dataInicio.Date & "', 105)"
-        sql += " AND " & NotificacaoProfessor.Columns.Data & " < DATEADD(DAY, 1, CONVERT(DATETIME, '" & dataTermo.Date & "', 105)) "
+        sql += " AND " & NotificacaoProfessor.Columns.Data & " >= CONVERT(DATETIME, '" & dataInicio.Date.ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture) & "', 105)"
+        sql += " AND " & NotificacaoProfessor.Columns.Data & " < DATEADD(DAY, 1, CONVERT(DATETIME, '" & dataTermo.Date.ToString("dd-MM-yyyy", System.Globalization.CultureInfo.InvariantCulture) & "', 105)) "
         sql += " AND " & NotificacaoProfessor.Columns.Apagado & " = 0 "
         sql += " AND " & NotificacaoProfessor.Columns.ApagadoDestinatario & " = 0 "
         Dim ignore As New UtilService
