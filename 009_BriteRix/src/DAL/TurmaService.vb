@@ -959,7 +959,7 @@ Partial Public Class TurmaService
                                         .Where(MatriculaAlunoFCT.Columns.FK_Turma).IsEqualTo(IDTurma) _
                                         .And(MatriculaAlunoFCT.Columns.FK_Aluno).IsEqualTo(Entidade.PK_Alunos).ExecuteDataSet
             ' Values are read by position, so these indexes follow the select list order above.
-            If FCTAlunoEmpresa.Tables(0).Rows.Count <> 0 Then : IDMAlunoFCT = CInt(FCTAlunoEmpresa.Tables(0).Rows(0)(0)) : IDEmpresaFCT = CInt(FCTAlunoEmpresa.Tables(0).Rows(0)(1)) : NomeEmpresaFCT = CStr(FCTAlunoEmpresa.Tables(0).Rows(0)(2)) : IDMonitorEmpresa = CInt(FCTAlunoEmpresa.Tables(0).Rows(0)(3)) : NomeReduzidoMonitorEmpresa = CStr(FCTAlunoEmpresa.Tables(0).Rows(0)(4)) : NomeMonitorEmpresa = CStr(FCTAlunoEmpresa.Tables(0).Rows(0)(5)) : IDProfessorFCT = CInt(FCTAlunoEmpresa.Tables(0).Rows(0)(6)) : End If
+            If FCTAlunoEmpresa.Tables(0).Rows.Count <> 0 Then : IDMAlunoFCT = CInt(FCTAlunoEmpresa.Tables(0).Rows(0)(0)) : IDEmpresaFCT = CInt(FCTAlunoEmpresa.Tables(0).Rows(0)(1)) : NomeEmpresaFCT = CStr(FCTAlunoEmpresa.Tables(0).Rows(0)(2)) : IDMonitorEmpresa = CInt(FCTAlunoEmpresa.Tables(0).Rows(0)(3)) : NomeReduzidoMonitorEmpresa = If(FCTAlunoEmpresa.Tables(0).Rows(0)(4) Is DBNull.Value, "", CStr(FCTAlunoEmpresa.Tables(0).Rows(0)(4))) : NomeMonitorEmpresa = CStr(FCTAlunoEmpresa.Tables(0).Rows(0)(5)) : IDProfessorFCT = If(FCTAlunoEmpresa.Tables(0).Rows(0)(6) Is DBNull.Value, 0, CInt(FCTAlunoEmpresa.Tables(0).Rows(0)(6))) : End If
             Dim ProfessorFCT As New Professor(IDProfessorFCT)
             NomeReduzidoOrientador = If(Trim(ProfessorFCT.NomeReduzido) = "", ServicoUtil.DaNomeReduzido(ProfessorFCT.Nome), ProfessorFCT.NomeReduzido)
             NomeOrientador = ProfessorFCT.Nome
@@ -1046,14 +1046,14 @@ Partial Public Class TurmaService
                     Return "01-09-" & Turma.AnoLectivo
                 Else
                     ' + binds tighter than &, so the year is added before concatenation.
-                    ' AnoLectivo A gives "31-08-" followed by A + 2.
-                    Return "31-08-" & Turma.AnoLectivo + 2
+                    ' AnoLectivo A gives "31-08-" followed by A + 3.
+                    Return "31-08-" & Turma.AnoLectivo + 3
                 End If
             Case 15
                 If Inicio = True Then
                     Return "01-09-" & Turma.AnoLectivo - 1
                 Else
-                    Return "31-08-" & Turma.AnoLectivo + 1
+                    Return "31-08-" & Turma.AnoLectivo + 2
                 End If
             Case 16
                 If Inicio = True Then
@@ -1467,12 +1467,12 @@ Partial Public Class TurmaService
                                         .OrderAsc(OfertaCurricular.Columns.Ordem).ExecuteDataSet
 
         For Each DRdisciplinas As DataRow In Dsdisciplinas.Tables(0).Rows
-            If Not ListaIDsDisc.Contains(CStr(DRdisciplinas("IDDisciplina")) & "#" & CStr(DRdisciplinas("IDCompFormacao"))) Then
+            If Not ListaIDsDisc.Contains(CStr(DRdisciplinas("IDDisciplina")) & "#" & UtilSrv.TryGetValue(Of Integer)(DRdisciplinas("IDCompFormacao"), 0)) Then
                 If ComComponenteLet = True Then
                     ListaFinalDisciplinas.Add(CStr(DRdisciplinas.Item("IDDisciplina")) & "#" & CStr(IIf(DRdisciplinas.Item("NomeAbreviado") Is DBNull.Value, "", DRdisciplinas.Item("NomeAbreviado"))) & "#" & CStr(DRdisciplinas.Item("IDOfertaCurricular")) & "#" & CStr(DRdisciplinas.Item("Nome")) & "#" & UtilSrv.TryGetValue(Of Integer)(DRdisciplinas("IDCompFormacao"), 0))
                 Else : ListaFinalDisciplinas.Add(CStr(DRdisciplinas.Item("IDDisciplina")) & "#" & CStr(IIf(DRdisciplinas.Item("NomeAbreviado") Is DBNull.Value, "", DRdisciplinas.Item("NomeAbreviado"))) & "#" & CStr(DRdisciplinas.Item("IDOfertaCurricular")) & "#" & CStr(DRdisciplinas.Item("Nome"))) : End If
             End If
-            ListaIDsDisc.Add(CStr(DRdisciplinas("IDDisciplina")) & "#" & CStr(DRdisciplinas("IDCompFormacao")))
+            ListaIDsDisc.Add(CStr(DRdisciplinas("IDDisciplina")) & "#" & UtilSrv.TryGetValue(Of Integer)(DRdisciplinas("IDCompFormacao"), 0))
         Next
 
         Return ListaFinalDisciplinas
@@ -1549,7 +1549,7 @@ Partial Public Class TurmaService
                 End If
             End If
 
-            ListaDirectoresTurma.Add(New DTODirectorTurma(IDProfessor, Professor.Nome, CInt(DRProfessor("DTDiaSemanaAtende")), NomeDir, CInt(DRProfessor("Fk_TempoLectivoDTTempoAtende")), StrHoraTempo))
+            ListaDirectoresTurma.Add(New DTODirectorTurma(IDProfessor, Professor.Nome, MilaLia.Core.Extensions.Data.DataRows.Try(Of Integer)(DRProfessor, "DTDiaSemanaAtende", 0), NomeDir, MilaLia.Core.Extensions.Data.DataRows.Try(Of Integer)(DRProfessor, "Fk_TempoLectivoDTTempoAtende", 0), StrHoraTempo))
         Next
         Return ListaDirectoresTurma
     End Function
