@@ -46,7 +46,8 @@ Partial Public Class PAA_003Grafico_ComparacaoComPeriodosHomologos
     End Class
 
     Private Sub graficoBarras(graph As Telerik.Reporting.Graph, lDados As List(Of Dados), label As String)
-        ' With no rows the chart gets no data source, no series, and no NoDataMessage.
+        ' With no rows the chart gets only its NoDataMessage, and no data source or series.
+        graph.NoDataMessage = "Sem dados a apresentar"
         If lDados Is Nothing OrElse lDados.Count = 0 Then
             Exit Sub
         End If
@@ -82,6 +83,7 @@ Partial Public Class PAA_003Grafico_ComparacaoComPeriodosHomologos
 
         Dim yAxis1 As New Telerik.Reporting.GraphAxis()
         yAxis1.Name = "GraphAxis2"
+        yAxis1.Title = label
         ' Fixing the axis at zero keeps bar heights proportional when years are compared.
         yAxis1.Scale = New Telerik.Reporting.NumericalScale() With {.Minimum = 0}
 
@@ -98,7 +100,6 @@ Partial Public Class PAA_003Grafico_ComparacaoComPeriodosHomologos
         series.Y = "=IsNull(Fields.TotalField, 0)"
         series.LegendItem.Value = "=Fields.SerieName"
         graph.Series.Add(series)
-        graph.NoDataMessage = "Sem dados a apresentar"
 
 
         Dim palette1 = New Telerik.Reporting.Drawing.ColorPalette()
