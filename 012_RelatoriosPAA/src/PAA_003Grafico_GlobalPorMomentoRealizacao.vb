@@ -60,6 +60,7 @@ Partial Public Class PAA_003Grafico_GlobalPorMomentoRealizacao
 
     Private Sub graficoBarras(graph As Telerik.Reporting.Graph, lDados As List(Of Dados), label As String)
         ' A null or empty list leaves the graph without data, groups or series.
+        graph.NoDataMessage = "Sem dados a apresentar"
         If lDados Is Nothing OrElse lDados.Count = 0 Then
             Return
         End If
@@ -104,6 +105,7 @@ Partial Public Class PAA_003Grafico_GlobalPorMomentoRealizacao
         yAxis.Name = "GraphAxis2"
         ' Starting at zero keeps bar heights proportional to the values.
         yAxis.Scale = New Telerik.Reporting.NumericalScale() With {.Minimum = 0}
+        yAxis.Title = label
 
         Dim cartesianCoordinateSystem1 As Telerik.Reporting.CartesianCoordinateSystem = New Telerik.Reporting.CartesianCoordinateSystem()
         cartesianCoordinateSystem1.Name = "cartesianCoordinateSystem1"
@@ -122,8 +124,6 @@ Partial Public Class PAA_003Grafico_GlobalPorMomentoRealizacao
 
         barSeries1.LegendItem.Value = "=Fields.SerieName"
         graph.Series.Add(barSeries1)
-
-        graph.NoDataMessage = "Sem dados a apresentar"
 
 
         ' Create color palette
