@@ -45,7 +45,8 @@ Partial Public Class PAA_003Graficos_PeriodosHomologosBarrasVerticais
     End Function
 
     Private Sub graficoBarras(graph As Telerik.Reporting.Graph, lDados As List(Of Dados), label As String)
-        ' With no data the graph gets no groups, axes, series or NoDataMessage at all.
+        ' With no data the graph gets only its NoDataMessage, and no groups, axes or series.
+        graph.NoDataMessage = "Sem dados a apresentar"
         If lDados Is Nothing OrElse lDados.Count = 0 Then Exit Sub
 
         If String.IsNullOrWhiteSpace(label) Then label = "N.º atividades"
@@ -93,6 +94,7 @@ Partial Public Class PAA_003Graficos_PeriodosHomologosBarrasVerticais
         valuesAxis.Name = "GraphAxis2"
         ' Bars always start from zero.
         valuesAxis.Scale = New Telerik.Reporting.NumericalScale() With {.Minimum = 0}
+        valuesAxis.Title = label
 
 
         ' CARTESIAN COORDINATE SYSTEM
@@ -113,8 +115,6 @@ Partial Public Class PAA_003Graficos_PeriodosHomologosBarrasVerticais
         barSeries.LegendItem.Value = "=Fields.SerieName"
 
         graph.Series.Add(barSeries)
-
-        graph.NoDataMessage = "Sem dados a apresentar"
 
 
         Dim colorPalette As New ColorPalette()
