@@ -18,19 +18,22 @@ Partial Public Class PAA_003Tabela_EstruturaArea
         Public Property Observacoes As String
     End Class
     Public Sub setToReport(ByVal formula As Formula)
-        ' "/" on Integers yields a Double: 30 of 40 planned gives "-25.00%".
-        formula.Tabela.ForEach(Sub(x) x.Desvio = ((x.AulasRealizadas - x.AulasPrevistas) / x.AulasPrevistas * 100).ToString("0.00") + "%")
-
-        ' Pooled from sums, not per-row averages: 8 of 10 and 30 of 30 give "-5.00%". Every row
-        ' holds it for the Total row's Fields.TotalField.
-        Dim total = ((formula.Tabela.Sum(Function(x) x.AulasRealizadas) - formula.Tabela.Sum(Function(x) x.AulasPrevistas)) / formula.Tabela.Sum(Function(x) x.AulasPrevistas) * 100).ToString("0.00") & "%"
-        formula.Tabela.ForEach(Sub(x) x.TotalField = total)
-
-        Me.col1.Value = formula.TituloCol1
-
         If formula Is Nothing Then
             Return
         End If
+
+        If formula.Tabela IsNot Nothing Then
+            ' "/" on Integers yields a Double: 30 of 40 planned gives "-25.00%".
+            formula.Tabela.ForEach(Sub(x) x.Desvio = If(x.AulasPrevistas = 0, String.Empty, ((x.AulasRealizadas - x.AulasPrevistas) / x.AulasPrevistas * 100).ToString("0.00") + "%"))
+
+            ' Pooled from sums, not per-row averages: 8 of 10 and 30 of 30 give "-5.00%". Every row
+            ' holds it for the Total row's Fields.TotalField.
+            Dim previstas = formula.Tabela.Sum(Function(x) x.AulasPrevistas)
+            Dim total = If(previstas = 0, String.Empty, ((formula.Tabela.Sum(Function(x) x.AulasRealizadas) - previstas) / previstas * 100).ToString("0.00") & "%")
+            formula.Tabela.ForEach(Sub(x) x.TotalField = total)
+        End If
+
+        Me.col1.Value = formula.TituloCol1
 
         Me.DataSource = formula
 
