@@ -35,7 +35,8 @@ Friend Class Utils
       For Each prop In propsDaOrigem.Where(Function(x) propsParaPreencher.Contains(x.Key))
 
         If Not prop.Value.CanRead Then Continue For
-        If Not prop.Value.CanWrite Then Continue For
+        Dim propDestino = para_.GetType().GetProperties().FirstOrDefault(Function(x) x.Name = prop.Key)
+        If propDestino Is Nothing OrElse Not propDestino.CanWrite Then Continue For
         Dim val = prop.Value.GetValue(de, Nothing)
         If val Is Nothing Then Continue For
         If Not (dataToSkip Is Nothing) Then
@@ -47,7 +48,7 @@ Friend Class Utils
             If Equals(val, toSkipItem.Item2) Then Continue For
           End If
         End If
-        prop.Value.SetValue(para_, val, Nothing)
+        propDestino.SetValue(para_, val, Nothing)
       Next
     Next
   End Sub
@@ -64,7 +65,7 @@ Friend Class Utils
       Dim x = propsParaPreencher.Try(p.Key, Nothing)
       If x Is Nothing Then Continue For
       If Not x.CanWrite Then Continue For
-      p.Value.SetValue(para, p.Value.GetValue(de, Nothing), Nothing)
+      x.SetValue(para, p.Value.GetValue(de, Nothing), Nothing)
     Next
   End Sub
 
