@@ -12,6 +12,7 @@ Public Class GraficosPAA003Tests
             .graficoPorMomentoRealizacao = New List(Of PAA_003Grafico_ComparacaoComPeriodosHomologos.Dados) From {
                 New PAA_003Grafico_ComparacaoComPeriodosHomologos.Dados With {.FieldName = "P1", .SerieName = "2023", .TotalField = 5},
                 New PAA_003Grafico_ComparacaoComPeriodosHomologos.Dados With {.FieldName = "P1", .SerieName = "2024", .TotalField = 7}},
+            .graficoPorMomentoRealizacaoLegenda = "Atividades",
             .graficoPublicoAlvo = New List(Of PAA_003Grafico_ComparacaoComPeriodosHomologos.Dados)}
         r.SetFormula(f)
 
@@ -21,6 +22,8 @@ Public Class GraficosPAA003Tests
         Assert.Equal("=IsNull(Fields.TotalField, 0)", serie.Y)
         Assert.Empty(r.Graph8.Series)
         Assert.Null(r.Graph8.DataSource)
+        Assert.Equal("Sem dados a apresentar", r.Graph8.NoDataMessage)
+        Assert.Equal("Atividades", DirectCast(serie.CoordinateSystem, CartesianCoordinateSystem).YAxis.Title)
         Assert.Same(f, r.DataSource)
     End Sub
 

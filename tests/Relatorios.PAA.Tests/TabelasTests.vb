@@ -133,6 +133,20 @@ Public Class TabelasTests
         Assert.Equal(50D, ExpressionEvaluator.Evaluate(r.TextBox2.Value, f.Tabela))
     End Sub
 
+    <Fact>
+    Public Sub Area_table_leaves_the_deviation_blank_without_planned_lessons_and_takes_no_table()
+        Dim r As New PAA_003Tabela_EstruturaArea()
+        Dim f As New PAA_003Tabela_EstruturaArea.Formula With {.Tabela = New List(Of PAA_003Tabela_EstruturaArea.LinhaTabela) From {
+            New PAA_003Tabela_EstruturaArea.LinhaTabela With {.EstruturaArea = "Artes", .AulasPrevistas = 0, .AulasRealizadas = 3}}}
+        r.setToReport(f)
+        Assert.Equal("", f.Tabela.Single().Desvio)
+        Assert.Equal("", f.Tabela.Single().TotalField)
+
+        Dim semTabela As New PAA_003Tabela_EstruturaArea()
+        semTabela.setToReport(New PAA_003Tabela_EstruturaArea.Formula With {.TituloCol1 = "Grupo"})
+        Assert.Equal("Grupo", semTabela.col1.Value)
+    End Sub
+
     <Theory>
     <InlineData(Nothing, True)>
     <InlineData(" ", False)>
