@@ -434,9 +434,7 @@ Public Class AccoesDisciplinaresService
     ''' only if nothing matched. ApagaMotivoDisciplinar does not run this check itself.
     ''' </summary>
     Public Function VerificaPodeApagarMotivoDisciplinar(pkMotivo As Integer) As Boolean
-        Dim results As Boolean = (New DALIDENT.RegistoDisciplinar(DALIDENT.RegistoDisciplinar.Columns.Fk_MotivoDisciplinar, pkMotivo)).IsNew
-
-        Return results
+        Return (New DALIDENT.RegistoDisciplinar(DALIDENT.RegistoDisciplinar.Columns.Fk_MotivoDisciplinar, pkMotivo)).IsNew
     End Function
 
     Public Function GetPenasDisciplinares(pkEscola As Integer) As List(Of DTOPenaDisciplinar)
@@ -451,8 +449,7 @@ Public Class AccoesDisciplinaresService
     ''' check itself.
     ''' </summary>
     Public Function VerificaPodeApagarMedidaDisciplinar(pkMedida As Integer) As Boolean
-        Dim results As Boolean = (New DALIDENT.RegistoDisciplinar(DALIDENT.RegistoDisciplinar.Columns.Fk_PenaDisciplinar, pkMedida)).IsNew
-        Return results
+        Return (New DALIDENT.RegistoDisciplinar(DALIDENT.RegistoDisciplinar.Columns.Fk_PenaDisciplinar, pkMedida)).IsNew
     End Function
 
     Public Sub ApagaMedidaDisciplinar(pkmedida As Integer)

@@ -250,9 +250,7 @@ Namespace GLOBAL_
             ' flag are forced off, so the result is limited by year and track like a filtered text
             ' search.
             Dim lItems = FillListaAlunosProcura(New List(Of Integer) From {idAluno}, pkEscola, processo.ToString, anoLectivo, False, inicioAnoLectivo, fimAnoLectivo, temEFA, temProfissional, temRecorrente, False, nomeTurmaComTipoEnsino)
-            Dim itemProcurado As DTOProcuraAlunos = lItems.FirstOrDefault
-
-            Return itemProcurado
+            Return lItems.FirstOrDefault
 
         End Function
 
@@ -266,8 +264,7 @@ Namespace GLOBAL_
 
             ' The school key and the track flags are fixed here and taken from SubSistema, not
             ' from the caller.
-            Dim lista = DaAlunosProcuraPorProcessos(1, processos, anoLetivo, dates.Inicio, dates.Termo, SubSistema.TemEfa, SubSistema.TemProfissional(False), SubSistema.TemRecorrente)
-            Return lista
+            Return DaAlunosProcuraPorProcessos(1, processos, anoLetivo, dates.Inicio, dates.Termo, SubSistema.TemEfa, SubSistema.TemProfissional(False), SubSistema.TemRecorrente)
         End Function
 
         Public Function DaAlunosProcuraPorNome(texto As String, anoLetivo As Integer) As List(Of DTOProcuraAlunos)
@@ -296,9 +293,7 @@ Namespace GLOBAL_
                     ExecuteDataSet.Tables(0).ColumnAsList(Of Integer)
 
             ' An empty search text is passed, and the class name includes the teaching type.
-            Dim lista = FillListaAlunosProcura(lsIdsAlunos, pkEscola, "", anoLectivo, False, inicioAnoLectivo, fimAnoLectivo, temEFA, temProfissional, temRecorrente, False, True)
-
-            Return lista
+            Return FillListaAlunosProcura(lsIdsAlunos, pkEscola, "", anoLectivo, False, inicioAnoLectivo, fimAnoLectivo, temEFA, temProfissional, temRecorrente, False, True)
 
         End Function
 

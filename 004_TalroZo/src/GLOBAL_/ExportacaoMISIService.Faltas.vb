@@ -388,8 +388,7 @@ Namespace GLOBAL_
         ''' </summary>
         Public Function Da_Tipo_Curso_EFA(ByVal IDTurma As Integer) As List(Of Integer)
 
-            Dim ListaEstruturaCodigo As List(Of Integer) = New List(Of Integer)
-            Return ListaEstruturaCodigo
+            Return New List(Of Integer)
         End Function
 
         ''' <summary>

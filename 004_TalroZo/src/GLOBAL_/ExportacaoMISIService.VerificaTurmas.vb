@@ -88,8 +88,7 @@ Partial Public Class ExportacaoMISIService
     End Function
 
     Private Function VerificaTurmasEFA(ByVal idProfessor As Integer, ByVal anoLectivo As Integer) As String
-        Dim turmas As String = ""
-        Return turmas
+        Return ""
     End Function
 
 

@@ -1916,9 +1916,7 @@ Namespace GLOBAL_
                 lE.Add(New DTOEquivaEscalaoSIGE3(0, -1, "--", EscaloesEmUso(index)))
             Next
 
-            Dim R = New DTOConfigEscalaoSIGE3(PK_ConfigSige, EscalaoNormalSigeRegularPK, EscalaoNormalSigeRegularDESC, EscalaoNormalSigeProfissionalPK, EscalaoNormalSigeProfissionalDESC, EscalaoNormalSigeRecorrentePK, EscalaoNormalSigeRecorrenteDESC, lE)
-
-            Return R
+            Return New DTOConfigEscalaoSIGE3(PK_ConfigSige, EscalaoNormalSigeRegularPK, EscalaoNormalSigeRegularDESC, EscalaoNormalSigeProfissionalPK, EscalaoNormalSigeProfissionalDESC, EscalaoNormalSigeRecorrentePK, EscalaoNormalSigeRecorrenteDESC, lE)
 
         End Function
 

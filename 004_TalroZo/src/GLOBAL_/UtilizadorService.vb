@@ -691,8 +691,7 @@ Namespace GLOBAL_
         End Function
         Public Function GetUserID(login As String) As Integer
             Using dt As DataTable = SQL.Q(BdItem.UTILIZADORES_GALMELIO, "select PK_Utilizador from Utilizador where Login = @p1", SQL.Parameter("p1", login))
-                Dim userId = dt.FirstCell(0)
-                Return userId
+                Return dt.FirstCell(0)
             End Using
         End Function
         Public Function GetLoginsUtilizadores() As Dictionary(Of Integer, String)
@@ -704,9 +703,7 @@ Namespace GLOBAL_
             strSQL += "FROM UtilizadorNoPerfil INNER JOIN  Utilizador ON UtilizadorNoPerfil.FK_Utilizador = Utilizador.PK_Utilizador "
 
             Dim logins As DataTable = SQL.Q(utilizadoresCon, strSQL, SQL.EmptyParam)
-            Dim dic = DataTables.ToDictionary(logins, "PK_Utilizador", "Login")
-
-            Return dic
+            Return DataTables.ToDictionary(logins, "PK_Utilizador", "Login")
         End Function
         ''' <summary>
         ''' Retorna dicionário com keys os PKs_Utilizadores e values as EMails

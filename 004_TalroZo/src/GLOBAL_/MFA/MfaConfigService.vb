@@ -58,8 +58,7 @@ Public Class MfaConfigService
             Dim resultado As List(Of MfaPerfilObrigatorio) = db.Select(Of MfaPerfilObrigatorio) _
                 (Function(x) x.IsObrigatorio = True)
 
-            Dim idsPerfis As List(Of Integer) = resultado.Select(Function(x) x.IdPerfil).OrderBy(Function(x) x).ToList()
-            Return idsPerfis
+            Return resultado.Select(Function(x) x.IdPerfil).OrderBy(Function(x) x).ToList()
         End Using
     End Function
 

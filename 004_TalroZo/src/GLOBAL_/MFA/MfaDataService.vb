@@ -366,9 +366,7 @@ Public Class MfaDataService
         Using db As IDbConnection = UtilizadoresDataConnection.DBFactory.OpenDbConnection()
 
             ' A disabled record gives Nothing here, the same as having none.
-            Dim registeredUser = db.FirstOrDefault(Of UtilizadorMfa)(Function(x) x.FK_Utilizador = idUtilizador AndAlso x.IsEnabled = True)
-
-            Return registeredUser
+            Return db.FirstOrDefault(Of UtilizadorMfa)(Function(x) x.FK_Utilizador = idUtilizador AndAlso x.IsEnabled = True)
 
         End Using
     End Function

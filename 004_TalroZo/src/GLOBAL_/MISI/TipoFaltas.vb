@@ -12,13 +12,11 @@ Public Class TipoFaltas
     ''' </summary>
     Public Shared Function HashFaltas() As Dictionary(Of Integer, String)
         Dim lista = DALMISI.DB.Select().From(DALMISI.TipoFaltum.Schema).ExecuteAsCollection(Of DALMISI.TipoFaltumCollection)()
-        Dim ret = lista.ToDictionary(Function(x) x.Pk_TipoFalta, Function(y) y.Descricao)
-        Return ret
+        Return lista.ToDictionary(Function(x) x.Pk_TipoFalta, Function(y) y.Descricao)
     End Function
 
     Public Shared Function GetTiposFaltas() As DALMISI.TipoFaltumCollection
-        Dim lista = DALMISI.DB.Select().From(DALMISI.TipoFaltum.Schema).ExecuteAsCollection(Of DALMISI.TipoFaltumCollection)()
-        Return lista
+        Return DALMISI.DB.Select().From(DALMISI.TipoFaltum.Schema).ExecuteAsCollection(Of DALMISI.TipoFaltumCollection)()
     End Function
 
 End Class

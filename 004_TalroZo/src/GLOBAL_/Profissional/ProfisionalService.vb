@@ -452,8 +452,7 @@ Namespace GLOBAL_.Profissional
       If listDirectorTurma.Count = 0 OrElse listDirectorTurma(0).HoraAtendimento.Length < 6 Then
         ' With no director data, or fewer than 6 characters, both times come back as "". The
         ' length check also keeps Substring(0, 5) in range.
-        Dim horas = New System.Tuple(Of String, String)("", "")
-        Return horas
+        Return New System.Tuple(Of String, String)("", "")
       End If
       '** Para pegar só a hora inicial - para limpar o que está a mais da base de dados
       Dim Hora_Inicial As String = listDirectorTurma(0).HoraAtendimento.Substring(0, 5)
@@ -464,8 +463,7 @@ Namespace GLOBAL_.Profissional
       ' The length check keeps Remove(0, 5) in range.
       If Hora_Final.Length > 4 Then Hora_Final = Hora_Final.Remove(0, 5)
 
-      Dim horas2 = New System.Tuple(Of String, String)(Hora_Inicial, Hora_Final)
-      Return horas2
+      Return New System.Tuple(Of String, String)(Hora_Inicial, Hora_Final)
 
     End Function
 

@@ -35,9 +35,7 @@ Namespace GLOBAL_.Profissional
             End If
 
             Dim svcNotas = New UtilService()
-            Dim dict = New Dictionary(Of Integer, Dictionary(Of String, String))
-
-            Return dict
+            Return New Dictionary(Of Integer, Dictionary(Of String, String))
 
         End Function
 
