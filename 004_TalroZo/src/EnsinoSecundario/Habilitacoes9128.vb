@@ -6,8 +6,7 @@ Public Class Habilitacoes9128
     Public Shared Function GetHabilitacoesAluno(idAluno As Integer) As List(Of HabilitacoesSecundario)
         ' Only qualifications whose internal course code is 9128 are returned, so the student's
         ' other courses are left out. Returns an empty list when none match.
-        Dim habs = DB.Select().From(Tables.HabilitacoesSecundario).Where(HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(idAluno).And(HabilitacoesSecundario.Columns.CodigoInternoCurso).IsEqualTo(9128).ExecuteAsCollection(Of HabilitacoesSecundarioCollection).GetList
-        Return habs
+        Return DB.Select().From(Tables.HabilitacoesSecundario).Where(HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(idAluno).And(HabilitacoesSecundario.Columns.CodigoInternoCurso).IsEqualTo(9128).ExecuteAsCollection(Of HabilitacoesSecundarioCollection).GetList
     End Function
 
     Public Shared Function GetDisciplinasHabilitacao(idHabilitacacao As Integer) As List(Of HabilitacoesSecundarioNota)

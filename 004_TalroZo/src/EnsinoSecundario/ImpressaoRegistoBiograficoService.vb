@@ -636,8 +636,7 @@ Namespace EnsinoSecundario
         ''' The result is written into the TemPAT_PAA column through index 11 of the class info.
         ''' </summary>
         Private Function IsCursoArtistico(codCursoInterno As Integer) As Boolean
-            Dim isGestaoPAT As Boolean = Lists.IsIn(codCursoInterno, 344, 345, 346, 347, 340, 341, 342, 343, 344, 345, 346, 347, 639, 640, 641, 642, 643, 644, 645, 646, 486)
-            Return isGestaoPAT
+            Return Lists.IsIn(codCursoInterno, 344, 345, 346, 347, 340, 341, 342, 343, 344, 345, 346, 347, 639, 640, 641, 642, 643, 644, 645, 646, 486)
         End Function
 
         ''' <summary>

@@ -579,9 +579,7 @@ Namespace EnsinoSecundario
                 ordem = IIf(ordemProcesso, "Num_Processo", "Num_Matricula")
             End If
 
-            Dim dtx = GLOBAL_.UtilService.SortDT(Of Integer)(dt, ordem, True)
-
-            Return dtx
+            Return GLOBAL_.UtilService.SortDT(Of Integer)(dt, ordem, True)
         End Function
 
     End Class

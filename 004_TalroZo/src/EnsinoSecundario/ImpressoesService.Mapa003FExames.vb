@@ -631,8 +631,7 @@ Partial Public Class ImpressoesService
         If ordenarAlfa = False Then
             ordem_Select = If(ordemProcesso = True, "Num_Processo", "Num_Matricula")
         End If
-        Dim DTOrdenada As DataTable = GLOBAL_.UtilService.SortDT(Of Integer)(RTBL, ordem_Select, True)
-        Return DTOrdenada
+        Return GLOBAL_.UtilService.SortDT(Of Integer)(RTBL, ordem_Select, True)
     End Function
 
 End Class

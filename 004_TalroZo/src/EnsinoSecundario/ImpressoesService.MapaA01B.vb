@@ -291,8 +291,7 @@ Partial Public Class ImpressoesService
         ' holds the number printed.
         If Not ordenarAlfa Then ordemSort = If(ordemProcesso, "Num_Processo", "Num_Matricula")
 
-        Dim dtfinal As DataTable = GLOBAL_.UtilService.SortDT(Of Integer)(dtResult, ordemSort, True)
-        Return dtfinal
+        Return GLOBAL_.UtilService.SortDT(Of Integer)(dtResult, ordemSort, True)
 
     End Function
 

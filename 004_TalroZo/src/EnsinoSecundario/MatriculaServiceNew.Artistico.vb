@@ -89,8 +89,7 @@ Partial Public Class MatriculaServiceNew
                 End If
             Next
             Dim temp2 As New HabilitacoesService
-            Dim DTOHAbilitacao As DTOHabilitacoesSecundario = New DTOHabilitacoesSecundario(0, idAluno, 5, curso.Pk_Curso, curso.Nome, "", "", "", "", "", "", 0, "", dtoLista, True, False, False, 0, False, "", "", "", "", New Date(1900, 1, 1), 0.0, 0.0, False, False, "", "", "", "", "", "", "", "", "", False, False, 0)
-            Return DTOHAbilitacao
+            Return New DTOHabilitacoesSecundario(0, idAluno, 5, curso.Pk_Curso, curso.Nome, "", "", "", "", "", "", 0, "", dtoLista, True, False, False, 0, False, "", "", "", "", New Date(1900, 1, 1), 0.0, 0.0, False, False, "", "", "", "", "", "", "", "", "", False, False, 0)
         Else
             Return Nothing
         End If

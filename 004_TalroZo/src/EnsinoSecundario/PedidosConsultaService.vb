@@ -75,8 +75,7 @@ Public Class PedidosConsultaService
         If pedido Is Nothing Then Return Nothing
         Try
             Dim jsonData = JsonConvert.DeserializeObject(Of T)(pedido.JsonData)
-            Dim result = Tuple.Create(jsonData, GetEnumFromValue(pedido.Tipo))
-            Return result
+            Return Tuple.Create(jsonData, GetEnumFromValue(pedido.Tipo))
         Catch ex As Exception
 
             Return Nothing

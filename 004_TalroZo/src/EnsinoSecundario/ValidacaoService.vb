@@ -379,9 +379,7 @@ Public Class ValidacaoService
         ' UM PAR DE QUERYS PARA GERAR UM DATA TABAL COM OS ALUNOS COM PROBLEMA
         q = "SELECT DISTINCT NumeroProcesso AS Processo, Nome "
         q &= "FROM I_IdentAluno WHERE PK_IdentAluno IN " & GLOBAL_.UtilService.BuildIN(distinctAlunos, "")
-        Dim dtAlunosComProb As DataTable = SQL.Q(SubsonicProviderHelpers.Ident, q, SQL.EmptyParam)
-
-        Return dtAlunosComProb
+        Return SQL.Q(SubsonicProviderHelpers.Ident, q, SQL.EmptyParam)
     End Function
 
     ''' <summary>

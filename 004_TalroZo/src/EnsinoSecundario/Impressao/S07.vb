@@ -261,9 +261,7 @@ Namespace EnsinoSecundario.Impressao
             ' Alphabetical order takes precedence over both numeric orders.
             If ordemAlfabetica = False Then ordenaPor = If(ordemProcesso = True AndAlso mostraProcesso = True, "Num_Proc", "Num_Matric") Else ordenaPor = "Nome"
 
-            Dim dataView As DataTable = UtilService.SortDT(Of Int32)(MapaTurma, ordenaPor, True)
-
-            Return dataView
+            Return UtilService.SortDT(Of Int32)(MapaTurma, ordenaPor, True)
 
 
         End Function
