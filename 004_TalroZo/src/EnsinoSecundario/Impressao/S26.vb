@@ -76,17 +76,17 @@ Public Class S26
                     it.Entidade = fct_.Entidade10
                     ' If the grade has a fraction, CInt rounds halves to even (14.5 gives 14, 15.5
                     ' gives 16), so the words can differ from the figures in Valores.
-                    it.Extenso = CType(New GLOBAL_.UtilService, GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT10))
+                    it.Extenso = (New GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT10))
 
                 ElseIf dto.FK_Ano = 15 Then
                     it.Valores = fct_.FCT11.ToString()
                     it.Entidade = fct_.Entidade11
-                    it.Extenso = CType(New GLOBAL_.UtilService, GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT11))
+                    it.Extenso = (New GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT11))
 
                 ElseIf dto.FK_Ano = 16 Then
                     it.Valores = fct_.FCT12.ToString()
                     it.Entidade = fct_.Entidade12
-                    it.Extenso = CType(New GLOBAL_.UtilService, GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT12))
+                    it.Extenso = (New GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT12))
 
                 End If
             End If
@@ -143,7 +143,7 @@ Public Class S26
                 If dto.FK_Ano = 14 Then
                     it.Valores = fct_.FCT10.ToString()
                     it.Entidade = fct_.Entidade10
-                    it.Extenso = CType(New GLOBAL_.UtilService, GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT10))
+                    it.Extenso = (New GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT10))
                     it.NH = fct_.Horas10.ToString()
                     it.CE = fct_.CE10.ToString()
                     it.CI = fct_.CI10.ToString()
@@ -151,7 +151,7 @@ Public Class S26
                 ElseIf dto.FK_Ano = 15 Then
                     it.Valores = fct_.FCT11.ToString()
                     it.Entidade = fct_.Entidade11
-                    it.Extenso = CType(New GLOBAL_.UtilService, GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT11))
+                    it.Extenso = (New GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT11))
                     it.NH = fct_.Horas11.ToString()
                     it.CE = fct_.CE11.ToString()
                     it.CI = fct_.CI11.ToString()
@@ -159,7 +159,7 @@ Public Class S26
                 ElseIf dto.FK_Ano = 16 Then
                     it.Valores = fct_.FCT12.ToString()
                     it.Entidade = fct_.Entidade12
-                    it.Extenso = CType(New GLOBAL_.UtilService, GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT12))
+                    it.Extenso = (New GLOBAL_.UtilService).PorExtenso2(CInt(fct_.FCT12))
                     it.NH = fct_.Horas12.ToString()
                     it.CE = fct_.CE12.ToString()
                     it.CI = fct_.CI12.ToString()

@@ -189,7 +189,7 @@ Public Class MfaConfigService
             Dim dt As DataTable = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.MembershipRolesProfiles, strSql, MilaLia.Core.SQL.EmptyParam)
 
             For Each dr As DataRow In dt.Rows
-                Dim id As Integer = dr.Try("Pk_PerfilDaAplicacao", CInt(0))
+                Dim id As Integer = dr.Try("Pk_PerfilDaAplicacao", 0)
                 Dim nome As String = dr.Try("Nome", "")
 
                 ' Rows whose id reads as 0 or whose name is blank are left out.
@@ -223,7 +223,7 @@ Public Class MfaConfigService
             Dim dt As DataTable = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.MembershipRolesProfiles, strSql, param)
 
             For Each dr As DataRow In dt.Rows
-                Dim id As Integer = dr.Try("Pk_PerfilDaAplicacao", CInt(0))
+                Dim id As Integer = dr.Try("Pk_PerfilDaAplicacao", 0)
                 Dim nome As String = dr.Try("Nome", "")
 
                 If id > 0 AndAlso Not String.IsNullOrWhiteSpace(nome) Then
@@ -252,7 +252,7 @@ Public Class MfaConfigService
             For Each dr As DataRow In dt.Rows
                 ' A null value becomes 0 and is still added. It can never match a mandatory id,
                 ' because GetAllPerfisDisponiveis drops ids <= 0.
-                Dim idPer As Integer = dr.Try("FK_PerfilDaAplicacao", CInt(0))
+                Dim idPer As Integer = dr.Try("FK_PerfilDaAplicacao", 0)
                 lstPerfis.Add(idPer)
             Next
         End Using

@@ -125,7 +125,7 @@ Namespace GLOBAL_.Monitorizacao
             stateCommand = "SELECT SERVERPROPERTY('productversion') AS Versao, SERVERPROPERTY('productlevel') as Nivel, SERVERPROPERTY('edition') AS Edicao"
             Query = SQL.Q(bd, stateCommand, SQL.EmptyParam)
             If Query.Rows.Count > 0 Then
-                With CType(Query.Rows(0), DataRow)
+                With Query.Rows(0)
                     log.VersaoBD =
                         String.Join("; ",
                             .Try(Of String)("Versao", "Versão desconhecida"),
