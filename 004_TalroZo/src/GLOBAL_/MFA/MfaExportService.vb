@@ -77,7 +77,7 @@ Namespace GLOBAL_.MFA
             ' that are merged into one entry below.
             Dim query = "SELECT u.PK_Utilizador, u.Login, p.PK_PerfilDaAplicacao AS IdPerfil, p.Nome AS NomePerfil FROM Utilizador u INNER JOIN UtilizadorNoPerfil up ON u.PK_Utilizador = up.FK_Utilizador INNER JOIN PerfilDaAplicacao p ON up.FK_PerfilDaAplicacao = p.PK_PerfilDaAplicacao WHERE p.FK_Aplicacao = @idAplicacao ORDER BY u.Login, p.Nome"
 
-            Using dt As DataTable = SQL.Q(CType(12, BdItem), query, SQL.Parameter("idAplicacao", idAplicacao))
+            Using dt As DataTable = SQL.Q(BdItem.MembershipRolesProfiles, query, SQL.Parameter("idAplicacao", idAplicacao))
                 For Each dr As DataRow In dt.Rows
                     Dim idUtilizador = dr.Try("PK_Utilizador", 0)
                     Dim login = dr.Try("Login", "")
@@ -155,7 +155,7 @@ Namespace GLOBAL_.MFA
                 Try
                     ' Any error in a batch is swallowed: users in that batch get an empty last
                     ' access and the remaining batches still run.
-                    Using dt As DataTable = SQL.Q(CType(11, BdItem), query, SQL.EmptyParam)
+                    Using dt As DataTable = SQL.Q(BdItem.CONTROLO_ACESSOS, query, SQL.EmptyParam)
                         For Each dr As DataRow In dt.Rows
                             Dim idUtilizador = dr.Try("FK_Utilizador", 0)
                             Dim ultimaEntrada = dr.Try("UltimaEntrada", New DateTime(1900, 1, 1))

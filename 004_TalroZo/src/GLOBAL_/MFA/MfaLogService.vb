@@ -159,7 +159,7 @@ Namespace GLOBAL_.MFA
             ' parameters.
             Dim idsIn = String.Join(",", idsValidos.Select(Function(x) x.ToString()))
 
-            Using dt As DataTable = SQL.Q(CType(12, BdItem),
+            Using dt As DataTable = SQL.Q(BdItem.MembershipRolesProfiles,
                 $"SELECT PK_Utilizador, Login FROM Utilizador WHERE PK_Utilizador IN ({idsIn})",
                 SQL.EmptyParam)
 
