@@ -218,7 +218,7 @@ Namespace EnsinoSecundario
                 Dim siglaSituacao As SituacaoMatricula = cacheSituacoes(CInt(row("IDSituacao")))
 
                 Dim nrIdade As Integer = 0
-                ' #5765 - garantir q já existe nascimento.
+                ' garantir q já existe nascimento.
                 If IsDate(identificacao.Nascimento) Then
                     ' Age is taken at the current moment, so the same student can show a different
                     ' age depending on the day the list is loaded. Without a valid birth date it
@@ -375,7 +375,7 @@ Namespace EnsinoSecundario
                 Dim situacao As SituacaoMatricula = cacheSituacoes(CInt(row("IDSituacao")))
 
                 Dim nrIdade As Integer = 0
-                ' #9999 - garantir q já existe nascimento.
+                ' garantir q já existe nascimento.
                 If IsDate(identificacao.Nascimento) Then
                     ' Age is taken at the date built as 01-09 of the row's AnoLectivo, parsed by
                     ' CDate under the current culture, rather than at today as in

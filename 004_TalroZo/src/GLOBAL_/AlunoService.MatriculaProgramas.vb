@@ -100,7 +100,7 @@ Namespace GLOBAL_
 
 #End Region
 
-#Region "Novos Métodos para a Tarefa 6903"
+#Region "Novos Métodos"
 
         Public Function DaDadosMatriculaAlunoNosProgramas(ByVal IDAluno As Integer, ByVal AnoLectivo As Integer,
                                                           ByVal ProcuraBasico As Boolean, ByVal ProcuraEFA As Boolean,

@@ -63,7 +63,7 @@ Namespace GLOBAL_
       Dim listaEscolasAgrupamento As List(Of DALIDENT.EscolasAgrupamento)
       listaEscolasAgrupamento = (New DALIDENT.EscolasAgrupamentoCollection).Load().GetList()
 
-      ' ---------------- obter primeiras as linhas de matrícula BUG #83532       --------
+      ' ---------------- obter primeiras as linhas de matrícula       --------
       Dim str_sql As String = DB.Select(Turma.Columns.Pk_Turma & " AS IDTurma" _
                               , Tables.Turma & "." & Turma.Columns.Designacao & " AS NomeTurma" _
                               , Matricula.Columns.Pk_Matricula & " AS IDMatricula" _
@@ -320,7 +320,6 @@ Namespace GLOBAL_
               If IdentAlunoEsteAluno.Id_SituacaoEmp_PaiHasValue Then
                 _SituacaoEmprPai = DaCodigoSituacaoEmprego(IdentAlunoEsteAluno.Id_SituacaoEmp_Pai, listaSituacoesEmprego)
               End If
-              ' bug #86431
               If (String.IsNullOrEmpty(_NacionalidadePai) OrElse String.IsNullOrEmpty(_NaturalidadePai)) Then
                 ' The father flag ends True only when both the nationality and the birth country
                 ' resolved to a non-empty code. Otherwise it is cleared, even though the other
@@ -353,7 +352,6 @@ Namespace GLOBAL_
               If IdentAlunoEsteAluno.Id_SituacaoEmp_MaeHasValue Then
                 _SituacaoEmprMae = DaCodigoSituacaoEmprego(IdentAlunoEsteAluno.Id_SituacaoEmp_Mae, listaSituacoesEmprego)
               End If
-              ' bug #86431
               If (String.IsNullOrEmpty(_NacionalidadeMae) OrElse String.IsNullOrEmpty(_NaturalidadeMae)) Then
                 ' The mother flag is cleared when the nationality or birth country did not resolve
                 ' to a code.
@@ -524,7 +522,6 @@ Namespace GLOBAL_
 
             ' Ponto 5 ficha de aluno - N? de Beneficiário da Segurança Social
             NBenef = "999999999"
-            ' BUG 86871
             If IdentAlunoEsteAluno.Id_Servico_Social.IsIn({1, 2, 3, 4, 5}) Then
               ' The default "999999999" is kept unless the social service id is 1 to 5 and the
               ' number is numeric with exactly 9 characters. Left therefore always returns the

@@ -179,7 +179,6 @@ Public Class MfaConfigService
         Dim listaPerfis As List(Of PerfilInfo) = New List(Of PerfilInfo)
         Try
 
-            ' Bug #27775
             Dim strSql As String = "SELECT DISTINCT PerfilDaAplicacao.Pk_PerfilDaAplicacao, PerfilDaAplicacao.Nome "
             ' There is no application filter, so profiles of all applications appear. The same
             ' name can show up more than once with different ids.
@@ -211,7 +210,6 @@ Public Class MfaConfigService
         Dim listaPerfis As List(Of PerfilInfo) = New List(Of PerfilInfo)
         Try
 
-            ' Bug #27775
             Dim strSql As String = "SELECT DISTINCT PerfilDaAplicacao.Pk_PerfilDaAplicacao, PerfilDaAplicacao.Nome "
             strSql &= " FROM Aplicacao INNER JOIN PerfilDaAplicacao ON Aplicacao.PK_Aplicacao = PerfilDaAplicacao.FK_Aplicacao "
             ' The application id is passed as a parameter, not concatenated into the SQL.
