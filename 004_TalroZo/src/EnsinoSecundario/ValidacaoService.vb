@@ -417,7 +417,7 @@ Public Class ValidacaoService
     ''' its table carries in the result.
     ''' </summary>
     Public Function DaDadosParaReport(anoLectivo As Integer) As Dictionary(Of String, DataTable)
-        Dim resultaddThingy As New Dictionary(Of String, DataTable)
+        Dim resultados As New Dictionary(Of String, DataTable)
 
         Dim validaDuplAndNegDt As DataTable = AnaliseDiscForaDoCursoDuplicadas(anoLectivo)
         Dim verificaComponentsDt = AnalisarHabComDisc(anoLectivo)
@@ -425,12 +425,12 @@ Public Class ValidacaoService
         Dim alunosComMaisHabDt = AlunosComMaisQue1Habilitacao(anoLectivo)
 
 
-        resultaddThingy("Verificia se existe habilitações com disciplinas repetidas.") = validaDuplAndNegDt
-        resultaddThingy("Verifica se existe disciplinas a mais por componente.") = verificaComponentsDt
-        resultaddThingy("Lista alunos com mais que uma LE Geral nas matriculas.") = alunosComMaisLeGeralDt
-        resultaddThingy("Alunos com mais que uma habilitação.") = alunosComMaisHabDt
+        resultados("Verificia se existe habilitações com disciplinas repetidas.") = validaDuplAndNegDt
+        resultados("Verifica se existe disciplinas a mais por componente.") = verificaComponentsDt
+        resultados("Lista alunos com mais que uma LE Geral nas matriculas.") = alunosComMaisLeGeralDt
+        resultados("Alunos com mais que uma habilitação.") = alunosComMaisHabDt
 
-        Return resultaddThingy
+        Return resultados
     End Function
 End Class
 End Namespace

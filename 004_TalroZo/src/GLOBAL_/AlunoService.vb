@@ -208,25 +208,25 @@ Namespace GLOBAL_
         Public Function DaListaAlunosProcura(pkEscola As Integer, todosNiveisEnsino As Boolean, procura As String, anoLectivo As Integer, procuraNoAgregado As Boolean, inicioAnoLectivo As DateTime, fimAnoLectivo As DateTime, temEFA As Boolean, temProfissional As Boolean, temRecorrente As Boolean, nomeTurmaComTipoEnsino as Boolean) As List(Of DTOProcuraAlunos)
 
             Dim lConsult As New List(Of DTOProcuraAlunos)
-            Dim utilWork As New UtilService
+            Dim servicoUtil As New UtilService
             Dim lsAlunos As New List(Of Integer)
-            Dim pkWork As New Entidade
+            Dim servicoEntidade As New Entidade
 
             Dim temLetra As Boolean = Trim(procura).IsInteger
-            Dim temNumero As Integer = utilWork.CInteger(procura)
+            Dim temNumero As Integer = servicoUtil.CInteger(procura)
             '*** TEM NUMERO
             If temLetra AndAlso Not temNumero = Nothing Then 'Só aqui que entra em Procura por numero
-                lsAlunos = pkWork.DaDataTableListaPK_AlunosFiltroNumero(temNumero, pkEscola, procuraNoAgregado, temProfissional, temRecorrente)
+                lsAlunos = servicoEntidade.DaDataTableListaPK_AlunosFiltroNumero(temNumero, pkEscola, procuraNoAgregado, temProfissional, temRecorrente)
             Else
                 '*** TEM LETRA
                 If todosNiveisEnsino Then
                     ' With all levels on, the text filter is applied school-wide. Otherwise the
                     ' filter clause and joins are narrowed by year, dates and tracks in
                     ' DaListaAlunosSistemaEnsino.
-                    lsAlunos = pkWork.DaDataSetListaPK_AlunosFiltroTexto(procura, pkEscola, procuraNoAgregado, temProfissional, temRecorrente)
+                    lsAlunos = servicoEntidade.DaDataSetListaPK_AlunosFiltroTexto(procura, pkEscola, procuraNoAgregado, temProfissional, temRecorrente)
                 Else
                     Dim joins As String = Nothing
-                    Dim wheree As String = pkWork.DaQueryListaPK_AlunosFiltroTexto(procura, pkEscola, procuraNoAgregado, temProfissional, temRecorrente, joins)
+                    Dim wheree As String = servicoEntidade.DaQueryListaPK_AlunosFiltroTexto(procura, pkEscola, procuraNoAgregado, temProfissional, temRecorrente, joins)
                     lsAlunos = DaListaAlunosSistemaEnsino(wheree, anoLectivo, inicioAnoLectivo, fimAnoLectivo, temEFA, temProfissional, temRecorrente, joins)
                 End If
             End If
@@ -258,9 +258,9 @@ Namespace GLOBAL_
 
         Public Function DaAlunosProcuraPorProcessos(processos As List(Of Integer), anoLetivo As Integer) As List(Of DTOProcuraAlunos)
 
-            Dim abcWork As New TalroZo.EnsinoBasico.AnoLectivoService
+            Dim servicoAnoLectivo As New TalroZo.EnsinoBasico.AnoLectivoService
             ' The year's start and end dates are looked up here so callers only pass the year.
-            Dim dates As TalroZo.EnsinoBasico.AnoLectivoService.AnoLectivoComLimites = abcWork.DaDatasLimitesDoAnoLectivo(anoLetivo, Nothing)
+            Dim dates As TalroZo.EnsinoBasico.AnoLectivoService.AnoLectivoComLimites = servicoAnoLectivo.DaDatasLimitesDoAnoLectivo(anoLetivo, Nothing)
 
             ' The school key and the track flags are fixed here and taken from SubSistema, not
             ' from the caller.
@@ -269,8 +269,8 @@ Namespace GLOBAL_
 
         Public Function DaAlunosProcuraPorNome(texto As String, anoLetivo As Integer) As List(Of DTOProcuraAlunos)
 
-            Dim abcWork As New TalroZo.EnsinoBasico.AnoLectivoService
-            Dim dates As TalroZo.EnsinoBasico.AnoLectivoService.AnoLectivoComLimites = abcWork.DaDatasLimitesDoAnoLectivo(anoLetivo, Nothing)
+            Dim servicoAnoLectivo As New TalroZo.EnsinoBasico.AnoLectivoService
+            Dim dates As TalroZo.EnsinoBasico.AnoLectivoService.AnoLectivoComLimites = servicoAnoLectivo.DaDatasLimitesDoAnoLectivo(anoLetivo, Nothing)
 
             ' The all-levels flag is on, so text searches go school-wide. Numeric text still goes
             ' to the number search.

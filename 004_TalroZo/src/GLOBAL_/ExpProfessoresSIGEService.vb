@@ -527,8 +527,8 @@ Namespace GLOBAL_
             Dim p = "Enviou para o SIGE PK:" & PKPessoal_Docente & "; Nome:" & NomePessoal_Docente & "; Processo:" & NumeroProcesso & "; Resultado:" & If(ResultadoSige, "")
 
             If InovarPessoal Then
-                Dim tibll As New TalroZo.Pessoal.TabelasGeraisService
-                tibll.SaveRegistoLOG(Date.Now.Year, p1, p, Nothing, UtilizadorLOG)
+                Dim tabelasGerais As New TalroZo.Pessoal.TabelasGeraisService
+                tabelasGerais.SaveRegistoLOG(Date.Now.Year, p1, p, Nothing, UtilizadorLOG)
             Else
                 Dim gestData As New TalroZo.EnsinoBasico.LogService(UtilizadorLOG, "")
                 gestData.SetLog(p1, p, Nothing, "")
@@ -602,8 +602,8 @@ Namespace GLOBAL_
                     p = If("Alterou Utilizador do SIGE PK:" & sigeUtil.ID & "; ExternalID_Atual:" & ExternalID_Atual & "; Novo_ExternalID:" & NovoExternalID, "")
 
                     If ProgramaInovarPessoal Then
-                        Dim tibll As New TalroZo.Pessoal.TabelasGeraisService
-                        tibll.SaveRegistoLOG(Date.Now.Year, p1, p, Nothing, UtilizadorLOG)
+                        Dim tabelasGerais As New TalroZo.Pessoal.TabelasGeraisService
+                        tabelasGerais.SaveRegistoLOG(Date.Now.Year, p1, p, Nothing, UtilizadorLOG)
                     Else
                         Dim gestData As New TalroZo.EnsinoBasico.LogService(UtilizadorLOG, "")
                         gestData.SetLog(p1, p, Nothing, "")
@@ -615,8 +615,8 @@ Namespace GLOBAL_
                     Dim p1Erro = "ENVIO FUNCIONARIO PARA SIGE - EXTERNAL_ID (ERRO)"
 
                     If ProgramaInovarPessoal Then
-                        Dim tibll As New TalroZo.Pessoal.TabelasGeraisService
-                        tibll.SaveRegistoLOG(Date.Now.Year, p1Erro, p & vbCrLf & "-> Erro: " & vbCrLf & ex.ToString(), Nothing, UtilizadorLOG)
+                        Dim tabelasGerais As New TalroZo.Pessoal.TabelasGeraisService
+                        tabelasGerais.SaveRegistoLOG(Date.Now.Year, p1Erro, p & vbCrLf & "-> Erro: " & vbCrLf & ex.ToString(), Nothing, UtilizadorLOG)
                     Else
                         Dim gestData As New TalroZo.EnsinoBasico.LogService(UtilizadorLOG, "")
                         gestData.SetLog(p1Erro, p & vbCrLf & "-> Erro: " & vbCrLf & ex.ToString(), Nothing, "")

@@ -176,8 +176,8 @@ Public Class LookupDistribuicaoProfissional
     End Function
 
     Public Function GetOfertaProfessorInfo(idProfessor As Integer, dia As Date, idTurma As Integer, idDisciplina As Integer, idGrupo As Integer, idTipoD As Integer, turno As Integer) As OfertaProfessorInfo
-        Dim dito = Procurar(idProfessor, dia, idTurma, idDisciplina, idGrupo, idTipoD, turno)
-        Return If(dito Is Nothing, Nothing, dito.InfoLegado)
+        Dim distribuicao = Procurar(idProfessor, dia, idTurma, idDisciplina, idGrupo, idTipoD, turno)
+        Return If(distribuicao Is Nothing, Nothing, distribuicao.InfoLegado)
     End Function
 
     Public Function GetOfertaProfessorInfoCompleta(idProfessor As Integer, dia As Date, idTurma As Integer, idDisciplina As Integer, idGrupo As Integer, idTipoD As Integer, turno As Integer) As OfertaProfessorInfo

@@ -430,8 +430,8 @@ Namespace GLOBAL_.Profissional
         ''' must be kept in step.
         ''' </summary>
         Public Shared Function ValidarProvaParaNotificacao(salaProva As String, horaProva As String, dataProva As Date?) As Boolean
-            Dim nochmal = String.IsNullOrWhiteSpace(salaProva) OrElse salaProva = "<Sala>" OrElse String.IsNullOrWhiteSpace(horaProva) OrElse dataProva Is Nothing OrElse dataProva < Date.Now.Date
-            If nochmal Then Return False
+            Dim provaInvalida = String.IsNullOrWhiteSpace(salaProva) OrElse salaProva = "<Sala>" OrElse String.IsNullOrWhiteSpace(horaProva) OrElse dataProva Is Nothing OrElse dataProva < Date.Now.Date
+            If provaInvalida Then Return False
 
             Return True
         End Function
