@@ -207,7 +207,7 @@ Public Class FaturacaoService
             Dim nome As String = Linha.Try(Of String)(InovarDal.DALIDENT.IdentAluno.Columns.Nome, "")
             Dim residencia As String = Linha.Try(Of String)(InovarDal.DALIDENT.IdentAluno.Columns.Residencia, "")
             Dim idCP As Integer = Linha.Try(InovarDal.DALIDENT.IdentAluno.Columns.Id_Codigo_Postal, 0)
-            Dim fucAluno As String = Linha.Try(Of String)(InovarDal.DALIDENT.IdentAluno.Columns.Pai, "")
+            Dim pai As String = Linha.Try(Of String)(InovarDal.DALIDENT.IdentAluno.Columns.Pai, "")
             Dim mae As String = Linha.Try(Of String)(InovarDal.DALIDENT.IdentAluno.Columns.Mae, "")
             Dim dadosCP As DTOCodigoPostal = dcCps.Try(idCP, Nothing)
             Dim localidade As String = ""
@@ -271,7 +271,7 @@ Public Class FaturacaoService
                                         nascimento, outroDocIdent, servicoSocial,
                                         nacionalidade, AnoLetivo, nFiscal)
             aluno.Mae = mae
-            aluno.Pai = fucAluno
+            aluno.Pai = pai
             aluno.DataSituacao = dataSituacao
             aluno.SituacaoAbr = situacaoAbrv
             aluno.UltimoAnoLetivoMatricula = ultimoAnoLetivoMatricula
