@@ -1117,7 +1117,7 @@ Public Class ProfissionalMatriculaService
         Mat.Fk_ContratoME = ContratoME
         Mat.IDRegime_Patrocinio = IDRegime_Patrocinio
         Mat.EscolaEnsinoRegular_Patrocinio = Escola_Patrocinio
-        Mat.Grau_Patrocinio = CInt(Grau_Patrocinio)
+        Mat.Grau_Patrocinio = Grau_Patrocinio
         Mat.Capitacao_Desenvolvimento = Capitacao_Desenvol
         Mat.Encaminhamento_Cooperacao = Encaminhamento_Cooperacao
         ' A blank cooperation date clears the stored value rather than keeping it.
