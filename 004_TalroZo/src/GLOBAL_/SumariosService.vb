@@ -216,7 +216,7 @@ Partial Public Class SumariosService
 
         ' idAplicacao 1 selects the Profissional database. Any other value selects the regular
         ' one.
-        If idAplicacao = 1 Then
+        If idAplicacao = Core.Shared.AppItem.Profissional Then
             ' This query selects no SumarioAulasConjuntas column, so these rows carry no
             ' joint-lesson key and guidsAulasConjuntas below stays empty for them.
             lista = BriteRix.DAL.DB.Select(BriteRix.DAL.ProfessorSumario.Columns.Pk_ProfessorSumario & " IdSumario",
@@ -328,7 +328,7 @@ Partial Public Class SumariosService
         Dim dt As DataTable
         Dim row As DataRow
 
-        If idAplicacao = 1 Then
+        If idAplicacao = Core.Shared.AppItem.Profissional Then
             Dim dtProfissional = BriteRix.DAL.DB.Select(BriteRix.DAL.ProfessorSumario.Columns.DescricaoSumario, BriteRix.DAL.ProfessorSumario.Columns.SumarioAulasConjuntas) _
                 .From(BriteRix.DAL.ProfessorSumario.Schema) _
                 .Where(BriteRix.DAL.ProfessorSumario.Pk_ProfessorSumarioColumn).IsEqualTo(idSumario) _
