@@ -39,9 +39,7 @@ Public Class FicheirosDB
         Dim param As New SqlParameter("@key", key)
         ' An empty array is passed as the fallback for FirstCell. Rows whose Ficheiro is null
         ' are excluded, so a cleared logo reads the same as a missing one.
-        Dim logotipoBytes As Byte() = SQL.Q(conn, "select Ficheiro AS Content from Ficheiros WHERE Ficheiro is not null and Nome = @key", param).FirstCell(Of Byte())(New Byte() {})
-
-        Return logotipoBytes
+        Return SQL.Q(conn, "select Ficheiro AS Content from Ficheiros WHERE Ficheiro is not null and Nome = @key", param).FirstCell(Of Byte())(New Byte() {})
     End Function
 
 

@@ -114,13 +114,11 @@ Public Class MenuDestaquesVM
         ' When no notice is active, a blank inactive notice is returned, so callers never
         ' receive Nothing. The active one is cloned, so changes to the result leave the list
         ' untouched.
-        Dim y = If(ativo IsNot Nothing, ativo.DeepClone(), New Destaques.Destaque("", "", "", False))
-        Return y
+        Return If(ativo IsNot Nothing, ativo.DeepClone(), New Destaques.Destaque("", "", "", False))
     End Function
     Public Function DaDestaqueAtivo2() As Destaques.Destaque
         Dim ativo = objGlobal.LDestaques2.FirstOrDefault(Function(x) x.Ativo)
-        Dim y = If(ativo IsNot Nothing, ativo.DeepClone(), New Destaques.Destaque("", "", "", False))
-        Return y
+        Return If(ativo IsNot Nothing, ativo.DeepClone(), New Destaques.Destaque("", "", "", False))
     End Function
 
     ''' <summary>

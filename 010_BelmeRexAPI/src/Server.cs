@@ -115,16 +115,14 @@ namespace BelmeRex.API
 
             // Read errors are not caught here and reach the caller.
             string app = File.ReadAllText(FILE_FullPath);
-            AppItem? appItem = GetApp(app.As<int>());
-            return appItem;
+            return GetApp(app.As<int>());
         }
 
         public AppItem? GetAppVersionToRefresh() {
             if (FILE_Name != UpdaterConstants.FORCE_VERSION_INFO) return null;
 
             string app = File.ReadAllText(FILE_FullPath);
-            AppItem? appItem = GetApp(app.As<int>());
-            return appItem;
+            return GetApp(app.As<int>());
         }
 
     }

@@ -376,9 +376,7 @@ namespace ManageExcel
             using (MemoryStream stream = new MemoryStream())
             {
                 hssfworkbook.Write(stream);
-                var reportFile = stream.ToArray();
-
-                return reportFile;
+                return stream.ToArray();
             }
         }
 

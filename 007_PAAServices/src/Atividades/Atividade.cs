@@ -502,8 +502,7 @@ namespace PAAServices.Atividades
 
         public Dictionary<string, List<Resposta>> GetAnalysisDataAval()
         {
-            var d = Questionario;
-            return d;
+            return Questionario;
         }
 
         #endregion

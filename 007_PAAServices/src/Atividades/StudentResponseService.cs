@@ -46,9 +46,7 @@ namespace PAAServices.Atividades
         {
             using (var session = DB.GetSession())
             {
-                var count = session.Query<StudentResponse>().Where(x => x.IdAtividade == idAtiv).ToList().Count();
-
-                return count;
+                return session.Query<StudentResponse>().Where(x => x.IdAtividade == idAtiv).ToList().Count();
             }
         }
 

@@ -24,8 +24,7 @@ namespace PAAServices.Equipas
             using (ISession session = DB.GetSession())
             {
                 var lista = session.Query<Equipa>().Where(x => x.AnoLetivo == anoLetivo).ToList();
-                List<Equipa> result = lista.Select(x => x).ToList();
-                return result;
+                return lista.Select(x => x).ToList();
             }
         }
 

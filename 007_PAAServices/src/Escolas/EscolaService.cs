@@ -72,8 +72,7 @@ namespace PAAServices.Escolas {
             using (ISession session = DB.GetSession())
             {
                 var lista = session.Query<Escola>().ToList();
-                List<Escola> result = lista.Select(x => x).ToList();
-                return result;
+                return lista.Select(x => x).ToList();
             }
         }
 

@@ -39,8 +39,7 @@ namespace PAAServices.Estruturas
             {
                 var lista = session.Query<Estrutura>().ToList();
                 var enumerable = lista.Where(x => !x.Deleted);
-                List<Estrutura> result = enumerable.Select(x => x).OrderBy(t => t.Ordem).ToList();
-                return result;
+                return enumerable.Select(x => x).OrderBy(t => t.Ordem).ToList();
             }
         }
 
@@ -50,8 +49,7 @@ namespace PAAServices.Estruturas
             {
                 var lista = session.Query<Estrutura>().Where(x=> x.AnoLetivo == anoLetivo).ToList();
                 var enumerable = lista.Where(x => !x.Deleted);
-                List<Estrutura> result = enumerable.Select(x => x).OrderBy(t => t.Ordem).ToList();
-                return result;
+                return enumerable.Select(x => x).OrderBy(t => t.Ordem).ToList();
             }
         }
 
@@ -59,8 +57,7 @@ namespace PAAServices.Estruturas
         {
             using (ISession session = DB.GetSession())
             {
-                var e = session.GetById<Estrutura>(id);
-                return e;
+                return session.GetById<Estrutura>(id);
             }
         }
 
@@ -72,8 +69,7 @@ namespace PAAServices.Estruturas
                 var lista = session.Query<Estrutura>().Where(x => x.AnoLetivo == anoLetivo).OrderBy(t => t.Ordem).ToList();
                 // Keys are Ids; an unsaved item with Id 0 would collide, but stored ones have
                 // distinct Ids.
-                Dictionary<int, Estrutura> result = lista.Where(x => !x.Deleted).ToDictionary(k => k.Id, v => v);
-                return result;
+                return lista.Where(x => !x.Deleted).ToDictionary(k => k.Id, v => v);
             }
         }
       

@@ -58,8 +58,7 @@ namespace PAAServices.Turmas
             {
                 var turmas = session.Query<Turma>().Where(x => x.ExternalID == externalId).ToList();
                 var turmasa = turmas.Select(x => x).ToList();
-                var turma = turmasa.Find(x => x.App == app);
-                return turma;
+                return turmasa.Find(x => x.App == app);
             }
         }
         /// <summary>

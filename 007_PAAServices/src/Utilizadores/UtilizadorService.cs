@@ -40,8 +40,7 @@ namespace PAAServices.Utilizadores
 from Utilizador 
 left join UtilizadorNoPerfil on PK_Utilizador = FK_Utilizador 
 where PK_UtilizadorNoPerfil is null");
-            var l = dt.Distinct("PK_Utilizador");
-            return l;
+            return dt.Distinct("PK_Utilizador");
         }
 
         public static void InsertUserName(string name, int userId, string creatorName)
