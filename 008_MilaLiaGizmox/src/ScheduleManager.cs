@@ -449,7 +449,7 @@ namespace MilaLia.Gizmox
             // The end is pulled back one second so a class stays inside its last slot instead of
             // touching the next one, e.g. 09:00–10:00 is stored as 09:00–09:59:59. Back-to-back
             // classes then do not share the 10:00 boundary.
-            var Event = (ScheduleBoxEvent)calendario.Events.Add(strSubject, objStart, objEnd.AddSeconds(-1));
+            var Event = calendario.Events.Add(strSubject, objStart, objEnd.AddSeconds(-1));
            
             if (objTag != null)
             {
