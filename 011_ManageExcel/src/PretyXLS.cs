@@ -140,22 +140,22 @@ namespace ManageExcel
             }
             // The counter starts at 1, so the first data row is odd and left unfilled. Only the
             // 2nd, 4th and later data rows get the alternate colour.
-            int num3 = 1;
+            int dataRowNumber = 1;
             foreach (DataRow row2 in dt.Rows)
             {
                 IRow row3 = sheet.CreateRow(sheet.LastRowNum + 1);
-                int num4 = num3 % 2;
+                int rowParity = dataRowNumber % 2;
                 for (int j = 0; j < count; j++)
                 {
                     ICell cell2 = row3.CreateCell(j);
                     // A DBNull value becomes an empty string, so every value is written as text.
                     cell2.SetCellValue(row2[j].ToString());
-                    if (withAltColor && (num4 == 0))
+                    if (withAltColor && (rowParity == 0))
                     {
                         cell2.CellStyle = style2;
                     }
                 }
-                num3++;
+                dataRowNumber++;
             }
             // Auto-sizing runs last so it measures the final contents of each column.
             for (int k = 0; k < count; k++)

@@ -94,15 +94,15 @@ namespace PAAServices.ExternalConnection
                         // Students are only added, never removed, and one already present with the
                         // same process number is kept unchanged, so running the import again adds
                         // no duplicates.
-                        foreach (ImpAlunoNaTurma current2 in aTurma.Alunos)
+                        foreach (ImpAlunoNaTurma aAluno in aTurma.Alunos)
                         {
-                            if (turmaToUpdate.Alunos.Find((AlunoNaTurma x) => x.ExternalID == current2.Processo) == null)
+                            if (turmaToUpdate.Alunos.Find((AlunoNaTurma x) => x.ExternalID == aAluno.Processo) == null)
                             {
                                 turmaToUpdate.Alunos.Add(new AlunoNaTurma
                                 {
-                                    ExternalID = current2.Processo,
-                                    Processo = System.Convert.ToString(current2.Processo),
-                                    Nome = current2.Nome
+                                    ExternalID = aAluno.Processo,
+                                    Processo = System.Convert.ToString(aAluno.Processo),
+                                    Nome = aAluno.Nome
                                 });
                             }
                         }
