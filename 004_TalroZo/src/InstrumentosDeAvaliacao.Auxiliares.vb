@@ -4,16 +4,16 @@ Imports MilaLia.Core.Extensions.Data
 
 Partial Public Class InstrumentosDeAvaliacao
 
-  Partial Friend NotInheritable Class erj
-    Public apvu As DataTable
-    Public apvv As Dictionary(Of Integer, GalmelioDal.DALMISI.SituacaoMatricula)
+  Partial Friend NotInheritable Class AlunosRegularParaResultados
+    Public matriculas As DataTable
+    Public situacoesMatricula As Dictionary(Of Integer, GalmelioDal.DALMISI.SituacaoMatricula)
     ''' <summary>
     ''' ConcurrentBag allows adds from several threads at once, but keeps no order. Callers must
     ''' sort by Ordem themselves.
     ''' </summary>
-    Public apvw As Concurrent.ConcurrentBag(Of AlunoParaResultados)
+    Public alunos As Concurrent.ConcurrentBag(Of AlunoParaResultados)
 
-    Friend Sub apvx(aln As KeyValuePair(Of Integer, GalmelioDal.DALIDENT.IdentAluno))
+    Friend Sub AdicionaAluno(aln As KeyValuePair(Of Integer, GalmelioDal.DALIDENT.IdentAluno))
       Dim aluno As Integer = aln.Key
       Dim processo As Integer = aln.Value.NumeroProcesso
       Dim numero As Integer = 0
@@ -24,7 +24,7 @@ Partial Public Class InstrumentosDeAvaliacao
 
       ' Only the first row found for the student is used. With no row, the entry keeps number 0,
       ' situation 1, date 1900-01-01 and year 0.
-      Dim aluMatrs = apvu.Select("FK_Aluno = " & aln.Value.Pk_IdentAluno)
+      Dim aluMatrs = matriculas.Select("FK_Aluno = " & aln.Value.Pk_IdentAluno)
       If aluMatrs.Length > 0 Then
         Dim idMatricula = DataRows.Try(aluMatrs.First, "PK_Matricula", 0)
         numero = DataRows.Try(aluMatrs.First, "Ordem", 0)
@@ -56,10 +56,10 @@ Partial Public Class InstrumentosDeAvaliacao
         fkAnoLectivo = DataRows.Try(aluMatrs.First(), GalmelioDal.DALENSINOBASICO.Matricula.Columns.Fk_AnoNaTurma, 0)
       End If
 
-      ' A situation missing from apvv yields an empty abbreviation instead of an error.
-      Dim situacaoNome As String = apvv.Try(situacao, New GalmelioDal.DALMISI.SituacaoMatricula With {.Abreviatura = ""}).Abreviatura
+      ' A situation missing from situacoesMatricula yields an empty abbreviation instead of an error.
+      Dim situacaoNome As String = situacoesMatricula.Try(situacao, New GalmelioDal.DALMISI.SituacaoMatricula With {.Abreviatura = ""}).Abreviatura
 
-      apvw.Add(New AlunoParaResultados With {
+      alunos.Add(New AlunoParaResultados With {
         .IDAluno = aluno,
         .Ordem = numero,
         .Nome = aln.Value.Nome,
@@ -73,19 +73,19 @@ Partial Public Class InstrumentosDeAvaliacao
   End Class
 
 
-  Friend NotInheritable Class erk
-    Public apvy As DataTable
-    Public apvz As Dictionary(Of Integer, String)
-    Public apwa As Concurrent.ConcurrentBag(Of AlunoParaResultados)
+  Friend NotInheritable Class AlunosProfissionalParaResultados
+    Public matriculas As DataTable
+    Public situacoes As Dictionary(Of Integer, String)
+    Public alunos As Concurrent.ConcurrentBag(Of AlunoParaResultados)
 
-    Friend Sub apwb(aln As KeyValuePair(Of Integer, GalmelioDal.DALIDENT.IdentAluno))
+    Friend Sub AdicionaAluno(aln As KeyValuePair(Of Integer, GalmelioDal.DALIDENT.IdentAluno))
       Dim aluno As Integer = aln.Key
       Dim processo As Integer = aln.Value.NumeroProcesso
       Dim numero As Integer = 0
       Dim dataSituacao As Date = New Date(1900, 1, 1)
       Dim situacao As Integer = 1
       Dim situacaoNome As String = ""
-      Dim aluMatrs = apvy.Select(BriteRix.DAL.Matricula.Columns.Fk_Aluno & " = " & aln.Value.Pk_IdentAluno)
+      Dim aluMatrs = matriculas.Select(BriteRix.DAL.Matricula.Columns.Fk_Aluno & " = " & aln.Value.Pk_IdentAluno)
 
       Dim avaliacao As Double = 0.0
 
@@ -96,10 +96,10 @@ Partial Public Class InstrumentosDeAvaliacao
         situacao = DataRows.Try(aluMatrs.First(), BriteRix.DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula, 0)
         dataSituacao = DataRows.Try(Of Date)(aluMatrs.First(), BriteRix.DAL.LinhaMatricula.Columns.DataSituacao, dataSituacao)
 
-        situacaoNome = apvz.Try(situacao, "")
+        situacaoNome = situacoes.Try(situacao, "")
       End If
 
-      apwa.Add(New AlunoParaResultados With {
+      alunos.Add(New AlunoParaResultados With {
         .IDAluno = aluno,
         .Ordem = numero,
         .Nome = aln.Value.Nome,
@@ -115,58 +115,58 @@ Partial Public Class InstrumentosDeAvaliacao
   End Class
 
 
-  Friend NotInheritable Class erl
-    Public apwc As Integer
-    Public apwd As erm
+  Friend NotInheritable Class FiltroLinhaMatriculaModulo
+    Public idLinhaMatricula As Integer
+    Public modulo As ModuloDaMatriz
 
     ''' <summary>
-    ''' Only apwc is copied. apwd must be assigned before apwe is called.
+    ''' Only idLinhaMatricula is copied. modulo must be assigned before EDaLinhaEModulo is called.
     ''' </summary>
-    Public Sub New(arg0 As erl)
-      If arg0 IsNot Nothing Then
-        apwc = arg0.apwc
+    Public Sub New(origem As FiltroLinhaMatriculaModulo)
+      If origem IsNot Nothing Then
+        idLinhaMatricula = origem.idLinhaMatricula
       End If
     End Sub
 
-    Friend Function apwe(x As EnsinoBasico.Vocacional.DTO.LinhaMatricula) As Boolean
-      Return x.Fk_LinhaMatricula = apwc AndAlso x.Fk_MatrizModuloVocacional = apwd.apwf
+    Friend Function EDaLinhaEModulo(x As EnsinoBasico.Vocacional.DTO.LinhaMatricula) As Boolean
+      Return x.Fk_LinhaMatricula = idLinhaMatricula AndAlso x.Fk_MatrizModuloVocacional = modulo.idMatrizModulo
     End Function
   End Class
 
-  Friend NotInheritable Class erm
-    Public apwf As Integer
+  Friend NotInheritable Class ModuloDaMatriz
+    Public idMatrizModulo As Integer
 
-    Public Sub New(arg0 As erm)
-      If arg0 IsNot Nothing Then
-        apwf = arg0.apwf
+    Public Sub New(origem As ModuloDaMatriz)
+      If origem IsNot Nothing Then
+        idMatrizModulo = origem.idMatrizModulo
       End If
     End Sub
   End Class
 
-  Friend NotInheritable Class ern
-    Public apwg As InstrumentoParaAvaliar
-    Public apwh As String
-    Public apwi As String
+  Friend NotInheritable Class ApagaNotasDoInstrumento
+    Public instrumento As InstrumentoParaAvaliar
+    Public user As String
+    Public ip As String
 
-    Friend Sub apwj(n As Resultados)
-      ApagaNota(n.ID, apwg.AplicacaoOrigem, apwh, apwi)
+    Friend Sub ApagaNotaDoResultado(n As Resultados)
+      ApagaNota(n.ID, instrumento.AplicacaoOrigem, user, ip)
     End Sub
   End Class
 
-  Friend NotInheritable Class ero
-    Public apwk As Integer
+  Friend NotInheritable Class FiltroOfertaCurricular
+    Public idOfertaCurricular As Integer
 
     ''' <summary>
-    ''' Only apwk is copied from arg0; a Nothing argument leaves it 0.
+    ''' Only idOfertaCurricular is copied from origem; a Nothing argument leaves it 0.
     ''' </summary>
-    Public Sub New(arg0 As ero)
-      If arg0 IsNot Nothing Then
-        apwk = arg0.apwk
+    Public Sub New(origem As FiltroOfertaCurricular)
+      If origem IsNot Nothing Then
+        idOfertaCurricular = origem.idOfertaCurricular
       End If
     End Sub
 
-    Friend Function apwl(X As GalmelioDal.DALENSINOBASICO.OfertaTurno) As Boolean
-      Return X.Fk_OfertaCurricular = apwk
+    Friend Function EDaOferta(X As GalmelioDal.DALENSINOBASICO.OfertaTurno) As Boolean
+      Return X.Fk_OfertaCurricular = idOfertaCurricular
     End Function
   End Class
 
