@@ -297,7 +297,7 @@ Partial Public Class UtilzadoresService
             Dim PodeJustificarFaltasApp As Boolean = dr.Try(RelacaoUtilizadorExternoAluno.Columns.PodeJustificarFaltas, False)
             Dim RecebeMenssagensApp As Boolean = dr.Try(RelacaoUtilizadorExternoAluno.Columns.RecebeMenssagens, False)
             Dim RecebeInfoEE As Boolean = dr.Try(RelacaoUtilizadorExternoAluno.Columns.RecebeInfoEE, False)
-            Dim IsEE As Integer = dr.Try(InovarDal.DALIDENT.UtilizadorExterno.Columns.Pk_UtilizadorExterno, 0)
+            Dim IDUE As Integer = dr.Try(InovarDal.DALIDENT.UtilizadorExterno.Columns.Pk_UtilizadorExterno, 0)
             Dim login As String = dr.Try(InovarDal.DALIDENT.UtilizadorExterno.Columns.Login, "")
             Dim IDparentesco As Integer = dr.Try(Parentesco.Columns.Pk_Parentesco, 0)
             Dim descricaoParentesco As String = dr.Try(Parentesco.Columns.Descricao, "")
@@ -323,7 +323,7 @@ Partial Public Class UtilzadoresService
                            .MesmaInfoEEApp = MesmaInfoEEApp,
                            .MesmaInfoEEConsulta = MesmaInfoEEConsulta,
                            .RecebeInfoEE = RecebeInfoEE,
-                           .ID = CInt(IsEE),
+                           .ID = IDUE,
                            .IDParentesco = IDparentesco,
                            .Parentesco = descricaoParentesco,
                            .IDRelacao = IDRelacao,
