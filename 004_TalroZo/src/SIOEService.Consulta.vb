@@ -500,7 +500,7 @@ Partial Public Class SIOEService
         Dim codigosNacionalidade = GetHashNacionalidade(DataTables.Distinct(dt, "Nacionalidade"))
 
         For Each drHc As DataRow In dt.Rows
-            Dim idPessoal As Integer = DataRows.Try(drHc, "Pk_Pessoal", CInt(0))
+            Dim idPessoal As Integer = DataRows.Try(drHc, "Pk_Pessoal", 0)
             ' Only "S" marks a teacher; "N", any other value or a null all read as not a teacher.
             Dim isDocente = DataRows.Try(Of String)(drHc, "Docente", "N") = "S"
             Dim codigoFormacao As Integer = DataRows.Try(Of Int32)(drHc, "CodFormacao", 0)
@@ -515,7 +515,7 @@ Partial Public Class SIOEService
 
             If Not result.ContainsKey(idPessoal) Then result(idPessoal) = New List(Of TrabalhadorModel.HabilitacoesLiterariasModel)
 
-            Dim codigoNacionalidade As Int32 = DataRows.Try(drHc, "Nacionalidade", CInt(0))
+            Dim codigoNacionalidade As Int32 = DataRows.Try(drHc, "Nacionalidade", 0)
             ' An unknown code, including the 0 that a null nationality reads as, gives an empty
             ' sigla and not an error.
             Dim siglaNacionalidade As String = If(codigosNacionalidade.ContainsKey(codigoNacionalidade), codigosNacionalidade(codigoNacionalidade).Sigla, "")

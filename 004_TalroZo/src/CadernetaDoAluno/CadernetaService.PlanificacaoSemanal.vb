@@ -41,32 +41,32 @@ Partial Public Class CadernetaService
 
         For Each row As DataRow In rawData.Rows
 
-            Dim idDescritor As Integer = row.Try(Descritore.Columns.Pk_Descritor, CInt(0))
-            Dim idplanifcacaoMensal As Integer = row.Try(PlanificacaoMensal.Columns.Pk_PlanificacaoMesal, CInt(0))
+            Dim idDescritor As Integer = row.Try(Descritore.Columns.Pk_Descritor, 0)
+            Dim idplanifcacaoMensal As Integer = row.Try(PlanificacaoMensal.Columns.Pk_PlanificacaoMesal, 0)
             Dim dicMesidPlanificacao As New Dictionary(Of Integer, Integer)
             ' A descriptor arrives once per month it is planned. If it has rows for months 2 and
             ' 3, it ends with two entries. If two rows share a month, the later row's plan id
             ' wins.
-            dicMesidPlanificacao(row.Try(PlanificacaoMensal.Columns.Mes, CInt(0))) = idplanifcacaoMensal
+            dicMesidPlanificacao(row.Try(PlanificacaoMensal.Columns.Mes, 0)) = idplanifcacaoMensal
             ' The constructor takes the plan id from the first row seen only. Later rows only add
             ' to the month map.
             If result.ContainsKey(idDescritor) = False Then
-                result(idDescritor) = New DtoPlanificacaoSemanalNew(row.Try(Dominio.Columns.Pk_Dominio, CInt(0)),
-                                       row.Try(Conteudo.Columns.Pk_Conteudo, CInt(0)),
-                                       row.Try(Descritore.Columns.Pk_Descritor, CInt(0)),
-                                       row.Try(Dominio.Columns.Fk_NivelDeEnsino, CInt(0)),
-                                       row.Try(Dominio.Columns.Fk_Disciplina, CInt(0)),
+                result(idDescritor) = New DtoPlanificacaoSemanalNew(row.Try(Dominio.Columns.Pk_Dominio, 0),
+                                       row.Try(Conteudo.Columns.Pk_Conteudo, 0),
+                                       row.Try(Descritore.Columns.Pk_Descritor, 0),
+                                       row.Try(Dominio.Columns.Fk_NivelDeEnsino, 0),
+                                       row.Try(Dominio.Columns.Fk_Disciplina, 0),
                                        row.Try("nomeDominio"),
                                        row.Try("nomeDescritor"),
                                        row.Try("nomeConteudo"),
-                                       row.Try(PlanificacaoMensal.Columns.Pk_PlanificacaoMesal, CInt(0)),
+                                       row.Try(PlanificacaoMensal.Columns.Pk_PlanificacaoMesal, 0),
                                        Nothing,
-                                       row.Try(AnosDescritore.Columns.Pk_AnosDescritor, CInt(0)),
+                                       row.Try(AnosDescritore.Columns.Pk_AnosDescritor, 0),
                                        dicMesidPlanificacao
                                              )
             Else
                 ' The key is the month number, which becomes 0 when the column is null.
-                result(idDescritor).DicionarioMesIDPlanificacao(row.Try(PlanificacaoMensal.Columns.Mes, CInt(0))) = idplanifcacaoMensal
+                result(idDescritor).DicionarioMesIDPlanificacao(row.Try(PlanificacaoMensal.Columns.Mes, 0)) = idplanifcacaoMensal
             End If
 
         Next
@@ -111,26 +111,26 @@ Partial Public Class CadernetaService
 
         For Each row As DataRow In rawData.Rows
 
-            Dim idDescritor As Integer = row.Try(Descritore.Columns.Pk_Descritor, CInt(0))
-            Dim idplanifcacaoMensal As Integer = row.Try(PlanificacaoMensal.Columns.Pk_PlanificacaoMesal, CInt(0))
+            Dim idDescritor As Integer = row.Try(Descritore.Columns.Pk_Descritor, 0)
+            Dim idplanifcacaoMensal As Integer = row.Try(PlanificacaoMensal.Columns.Pk_PlanificacaoMesal, 0)
             Dim dicMesidPlanificacao As New Dictionary(Of Integer, Integer)
-            dicMesidPlanificacao(row.Try(PlanificacaoMensal.Columns.Mes, CInt(0))) = idplanifcacaoMensal
+            dicMesidPlanificacao(row.Try(PlanificacaoMensal.Columns.Mes, 0)) = idplanifcacaoMensal
             If result.ContainsKey(idDescritor) = False Then
-                result(idDescritor) = New DtoPlanificacaoSemanalNew(row.Try(Dominio.Columns.Pk_Dominio, CInt(0)),
-                                       row.Try(Conteudo.Columns.Pk_Conteudo, CInt(0)),
-                                       row.Try(Descritore.Columns.Pk_Descritor, CInt(0)),
-                                       row.Try(Dominio.Columns.Fk_NivelDeEnsino, CInt(0)),
-                                       row.Try(Dominio.Columns.Fk_Disciplina, CInt(0)),
+                result(idDescritor) = New DtoPlanificacaoSemanalNew(row.Try(Dominio.Columns.Pk_Dominio, 0),
+                                       row.Try(Conteudo.Columns.Pk_Conteudo, 0),
+                                       row.Try(Descritore.Columns.Pk_Descritor, 0),
+                                       row.Try(Dominio.Columns.Fk_NivelDeEnsino, 0),
+                                       row.Try(Dominio.Columns.Fk_Disciplina, 0),
                                        row.Try("nomeDominio"),
                                        row.Try("nomeDescritor"),
                                        row.Try("nomeConteudo"),
-                                       row.Try(PlanificacaoMensal.Columns.Pk_PlanificacaoMesal, CInt(0)),
+                                       row.Try(PlanificacaoMensal.Columns.Pk_PlanificacaoMesal, 0),
                                        Nothing,
-                                       row.Try(AnosDescritore.Columns.Pk_AnosDescritor, CInt(0)),
+                                       row.Try(AnosDescritore.Columns.Pk_AnosDescritor, 0),
                                        dicMesidPlanificacao
                                              )
             Else
-                result(idDescritor).DicionarioMesIDPlanificacao(row.Try(PlanificacaoMensal.Columns.Mes, CInt(0))) = idplanifcacaoMensal
+                result(idDescritor).DicionarioMesIDPlanificacao(row.Try(PlanificacaoMensal.Columns.Mes, 0)) = idplanifcacaoMensal
             End If
 
         Next
@@ -187,7 +187,7 @@ Partial Public Class CadernetaService
         Dim result As New List(Of DtoDiasPlanificacaoSemanal)
         For Each Item In lista
             Dim idPlanPMensal As Integer
-            idPlanPMensal = If(MesidPlanificacaoMensal.ContainsKey(0), MesidPlanificacaoMensal(0), CInt(0))
+            idPlanPMensal = If(MesidPlanificacaoMensal.ContainsKey(0), MesidPlanificacaoMensal(0), 0)
             result.Add(New DtoDiasPlanificacaoSemanal(0, idPlanPMensal, False,
                                                       Item.ToShortDateString,
                                                       idPlanPMensal.ToString()))
@@ -223,7 +223,7 @@ Partial Public Class CadernetaService
         For Each Item In lista
             Dim idPlanPMensal As Integer
             ' The plan id is also passed as its text form in the last constructor argument.
-            idPlanPMensal = If(MesidPlanificacaoMensal.ContainsKey(CDate(Item).Month), MesidPlanificacaoMensal(CDate(Item).Month), CInt(0))
+            idPlanPMensal = If(MesidPlanificacaoMensal.ContainsKey(CDate(Item).Month), MesidPlanificacaoMensal(CDate(Item).Month), 0)
             result.Add(New DtoDiasPlanificacaoSemanal(0, idPlanPMensal, False,
                                                       Item.ToShortDateString,
                                                       idPlanPMensal.ToString()))
@@ -266,7 +266,7 @@ Partial Public Class CadernetaService
            ExecuteDataSet.Tables(0)
 
         For Each row As DataRow In rawData.Rows
-            Dim idMes As Integer = row.Try(PlanificacaoMensal.Columns.Mes, CInt(0))
+            Dim idMes As Integer = row.Try(PlanificacaoMensal.Columns.Mes, 0)
             ' Null months read as 0. The Contains check keeps the list unique after that mapping.
             If list.Contains(idMes) = False Then
                 list.Add(idMes)

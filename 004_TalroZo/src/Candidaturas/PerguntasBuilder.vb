@@ -11,106 +11,106 @@ Public Class PerguntasBuilder
     ''' GetPerguntasCandidato inserts them itself.
     ''' </summary>
     Public Class PerguntasCandidato
-        Public Const Nome = CStr("cbbe9b84-758c-4a7d-a4b8-96504e2d7d47")
-        Public Const Sexo = CStr("c7c4813c-f3d2-42c7-b38a-d68cfee9d146")
-        Public Const Morada = CStr("2193059f-66f8-4093-9fd1-242b36ff6614")
-        Public Const CodigoPostal = CStr("5ada7b0e-5da2-4adc-aa02-f8fb9fb18db5")
-        Public Const Freguesia = CStr("89227dbf-c2bb-4f1f-8940-96a44548f0a6")
-        Public Const Concelho = CStr("8a1bc381-e710-4332-9152-b6988f6538a1")
-        Public Const Distrito = CStr("a723d519-15a5-4370-a4f4-096fb550840e")
-        Public Const Naturalidade = CStr("22622f4b-d595-41ba-914e-41fbdddc363a")
-        Public Const Nacionalidade = CStr("e5286c1e-0da6-4a0c-91e1-8ca199e173f0")
-        Public Const DataNascimento = CStr("62210fd3-d04f-43ac-962e-dfc21c4ffa19")
-        Public Const TipoDocIdent = CStr("83933e76-d593-4522-bffd-03688b8da4c3")
-        Public Const DocIdent = CStr("eeb52263-087c-426c-9f17-f6e3ae9068b0")
-        Public Const ValidadeDocIdent = CStr("1df85863-38c6-4656-aa75-6e95bb5e32c5")
-        Public Const NIF = CStr("df1fdef6-c871-443d-9dc9-c85c7d3f5679")
-        Public Const NumSS = CStr("f395bb8a-39ae-4568-a96b-55356bfc554e")
-        Public Const NumeroUtente = CStr("1f5dc65a-5443-40a6-abdd-675b6a062815")
-        Public Const Email = CStr("4568231e-eb81-4091-a34d-de93e08cdfe7")
-        Public Const Telefone = CStr("0797e2a1-b762-46a3-afe2-250259529155")
-        Public Const Telemovel = CStr("841f96ec-ca3f-4a4c-85a2-9fd3c2746dc3")
-        Public Const ResidenciaFreguesia = CStr("c4248038-dc8d-4bd6-ba50-b671dbf1eeaf")
-        Public Const NaturalidadeFreguesia = CStr("c99c05d7-3e04-4dc1-a0f5-4c240ed261ea")
+        Public Const Nome = "cbbe9b84-758c-4a7d-a4b8-96504e2d7d47"
+        Public Const Sexo = "c7c4813c-f3d2-42c7-b38a-d68cfee9d146"
+        Public Const Morada = "2193059f-66f8-4093-9fd1-242b36ff6614"
+        Public Const CodigoPostal = "5ada7b0e-5da2-4adc-aa02-f8fb9fb18db5"
+        Public Const Freguesia = "89227dbf-c2bb-4f1f-8940-96a44548f0a6"
+        Public Const Concelho = "8a1bc381-e710-4332-9152-b6988f6538a1"
+        Public Const Distrito = "a723d519-15a5-4370-a4f4-096fb550840e"
+        Public Const Naturalidade = "22622f4b-d595-41ba-914e-41fbdddc363a"
+        Public Const Nacionalidade = "e5286c1e-0da6-4a0c-91e1-8ca199e173f0"
+        Public Const DataNascimento = "62210fd3-d04f-43ac-962e-dfc21c4ffa19"
+        Public Const TipoDocIdent = "83933e76-d593-4522-bffd-03688b8da4c3"
+        Public Const DocIdent = "eeb52263-087c-426c-9f17-f6e3ae9068b0"
+        Public Const ValidadeDocIdent = "1df85863-38c6-4656-aa75-6e95bb5e32c5"
+        Public Const NIF = "df1fdef6-c871-443d-9dc9-c85c7d3f5679"
+        Public Const NumSS = "f395bb8a-39ae-4568-a96b-55356bfc554e"
+        Public Const NumeroUtente = "1f5dc65a-5443-40a6-abdd-675b6a062815"
+        Public Const Email = "4568231e-eb81-4091-a34d-de93e08cdfe7"
+        Public Const Telefone = "0797e2a1-b762-46a3-afe2-250259529155"
+        Public Const Telemovel = "841f96ec-ca3f-4a4c-85a2-9fd3c2746dc3"
+        Public Const ResidenciaFreguesia = "c4248038-dc8d-4bd6-ba50-b671dbf1eeaf"
+        Public Const NaturalidadeFreguesia = "c99c05d7-3e04-4dc1-a0f5-4c240ed261ea"
 
     End Class
 
     Public Class PerguntasPai
-        Public Const Nome = CStr("a42b79be-95f2-44a5-9523-9f01d4f77cfb")
-        Public Const Morada = CStr("ea586f5e-a679-4e5b-aced-e76dcd4d6fa3")
-        Public Const CodigoPostal = CStr("36f0a3d5-c395-4174-83f4-15a58a6541d1")
-        Public Const Freguesia = CStr("066647ad-55db-44ab-ad35-1cc70e5462cd")
-        Public Const Concelho = CStr("8a03d29d-49cd-4aad-ae7d-018ed72c105f")
-        Public Const Distrito = CStr("cf25206d-017f-4908-b874-2ed2b99450d1")
-        Public Const Naturalidade = CStr("ba50b545-88c3-433c-a6b0-a81a33dd1d6f")
-        Public Const Nacionalidade = CStr("eb18f38c-c4a0-4f2b-a8e5-a09bebb59b16")
-        Public Const FormacaoAcademica = CStr("e79aa9e9-82cc-421d-ba08-5dc74cee9b9f")
-        Public Const SituacaoEmprego = CStr("48cc869d-e882-495d-af6b-0e30922aa7a7")
-        Public Const Profissao = CStr("000672b1-9352-4a5d-a416-e79d65cd1cfe")
-        Public Const EntidadeEmpregadora = CStr("5e641cce-0548-42c1-a8d1-810650949440")
-        Public Const DataNascimento = CStr("49da41de-e9cd-4e2a-89dd-18b468030a33")
-        Public Const TipoDocIdent = CStr("1aa818e7-d2b2-4d97-a7af-8ca50afec24c")
-        Public Const DocIdent = CStr("92aad283-9ba2-4c05-ae5e-52a8affe390c")
-        Public Const NIF = CStr("d90efae3-541c-40e2-810b-49ca56bd5431")
-        Public Const NumSS = CStr("50b7ce25-a9a8-43fd-9bb9-ba0a1bca4da3")
-        Public Const NumeroUtente = CStr("61110df6-2123-423e-a5fa-3e7b8320479c")
-        Public Const Email = CStr("8eaf8b5e-893c-4c10-9b1c-881b1a2170ff")
-        Public Const Telefone = CStr("1d2ef165-6525-4f8c-985a-f8a227eda85b")
-        Public Const Telemovel = CStr("a61bc094-8a10-49f6-bec9-c4dd954e4019")
+        Public Const Nome = "a42b79be-95f2-44a5-9523-9f01d4f77cfb"
+        Public Const Morada = "ea586f5e-a679-4e5b-aced-e76dcd4d6fa3"
+        Public Const CodigoPostal = "36f0a3d5-c395-4174-83f4-15a58a6541d1"
+        Public Const Freguesia = "066647ad-55db-44ab-ad35-1cc70e5462cd"
+        Public Const Concelho = "8a03d29d-49cd-4aad-ae7d-018ed72c105f"
+        Public Const Distrito = "cf25206d-017f-4908-b874-2ed2b99450d1"
+        Public Const Naturalidade = "ba50b545-88c3-433c-a6b0-a81a33dd1d6f"
+        Public Const Nacionalidade = "eb18f38c-c4a0-4f2b-a8e5-a09bebb59b16"
+        Public Const FormacaoAcademica = "e79aa9e9-82cc-421d-ba08-5dc74cee9b9f"
+        Public Const SituacaoEmprego = "48cc869d-e882-495d-af6b-0e30922aa7a7"
+        Public Const Profissao = "000672b1-9352-4a5d-a416-e79d65cd1cfe"
+        Public Const EntidadeEmpregadora = "5e641cce-0548-42c1-a8d1-810650949440"
+        Public Const DataNascimento = "49da41de-e9cd-4e2a-89dd-18b468030a33"
+        Public Const TipoDocIdent = "1aa818e7-d2b2-4d97-a7af-8ca50afec24c"
+        Public Const DocIdent = "92aad283-9ba2-4c05-ae5e-52a8affe390c"
+        Public Const NIF = "d90efae3-541c-40e2-810b-49ca56bd5431"
+        Public Const NumSS = "50b7ce25-a9a8-43fd-9bb9-ba0a1bca4da3"
+        Public Const NumeroUtente = "61110df6-2123-423e-a5fa-3e7b8320479c"
+        Public Const Email = "8eaf8b5e-893c-4c10-9b1c-881b1a2170ff"
+        Public Const Telefone = "1d2ef165-6525-4f8c-985a-f8a227eda85b"
+        Public Const Telemovel = "a61bc094-8a10-49f6-bec9-c4dd954e4019"
     End Class
 
     Public Class PerguntasMae
-        Public Const Nome = CStr("2999167b-e57e-471c-93c5-5d3e796fcfe5")
-        Public Const Morada = CStr("78b3cfff-6d54-4af4-a60e-9174d3002692")
-        Public Const CodigoPostal = CStr("acd1d7be-7129-4abe-b46f-c9f909c60114")
-        Public Const Freguesia = CStr("d9a1aa81-9adb-4a68-a8cb-ed08c7c2e185")
-        Public Const Concelho = CStr("d4493066-c58c-43a2-a8bc-99a931b0c3b4")
-        Public Const Distrito = CStr("8fb1800d-dbd8-442d-93c8-5ea5561d08bc")
-        Public Const Naturalidade = CStr("c3a7a909-81fc-4534-a4fa-b8b3e9eb97ae")
-        Public Const Nacionalidade = CStr("42b477b1-d129-4885-abfc-df346470e290")
-        Public Const FormacaoAcademica = CStr("ca1ca123-607d-4013-aea5-4cce014762ff")
-        Public Const SituacaoEmprego = CStr("6294db23-a8f7-4ec7-89e3-ca530d6f2b3c")
-        Public Const Profissao = CStr("51d3a541-a3da-4108-806e-11b120f9a2fd")
-        Public Const EntidadeEmpregadora = CStr("86d04d24-0093-4097-9b88-57694c82dec3")
-        Public Const DataNascimento = CStr("5ef43a76-d298-4e4b-b86c-4272ce277b98")
-        Public Const TipoDocIdent = CStr("55eb5f12-ae5f-4a71-af52-b6cbfb96f8bd")
-        Public Const DocIdent = CStr("016d299f-1bdb-4a59-8c92-0844c8afdbee")
-        Public Const NIF = CStr("ab6f5901-5b14-4fe3-8295-6db1e2922016")
-        Public Const NumSS = CStr("3878b0b7-3c8a-40a0-a1a1-60aa184afa68")
-        Public Const NumeroUtente = CStr("3f965493-e7de-4308-a583-e21e3c3748d9")
-        Public Const Email = CStr("711fa3ad-eca8-4985-812b-c40b8e6c652f")
-        Public Const Telefone = CStr("a1749fcc-b260-4e77-a403-a84d75b5afbd")
-        Public Const Telemovel = CStr("ad72d3bc-021d-4bc4-816f-ef54b0c1072e")
+        Public Const Nome = "2999167b-e57e-471c-93c5-5d3e796fcfe5"
+        Public Const Morada = "78b3cfff-6d54-4af4-a60e-9174d3002692"
+        Public Const CodigoPostal = "acd1d7be-7129-4abe-b46f-c9f909c60114"
+        Public Const Freguesia = "d9a1aa81-9adb-4a68-a8cb-ed08c7c2e185"
+        Public Const Concelho = "d4493066-c58c-43a2-a8bc-99a931b0c3b4"
+        Public Const Distrito = "8fb1800d-dbd8-442d-93c8-5ea5561d08bc"
+        Public Const Naturalidade = "c3a7a909-81fc-4534-a4fa-b8b3e9eb97ae"
+        Public Const Nacionalidade = "42b477b1-d129-4885-abfc-df346470e290"
+        Public Const FormacaoAcademica = "ca1ca123-607d-4013-aea5-4cce014762ff"
+        Public Const SituacaoEmprego = "6294db23-a8f7-4ec7-89e3-ca530d6f2b3c"
+        Public Const Profissao = "51d3a541-a3da-4108-806e-11b120f9a2fd"
+        Public Const EntidadeEmpregadora = "86d04d24-0093-4097-9b88-57694c82dec3"
+        Public Const DataNascimento = "5ef43a76-d298-4e4b-b86c-4272ce277b98"
+        Public Const TipoDocIdent = "55eb5f12-ae5f-4a71-af52-b6cbfb96f8bd"
+        Public Const DocIdent = "016d299f-1bdb-4a59-8c92-0844c8afdbee"
+        Public Const NIF = "ab6f5901-5b14-4fe3-8295-6db1e2922016"
+        Public Const NumSS = "3878b0b7-3c8a-40a0-a1a1-60aa184afa68"
+        Public Const NumeroUtente = "3f965493-e7de-4308-a583-e21e3c3748d9"
+        Public Const Email = "711fa3ad-eca8-4985-812b-c40b8e6c652f"
+        Public Const Telefone = "a1749fcc-b260-4e77-a403-a84d75b5afbd"
+        Public Const Telemovel = "ad72d3bc-021d-4bc4-816f-ef54b0c1072e"
     End Class
 
     Public Class PerguntasEE
         ''' <summary>
         ''' This is the section label given to Seccao, not a question UID.
         ''' </summary>
-        Public Const NomeSeccao = CStr("Encarregado de educação")
+        Public Const NomeSeccao = "Encarregado de educação"
 
-        Public Const Parentesco = CStr("e46f3d54-4b90-4063-b321-336e4031ec60")
-        Public Const Nome = CStr("2109bb3c-e183-47e3-98aa-9b6fb987be73")
-        Public Const Morada = CStr("4f41374c-13f3-4b2d-a661-0525f773e521")
-        Public Const CodigoPostal = CStr("868fc007-9aed-46ac-b2f1-cf893a4ec20c")
-        Public Const Freguesia = CStr("dd93d515-1bdc-4e9e-88cf-ebb578473969")
-        Public Const Concelho = CStr("b2207602-0f62-4130-8dde-24b8f31e3ddb")
-        Public Const Distrito = CStr("4afc8302-ec9f-4b96-a30f-7c348e051a49")
-        Public Const Naturalidade = CStr("aa5392bb-e25a-4203-9771-12211e56862a")
-        Public Const Nacionalidade = CStr("f8428f1b-53f4-4424-a497-473dcb820791")
-        Public Const FormacaoAcademica = CStr("79dc8e5c-d77c-4a20-84b3-f5371882cff4")
-        Public Const SituacaoEmprego = CStr("dea82b16-c8de-475c-82be-15a9e7c6085c")
-        Public Const Profissao = CStr("5be04655-4416-425c-a56a-d7417561fcb3")
-        Public Const EntidadeEmpregadora = CStr("d2ad42ba-a89d-4ecc-91cb-b94f50d78b97")
-        Public Const DataNascimento = CStr("d26e5a74-0309-4c32-8f94-ba66c8dc83d6")
-        Public Const TipoDocIdent = CStr("3a781aaa-d9e2-41ee-9b67-ab78bd50fd43")
-        Public Const DocIdent = CStr("151c016e-b618-4796-9ab5-21dccb7fd4ef")
-        Public Const NIF = CStr("f9a19284-91d6-400a-a0d0-4d13e2151b93")
-        Public Const NumSS = CStr("290ec0e4-55b3-4382-ba4c-68afbd29d172")
-        Public Const NumeroUtente = CStr("a95ede82-aee1-49a8-b303-cd372109e2cb")
-        Public Const Email = CStr("4568231e-eb81-4091-a34d-de93e08cdfe7")
-        Public Const Telefone = CStr("24e7f849-5d87-48a4-9031-06973b779c09")
-        Public Const Telemovel = CStr("0be38ffe-2b6d-40b8-ad0e-4ec7cf8e1f29")
+        Public Const Parentesco = "e46f3d54-4b90-4063-b321-336e4031ec60"
+        Public Const Nome = "2109bb3c-e183-47e3-98aa-9b6fb987be73"
+        Public Const Morada = "4f41374c-13f3-4b2d-a661-0525f773e521"
+        Public Const CodigoPostal = "868fc007-9aed-46ac-b2f1-cf893a4ec20c"
+        Public Const Freguesia = "dd93d515-1bdc-4e9e-88cf-ebb578473969"
+        Public Const Concelho = "b2207602-0f62-4130-8dde-24b8f31e3ddb"
+        Public Const Distrito = "4afc8302-ec9f-4b96-a30f-7c348e051a49"
+        Public Const Naturalidade = "aa5392bb-e25a-4203-9771-12211e56862a"
+        Public Const Nacionalidade = "f8428f1b-53f4-4424-a497-473dcb820791"
+        Public Const FormacaoAcademica = "79dc8e5c-d77c-4a20-84b3-f5371882cff4"
+        Public Const SituacaoEmprego = "dea82b16-c8de-475c-82be-15a9e7c6085c"
+        Public Const Profissao = "5be04655-4416-425c-a56a-d7417561fcb3"
+        Public Const EntidadeEmpregadora = "d2ad42ba-a89d-4ecc-91cb-b94f50d78b97"
+        Public Const DataNascimento = "d26e5a74-0309-4c32-8f94-ba66c8dc83d6"
+        Public Const TipoDocIdent = "3a781aaa-d9e2-41ee-9b67-ab78bd50fd43"
+        Public Const DocIdent = "151c016e-b618-4796-9ab5-21dccb7fd4ef"
+        Public Const NIF = "f9a19284-91d6-400a-a0d0-4d13e2151b93"
+        Public Const NumSS = "290ec0e4-55b3-4382-ba4c-68afbd29d172"
+        Public Const NumeroUtente = "a95ede82-aee1-49a8-b303-cd372109e2cb"
+        Public Const Email = "4568231e-eb81-4091-a34d-de93e08cdfe7"
+        Public Const Telefone = "24e7f849-5d87-48a4-9031-06973b779c09"
+        Public Const Telemovel = "0be38ffe-2b6d-40b8-ad0e-4ec7cf8e1f29"
 
     End Class
 
@@ -119,9 +119,9 @@ Public Class PerguntasBuilder
     ''' made there too.
     ''' </summary>
     Public Class PerguntasEscolares
-        Public Const IDPerguntaAnoEscolar = CStr("e7dee2e8-a1d7-4a5d-9665-6d02e3b41f61")
-        Public Const IDPerguntaAnoLetivo = CStr("72f67bdb-7132-4f76-8553-f387bff7c33a")
-        Public Const IDPerguntaDisciplinas = CStr("2ad0afaa-adfe-4328-9c2e-1afcc3baa83b")
+        Public Const IDPerguntaAnoEscolar = "e7dee2e8-a1d7-4a5d-9665-6d02e3b41f61"
+        Public Const IDPerguntaAnoLetivo = "72f67bdb-7132-4f76-8553-f387bff7c33a"
+        Public Const IDPerguntaDisciplinas = "2ad0afaa-adfe-4328-9c2e-1afcc3baa83b"
     End Class
 
     ''' <summary>
@@ -576,7 +576,7 @@ Public Class PerguntasBuilder
 
         Dim perguntas = {
             New Models.ConfiguracaoPerguntas() With {
-                .UID = CStr("72f67bdb-7132-4f76-8553-f387bff7c33a"),
+                .UID = "72f67bdb-7132-4f76-8553-f387bff7c33a",
                 .Seccao = "Dados Escolares",
                 .Pergunta = "Ano letivo a que se candidata",
                 .RespostaObrigatoria = True,
@@ -587,7 +587,7 @@ Public Class PerguntasBuilder
                 .Inovar = True
             },
             New Models.ConfiguracaoPerguntas() With {
-                .UID = CStr("e7dee2e8-a1d7-4a5d-9665-6d02e3b41f61"),
+                .UID = "e7dee2e8-a1d7-4a5d-9665-6d02e3b41f61",
                 .Seccao = "Dados Escolares",
                 .Pergunta = "Ano escolar a que se candidata",
                 .RespostaObrigatoria = True,
@@ -597,7 +597,7 @@ Public Class PerguntasBuilder
                 .Inovar = True
             },
             New Models.ConfiguracaoPerguntas() With {
-                .UID = CStr("2ad0afaa-adfe-4328-9c2e-1afcc3baa83b"),
+                .UID = "2ad0afaa-adfe-4328-9c2e-1afcc3baa83b",
                 .Seccao = "Dados Escolares",
                 .Pergunta = "Língua estrangeira de iniciação",
                 .RespostaObrigatoria = True,
