@@ -174,9 +174,7 @@ Namespace API.Turmas
                 And(OfertaProfessor.FimColumn.QualifiedName).IsGreaterThanOrEqualTo(Date.Now)
             End If
 
-            Dim idsMatriculas As List(Of Integer) = query.ExecuteDataSet.Tables(0).Distinct(Matricula.Columns.Pk_Matricula)
-
-            Return idsMatriculas
+            Return query.ExecuteDataSet.Tables(0).Distinct(Matricula.Columns.Pk_Matricula)
         End Function
         ''' <summary>
         ''' For the regular track comTodosTurnos is not used.
