@@ -13,14 +13,12 @@ Public Class AnoLetivoService
     Dim anoLetivoBd As Integer? = GetAnoLetivoAppBD(tipoEnsino)
     If anoLetivoBd IsNot Nothing Then Return anoLetivoBd.Value
 
-    Dim anoLEtivoConsulta As Integer = GetMaxAnoLectivoConsulta(tipoEnsino)
-    Return anoLEtivoConsulta
+    Return GetMaxAnoLectivoConsulta(tipoEnsino)
   End Function
 
   Public Shared Function GetConfigBD() As GalmelioDal.IdentOrmModel.AppAlunoConfiguracao
     Using db As IDbConnection = GalmelioDal.IdentDataConnection.DBFactory.OpenDbConnection
-      Dim conf As GalmelioDal.IdentOrmModel.AppAlunoConfiguracao = GetConfigBD(db)
-      Return conf
+      Return GetConfigBD(db)
     End Using
     Return Nothing
   End Function
@@ -100,8 +98,7 @@ Public Class AnoLetivoService
     If Not anos.Any Then
       Return 0
     End If
-    Dim ano As Integer = anos.Last.Ano
-    Return ano
+    Return anos.Last.Ano
   End Function
 
 #End Region

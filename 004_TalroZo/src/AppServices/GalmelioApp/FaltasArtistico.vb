@@ -33,9 +33,7 @@ Namespace AppServices.GalmelioApp
 
             If Not PodeGravarFaltas(s, ip) Then Return ValidationResult.NotValidResult("Não é possível gravar as faltas.")
 
-            Dim val As ValidationResult = SaveFaltasSemValidacoes(faltas, user, ip)
-
-            Return val
+            Return SaveFaltasSemValidacoes(faltas, user, ip)
         End Function
 
 

@@ -31,9 +31,7 @@ Namespace AppServices.GalmelioApp
             If Not PodeGravarFaltas(s, ip) Then Return ValidationResult.NotValidResult("Não é possível gravar as faltas.")
 
             Dim faltasdto As List(Of DALDTOs.DTOAlunoFaltas) = Models.AlunoFaltas.ToDTOAlunoFaltas(faltas)
-            Dim validationres As ValidationResult = TalroZo.Faltas.FaltasSumariosNaoLetivas.SaveFaltasSumario(faltasdto, user, ip)
-
-            Return validationres
+            Return TalroZo.Faltas.FaltasSumariosNaoLetivas.SaveFaltasSumario(faltasdto, user, ip)
         End Function
 
         ''' <summary>
@@ -55,9 +53,7 @@ Namespace AppServices.GalmelioApp
             If faltas Is Nothing OrElse Not faltas.Any() Then Return ValidationResult.ValidResult()
 
             Dim faltasdto As List(Of DALDTOs.DTOAlunoFaltas) = Models.AlunoFaltas.ToDTOAlunoFaltas(faltas)
-            Dim validationres As ValidationResult = TalroZo.Faltas.FaltasSumariosNaoLetivas.SaveFaltasAlunos(faltasdto, user, ip)
-
-            Return validationres
+            Return TalroZo.Faltas.FaltasSumariosNaoLetivas.SaveFaltasAlunos(faltasdto, user, ip)
         End Function
 
         Public Shared Function GetDetalhesFaltasPresencasAlunoActividade(dados As Models.TotaisDeFaltas.DadosParaDetalhes) As List(Of Models.FaltaAlunoDetalhe)

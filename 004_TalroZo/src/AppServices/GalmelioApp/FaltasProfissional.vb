@@ -83,9 +83,7 @@ Public Class FaltasProfissional
 
         Dim configPodeMexer = configs.ConfigSumariosDCPodeMexer
 
-        Dim podeGravar = FaltasSumariosProfissional.PodeMarcarFaltas(s.Id, s.FK_Professor, s.FK_Turma, s.FK_Disciplina, s.FK_OfertaTurno, s.DataSumario, False, True, False, idEscola, intAnoLectivo, dtEditaFaltas, configPodeMexer, s.HoraInicio, s.HoraTermo, s.FK_TipoDisciplina, s.NumeroTurno, ip)
-
-        Return podeGravar
+        Return FaltasSumariosProfissional.PodeMarcarFaltas(s.Id, s.FK_Professor, s.FK_Turma, s.FK_Disciplina, s.FK_OfertaTurno, s.DataSumario, False, True, False, idEscola, intAnoLectivo, dtEditaFaltas, configPodeMexer, s.HoraInicio, s.HoraTermo, s.FK_TipoDisciplina, s.NumeroTurno, ip)
 
     End Function
 

@@ -8,8 +8,7 @@ Namespace AppServices.GalmelioApp
 Public Class GalmelioAppHelper
 
     Public Shared Function GetEmailEscola() As String
-        Dim email As String = EscolaService.GetEmailEscola(1, MilaLia.Core.Shared.AppItem.EBR)
-        Return email
+        Return EscolaService.GetEmailEscola(1, MilaLia.Core.Shared.AppItem.EBR)
     End Function
 
 
@@ -159,8 +158,7 @@ Public Class GalmelioAppHelper
     End Function
 
     Public Shared Function GetNIFEscola() As String
-        Dim nif As String = EscolaService.GetNIFEscola(1, MilaLia.Core.Shared.AppItem.EBR)
-        Return nif
+        Return EscolaService.GetNIFEscola(1, MilaLia.Core.Shared.AppItem.EBR)
     End Function
 
 End Class

@@ -65,9 +65,7 @@ Namespace AppServices.GalmelioApp
 
             ' userID and userName are accepted but not stored on this track. An existing anexo.Id
             ' is passed along with new content.
-            Dim result As Integer = _service.GuardaDocumentoSumario(anexo.Id, anexo.IdSumario, anexo.Nome, anexo.Descricao, File.Conteudo)
-
-            Return result
+            Return _service.GuardaDocumentoSumario(anexo.Id, anexo.IdSumario, anexo.Nome, anexo.Descricao, File.Conteudo)
 
         End Function
 

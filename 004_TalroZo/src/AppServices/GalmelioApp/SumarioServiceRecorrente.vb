@@ -62,8 +62,7 @@ Namespace AppServices.GalmelioApp
         Public Function AnexosSave(anexo As AnexoSumario, File As FileInfo, userID As String, userName As String) As Integer Implements ISumarioService.AnexosSave
 
             ' userID and userName are not recorded on this track.
-            Dim result As Integer = service.GravaDocumentoSumario(anexo.Id, anexo.IdSumario, anexo.Nome, anexo.Descricao, File.Conteudo)
-            Return result
+            Return service.GravaDocumentoSumario(anexo.Id, anexo.IdSumario, anexo.Nome, anexo.Descricao, File.Conteudo)
 
         End Function
 

@@ -65,8 +65,7 @@ Namespace AppServices.GalmelioApp
 
             ' The joint classes come from anexo.IDAulasConjuntas, not from a separate parameter.
             ' userID and userName are not stored.
-            Dim result As Integer = SumariosAnexosService.SaveAnexo(anexo.Id, anexo.IdSumario, anexo.Nome, anexo.Descricao, File.Conteudo, anexo.IDAulasConjuntas)
-            Return result
+            Return SumariosAnexosService.SaveAnexo(anexo.Id, anexo.IdSumario, anexo.Nome, anexo.Descricao, File.Conteudo, anexo.IDAulasConjuntas)
 
         End Function
 

@@ -93,8 +93,7 @@ Namespace AppServices.Models
         Public Shared Function FromAulaEFA(data As Date, hInicio As String, hTermo As String, idTurma As Integer, idDiscip As Integer) As SumarioPesquisaDadosParaEdicao
             ' Turn offer and turn number become 0. A new empty list is passed rather than Nothing,
             ' so TurmasOfertasTurno is never Nothing for an EFA lesson.
-            Dim d = FromAula(Core.Shared.AppItem.InovarEFA, ModalidadeDeEnsino.EFA, data, hInicio, hTermo, idTurma, idDiscip, Nothing, Nothing, Nothing, Nothing, New List(Of HorarioDocenteConjuntoTurmasAgrupadas))
-            Return d
+            Return FromAula(Core.Shared.AppItem.InovarEFA, ModalidadeDeEnsino.EFA, data, hInicio, hTermo, idTurma, idDiscip, Nothing, Nothing, Nothing, Nothing, New List(Of HorarioDocenteConjuntoTurmasAgrupadas))
         End Function
 
         ''' <summary>
