@@ -23,8 +23,7 @@ Public Class CadernetaConfigService
         ' No stored row for this level: build unsaved default titles. The returned DTO carries the
         ' key of a record that was never saved.
         If config Is Nothing Then config = NovaConfigPadrao(idNivel)
-        Dim res As TalroZo.DALDTOs.DtoConfigMenuProgramas = New TalroZo.DALDTOs.DtoConfigMenuProgramas(config.Pk_ConfiguracaoTitulosPrograma, config.Fk_Nivel, config.DisplayTextDominios, config.DisplayTextConteudos, config.DisplayTextDesritores)
-        Return res
+        Return New TalroZo.DALDTOs.DtoConfigMenuProgramas(config.Pk_ConfiguracaoTitulosPrograma, config.Fk_Nivel, config.DisplayTextDominios, config.DisplayTextConteudos, config.DisplayTextDesritores)
     End Function
 
     Sub UpdateDisplayTextDominios(ByVal idNivel As Int32, ByVal newText As String)

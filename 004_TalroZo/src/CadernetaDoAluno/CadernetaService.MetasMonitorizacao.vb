@@ -93,9 +93,7 @@ Namespace CadernetaDoAluno
                 idConfigMetas = config.Pk_CofiguracoesMetas
             End If
 
-            Dim configMetas As DtoConfiguracoesMetas = New DtoConfiguracoesMetas(idConfigMetas, idNivelEnsino, AvaliaPorMetas, saveEscala, anoLectivo)
-
-            Return configMetas
+            Return New DtoConfiguracoesMetas(idConfigMetas, idNivelEnsino, AvaliaPorMetas, saveEscala, anoLectivo)
 
         End Function
 
@@ -123,8 +121,7 @@ Namespace CadernetaDoAluno
                 idConfigMonitorizacao = config.Pk_ConfiguracoesObsMonitorizacao
             End If
 
-            Dim dtoConfigMonitorizacoes As DtoConfiguracoesMonitorizacao = New DtoConfiguracoesMonitorizacao(idConfigMonitorizacao, idNivelEnsino, OnlyGeral, anoLectivo, relacionaComDominio, relacionacimaComConteudo)
-            Return dtoConfigMonitorizacoes
+            Return New DtoConfiguracoesMonitorizacao(idConfigMonitorizacao, idNivelEnsino, OnlyGeral, anoLectivo, relacionaComDominio, relacionacimaComConteudo)
         End Function
 
         ''' <summary>

@@ -9,8 +9,7 @@ Namespace CadernetaDoAluno
             Next
             ' Distinct uses the structure's default field-by-field equality, so two slots merge
             ' only when both times and both dates match exactly.
-            Dim listaDistinct = lista.Distinct.ToList
-            Return listaDistinct
+            Return lista.Distinct.ToList
         End Function
 
         ''' <summary>

@@ -90,9 +90,7 @@ Public Class MatriculasService
     Private Function GetDataNascimentoAluno(idAluno As Integer) As String
 
         Dim alunoIdent = New GalmelioDal.DALIDENT.IdentAluno(idAluno)
-        Dim dataNasc As String = alunoIdent.Nascimento.ToString
-
-        Return dataNasc
+        Return alunoIdent.Nascimento.ToString
     End Function
 
     Public Function GetIdadeOnMAtricula(idAluno As Integer) As Integer

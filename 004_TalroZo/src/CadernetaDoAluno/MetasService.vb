@@ -370,8 +370,7 @@ Namespace CadernetaDoAluno
         End Function
 
         Private Function VerificaExisteDescritorMes(ByVal id As Integer, ByVal mes As Integer) As Boolean
-            Dim c = DB.Select(DescritorMetaMe.Columns.Pk_DescritorMetaMes).From(DescritorMetaMe.Schema).Where(DescritorMetaMe.Columns.Fk_DescritorMeta).IsEqualTo(id).And(DescritorMetaMe.Columns.Mes).IsEqualTo(mes).ExecuteScalar(Of Boolean)()
-            Return c
+            Return DB.Select(DescritorMetaMe.Columns.Pk_DescritorMetaMes).From(DescritorMetaMe.Schema).Where(DescritorMetaMe.Columns.Fk_DescritorMeta).IsEqualTo(id).And(DescritorMetaMe.Columns.Mes).IsEqualTo(mes).ExecuteScalar(Of Boolean)()
         End Function
 
         ''' <summary>
@@ -379,8 +378,7 @@ Namespace CadernetaDoAluno
         ''' count gives True.
         ''' </summary>
         Public Function DescritorComLigacoes(idDescritor As Integer) As Boolean
-            Dim c = DB.Select("Count(" & DescritorMetaMe.Columns.Pk_DescritorMetaMes & ")").From(DescritorMetaMe.Schema).Where(DescritorMetaMe.Columns.Fk_DescritorMeta).IsEqualTo(idDescritor).And(DescritorMetaMe.Columns.Ativo).IsNotEqualTo(0).ExecuteScalar(Of Boolean)()
-            Return c
+            Return DB.Select("Count(" & DescritorMetaMe.Columns.Pk_DescritorMetaMes & ")").From(DescritorMetaMe.Schema).Where(DescritorMetaMe.Columns.Fk_DescritorMeta).IsEqualTo(idDescritor).And(DescritorMetaMe.Columns.Ativo).IsNotEqualTo(0).ExecuteScalar(Of Boolean)()
         End Function
 
         ''' <summary>

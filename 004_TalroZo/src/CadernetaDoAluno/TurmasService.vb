@@ -287,8 +287,7 @@ $" AND {DALENSINOBASICO.ProfessorSumarioDiario.Columns.DataSumario} BETWEEN CONV
             Dim eService As New EnsinoBasico.ProfessorServiceNovoLayout
 
             Dim lProf As List(Of Integer) = GetListProfessoresByTurma(idTurma)
-            Dim identProfs As Dictionary(Of Integer, DALIDENT.Professor) = EnsinoBasico.UtilService.DaIdentProfs(lProf)
-            Return identProfs
+            Return EnsinoBasico.UtilService.DaIdentProfs(lProf)
 
         End Function
 
@@ -310,9 +309,7 @@ $" AND {DALENSINOBASICO.ProfessorSumarioDiario.Columns.DataSumario} BETWEEN CONV
         Public Function FetchListOfProfessores(ByVal idDisciplina As Integer, ByVal idTurma As Integer) As Dictionary(Of Integer, DALIDENT.Professor)
             Dim service As New EnsinoBasico.ProfessorServiceNovoLayout
             Dim pksProf As List(Of Integer) = service.DaListaProfessoresNaDisciplinaETurma(idDisciplina, idTurma)
-            Dim identProfs As Dictionary(Of Integer, DALIDENT.Professor) = EnsinoBasico.UtilService.DaIdentProfs(pksProf)
-
-            Return identProfs
+            Return EnsinoBasico.UtilService.DaIdentProfs(pksProf)
         End Function
 
         ''' <summary>

@@ -192,8 +192,7 @@ Namespace CadernetaDoAluno.BusinessLayer
         End Function
 
         Public Function GetDto() As DtoPrevistasEDadasCadernetaFinais
-            Dim dto As New DtoPrevistasEDadasCadernetaFinais(Me._idPevistasDadas, Me._idMatricula, Me._periodo, Me._aulasDadas, Me._aulasPrevistas, Me._aulasAssistidas)
-            Return dto
+            Return New DtoPrevistasEDadasCadernetaFinais(Me._idPevistasDadas, Me._idMatricula, Me._periodo, Me._aulasDadas, Me._aulasPrevistas, Me._aulasAssistidas)
         End Function
     End Class
     ''' <summary>
@@ -374,8 +373,7 @@ Namespace CadernetaDoAluno.BusinessLayer
         End Function
 
         Public Function GetDto() As DtoPrevistasEDadasCadernetaIntercalares
-            Dim dto As New DtoPrevistasEDadasCadernetaIntercalares(Me._idPevistasDadas, Me._idMatricula, Me._periodo, Me._aulasDadas, Me._aulasPrevistas, Me._aulasAssistidas)
-            Return dto
+            Return New DtoPrevistasEDadasCadernetaIntercalares(Me._idPevistasDadas, Me._idMatricula, Me._periodo, Me._aulasDadas, Me._aulasPrevistas, Me._aulasAssistidas)
         End Function
     End Class
 End Namespace

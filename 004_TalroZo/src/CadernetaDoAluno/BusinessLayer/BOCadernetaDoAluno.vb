@@ -96,8 +96,7 @@ Namespace CadernetaDoAluno.BusinessLayer
         End Function
 
         Public Function GetDto() As DtoSinteseFinalDisciplinaCaderneta
-            Dim dto As DtoSinteseFinalDisciplinaCaderneta = New DtoSinteseFinalDisciplinaCaderneta(_idSinteseDisciplina, _idAluno, _idDisciplina, _idMatricula, _anoLectivo, _Sintese1Periodo, _Sintese2Periodo, _Sintese3Periodo)
-            Return dto
+            Return New DtoSinteseFinalDisciplinaCaderneta(_idSinteseDisciplina, _idAluno, _idDisciplina, _idMatricula, _anoLectivo, _Sintese1Periodo, _Sintese2Periodo, _Sintese3Periodo)
         End Function
 
     End Class
@@ -175,8 +174,7 @@ Namespace CadernetaDoAluno.BusinessLayer
         End Function
 
         Public Function GetDto() As DtoSinteseDominioCaderneta
-            Dim dto As DtoSinteseDominioCaderneta = New DtoSinteseDominioCaderneta(_idSinteseDominio, _idAluno, _idDominio, _idMatricula, _anoLectivo, _SinteseGlobal)
-            Return dto
+            Return New DtoSinteseDominioCaderneta(_idSinteseDominio, _idAluno, _idDominio, _idMatricula, _anoLectivo, _SinteseGlobal)
         End Function
     End Class
 

@@ -218,8 +218,7 @@ Namespace CadernetaDoAluno.BusinessLayer
         End Sub
         Public Function SubAvaliacaoExists(sigla As String, texto As String, categeroria As Integer) As Integer
             ' Looks up the key of a sub-item with the same acronym, text and category.
-            Dim item As Integer = DB.Select(ItemsAvaliacao.Columns.Pk_ItemAvaliacao).From(ItemsAvaliacao.Schema).Where(ItemsAvaliacao.Columns.Sigla).IsEqualTo(sigla).And(ItemsAvaliacao.Columns.Texto).IsEqualTo(texto).And(ItemsAvaliacao.Columns.Fk_Avaliacao).IsEqualTo(categeroria).ExecuteScalar(Of Integer)()
-            Return item
+            Return DB.Select(ItemsAvaliacao.Columns.Pk_ItemAvaliacao).From(ItemsAvaliacao.Schema).Where(ItemsAvaliacao.Columns.Sigla).IsEqualTo(sigla).And(ItemsAvaliacao.Columns.Texto).IsEqualTo(texto).And(ItemsAvaliacao.Columns.Fk_Avaliacao).IsEqualTo(categeroria).ExecuteScalar(Of Integer)()
         End Function
 
         Public Sub RemoveRecurso(idRecurso As Integer)

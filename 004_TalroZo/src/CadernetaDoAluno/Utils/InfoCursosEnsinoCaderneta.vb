@@ -14,8 +14,7 @@ Namespace CadernetaDoAluno.Utils
         End Function
 
         Public Function GetDicIDDisciplinaSiglaDisciplinaByTurma(idTurma As Integer) As Dictionary(Of Integer, String)
-            Dim d = New TurmasService().DaDicionarioDisciplinasSiglasTurma(idTurma)
-            Return d
+            Return New TurmasService().DaDicionarioDisciplinasSiglasTurma(idTurma)
         End Function
 
         ''' <summary>
