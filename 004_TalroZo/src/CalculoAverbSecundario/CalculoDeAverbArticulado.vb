@@ -40,8 +40,7 @@ Public Class CalculoDeAverbArticulado
             txt &= hbt.ToString & vbNewLine
         Next
 
-        Dim averb As AverbFinalMatricula = CalculaTransicaoDeAno()
-        Return averb
+        Return CalculaTransicaoDeAno()
 
     End Function
     Public Function HabilToString() As String

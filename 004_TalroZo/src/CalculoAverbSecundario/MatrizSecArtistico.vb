@@ -926,8 +926,7 @@ Public Class MatrizSecArtistico
     ''' terminal only in year 12.
     ''' </summary>
     Private Shared Function GetMatrizLGPArroio() As Matriz
-        Dim MatrizLingua As New Matriz(20001, 0, 21, {Anos.Dez, Anos.Onze, Anos.Doze})
-        Return MatrizLingua
+        Return New Matriz(20001, 0, 21, {Anos.Dez, Anos.Onze, Anos.Doze})
     End Function
 
     ''' <summary>
