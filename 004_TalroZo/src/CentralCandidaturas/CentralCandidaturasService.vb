@@ -1003,8 +1003,7 @@ Public Class CentralCandidaturasService
 	''' </summary>
 	Public Shared Function IdadeEm15DeSetembro(dataNascimento As Date, anoLetivo As Integer) As Integer
 		Dim dataCalculo As Date = New Date(anoLetivo + 1, 9, 15)
-		Dim idade = New UtilService().CalculaIdade(dataNascimento, dataCalculo)
-		Return idade
+		Return New UtilService().CalculaIdade(dataNascimento, dataCalculo)
 	End Function
 
 	''' <summary>
@@ -1012,8 +1011,7 @@ Public Class CentralCandidaturasService
 	''' </summary>
 	Public Shared Function IdadeEm31DeDezembro(dataNascimento As Date, anoletivo As Integer) As Integer
 		Dim dataCalculo As Date = New Date(anoletivo + 1, 12, 31)
-		Dim idade = New UtilService().CalculaIdade(dataNascimento, dataCalculo)
-		Return idade
+		Return New UtilService().CalculaIdade(dataNascimento, dataCalculo)
 	End Function
 
 	''' <summary>
