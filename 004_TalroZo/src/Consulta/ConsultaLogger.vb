@@ -73,9 +73,7 @@ Namespace Consulta
                                           .Where(DALIDENT.RegistoDeEntradaConsultum.Columns.IdAluno).IsEqualTo(idAluno).And(DALIDENT.RegistoDeEntradaConsultum.Columns.DataEntrada).IsNotNull _
                                           .And(DALIDENT.RegistoDeEntradaConsultum.Columns.DataEntrada).IsBetweenAnd(dataInicio, dataTermo).ExecuteDataSet.Tables(0)
 
-            Dim l = acessos.ColumnAsList(Of DateTime)(DALIDENT.RegistoDeEntradaConsultum.Columns.DataEntrada)
-
-            Return l
+            Return acessos.ColumnAsList(Of DateTime)(DALIDENT.RegistoDeEntradaConsultum.Columns.DataEntrada)
 
         End Function
 

@@ -8,9 +8,7 @@ Namespace Consulta
 
             Dim apoiosService As New TalroZo.EnsinoBasico.ApoiosService
 
-            Dim faltasApoios As List(Of DALDTOs.DTOFaltasAlunoDirectorTurma) = apoiosService.GetListaFaltasApoio(idAluno, anoLetivo, 0)
-
-            Return faltasApoios
+            Return apoiosService.GetListaFaltasApoio(idAluno, anoLetivo, 0)
 
         End Function
 
@@ -20,9 +18,7 @@ Namespace Consulta
 
             ' The activities are requested as the Consulta application; the two trailing zeros are
             ' passed as they stand.
-            Dim faltasAtividades As List(Of AtividadesNaoLetivas.AtividadeComFalta) = anl.GetAtividadesDoAlunoComFaltas(idAluno, anoLetivo, MilaLia.Core.Shared.AppItem.Consulta, 0, 0)
-
-            Return faltasAtividades
+            Return anl.GetAtividadesDoAlunoComFaltas(idAluno, anoLetivo, MilaLia.Core.Shared.AppItem.Consulta, 0, 0)
         End Function
 
     End Class

@@ -234,8 +234,7 @@ Namespace Consulta
             Dim Anos As GalmelioDal.DALIDENT.NomeAnoEscolarCollection = GalmelioDal.DALIDENT.DB.Select().From(GalmelioDal.DALIDENT.NomeAnoEscolar.Schema).Where(GalmelioDal.DALIDENT.NomeAnoEscolar.Columns.Pk_NomeAnoEscolar).In(lAnos).ExecuteAsCollection(Of GalmelioDal.DALIDENT.NomeAnoEscolarCollection)()
             ' ToDictionary throws on a repeated key, so each Pk_NomeAnoEscolar must appear once in
             ' the loaded rows.
-            Dim anosHash = Anos.ToDictionary(Function(x) x.Pk_NomeAnoEscolar, Function(y) y.Designacao)
-            Return anosHash
+            Return Anos.ToDictionary(Function(x) x.Pk_NomeAnoEscolar, Function(y) y.Designacao)
         End Function
 
         Public Function GetListaTurmas(pkmatricula As Integer, ePro As Boolean, eRec As Boolean, idaluno As Integer, anolectivo As Integer) As DataTable

@@ -164,9 +164,7 @@ Public Class RenovaMatricula9anoService
         Dim lres As New List(Of Integer)
         ' Distinct course ids across every configured offer, with no filter on school year or
         ' Uso10Ano.
-        Dim lref As List(Of Integer) = New INOVARDAL.DALENSINOBASICO.DisciplinasSecundarioOfertaEscolaCollection().Load.Distinct(Of Integer)(INOVARDAL.DALENSINOBASICO.DisciplinasSecundarioOfertaEscola.Columns.Fk_Curso).ToList()
-
-        Return lref
+        Return New INOVARDAL.DALENSINOBASICO.DisciplinasSecundarioOfertaEscolaCollection().Load.Distinct(Of Integer)(INOVARDAL.DALENSINOBASICO.DisciplinasSecundarioOfertaEscola.Columns.Fk_Curso).ToList()
     End Function
 
     Function GetLIstaDisciplinas(pk_curso As Integer, anolectivo As Integer) As List(Of Dictionary(Of String, String))

@@ -23,13 +23,11 @@ Public Class ReportsService
     End Function
 
     Public Function DaRegistoAluno(pkaluno As Integer) As DALIDENT.IdentAluno
-        Dim alun = New DALIDENT.IdentAluno(pkaluno)
-        Return alun
+        Return New DALIDENT.IdentAluno(pkaluno)
     End Function
     
     Public Function DaRegistoCP(pkCP As Integer) As DALMISI.T_Codigos_Postai
-        Dim alun = New DALMISI.T_Codigos_Postai(pkCP)
-        Return alun
+        Return New DALMISI.T_Codigos_Postai(pkCP)
     End Function
 
     ''' <summary>
@@ -64,8 +62,7 @@ Public Class ReportsService
     End Function
 
     Public Function DaEEaluno(fkEE As Integer) As DALIDENT.EncarregadoEducacao
-        Dim eea = New DALIDENT.EncarregadoEducacao(fkEE)
-        Return eea
+        Return New DALIDENT.EncarregadoEducacao(fkEE)
     End Function
 
     Public Function DaNomeCurso(pkcurso As Integer) As String

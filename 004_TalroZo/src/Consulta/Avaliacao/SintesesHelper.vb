@@ -14,8 +14,7 @@ Namespace Consulta.Avaliacao
             If tipoEnsino = Enumeracoes.TiposEnsino.Profissional Then
 
             ElseIf tipoEnsino = Enumeracoes.TiposEnsino.Regular Then
-                Dim sinteses = Me.GetSintese(matriculaId, turmaId, tipoEnsino, periodo, intercalar)
-                Return sinteses
+                Return Me.GetSintese(matriculaId, turmaId, tipoEnsino, periodo, intercalar)
             End If
 
             Return Nothing
