@@ -118,14 +118,12 @@ Namespace CriteriosDeAvaliacao
                     .From(AreaParametroCurriculoDisciplina.Schema) _
                     .Where(AreaParametroCurriculoDisciplina.Columns.Pk_AreaParametroCurriculoDisciplina).In(idsDominios).
                     ExecuteDataSet().Tables(0).Distinct(Of Integer)(AreaParametroCurriculoDisciplina.Columns.Pk_AreaParametroCurriculoDisciplina)
-                Dim oDifference = idsDominios.Except(dominiosRetornol)
-                Return oDifference
+                Return idsDominios.Except(dominiosRetornol)
             Else
                 Dim dominiosRetorno = InovarDal.DALIDENT.DB.Select() _
                     .From(DominiosParaCriteriosProfissional.Schema) _
                     .Where(DominiosParaCriteriosProfissional.Columns.Pk_DominiosParaCriteriosProfissional).In(idsDominios).ExecuteDataSet().Tables(0).Distinct(Of Integer)(DominiosParaCriteriosProfissional.Columns.Pk_DominiosParaCriteriosProfissional)
-                Dim oDifference = idsDominios.Except(dominiosRetorno)
-                Return oDifference
+                Return idsDominios.Except(dominiosRetorno)
 
             End If
         End Function
