@@ -14,9 +14,7 @@ Namespace CriteriosDeAvaliacaoSybenia
         ''' </summary>
         Private Shared Function GetSavedConfig(idCurriculo As Integer, AplicacaoOrigem As AppItem) As List(Of AnosCriteriosAvaliacao)
             Using session = GLOBAL_.DBSiso.GetSession()
-                Dim savedCriteriosCurriculo = session.Query(Of AnosCriteriosAvaliacao).Where(Function(x) x.IDCurriculo = idCurriculo AndAlso x.AplicacaoOrigem = AplicacaoOrigem).ToList()
-
-                Return savedCriteriosCurriculo
+                Return session.Query(Of AnosCriteriosAvaliacao).Where(Function(x) x.IDCurriculo = idCurriculo AndAlso x.AplicacaoOrigem = AplicacaoOrigem).ToList()
             End Using
         End Function
 

@@ -141,8 +141,7 @@ Namespace CriteriosDeAvaliacaoSybenia
                 If periodo = 1 Then resto = RemaningPeriodoUm
                 If periodo = 2 Then resto = RemaningPeriodoDoisUm + RemaningPeriodoDoisDois
                 If periodo = 3 Then resto = RemaningPeriodoTresUm + RemaningPeriodoTresDois + RemaningPeriodoTresTres
-                Dim total = (From x In Me.Instrumentos From y In x.Pesos Where y.Periodo = periodo Select y.Peso).Sum + resto
-                Return total
+                Return (From x In Me.Instrumentos From y In x.Pesos Where y.Periodo = periodo Select y.Peso).Sum + resto
             End Function
 
             'Assim sendo, seria idicado que todas as sujestoes fossem para a demoninador.
