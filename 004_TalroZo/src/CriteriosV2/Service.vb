@@ -573,8 +573,7 @@ Namespace CriteriosV2
                 From(InovarDal.DALMISI.GrupoOpcaoDisciplinar.Schema).
                 ExecuteAsCollection(Of InovarDal.DALMISI.GrupoOpcaoDisciplinarCollection)()
 
-            Dim d = gp.ToDictionary(Function(k) k.Pk_GrupoOpcaoDisciplinar, Function(v) "(" & v.Abreviatura & ")")
-            Return d
+            Return gp.ToDictionary(Function(k) k.Pk_GrupoOpcaoDisciplinar, Function(v) "(" & v.Abreviatura & ")")
 
 
         End Function
