@@ -114,8 +114,7 @@ Partial Public Class DL54_AcomodacoesService
     ''' check itself.
     ''' </summary>
     Public Shared Function IsEmUso(idAcomodacao As Integer) As Boolean
-        Dim emUso = IdentDataConnection.Any(Of IdentOrmModel.DL54_AcomodacaoAluno)(Function(x) x.IdAcomodacao = idAcomodacao)
-        Return emUso
+        Return IdentDataConnection.Any(Of IdentOrmModel.DL54_AcomodacaoAluno)(Function(x) x.IdAcomodacao = idAcomodacao)
     End Function
     Public Shared Sub UpdateOrdem(toUpdate As List(Of DL54_Medida), user As String, ip As String)
         ' Se tiver de ter novas preferências para outras propriedades da 'medida'  rever!!!

@@ -66,8 +66,7 @@ Public Class DefaultQuestionarioPEI
     Public Class SeccaoPIT
         Public Shared Function GetSeccao(ByVal ordem As Integer) As QSeccao
             Dim nome As String = "Plano Individual de Transição"
-            Dim ss = QSeccao.BuildSeccaoComPerguntaComSimNaoReadonly(ordem, nome, SeccaoPIT.ID, SeccaoPIT.IDperguntaSimNao, True)
-            Return ss
+            Return QSeccao.BuildSeccaoComPerguntaComSimNaoReadonly(ordem, nome, SeccaoPIT.ID, SeccaoPIT.IDperguntaSimNao, True)
         End Function
         ''' <summary>
         ''' GetSeccao reads these fields, so changing one changes the ID of the section or of its
@@ -82,8 +81,7 @@ Public Class DefaultQuestionarioPEI
         Public Shared Function GetSeccao(ByVal ordem As Integer) As QSeccao
             Dim nome As String = "Plano de Saúde individual"
             ' Uses the same note text as PEI section 7, and False as the last argument.
-            Dim ss = QSeccao.BuildSeccaoComPerguntaComSimNao(ordem, nome, "(Em caso afirmativo, indicar de que forma é garantida a coerência, articulação e comunicação com o PEI)", SeccaoPlanoSaudeInvidual.ID, SeccaoPlanoSaudeInvidual.IDperguntaSimNao, False)
-            Return ss
+            Return QSeccao.BuildSeccaoComPerguntaComSimNao(ordem, nome, "(Em caso afirmativo, indicar de que forma é garantida a coerência, articulação e comunicação com o PEI)", SeccaoPlanoSaudeInvidual.ID, SeccaoPlanoSaudeInvidual.IDperguntaSimNao, False)
 
         End Function
         Public Shared ID As String = "E6E620CB-01E2-4DF6-AB15-ADA74F3131D0"
@@ -217,8 +215,7 @@ Public Class DefaultQuestionarioRTP
 
     Public Class PerguntaMonitorizacaoAvaliacaoPEI
         Public Shared Function GetPergunta(ByVal ordem As Integer, ByVal seccao As String) As QPergunta
-            Dim s = New GalmelioDal.QuestionariosCommonObjects.QPergunta(ID, ordem, "Termos de monitorização e avaliação do Programa Educativo Individual", seccao)
-            Return s
+            Return New GalmelioDal.QuestionariosCommonObjects.QPergunta(ID, ordem, "Termos de monitorização e avaliação do Programa Educativo Individual", seccao)
 
         End Function
         Public Shared ID As String = "3900231F-58FE-42AA-AF70-7181A5049BCD"
@@ -230,8 +227,7 @@ Public Class DefaultQuestionarioRTP
         Public Shared Function GetSeccao(ByVal ordem As Integer) As QSeccao
             Dim nome As String = "Necessidade de se constituir um grupo/turma com número de crianças/alunos inferior ao limite legal"
             Dim observacoes As String = "(em caso afirmativo fundamentar)"
-            Dim ss = QSeccao.BuildSeccaoComPerguntaComSimNao(ordem, nome, observacoes, SeccaoReducaoTurma.ID, SeccaoReducaoTurma.IDperguntaSimNao, False)
-            Return ss
+            Return QSeccao.BuildSeccaoComPerguntaComSimNao(ordem, nome, observacoes, SeccaoReducaoTurma.ID, SeccaoReducaoTurma.IDperguntaSimNao, False)
         End Function
 
         Public Shared ID As String = "243E398A-4CB7-434E-AB1B-FBD4F218B29F"
@@ -272,8 +268,7 @@ Public Class DefaultQuestionarioRTP
 
 
         Public Shared Function GetSeccao(ByVal ordem As Integer) As QSeccao
-            Dim ss = QSeccao.BuildSeccaoComPergunta(ordem, "Razões que determinaram a insuficiência das medidas universais e seletivas", "", SeccaoInsuficienciaMedidas.ID, SeccaoInsuficienciaMedidas.IDPergunta)
-            Return ss
+            Return QSeccao.BuildSeccaoComPergunta(ordem, "Razões que determinaram a insuficiência das medidas universais e seletivas", "", SeccaoInsuficienciaMedidas.ID, SeccaoInsuficienciaMedidas.IDPergunta)
         End Function
         Public Shared ID As String = "B9CA145E-DD22-4B09-95A5-F350DC789589"
         Public Shared IDPergunta As String = "88188A25-8F45-4034-9250-43C69F551773"

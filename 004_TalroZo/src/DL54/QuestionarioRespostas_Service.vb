@@ -147,8 +147,7 @@ Namespace DL54
 
         Public Shared Function GetRegisto(idProcesso As Integer, tipo As DL54_TipoQuestionario) As DL54_QuestionarioRespostas
             ' This returns Nothing when no record is found.
-            Dim Registo As DL54_QuestionarioRespostas = GetRegistos(idProcesso, New DL54_TipoQuestionario() {tipo}.ToList).FirstOrDefault
-            Return Registo
+            Return GetRegistos(idProcesso, New DL54_TipoQuestionario() {tipo}.ToList).FirstOrDefault
         End Function
 
         Public Shared Function GetRegistos(idProcesso As Integer, tipos As List(Of DL54_TipoQuestionario)) As IEnumerable(Of DL54_QuestionarioRespostas)
