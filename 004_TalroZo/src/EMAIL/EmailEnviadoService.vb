@@ -61,8 +61,7 @@ Partial Public Class EmailEnviadoService
     ''' properties the rows fill.
     ''' </summary>
     Private Shared Function GetQueryBaseListaAnexos() As String
-        Dim sqlAnexos As String = "SELECT Pk_EmailEnviadoAnexoPorEmail PK_AnexoEmail, FK_EmailEnviado, NomeAnexo Nome_Anexo FROM EmailEnviadoAnexoPorEmail "
-        Return sqlAnexos
+        Return "SELECT Pk_EmailEnviadoAnexoPorEmail PK_AnexoEmail, FK_EmailEnviado, NomeAnexo Nome_Anexo FROM EmailEnviadoAnexoPorEmail "
     End Function
 
     ''' <summary>
