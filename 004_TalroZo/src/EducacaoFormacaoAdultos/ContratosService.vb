@@ -22,9 +22,7 @@ Public Class ContratosService
     End Function
 
     Public Function DaListaRegulamentosEFA(idEscola As Integer, idMatricula As Integer) As ContratosEFACollection
-        Dim oRegulamentos = DB.Select.From(ContratosEFA.Schema).Where(ContratosEFA.Columns.Fk_Escola).IsEqualTo(idEscola).And(ContratosEFA.Columns.Fk_Matricula).IsEqualTo(idMatricula).ExecuteAsCollection(Of ContratosEFACollection)
-
-        Return oRegulamentos
+        Return DB.Select.From(ContratosEFA.Schema).Where(ContratosEFA.Columns.Fk_Escola).IsEqualTo(idEscola).And(ContratosEFA.Columns.Fk_Matricula).IsEqualTo(idMatricula).ExecuteAsCollection(Of ContratosEFACollection)
 
     End Function
 

@@ -21,8 +21,7 @@ Public Class DiversosService
       g = MilaLia.Core.Extensions.WcfSerialization.Deserialize(Of ConfigTurmaGrelhaHoraria)(a.GrelhaHoraria)
     End If
     ' Arguments are positional and must follow the DTOConfiguracoes constructor order.
-    Dim s As New TalroZo.DALDTOs.DTOConfiguracoes(a.AnoLectivo, a.AnoLectivoActivo, a.SumariosRegistoDiario, a.UsaProgramaWinga, a.UsaProgramaGestReq, a.UsaProgramaGestReqP, a.ServidorSMTP, a.LoginSMTP, a.PasswordSMTP, a.Pk_ConfiguracaoDiversos, a.NumOrdemTurma, a.SumariosPorArea, a.OrdenacaoAlfabetica, g, a.UsaGrelha, a.NumMimutosPorTempo, a.UsaSSL, a.Porta)
-    Return s
+    Return New TalroZo.DALDTOs.DTOConfiguracoes(a.AnoLectivo, a.AnoLectivoActivo, a.SumariosRegistoDiario, a.UsaProgramaWinga, a.UsaProgramaGestReq, a.UsaProgramaGestReqP, a.ServidorSMTP, a.LoginSMTP, a.PasswordSMTP, a.Pk_ConfiguracaoDiversos, a.NumOrdemTurma, a.SumariosPorArea, a.OrdenacaoAlfabetica, g, a.UsaGrelha, a.NumMimutosPorTempo, a.UsaSSL, a.Porta)
   End Function
 
   Public Function DaTodosProfessoresDasTurmas() As InovarDal.DALIDENT.ProfessorCollection
