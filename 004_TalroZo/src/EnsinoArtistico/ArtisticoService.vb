@@ -135,9 +135,7 @@ Namespace EnsinoArtistico
         Public Function ListaSumarioGrupoAlunos(scheduleID As Integer) As DALDTOs.DTOSumarios
             Dim schedule As New Horario(scheduleID)
             Dim professorSumarioService As New EnsinoBasico.SumariosService
-            Dim DtoProfSum = Get_SumarioAlunosGrupo(schedule.Fk_Professor, schedule.Fk_Disciplina, schedule.Fk_HorarioAlunosDisciplinaProfessor, schedule.Dia, schedule.HoraInicio, schedule.HoraTermo)
-
-            Return DtoProfSum
+            Return Get_SumarioAlunosGrupo(schedule.Fk_Professor, schedule.Fk_Disciplina, schedule.Fk_HorarioAlunosDisciplinaProfessor, schedule.Dia, schedule.HoraInicio, schedule.HoraTermo)
         End Function
         ''' <summary>
         ''' Same filter as Get_SumariosGrupo, but it returns a single summary. When nothing matches

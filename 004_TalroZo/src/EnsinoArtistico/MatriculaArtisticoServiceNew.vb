@@ -658,9 +658,7 @@ Public Class MatriculaArtisticoServiceNew
                             DALENSINOBASICO.LinhaMatricula.Fk_SituacaoMatriculaColumn.QualifiedName & "=1"
 
 
-        Dim dtLinhas As DataTable = SQL.Q(SubsonicProviderHelpers.Basico, sqlTexto, SQL.Parameter(Of Integer)("Pk_IdentAluno", aluno.Pk_IdentAluno), SQL.Parameter(Of Integer)("pkTurma", pkTurma))
-
-        Return dtLinhas
+        Return SQL.Q(SubsonicProviderHelpers.Basico, sqlTexto, SQL.Parameter(Of Integer)("Pk_IdentAluno", aluno.Pk_IdentAluno), SQL.Parameter(Of Integer)("pkTurma", pkTurma))
 
     End Function
 
@@ -2078,9 +2076,7 @@ Public Class MatriculaArtisticoServiceNew
 
         If Not dt7.Any Then Return New List(Of DALENSINOBASICO.Turma)
 
-        Dim result7 As List(Of DALENSINOBASICO.Turma) = (New DALENSINOBASICO.TurmaCollection()).Where(DALENSINOBASICO.Turma.Columns.Pk_Turma, Comparison.In, dt7).Load().GetList()
-
-        Return result7
+        Return (New DALENSINOBASICO.TurmaCollection()).Where(DALENSINOBASICO.Turma.Columns.Pk_Turma, Comparison.In, dt7).Load().GetList()
     End Function
 
     ''' <summary>
