@@ -97,25 +97,21 @@ Public Class ExportadorV2
     End Sub
 
     Private Shared Function GetCodEscola() As String
-        Dim cod As String = DataTables.FirstCell(Of String)(SQL.Q(CType(9, BdItem), "select top 1 CodigoEscola from D_Escola", SQL.EmptyParam), "")
-        Return cod
+        Return DataTables.FirstCell(Of String)(SQL.Q(CType(9, BdItem), "select top 1 CodigoEscola from D_Escola", SQL.EmptyParam), "")
     End Function
 
     Private Shared Function GetNifEscola() As String
-        Dim cod As String = DataTables.FirstCell(Of String)(SQL.Q(CType(9, BdItem), "select top 1 NIF from D_Escola", SQL.EmptyParam), "")
-        Return cod
+        Return DataTables.FirstCell(Of String)(SQL.Q(CType(9, BdItem), "select top 1 NIF from D_Escola", SQL.EmptyParam), "")
     End Function
 
     Private Shared Function GetCodEscolaSedeEscolasAgrupamento() As Integer
         ' With no active row the default "" is read, and the code is 0.
         Dim valor As String = DataTables.FirstCell(Of String)(SQL.Q(CType(9, BdItem), "select top 1 CodigoEscola from D_EscolasAgrupamento where Activa = 1 order by fk_escolasede desc", SQL.EmptyParam), "")
-        Dim cod As Integer = If(String.IsNullOrWhiteSpace(valor), 0, CInt(valor))
-        Return cod
+        Return If(String.IsNullOrWhiteSpace(valor), 0, CInt(valor))
     End Function
 
     Private Shared Function GetIdEscolaSedeEscolasAgrupamento() As Integer
-        Dim cod As Integer = DataTables.FirstCell(Of Integer)(SQL.Q(CType(9, BdItem), "select top 1 pk_EscolaAgrupamento from D_EscolasAgrupamento where Activa = 1 order by fk_escolasede desc", SQL.EmptyParam), 0)
-        Return cod
+        Return DataTables.FirstCell(Of Integer)(SQL.Q(CType(9, BdItem), "select top 1 pk_EscolaAgrupamento from D_EscolasAgrupamento where Activa = 1 order by fk_escolasede desc", SQL.EmptyParam), 0)
     End Function
 End Class
 End Namespace
