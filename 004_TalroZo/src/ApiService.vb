@@ -172,8 +172,7 @@ Public Class ApiService
         Dim req As New RestRequest($"/api/appurl/{endpoint}", Method.POST)
         req.AddHeader("apikey", _ApiKeyBackoffice)
         req.AddJsonBody(a)
-        Dim resp = r.Execute(req)
-        Return resp
+        Return r.Execute(req)
     End Function
 
     Private Shared Function GetUrlEnvio(urlEscolaEnvio As String) As String

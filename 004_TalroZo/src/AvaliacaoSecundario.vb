@@ -918,8 +918,7 @@ Public Class AvaliacaoSecundario
         If habs IsNot Nothing Then
             lHabs = New SubSonic.BindingListEx(Of HabilitacoesSecundarioNota)(New HabilitacoesSecundarioNotaCollection().Where(HabilitacoesSecundarioNota.Columns.Fk_HabilitacoesSecundario, habs.Pk_HabilitacoesSecundario).Load()).GetList()
         End If
-        Dim h As New Habilitacoes(habs, lHabs)
-        Return h
+        Return New Habilitacoes(habs, lHabs)
     End Function
     Public Function GetHabilitacoesParaCalculosPelaHabilitacao(fkHabilitacao As Integer) As Habilitacoes
         ' An unknown id yields an unsaved record, not Nothing, so the Hab Is Nothing checks in the
@@ -929,8 +928,7 @@ Public Class AvaliacaoSecundario
         If habs IsNot Nothing AndAlso Not habs.IsNew Then
             lHabs = New SubSonic.BindingListEx(Of HabilitacoesSecundarioNota)(New HabilitacoesSecundarioNotaCollection().Where(HabilitacoesSecundarioNota.Columns.Fk_HabilitacoesSecundario, habs.Pk_HabilitacoesSecundario).Load()).GetList()
         End If
-        Dim h As New Habilitacoes(habs, lHabs)
-        Return h
+        Return New Habilitacoes(habs, lHabs)
     End Function
 
     ''' <summary>

@@ -57,15 +57,13 @@ Partial Public Class CursoArtisticoHelper
     Public Shared Function DaInstrumentoTeclaMISI() As Dictionary(Of Integer, ConfDiscMisi)
         Dim disciplinas = {Inst_Tecla_Orgao, Inst_Tecla_Piano, Inst_Tecla_Cravo}
 
-        Dim dict = disciplinas.ToDictionary(Function(x) x.ID, Function(z) DisciplinaArtisticoToMisi(z))
-        Return dict
+        Return disciplinas.ToDictionary(Function(x) x.ID, Function(z) DisciplinaArtisticoToMisi(z))
     End Function
 
     Public Shared Function DaClassesdeConjunto() As Dictionary(Of Integer, ConfDiscMisi)
         Dim disciplinas = {ClassesConjunto_Coro, ClassesConjunto_EstudioDeOpera, ClassesConjunto_CoroGregoriano, ClassesConjunto_Orquestra, ClassesConjunto_MusicaCamara}
 
-        Dim dict = disciplinas.ToDictionary(Function(x) x.ID, Function(z) DisciplinaArtisticoToMisi(z))
-        Return dict
+        Return disciplinas.ToDictionary(Function(x) x.ID, Function(z) DisciplinaArtisticoToMisi(z))
     End Function
 
     ''' <summary>
@@ -79,8 +77,7 @@ Partial Public Class CursoArtisticoHelper
     End Function
 
     Private Shared Function DisciplinaArtisticoToMisi(ByVal discip As Disciplina) As ConfDiscMisi
-        Dim conf = New ConfDiscMisi() With {.CODMISI = discip.IDMISI, .Parametro = discip.ParametroMISI}
-        Return conf
+        Return New ConfDiscMisi() With {.CODMISI = discip.IDMISI, .Parametro = discip.ParametroMISI}
     End Function
 
     ''' <summary>

@@ -4,8 +4,7 @@ Public Class CursosArtisticosAntigos
     ''' Always returns a new empty list, never Nothing.
     ''' </summary>
     Public Function ListaCursos() As List(Of Cursos.Curso)
-        Dim lst = New List(Of Cursos.Curso)
-        Return lst
+        Return New List(Of Cursos.Curso)
 
     End Function
 

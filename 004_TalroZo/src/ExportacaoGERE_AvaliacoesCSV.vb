@@ -18,18 +18,14 @@ Partial Public Class ExportacaoGERE_Avaliacoes
     ' Preparar o ficheiro a colocar no Zip.
     Dim ficheiro = String.Format("Exportacao{0}_{1}.csv", anoLetivo, codEscola)
 
-    Dim zipBytes = Zip.CompressString(ficheiro, GetCSVAvaliacoes(anoLetivo, isAzores, nifEscola, codEscola))
-
-    Return zipBytes
+    Return Zip.CompressString(ficheiro, GetCSVAvaliacoes(anoLetivo, isAzores, nifEscola, codEscola))
   End Function
 
   Public Shared Function GetZipInscricoes(ByVal anoLetivo As Integer, ByVal isAzores As Boolean, ByVal nifEscola As String, ByVal codEscola As String) As Byte()
     ' Preparar o ficheiro a colocar no Zip.
     Dim ficheiro = String.Format("Exportacao{0}_{1}.csv", anoLetivo, codEscola)
 
-    Dim zipBytes = Zip.CompressString(ficheiro, GetCSVInscricoes(anoLetivo, isAzores, nifEscola, codEscola))
-
-    Return zipBytes
+    Return Zip.CompressString(ficheiro, GetCSVInscricoes(anoLetivo, isAzores, nifEscola, codEscola))
   End Function
 #End Region
 

@@ -188,9 +188,7 @@ Public Class FolhaVencimentosGuiaService
 
         ' Only the first description that exactly matches "Folha da Entidade Patronal (CGA)" or
         ' "(SS)" is used.
-        Dim descr As DTOFolhaVencimentosDescricao = folhaVencimentos.FolhaVenc_Descricao.FirstOrDefault(Function(x) x.Descricao_Folha = GetDescricaoFolhaVencimentos())
-
-        Return descr
+        Return folhaVencimentos.FolhaVenc_Descricao.FirstOrDefault(Function(x) x.Descricao_Folha = GetDescricaoFolhaVencimentos())
     End Function
 
     Public Function GetGuia(ff As Integer, mes As Integer) As DTOGuiaDescontoVencimento
@@ -203,8 +201,7 @@ Public Class FolhaVencimentosGuiaService
 
         ' Only the first payment slip whose description is exactly "CGA" or "SS" is used. It
         ' returns Nothing when none matches.
-        Dim guia As DTOGuiaDescontoVencimento = guias.FirstOrDefault(Function(x) x.Descricao_Guia = GetDescricaoCGAOuSS())
-        Return guia
+        Return guias.FirstOrDefault(Function(x) x.Descricao_Guia = GetDescricaoCGAOuSS())
     End Function
 
     Public Function GetDCRubricaAtividadeValor(rubricas As List(Of DTOFolhaVencDescrRubricas), NIFEscola As String) As Dictionary(Of String, Double)

@@ -87,8 +87,7 @@ Public Class GalmelioMembership
     Public Shared Function GetAllUsers() As MembershipUserCollection
         Dim totalRecords As Integer
         ' A single page of at most 10000 users; totalRecords is not read.
-        Dim result = I9Provider.GetAllUsers(0, 10000, totalRecords)
-        Return result
+        Return I9Provider.GetAllUsers(0, 10000, totalRecords)
     End Function
 
     ''' <summary>

@@ -128,9 +128,7 @@ Public Class HelperImportacaoHorarios
 
     Private Shared Function GetGruposOpacao() As Dictionary(Of Integer, String)
         Dim grupos = DALMISI.DB.Select().From(DALMISI.GrupoOpcaoDisciplinar.Schema).ExecuteAsCollection(Of DALMISI.GrupoOpcaoDisciplinarCollection)()
-        Dim grupoDic = grupos.ToDictionary(Function(k) k.Pk_GrupoOpcaoDisciplinar, Function(v) v.Abreviatura)
-
-        Return grupoDic
+        Return grupos.ToDictionary(Function(k) k.Pk_GrupoOpcaoDisciplinar, Function(v) v.Abreviatura)
     End Function
 
     ''' <summary>

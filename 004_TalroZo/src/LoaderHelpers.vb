@@ -160,8 +160,7 @@ Public Class LoaderHelpers
 
     Public Shared Function Get_Concelhos(codigosConcelhos As IEnumerable(Of Int32)) As Dictionary(Of String, DALMISI.Concelhos_Misi)
         Dim load = New DALMISI.Concelhos_MisiCollection().Where(DALMISI.Concelhos_Misi.Columns.CodConc, SubSonic.Comparison.In, codigosConcelhos).OrderByAsc(DALMISI.Concelhos_Misi.Columns.Concelho).Load()
-        Dim dicConc = load.ToDictionary(Function(k) k.CodConc, Function(v) v)
-        Return dicConc
+        Return load.ToDictionary(Function(k) k.CodConc, Function(v) v)
     End Function
 
 

@@ -41,15 +41,13 @@ Public Class ManuaisEscolaresService
     ''' because the same number means another course in the professional schema.
     ''' </summary>
     Shared Function GetIDNivelDeENsinoPelo(IDCurso As Integer) As Integer
-        Dim intIDNE = DALENSINOBASICO.DB.Select(Curso.Columns.Fk_NivelEnsino).From(Curso.Schema).Where(Curso.Columns.Pk_Curso).IsEqualTo(IDCurso).ExecuteScalar(Of Integer)
-        Return intIDNE
+        Return DALENSINOBASICO.DB.Select(Curso.Columns.Fk_NivelEnsino).From(Curso.Schema).Where(Curso.Columns.Pk_Curso).IsEqualTo(IDCurso).ExecuteScalar(Of Integer)
     End Function
     ''' <summary>
     ''' Same lookup against the professional DAL. Pass only IDs taken from its Curso table.
     ''' </summary>
     Shared Function GetIDNivelDeENsinoPeloProf(IDCurso As Integer) As Integer
-        Dim intIDNE = BriteRix.DAL.DB.Select(BriteRix.DAL.Curso.Columns.Fk_NivelEnsino).From(BriteRix.DAL.Curso.Schema).Where(BriteRix.DAL.Curso.Columns.Pk_Curso).IsEqualTo(IDCurso).ExecuteScalar(Of Integer)
-        Return intIDNE
+        Return BriteRix.DAL.DB.Select(BriteRix.DAL.Curso.Columns.Fk_NivelEnsino).From(BriteRix.DAL.Curso.Schema).Where(BriteRix.DAL.Curso.Columns.Pk_Curso).IsEqualTo(IDCurso).ExecuteScalar(Of Integer)
     End Function
     ''' <summary>
     ''' Builds one entry per grade, course and subject, each with the school's in-use textbooks for

@@ -305,9 +305,7 @@ Public Class MensagensAlunosService
 
         ' The relationship description is passed as empty here. Callers fill it in afterwards from
         ' GetParentescos.
-        Dim msg As New MensagemAlunoApp(msgDB.Pk_MensagemAluno, msgDB.IdInterno, msgDB.AnoLetivo, msgDB.Fk_Aluno, msgDB.Titulo, msgDB.SubTitulo, msgDB.Mensagem, msgDB.DataEnvio, msgDB.AplicacaoOrigem, msgDB.Fk_Turma, msgDB.Fk_Utilizador, msgDB.TipoUtilizador, msgDB.Fk_ProfessorEnviou, msgDB.NIFProfessorEnviou, msgDB.DestinatarioEmail, msgDB.Destinatario_Fk_Parentesco, String.Empty, msgDB.Destinatario_Fk_EncEdu, msgDB.Recebida, rec, msgDB.IdMensagemAgrupada, msgDB.Anotacao)
-
-        Return msg
+        Return New MensagemAlunoApp(msgDB.Pk_MensagemAluno, msgDB.IdInterno, msgDB.AnoLetivo, msgDB.Fk_Aluno, msgDB.Titulo, msgDB.SubTitulo, msgDB.Mensagem, msgDB.DataEnvio, msgDB.AplicacaoOrigem, msgDB.Fk_Turma, msgDB.Fk_Utilizador, msgDB.TipoUtilizador, msgDB.Fk_ProfessorEnviou, msgDB.NIFProfessorEnviou, msgDB.DestinatarioEmail, msgDB.Destinatario_Fk_Parentesco, String.Empty, msgDB.Destinatario_Fk_EncEdu, msgDB.Recebida, rec, msgDB.IdMensagemAgrupada, msgDB.Anotacao)
     End Function
 
     Private Shared Function DataRowToMensagemAluno(r As DataRow) As MensagemAlunoApp

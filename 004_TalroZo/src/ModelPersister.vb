@@ -68,16 +68,14 @@ Public Class ModelPersister
     Dim serializer = New JsonSerializer(Of T)()
     Dim rows = LoadByID(id)
     ' Keys are Id values. Id is the primary key, so ToDictionary cannot meet a duplicate key.
-    Dim models = rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
-    Return models
+    Return rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
   End Function
 
   Public Shared Function GetModels(Of T)(ByVal key As String) As Dictionary(Of String, T)
     CreateDataStore()
     Dim serializer = New JsonSerializer(Of T)()
     Dim rows = Load(key)
-    Dim models = rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
-    Return models
+    Return rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
   End Function
 
   Public Shared Function GetModels(Of T)(ByVal key As String, ByVal fresherThan As Date) As Dictionary(Of String, T)
@@ -88,16 +86,14 @@ Public Class ModelPersister
 
     Dim serializer = New JsonSerializer(Of T)()
     Dim rows = Load(Of T)(key, fresherThan)
-    Dim models = rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
-    Return models
+    Return rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
   End Function
 
   Public Shared Function GetModels(Of T)() As Dictionary(Of String, T)
     CreateDataStore()
     Dim serializer = New JsonSerializer(Of T)()
     Dim rows = Load(Of T)()
-    Dim models = rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
-    Return models
+    Return rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
   End Function
 
   Public Shared Function GetModels(Of T)(ByVal fresherThan As Date) As Dictionary(Of String, T)
@@ -105,8 +101,7 @@ Public Class ModelPersister
 
     Dim serializer = New JsonSerializer(Of T)()
     Dim rows = Load(Of T)(fresherThan)
-    Dim models = rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
-    Return models
+    Return rows.ToDictionary(Function(k) k.Key.ToString(), Function(v) serializer.DeserializeFromString(v.Value))
   End Function
 
   Public Shared Function GetModelOrNew(Of T As New)(ByVal key As String) As T

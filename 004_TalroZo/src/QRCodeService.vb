@@ -139,8 +139,7 @@ Public Class QRCodeService
         Try
             Using ms As New MemoryStream(bytes)
                 Using src As New Bitmap(ms)
-                    Dim bmp = New Bitmap(src)
-                    Return bmp
+                    Return New Bitmap(src)
                 End Using
             End Using
         Catch ex As Exception

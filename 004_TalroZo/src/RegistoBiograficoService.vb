@@ -343,13 +343,11 @@ Public Class RegistoBiograficoService
     ''' </summary>
     Private Function HasMapModulos(idModulos As IEnumerable(Of Integer)) As Dictionary(Of Integer, Cursos_Ufcd)
         Dim listUfcds As Cursos_UfcdCollection = InovarDal.DALMISI.DB.Select().From(Cursos_Ufcd.Schema).Where(Cursos_Ufcd.Columns.Pk_Curso_Ufcd).In(idModulos).ExecuteAsCollection(Of Cursos_UfcdCollection)
-        Dim r As Dictionary(Of Integer, Cursos_Ufcd) = listUfcds.ToDictionary(Function(x) x.Pk_Curso_Ufcd, Function(y) y)
-        Return r
+        Return listUfcds.ToDictionary(Function(x) x.Pk_Curso_Ufcd, Function(y) y)
     End Function
 
     Private Function GetIdentAluno(idAluno As Integer) As IdentAluno
-        Dim _aluno As IdentAluno = New IdentAluno(idAluno)
-        Return _aluno
+        Return New IdentAluno(idAluno)
     End Function
 
     ''' <summary>

@@ -20,9 +20,7 @@ Public Module SpreadSheetLigthExtensions
 
         sl.InsertTable(t)
 
-        Dim r = New SLCellPointRange(rowIndex, colIndex, lastDataRow, lastDataColumn)
-
-        Return r
+        Return New SLCellPointRange(rowIndex, colIndex, lastDataRow, lastDataColumn)
     End Function
 
     <Runtime.CompilerServices.Extension()>

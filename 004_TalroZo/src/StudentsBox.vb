@@ -37,8 +37,7 @@ Public Class StudentsBox
         ' earlier orderings survive inside ties of later ones. The last call therefore wins as
         ' primary key: the result is by Year, then Classe, then Discipline. Reordering these calls
         ' changes that priority.
-        Dim lOrdenada = RatesList.OrderBy(Function(x) x.Discipline).OrderBy(Function(x) x.Classe).OrderBy(Function(x) x.Year).ToList()
-        Return lOrdenada
+        Return RatesList.OrderBy(Function(x) x.Discipline).OrderBy(Function(x) x.Classe).OrderBy(Function(x) x.Year).ToList()
     End Function
 
     Public Function GetCurriculumList() As List(Of String)
