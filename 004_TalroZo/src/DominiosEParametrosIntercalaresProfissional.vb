@@ -152,17 +152,17 @@ Public Class DominiosEParametrosIntercalaresProfissional
 
                 Next
 
-                Dim probleca As New ProfessorSintesesDominiosAvaliacaoIntercalar(dom.ID)
-                probleca.Fk_LinhaMatriculaNotasIntercalares = idLinhaNotas
-                probleca.Fk_AreaParametroCurriculoDisciplina = dom.IDDominio
-                probleca.Nota = dom.Nota
-                probleca.Periodo = av.Periodo
-                probleca.NotaDescricao = dom.NotaDescritiva
-                probleca.NotaPositiva = dom.NotaPositiva
-                probleca.AppItem = 1
-                probleca.Save(userIp)
+                Dim sinteseDominio As New ProfessorSintesesDominiosAvaliacaoIntercalar(dom.ID)
+                sinteseDominio.Fk_LinhaMatriculaNotasIntercalares = idLinhaNotas
+                sinteseDominio.Fk_AreaParametroCurriculoDisciplina = dom.IDDominio
+                sinteseDominio.Nota = dom.Nota
+                sinteseDominio.Periodo = av.Periodo
+                sinteseDominio.NotaDescricao = dom.NotaDescritiva
+                sinteseDominio.NotaPositiva = dom.NotaPositiva
+                sinteseDominio.AppItem = 1
+                sinteseDominio.Save(userIp)
                 ' Same write-back for the domain row, so later saves of this list update it.
-                dom.ID = probleca.Pk_ProfessorSinteseDominioAvaliacaoIntercalar
+                dom.ID = sinteseDominio.Pk_ProfessorSinteseDominioAvaliacaoIntercalar
 
             Next
         Next
@@ -226,36 +226,36 @@ Public Class DominiosEParametrosIntercalaresProfissional
 
                 Next
 
-                Dim probleca As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
-                If probleca Is Nothing Then
-                    probleca = New ProfessorSintesesDominiosAvaliacaoIntercalar
+                Dim sinteseDominio As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
+                If sinteseDominio Is Nothing Then
+                    sinteseDominio = New ProfessorSintesesDominiosAvaliacaoIntercalar
                 End If
 
-                probleca.Fk_LinhaMatriculaNotasIntercalares = idLinhaNotas
-                probleca.Fk_AreaParametroCurriculoDisciplina = dom.IDDominio
-                probleca.Nota = dom.Nota
-                probleca.Periodo = av.Periodo
-                probleca.NotaDescricao = dom.NotaDescritiva
-                probleca.NotaPositiva = dom.NotaPositiva
-                probleca.AppItem = 1
-                probleca.Save(userIp)
-                dom.ID = probleca.Pk_ProfessorSinteseDominioAvaliacaoIntercalar
+                sinteseDominio.Fk_LinhaMatriculaNotasIntercalares = idLinhaNotas
+                sinteseDominio.Fk_AreaParametroCurriculoDisciplina = dom.IDDominio
+                sinteseDominio.Nota = dom.Nota
+                sinteseDominio.Periodo = av.Periodo
+                sinteseDominio.NotaDescricao = dom.NotaDescritiva
+                sinteseDominio.NotaPositiva = dom.NotaPositiva
+                sinteseDominio.AppItem = 1
+                sinteseDominio.Save(userIp)
+                dom.ID = sinteseDominio.Pk_ProfessorSinteseDominioAvaliacaoIntercalar
 
                 ' Nothing for an Integer is 0, so this is the same test as the parameter copy
                 ' above.
                 If (Not periodoClassico = Nothing) Then
-                    Dim probleca2 As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
-                    If probleca2 Is Nothing Then
-                        probleca2 = New ProfessorSintesesDominiosAvaliacaoIntercalar
+                    Dim sinteseDominio2 As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
+                    If sinteseDominio2 Is Nothing Then
+                        sinteseDominio2 = New ProfessorSintesesDominiosAvaliacaoIntercalar
                     End If
-                    probleca2.Fk_LinhaMatriculaNotasIntercalares = idLinhaNotas
-                    probleca2.Fk_AreaParametroCurriculoDisciplina = dom.IDDominio
-                    probleca2.Nota = dom.Nota
-                    probleca2.NotaDescricao = dom.NotaDescritiva
-                    probleca2.NotaPositiva = dom.NotaPositiva
-                    probleca2.Periodo = periodoClassico
-                    probleca2.AppItem = 1
-                    probleca2.Save(userIp)
+                    sinteseDominio2.Fk_LinhaMatriculaNotasIntercalares = idLinhaNotas
+                    sinteseDominio2.Fk_AreaParametroCurriculoDisciplina = dom.IDDominio
+                    sinteseDominio2.Nota = dom.Nota
+                    sinteseDominio2.NotaDescricao = dom.NotaDescritiva
+                    sinteseDominio2.NotaPositiva = dom.NotaPositiva
+                    sinteseDominio2.Periodo = periodoClassico
+                    sinteseDominio2.AppItem = 1
+                    sinteseDominio2.Save(userIp)
                 End If
 
             Next
