@@ -144,7 +144,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
                     pa.Periodo = av.Periodo
                     pa.NotaDescricao = param.NotaDescritiva
                     pa.NotaPositiva = param.NotaPositiva
-                    pa.AppItem = 1
+                    pa.AppItem = AppItem.Profissional
                     pa.Save(userIp)
                     ' Writing the key back into the DTO means a second save of the same list
                     ' reuses these rows.
@@ -159,7 +159,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
                 sinteseDominio.Periodo = av.Periodo
                 sinteseDominio.NotaDescricao = dom.NotaDescritiva
                 sinteseDominio.NotaPositiva = dom.NotaPositiva
-                sinteseDominio.AppItem = 1
+                sinteseDominio.AppItem = AppItem.Profissional
                 sinteseDominio.Save(userIp)
                 ' Same write-back for the domain row, so later saves of this list update it.
                 dom.ID = sinteseDominio.Pk_ProfessorSinteseDominioAvaliacaoIntercalar
@@ -187,7 +187,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
                     ' Find this student's existing row for the parameter, term and app item 1, so
                     ' that saving again updates that row instead of adding a duplicate. If several
                     ' rows match, only the first one is updated.
-                    Dim pa As ProfessorSintesesAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesAvaliacaoIntercalar.Schema).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_ParametroCurriculoDisciplina).IsEqualTo(param.IDParametro).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesAvaliacaoIntercalarCollection)().FirstOrDefault
+                    Dim pa As ProfessorSintesesAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesAvaliacaoIntercalar.Schema).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_ParametroCurriculoDisciplina).IsEqualTo(param.IDParametro).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(AppItem.Profissional).ExecuteAsCollection(Of ProfessorSintesesAvaliacaoIntercalarCollection)().FirstOrDefault
 
                     If pa Is Nothing Then
                         pa = New ProfessorSintesesAvaliacaoIntercalar
@@ -199,14 +199,14 @@ Public Class DominiosEParametrosIntercalaresProfissional
                     pa.Periodo = av.Periodo
                     pa.NotaDescricao = param.NotaDescritiva
                     pa.NotaPositiva = param.NotaPositiva
-                    pa.AppItem = 1
+                    pa.AppItem = AppItem.Profissional
                     pa.Save(userIp)
                     param.ID = pa.Pk_ProfessorSinteseAvaliacaoIntercalar
 
                     ' A classic term of 0 means no copy. Any other value writes the same grade a
                     ' second time, under that term.
                     If periodoClassico <> 0 Then
-                        Dim pa2 As ProfessorSintesesAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesAvaliacaoIntercalar.Schema).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_ParametroCurriculoDisciplina).IsEqualTo(param.IDParametro).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesAvaliacaoIntercalarCollection)().FirstOrDefault
+                        Dim pa2 As ProfessorSintesesAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesAvaliacaoIntercalar.Schema).Where(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Fk_ParametroCurriculoDisciplina).IsEqualTo(param.IDParametro).And(ProfessorSintesesAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(AppItem.Profissional).ExecuteAsCollection(Of ProfessorSintesesAvaliacaoIntercalarCollection)().FirstOrDefault
 
                         If pa2 Is Nothing Then
                             pa2 = New ProfessorSintesesAvaliacaoIntercalar
@@ -220,13 +220,13 @@ Public Class DominiosEParametrosIntercalaresProfissional
                         pa2.NotaDescricao = param.NotaDescritiva
                         pa2.NotaPositiva = param.NotaPositiva
                         pa2.Periodo = periodoClassico
-                        pa2.AppItem = 1
+                        pa2.AppItem = AppItem.Profissional
                         pa2.Save(userIp)
                     End If
 
                 Next
 
-                Dim sinteseDominio As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
+                Dim sinteseDominio As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(av.Periodo).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(AppItem.Profissional).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
                 If sinteseDominio Is Nothing Then
                     sinteseDominio = New ProfessorSintesesDominiosAvaliacaoIntercalar
                 End If
@@ -237,14 +237,14 @@ Public Class DominiosEParametrosIntercalaresProfissional
                 sinteseDominio.Periodo = av.Periodo
                 sinteseDominio.NotaDescricao = dom.NotaDescritiva
                 sinteseDominio.NotaPositiva = dom.NotaPositiva
-                sinteseDominio.AppItem = 1
+                sinteseDominio.AppItem = AppItem.Profissional
                 sinteseDominio.Save(userIp)
                 dom.ID = sinteseDominio.Pk_ProfessorSinteseDominioAvaliacaoIntercalar
 
                 ' Nothing for an Integer is 0, so this is the same test as the parameter copy
                 ' above.
                 If (Not periodoClassico = Nothing) Then
-                    Dim sinteseDominio2 As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(CType(1, AppItem)).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
+                    Dim sinteseDominio2 As ProfessorSintesesDominiosAvaliacaoIntercalar = InovarDal.DALENSINOBASICO.DB.Select().From(ProfessorSintesesDominiosAvaliacaoIntercalar.Schema).Where(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_LinhaMatriculaNotasIntercalares).IsEqualTo(idLinhaNotas).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Fk_AreaParametroCurriculoDisciplina).IsEqualTo(dom.IDDominio).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.Periodo).IsEqualTo(periodoClassico).And(ProfessorSintesesDominiosAvaliacaoIntercalar.Columns.AppItem).IsEqualTo(AppItem.Profissional).ExecuteAsCollection(Of ProfessorSintesesDominiosAvaliacaoIntercalarCollection)().FirstOrDefault
                     If sinteseDominio2 Is Nothing Then
                         sinteseDominio2 = New ProfessorSintesesDominiosAvaliacaoIntercalar
                     End If
@@ -254,7 +254,7 @@ Public Class DominiosEParametrosIntercalaresProfissional
                     sinteseDominio2.NotaDescricao = dom.NotaDescritiva
                     sinteseDominio2.NotaPositiva = dom.NotaPositiva
                     sinteseDominio2.Periodo = periodoClassico
-                    sinteseDominio2.AppItem = 1
+                    sinteseDominio2.AppItem = AppItem.Profissional
                     sinteseDominio2.Save(userIp)
                 End If
 
