@@ -295,7 +295,7 @@ Namespace Consulta
         'obtem as notas finais dum aluno para uma disciplina e grupo
         Public Function GetNotasFinais(ByVal pkaluno As Integer, ByVal fk_dis As Integer, ByVal fk_god As Integer, ByVal fk_tipo As Integer) As List(Of Integer)
             Dim util As New GLOBAL_.UtilService
-            Dim iagirls As DataTable = DALIDENT.DB.Select(DALIDENT.HabilitacoesSecundarioNota.Columns.Nota10Ano, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota11Ano, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota12Ano) _
+            Dim dtNotas As DataTable = DALIDENT.DB.Select(DALIDENT.HabilitacoesSecundarioNota.Columns.Nota10Ano, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota11Ano, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota12Ano) _
                                                         .From(DALIDENT.HabilitacoesSecundario.Schema) _
                                                         .InnerJoin(DALIDENT.HabilitacoesSecundarioNota.Fk_HabilitacoesSecundarioColumn, DALIDENT.HabilitacoesSecundario.Pk_HabilitacoesSecundarioColumn) _
                                                         .Where(DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(pkaluno) _
@@ -305,7 +305,7 @@ Namespace Consulta
                                                         .And(DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_TipoDisciplina).IsEqualTo(fk_tipo) _
                                                         .ExecuteDataSet.Tables(0)
             Dim llista As New List(Of Integer)
-            For Each dr As DataRow In iagirls.Rows
+            For Each dr As DataRow In dtNotas.Rows
                 Dim nota10 As Integer = DataRows.Try(dr, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota10Ano, 0)
                 Dim nota11 As Integer = DataRows.Try(dr, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota11Ano, 0)
                 Dim nota12 As Integer = DataRows.Try(dr, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota12Ano, 0)
