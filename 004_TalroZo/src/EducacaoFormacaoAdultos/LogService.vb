@@ -102,25 +102,25 @@ Namespace EducacaoFormacaoAdultos
                     If k.Item1 = LogType.Log AndAlso k.Item2.Count > 0 Then
                         Dim l As LogCollection = New LogCollection().Where(Log.Columns.Pk_Log, SubSonic.Comparison.In, k.Item2).Load()
 
-                        For Each ions In l
+                        For Each registo In l
                             Dim obj As Object = Nothing
                             Try
                                 ' Parsing tries XML, then JSON, then Deserialize. If all three
                                 ' fail, the item is still added with Obj as Nothing.
-                                obj = New RecordBase(Of T)().NewFromXML(ions.Descricao)
+                                obj = New RecordBase(Of T)().NewFromXML(registo.Descricao)
                             Catch ex As Exception
                                 Try
-                                    obj = ions.Descricao.FromJson(Of T)
+                                    obj = registo.Descricao.FromJson(Of T)
                                 Catch ex2 As Exception
                                     Try
-                                        obj = ions.Descricao.Deserialize(Of T)
+                                        obj = registo.Descricao.Deserialize(Of T)
                                     Catch ex3 As Exception
 
                                     End Try
                                 End Try
                             End Try
-                            items.Add(New LogItem With {.CreatedBy = ions.CreatedBy, .CreatedOn = ions.CreatedOn,
-                                                        .IP = ions.Ip, .Obj = obj})
+                            items.Add(New LogItem With {.CreatedBy = registo.CreatedBy, .CreatedOn = registo.CreatedOn,
+                                                        .IP = registo.Ip, .Obj = obj})
                         Next
                     End If
                 Next
