@@ -78,7 +78,7 @@ Public Class OrigemLancamento
     Public Shared CONTCARTOES As String = ContabilidadeDAL.OrigemLancamento.CONTCARTOES.NomeReduzido
     Public Shared IMOBILIZADO As String = ContabilidadeDAL.OrigemLancamento.IMOBILIZADO.NomeReduzido
     Public Shared SIEXIST As String = ContabilidadeDAL.OrigemLancamento.SIEXIST.NomeReduzido
-    Public Shared DIVIDASTERC As String = ContabilidadeDAL.OrigemLancamento.DIVIDASTERC.NomeReduzido 'RM#4072
+    Public Shared DIVIDASTERC As String = ContabilidadeDAL.OrigemLancamento.DIVIDASTERC.NomeReduzido
     Public Shared SALDOSFF As String = ContabilidadeDAL.OrigemLancamento.SALDOSFF.NomeReduzido
     Public Shared ORCRECCRED As String = ContabilidadeDAL.OrigemLancamento.ORCRECCRED.NomeReduzido
     Public Shared ANALITICA As String = ContabilidadeDAL.OrigemLancamento.ANALITICA.NomeReduzido

@@ -96,8 +96,7 @@ Public Module TurmasMISI
 
         Next
 
-        '#13175 - MISI
-        '#13165 - Alterações consequentes da Integração MISI (DT Substituto)
+        'Alterações consequentes da Integração MISI (DT Substituto)
         'Percorre todas as turmas do nível profissional que (serão) suportada(s) pela MISI.
         If ListaTurmasProfissional.Count > 0 Then
             ' Professional grouping is read from ListaTurmaAgrupadasMISI_Prof, not from the
