@@ -121,7 +121,7 @@ Public Module FicheiroPessoal
 
             End Try
             ' Não enviado ou erro na execução da importação.
-            Mensagem.Add(CType(resenvio(1), String))
+            Mensagem.Add(resenvio(1))
             RetornoProcedimento.Add(3, Mensagem)
             Return RetornoProcedimento
         End If
@@ -210,7 +210,7 @@ Public Module FicheiroPessoal
 
             End Try
             ' Não enviado ou erro na execução da importação.
-            Mensagem.Add(CType(resenvio(1), String))
+            Mensagem.Add(resenvio(1))
             RetornoProcedimento.Add(3, Mensagem)
             Return RetornoProcedimento
         End If
@@ -298,7 +298,7 @@ Public Module FicheiroPessoal
 
             End Try
             ' Não enviado ou erro na execução da importação.
-            Mensagem.Add(CType(resenvio(1), String))
+            Mensagem.Add(resenvio(1))
             RetornoProcedimento.Add(3, Mensagem)
             Return RetornoProcedimento
         End If
@@ -387,7 +387,7 @@ Public Module FicheiroPessoal
 
             End Try
             ' Não enviado ou erro na execução da importação.
-            Mensagem.Add(CType(resenvio(1), String))
+            Mensagem.Add(resenvio(1))
             RetornoProcedimento.Add(3, Mensagem)
             Return RetornoProcedimento
         End If
