@@ -319,7 +319,7 @@ Public Class AdendaGestaoService
             For Each d_ In adendas
                 If Not d.ContainsKey(d_.IdAdenda) Then d.Item(d_.IdAdenda) = 0
 
-                Dim isEmpty As String = ""
+                Dim marcaEntregue As String = ""
                 ' If there are several delivery rows, only the first one for this addendum is
                 ' checked.
                 Dim resi As InfoExcel = res.FirstOrDefault(Function(x) x.IdAdenda = d_.IdAdenda)
@@ -328,11 +328,11 @@ Public Class AdendaGestaoService
                 ' handed in.
                 If resi IsNot Nothing AndAlso resi.DataEntrega.Year > 1900 Then
                     tcount += 1
-                    isEmpty = "X"
+                    marcaEntregue = "X"
                     d(d_.IdAdenda) += 1
                 End If
 
-                row.Add(New ManageExcel.PretyXLS2007.Cell(isEmpty, 1, fontSizeExcel, alignmentConsulta))
+                row.Add(New ManageExcel.PretyXLS2007.Cell(marcaEntregue, 1, fontSizeExcel, alignmentConsulta))
             Next
 
             ' For example, a student who handed in two of three addenda shows X, X, blank and
