@@ -682,13 +682,13 @@ Public Class FichaApoioAluno
     ''' </summary>
     Public Sub RemoverFichaApoioAndRelations(user As String, ip As String)
         Dim ls = New LogService(user, ip)
-        For Each abc In GetRelatoriosApoio()
-            For Each idDifRelatorio In GetRelatoriosDificuldades(abc)
+        For Each idRelatorio In GetRelatoriosApoio()
+            For Each idDifRelatorio In GetRelatoriosDificuldades(idRelatorio)
                 ls.SetLog(Of DificuldadesRelatorio)("70C29515-5196-48AA-9FA8-8F12171E52A2", New DificuldadesRelatorio(idDifRelatorio))
                 DificuldadesRelatorio.Delete(idDifRelatorio)
             Next
-            ls.SetLog(Of DALENSINOBASICO.RelatoriosApoio)("D7BD508F-3E36-4A77-9D72-56FD3140D78B", New RelatoriosApoio(abc))
-            DALENSINOBASICO.RelatoriosApoio.Delete(abc)
+            ls.SetLog(Of DALENSINOBASICO.RelatoriosApoio)("D7BD508F-3E36-4A77-9D72-56FD3140D78B", New RelatoriosApoio(idRelatorio))
+            DALENSINOBASICO.RelatoriosApoio.Delete(idRelatorio)
         Next
 
         For Each idLinha In GetLinhaApoio()
