@@ -230,8 +230,8 @@ Public Class ReportsService
 
         ' Names follow the order le, disc1, disc2, disc3, each ending in CRLF; a key given twice
         ' is listed twice, unmatched keys add nothing.
-        For Each fff In {le, disc1, disc2, disc3}
-            nomediscipsfrequentadas += If(listanova.ContainsKey(fff), listanova(fff) & vbCrLf, "")
+        For Each chave In {le, disc1, disc2, disc3}
+            nomediscipsfrequentadas += If(listanova.ContainsKey(chave), listanova(chave) & vbCrLf, "")
         Next
 
         ' The new-subjects text lives only in column 6 of the first row; an empty table gets a row
