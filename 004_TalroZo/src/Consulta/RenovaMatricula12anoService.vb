@@ -143,11 +143,9 @@ Namespace Consulta
                 Dim idcurso As Integer = GetIdCursoHabilitacaoActiva(idaluno)
                 ' Key 0 marks a renewal not yet saved, with status NaoEscolheu and the course from
                 ' the student's active qualification. Le and Disc1 to Disc3 start as the text "0".
-                Dim result As New DTOConsultas.DTORenovacaoMatricula12(0, pkMatricula, anoLectivo, anoT, False, 0, 0, "", "", 0, "", "", 0, "", d, "", EMRStatus.NaoEscolheu, "", False, idcurso, "0", "0", "0", "0", False, "", "", "", "", d, d, "", False, "", "", "", "", False, "", "", "")
-                Return result
+                Return New DTOConsultas.DTORenovacaoMatricula12(0, pkMatricula, anoLectivo, anoT, False, 0, 0, "", "", 0, "", "", 0, "", d, "", EMRStatus.NaoEscolheu, "", False, idcurso, "0", "0", "0", "0", False, "", "", "", "", d, d, "", False, "", "", "", "", False, "", "", "")
             Else
-                Dim result As New DTOConsultas.DTORenovacaoMatricula12(tabela.Pk_RenovacaoMatricula12, pkMatricula, anoLectivo, tabela.AnoTurma, tabela.Transita, tabela.Fk_EncarregadoEducacao, tabela.TipoEE, tabela.NomeEE, tabela.Morada, tabela.IDCodigoPostal, tabela.Telefone, tabela.Telemovel, tabela.IdTipoIdentificacao, tabela.NumIdentificacao, tabela.DataNascimento, tabela.Sexo, CType(tabela.EMRStatus, EMRStatus), tabela.EMRDesc, tabela.MudarCurso, tabela.Id_Curso, tabela.Le, tabela.Disc1, tabela.Disc2, tabela.Disc3, tabela.MudarEscola, tabela.MudarEscola1, tabela.MudarEscola2, tabela.MudarEscola3, tabela.MudarEscola4, tabela.CreatedOn, tabela.ModifiedOn, tabela.MudarEscola5, tabela.TemIrmaosNasEscolasPretendidas, tabela.NomeEscolaIrmaoFrequenta, tabela.NomeIrmao, tabela.AnoEscolaridadeIrmao, tabela.IdadeIrmao, tabela.MoralNaEscolaPretendida, tabela.NomeMoralNaEscolaPretendida, tabela.CursoPretendido, tabela.Observacoes)
-                Return result
+                Return New DTOConsultas.DTORenovacaoMatricula12(tabela.Pk_RenovacaoMatricula12, pkMatricula, anoLectivo, tabela.AnoTurma, tabela.Transita, tabela.Fk_EncarregadoEducacao, tabela.TipoEE, tabela.NomeEE, tabela.Morada, tabela.IDCodigoPostal, tabela.Telefone, tabela.Telemovel, tabela.IdTipoIdentificacao, tabela.NumIdentificacao, tabela.DataNascimento, tabela.Sexo, CType(tabela.EMRStatus, EMRStatus), tabela.EMRDesc, tabela.MudarCurso, tabela.Id_Curso, tabela.Le, tabela.Disc1, tabela.Disc2, tabela.Disc3, tabela.MudarEscola, tabela.MudarEscola1, tabela.MudarEscola2, tabela.MudarEscola3, tabela.MudarEscola4, tabela.CreatedOn, tabela.ModifiedOn, tabela.MudarEscola5, tabela.TemIrmaosNasEscolasPretendidas, tabela.NomeEscolaIrmaoFrequenta, tabela.NomeIrmao, tabela.AnoEscolaridadeIrmao, tabela.IdadeIrmao, tabela.MoralNaEscolaPretendida, tabela.NomeMoralNaEscolaPretendida, tabela.CursoPretendido, tabela.Observacoes)
             End If
         End Function
 
@@ -297,7 +295,7 @@ Namespace Consulta
         'obtem as notas finais dum aluno para uma disciplina e grupo
         Public Function GetNotasFinais(ByVal pkaluno As Integer, ByVal fk_dis As Integer, ByVal fk_god As Integer, ByVal fk_tipo As Integer) As List(Of Integer)
             Dim util As New GLOBAL_.UtilService
-            Dim iagirls As DataTable = DALIDENT.DB.Select(DALIDENT.HabilitacoesSecundarioNota.Columns.Nota10Ano, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota11Ano, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota12Ano) _
+            Dim dtNotas As DataTable = DALIDENT.DB.Select(DALIDENT.HabilitacoesSecundarioNota.Columns.Nota10Ano, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota11Ano, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota12Ano) _
                                                         .From(DALIDENT.HabilitacoesSecundario.Schema) _
                                                         .InnerJoin(DALIDENT.HabilitacoesSecundarioNota.Fk_HabilitacoesSecundarioColumn, DALIDENT.HabilitacoesSecundario.Pk_HabilitacoesSecundarioColumn) _
                                                         .Where(DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(pkaluno) _
@@ -307,7 +305,7 @@ Namespace Consulta
                                                         .And(DALIDENT.HabilitacoesSecundarioNota.Columns.Fk_TipoDisciplina).IsEqualTo(fk_tipo) _
                                                         .ExecuteDataSet.Tables(0)
             Dim llista As New List(Of Integer)
-            For Each dr As DataRow In iagirls.Rows
+            For Each dr As DataRow In dtNotas.Rows
                 Dim nota10 As Integer = DataRows.Try(dr, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota10Ano, 0)
                 Dim nota11 As Integer = DataRows.Try(dr, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota11Ano, 0)
                 Dim nota12 As Integer = DataRows.Try(dr, DALIDENT.HabilitacoesSecundarioNota.Columns.Nota12Ano, 0)
@@ -644,8 +642,7 @@ Namespace Consulta
         ''' </summary>
         Public Function GetDadosEncEduParaRenovacao(ByVal matriculaId As Integer, ByVal parentesco As Integer) As DTOConsultas.DTORenovacaoMatricula12
             Dim tabela As New RenovacaoMatricula12ano(RenovacaoMatricula12ano.Columns.Fk_Matricula, matriculaId)
-            Dim result As New DTOConsultas.DTORenovacaoMatricula12(tabela.Pk_RenovacaoMatricula12, matriculaId, tabela.AnoLectivo, tabela.AnoTurma, tabela.Transita, tabela.Fk_EncarregadoEducacao, If(tabela.TipoEE = 0, parentesco, tabela.TipoEE), tabela.NomeEE, tabela.Morada, tabela.IDCodigoPostal, tabela.Telefone, tabela.Telemovel, tabela.IdTipoIdentificacao, tabela.NumIdentificacao, tabela.DataNascimento, tabela.Sexo, CType(tabela.EMRStatus, EMRStatus), tabela.EMRDesc, tabela.MudarCurso, tabela.Id_Curso, tabela.Le, tabela.Disc1, tabela.Disc2, tabela.Disc3, tabela.MudarEscola, tabela.MudarEscola1, tabela.MudarEscola2, tabela.MudarEscola3, tabela.MudarEscola4, tabela.CreatedOn, tabela.ModifiedOn, tabela.MudarEscola5, tabela.TemIrmaosNasEscolasPretendidas, tabela.NomeEscolaIrmaoFrequenta, tabela.NomeIrmao, tabela.AnoEscolaridadeIrmao, tabela.IdadeIrmao, tabela.MoralNaEscolaPretendida, tabela.NomeMoralNaEscolaPretendida, tabela.CursoPretendido, tabela.Observacoes)
-            Return result
+            Return New DTOConsultas.DTORenovacaoMatricula12(tabela.Pk_RenovacaoMatricula12, matriculaId, tabela.AnoLectivo, tabela.AnoTurma, tabela.Transita, tabela.Fk_EncarregadoEducacao, If(tabela.TipoEE = 0, parentesco, tabela.TipoEE), tabela.NomeEE, tabela.Morada, tabela.IDCodigoPostal, tabela.Telefone, tabela.Telemovel, tabela.IdTipoIdentificacao, tabela.NumIdentificacao, tabela.DataNascimento, tabela.Sexo, CType(tabela.EMRStatus, EMRStatus), tabela.EMRDesc, tabela.MudarCurso, tabela.Id_Curso, tabela.Le, tabela.Disc1, tabela.Disc2, tabela.Disc3, tabela.MudarEscola, tabela.MudarEscola1, tabela.MudarEscola2, tabela.MudarEscola3, tabela.MudarEscola4, tabela.CreatedOn, tabela.ModifiedOn, tabela.MudarEscola5, tabela.TemIrmaosNasEscolasPretendidas, tabela.NomeEscolaIrmaoFrequenta, tabela.NomeIrmao, tabela.AnoEscolaridadeIrmao, tabela.IdadeIrmao, tabela.MoralNaEscolaPretendida, tabela.NomeMoralNaEscolaPretendida, tabela.CursoPretendido, tabela.Observacoes)
         End Function
 
 #End Region

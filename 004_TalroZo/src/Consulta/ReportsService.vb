@@ -23,13 +23,11 @@ Public Class ReportsService
     End Function
 
     Public Function DaRegistoAluno(pkaluno As Integer) As DALIDENT.IdentAluno
-        Dim alun = New DALIDENT.IdentAluno(pkaluno)
-        Return alun
+        Return New DALIDENT.IdentAluno(pkaluno)
     End Function
     
     Public Function DaRegistoCP(pkCP As Integer) As DALMISI.T_Codigos_Postai
-        Dim alun = New DALMISI.T_Codigos_Postai(pkCP)
-        Return alun
+        Return New DALMISI.T_Codigos_Postai(pkCP)
     End Function
 
     ''' <summary>
@@ -64,8 +62,7 @@ Public Class ReportsService
     End Function
 
     Public Function DaEEaluno(fkEE As Integer) As DALIDENT.EncarregadoEducacao
-        Dim eea = New DALIDENT.EncarregadoEducacao(fkEE)
-        Return eea
+        Return New DALIDENT.EncarregadoEducacao(fkEE)
     End Function
 
     Public Function DaNomeCurso(pkcurso As Integer) As String
@@ -233,8 +230,8 @@ Public Class ReportsService
 
         ' Names follow the order le, disc1, disc2, disc3, each ending in CRLF; a key given twice
         ' is listed twice, unmatched keys add nothing.
-        For Each fff In {le, disc1, disc2, disc3}
-            nomediscipsfrequentadas += If(listanova.ContainsKey(fff), listanova(fff) & vbCrLf, "")
+        For Each chave In {le, disc1, disc2, disc3}
+            nomediscipsfrequentadas += If(listanova.ContainsKey(chave), listanova(chave) & vbCrLf, "")
         Next
 
         ' The new-subjects text lives only in column 6 of the first row; an empty table gets a row
