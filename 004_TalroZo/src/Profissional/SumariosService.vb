@@ -1101,7 +1101,7 @@ Public Class SumariosService
                 ' 10:00 start allows 9:30 to 10:30.
                 Dim DataMinima As Date = DateAdd(DateInterval.Minute, -ConfigLimiteMaximoMinutosSumarios, DataHoraInicoAula)
                 Dim DataMaxima As Date = DateAdd(DateInterval.Minute, ConfigLimiteMaximoMinutosSumarios, DataHoraInicoAula)
-                DataEstaValida = Dates.IsBetween(CType(Date.Now, DateTime), CType(DataMinima, DateTime), CType(DataMaxima, DateTime))
+                DataEstaValida = Dates.IsBetween(Date.Now, DataMinima, DataMaxima)
             Else
                 DataEstaValida = True
 
