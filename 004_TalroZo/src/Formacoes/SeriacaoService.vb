@@ -195,9 +195,7 @@ Namespace Formacoes
         ''' before using it.
         ''' </summary>
         Function DaDadosIdentPorBI(ByVal Bi As Integer) As IdentAluno
-            Dim db As New IdentAluno(IdentAluno.Columns.Bi, Bi)
-
-            Return db
+            Return New IdentAluno(IdentAluno.Columns.Bi, Bi)
 
         End Function
 

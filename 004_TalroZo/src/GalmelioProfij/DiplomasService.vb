@@ -193,15 +193,13 @@ Namespace InovarProfij
             ' Arguments are positional and many are strings, so a reorder still compiles but
             ' prints fields in the wrong places. The legal reference text is the same for every
             ' diploma.
-            Dim diploma As New DiplomaPrinterInfoAluno(
+            Return New DiplomaPrinterInfoAluno(
                 Ident.Nome, Ident.Nascimento, nameFreguesia,
                 NameConselho, Ident.OutroDocIdent, fileName, Ident.ValidadeDocIdent,
                 tipo, ciclo, "Portaria n.º 41/2010 de 23 de Abril de 2010",
                 nomeCurso, media.ToString("0"), servicoUtil.PorExtenso(media),
                 escola, dc, folha.ToString,
                 numeroDiploma.ToString(), DaAnoLectivoPeloAnoMes(dataDeConclusao.Month, dataDeConclusao.Year), semestres)
-
-            Return diploma
 
         End Function
         Private Function DaAnoLectivoPeloAnoMes(mes As Integer, ano As Integer) As String

@@ -692,18 +692,14 @@ Public Class ImportaAvaliacoesService
     ''' Matches the exact course id, not Codigo_Interno, so sibling course rows are not considered.
     ''' </summary>
     Private Function DaMatrizCurricularPeloCursoEDisciplina(idCurso As Integer, idDisciplina As Integer) As Integer
-        Dim id As Integer = DB.Select.From(MatrizCurricular.Schema).Where(MatrizCurricular.Columns.Fk_Curso).IsEqualTo(idCurso).And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(idDisciplina).ExecuteScalar(Of Integer)
-
-        Return id
+        Return DB.Select.From(MatrizCurricular.Schema).Where(MatrizCurricular.Columns.Fk_Curso).IsEqualTo(idCurso).And(MatrizCurricular.Columns.Fk_Disciplina).IsEqualTo(idDisciplina).ExecuteScalar(Of Integer)
     End Function
     Private Function DaCargaHorariaPelaMatrizCurricularEAno(idMatrizCurricular As Integer, idAno As Integer) As Double
         Dim horas As Integer = DB.Select(DistribuicaoCurricular.Columns.CargaHoraria).From(DistribuicaoCurricular.Schema).Where(DistribuicaoCurricular.Columns.Fk_MatrizCurricular).IsEqualTo(idMatrizCurricular).And(DistribuicaoCurricular.Columns.Fk_Ano).IsEqualTo(idAno).ExecuteScalar(Of Integer)
         Return horas
     End Function
     Private Function DaMatrizModularPeloCursoEModulo(idCurso As Integer, idModulo As Integer) As Integer
-        Dim id As Integer = DB.Select.From(MatrizModular.Schema).Where(MatrizModular.Columns.Fk_Curso).IsEqualTo(idCurso).And(MatrizModular.Columns.Fk_Modulo).IsEqualTo(idModulo).ExecuteScalar(Of Integer)
-
-        Return id
+        Return DB.Select.From(MatrizModular.Schema).Where(MatrizModular.Columns.Fk_Curso).IsEqualTo(idCurso).And(MatrizModular.Columns.Fk_Modulo).IsEqualTo(idModulo).ExecuteScalar(Of Integer)
     End Function
     Private Function DaCargaHorariaPelaMatrizModularEAno(idMatrizModular As Integer, idAno As Integer) As Double
         Dim horas As Integer = DB.Select(DistribuicaoModular.Columns.CargaHoraria).From(DistribuicaoModular.Schema).Where(DistribuicaoModular.Columns.Fk_MatrizModular).IsEqualTo(idMatrizModular).And(DistribuicaoModular.Columns.Fk_Ano).IsEqualTo(idAno).ExecuteScalar(Of Integer)
@@ -865,8 +861,7 @@ Public Class ImportaAvaliacoesService
         Return Nothing
     End Function
     Public Function ExisteHabilitacaoCursoAluno(idAluno As Integer, idCurso As Integer) As Boolean
-        Dim existe As Boolean = DB.Select.From(HabilitacoesProfij.Schema).Where(HabilitacoesProfij.Columns.Fk_Aluno).IsEqualTo(idAluno).And(HabilitacoesProfij.Columns.Fk_Curso).IsEqualTo(idCurso).ExecuteScalar(Of Boolean)()
-        Return existe
+        Return DB.Select.From(HabilitacoesProfij.Schema).Where(HabilitacoesProfij.Columns.Fk_Aluno).IsEqualTo(idAluno).And(HabilitacoesProfij.Columns.Fk_Curso).IsEqualTo(idCurso).ExecuteScalar(Of Boolean)()
     End Function
     ''' <summary>
     ''' With no stored rows, one zero entry per year is built, keyed 1..n in lAnos order with id 0

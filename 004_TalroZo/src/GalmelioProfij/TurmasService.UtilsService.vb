@@ -316,8 +316,7 @@ Namespace InovarProfij
             ' level key from the first query is preserved.
             Dim lSIdNivel As List(Of Integer) = niveisEnsino.Select(Function(x) x.PK_NivelEnsino).Distinct().ToList()
             Dim listNivelesCursos As List(Of Integer) = GetNiveisUsadosEmCursoNaoOficiais(lSIdNivel)
-            Dim niveisProfijFiltrados As List(Of DTONiveisEnsino) = niveisEnsino.Where(Function(x) listNivelesCursos.Contains(x.PK_NivelEnsino)).ToList()
-            Return niveisProfijFiltrados
+            Return niveisEnsino.Where(Function(x) listNivelesCursos.Contains(x.PK_NivelEnsino)).ToList()
         End Function
 
         Private Function GetNiveisUsadosEmCursoNaoOficiais(l As List(Of Integer)) As List(Of Integer)

@@ -62,9 +62,7 @@ Public Class HorarioVM
 
         ' The argument need not be a Monday, because only the normalised inicio and fim reach the
         ' lookup.
-        Dim lista = CarregarHorario(pkProfessor, inicio, fim, UsaProfissional, anoLetivo)
-
-        Return lista
+        Return CarregarHorario(pkProfessor, inicio, fim, UsaProfissional, anoLetivo)
     End Function
 
     ''' <summary>
@@ -109,8 +107,7 @@ Public Class HorarioVM
     Private Function CarregarHorarioRegular(pkProfessor As Integer, monday As Date, saturday As Date) _
         As List(Of DTOHorarioDocenteConjunto)
         Dim horariosService As New EnsinoBasico.HorariosService
-        Dim cl = horariosService.Get_HorarioDocenteConjuntoAgrupado(pkProfessor, monday, saturday)
-        Return cl
+        Return horariosService.Get_HorarioDocenteConjuntoAgrupado(pkProfessor, monday, saturday)
     End Function
 
     ''' <summary>
@@ -127,11 +124,10 @@ Public Class HorarioVM
         As List(Of DTOHorarioDocenteConjunto)
         ' The professional lookup also receives the setting for summaries by start and end time,
         ' read again on every call.
-        Dim lista = GLOBAL_.Profissional.ProfissionalHorariosService.Get_HorarioDocenteConjuntoAgrupado(pkProfessor, inicio, fim,
+        Return GLOBAL_.Profissional.ProfissionalHorariosService.Get_HorarioDocenteConjuntoAgrupado(pkProfessor, inicio, fim,
                                                                                                 anoLetivo,
                                                                                                 BriteRix.DAL.UtilService.
                                                                                                     GetSumariosPorHoraInicioFim())
-        Return lista
     End Function
 
     ''' <summary>

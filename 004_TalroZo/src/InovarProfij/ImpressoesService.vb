@@ -191,8 +191,7 @@ Partial Public Class ImpressoesService
 
         dt.AcceptChanges()
         ' Subject names and UFCD codes are sorted together in one ascending text order.
-        Dim sortDt As DataTable = GLOBAL_.UtilService.SortDataTable(dt, "Disciplina", True).ToTable()
-        Return sortDt
+        Return GLOBAL_.UtilService.SortDataTable(dt, "Disciplina", True).ToTable()
     End Function
 
     ''' <summary>

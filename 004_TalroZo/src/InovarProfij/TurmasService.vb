@@ -70,8 +70,7 @@ Namespace InovarProfij
 
             ' The class must have at least one curricular offering, because Rows(0) needs a row.
             ' Only the Nome column is returned, whatever the level.
-            Dim nomeCurso As String = DataRows.Try(oDataTable.Rows(0), "Nome")
-            Return nomeCurso
+            Return DataRows.Try(oDataTable.Rows(0), "Nome")
         End Function
 
         Public Function NumeroDeAnosDosCurso(pkTurma As Integer) As String
@@ -92,9 +91,7 @@ Namespace InovarProfij
             ' The span covers as many years as the level has year names. For example, AnoLectivo 5
             ' with 3 year names gives "5 - 7". A level with no year names gives an end one below
             ' the start.
-            Dim Ano As String = anoLectivo.ToString + " - " + (anoLectivo + (DaNumeroAnosDoNivelEnsino(NivelEnsino) - 1)).ToString
-
-            Return Ano
+            Return anoLectivo.ToString + " - " + (anoLectivo + (DaNumeroAnosDoNivelEnsino(NivelEnsino) - 1)).ToString
 
         End Function
 

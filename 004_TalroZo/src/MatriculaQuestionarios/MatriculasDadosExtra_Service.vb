@@ -323,8 +323,7 @@ Partial Public Class MatriculasDadosExtra_Service
         If r.Key = Nothing Then Return New QResposta With {.ValorText = ""}
 
 
-        Dim resp = (From re In r.Value Where re.ID = id).FirstOrDefault
-        Return resp
+        Return (From re In r.Value Where re.ID = id).FirstOrDefault
 
     End Function
     Private Shared Function GetRespostas(Dados As Dictionary(Of String, List(Of QResposta)), id As String) As List(Of QResposta)

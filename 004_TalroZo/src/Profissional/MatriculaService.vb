@@ -20,8 +20,7 @@ join M_OfertaCurricular on FK_OfertaCurricular = PK_OfertaCurricular
 join M_Matricula on FK_Matricula = PK_Matricula
 where PK_LinhaMatricula in ({idsLM.ToCsv})"
 
-        Dim typedList = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.MilaLia, sql, MilaLia.Core.SQL.EmptyParam).ToTypedList(Of DTOInfoMatriculaLinhaMatricula)
-        Return typedList
+        Return MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.MilaLia, sql, MilaLia.Core.SQL.EmptyParam).ToTypedList(Of DTOInfoMatriculaLinhaMatricula)
 
     End Function
     Public Class DTOInfoMatriculaLinhaMatricula

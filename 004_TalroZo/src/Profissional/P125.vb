@@ -282,9 +282,7 @@ Namespace Profissional
                 resultado2.Add(String.Format("{0} - {1} mód", String.Join(", ", kvp.Value.OrderBy(Function(x) x)), kvp.Key))
             Next
 
-            Dim result = New Relatorios.Profissional.P125_Sybenia.Formula("N.º alunos com módulos em atraso", "Só contabiliza alunos que frequentam (<20% faltas)", dictAluno2TotalDeModulos.Values.SelectMany(Function(x) x).Count(), If(resultado2 Is Nothing, "", String.Join(" ||; ", resultado2)))
-
-            Return result
+            Return New Relatorios.Profissional.P125_Sybenia.Formula("N.º alunos com módulos em atraso", "Só contabiliza alunos que frequentam (<20% faltas)", dictAluno2TotalDeModulos.Values.SelectMany(Function(x) x).Count(), If(resultado2 Is Nothing, "", String.Join(" ||; ", resultado2)))
         End Function
 
         Private Function GetTotalModulosAtraso() As Relatorios.Profissional.P125_Sybenia.Formula
@@ -356,8 +354,7 @@ Namespace Profissional
 
             ' The total is the number of (student, overdue module) pairs, not the number of
             ' distinct modules.
-            Dim result = New Relatorios.Profissional.P125_Sybenia.Formula("N.º total de módulos em atraso", "Só contabiliza alunos que frequentam (<20% faltas)", contarModulosAtrasoPorDisciplina.Values.Sum().ToString(), resultadoFormatadoCellImage)
-            Return result
+            Return New Relatorios.Profissional.P125_Sybenia.Formula("N.º total de módulos em atraso", "Só contabiliza alunos que frequentam (<20% faltas)", contarModulosAtrasoPorDisciplina.Values.Sum().ToString(), resultadoFormatadoCellImage)
         End Function
 
         Private Function GetNumeroModulosRecuperados() As Relatorios.Profissional.P125_Sybenia.Formula
@@ -445,8 +442,7 @@ Namespace Profissional
                                                                                                                                                                               }).ToList()
 
 
-            Dim result = New Relatorios.Profissional.P125_Sybenia.Formula("N.º de módulos recuperados", "Só contabiliza alunos que frequentam (<20% faltas)", dictModulos2TotalModulosRecuperados.Values.Sum().ToString(), resultadoFormatadoCellImage)
-            Return result
+            Return New Relatorios.Profissional.P125_Sybenia.Formula("N.º de módulos recuperados", "Só contabiliza alunos que frequentam (<20% faltas)", dictModulos2TotalModulosRecuperados.Values.Sum().ToString(), resultadoFormatadoCellImage)
         End Function
 
         Private Function GetNumeroModulosPrevistosConcluir() As Relatorios.Profissional.P125_Sybenia.Formula
@@ -615,8 +611,7 @@ Namespace Profissional
                 taxaAprova = dict.OrderByDescending(Function(x) x.Key).FirstOrDefault()
             End If
 
-            Dim result = New Relatorios.Profissional.P125_Sybenia.Formula(Name, "Só contabiliza alunos que frequentam (<20% faltas)", String.Format("{0}%", taxaAprova.Key.ToString("N1")), If(taxaAprova.Value Is Nothing, "", String.Join(", ", taxaAprova.Value)))
-            Return result
+            Return New Relatorios.Profissional.P125_Sybenia.Formula(Name, "Só contabiliza alunos que frequentam (<20% faltas)", String.Format("{0}%", taxaAprova.Key.ToString("N1")), If(taxaAprova.Value Is Nothing, "", String.Join(", ", taxaAprova.Value)))
         End Function
 
         Private Function GetTaxaAprovacaoModularMaisBaixa() As Relatorios.Profissional.P125_Sybenia.Formula
@@ -676,10 +671,9 @@ Namespace Profissional
                 taxaAprovacaoModularGlobal2 = 0
             End If
 
-            Dim retorno = New Relatorios.Profissional.P125_Sybenia.Formula("Taxa de aprovação modular global", "Só contabiliza alunos que frequentam (<20% faltas)",
+            Return New Relatorios.Profissional.P125_Sybenia.Formula("Taxa de aprovação modular global", "Só contabiliza alunos que frequentam (<20% faltas)",
                                                                  String.Format("{0}%", taxaAprovacaoModularGlobal.ToString("N1")),
                                                                  String.Format("Se contabilizarmos os alunos em absentismo, a taxa de aprovação modular é {0}%", taxaAprovacaoModularGlobal2.ToString("N1")))
-            Return retorno
         End Function
 
         Private Function GetMediaGlobal() As Relatorios.Profissional.P125_Sybenia.Formula
@@ -736,10 +730,9 @@ Namespace Profissional
             Dim result2 = dictionary_IDAluno_To_Notas.ToList()
             Dim mediaGlobalSemIsentarAbsentismo = If(result2.Any(), result2.Sum(Function(x) If(x.Value.Count = 0, 0, x.Value.Sum() / x.Value.Count)) / result2.Count, 0)
 
-            Dim retorno = New Relatorios.Profissional.P125_Sybenia.Formula("Média global", "Só contabiliza alunos que frequentam (<20% faltas)",
+            Return New Relatorios.Profissional.P125_Sybenia.Formula("Média global", "Só contabiliza alunos que frequentam (<20% faltas)",
                                                                   String.Format("{0}", mediaGlobal.ToString("N1")),
                                                                   String.Format("Se contabilizarmos os alunos em absentismo, a média global é {0}", mediaGlobalSemIsentarAbsentismo.ToString("N1")))
-            Return retorno
         End Function
 
         Private Function GetNumeroModulosTaxaAprovacaoModularPreocupantes() As Relatorios.Profissional.P125_Sybenia.Formula
@@ -768,12 +761,10 @@ Namespace Profissional
                 Next
             Next
 
-            Dim retorno = New Relatorios.Profissional.P125_Sybenia.Formula("N.º de módulos com taxa de aprovação modular preocupantes (<80%)",
+            Return New Relatorios.Profissional.P125_Sybenia.Formula("N.º de módulos com taxa de aprovação modular preocupantes (<80%)",
                                                                          "Só contabiliza alunos que frequentam (<20% faltas)",
                                                                          counter,
                                                                          String.Join(", ", result))
-
-            Return retorno
         End Function
 
 
@@ -799,8 +790,7 @@ Namespace Profissional
             ' are counted from 1 September of anoLetivo, not from the start of the cycle.
             Dim result As Double = numeroDeTemposLectivosLeccionados * 100 / totalHoras
 
-            Dim retorno = New Relatorios.Profissional.P125_Sybenia.Formula("% execução carga horária", Nothing, String.Format("{0}%", result.ToString("N1")), String.Format("Carga horária anual: {0} tempos - Carga horária executada: {1} tempos", totalHoras, numeroDeTemposLectivosLeccionados))
-            Return retorno
+            Return New Relatorios.Profissional.P125_Sybenia.Formula("% execução carga horária", Nothing, String.Format("{0}%", result.ToString("N1")), String.Format("Carga horária anual: {0} tempos - Carga horária executada: {1} tempos", totalHoras, numeroDeTemposLectivosLeccionados))
         End Function
 
         Private Function GetSumariosEmAtraso() As Relatorios.Profissional.P125_Sybenia.Formula
@@ -951,8 +941,7 @@ Namespace Profissional
             ''' same month and year as the month's end.
             ''' </summary>
             Public Function GetDataInicioMesSelecionado() As Date
-                Dim result As Date = New Date(DataFimMesSelecionado.Year, DataFimMesSelecionado.Month, 1)
-                Return result
+                Return New Date(DataFimMesSelecionado.Year, DataFimMesSelecionado.Month, 1)
             End Function
         End Class
 

@@ -592,9 +592,7 @@ Namespace Profissional
 
             Dim nvListQualitativa = GetAvaliacaoSinteseGlobalIntercalar(_PK, IdEscola)
 
-            Dim Ret = New DTOSinteseGlobalIntercalar(_PK, _Observacoes, nvListQualitativa, _UltimaGravacao)
-
-            Return Ret
+            Return New DTOSinteseGlobalIntercalar(_PK, _Observacoes, nvListQualitativa, _UltimaGravacao)
 
         End Function
 

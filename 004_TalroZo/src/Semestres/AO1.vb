@@ -360,9 +360,7 @@ Public Class AO1
             ordem = If(ordemProcesso, "Num_Processo", "Num_Matricula")
         End If
 
-        Dim tableSorted = TalroZo.GLOBAL_.UtilService.SortDT(Of Integer)(tableDados, ordem, True)
-
-        Return tableSorted
+        Return TalroZo.GLOBAL_.UtilService.SortDT(Of Integer)(tableDados, ordem, True)
 
     End Function
 
@@ -615,10 +613,7 @@ Public Class AO1
 
             Next
         Next
-        Dim listaAlunosNotas = _d.Values.Select(Function(x) x).ToList()
-
-
-        Return listaAlunosNotas
+        Return _d.Values.Select(Function(x) x).ToList()
 
 
     End Function

@@ -625,8 +625,7 @@ Namespace Semestres
                            $" WHERE {OfertaCurricular.Fk_TurmaColumn.QualifiedName}= @idTurma AND {MatrizCurricular.Columns.Fk_Disciplina}= @idDisciplina AND {MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar}= @idGrupo AND {LinhaMatricula.Columns.Fk_SituacaoMatricula} IN (1,8) " &
                              $" AND ({CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_TipoDisciplina} is NULL OR {CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_TipoDisciplina}= @idTipoDisciplina);"
 
-            Dim idsAlunos As List(Of Integer) = Q(BdItem.IdentOrm, sql, Parameter(Of Integer)("idTurma", idTurma), Parameter(Of Integer)("idDisciplina", idDisciplina), Parameter(Of Integer)("idGrupo", idGrupo), Parameter(Of Integer)("idTipoDisciplina", idTipoDisciplina)).Distinct(Of Integer)()
-            Return idsAlunos
+            Return Q(BdItem.IdentOrm, sql, Parameter(Of Integer)("idTurma", idTurma), Parameter(Of Integer)("idDisciplina", idDisciplina), Parameter(Of Integer)("idGrupo", idGrupo), Parameter(Of Integer)("idTipoDisciplina", idTipoDisciplina)).Distinct(Of Integer)()
         End Function
 
 

@@ -117,8 +117,7 @@ Partial Public Class AvaliacaoService
     Private Shared Function DaUltimaNotaPeriodo(pief As Boolean, notas As List(Of DTONotasFaltasMomento)) As String
         If Not pief Then
             Dim f = notas.Find(Function(x) x.Periodo.PeriodoClassico = 3) ' aqui não é feita distinção entre o ano terminal da extinção de um ciclo
-            Dim out = If(f Is Nothing, "", f.Nota)
-            Return out
+            Return If(f Is Nothing, "", f.Nota)
         End If
         For Each _n In notas.OrderByDescending(Function(x) x.Periodo.Fim)
             If _n.Nota <> "" AndAlso _n.Nota <> "--" Then

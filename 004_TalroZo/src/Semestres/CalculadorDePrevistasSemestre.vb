@@ -23,9 +23,7 @@ Public Class CalculadorDePrevistasSemestre
     Public Shared Function GetPrevistaPorIdLinhaMatricula(idLinhaMatricula As Integer) As DALENSINOBASICO.OfertaTurno
 
         Dim linhaMatricula = New DALENSINOBASICO.LinhaMatricula(idLinhaMatricula)
-        Dim ot = New DALENSINOBASICO.OfertaTurno(linhaMatricula.Fk_OfertaTurno)
-
-        Return ot
+        Return New DALENSINOBASICO.OfertaTurno(linhaMatricula.Fk_OfertaTurno)
 
     End Function
 

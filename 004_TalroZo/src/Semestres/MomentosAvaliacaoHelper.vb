@@ -184,8 +184,7 @@ Public Class MomentosAvaliacaoHelper
 
         If cfigT IsNot Nothing AndAlso cfigT.IsOrganizacaoValida AndAlso VerificaConfiguracaoUsaSemestresByTurmaId(idTurma) Then
 
-            Dim rslt As OrganizacaoPeriodo = cfigT.Periodos.FirstOrDefault(Function(x) x.PeriodoClassico = periodoClassico)
-            Return rslt
+            Return cfigT.Periodos.FirstOrDefault(Function(x) x.PeriodoClassico = periodoClassico)
 
         End If
 
@@ -299,8 +298,7 @@ Public Class MomentosAvaliacaoHelper
 
             ' The third classic period is taken as the last one; it is the highest number
             ' GetMomentosFromPeriodosClassicos builds.
-            Dim rslt As OrganizacaoPeriodo = cfigT.Periodos.Where(Function(x) x.Intercalar = False).FirstOrDefault(Function(x) x.PeriodoClassico = 3)
-            Return rslt
+            Return cfigT.Periodos.Where(Function(x) x.Intercalar = False).FirstOrDefault(Function(x) x.PeriodoClassico = 3)
 
         End If
         Return Nothing

@@ -649,8 +649,7 @@ Namespace Semestres
         End Function
 
         Public Function GetInicioMomentoAtivoFimProximo(momentoAtivo As OrganizacaoPeriodo) As Tuple(Of DateTime, DateTime)
-            Dim tuple As Tuple(Of Date, Date) = MomentosAvaliacaoHelper.GetInicioMomentoAtivoFimProximo(momentoAtivo, configSemestre.Periodos)
-            Return tuple
+            Return MomentosAvaliacaoHelper.GetInicioMomentoAtivoFimProximo(momentoAtivo, configSemestre.Periodos)
         End Function
 
         ''' <summary>
@@ -735,8 +734,7 @@ Namespace Semestres
 
         Public Function GetPrimeiroMomento() As OrganizacaoPeriodo
             ' Interim periods are included. Returns Nothing when no period has a dated Inicio.
-            Dim primeiro = configSemestre.Periodos.Where(Function(x) x.Inicio.Year > 1900).OrderBy(Function(x) x.Inicio).FirstOrDefault()
-            Return primeiro
+            Return configSemestre.Periodos.Where(Function(x) x.Inicio.Year > 1900).OrderBy(Function(x) x.Inicio).FirstOrDefault()
         End Function
 
         ''' <summary>

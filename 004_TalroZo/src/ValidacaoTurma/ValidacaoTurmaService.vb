@@ -102,9 +102,7 @@ Namespace ValidacaoTurma
 
             If dbHabSec Is Nothing Then Return Nothing
 
-            Dim dtoHaBSec = New AlunoService().DaHabilitacoesSecundario(aluno.Pk_IdentAluno, dbHabSec.Fk_Curriculo)
-
-            Return dtoHaBSec
+            Return New AlunoService().DaHabilitacoesSecundario(aluno.Pk_IdentAluno, dbHabSec.Fk_Curriculo)
         End Function
 
         Public Sub RectificaActivo()
@@ -228,8 +226,7 @@ Namespace ValidacaoTurma
         Function DaHabilitacoesBDLike(nProcesso As Integer) As List(Of HabilitacoesSecundario)
             Dim aluno = New IdentAluno(IdentAluno.Columns.NumeroProcesso, nProcesso)
             ' Includes inactive records, unlike DaHabilitacaoAluno.
-            Dim l = New HabilitacoesSecundarioCollection().Where(HabilitacoesSecundario.Columns.Fk_Aluno, aluno.Pk_IdentAluno).Load.GetList
-            Return l
+            Return New HabilitacoesSecundarioCollection().Where(HabilitacoesSecundario.Columns.Fk_Aluno, aluno.Pk_IdentAluno).Load.GetList
         End Function
         Function DaCursoHabilitacoesAluno(nProcesso As Integer) As List(Of Curso)
             Dim aluno = New IdentAluno(IdentAluno.Columns.NumeroProcesso, nProcesso)

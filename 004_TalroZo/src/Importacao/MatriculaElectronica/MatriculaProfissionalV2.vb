@@ -324,24 +324,20 @@ Public Class MatriculaProfissionalV2
     Private Function DaCursosInovar() As List(Of DTOCurso) Implements IMatriculasElectronicas.DaCursosInovar
 
         Dim lTurmas = GLOBAL_.Profissional.ProfisionalService.DevolveTurmasProfissional(EscolaID, AnoLetivo, False, False)
-        Dim lcursosAno = lTurmas.
+        Return lTurmas.
                 Where(Function(turma) turma.FK_Ano = 101).
                 Select(Function(turma) New DTOCurso With {.NomeCurso = turma.Curso, .PK_Curso = turma.FK_Curso}).
                 Distinct.ToList
-
-        Return lcursosAno
     End Function
 
     Private Function DaTurmasProfissional() As List(Of DTOTurmas)
 
         Dim lTurmas = GLOBAL_.Profissional.ProfisionalService.DevolveTurmasProfissional(EscolaID, AnoLetivo, False, False)
 
-        Dim lDtoTurmas = lTurmas.
+        Return lTurmas.
                 Where(Function(turma) turma.FK_Ano = 101).
                 Select(Function(turma) New DTOTurmas With {.PK_Ano = turma.FK_Ano, .PK_Curso = turma.FK_Curso, .PK_Turma = turma.PK_Turma}).
                 Distinct.ToList
-
-        Return lDtoTurmas
     End Function
 
     Public Function DaTurmasInovar(ByVal idAno As List(Of Integer), ByVal anoLetivo As Integer) As Dictionary(Of Integer, String) Implements IMatriculasElectronicas.DaTurmasInovar

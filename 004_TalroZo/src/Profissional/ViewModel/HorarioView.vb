@@ -108,9 +108,7 @@ Namespace Profissional.ViewModel
 
             Next
 
-            Dim lista = retorno.Values.ToList
-
-            Return lista
+            Return retorno.Values.ToList
 
         End Function
 

@@ -173,9 +173,7 @@ Namespace Importacao.MatriculaElectronica.Api
 
       Dim dtoTurmas = ProfisionalService.DevolveTurmasProfissional(Me.EscolaID, Me.AnoLetivo, False, False)
 
-      Dim dtoCursos = (From turma In dtoTurmas Where turma.FK_Ano = 101 Select New DTOCurso With {.NomeCurso = turma.Curso, .PK_Curso = turma.FK_Curso}).Distinct.ToList
-
-      Return dtoCursos
+      Return (From turma In dtoTurmas Where turma.FK_Ano = 101 Select New DTOCurso With {.NomeCurso = turma.Curso, .PK_Curso = turma.FK_Curso}).Distinct.ToList
     End Function
 
     Public Overrides Function DaTurmasInovar(idAno As List(Of Integer), anoLetivo As Integer) As Dictionary(Of Integer, String) Implements IMatriculasElectronicas.DaTurmasInovar
@@ -252,9 +250,7 @@ Namespace Importacao.MatriculaElectronica.Api
 
       Dim dtoTurmas = ProfisionalService.DevolveTurmasProfissional(Me.EscolaID, Me.AnoLetivo, False, False)
 
-      Dim dtoOut = (From turma In dtoTurmas Where turma.FK_Ano = 101 Select New DTOTurmas With {.PK_Ano = turma.FK_Ano, .PK_Curso = turma.FK_Curso, .PK_Turma = turma.PK_Turma}).Distinct.ToList
-
-      Return dtoOut
+      Return (From turma In dtoTurmas Where turma.FK_Ano = 101 Select New DTOTurmas With {.PK_Ano = turma.FK_Ano, .PK_Curso = turma.FK_Curso, .PK_Turma = turma.PK_Turma}).Distinct.ToList
     End Function
 
     Public Property Dados As System.Data.DataTable Implements TalroZo.Importacao.MatriculaElectronica.IMatriculasElectronicas.Dados
