@@ -20,8 +20,8 @@ Namespace Faltas
             ' lesson can still allow it. Otherwise the window's own failure is returned.
             If res.IsValid Then Return ValidationResult.ValidResult()
 
-            Dim we As Boolean = TalroZo.Faltas.FaltasHelper.GetTemNovoLimiteParaSumariosFaltas(idProfessor, idTurma, idDisciplina, idTipoDisciplina, numeroTurno, currentDate, horaInicio, horaTermo, ModalidadeDeEnsino.Regular)
-            If we Then Return ValidationResult.ValidResult()
+            Dim temNovoLimite As Boolean = TalroZo.Faltas.FaltasHelper.GetTemNovoLimiteParaSumariosFaltas(idProfessor, idTurma, idDisciplina, idTipoDisciplina, numeroTurno, currentDate, horaInicio, horaTermo, ModalidadeDeEnsino.Regular)
+            If temNovoLimite Then Return ValidationResult.ValidResult()
             Return res
         End Function
 

@@ -50,15 +50,15 @@ Public Class SumariosService
             ausenciaText = ""
 
             ' ExecuteSingle returns Nothing when no row matches.
-            Dim asd = DALFormacoes.DB.Select().From(DALFormacoes.Ausencium.Schema).
+            Dim ausencia = DALFormacoes.DB.Select().From(DALFormacoes.Ausencium.Schema).
                                           Where(DALFormacoes.Ausencium.Columns.Fk_AlunoTurma_FModular).IsEqualTo(aluno.Pk_AlunosTurmas).
                                           And(DALFormacoes.Ausencium.Columns.Fk_Sumario_FModular).IsEqualTo(Pk_Sumario).
                                           ExecuteSingle(Of DALFormacoes.Ausencium)()
 
-            If Not asd Is Nothing Then
-                Pk_Ausencia = asd.Pk_Ausencia
-                Pk_Sumario = asd.Fk_Sumario_FModular
-                ausenciaText = asd.Ausencia
+            If Not ausencia Is Nothing Then
+                Pk_Ausencia = ausencia.Pk_Ausencia
+                Pk_Sumario = ausencia.Fk_Sumario_FModular
+                ausenciaText = ausencia.Ausencia
             End If
 
             listAlunosSumarios.Add(New DTOAlunosSumarios(Pk_Ausencia, aluno.Pk_AlunosTurmas, NumeroFalta, aluno.Processo, aluno.Nome, aluno.Presencas, ausenciaText))

@@ -28,14 +28,14 @@ Partial Public Class ProfessorService
     Public Function DaListaAlunosModuloProfessor(pkProfessor As Integer, pkTurma As Integer, pkDisciplina As Integer, pkOfertaTurno As Integer, excluiNF As Boolean, trazDaTurmaSeDT As Boolean) As List(Of DTOAlunosDaDisciplinaDoProfessor)
 
         Dim list As New List(Of BriteRix.DALDTOs.DTOAlunosDaDisciplinaDoProfessor)
-        Dim PProfessName As New TalroZo.EnsinoBasico.ProfessorServiceNovoLayout
+        Dim servicoProfessor As New TalroZo.EnsinoBasico.ProfessorServiceNovoLayout
         Dim qry As SubSonic.SqlQuery
-        Dim deselValTdistP As Boolean = False
+        Dim ehProfDT As Boolean = False
 
         Dim turma As New DALENSINOBASICO.Turma(pkTurma)
 
         If trazDaTurmaSeDT = True Then
-            deselValTdistP = PProfessName.VerificaProfDTTurma(pkProfessor, pkTurma)
+            ehProfDT = servicoProfessor.VerificaProfDTTurma(pkProfessor, pkTurma)
         End If
         ' These Fk_Ano values change the query in two places, the branch choice below and the
         ' shift-offer filter.
@@ -44,7 +44,7 @@ Partial Public Class ProfessorService
         ' starts from Matricula and never joins OfertaModuloProfessor. All enrolments of the class
         ' are returned whatever the teacher and whatever the enrolment status. The else branch
         ' starts from the teacher's module offers and keeps only enrolment situations 1 and 6.
-        If deselValTdistP = True And AdultRegTurmTurno.Contains(turma.Fk_Ano) Then
+        If ehProfDT = True And AdultRegTurmTurno.Contains(turma.Fk_Ano) Then
 
 
             qry = DALENSINOBASICO.DB.Select(New SubSonic.Aggregate(Matricula.NumeroOrdemTurmaColumn, "NumeroOrdem", SubSonic.AggregateFunction.GroupBy),
@@ -87,11 +87,11 @@ Partial Public Class ProfessorService
 
 
         ' This filter must not run after the first branch, because that query has no
-        ' OfertaModuloProfessor join. It never does: that branch needs deselValTdistP = True,
+        ' OfertaModuloProfessor join. It never does: that branch needs ehProfDT = True,
         ' which is only set when trazDaTurmaSeDT is True. In the else branch the filter is also
         ' skipped when the check passed but the year is not 14–16, so every teacher's students in
         ' the class are listed.
-        If (trazDaTurmaSeDT = False OrElse deselValTdistP = False) Then
+        If (trazDaTurmaSeDT = False OrElse ehProfDT = False) Then
             qry.And(OfertaModuloProfessor.Columns.Fk_Professor).IsEqualTo(pkProfessor)
 
         End If

@@ -312,19 +312,19 @@ Partial Public Class TurmasService
                     oColOfertasTurno.Add(otu)
                 Next
             Else
-                Dim cics As New List(Of Integer)
+                Dim turnosAApagar As New List(Of Integer)
 
                 ' Counts down from the old shift count to one above the new one; e.g. TurnoInicial
                 ' 4 and Turno 2 collect {4, 3} for deletion.
                 For i = dtoDisciplina.TurnoInicial To dtoDisciplina.Turno + 1 Step -1
-                    cics.Add(i)
+                    turnosAApagar.Add(i)
                 Next
 
                 ' Deletes run at once, while new shifts wait in oColOfertasTurno until the batch
                 ' save after the loop.
                 DALENSINOBASICO.DB.Delete.From(DALENSINOBASICO.OfertaTurno.Schema) _
                     .Where(DALENSINOBASICO.OfertaTurno.Columns.Fk_OfertaCurricular).IsEqualTo(dtoDisciplina.FK_OfertaDisciplinar) _
-                    .And(DALENSINOBASICO.OfertaTurno.Columns.Numero).In(cics) _
+                    .And(DALENSINOBASICO.OfertaTurno.Columns.Numero).In(turnosAApagar) _
                     .Execute()
             End If
             ' End Novos Turnos

@@ -219,7 +219,7 @@ Public Class ExportacaoMunicipioService
             Dim a As New MunicipioAluno
 
             Dim nm As Integer = dr.Try("PK_Matricula", 0)
-            Dim aita As Integer = dr.Try("FK_EscolaAgrupamento", 0)
+            Dim idEscolaAgrupamento As Integer = dr.Try("FK_EscolaAgrupamento", 0)
             Dim pkt As Integer = dr.Try("PK_Turma", 0)
             Dim npt As Integer = dr.Try("FK_Aluno", 0)
 
@@ -242,7 +242,7 @@ Public Class ExportacaoMunicipioService
             a._CodigoAgrupamento = CodigoAgrupamento
             ' Find returns the first match. When no row has that school-in-group key, _CodigoEscola
             ' is not assigned for this student.
-            Dim esa As DALIDENT.EscolasAgrupamento = lstE.Find(Function(x) x.Pk_EscolaAgrupamento = aita)
+            Dim esa As DALIDENT.EscolasAgrupamento = lstE.Find(Function(x) x.Pk_EscolaAgrupamento = idEscolaAgrupamento)
             If esa IsNot Nothing Then
                 a._CodigoEscola = esa.CodigoEscola
             End If

@@ -847,23 +847,23 @@ or
 
                 ' DadosExtra is a JSON object with string values. If it does not parse, the class
                 ' is skipped.
-                Dim Tde = dadosExtra.FromJson(Of Dictionary(Of String, String))
-                If Tde Is Nothing Then
+                Dim dadosExtraDic = dadosExtra.FromJson(Of Dictionary(Of String, String))
+                If dadosExtraDic Is Nothing Then
                     Continue For
                 End If
 
-                If Tde.ContainsKey("ConfigAvaliacoesSemestres") Then
+                If dadosExtraDic.ContainsKey("ConfigAvaliacoesSemestres") Then
                     Continue For
                 End If
 
-                If Not Tde.ContainsKey("ConfigAvaliacoes") Then
+                If Not dadosExtraDic.ContainsKey("ConfigAvaliacoes") Then
                     Continue For
                 End If
 
                 ' The old settings are themselves a JSON string stored as a value inside the
                 ' DadosExtra dictionary, so they are parsed a second time. A value that does not
                 ' parse skips the class.
-                Dim NomeKeyAvaliacao As String = Tde("ConfigAvaliacoes")
+                Dim NomeKeyAvaliacao As String = dadosExtraDic("ConfigAvaliacoes")
 
                 Dim NomeConfig As String = NomeKeyAvaliacao
 
@@ -997,10 +997,10 @@ or
                 ' The old ConfigAvaliacoes key is kept alongside the new one. The new key is what
                 ' the ContainsKey check above finds on a later run, so converted classes are
                 ' skipped then.
-                Tde("ConfigAvaliacoesSemestres") = ConfigActualizar.ToJson()
+                dadosExtraDic("ConfigAvaliacoesSemestres") = ConfigActualizar.ToJson()
                 ' Single quotes are doubled so the JSON fits inside a SQL string literal; for
                 ' example, it's becomes it''s. The class ID is an integer and goes in as text.
-                lSql.Add("update m_turma set dadosextra = '" + Tde.ToJson().Replace("'", "''") + "' where pk_turma = " + idTurma.ToString)
+                lSql.Add("update m_turma set dadosextra = '" + dadosExtraDic.ToJson().Replace("'", "''") + "' where pk_turma = " + idTurma.ToString)
 
             Next
             ' When no class needed a change, no statement is sent.

@@ -185,7 +185,7 @@ Namespace ValidacaoTurma
                                     d4 As List(Of HabilitacoesSecundarioNota), d56 As List(Of HabilitacoesSecundarioNota), codigoOrigem As Integer)
             Dim logServices = New TalroZo.EnsinoBasico.LogService("Validador", "")
 
-            Dim descomentarIndex = 202
+            Dim idDisciplinaAManter = 202
 
             ' Only an official course (CursoOficial <> 0) with this code is used. If several
             ' match, the first is taken.
@@ -268,7 +268,7 @@ Namespace ValidacaoTurma
             For Each d In d4
                 ' Manter a disciplina 202 quando a origem e o destino são secundário ou profissional
                 If Lists.IsIn(codigoOrigem, 278, 279) And
-                        Lists.IsIn(codCurso, 278, 279) And d.Fk_Disciplina = descomentarIndex Then Continue For
+                        Lists.IsIn(codCurso, 278, 279) And d.Fk_Disciplina = idDisciplinaAManter Then Continue For
 
                 ' The row is reloaded before deleting so the log holds its stored values.
                 Dim entryAntes As New HabilitacoesSecundarioNota(d.Pk_HabilitacoesSecundarioNotas)
