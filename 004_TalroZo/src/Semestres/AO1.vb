@@ -26,7 +26,7 @@ Public Class AO1
         Dim dataEstipulada As Date = periodo.Fim
         ' True only for classic period 3. In that case the status-date filter further down is
         ' skipped.
-        Dim verificaDatas As Boolean = If(periodo.PeriodoClassico = 3, True, False)
+        Dim verificaDatas As Boolean = If(periodo.PeriodoClassico = IdentOrmModel.OrganizacaoPeriodo.Periodos.Periodo3, True, False)
         Dim _turma = New InovarDal.DALENSINOBASICO.Turma(pkTurma)
         ' In years 14, 15 and 16, subjects with no enrolment line for the student show "--". Any
         ' enrolment line resets them to empty.
