@@ -96,7 +96,7 @@ Partial Public Class ImpressoesService
 
                 Dim d = disc
                 Dim dataTempSemFaltas = dataTermo
-                Dim TotalFaltas As Double = 0
+                Dim TotalAulasAssistidas As Double = 0
                 Dim TotalHoras As Double = 0
                 '' Buscar a Situação da linha
                 Dim SituacaoLinha = lstSituacaoLinha.Find(Function(x) x.IdMatricula = itemAluno.FK_Matricula AndAlso x.IdDisciplina = d.Pk_Disciplina)
@@ -138,17 +138,17 @@ Partial Public Class ImpressoesService
                     ' Row 0 holds the count of lessons summarised for the class and row 1 the
                     ' count of absences recorded for this student. The value kept is the first
                     ' minus the second. For example, 30 summaries and 4 absences give 26.
-                    TotalFaltas = (CType(rawSumario.Rows(0)(0), Integer) - CType(rawSumario.Rows(1)(0), Integer))
+                    TotalAulasAssistidas = (CType(rawSumario.Rows(0)(0), Integer) - CType(rawSumario.Rows(1)(0), Integer))
                     ' Converts the count to hours using the class's minutes per lesson, rounded to
                     ' 2 places. For example, 26 × 45 / 60 = 19.5.
-                    TotalHoras = Math.Round((TotalFaltas * minTempoLect) / 60.0, 2)
+                    TotalHoras = Math.Round((TotalAulasAssistidas * minTempoLect) / 60.0, 2)
 
                 End If
 
-                ftTeor += TotalFaltas
+                ftTeor += TotalAulasAssistidas
                 ftHoras += TotalHoras
 
-                lrwAluno.Add(TotalFaltas.ToString)
+                lrwAluno.Add(TotalAulasAssistidas.ToString)
                 lrwAluno.Add(TotalHoras.ToString)
 
             Next
@@ -157,7 +157,7 @@ Partial Public Class ImpressoesService
                 Dim v = itemModulo
                 Dim itemModuloAux = itemModulo
                 Dim dataModTempSemFaltas = dataTermo
-                Dim TotalFaltas As Double = 0
+                Dim TotalAulasAssistidas As Double = 0
                 Dim TotalHoras As Double = 0
 
                 '' Buscar a Situação da linha
@@ -187,15 +187,15 @@ Partial Public Class ImpressoesService
                                      "SELECT COUNT(" & MatriculaFaltaModulo.Columns.Pk_MatriculaFaltaModulo & ") FROM " & Tables.MatriculaFaltaModulo & " JOIN " & Tables.LinhaMatriculaModulo & " ON " & MatriculaFaltaModulo.Columns.Fk_LinhaMatriculaModulo & " = " & LinhaMatriculaModulo.Columns.Pk_LinhaMatriculaModulo & " JOIN " & Tables.OfertaTurnoModulo & " ON " & LinhaMatriculaModulo.Columns.Fk_OfertaTurnoModulo & " = " & OfertaTurnoModulo.Columns.Pk_OfertaTurnoModulo & " JOIN " & Tables.OfertaModular & " ON " & OfertaTurnoModulo.Columns.Fk_OfertaModular & " = " & OfertaModular.Columns.Pk_OfertaModular & " JOIN " & Tables.MatrizModular & " ON " & OfertaModular.Columns.Fk_MatrizModular & " = " & MatrizModular.Columns.Pk_MatrizModular & " WHERE " & LinhaMatriculaModulo.Fk_MatriculaColumn.QualifiedName & " = @FK_Matricula  AND " & MatrizModular.Fk_ModuloColumn.QualifiedName & " = @Pk_Disciplina  AND " & MatriculaFaltaModulo.Columns.DataFalta & " BETWEEN @dataInicio AND @dataFim  AND " & OfertaTurnoModulo.Columns.Numero & " = 1"
 
                     Dim rawSumario As DataTable = Q(SubsonicProviderHelpers.Basico, sqlAlunosTeorModulo, Parameter(Of Integer)("pkTurma", pkTurma), Parameter(Of Integer)("FK_Matricula", itemAluno.FK_Matricula), Parameter(Of Date)("dataInicio", dataInicio.Date), Parameter(Of Date)("dataFim", dataTermo.Date), Parameter(Of Integer)("Pk_Disciplina", v.Pk_Disciplina), Parameter(Of Date)("dataSumarioFim", dataModTempSemFaltas.Date))
-                    TotalFaltas = (CType(rawSumario.Rows(0)(0), Integer) - CType(rawSumario.Rows(1)(0), Integer))
-                    TotalHoras = Math.Round((TotalFaltas * minTempoLect) / 60.0, 2)
+                    TotalAulasAssistidas = (CType(rawSumario.Rows(0)(0), Integer) - CType(rawSumario.Rows(1)(0), Integer))
+                    TotalHoras = Math.Round((TotalAulasAssistidas * minTempoLect) / 60.0, 2)
 
                 End If
 
-                ftTeor += TotalFaltas
+                ftTeor += TotalAulasAssistidas
                 ftHoras += TotalHoras
 
-                lrwAluno.Add(TotalFaltas.ToString)
+                lrwAluno.Add(TotalAulasAssistidas.ToString)
                 lrwAluno.Add(TotalHoras.ToString)
 
             Next
