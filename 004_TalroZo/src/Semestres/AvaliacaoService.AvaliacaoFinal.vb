@@ -184,7 +184,7 @@ Partial Public Class AvaliacaoService
         Dim dtoCursoTurma = (New EnsinoBasico.CurriculosService).DaCursoDaTurma(dMatricula.Fk_Turma)
 
         Dim utils As New GLOBAL_.UtilService
-        Dim dutil As New EnsinoBasico.ExamesService
+        Dim srvExame As New EnsinoBasico.ExamesService
 
         Dim niveis = (New EnsinoBasico.TurmaServiceNovoLayout).VerificaNivel(dtoCursoTurma.FK_NivelEnsino)
 
