@@ -26,7 +26,7 @@ Public Class AO1
         Dim dataEstipulada As Date = periodo.Fim
         ' True only for classic period 3. In that case the status-date filter further down is
         ' skipped.
-        Dim verificaDatas As Boolean = If(periodo.PeriodoClassico = 3, True, False)
+        Dim verificaDatas As Boolean = If(periodo.PeriodoClassico = IdentOrmModel.OrganizacaoPeriodo.Periodos.Periodo3, True, False)
         Dim _turma = New InovarDal.DALENSINOBASICO.Turma(pkTurma)
         ' In years 14, 15 and 16, subjects with no enrolment line for the student show "--". Any
         ' enrolment line resets them to empty.
@@ -360,9 +360,7 @@ Public Class AO1
             ordem = If(ordemProcesso, "Num_Processo", "Num_Matricula")
         End If
 
-        Dim tableSorted = TalroZo.GLOBAL_.UtilService.SortDT(Of Integer)(tableDados, ordem, True)
-
-        Return tableSorted
+        Return TalroZo.GLOBAL_.UtilService.SortDT(Of Integer)(tableDados, ordem, True)
 
     End Function
 
@@ -615,10 +613,7 @@ Public Class AO1
 
             Next
         Next
-        Dim listaAlunosNotas = _d.Values.Select(Function(x) x).ToList()
-
-
-        Return listaAlunosNotas
+        Return _d.Values.Select(Function(x) x).ToList()
 
 
     End Function
