@@ -55,7 +55,7 @@ Namespace Sige3ws36
     End Class
 
     ''' <summary>
-    ''' The user's type and school year, after the 45 elements of Reference.3.
+    ''' The user's type and school year, after the 45 elements of Reference.Documentos.
     ''' </summary>
     Partial Public Class WSUtilizador
 
