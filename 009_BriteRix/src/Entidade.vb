@@ -205,27 +205,25 @@ Public Class Entidade
     ''' the columns aliased PK_Aluno, Processo and Nome.
     ''' </summary>
     Public Function DaListaAlunosFiltroNome(ByVal Letra As String) As DataSet
-        Dim ds As DataSet = DB.Select(New Aggregate(IdentAluno.Pk_IdentAlunoColumn, "PK_Aluno", AggregateFunction.GroupBy), _
+        Return DB.Select(New Aggregate(IdentAluno.Pk_IdentAlunoColumn, "PK_Aluno", AggregateFunction.GroupBy), _
                                     New Aggregate(IdentAluno.NumeroProcessoColumn, "Processo", AggregateFunction.GroupBy), _
                                     New Aggregate(IdentAluno.NomeColumn, "Nome", AggregateFunction.GroupBy) _
                                     ).From(IdentAluno.Schema) _
         .Where(IdentAluno.Columns.Nome).Like(Letra) _
         .ExecuteDataSet()
-        Return ds
     End Function
 
     ''' <summary>
     ''' Same query as the overload above, limited to one page of tamanhoPagina rows.
     ''' </summary>
     Public Function DaListaAlunosFiltroNome(ByVal Letra As String, ByVal numeroPagina As Int32, ByVal tamanhoPagina As Int32) As DataSet
-        Dim ds As DataSet = DB.Select(New Aggregate(IdentAluno.Pk_IdentAlunoColumn, "PK_Aluno", AggregateFunction.GroupBy), _
+        Return DB.Select(New Aggregate(IdentAluno.Pk_IdentAlunoColumn, "PK_Aluno", AggregateFunction.GroupBy), _
                                     New Aggregate(IdentAluno.NumeroProcessoColumn, "Processo", AggregateFunction.GroupBy), _
                                     New Aggregate(IdentAluno.NomeColumn, "Nome", AggregateFunction.GroupBy) _
                                     ).From(IdentAluno.Schema) _
         .Where(IdentAluno.Columns.Nome).Like(Letra) _
         .Paged(numeroPagina, tamanhoPagina) _
         .ExecuteDataSet()
-        Return ds
     End Function
 
     ''' <summary>
@@ -234,7 +232,7 @@ Public Class Entidade
     ''' count as A–Z depends on the database collation.
     ''' </summary>
     Public Function DaListaAlunosFiltroNomeCaractEstranhos() As DataSet
-        Dim ds As DataSet = DB.Select(New Aggregate(IdentAluno.Pk_IdentAlunoColumn, "PK_Aluno", AggregateFunction.GroupBy), _
+        Return DB.Select(New Aggregate(IdentAluno.Pk_IdentAlunoColumn, "PK_Aluno", AggregateFunction.GroupBy), _
                                     New Aggregate(IdentAluno.NumeroProcessoColumn, "Processo", AggregateFunction.GroupBy), _
                                     New Aggregate(IdentAluno.NomeColumn, "Nome", AggregateFunction.GroupBy) _
                                     ).From(IdentAluno.Schema) _
@@ -252,7 +250,6 @@ Public Class Entidade
         .And(IdentAluno.Columns.Nome).NotLike("W%").And(IdentAluno.Columns.Nome).NotLike("X%") _
         .And(IdentAluno.Columns.Nome).NotLike("Y%").And(IdentAluno.Columns.Nome).NotLike("Z%") _
         .ExecuteDataSet()
-        Return ds
     End Function
 
     ''' <summary>
@@ -354,8 +351,7 @@ Public Class Entidade
         s = s & "GROUP BY [" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.Pk_IdentAluno & " "
         Dim cmd As QueryCommand = New QueryCommand(s, "SubSonicProviderIdentificacao")
         cmd.AddParameter("@Procura", strSQL, DbType.String)
-        Dim ds As DataSet = DataService.GetDataSet(cmd)
-        Return ds
+        Return DataService.GetDataSet(cmd)
     End Function
 
     ''' <summary>
@@ -376,8 +372,7 @@ Public Class Entidade
         s = s & "OR ([" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.NArquivoMorto & " = '" & CStr(Procura) & "')) "
         s = s & "GROUP BY [" & Def & "].[dbo]." & DALIDENT.Tables.IdentAluno & "." & IdentAluno.Columns.Pk_IdentAluno & " "
         Dim cmd As QueryCommand = New QueryCommand(s, "SubSonicProviderIdentificacao")
-        Dim ds As DataSet = DataService.GetDataSet(cmd)
-        Return ds
+        Return DataService.GetDataSet(cmd)
     End Function
 
     Public ReadOnly Property Nome() As String Implements IEntidade.Nome

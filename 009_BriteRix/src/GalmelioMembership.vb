@@ -13,13 +13,11 @@ Public Class GalmelioMembership
     Protected Shared ReadOnly I9Provider As MembershipProvider = Membership.Providers(PROVIDER_NAME)
 
     Public Shared Function GetUser(ByVal login As String) As MembershipUser
-        Dim result = I9Provider.GetUser(login, False)
-        Return result
+        Return I9Provider.GetUser(login, False)
     End Function
 
     Public Shared Function GetUser(ByVal userId As Integer) As MembershipUser
-        Dim result = I9Provider.GetUser(userId, False)
-        Return result
+        Return I9Provider.GetUser(userId, False)
     End Function
 
     Public Shared Function CreateUser(ByVal login As String, ByVal password As String, ByVal email As String) As MembershipUser

@@ -63,9 +63,7 @@ Public Class NewModelPersistence
 
         'Deserialize and return
         Dim Serialized = Load(key)
-        Dim m = ServiceStack.StringExtensions.FromJson(Of T)(Serialized)
-
-        Return m
+        Return ServiceStack.StringExtensions.FromJson(Of T)(Serialized)
     End Function
 
     ''' <summary>
@@ -80,9 +78,7 @@ Public Class NewModelPersistence
 
         'Deserialize and return
         Dim Serialized = Load(key)
-        Dim m = ServiceStack.StringExtensions.FromJson(Of T)(Serialized)
-
-        Return m
+        Return ServiceStack.StringExtensions.FromJson(Of T)(Serialized)
     End Function
 
     ''' <summary>

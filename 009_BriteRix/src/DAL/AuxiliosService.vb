@@ -291,9 +291,7 @@ Namespace DAL
             ' periods with the same type, date and Tempo for a student and subject would merge.
             str &= "GROUP BY PK_Turma, M_Matricula.FK_Aluno, C_Disciplina.NomeExtenso, D_TipoFalta.Letra, M_TempoTipoFalta.PK_TempoTipoFalta, M_LinhaMatriculaFalta.DataFalta, M_TempoTipoFalta.Tempo"
 
-            Dim dsFaltas As DataSet = u.GetDataSet(cnn, str)
-
-            Return dsFaltas
+            Return u.GetDataSet(cnn, str)
 
         End Function
 
@@ -327,9 +325,7 @@ Namespace DAL
             str &= "WHERE (M_Turma.AnoLectivo = " & AnoLetivo & ") AND (P_ProfessorSumario.DataSumario BETWEEN CONVERT(datetime, '" & Replace(Inicio, "'", "''") & "', 105) AND CONVERT(datetime, '" & Replace(Fim, "'", "''") & "', 105)) "
             str &= "GROUP BY PK_Turma, C_Disciplina.NomeExtenso, P_ProfessorSumario.DataSumario, D_AnoLectivoTempoLectivo.Tempo, C_ModuloCurricular.Codigo, C_ModuloCurricular.Designacao"
 
-            Dim dsFaltas As DataSet = u.GetDataSet(cnn, str)
-
-            Return dsFaltas
+            Return u.GetDataSet(cnn, str)
 
         End Function
 

@@ -195,9 +195,7 @@ Public Class CargaHorariaSemanalDocenteService
             ExecuteDataSet.Tables(0)
 
 
-        Dim pet = UtilService.ToTypedList(Of DTODisciplinaProfessorParaCargaHorariaSemanal)(dt)
-
-        Return pet
+        Return UtilService.ToTypedList(Of DTODisciplinaProfessorParaCargaHorariaSemanal)(dt)
 
     End Function
 

@@ -640,8 +640,7 @@ Public Class EscolaService
         Dim qr As SubSonic.SqlQuery = DALIDENT.DB.Select()
         qr = qr.From(EscolasAgrupamento.Schema)
         qr = qr.Where(EscolasAgrupamento.Columns.Fk_Escola).IsEqualTo(pkEscola)
-        Dim lista As List(Of EscolasAgrupamento) = qr.ExecuteAsCollection(Of EscolasAgrupamentoCollection)().ToList()
-        Return lista
+        Return qr.ExecuteAsCollection(Of EscolasAgrupamentoCollection)().ToList()
     End Function
 #End Region
 
