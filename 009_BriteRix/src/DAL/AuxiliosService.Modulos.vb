@@ -191,7 +191,7 @@ Partial Public Class AuxiliosService
             ' originals. Only the professor, class, turn, discipline and distribution are
             ' replaced.
             st += "SELECT " & IDProfessorNovo & " AS FK_Professor, DataSumario, FK_TempoLectivo, " & IDTurmaNova & " AS FK_Turma, " & IDOfertaTurnoNovo & " AS FK_OfertaTurno, " & IDDisciplinaNova & " AS FK_Disciplina, NumeroSumario, DescricaoSumario, DataGravacao, GETDATE() AS CreatedOn, "
-            st += "'AUXILIO COPIAR SUMÁRIOS - WEB (Pelo Site)' AS CreatedBy, GETDATE() AS ModifiedOn, 'AUXILIO COPIAR SUMÁRIOS - WEB (Pelo Site)' AS ModifiedBy, " & CInt(IDDistribuicaoNova) & " AS FK_DistribuicaoModulo, HoraInicio, HoraFim, SumarioAulasConjuntas "
+            st += "'AUXILIO COPIAR SUMÁRIOS - WEB (Pelo Site)' AS CreatedBy, GETDATE() AS ModifiedOn, 'AUXILIO COPIAR SUMÁRIOS - WEB (Pelo Site)' AS ModifiedBy, " & IDDistribuicaoNova & " AS FK_DistribuicaoModulo, HoraInicio, HoraFim, SumarioAulasConjuntas "
             st += "FROM P_ProfessorSumario "
             st += "WHERE (FK_Turma = " & IDTurmaAntiga & ") AND (FK_Disciplina = " & IDDisciplinaAntiga & ") AND (FK_OfertaTurno = " & IDOfertaTurnoAntiga & ") "
             st += "AND (FK_Professor = " & IDProfessorAntigo & ") AND (FK_DistribuicaoModulo = " & IDDistribuicaoAntiga & ") "

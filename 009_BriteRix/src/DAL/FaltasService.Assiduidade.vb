@@ -142,7 +142,7 @@ Partial Public Class FaltasService
                                                         x.FK_OfertaTurnoAluno = MatriculaModulo.FK_OfertaTurno AndAlso
                                                         x.FK_DisciplinaCurso = FKDisciplina AndAlso
                                                         x.FK_ModuloCicloAvaliacao = FKComponenteFormacao AndAlso
-                                                        x.FK_ModuloCurricular = CType(Pk_MatrizModulo, Integer))
+                                                        x.FK_ModuloCurricular = Pk_MatrizModulo)
 
                 Dim linhafaltas = Falta.PK_LinhaMatriculaFalta
                 Dim FKTipoFalta = Falta.FK_TipoFalta

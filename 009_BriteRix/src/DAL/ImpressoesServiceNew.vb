@@ -110,7 +110,7 @@ Public Class ImpressoesServiceNew
                 End If
 
                 ' Both ends are inclusive: a grade dated exactly DataInicio or DataFim is printed.
-                If CDate(LinhaNota.Item("DataNota")) >= CDate(DataInicio) And CDate(LinhaNota.Item("DataNota")) <= CDate(DataFim) Then
+                If CDate(LinhaNota.Item("DataNota")) >= DataInicio And CDate(LinhaNota.Item("DataNota")) <= DataFim Then
                     ListaNotas.Add(LinhaNota.Item("Nota"))
                     ListaCodigos.Add(LinhaNota.Item("Codigo"))
                     ExistemNotas = True

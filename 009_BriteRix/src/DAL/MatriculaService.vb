@@ -216,7 +216,7 @@ Partial Public Class MatriculaService
             '----------------------- MATRICULADO ---------------------------
             'coloca o número de ordem, nome, etc
             '#############################################################################################
-            Pauta = entidadeAluno.Processo & "," & linha("NumeroOrdemTurma") & "," & entidadeAluno.Nome & "," & NomeAbreviado & "," & CInt(Idade) & ""
+            Pauta = entidadeAluno.Processo & "," & linha("NumeroOrdemTurma") & "," & entidadeAluno.Nome & "," & NomeAbreviado & "," & Idade & ""
             ' The first pass appends one T,S pair per slot and the second pass appends one
             ' offer#line per slot. Both passes must walk ListaOfertaCurrricular in the same order
             ' so that pair n and OCLMn describe the same subject.

@@ -286,7 +286,7 @@ Namespace DAL
                 StS = CStr(dr("DataSumario")) + Chr(13) + Chr(10) + HoraInicio + " - " + HoraFim
 
                 StS = StS + Chr(13) + Chr(10) + "Sumário Nº : " + CStr(dr("NumeroSumario"))
-                StS = StS + Chr(13) + Chr(10) + "Módulo : " + CStr(Codigo)
+                StS = StS + Chr(13) + Chr(10) + "Módulo : " + Codigo
                 StS = StS + Chr(13) + Chr(10) + Chr(13) + Chr(10) + CStr(dr("DataGravacao"))
 
                 SumariosAnteriores.Add(New DTOSumariosAnteriores(CType(dr("Pk_ProfessorSumario"), Integer), CType(dr("FK_Professor"), Integer), StS, CStr(dr("DescricaoSumario")), ACJ, ""))
