@@ -56,7 +56,7 @@ Namespace DAL
                 t.HoraInicio = HoraInicio
                 t.HoraTermo = HoraTermo
                 If IDSumario <> 0 Then t.Fk_ProfessorSumario = IDSumario
-                t.Fk_MotivoJustificacaoFalta = If(t.Fk_TipoFalta = 4, IDMotivoJustificacao, 0)
+                t.Fk_MotivoJustificacaoFalta = If(t.Fk_TipoFalta = TipoFaltasEnum.FaltajUSTIFICADAaoDia, IDMotivoJustificacao, 0)
                 t.Save(Mid(UtilizadorLOG & "", 1, 50))
             Next
         End Sub

@@ -697,7 +697,7 @@ Partial Public Class HabilitacaoService
             lEquiv = lDEm.Nota_PorEquivalencia
             ' Modules in situation 5 are kept out of the grade and subtracted from the expected
             ' module count further down.
-            If lDEm.FK_SituacaoModulo = 5 Then
+            If lDEm.FK_SituacaoModulo = Type_SituacaoModulo.Anulada Then
                 numModulosAjust += 1
             Else
                 If lnota <> 0 Then
@@ -741,7 +741,7 @@ Partial Public Class HabilitacaoService
         Dim NumModulosComNotasSistema As Integer = 0
         ' Counts regular and equivalence modules alike, leaving out situation 5, so it matches the
         ' expected count only when nothing is missing.
-        NumModulosComNotasSistema = lListaEmModulo.Where(Function(x) x.Nota <> 0 AndAlso x.FK_SituacaoModulo <> 5).Count
+        NumModulosComNotasSistema = lListaEmModulo.Where(Function(x) x.Nota <> 0 AndAlso x.FK_SituacaoModulo <> Type_SituacaoModulo.Anulada).Count
 
 
         ' A subject grade exists only when every module of the subject in the course, less those

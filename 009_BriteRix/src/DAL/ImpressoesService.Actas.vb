@@ -407,7 +407,7 @@ Namespace DAL
                     For Each módulo As DTOMatriculaDeAlunoEmModulo In módulosAlunoDisciplina
                         ' Modules with FK_SituacaoModulo 5 get no row. NumModulos still uses the
                         ' count of all modules, these included.
-                        If (módulo.FK_SituacaoModulo <> 5) Then
+                        If (módulo.FK_SituacaoModulo <> Type_SituacaoModulo.Anulada) Then
                             Dim numNota As String = ""
                             Dim dataNota As String = ""
 

@@ -124,7 +124,7 @@ Namespace DAL
                 ' Only the first dated row with situation 2, 3, 4 or 6 is kept per enrolment. Such
                 ' students take the TinhaSituacao path below, where day hours come from
                 ' ServicoFaltas instead of counted lessons.
-                If Row("DataSituacao") IsNot DBNull.Value AndAlso (IDSituacao = 2 Or IDSituacao = 3 Or IDSituacao = 4 Or IDSituacao = 6) Then
+                If Row("DataSituacao") IsNot DBNull.Value AndAlso (IDSituacao = SituacaoMatricula.Anulado Or IDSituacao = SituacaoMatricula.Transferido Or IDSituacao = SituacaoMatricula.Concluido Or IDSituacao = SituacaoMatricula.Saiu) Then
                     DataSituacao = UtilService.CDateMinha(CStr(Row("DataSituacao"))).Date
 
                     If Not DictSit.ContainsKey(IDMatricula) Then
@@ -136,7 +136,7 @@ Namespace DAL
                 ' It also gets an "offer#date" entry in DictAlunosOfertasDataSituacao, so that
                 ' offer's lessons count only before that date.
                 If Not DictAlunosOfertas.ContainsKey(IDMatricula) Then
-                    If IDSituacao <> 5 Then
+                    If IDSituacao <> SituacaoMatricula.Inativo Then
                         Listaofer = New List(Of Integer)
                         Listaofer.Add(IDOferta)
                         DictAlunosOfertas.Add(IDMatricula, Listaofer)
@@ -162,7 +162,7 @@ Namespace DAL
                     End If
 
                 Else
-                    If IDSituacao <> 5 Then
+                    If IDSituacao <> SituacaoMatricula.Inativo Then
                         DictAlunosOfertas(IDMatricula).Add(IDOferta)
                     Else
                         If Row("DataSituacao") IsNot DBNull.Value AndAlso UtilService.CDateMinha(CStr(Row("DataSituacao"))).Date > UtilService.CDateMinha("01-" & CStr(IIf(Mes < 10, "0", "")) & Mes & "-" & Ano) Then

@@ -296,10 +296,10 @@ Partial Public Class ImpressoesService
                     ' turn them back into EF/NF.
                     Dim NotaPlaceHolder As Double = drModulos.Try(Of Double)("Nota", 0)
                     Dim IDSituacaoModuloPlaceHolder As Integer = drModulos.Try("FK_SituacaoModulo", 0)
-                    If IDSituacaoModuloPlaceHolder = 4 Then
+                    If IDSituacaoModuloPlaceHolder = Type_SituacaoModulo.Reprovado Then
                         NotaPlaceHolder = -99
                     End If
-                    If IDSituacaoModuloPlaceHolder = 5 Then
+                    If IDSituacaoModuloPlaceHolder = Type_SituacaoModulo.Anulada Then
                         NotaPlaceHolder = -999
                     End If
                     dtModulosAluno.Rows.Add(SplittedDis(0), drModulos("Fk_ModuloCurricular"), _

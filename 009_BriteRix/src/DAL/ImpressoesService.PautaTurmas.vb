@@ -251,10 +251,10 @@ Partial Public Class ImpressoesService
                 For Each dr As DataRow In dsBase.Tables(0).Select("FK_Disciplina = " & CInt(vetDisci(0)) & " AND FK_ComponenteFormacao = " & CInt(vetDisci(2)) & " AND FK_Aluno = " & aluno.FK_Aluno & "")
                     Dim vNota As Double = dr.Try("Nota", 0.0)
                     Dim SituacaoModulo As Integer = dr.Try("FK_SituacaoModulo", 0)
-                    If SituacaoModulo = 4 Then
+                    If SituacaoModulo = Type_SituacaoModulo.Reprovado Then
                         vNota = -99
                     End If
-                    If SituacaoModulo = 5 Then
+                    If SituacaoModulo = Type_SituacaoModulo.Anulada Then
                         vNota = -999
                     End If
 

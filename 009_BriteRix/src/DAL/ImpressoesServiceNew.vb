@@ -227,7 +227,7 @@ Public Class ImpressoesServiceNew
                     If ModuloDaDisciplina.Nota = 0 Then
                         Continue For
                     Else
-                        If ModuloDaDisciplina.FK_SituacaoModulo = 5 Then
+                        If ModuloDaDisciplina.FK_SituacaoModulo = Type_SituacaoModulo.Anulada Then
                             Continue For
                         Else
 

@@ -171,7 +171,7 @@ Namespace DAL
             dtMatriculas = DB.Select("DISTINCT " & LinhaMatricula.Columns.Fk_Matricula).From(OfertaCurricular.Schema) _
                 .InnerJoin(OfertaTurno.Fk_OfertaCurricularColumn, OfertaCurricular.Pk_OfertaCurricularColumn) _
                 .InnerJoin(LinhaMatricula.Fk_OfertaTurnoColumn, OfertaTurno.Pk_OfertaTurnoColumn) _
-                .Where(LinhaMatricula.Columns.Fk_SituacaoMatricula).In(SituacaoMatricula.Estado.AnoMatriculado, SituacaoMatricula.Estado.Transferido, 6) _
+                .Where(LinhaMatricula.Columns.Fk_SituacaoMatricula).In(SituacaoMatricula.Estado.AnoMatriculado, SituacaoMatricula.Estado.Transferido, SituacaoMatricula.Saiu) _
                 .And(LinhaMatricula.Columns.Fk_SituacaoMatricula).IsNotEqualTo(SituacaoMatricula.Estado.AnularMatricula) _
                 .And(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(IDTurma) _
                 .ExecuteDataSet()
@@ -189,7 +189,7 @@ Namespace DAL
                 .InnerJoin(OfertaTurno.Fk_OfertaCurricularColumn, OfertaCurricular.Pk_OfertaCurricularColumn) _
                 .InnerJoin(LinhaMatricula.Fk_OfertaTurnoColumn, OfertaTurno.Pk_OfertaTurnoColumn) _
                 .InnerJoin(SituacaoMatricula.Pk_SituacaoMatriculaColumn, LinhaMatricula.Fk_SituacaoMatriculaColumn) _
-                .Where(LinhaMatricula.Columns.Fk_SituacaoMatricula).In(SituacaoMatricula.Estado.AnoMatriculado, SituacaoMatricula.Estado.Transferido, 6) _
+                .Where(LinhaMatricula.Columns.Fk_SituacaoMatricula).In(SituacaoMatricula.Estado.AnoMatriculado, SituacaoMatricula.Estado.Transferido, SituacaoMatricula.Saiu) _
                 .And(LinhaMatricula.Columns.Fk_SituacaoMatricula).IsNotEqualTo(SituacaoMatricula.Estado.AnularMatricula) _
                 .And(OfertaCurricular.Columns.Fk_Turma).IsEqualTo(IDTurma) _
                 .ExecuteDataSet()
