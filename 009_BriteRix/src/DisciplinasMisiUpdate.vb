@@ -47,7 +47,7 @@ Public Class DisciplinasMisiUpdate
         End If
 
         Dim CodDisc As String = ""
-        Dim yz As String = ""
+        Dim NomeDisciplina As String = ""
         Dim TemParametro As String = ""
         Dim Observacoes As String = ""
         Dim PreEscolar As String = ""
@@ -75,7 +75,7 @@ Public Class DisciplinasMisiUpdate
 
 
         ' Each guard fills one column only if the row reaches it, so short rows leave later
-        ' columns as "". For example, "\nM1;Mat;S" gives CodDisc "M1", yz "Mat" and TemParametro
+        ' columns as "". For example, "\nM1;Mat;S" gives CodDisc "M1", NomeDisciplina "Mat" and TemParametro
         ' "S", and the other 23 fields "".
         Try
             If vs.Length >= 1 Then
@@ -84,7 +84,7 @@ Public Class DisciplinasMisiUpdate
             End If
 
             If vs.Length >= 2 Then
-                yz = Trim(Replace(Replace(vs(1), Chr(10), ""), Chr(13), ""))
+                NomeDisciplina = Trim(Replace(Replace(vs(1), Chr(10), ""), Chr(13), ""))
             End If
 
             If vs.Length >= 3 Then
@@ -189,7 +189,7 @@ Public Class DisciplinasMisiUpdate
         ' Every property gets a string and never Nothing; columns absent from the row arrive as
         ' "".
         Return New DisciplinasUpdate.Disciplina() With {.CodDisc = CodDisc, _
-                                         .yz = yz, _
+                                         .yz = NomeDisciplina, _
                                      .TemParametro = TemParametro, _
                                      .Observacoes = Observacoes, _
                                      .PreEscolar = PreEscolar, _

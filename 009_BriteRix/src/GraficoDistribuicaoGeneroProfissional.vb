@@ -77,7 +77,7 @@ Public Class GraficoDistribuicaoGeneroProfissional
     End Function
 
     Public Shared Sub Refresh(anoLetivo As Integer)
-        Dim sociallabel As New GraficoDistribuicaoGeneroProfissional(anoLetivo)
+        Dim grafico As New GraficoDistribuicaoGeneroProfissional(anoLetivo)
 
 
         Dim _bdalunos As String = MilaLia.Core.SQL.GetBdName([Shared].BdItem.AlunosGeral) & "."
@@ -102,8 +102,8 @@ Public Class GraficoDistribuicaoGeneroProfissional
                         " group by " & _bdalunos & DALIDENT.IdentAluno.SexoColumn.QualifiedName & ", " & DAL.LinhaMatricula.Columns.Fk_SituacaoMatricula & " , " & _bdprofissional & DAL.Curso.NomeColumn.QualifiedName & ", " & _bdprofissional & DAL.Turma.Pk_TurmaColumn.QualifiedName & ",  '(' + cast((" & DAL.Turma.Columns.Fk_Ano & " - 4 ) as varchar) + ') ' + isnull(" & _bdprofissional & DAL.Turma.DesignacaoColumn.QualifiedName & ", '') , " & _bdalunos & DALIDENT.IdentAluno.Pk_IdentAlunoColumn.QualifiedName
 
         ' The generation time is taken before the query runs.
-        sociallabel.DataGeracao = Now
-        sociallabel.Dados = New List(Of GeneroPorCursoTurma)
+        grafico.DataGeracao = Now
+        grafico.Dados = New List(Of GeneroPorCursoTurma)
         Dim situacoes As Dictionary(Of Integer, String) = HashSituacao()
         Using dataTable = SQL.Q([Shared].BdItem.Profissional, query)
             For Each turma In dataTable.Distinct(Of String)("Turma")
@@ -148,12 +148,12 @@ Public Class GraficoDistribuicaoGeneroProfissional
 
                 Next
 
-                sociallabel.Dados.Add(item)
+                grafico.Dados.Add(item)
             Next
 
             ' The model is stored only after every class has been built. It goes under the
             ' per-year key with a fresh Guid.
-            ModelPersister.UpsertWithKeySuplement(sociallabel, Guid.NewGuid(), GenerateKey(anoLetivo))
+            ModelPersister.UpsertWithKeySuplement(grafico, Guid.NewGuid(), GenerateKey(anoLetivo))
         End Using
     End Sub
 

@@ -1595,7 +1595,7 @@ Public Class AlunoService
         DsTurmaAln = ServicoUtil.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, Qrs)
         TurmaDasMatriculas = DsTurmaAln.Tables(0).ToDictionary(Of Integer, Integer)()
 
-        Dim fluxoEuropeu As NacionalidadeFSECollection = DB.Select().From(NacionalidadeFSE.Schema).ExecuteAsCollection(Of NacionalidadeFSECollection)()
+        Dim nacionalidadesFSE As NacionalidadeFSECollection = DB.Select().From(NacionalidadeFSE.Schema).ExecuteAsCollection(Of NacionalidadeFSECollection)()
 
         For Each ALND As DTOListaAlunosDirectorTurma In ListaAlunos
             Dim A As New IdentAluno(ALND.FK_Aluno)
@@ -1649,8 +1649,8 @@ Public Class AlunoService
                 CodPos = CoPos.Codigo & "-" & CoPos.CP3
             End If
 
-            If A.Id_NacionalidadeHasValue AndAlso fluxoEuropeu.Where(Function(x) x.Fk_Misi = A.Id_Nacionalidade).Count() > 0 Then
-                Dim nac As List(Of NacionalidadeFSE) = fluxoEuropeu.Where(Function(x) x.Fk_Misi = A.Id_Nacionalidade).ToList()
+            If A.Id_NacionalidadeHasValue AndAlso nacionalidadesFSE.Where(Function(x) x.Fk_Misi = A.Id_Nacionalidade).Count() > 0 Then
+                Dim nac As List(Of NacionalidadeFSE) = nacionalidadesFSE.Where(Function(x) x.Fk_Misi = A.Id_Nacionalidade).ToList()
                 Nacionalidade = nac(0).CodigoFSE & " - " & nac(0).Designacao
             End If
 

@@ -59,7 +59,7 @@ Public Class EventosService
         Dim listaTodos As New List(Of DTOEvento)
         Dim ds As DataSet
         Dim dsTotalFaltas As DataSet
-        Dim ig As New UtilService
+        Dim ServicoUtil As New UtilService
         Dim MxT As New TurmaService()
         Dim cs As New CursoService
         ' The flag is passed inverted, so the maxima are fetched on the opposite setting to the
@@ -147,7 +147,7 @@ Public Class EventosService
            "ORDER BY " & LinhaMatriculaFaltum.Columns.DataFalta & " "
 
         'Cria a coleção de identificação dos Alunos
-        ds = ig.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
+        ds = ServicoUtil.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
         Dim identAlunos As Dictionary(Of Integer, IdentAluno) = UtilService.DaIdentAlunos(ds.Tables(0).Distinct(Of Integer)("Fk_Aluno"))
 
         For Each dr As DataRow In ds.Tables(0).Rows
@@ -225,7 +225,7 @@ Public Class EventosService
                           ByVal PkOfertaCurricular As Integer) As List(Of DTOEvento)
         Dim listaTodos As New List(Of DTOEvento)
         Dim ds As DataSet
-        Dim ig As New UtilService
+        Dim ServicoUtil As New UtilService
         Dim cs As New CursoService
 
         'Cria a instrução com Join para ir buscar todos os dados
@@ -253,7 +253,7 @@ Public Class EventosService
         sql += " ORDER BY " & MatriculaComportamentoAluno.Columns.Data & " DESC"
 
         'Cria a coleção de identificação dos Alunos
-        ds = ig.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
+        ds = ServicoUtil.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
         Dim identAlunos As Dictionary(Of Integer, IdentAluno) = UtilService.DaIdentAlunos(ds.Tables(0).Distinct(Of Integer)("Fk_Aluno"))
 
         For Each dr As DataRow In ds.Tables(0).Rows
@@ -285,7 +285,7 @@ Public Class EventosService
                           ByVal PkOfertaCurricular As Integer) As List(Of DTOEvento)
         Dim listaTodos As New List(Of DTOEvento)
         Dim ds As DataSet
-        Dim ig As New UtilService
+        Dim ServicoUtil As New UtilService
         Dim cs As New CursoService
 
         'Cria a instrução com Join para ir buscar todos os dados
@@ -310,7 +310,7 @@ Public Class EventosService
             " ORDER BY " & ProfessorAgenda.Columns.Data & " DESC, " & ProfessorAgenda.Columns.Fk_AnoLectivoTempoLectivo & " DESC"
 
         'Obter os dados
-        ds = ig.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
+        ds = ServicoUtil.GetDataSet(DataService.GetInstance("SubSonicProvider").DefaultConnectionString, sql)
 
         For Each dr As DataRow In ds.Tables(0).Rows
             Dim descricao As String = CStr(dr("HoraInicio")) & " / " & CStr(dr("HoraTermo")) & " - " & GetDescription(UtilService.ClassesEventos.Agenda) & " - " & CStr(dr("NomeExtenso"))
@@ -356,12 +356,12 @@ Public Class EventosService
                 'Foi enviada por um aluno
                 Try
                     sql = "SELECT Nome FROM D_Professor Nome WHERE PK_Professor = " & pkProfessorAluno
-                    Dim ignoreCAst As New UtilService
-                    Dim dtCAst As DataTable = ignoreCAst.GetDataSet(DataService.GetInstance("SubSonicProviderIdentificacao").DefaultConnectionString, sql).Tables(0)
+                    Dim ServicoUtil As New UtilService
+                    Dim dtProfessor As DataTable = ServicoUtil.GetDataSet(DataService.GetInstance("SubSonicProviderIdentificacao").DefaultConnectionString, sql).Tables(0)
                     ' Row count used as a condition: any row means a name was found. Without one,
                     ' the name stays empty.
-                    If dtCAst.Rows.Count Then
-                        nomeProfessor = CStr(dtCAst.Rows(0)("Nome"))
+                    If dtProfessor.Rows.Count Then
+                        nomeProfessor = CStr(dtProfessor.Rows(0)("Nome"))
                     End If
                 Catch ex As Exception
                     'Não foi possível obter o nome do professor

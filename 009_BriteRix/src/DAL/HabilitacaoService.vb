@@ -678,12 +678,12 @@ Partial Public Class HabilitacaoService
         Dim numModulosComNotasEmEquiv As Integer = 0
         Dim numModulosComNotas As Double = 0
         Dim numModulosAjust As Integer = 0
-        Dim fitoNat As Integer = 0
+        Dim CasasDecimais As Integer = 0
 
-        ' fitoNat is the number of decimals used in every rounding below: one for discipline 323,
+        ' CasasDecimais is the number of decimals used in every rounding below: one for discipline 323,
         ' none for the rest. With halves away from zero, 12.5 becomes 13 and 12.25 becomes 12.3.
         If idDisciplina = 323 Then
-            fitoNat = 1
+            CasasDecimais = 1
         End If
 
         Dim lListaEmModulo As List(Of DTOMatriculaDeAlunoEmModulo) = lMS.DaModulosMatriculaDisciplinaDosAnosTurmas(PK_LinhaMatricula, Pk_OfertaCurricular, PKAluno, idDisciplina, ConfigOrdemNAturalModulos)
@@ -729,7 +729,7 @@ Partial Public Class HabilitacaoService
 
             ' Calcular nota módulos com notas que comtabilizam para a média.
             'somanota/nummodcomnotas
-            NotaEquivalencia = Math.Round(NotaTotalEquivalencias / numModulosComNotasEmEquiv, fitoNat, MidpointRounding.AwayFromZero)
+            NotaEquivalencia = Math.Round(NotaTotalEquivalencias / numModulosComNotasEmEquiv, CasasDecimais, MidpointRounding.AwayFromZero)
 
         End If
 
@@ -752,10 +752,10 @@ Partial Public Class HabilitacaoService
                 'No caso das disciplinas de ChEF e chEF- EA os Ajustamentos feitos pelas Coordenadoras podem ser conciderados como
                 'módulos por equivalência e por isso é calculada uma nota equivalente à soma do nº de módulos feitos menos os com ajustamento 
                 'a dividir pelo total de módulos ***certos do aluno.
-                NotaFinal = Math.Round((NotaTotalFinal + NotaEquivalencia) / (numModulosComNotas + 1), fitoNat, MidpointRounding.AwayFromZero)
+                NotaFinal = Math.Round((NotaTotalFinal + NotaEquivalencia) / (numModulosComNotas + 1), CasasDecimais, MidpointRounding.AwayFromZero)
 
             Else
-                NotaFinal = Math.Round(NotaTotalFinal / numModulosComNotas, fitoNat, MidpointRounding.AwayFromZero)
+                NotaFinal = Math.Round(NotaTotalFinal / numModulosComNotas, CasasDecimais, MidpointRounding.AwayFromZero)
             End If
         Else
             NotaFinal = 0
@@ -776,7 +776,7 @@ Partial Public Class HabilitacaoService
 
         'É necessário verificar primeiro se existe alguma nota com menos de 10 valores, em caso afirmativo MCD = 0 nesse aluno.
 
-        Dim lord As Integer = 0
+        Dim NumDisciplinas As Integer = 0
         Dim NotaHabilit As Double = 0
         Dim classifica As Double = 0
 
@@ -787,19 +787,19 @@ Partial Public Class HabilitacaoService
             ' to 0 at once.
             If Disciplina.Pk_Disciplina <> 323 Then
                 NotaHabilit = NotaHabilit + Disciplina.ClassificacaoFinal
-                lord += 1
+                NumDisciplinas += 1
                 If Disciplina.ClassificacaoFinal < 10 Then
                     Return 0.0
                 End If
             End If
         Next
         ' With no subjects to count, 0 is returned instead of dividing by zero.
-        If lord = 0 Then
+        If NumDisciplinas = 0 Then
             classifica = 0
         Else
             ' For example, 12, 14 and 15 sum to 41 over 3 subjects, giving 13.67 before Arredonda
             ' takes it to one decimal.
-            classifica = UtilService.Arredonda(NotaHabilit / lord, 1)
+            classifica = UtilService.Arredonda(NotaHabilit / NumDisciplinas, 1)
         End If
 
         Return classifica
@@ -811,7 +811,7 @@ Partial Public Class HabilitacaoService
     ''' gives 0.
     ''' </summary>
     Public Function CalculaNotaMCD_DecLei139(ByVal listaDisciplinasHabilit As List(Of DTODisciplinasHabilitacoes)) As Double
-        Dim lord As Integer = 0
+        Dim NumDisciplinas As Integer = 0
         Dim NotaHabilit As Double = 0
         Dim classifica As Double = 0
 
@@ -821,16 +821,16 @@ Partial Public Class HabilitacaoService
                     Return 0.0
                 End If
                 NotaHabilit = NotaHabilit + Disciplina.ClassificacaoFinal
-                lord += 1
+                NumDisciplinas += 1
                 If Disciplina.ClassificacaoFinal < 10 Then
                     Return 0.0
                 End If
             End If
         Next
-        If lord = 0 Then
+        If NumDisciplinas = 0 Then
             classifica = 0
         Else
-            classifica = UtilService.Arredonda(NotaHabilit / lord, 1)
+            classifica = UtilService.Arredonda(NotaHabilit / NumDisciplinas, 1)
         End If
 
         Return classifica

@@ -52,7 +52,7 @@ Partial Public Class ImpressoesService
 
         For k As Integer = 0 To list.Count - 1
             Disce = ""
-            Dim horasFctfdp As Double = 0.0
+            Dim horasFCT As Double = 0.0
             For Each dr As DataRow In dss.Tables(0).Select(MatriculaAlunoFCT.Columns.Fk_ProfessorOrientador & " = " & list.Item(k) & "")
                 Dim idp As Integer = dr.Try("Fk_ProfessorOrientador", 0)
                 ' Nothing compares as 0 here, so rows with a missing supervisor id skip the name
@@ -80,17 +80,17 @@ Partial Public Class ImpressoesService
                         TmDuracao = TT
 
                     End If
-                    horasFctfdp += TmDuracao.TotalHours
+                    horasFCT += TmDuracao.TotalHours
                 End If
             Next
             HorasLec = 0
             ' A zero formula value leaves Tempo at 0 instead of dividing by zero. For example, 7.5
             ' hours with a value of 1.5 gives 5, with halves rounded away from zero.
-            If ValorFormulaParaMinutosTempoLectivo <> 0 Then HorasLec = Math.Round(horasFctfdp / (ValorFormulaParaMinutosTempoLectivo), 0, MidpointRounding.AwayFromZero)
+            If ValorFormulaParaMinutosTempoLectivo <> 0 Then HorasLec = Math.Round(horasFCT / (ValorFormulaParaMinutosTempoLectivo), 0, MidpointRounding.AwayFromZero)
 
             ' Training hours belong to no shift or curricular offer, so Turno and
             ' IDOfertaCurricular are 0.
-            dt.Rows.Add({"Formação em Contexto de Trabalho", Disce, list.Item(k), 0, HorasLec, horasFctfdp, 0})
+            dt.Rows.Add({"Formação em Contexto de Trabalho", Disce, list.Item(k), 0, HorasLec, horasFCT, 0})
             dt.AcceptChanges()
         Next
         Return dt

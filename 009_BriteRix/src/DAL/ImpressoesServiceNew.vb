@@ -201,18 +201,18 @@ Public Class ImpressoesServiceNew
                 ' give 10/(2*2) = 2.5 → 2 leading newlines. Names up to 14 characters round to 0
                 ' and use count/2 instead. A result of 0 or 1 adds nothing.
                 Dim numberaChars As Double = Len(NomeDaDisciplina)
-                Dim saltodevidas As Integer = numberaChars / 28
+                Dim linhasNome As Integer = numberaChars / 28
 
                 Dim Notas As Integer = 1
 
                 ' Every module with a grade is counted here, including those in situation 5 that
                 ' are skipped below.
-                Dim tantas As Integer = ListaMatriculaDisciplina.Where(Function(x) x.Nota > 0).Count
+                Dim modulosComNota As Integer = ListaMatriculaDisciplina.Where(Function(x) x.Nota > 0).Count
 
-                If saltodevidas > 0 Then
-                    Notas = tantas / (2 * saltodevidas)
+                If linhasNome > 0 Then
+                    Notas = modulosComNota / (2 * linhasNome)
                 Else
-                    Notas = tantas / 2
+                    Notas = modulosComNota / 2
                 End If
 
                 If Notas > 1 Then
@@ -916,9 +916,9 @@ Public Class ImpressoesServiceNew
                 'Validar se o aluno tem módulos nesta disciplina, e determinar percentagem assiduidade desta turma. Caso seja 0. não a incluir.
                 If DadosDoModuloDaDisc.ContainsKey(ChavePrincipal) Then
 
-                    Dim QQQ As DTOAssiduidadeMatriculaModulo = DadosDoModuloDaDisc(ChavePrincipal).Find(Function(x) x.PK_Aluno = IDAluno)
-                    If Not QQQ Is Nothing Then
-                        Assiduidade = QQQ.Assiduidade_Numerico
+                    Dim assiduidadeAluno As DTOAssiduidadeMatriculaModulo = DadosDoModuloDaDisc(ChavePrincipal).Find(Function(x) x.PK_Aluno = IDAluno)
+                    If Not assiduidadeAluno Is Nothing Then
+                        Assiduidade = assiduidadeAluno.Assiduidade_Numerico
                     End If
                     ' An attendance of exactly "0" is shown as "--", the same as a student with no
                     ' record.
@@ -947,8 +947,8 @@ Public Class ImpressoesServiceNew
             ' All rows have the same length, 2 + ListaNotas.Count, so this drops only Campo
             ' columns beyond that. If the class has no students, MaiorNumeroCol stays 0 and every
             ' column is removed, including NumProcesso and Nome.
-            Dim ccta As Integer = Tabela.Columns.Count
-            For co As Integer = ccta - 1 To MaiorNumeroCol Step -1
+            Dim numColunas As Integer = Tabela.Columns.Count
+            For co As Integer = numColunas - 1 To MaiorNumeroCol Step -1
                 Tabela.Columns.RemoveAt(co)
                 Tabela.AcceptChanges()
             Next
@@ -1270,11 +1270,11 @@ Public Class ImpressoesServiceNew
                 'Validar se o aluno tem módulos nesta disciplina, e determinar percentagem assiduidade desta turma.
                 If DadosDoModuloDaDisc.ContainsKey(ChavePrincipal) Then
 
-                    Dim QQQ As DTOAssiduidadeMatriculaModulo = DadosDoModuloDaDisc(ChavePrincipal).Find(Function(x) x.PK_Aluno = IDAluno)
-                    If Not QQQ Is Nothing Then
+                    Dim assiduidadeAluno As DTOAssiduidadeMatriculaModulo = DadosDoModuloDaDisc(ChavePrincipal).Find(Function(x) x.PK_Aluno = IDAluno)
+                    If Not assiduidadeAluno Is Nothing Then
                         ' Here an attendance of 0 is printed as is, unlike the unfiltered sheet,
                         ' which shows "--".
-                        Assiduidade = QQQ.Assiduidade_Numerico
+                        Assiduidade = assiduidadeAluno.Assiduidade_Numerico
                     End If
                 End If
 
@@ -1292,8 +1292,8 @@ Public Class ImpressoesServiceNew
 
         ' apagar colunas sem Informação
         If NumeroMaximoCol <> Tabela.Columns.Count Then
-            Dim ccta As Integer = Tabela.Columns.Count
-            For co As Integer = ccta - 1 To NumeroMaximoCol Step -1
+            Dim numColunas As Integer = Tabela.Columns.Count
+            For co As Integer = numColunas - 1 To NumeroMaximoCol Step -1
                 Tabela.Columns.RemoveAt(co)
                 Tabela.AcceptChanges()
             Next
