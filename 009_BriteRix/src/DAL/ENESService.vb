@@ -212,8 +212,8 @@ Public Class ENESService
             Dim Nomestr As String = ""
 
             For i = 0 To nome_arr.Length - 1
-                If CStr(Trim(nome_arr(i))) = "" Then Continue For
-                Nomestr = Nomestr & CStr(Trim(nome_arr(i))) & " "
+                If Trim(nome_arr(i)) = "" Then Continue For
+                Nomestr = Nomestr & Trim(nome_arr(i)) & " "
             Next
 
             nome = Left(Trim(Nomestr), 60).PadRight(60, " ")

@@ -475,7 +475,7 @@ Namespace DAL
 
                 ' Columns are read by position: 0 is NomeCurso and 1 is NomeTurma, so the order of
                 ' the select above must not change.
-                Return "Aluno matriculado no curso " & dt2.Tables(0).Rows(0)(0).ToString & " na turma " & strRes & " " & dt2.Tables(0).Rows(0)(1).ToString.ToString
+                Return "Aluno matriculado no curso " & dt2.Tables(0).Rows(0)(0).ToString & " na turma " & strRes & " " & dt2.Tables(0).Rows(0)(1).ToString
             Else
                 Return ""
             End If
