@@ -26,7 +26,7 @@ Partial Public Class ImpressoesService
 
     Dim ano3 As New AnoLectivo(BriteRix.DAL.AnoLectivo.Columns.Ano, AnoLectivo)
     If Not ano3.IsNew AndAlso ano3.P1DataInicioHasValue() Then
-      DataFim = CType(ano3.P1DataInicio, Date).ToShortDateString
+      DataFim = ano3.P1DataInicio.ToShortDateString
     End If
 
 
@@ -112,7 +112,7 @@ Partial Public Class ImpressoesService
       Dim DataMatricula As String = ""
       Dim Matric As New Matricula(rs.IDMatricula)
       If Matric.DataMatriculaHasValue Then
-        DataMatricula = CType(Matric.DataMatricula, Date).ToShortDateString
+        DataMatricula = Matric.DataMatricula.ToShortDateString
       End If
 
       Dim idTurnos As New List(Of Integer)
