@@ -311,9 +311,9 @@ Public Class Utilizadores
         Dim lPerfis As List(Of DAL.Perfil) = New DAL.PerfilCollection().Load.GetList
 
         'Login de utilizadores NAO DOCENTES ( != 0)
-        Dim eq As IEnumerable(Of String) = lUtilizadores.Distinct(Of String)(DAL.Utilizador.Columns.Login).Select(Function(x) x.ToUpper)
+        Dim LoginsNaoDocentes As IEnumerable(Of String) = lUtilizadores.Distinct(Of String)(DAL.Utilizador.Columns.Login).Select(Function(x) x.ToUpper)
         ' Logins are compared in upper case, so "Ana" and "ANA" count as the same account.
-        Dim tUtilizadoresIprof As DataTable = MilaLia.Core.SQL.Q(cnnUtilizador, "SELECT UPPER(Login) AS LoginUP, PK_Utilizador, Login FROM Utilizador WHERE UPPER(Login) in " & DAL.UtilService.BuildIN(eq))
+        Dim tUtilizadoresIprof As DataTable = MilaLia.Core.SQL.Q(cnnUtilizador, "SELECT UPPER(Login) AS LoginUP, PK_Utilizador, Login FROM Utilizador WHERE UPPER(Login) in " & DAL.UtilService.BuildIN(LoginsNaoDocentes))
         'Só os utilizadores que não estão em IPROF (login)
         Dim UtilizadoresUpperCase As List(Of String) = tUtilizadoresIprof.Distinct(Of String)("LoginUP")
 
