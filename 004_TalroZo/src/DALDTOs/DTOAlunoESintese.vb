@@ -29,9 +29,7 @@ Namespace DALDTOs
         ''' </summary>
         Public ReadOnly Property FaltasTotais As Integer
             Get
-                Dim a As Integer = FaltasJustificadas + FaltasInjustificadas + FaltasDisciplinares
-
-                Return a
+                Return FaltasJustificadas + FaltasInjustificadas + FaltasDisciplinares
             End Get
         End Property
         ''' <summary>
@@ -39,9 +37,7 @@ Namespace DALDTOs
         ''' </summary>
         Public ReadOnly Property FaltasInjustificadasEDisciplinares As Integer
             Get
-                Dim a As Integer = FaltasInjustificadas + FaltasDisciplinares
-
-                Return a
+                Return FaltasInjustificadas + FaltasDisciplinares
             End Get
         End Property
 

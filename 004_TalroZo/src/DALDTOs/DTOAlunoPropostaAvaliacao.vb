@@ -74,8 +74,7 @@ Public Class DTOAlunoPropostaAvaliacao
 
         ' MemberwiseClone runs no constructor, so values are copied as they are, without passing
         ' through TryGetValue again.
-        Dim copyObj As DTOAlunoPropostaAvaliacao = DirectCast(Me.MemberwiseClone(), DTOAlunoPropostaAvaliacao)
-        Return copyObj
+        Return DirectCast(Me.MemberwiseClone(), DTOAlunoPropostaAvaliacao)
 
     End Function
 

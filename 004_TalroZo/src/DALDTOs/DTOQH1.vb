@@ -71,20 +71,17 @@ Public Class DTOQH1
     ''' All five level objects must be set. A Nothing level throws here and in TotalMFeminino.
     ''' </summary>
     Public Function TotalMasculino() As Integer
-        Dim total As Integer = (((AlunosBas.TotalMasculino + AlunosPre.TotalMasculino) + AlunosSec.TotalMasculino) + AlunosEfa.TotalMasculino) + AlunosPro.TotalMasculino
-        Return total
+        Return (((AlunosBas.TotalMasculino + AlunosPre.TotalMasculino) + AlunosSec.TotalMasculino) + AlunosEfa.TotalMasculino) + AlunosPro.TotalMasculino
     End Function
 
     Public Function TotalMFeminino() As Integer
-        Dim totalFeminino As Integer = (((AlunosBas.TotalFeminino + AlunosPre.TotalFeminino) + AlunosSec.TotalFeminino) + AlunosEfa.TotalFeminino) + AlunosPro.TotalFeminino
-        Return totalFeminino
+        Return (((AlunosBas.TotalFeminino + AlunosPre.TotalFeminino) + AlunosSec.TotalFeminino) + AlunosEfa.TotalFeminino) + AlunosPro.TotalFeminino
     End Function
 
     Public Function TotalMAlunos() As Integer
         ' This sums all levels again on every call, so it always reflects the current level
         ' objects.
-        Dim totalAlunos As Integer = TotalMasculino() + TotalMFeminino()
-        Return totalAlunos
+        Return TotalMasculino() + TotalMFeminino()
     End Function
 
 #End Region 'Metodos

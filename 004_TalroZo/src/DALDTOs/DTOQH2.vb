@@ -115,8 +115,7 @@ Public Class DTOQH2
     ''' mixing fields and properties gives the same sum.
     ''' </summary>
     Public Function TotalAlunos() As Integer
-        Dim total As Integer = (((((AlunosPre + _AlunosPri) + _AlunosSeg + _AlunosTer) + AlunosSec + AlunosEfa) + AlunosPro) + AlunosCef)
-        Return total
+        Return (((((AlunosPre + _AlunosPri) + _AlunosSeg + _AlunosTer) + AlunosSec + AlunosEfa) + AlunosPro) + AlunosCef)
     End Function
 
 #End Region 'Metodos

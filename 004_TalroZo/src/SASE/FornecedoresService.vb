@@ -28,16 +28,12 @@ Public Class FornecedoresService
 
     Private Function GetIDFornecedorByNIF(ByVal nif As String) As Integer
 
-        Dim result As Integer = DALIDENT.DB.Select(Fornecedor.Columns.Pk_Fornecedor).From(Fornecedor.Schema).Where(Fornecedor.Columns.Nif).IsEqualTo(nif).ExecuteScalar(Of Integer)
-
-        Return result
+        Return DALIDENT.DB.Select(Fornecedor.Columns.Pk_Fornecedor).From(Fornecedor.Schema).Where(Fornecedor.Columns.Nif).IsEqualTo(nif).ExecuteScalar(Of Integer)
     End Function
 
     Private Function GetIDFornecedorNameByName(ByVal name As String) As Integer
 
-        Dim result As Integer = DALIDENT.DB.Select(Fornecedor.Columns.Pk_Fornecedor).From(Fornecedor.Schema).Where(Fornecedor.Columns.Nome).IsEqualTo(name).ExecuteScalar(Of Integer)
-
-        Return result
+        Return DALIDENT.DB.Select(Fornecedor.Columns.Pk_Fornecedor).From(Fornecedor.Schema).Where(Fornecedor.Columns.Nome).IsEqualTo(name).ExecuteScalar(Of Integer)
     End Function
 
     ''' <summary>

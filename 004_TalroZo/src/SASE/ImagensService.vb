@@ -8,8 +8,7 @@ Public Class ImagensService
     Function DaFotoAluno(ByVal IDAluno As Integer) As IDataReader
         ' Returns an open reader that the caller must close. Every image row for the student is
         ' returned, each with an empty ContentType column.
-        Dim rd As IDataReader = DB.Select(Imagem.Columns.ImagemX & " AS [Content], '' AS ContentType").From(Imagem.Schema).Where(Imagem.Columns.Fk_Aluno).IsEqualTo(IDAluno).ExecuteReader()
-        Return rd
+        Return DB.Select(Imagem.Columns.ImagemX & " AS [Content], '' AS ContentType").From(Imagem.Schema).Where(Imagem.Columns.Fk_Aluno).IsEqualTo(IDAluno).ExecuteReader()
     End Function
 
     Public Sub ApagaDocumentoSinistro(ByVal IDDocumentoSinistro As Integer)

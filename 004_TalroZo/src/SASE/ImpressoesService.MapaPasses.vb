@@ -461,9 +461,7 @@ Partial Public Class ImpressoesService
         dtTabelaValida.Rows.Add(SubsidioAtribuido, SubsidioAtribuido - (autilizadoLivroTotal + autilizadoMaterialTotal))
 
         ' Callers read the tables by position, so this order must stay the same.
-        Dim ListaDaividida As List(Of DataTable) = {dtTabelaUtilizacao, dtTabelaValida}.ToList
-
-        Return ListaDaividida
+        Return {dtTabelaUtilizacao, dtTabelaValida}.ToList
     End Function
 
 End Class

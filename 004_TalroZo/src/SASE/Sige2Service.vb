@@ -632,8 +632,7 @@ Public Class Sige2Service
         End If
         Dim FKNivelEnsino As Integer = NAno.Fk_NivelEnsino
         'METODO ABAIXO FAZ INSERT CASO NAO EXISTA PARA DETERMINADO ANO O ESCALAO
-        Dim PkEscalao As Integer = EscServ.DaIdEscalaoPeloTipo_Nivel(IDEscola, AnoLetivo, EscalaoSaseNome, FKNivelEnsino)
-        Return PkEscalao
+        Return EscServ.DaIdEscalaoPeloTipo_Nivel(IDEscola, AnoLetivo, EscalaoSaseNome, FKNivelEnsino)
 
     End Function
 
