@@ -337,7 +337,7 @@ Namespace SASE
             sqlQuery = sqlQuery.FormatWith(TalroZo.GLOBAL_.UtilService.BuildIN(GetListaSectoresSaldoInicial(AnoEconomico)))
             Dim dt = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.Local, sqlQuery, SQL.EmptyParam)
             For Each dr As DataRow In dt.Rows
-                Dim FKSector As Integer = Rows.Try(dr, DALSASE.Sector.Columns.Pk_Sector, CInt(0))
+                Dim FKSector As Integer = Rows.Try(dr, DALSASE.Sector.Columns.Pk_Sector, 0)
                 Dim abreviatura As String = Rows.Try(dr, DALSASE.Sector.Columns.AbreviaturaSector, "")
                 Dim descricao As String = Rows.Try(dr, DALSASE.Sector.Columns.DescricaoSector, "")
                 Dim tipo As String = Rows.Try(dr, DALSASE.Sector.Columns.TipoSector, "")

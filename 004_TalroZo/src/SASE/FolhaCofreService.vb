@@ -1360,7 +1360,7 @@ Namespace SASE
             Dim Movimento As New FolhaCofreMovimento(IDFolhaCofreMovimento)
             If Not Movimento.IsNew Then
 
-                result(0) = CStr(Movimento.NumDoc)
+                result(0) = Movimento.NumDoc
 
                 '' Deve dar a ficha do principal .. pois o que será impresso será o principal (sempre) 
                 If Movimento.Fk_FolhaCofreMovimentoHasValue Then

@@ -549,7 +549,7 @@ Public Class FornecedoresService
             End If
 
             ' Logged before the save, while forn still holds the old NIF.
-            rs.SaveLog("ALTEROU NIF PELO SEGURO ESCOLAR", fkForn, NIFAntigo, NIF, CDate(Now).Year, "", UtilizadorLOG)
+            rs.SaveLog("ALTEROU NIF PELO SEGURO ESCOLAR", fkForn, NIFAntigo, NIF, Now.Year, "", UtilizadorLOG)
 
             forn.Nif = NIF
             forn.Save(UtilizadorLOG)

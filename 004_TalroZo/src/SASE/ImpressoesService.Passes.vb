@@ -35,7 +35,7 @@ Partial Public Class ImpressoesService
         ' August. The loop stops after adding the current month. In March the list is 9, 10, 11,
         ' 12, 1, 2, 3, so trips are counted from the start of the school year up to and including
         ' this month.
-        For Each num In CType(UtilService.ForXtoY(9, 12).Concat(UtilService.ForXtoY(1, 8)), IEnumerable(Of Integer))
+        For Each num In UtilService.ForXtoY(9, 12).Concat(UtilService.ForXtoY(1, 8))
             lnumerosquefaltam.Add(num)
             If mes = num Then
                 Exit For
