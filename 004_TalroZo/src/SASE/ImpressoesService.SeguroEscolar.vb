@@ -82,12 +82,12 @@ Partial Public Class ImpressoesService
 
         Dim corpoLesionadoCabeca As String = ""
         Dim corpoLesionadoTorax As String = ""
-        Dim corpoLesionadoMembroSuper As String = ""
-        Dim membroSup_esquerdoCreoula As String = ""
-        Dim membroSup_direitoCreoula As String = ""
-        Dim pernaCreoula As String = ""
-        Dim maoCreoula As String = ""
-        Dim menbInfCreoula As String = ""
+        Dim corpoLesionadoPes As String = ""
+        Dim corpoLesionadoOlhos As String = ""
+        Dim corpoLesionadoMaos As String = ""
+        Dim corpoLesionadoPernas As String = ""
+        Dim corpoLesionadoPescoco As String = ""
+        Dim corpoLesionadoBracos As String = ""
         Dim Outras As String = ""
         ' Each code marks one or two boxes with "X". A code not listed leaves every box blank.
         Select Case viewSinistro.Sinistro.FkLocalCorpoLesionado
@@ -96,17 +96,17 @@ Partial Public Class ImpressoesService
             Case 2
                 corpoLesionadoCabeca = "X"
             Case 3
-                membroSup_esquerdoCreoula = "X"
+                corpoLesionadoOlhos = "X"
             Case 4
                 corpoLesionadoCabeca = "X"
             Case 5
                 corpoLesionadoCabeca = "X"
             Case 6
-                menbInfCreoula = "X"
-                membroSup_direitoCreoula = "X"
+                corpoLesionadoBracos = "X"
+                corpoLesionadoMaos = "X"
             Case 7
-                pernaCreoula = "X"
-                corpoLesionadoMembroSuper = "X"
+                corpoLesionadoPernas = "X"
+                corpoLesionadoPes = "X"
             Case 8 'tronco
                 corpoLesionadoTorax = "X"
             Case 9
@@ -114,12 +114,12 @@ Partial Public Class ImpressoesService
         End Select
 
         'sexo
-        Dim sexoF As String = ""
-        Dim sexoM As String = ""
+        Dim sexoMasculino As String = ""
+        Dim sexoFeminino As String = ""
         If aluno.Sexo = "M" Then
-            sexoF = "X"
+            sexoMasculino = "X"
         Else
-            sexoM = "X"
+            sexoFeminino = "X"
         End If
 
         'residencia
@@ -136,14 +136,14 @@ Partial Public Class ImpressoesService
         End If
 
         'Quem acompanha o aluno
-        Dim meioTransporteEsquerdo As String = ""
+        Dim meioTransporteSozinho As String = ""
         Dim meioTransporteAcompanhante As String = ""
         Dim meioTransporteConcelhia As String = ""
 
         ' Only codes "1", "2" and "3" mark a box. Any other value leaves all three empty.
         Select Case detArop.AcompanhamentoAluno
             Case "1" 'SOZINHO
-                meioTransporteEsquerdo = "X"
+                meioTransporteSozinho = "X"
             Case "3" 'Acompanhado
                 meioTransporteAcompanhante = "X"
             Case "2" 'Autoca
@@ -159,7 +159,7 @@ Partial Public Class ImpressoesService
                                                     esc.NomeEscola, viewSinistro.Sinistro.Ano_Turma,
                                                     objAnoLectivo.AnoLectivoX,
                                                     detArop.ApoliceVeiculo,
-                                                    menbInfCreoula,
+                                                    corpoLesionadoBracos,
                                                     corpoLesionadoCabeca,
                                                     "",
                                                     detArop._CausaProvavelAcidente,
@@ -175,7 +175,7 @@ Partial Public Class ImpressoesService
                                                     detArop.EntidadeQueTomouNotaDoAtropelamento,
                                                     detArop.EstadoCivilAtropelante,
                                                     esc.Fax,
-                                                    sexoF,
+                                                    sexoMasculino,
                                                     viewSinistro.Sinistro.Data.ToShortTimeString,
                                                     detArop.HorarioSaidaAluno,
                                                     detArop.HorarioEntradaAluno,
@@ -184,22 +184,22 @@ Partial Public Class ImpressoesService
                                                     detArop.NLicConducaoAtropelante,
                                                     LocalAcidente,
                                                     esc.LocalidadeImpressao,
-                                                    membroSup_direitoCreoula,
+                                                    corpoLesionadoMaos,
                                                     detArop.MatriculaAtropelante,
                                                     residencia,
-                                                    sexoM,
+                                                    sexoFeminino,
                                                     Outras,
                                                     aluno.Nome,
                                                     detArop.NomeAtropelante,
                                                     esc.NomeEscola,
                                                     viewSinistro.Sinistro.Numero,
                                                     aluno.NumeroProcesso,
-                                                    membroSup_esquerdoCreoula,
-                                                    pernaCreoula,
-                                                    corpoLesionadoMembroSuper,
-                                                    maoCreoula,
+                                                    corpoLesionadoOlhos,
+                                                    corpoLesionadoPernas,
+                                                    corpoLesionadoPes,
+                                                    corpoLesionadoPescoco,
                                                     detArop.NomeProprietarioVeiculo,
-                                                    meioTransporteEsquerdo,
+                                                    meioTransporteSozinho,
                                                     esc.Telefone,
                                                     detArop._Testemunha1Telefone,
                                                     detArop._Testemunha2Telefone,
