@@ -177,7 +177,7 @@ Partial Public Class DTOHorarioDocente
             ' T2 - 10 A - S1".
             Dim res As String = "{0}{1} - {2} {3} {4}"
 
-            Dim tolove As String = " T{0}"
+            Dim textoTurno As String = " T{0}"
 
             If HasBout Then
 
@@ -185,16 +185,16 @@ Partial Public Class DTOHorarioDocente
                 ' turno marker at all.
                 If Me.ModalidadeDeEnsino = ModalidadeDeEnsino.Profissional AndAlso NumeroTurno = 0 Then
 
-                    tolove = String.Format(tolove, "T")
+                    textoTurno = String.Format(textoTurno, "T")
                 Else
-                    tolove = String.Format(tolove, NumeroTurno)
+                    textoTurno = String.Format(textoTurno, NumeroTurno)
                 End If
             Else
-                tolove = ""
+                textoTurno = ""
             End If
 
 
-            Return MilaLia.Core.Extensions.StringExt.FormatWith(res, Me.Disciplina, tolove, Me.Ano, Me.Turma, celulaSala)
+            Return MilaLia.Core.Extensions.StringExt.FormatWith(res, Me.Disciplina, textoTurno, Me.Ano, Me.Turma, celulaSala)
 
         End If
 
@@ -256,15 +256,15 @@ Partial Public Class DTOHorarioDocente
 
         If ModalidadeDeEnsino = ModalidadeDeEnsino.Profissional Then
 
-            Dim taftaf As New BriteRix.DAL.TurmaService
+            Dim servicoTurma As New BriteRix.DAL.TurmaService
 
-            Return taftaf.VerificaDisciplinaTemTurno(Me.FK_Turma, Me.FK_Disciplina)
+            Return servicoTurma.VerificaDisciplinaTemTurno(Me.FK_Turma, Me.FK_Disciplina)
 
         Else
 
-            Dim taftaf As New EnsinoBasico.TurmaService
+            Dim servicoTurma As New EnsinoBasico.TurmaService
 
-            Return taftaf.VerificaDisciplinaTemTurno(Me.FK_OfertaTurno)
+            Return servicoTurma.VerificaDisciplinaTemTurno(Me.FK_OfertaTurno)
 
         End If
 

@@ -205,16 +205,16 @@ Public Class DTOHorarioDocenteConjunto
             Dim turma As String = _Turmas(pkTurma)
 
             ' This may create a service and query it, once for each offer-turn.
-            Dim isBot As Boolean = CheckIfHasBout(pkTurma, FK_Disciplina, _t.Key, ModalidadeDeEnsino)
+            Dim comTurnos As Boolean = CheckIfHasBout(pkTurma, FK_Disciplina, _t.Key, ModalidadeDeEnsino)
 
             ' In Profissional, a turn of 0 on a class that has turns is shown as "T".
-            If isBot AndAlso ModalidadeDeEnsino = ModalidadeDeEnsino.Profissional AndAlso _Turno = "0" Then
+            If comTurnos AndAlso ModalidadeDeEnsino = ModalidadeDeEnsino.Profissional AndAlso _Turno = "0" Then
                 _Turno = "T"
             End If
 
             ' For example, ano "10", turma "A" and turn 2 with turns give "10 A T2"; without turns
             ' the result is "10 A".
-            Resultado.Add(Trim("{0} {1}{2}".FormatWith(ano, turma, If(isBot, " T{0}".FormatWith(_Turno), ""))))
+            Resultado.Add(Trim("{0} {1}{2}".FormatWith(ano, turma, If(comTurnos, " T{0}".FormatWith(_Turno), ""))))
         Next
 
         Return Resultado

@@ -994,12 +994,12 @@ Namespace DALDTOs
                 ' Values are joined with ", " in the dictionary's enumeration order, so {1:"A",
                 ' 2:"B"} gives "A, B". A Nothing dictionary throws here, because the constructor
                 ' and the setter accept Nothing without a check.
-                Dim pfftGrupoTexto = Trim(String.Join(", ", _Grupos.Values.ToArray))
+                Dim texto = Trim(String.Join(", ", _Grupos.Values.ToArray))
                 ' An empty dictionary, or a single blank group name, produces "0" so the text is
                 ' never blank. Two blank names still give ",", because Trim only strips the outer
                 ' spaces.
-                If pfftGrupoTexto = "" Then pfftGrupoTexto = "0"
-                Return pfftGrupoTexto
+                If texto = "" Then texto = "0"
+                Return texto
             End Get
         End Property
 
