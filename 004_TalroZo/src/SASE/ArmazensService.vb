@@ -174,13 +174,13 @@ Public Class ArmazensService
 
         For Each Arz As Armazem In ArmazemCollection
             Dim NewDTO As DTOArmazens
-            Dim apoiova As Integer = 0
+            Dim numeroOrdem As Integer = 0
             ' A null NumeroOrdem is exposed as 0. A null grouping id is also mapped to 0 below.
             If Arz.NumeroOrdemHasValue Then
-                apoiova = Arz.NumeroOrdem
+                numeroOrdem = Arz.NumeroOrdem
             End If
             NewDTO = New DTOArmazens(Arz.Pk_Armazem, Arz.Fk_Escola, _
-             Arz.Fk_Setor, Arz.NomeArmazem, Arz.ArmazemAtivo, Arz.PodeApagar, Arz.IDArmazemProgramaExterno, If(Arz.Fk_EscolaAgrupamentoHasValue, Arz.Fk_EscolaAgrupamento, 0), Arz.CodigoEscolaMISI, apoiova)
+             Arz.Fk_Setor, Arz.NomeArmazem, Arz.ArmazemAtivo, Arz.PodeApagar, Arz.IDArmazemProgramaExterno, If(Arz.Fk_EscolaAgrupamentoHasValue, Arz.Fk_EscolaAgrupamento, 0), Arz.CodigoEscolaMISI, numeroOrdem)
             Armazens.Add(NewDTO)
         Next
 
@@ -221,12 +221,12 @@ Public Class ArmazensService
         .ExecuteAsCollection(Of ArmazemCollection)()
 
         For Each Arz As Armazem In ArmazemCollection
-            Dim apoiova As Integer = 0
+            Dim numeroOrdem As Integer = 0
             If Arz.NumeroOrdemHasValue Then
-                apoiova = Arz.NumeroOrdem
+                numeroOrdem = Arz.NumeroOrdem
             End If
             Armazens.Add(New DTOArmazens(Arz.Pk_Armazem, Arz.Fk_Escola, _
-             Arz.Fk_Setor, Arz.NomeArmazem, Arz.ArmazemAtivo, Arz.PodeApagar, Arz.IDArmazemProgramaExterno, If(Arz.Fk_EscolaAgrupamentoHasValue, Arz.Fk_EscolaAgrupamento, 0), Arz.CodigoEscolaMISI, apoiova))
+             Arz.Fk_Setor, Arz.NomeArmazem, Arz.ArmazemAtivo, Arz.PodeApagar, Arz.IDArmazemProgramaExterno, If(Arz.Fk_EscolaAgrupamentoHasValue, Arz.Fk_EscolaAgrupamento, 0), Arz.CodigoEscolaMISI, numeroOrdem))
         Next
 
         Return Armazens
@@ -420,20 +420,20 @@ Public Class ArmazensService
                 If lutEntidadeExternaRemover.Contains(idutilizador) Then
                     lutEntidadeExternaRemover.Remove(idutilizador)
                 Else
-                    Dim newruir As New ArmazemLeiteEscolarUtilizador(0)
-                    newruir.Fk_Armazem = idArmazem
-                    newruir.Fk_Utilizador = idutilizador
-                    newruir.Save(loguser)
+                    Dim novoCoordenador As New ArmazemLeiteEscolarUtilizador(0)
+                    novoCoordenador.Fk_Armazem = idArmazem
+                    novoCoordenador.Fk_Utilizador = idutilizador
+                    novoCoordenador.Save(loguser)
                 End If
             Next
             If lutEntidadeExternaRemover.Count > 0 Then 'delete pelo Idutilizador
-                Dim lidsruir = DB.Select(ArmazemLeiteEscolarUtilizador.Columns.Pk_ArmazemLeiteEscolarUtilizador) _
+                Dim idsRemover = DB.Select(ArmazemLeiteEscolarUtilizador.Columns.Pk_ArmazemLeiteEscolarUtilizador) _
                     .From(ArmazemLeiteEscolarUtilizador.Schema) _
                     .Where(ArmazemLeiteEscolarUtilizador.Columns.Fk_Armazem).IsEqualTo(idArmazem) _
                     .And(ArmazemLeiteEscolarUtilizador.Columns.Fk_Utilizador).In(lutEntidadeExternaRemover) _
                     .ExecuteDataSet.Tables(0) _
                     .Distinct(Of Integer)()
-                For Each idrestr In lidsruir
+                For Each idrestr In idsRemover
                     ArmazemLeiteEscolarUtilizador.Delete(idrestr)
                 Next
             End If

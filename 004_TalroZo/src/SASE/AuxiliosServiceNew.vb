@@ -184,7 +184,7 @@ Namespace SASE
                 End If
                 cont += 1
 
-                Dim infoxeno As DTOProdutoExistencia = servInventario.CalculaSituacaoFinalProduto(IDProd, -1, row.Try("FK_Sector", 0), infotrimestre, row.Try("PK_ProdutoConfiguracao", 0), TipoAuxilio_EnumID.MaterialEscolar, False, Nothing, Nothing, UsaContabilidade)
+                Dim situacaoProduto As DTOProdutoExistencia = servInventario.CalculaSituacaoFinalProduto(IDProd, -1, row.Try("FK_Sector", 0), infotrimestre, row.Try("PK_ProdutoConfiguracao", 0), TipoAuxilio_EnumID.MaterialEscolar, False, Nothing, Nothing, UsaContabilidade)
                 Dim ProdSIGE As Sige3ws36.WSProduto = Productlist.FirstOrDefault(Function(x) x.ID = IDProdSIGE)
 
                 Dim TemSige As Boolean = False
@@ -198,10 +198,10 @@ Namespace SASE
                 ' advantage at 0 and avoids division by zero. For SIGE 10.00 and internal 8.00 the
                 ' result is 20.00, and it is negative when the internal cost is higher.
                 If (PrecoSIGE <> 0) Then
-                    PercentVantagemSige = GLOBAL_.UtilService.Arredonda(((PrecoSIGE - infoxeno.Preco_Unitario) / PrecoSIGE) * 100, 2)
+                    PercentVantagemSige = GLOBAL_.UtilService.Arredonda(((PrecoSIGE - situacaoProduto.Preco_Unitario) / PrecoSIGE) * 100, 2)
                 End If
 
-                ret.Add(New DTOProduto(0, 0, codigo, nome, TemSige, 0, False, False, False, False, False, False, infoxeno.Preco_Unitario, PrecoSIGE, 0, PercentVantagemSige, 0, 0, 0, 0, Nothing, Nothing, Nothing, False, False, sector))
+                ret.Add(New DTOProduto(0, 0, codigo, nome, TemSige, 0, False, False, False, False, False, False, situacaoProduto.Preco_Unitario, PrecoSIGE, 0, PercentVantagemSige, 0, 0, 0, 0, Nothing, Nothing, Nothing, False, False, sector))
 
             Next
 

@@ -394,7 +394,7 @@ Partial Public Class CandidaturasService
             Dim instit As Boolean
             Dim IDAno As Integer
             Dim NomeTurma As String
-            Dim backRedList As Boolean
+            Dim Rsi As Boolean
             Dim AlunoNEE As Boolean
             Dim IDescalao As Integer = 0
 
@@ -408,7 +408,7 @@ Partial Public Class CandidaturasService
             ' "##".
             Dim obs() As String = Split(DicAlunosEscaloes(N__NumProcesso).Item7, "##")
 
-            backRedList = obs(0)
+            Rsi = obs(0)
             Dim TipoEscalao As String = obs(1)
 
 
@@ -432,7 +432,7 @@ Partial Public Class CandidaturasService
                 If Trim(TipoEscalao) <> "" Then
                     IDescalao = ServiceEsc.DaIdEscalaoPeloTipo_Nivel(1, AnoLetivo, TipoEscalao, servicoUtil.DaIDNivelEnsinoPeloIDAno(IDAno))
                 Else
-                    IDescalao = CalculaIDEscalao(Capita, instit, False, backRedList, AlunoNEE, IDAno, AnoLetivo, 1)
+                    IDescalao = CalculaIDEscalao(Capita, instit, False, Rsi, AlunoNEE, IDAno, AnoLetivo, 1)
                 End If
 
             End If
@@ -451,7 +451,7 @@ Partial Public Class CandidaturasService
                 C.NomeTurma = NomeTurma
                 C.Fk_Escalao = IDescalao
                 C.AlunoNEE = AlunoNEE
-                C.Rsi = backRedList
+                C.Rsi = Rsi
                 C.Institucionalizado = instit
                 C.ValorCapitacao = Capita
                 C.Save("AUXILIO CRIAR CANDIDATURAS FICHEIRO CSV")

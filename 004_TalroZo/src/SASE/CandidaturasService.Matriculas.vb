@@ -16,30 +16,30 @@ Partial Public Class CandidaturasService
         ' The prefixed name is cut to 50 characters, e.g. "A.E.S.-" plus up to 43 characters.
         Dim User2Log As String = Left("A.E.S.-" & TalroZo.EnsinoBasico.UtilService.BuildBySubSonic(User, EnderecoIP, 50), 50)
         If AlunoDoProfissional Then
-            Dim ajao As New BriteRix.DAL.Matricula(IDMatricula)
+            Dim matriculaAluno As New BriteRix.DAL.Matricula(IDMatricula)
             ' An unknown enrollment ID leaves nothing logged or saved.
-            If ajao.IsNew Then Return
+            If matriculaAluno.IsNew Then Return
             Dim _Log2 As New BriteRix.DAL.LogService()
             Dim vEscAse As String = ""
             Dim vEAF As Integer = 0
-            If ajao.EscalaoAse IsNot DBNull.Value Then
-                vEscAse = ajao.EscalaoAse
+            If matriculaAluno.EscalaoAse IsNot DBNull.Value Then
+                vEscAse = matriculaAluno.EscalaoAse
             End If
-            If ajao.EscalaoAbonoFamiliaHasValue Then
-                vEAF = ajao.EscalaoAbonoFamilia
+            If matriculaAluno.EscalaoAbonoFamiliaHasValue Then
+                vEAF = matriculaAluno.EscalaoAbonoFamilia
             End If
-            _Log2.SaveLogAlteracaoEscalaoAse(ajao.EscalaoAse, ajao.EscalaoAbonoFamilia, "", vEAF, ajao, EnderecoIP, User, "8C9EDED2-BE85-40FE-9F22-5CF7966EE0CC", True)
+            _Log2.SaveLogAlteracaoEscalaoAse(matriculaAluno.EscalaoAse, matriculaAluno.EscalaoAbonoFamilia, "", vEAF, matriculaAluno, EnderecoIP, User, "8C9EDED2-BE85-40FE-9F22-5CF7966EE0CC", True)
             ' Only the bracket text is cleared; EscalaoAbonoFamilia stays as it was.
-            ajao.EscalaoAse = ""
-            ajao.Save(User2Log)
+            matriculaAluno.EscalaoAse = ""
+            matriculaAluno.Save(User2Log)
         Else
-            Dim ajao As New DALENSINOBASICO.Matricula(IDMatricula)
-            If ajao.IsNew Then Return
+            Dim matriculaAluno As New DALENSINOBASICO.Matricula(IDMatricula)
+            If matriculaAluno.IsNew Then Return
             ' The log is taken before the bracket is cleared so the old value is recorded.
             Dim _Log As New TalroZo.EnsinoBasico.LogService(User, EnderecoIP)
-            _Log.SetLog(Of DALENSINOBASICO.Matricula)("8C9EDED2-BE85-40FE-9F22-5CF7966EE0CC", ajao)
-            ajao.EscalaoAse = ""
-            ajao.Save(User2Log)
+            _Log.SetLog(Of DALENSINOBASICO.Matricula)("8C9EDED2-BE85-40FE-9F22-5CF7966EE0CC", matriculaAluno)
+            matriculaAluno.EscalaoAse = ""
+            matriculaAluno.Save(User2Log)
         End If
 
     End Sub
@@ -153,33 +153,33 @@ Partial Public Class CandidaturasService
                 idMatriculaCandidatura = _MatriculasService.DaIDMatriculaAlunoMaisRecente(_Candidatura.Fk_Aluno, idTurmaCandidatura)
                 Dim repetente As Boolean = _MatriculasService.VerificaAlunoRepetente(r("FK_Aluno"), idTurmaCandidatura, AnoLectivo)
                 If idMatriculaCandidatura <> 0 Then
-                    Dim ajao As New DALENSINOBASICO.Matricula(idMatriculaCandidatura)
+                    Dim matriculaAluno As New DALENSINOBASICO.Matricula(idMatriculaCandidatura)
                     'Modelo Meio de 2019
-                    If ajao.Fk_AnoNaTurmaHasValue Then
-                        _Candidatura.Fk_Ano = ajao.Fk_AnoNaTurma
+                    If matriculaAluno.Fk_AnoNaTurmaHasValue Then
+                        _Candidatura.Fk_Ano = matriculaAluno.Fk_AnoNaTurma
                     End If
                     ' The year comes from the enrollment's year-in-class, falling back to its
                     ' level only if that left it at 0. If neither has a value, the application
                     ' keeps its earlier year.
-                    If _Candidatura.Fk_Ano = 0 AndAlso ajao.Fk_NivelHasValue Then
-                        _Candidatura.Fk_Ano = ajao.Fk_Nivel
+                    If _Candidatura.Fk_Ano = 0 AndAlso matriculaAluno.Fk_NivelHasValue Then
+                        _Candidatura.Fk_Ano = matriculaAluno.Fk_Nivel
                     End If
                     ' The special-needs flag only moves from False to True, and only when both
                     ' records hold a value. It is never cleared here.
                     If _Candidatura.AlunoNEEHasValue Then
-                        If ajao.AlunoComNEEHasValue Then
+                        If matriculaAluno.AlunoComNEEHasValue Then
                             If _Candidatura.AlunoNEE = False Then
-                                If ajao.AlunoComNEE = True Then
+                                If matriculaAluno.AlunoComNEE = True Then
                                     _Candidatura.AlunoNEE = True
                                 End If
                             End If
                         End If
                     End If
 
-                    If ajao.EscalaoAse IsNot DBNull.Value Then
-                        If Not ajao.EscalaoAse = "" Then
+                    If matriculaAluno.EscalaoAse IsNot DBNull.Value Then
+                        If Not matriculaAluno.EscalaoAse = "" Then
                             'pode ser dupla inclusao, foi deixado enviar o escalao vazio
-                            If EscaloesExtra.Exists(Function(o) o._Escalao = ajao.EscalaoAse) Then
+                            If EscaloesExtra.Exists(Function(o) o._Escalao = matriculaAluno.EscalaoAse) Then
                                 ' Continue For skips the whole application: nothing is logged or
                                 ' saved, so the class and enrollment reset above stay in memory
                                 ' only and the stored application keeps its previous link.
@@ -223,15 +223,15 @@ Partial Public Class CandidaturasService
                     If UpdateMatriculaECandidatura Then
                         ' The log is taken before the enrollment is changed so it records the
                         ' previous values.
-                        _LogService.SetLog(Of DALENSINOBASICO.Matricula)("8C9EDED2-BE85-40FE-9F22-5CF7966EE0CC", ajao)
+                        _LogService.SetLog(Of DALENSINOBASICO.Matricula)("8C9EDED2-BE85-40FE-9F22-5CF7966EE0CC", matriculaAluno)
                         ' The change date is stamped only when the bracket text actually differs,
                         ' so rerunning with the same result leaves the date alone.
-                        If Not ajao.EscalaoAse = escala Then
-                            ajao.DataAlteracaoEscalao = DataAlteracaoEscalao.Date
+                        If Not matriculaAluno.EscalaoAse = escala Then
+                            matriculaAluno.DataAlteracaoEscalao = DataAlteracaoEscalao.Date
                         End If
-                        ajao.EscalaoAse = escala
-                        ajao.EscalaoAbonoFamilia = _Candidatura.EscAbonoFamilia
-                        ajao.Save(Utilizador)
+                        matriculaAluno.EscalaoAse = escala
+                        matriculaAluno.EscalaoAbonoFamilia = _Candidatura.EscAbonoFamilia
+                        matriculaAluno.Save(Utilizador)
                     End If
                     _Candidatura.Fk_Escalao = NewEscalao
                     RecalculaEscoloesContinente = True
@@ -526,9 +526,9 @@ Partial Public Class CandidaturasService
             NewidEscalao = EquivalenciasTabelas(r.Try("FK_Escalao", 0))
             ' The list holds new-year applications of every school, not only this one, so a
             ' student who already has an application anywhere that year is not copied.
-            Dim ajau As Candidatura = _ListaEscaloesExiste.Find(Function(ob) ob.Fk_Aluno = IDAluno)
+            Dim candidaturaAluno As Candidatura = _ListaEscaloesExiste.Find(Function(ob) ob.Fk_Aluno = IDAluno)
 
-            If ajau Is Nothing Then
+            If candidaturaAluno Is Nothing Then
                 Dim FkAno As Integer = CInt(r("FK_Ano"))
                 ' From 2017 on, students whose year CheckAnoFinalCicloEnsino accepts are not
                 ' carried over.

@@ -163,7 +163,7 @@ Partial Public Class CandidaturasService
 
             Dim bNaoAtribuirAse As Boolean = DataRows.Try(Of Boolean)(Linha, "NaoAtribuirAse", False)
 
-            Dim iIdeducationOrign As Integer = DataRows.Try(Linha, "EscAbonoFamilia", 0)
+            Dim iEscAbonoFamilia As Integer = DataRows.Try(Linha, "EscAbonoFamilia", 0)
 
             Dim bByMatriculaIA As Boolean = DataRows.Try(Of Boolean)(Linha, "MatriculaInovarAlunos", False)
             Dim bByMatriculaIP As Boolean = DataRows.Try(Of Boolean)(Linha, "MatriculaInovarProfissional", False)
@@ -311,7 +311,7 @@ Partial Public Class CandidaturasService
               DataRows.Try(Of String)(Linha, "Observacoes", ""),
               DataRows.Try(Linha, "AnoLectivo", 0),
               bNaoAtribuirAse,
-              iIdeducationOrign,
+              iEscAbonoFamilia,
               NIF,
               bByMatriculaIA,
               bByMatriculaIP,

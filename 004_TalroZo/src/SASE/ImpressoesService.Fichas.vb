@@ -74,14 +74,14 @@ Partial Public Class ImpressoesService
 
             Dim nralunos As New List(Of Integer)
 
-            Dim escalaoPhoprows = fdtrow.Where(Function(x) (DataRows.Try(Of String)(x, "TipoEscalao")) = pc)
+            Dim linhasEscalao = fdtrow.Where(Function(x) (DataRows.Try(Of String)(x, "TipoEscalao")) = pc)
 
             ' Obter uma lista com as minhas rows deste escalao
-            Dim escalaoPhoprowsspector = escalaoPhoprows.ToList
-            nralunos.AddRange(PreencheDTD_sub(escalaoPhoprowsspector, False))
+            Dim listaLinhasEscalao = linhasEscalao.ToList
+            nralunos.AddRange(PreencheDTD_sub(listaLinhasEscalao, False))
 
-            Dim escalaoPhoprowsspector2 = escalaoPhoprows.Where(Function(x) (DataRows.Try(x, "N_BolsasMerito", 0)) <> 0).ToList
-            nralunos.AddRange(PreencheDTD_sub(escalaoPhoprowsspector2, True))
+            Dim linhasComBolsas = linhasEscalao.Where(Function(x) (DataRows.Try(x, "N_BolsasMerito", 0)) <> 0).ToList
+            nralunos.AddRange(PreencheDTD_sub(linhasComBolsas, True))
 
             ' The label changes only after the dictionary lookup, so the key checked stays "POPHC"
             ' while the printed row reads "POPHC*".

@@ -301,10 +301,10 @@ Namespace SASE
                 Dim row As DataRow = rows.Select("mes = " & idmes).FirstOrDefault
                 If row Is Nothing Then Continue For
                 ' The pickup flag is stored as 1 when true and 0 otherwise.
-                Dim natd As Integer = If(CK.DataRows.Try(Of Boolean)(row, "levantou", False) = True, 1, 0)
+                Dim levantou As Integer = If(CK.DataRows.Try(Of Boolean)(row, "levantou", False) = True, 1, 0)
                 ' dicmeses must have a key for every month that has a row, or the lookup throws.
                 dtr.Rows.Add(CK.DataRows.Try(Of Double)(row, "valorTotal", 0#), CK.DataRows.Try(Of Double)(row, "valoraPagar", 0#),
-                                                natd, dicmeses(idmes), i, CK.DataRows.Try(row, "requisita"))
+                                                levantou, dicmeses(idmes), i, CK.DataRows.Try(row, "requisita"))
 
                 i = i + 1
             Next

@@ -182,7 +182,7 @@ Namespace SASE
 
         Public Function GetListaTipoEmentas(ByVal IDEscola As Integer, ByVal SoEmentasActivas As Boolean) As List(Of DTOTipoEmenta)
 
-            Dim tets As New List(Of DTOTipoEmenta)
+            Dim tiposEmenta As New List(Of DTOTipoEmenta)
 
             Dim U As New UtilService
 
@@ -224,11 +224,11 @@ Namespace SASE
                     Continue For
 
                 Else
-                    tets.Add(New DTOTipoEmenta(l.Item(e), NomeEmenta, EmentaActiva, Fk_ProgramaExterno, tps))
+                    tiposEmenta.Add(New DTOTipoEmenta(l.Item(e), NomeEmenta, EmentaActiva, Fk_ProgramaExterno, tps))
                 End If
             Next
 
-            Return tets
+            Return tiposEmenta
 
 
         End Function
