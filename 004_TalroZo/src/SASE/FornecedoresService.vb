@@ -28,16 +28,12 @@ Public Class FornecedoresService
 
     Private Function GetIDFornecedorByNIF(ByVal nif As String) As Integer
 
-        Dim result As Integer = DALIDENT.DB.Select(Fornecedor.Columns.Pk_Fornecedor).From(Fornecedor.Schema).Where(Fornecedor.Columns.Nif).IsEqualTo(nif).ExecuteScalar(Of Integer)
-
-        Return result
+        Return DALIDENT.DB.Select(Fornecedor.Columns.Pk_Fornecedor).From(Fornecedor.Schema).Where(Fornecedor.Columns.Nif).IsEqualTo(nif).ExecuteScalar(Of Integer)
     End Function
 
     Private Function GetIDFornecedorNameByName(ByVal name As String) As Integer
 
-        Dim result As Integer = DALIDENT.DB.Select(Fornecedor.Columns.Pk_Fornecedor).From(Fornecedor.Schema).Where(Fornecedor.Columns.Nome).IsEqualTo(name).ExecuteScalar(Of Integer)
-
-        Return result
+        Return DALIDENT.DB.Select(Fornecedor.Columns.Pk_Fornecedor).From(Fornecedor.Schema).Where(Fornecedor.Columns.Nome).IsEqualTo(name).ExecuteScalar(Of Integer)
     End Function
 
     ''' <summary>
@@ -553,7 +549,7 @@ Public Class FornecedoresService
             End If
 
             ' Logged before the save, while forn still holds the old NIF.
-            rs.SaveLog("ALTEROU NIF PELO SEGURO ESCOLAR", fkForn, NIFAntigo, NIF, CDate(Now).Year, "", UtilizadorLOG)
+            rs.SaveLog("ALTEROU NIF PELO SEGURO ESCOLAR", fkForn, NIFAntigo, NIF, Now.Year, "", UtilizadorLOG)
 
             forn.Nif = NIF
             forn.Save(UtilizadorLOG)
