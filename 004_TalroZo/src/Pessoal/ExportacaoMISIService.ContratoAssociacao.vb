@@ -72,9 +72,9 @@ Partial Public Class ExportacaoMISIService
         dia = If(Day(Today()) < 10, "0", "") & Day(Today())
 
         If Mes = 1 Then
-            anoEdu = CType(Ano - 1, Integer)
+            anoEdu = Ano - 1
         Else
-            anoEdu = CType(Mes - 1, Integer)
+            anoEdu = Mes - 1
         End If
 
         Select Case Mes

@@ -267,10 +267,10 @@ Namespace Pessoal
                                                   New XElement(XName.Get("BIC", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                                tl._BICSWIFTFuncionario))), _
                                      New XElement(XName.Get("Cdtr", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                        New XElement(XName.Get("Nm", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(CType(tl._NomeFuncionario, String)), 1, 70))), _
+                                        New XElement(XName.Get("Nm", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(tl._NomeFuncionario), 1, 70))), _
                                         New XElement(XName.Get("CdtrAcct", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                            New XElement(XName.Get("Id", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                                  New XElement(XName.Get("IBAN", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), CType(tl._IBANFuncionario, String)))), _
+                                                  New XElement(XName.Get("IBAN", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), tl._IBANFuncionario))), _
                                         New XElement(XName.Get("RmtInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                             New XElement(XName.Get("Ustrd", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(CType(tl._NumeroProcesso, String)), 1, 140)))))
 
@@ -300,10 +300,10 @@ Namespace Pessoal
                                                 New XElement(XName.Get("FinInstnId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                   New XElement(XName.Get("BIC", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), tl._BICSWIFTFuncionario))), _
                                         New XElement(XName.Get("Cdtr", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                                New XElement(XName.Get("Nm", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(CType(tl._NomeFuncionario, String)), 1, 70))), _
+                                                New XElement(XName.Get("Nm", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(tl._NomeFuncionario), 1, 70))), _
                                         New XElement(XName.Get("CdtrAcct", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                 New XElement(XName.Get("Id", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                                  New XElement(XName.Get("IBAN", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), CType(tl._IBANFuncionario, String)))), _
+                                                  New XElement(XName.Get("IBAN", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), tl._IBANFuncionario))), _
                                         New XElement(XName.Get("RmtInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                 New XElement(XName.Get("Ustrd", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(CType(tl._NumeroProcesso, String)), 1, 140)))))
                        End Sub)
@@ -335,10 +335,10 @@ Namespace Pessoal
                                                 New XElement(XName.Get("FinInstnId", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                   New XElement(XName.Get("BIC", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), tl._BICSWIFTFuncionario))), _
                                         New XElement(XName.Get("Cdtr", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                                New XElement(XName.Get("Nm", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(CType(tl._NomeFuncionario, String)), 1, 70))), _
+                                                New XElement(XName.Get("Nm", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(tl._NomeFuncionario), 1, 70))), _
                                         New XElement(XName.Get("CdtrAcct", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                 New XElement(XName.Get("Id", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
-                                                  New XElement(XName.Get("IBAN", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), CType(tl._IBANFuncionario, String)))), _
+                                                  New XElement(XName.Get("IBAN", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), tl._IBANFuncionario))), _
                                         New XElement(XName.Get("RmtInf", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), _
                                                 New XElement(XName.Get("Ustrd", "urn:iso:std:iso:20022:tech:xsd:pain.001.001.03"), Mid(StringExt.StripAccents(CType(tl._NumeroProcesso, String)), 1, 140)))))
                        End Sub)

@@ -531,13 +531,13 @@ Partial Public Class ImpressoesService
                 ' The tax situation stored on the record wins. The person's data is used only when
                 ' the record's marital status is blank.
                 If Trim(_SitFiscal_EstadoCivil) <> "" Then
-                    _Dependentes = _SitFiscal_EstadoCivil & " / " & CInt(_SitFiscal_Titulares) & " Titular(es)"
+                    _Dependentes = _SitFiscal_EstadoCivil & " / " & _SitFiscal_Titulares & " Titular(es)"
 
                     Select Case _SitFiscal_Dependentes
                         Case 0
                             _Dependentes &= " / Sem Dependentes"
                         Case Else
-                            _Dependentes &= " / " & CInt(_SitFiscal_Dependentes) & " Dependente(s)"
+                            _Dependentes &= " / " & _SitFiscal_Dependentes & " Dependente(s)"
                     End Select
                 Else
 
@@ -562,7 +562,7 @@ Partial Public Class ImpressoesService
                         Case 0
                             _Dependentes &= " / Sem Dependentes"
                         Case Else
-                            _Dependentes &= " / " & CInt(_qtdDependentes) & " Dependente(s)"
+                            _Dependentes &= " / " & _qtdDependentes & " Dependente(s)"
                     End Select
                 End If
 
@@ -892,13 +892,13 @@ Partial Public Class ImpressoesService
             End If
 
             If Trim(_SitFiscal_EstadoCivil) <> "" Then
-                _Dependentes = _SitFiscal_EstadoCivil & " / " & CInt(_SitFiscal_Titulares) & " Titular(es)"
+                _Dependentes = _SitFiscal_EstadoCivil & " / " & _SitFiscal_Titulares & " Titular(es)"
 
                 Select Case _SitFiscal_Dependentes
                     Case 0
                         _Dependentes &= " / Sem Dependentes"
                     Case Else
-                        _Dependentes &= " / " & CInt(_SitFiscal_Dependentes) & " Dependente(s)"
+                        _Dependentes &= " / " & _SitFiscal_Dependentes & " Dependente(s)"
                 End Select
             Else
 
@@ -918,7 +918,7 @@ Partial Public Class ImpressoesService
                     Case 0
                         _Dependentes &= " / Sem Dependentes"
                     Case Else
-                        _Dependentes &= " / " & CInt(_qtdDependentes) & " Dependente(s)"
+                        _Dependentes &= " / " & _qtdDependentes & " Dependente(s)"
                 End Select
             End If
 

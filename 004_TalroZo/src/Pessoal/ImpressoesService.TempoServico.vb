@@ -29,18 +29,18 @@ Partial Public Class ImpressoesService
         ' "2023/2024" gives "2023/24". The end year is computed as start + 1 and cut to its last
         ' two digits.
         listaAnosServ.Add(Mid(AnoletivoTexto, 1, 4) + "/" + Mid(CInt(Mid(AnoletivoTexto, 1, 4)) + 1, 3, 2))
-        listaAnosServDescontos.Add(CInt(AnoCivil) - 1)
+        listaAnosServDescontos.Add(AnoCivil - 1)
         ' For "2023/2024" and AnoCivil 2024 this gives "2023" and "2022/23". Subtraction binds
         ' tighter than &, so the year is decremented before concatenation.
         listaAnosServDescontos.Add(CInt(Mid(AnoletivoTexto, 1, 4)) - 1 & "/" & Mid(Mid(AnoletivoTexto, 1, 4), 3, 2))
 
         Dim listaAnosRegencias As New List(Of Integer)
-        listaAnosRegencias.Add(CInt(AnoCivil) - 2)
-        listaAnosRegencias.Add(CInt(AnoCivil) - 1)
+        listaAnosRegencias.Add(AnoCivil - 2)
+        listaAnosRegencias.Add(AnoCivil - 1)
 
         'Ano civil para faltas de nao docentes
         Dim listaAnosRegenciasND As New List(Of Integer)
-        listaAnosRegenciasND.Add(CInt(AnoCivil) - 1)
+        listaAnosRegenciasND.Add(AnoCivil - 1)
         listaAnosRegenciasND.Add(AnoCivil)
 
         'Intervalo para alinea misto
@@ -56,8 +56,8 @@ Partial Public Class ImpressoesService
         Dim civilDataFim As Date = CDateMinha("31-12-" & AnoCivil)
 
         'Intervalo para ano civil - ano anterior
-        Dim civilDataInicio_AnoCivilAnterior As Date = CDateMinha("01-01-" & CInt(AnoCivil) - 1)
-        Dim civilDataFim_AnoCivilAnterior As Date = CDateMinha("31-12-" & CInt(AnoCivil) - 1)
+        Dim civilDataInicio_AnoCivilAnterior As Date = CDateMinha("01-01-" & AnoCivil - 1)
+        Dim civilDataFim_AnoCivilAnterior As Date = CDateMinha("31-12-" & AnoCivil - 1)
 
 
         ' Leave columns are summed and the schedule hours take the maximum over the person's rows
@@ -101,7 +101,7 @@ Partial Public Class ImpressoesService
             FaltasFuncionario.Columns.Id_Funcionario, FaltasFuncionario.Columns.Data_Falta, FaltasFuncionario.Columns.Tempo, FaltasFuncionario.Columns.MeioDia, FaltasFuncionario.Columns.Horas
         ).From(FaltasFuncionario.Schema).
          Where(FaltasFuncionario.Columns.Id_Funcionario).In(ListaPKsPessoal).
-         And(FaltasFuncionario.Columns.AnoCivil).In(New Integer() {CInt(AnoCivil) - 2, CInt(AnoCivil) - 1, CInt(AnoCivil)}.ToList).
+         And(FaltasFuncionario.Columns.AnoCivil).In(New Integer() {AnoCivil - 2, AnoCivil - 1, AnoCivil}.ToList).
          And(FaltasFuncionario.Columns.Id_Falta).IsEqualTo(45).ExecuteDataSet
 
         Dim dsNaoDocenteFaltas As DataSet = DB.Select(

@@ -81,7 +81,7 @@ Namespace Pessoal
                     IDsListados.Remove(DirectCast(LinPes, DataRow).Item("PK_Pessoal"))
                 End If
                 IDsListadosPesquisa.Add(DirectCast(LinPes, DataRow).Item("PK_Pessoal"))
-                lst.Add(New DALDTOs.DTOListaPessoal(CType(LinPes, DataRow).Try("Pk_Pessoal", 0), CType(LinPes, DataRow).Try("NumProc", 0), CType(LinPes, DataRow).Try("Nome", ""), Trim(CType(LinPes, DataRow).Try("Docente", "")), CF, Email, "", CType(LinPes, DataRow).Try("Activo", CType(False, Boolean)), CType(LinPes, DataRow).Try("EmailInstitucional", ""), False))
+                lst.Add(New DALDTOs.DTOListaPessoal(CType(LinPes, DataRow).Try("Pk_Pessoal", 0), CType(LinPes, DataRow).Try("NumProc", 0), CType(LinPes, DataRow).Try("Nome", ""), Trim(CType(LinPes, DataRow).Try("Docente", "")), CF, Email, "", CType(LinPes, DataRow).Try("Activo", False), CType(LinPes, DataRow).Try("EmailInstitucional", ""), False))
 
 
             Next
@@ -164,10 +164,10 @@ Namespace Pessoal
                         Continue For
                     End If
 
-                    CFVenc = CType(LinhaPesquisa, DataRow).Try("CF", "")
-                    EmailVenc = CType(LinhaPesquisa, DataRow).Try("Email", "")
+                    CFVenc = LinhaPesquisa.Try("CF", "")
+                    EmailVenc = LinhaPesquisa.Try("Email", "")
                     ' The query does not select Activo, so these entries are always marked active.
-                    lst.Add(New DALDTOs.DTOListaPessoal(CType(LinhaPesquisa, DataRow).Try("Pk_Pessoal", 0), CType(LinhaPesquisa, DataRow).Try("NumProc", 0), CType(LinhaPesquisa, DataRow).Try("Nome", ""), Trim(CType(LinhaPesquisa, DataRow).Try("Docente", "")), CFVenc, EmailVenc, "", True, CType(LinhaPesquisa, DataRow).Try("EmailInstitucional", ""), False))
+                    lst.Add(New DALDTOs.DTOListaPessoal(LinhaPesquisa.Try("Pk_Pessoal", 0), LinhaPesquisa.Try("NumProc", 0), LinhaPesquisa.Try("Nome", ""), Trim(LinhaPesquisa.Try("Docente", "")), CFVenc, EmailVenc, "", True, LinhaPesquisa.Try("EmailInstitucional", ""), False))
 
                 Next
             End If
@@ -217,7 +217,7 @@ Namespace Pessoal
                 Email = CType(LinPes, DataRow).Try("Email", "")
                 ' Pk_Pessoal, NumProc, Nome and Docente are read without a fallback value, so they
                 ' must not be null.
-                lst.Add(New DALDTOs.DTOListaPessoal(CType(LinPes, DataRow)("Pk_Pessoal"), CType(LinPes, DataRow)("NumProc"), CType(LinPes, DataRow)("Nome"), Trim(CType(LinPes, DataRow)("Docente")), CF, Email, "", CType(LinPes, DataRow).Try("Activo", CType(False, Boolean)), CType(LinPes, DataRow).Try("EmailInstitucional", ""), False))
+                lst.Add(New DALDTOs.DTOListaPessoal(CType(LinPes, DataRow)("Pk_Pessoal"), CType(LinPes, DataRow)("NumProc"), CType(LinPes, DataRow)("Nome"), Trim(CType(LinPes, DataRow)("Docente")), CF, Email, "", CType(LinPes, DataRow).Try("Activo", False), CType(LinPes, DataRow).Try("EmailInstitucional", ""), False))
             Next
 
             Return lst
@@ -238,7 +238,7 @@ Namespace Pessoal
             For Each LinPes In T.Tables(0).Rows
                 CF = CType(LinPes, DataRow).Try("CF", "")
                 Email = CType(LinPes, DataRow).Try("Email", "")
-                lst.Add(New DALDTOs.DTOListaPessoal(CType(LinPes, DataRow).Try("Pk_Pessoal", 0), CType(LinPes, DataRow).Try("NumProc", 0), CType(LinPes, DataRow).Try("Nome", ""), Trim(CType(LinPes, DataRow).Try("Docente", "")), CF, Email, "", CType(LinPes, DataRow).Try("Activo", CType(False, Boolean)), CType(LinPes, DataRow).Try("EmailInstitucional", ""), False))
+                lst.Add(New DALDTOs.DTOListaPessoal(CType(LinPes, DataRow).Try("Pk_Pessoal", 0), CType(LinPes, DataRow).Try("NumProc", 0), CType(LinPes, DataRow).Try("Nome", ""), Trim(CType(LinPes, DataRow).Try("Docente", "")), CF, Email, "", CType(LinPes, DataRow).Try("Activo", False), CType(LinPes, DataRow).Try("EmailInstitucional", ""), False))
             Next
 
             Return lst

@@ -208,7 +208,7 @@ Public Class SegSocialAngolaService
 
                 Dim DataNasc As String = ""
                 If Not D_Row("Data_Nas") Is DBNull.Value Then
-                    DataNasc = CType(D_Row, DataRow).Try("Data_Nas", New DateTime(1900, 1, 1)).To_ddmmyyyy_ZeroPadded
+                    DataNasc = D_Row.Try("Data_Nas", New DateTime(1900, 1, 1)).To_ddmmyyyy_ZeroPadded
                 End If
                 'O vencimento_adicional é sempre do pagador para a segurança social e existe desconto, está no 123, por isso vai ao VB
                 L.Add(New DTOLinhaFicheiroSS(0, 0, D_Row("PK_Vencimento"), D_Row("FK_Pessoal"), D_Row("NumProc"), D_Row("Nome"), DataNasc,
@@ -241,7 +241,7 @@ Public Class SegSocialAngolaService
                         End If
 
                         If Not D_Row2("Data_Nas") Is DBNull.Value Then
-                            DataNasc = CType(D_Row2, DataRow).Try("Data_Nas", New DateTime(1900, 1, 1)).To_ddmmyyyy_ZeroPadded
+                            DataNasc = D_Row2.Try("Data_Nas", New DateTime(1900, 1, 1)).To_ddmmyyyy_ZeroPadded
                         End If
 
                         ' Lines from this pass carry only the FF123 amount, with zero for FF111
@@ -274,7 +274,7 @@ Public Class SegSocialAngolaService
                         End If
 
                         If Not D_Row2("Data_Nas") Is DBNull.Value Then
-                            DataNasc = CType(D_Row2, DataRow).Try("Data_Nas", New DateTime(1900, 1, 1)).To_ddmmyyyy_ZeroPadded
+                            DataNasc = D_Row2.Try("Data_Nas", New DateTime(1900, 1, 1)).To_ddmmyyyy_ZeroPadded
                         End If
 
                         L.Add(New DTOLinhaFicheiroSS(0, 0, D_Row2("PK_Vencimento"), D_Row2("FK_Pessoal"), D_Row2("NumProc"), D_Row2("Nome"), DataNasc,
