@@ -178,8 +178,7 @@ Public Class AcessoMenus
     End Function
 
     Private Function CortaMenusPessoalDefault(ac As DALDTOs.configuracaodeAcesso, nomeperfil As String) As DALDTOs.configuracaodeAcesso
-        Dim ac1 As DALDTOs.configuracaodeAcesso = ac
-        Return ac1
+        Return ac
     End Function
 
     Private Function CortaMenusVencimentosDefault(ac As DALDTOs.configuracaodeAcesso, nomeperfil As String) As DALDTOs.configuracaodeAcesso

@@ -112,8 +112,7 @@ Partial Public Class FaltasService
     ''' as a previous-year letter.
     ''' </summary>
     Public Function GetListaFaltasFerias_ParaCalculoFerias() As List(Of String)
-        Dim Lista As List(Of String) = {"F51", "F55", "F56", "F94"}.ToList
-        Return Lista
+        Return {"F51", "F55", "F56", "F94"}.ToList
     End Function
 
     ''' <summary>

@@ -99,9 +99,7 @@ Public Class RetroativosHorasExtraService
             Return -1
         End If
 
-        Dim r = DataRows.Try(T.Rows(0), "Indice", -1)
-
-        Return r
+        Return DataRows.Try(T.Rows(0), "Indice", -1)
 
     End Function
 
