@@ -269,7 +269,7 @@ Namespace EXP_Pessoal_IGEFE
             QStrFromFile = QStrFromFile.FormatWith(Ano, "( " + Dal.Vencimento.MesColumn.QualifiedName + " IN (" & Mes & ", 2" & Mes & ", 3" & Mes & ", 4" & Mes & "))")
             Dim FKPessoalProcessadoList As List(Of Integer) = Q(BdItem.FichasIgefe, QStrFromFile).ColumnAsList("FK_Pessoal")
 
-            Dim Aususencias = New List(Of OAusencia)
+            Dim Ausencias = New List(Of OAusencia)
             Dim ListaPessoalEnviadoEnviado As New List(Of Dto.DTOExpPIGEFELogPessoalEnviado)
 
             For Each rowFalta As DataRow In DtFaltas.Rows
@@ -309,7 +309,7 @@ Namespace EXP_Pessoal_IGEFE
                         NaoDeslocado = "31"
 
                 End Select
-                Aususencias.Add(New OAusencia(rowFalta.Try(Of String)("NUMPROC", "0"), NaoDeslocado, UtilService.DateTo_ddmmyyyy_ComTracos(rowFalta.Try(Of Date)("Data_Falta", New Date(1900, 1, 1)).Date), SubsidioDoenca, MotivoDaFALTA _
+                Ausencias.Add(New OAusencia(rowFalta.Try(Of String)("NUMPROC", "0"), NaoDeslocado, UtilService.DateTo_ddmmyyyy_ComTracos(rowFalta.Try(Of Date)("Data_Falta", New Date(1900, 1, 1)).Date), SubsidioDoenca, MotivoDaFALTA _
                                                      , If(rowFalta.Try(Of Boolean)("FaltaComponenteLetiva", False), "S", "N"), rowFalta.Try(Of String)("CedulaMedico", ""), codigoClinicaMedico))
 
                 Dim PKPessoa = rowFalta.Try(Of Integer)("PK_Pessoal", 0)
@@ -323,7 +323,7 @@ Namespace EXP_Pessoal_IGEFE
 
             Next
             'Retorna
-            Dim Automs = New OAusencias(Aususencias)
+            Dim Automs = New OAusencias(Ausencias)
             Return Tuple.Create(New JS_Ausencia(dtExp, swver, uo, Automs), ListaPessoalEnviadoEnviado)
 
         End Function

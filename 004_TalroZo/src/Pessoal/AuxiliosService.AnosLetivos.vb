@@ -141,7 +141,7 @@ Namespace Pessoal
             ' "2013/2014" gives "2013/14". Those characters must be a number or CInt throws.
             lAnos.Add(Mid(AnoLetivoTexto, 1, 4) & "/" & Mid((CInt(Mid(AnoLetivoTexto, 1, 4)) + 1), 3, 2))
 
-            Dim dsnossos = DB.Select( _
+            Dim dsTempoServico = DB.Select( _
                   PessoalTempoServico.Pk_PessoalTempoServicoColumn.QualifiedName, _
                   PessoalTempoServico.Fk_PessoalColumn.QualifiedName, _
                   PessoalTempoServico.FeriasConcedidasColumn.QualifiedName, PessoalTempoServico.Columns.Ano, PessoalTempoServico.Columns.AnoDescricao, _
@@ -150,7 +150,7 @@ Namespace Pessoal
                   .InnerJoin(InovarDal.DALPESSOAL.Pessoal.Pk_PessoalColumn, PessoalTempoServico.Fk_PessoalColumn) _
                   .Where(PessoalTempoServico.Columns.FeriasConcedidas).IsEqualTo(0) _
                   .And(PessoalTempoServico.Columns.AnoDescricao).In(lAnos).ExecuteDataSet
-            For Each dr As DataRow In dsnossos.Tables(0).Rows
+            For Each dr As DataRow In dsTempoServico.Tables(0).Rows
 
                 If dr.Try("FeriasConcedidas", 0) = 0 Then
                     Dim totalFerias As Integer = TSS.GetTotalFeriasConcedidas(dr.Try("PK_PessoalTempoServico", 0), _

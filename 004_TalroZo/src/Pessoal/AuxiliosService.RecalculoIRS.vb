@@ -217,19 +217,19 @@ Namespace Pessoal
 
                 'agora so sera necessario recalcular/calcular se houver alteraçoes 
 
-                Dim oVencimentoFevereco As DTOVencimento = Nothing
+                Dim oVencimentoFevereiro As DTOVencimento = Nothing
 
                 ' February is only loaded and saved when a change was found, so staff whose
                 ' January values still match are left untouched.
                 If Bhouvealteracao_IRS = True Then
 
-                    oVencimentoFevereco = oVencimentoServ.DaVencimentoFuncionario(1, FkPessoal, Ano, MesFevereiro, FonteFinanciamentoID, ActividadeID, HorarioSemanal, True, NomeFolhaAuxilioCorrido, IDVencimento, "", MultiMoedaActivo, -1, False, 0, NIFEscola, False)
+                    oVencimentoFevereiro = oVencimentoServ.DaVencimentoFuncionario(1, FkPessoal, Ano, MesFevereiro, FonteFinanciamentoID, ActividadeID, HorarioSemanal, True, NomeFolhaAuxilioCorrido, IDVencimento, "", MultiMoedaActivo, -1, False, 0, NIFEscola, False)
 
                     'recalculo IRS  (esares do fevereiro antes das alteraçoes da t.vec,abates,etc)
                     Dim oDescIRS_Antes As DTOVencimentoDesconto = oCargaV.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 5)
 
                     'Alteração ao desconto do IRS...
-                    Dim oDescIRS_Alterado As DTOVencimentoDesconto = oVencimentoFevereco.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 5)
+                    Dim oDescIRS_Alterado As DTOVencimentoDesconto = oVencimentoFevereiro.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 5)
 
 
                     ' LogIsNEW is read once before the loop, so every staff member in this run
@@ -339,8 +339,8 @@ Namespace Pessoal
                 ' one, so both adjustments go into a single save.
                 If Bhouvealteracao_IRSSuplementar = True Then
 
-                    If oVencimentoFevereco Is Nothing Then
-                        oVencimentoFevereco = oVencimentoServ.DaVencimentoFuncionario(1, FkPessoal, Ano, MesFevereiro, FonteFinanciamentoID, ActividadeID, HorarioSemanal, True, NomeFolhaAuxilioCorrido, IDVencimento, "", MultiMoedaActivo, -1, False, 0, NIFEscola, False)
+                    If oVencimentoFevereiro Is Nothing Then
+                        oVencimentoFevereiro = oVencimentoServ.DaVencimentoFuncionario(1, FkPessoal, Ano, MesFevereiro, FonteFinanciamentoID, ActividadeID, HorarioSemanal, True, NomeFolhaAuxilioCorrido, IDVencimento, "", MultiMoedaActivo, -1, False, 0, NIFEscola, False)
                     End If
 
                     'recalculo IRS  (esares do fevereiro antes das alteraçoes da t.vec,abates,etc)
@@ -349,7 +349,7 @@ Namespace Pessoal
                     ' Unlike the IRS branch, this block holds none of the supplementary components
                     ' at zero except the Christmas part. Valor_Desconto is rebuilt afterwards as
                     ' Math.Floor of the five parts.
-                    Dim oDescIRSSuplementar_Alterado As DTOVencimentoDesconto = oVencimentoFevereco.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 555)
+                    Dim oDescIRSSuplementar_Alterado As DTOVencimentoDesconto = oVencimentoFevereiro.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 555)
 
                     'diferença entre irs calculados de Fev e Jan para ser aplicado ao valor guardado do IRS de Fevereiro
                     Dim ValorDescontoAno_Diff = oDescIRSSuplementar.DTO_DescIRSSuplementar.Valor_Desconto - oDescIRSSuplementar_Antes.DTO_DescIRSSuplementar.Valor_Desconto
@@ -406,25 +406,25 @@ Namespace Pessoal
                 If Bhouvealteracao_IRS = True OrElse Bhouvealteracao_IRSSuplementar = True Then
 
                     Dim TotalDescontos As Double = 0
-                    For Each oDesc As DTOVencimentoDesconto In oVencimentoFevereco.Vencimentos_Descontos
+                    For Each oDesc As DTOVencimentoDesconto In oVencimentoFevereiro.Vencimentos_Descontos
                         TotalDescontos += oDesc.Valor_Desconto
                     Next
 
                     ' For example, abonos of 1500.00 minus discounts of 312.456 give 1187.544,
                     ' which is stored as 1187.54.
-                    Dim TotalReceber As Double = oVencimentoFevereco.Vencimentos_DadosFunc.Total_Abonos - TotalDescontos
+                    Dim TotalReceber As Double = oVencimentoFevereiro.Vencimentos_DadosFunc.Total_Abonos - TotalDescontos
 
                     TotalReceber = Math.Round(TotalReceber, 2)  '23.09.23
 
-                    oVencimentoFevereco.Vencimentos_DadosFunc.Total_Descontos = Math.Round(TotalDescontos, 2) '06.07.2023 preciso de arredondar valores senao no registo a diferença é apanhada
-                    oVencimentoFevereco.Vencimentos_DadosFunc.Total_Receber = TotalReceber
+                    oVencimentoFevereiro.Vencimentos_DadosFunc.Total_Descontos = Math.Round(TotalDescontos, 2) '06.07.2023 preciso de arredondar valores senao no registo a diferença é apanhada
+                    oVencimentoFevereiro.Vencimentos_DadosFunc.Total_Receber = TotalReceber
 
                     ' The payslip is saved before the log entry, and the log records its key and
                     ' the staff member's name under the upper-cased sheet name.
-                    oVencimentoServ.SaveVencimento(1, NomeFolhaAuxilioCorrido, EsDocenteBool, True, oVencimentoFevereco, False, LogUtilizadorIP, MultiMoedaActivo, False, NIFEscola, False, 0)
+                    oVencimentoServ.SaveVencimento(1, NomeFolhaAuxilioCorrido, EsDocenteBool, True, oVencimentoFevereiro, False, LogUtilizadorIP, MultiMoedaActivo, False, NIFEscola, False, 0)
 
                     'log
-                    oServ.SaveRegistoLOG(Ano, UCase(NomeFolhaAuxilioCorrido), "Recalculou_vencimento_PK:" & oVencimentoFevereco.Vencimentos_DadosFunc.PK_Vencimento & " ## Nome:" & oVencimentoFevereco.Vencimentos_DadosFunc.Nome_Pessoal & "", Nothing, LogUtilizadorIP)
+                    oServ.SaveRegistoLOG(Ano, UCase(NomeFolhaAuxilioCorrido), "Recalculou_vencimento_PK:" & oVencimentoFevereiro.Vencimentos_DadosFunc.PK_Vencimento & " ## Nome:" & oVencimentoFevereiro.Vencimentos_DadosFunc.Nome_Pessoal & "", Nothing, LogUtilizadorIP)
 
                 End If
 

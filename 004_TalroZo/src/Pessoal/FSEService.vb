@@ -237,8 +237,8 @@ Public Class FSEService
                 ' zero type 1 item, both base values are set to 0.
                 Dim drabonos = dtab.Select("CF = " & CF & " AND TipoAbono = 8 AND Valor <> 0")
                 If drabonos.Length > 0 Then
-                    Dim drveventum = dtab.Select("CF = " & CF & " AND TipoAbono = 1 AND Valor = 0")
-                    If drveventum.Length > 0 Then
+                    Dim drAbonosZero = dtab.Select("CF = " & CF & " AND TipoAbono = 1 AND Valor = 0")
+                    If drAbonosZero.Length > 0 Then
                         'Não houve abono de vencimento
                         VencimentoBase = 0
                         TotalAbonoVencimentoBase = 0

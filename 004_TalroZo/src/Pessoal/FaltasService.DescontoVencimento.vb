@@ -13,14 +13,14 @@ Namespace Pessoal
         ''' </summary>
         Public Function VerificaTipoDescontoFalta(IDFalta As Integer) As DTOFaltaDescontoTempoServ
 
-            Dim we As DTOFaltaDescontoTempoServ = Nothing
+            Dim FaltaDesconto As DTOFaltaDescontoTempoServ = Nothing
 
             Dim f As New FaltasDescontaTempoServico(FaltasDescontaTempoServico.Columns.Fk_Falta, IDFalta)
 
             If Not f.IsNew Then
 
                 If f.Antig30MaisHasValue And f.AntigTotalHasValue Then
-                    we = New DTOFaltaDescontoTempoServ(f.Pk_FaltaDescontaTempoServico, IDFalta,
+                    FaltaDesconto = New DTOFaltaDescontoTempoServ(f.Pk_FaltaDescontaTempoServico, IDFalta,
                                                        f.Antig30Mais, f.AntigTotal,
                                                        f.Prog30Mais, f.ProgTotal,
                                                        f.Conc30Mais, f.ConcTotal, f.AposentTotal)
@@ -28,7 +28,7 @@ Namespace Pessoal
 
             End If
 
-            Return we
+            Return FaltaDesconto
 
         End Function
         Public Function DaListaFaltasDescontaVencimento(IDEscola As Integer) As List(Of DTOFaltasDescontaVencimento)

@@ -62,29 +62,29 @@ Namespace Pessoal
                     ' CALCULO DO VALOR DO IRS 2014
                     '*************************************************************************************************
 
-                    Dim lXxX_MesAteJunho As Boolean = False
+                    Dim MesAteJunho As Boolean = False
 
                     ' Only January to May 2014 use the pre-June 2014 algorithm. Every other month,
                     ' including any month of another year, goes through the checks below.
                     If 2014 = Ano Then
                         If Mes = 1 Then ' Janeiro
-                            lXxX_MesAteJunho = True
+                            MesAteJunho = True
                         End If
 
                         If Mes = 2 Then ' Fevereiro
-                            lXxX_MesAteJunho = True
+                            MesAteJunho = True
                         End If
 
                         If Mes = 3 Then ' Março
-                            lXxX_MesAteJunho = True
+                            MesAteJunho = True
                         End If
 
                         If Mes = 4 Then ' Abril
-                            lXxX_MesAteJunho = True
+                            MesAteJunho = True
                         End If
 
                         If Mes = 5 Then ' Maio
-                            lXxX_MesAteJunho = True
+                            MesAteJunho = True
                         End If
 
                     End If
@@ -103,7 +103,7 @@ Namespace Pessoal
                         '*************************************************************************************************
 
 
-                        If (lXxX_MesAteJunho) Then
+                        If (MesAteJunho) Then
                             ' ----------------------------------------------------------------------------UTILIZAR ALGORITMO ATÉ AO MES DE JUNHO DE 2014
                             ListaValoresIRS = CalculaValoresFicheiroIRS_MensalJanFevMarAbrMai_2014(IDEscola, Ano, Mes, 0)
                         Else

@@ -401,9 +401,9 @@ Namespace Pessoal
 
                 Dim valorBanco As Double = 0.0
 
-                Dim yp() As DataRow = dt_033.Select("CodBanco = '" & key & "'")
+                Dim LinhasBanco() As DataRow = dt_033.Select("CodBanco = '" & key & "'")
 
-                For Each rs As DataRow In yp
+                For Each rs As DataRow In LinhasBanco
                     Dim NumeroConta As String = DataRows.Try(rs, "NumeroConta", "")
 
                     valorBanco = valorBanco + DataRows.Try(rs, "Importancia", 0.0)

@@ -53,7 +53,7 @@ Partial Public Class PessoalMunicipiosService
             ' # FALTAS DIAS
             Dim LastFaltaDia As DateTime = New DateTime(1900, 1, 1).Date
             ' Maps "Letra##start date" to the last date of that run of consecutive days.
-            Dim aaa As New Dictionary(Of String, DateTime)
+            Dim UltimaDataPorChave As New Dictionary(Of String, DateTime)
 
             Dim TemDescontoX As Boolean = New PessoalService().checkPessoalTemDescontoX(Func.PK_Pessoal, 12)
 
@@ -77,20 +77,20 @@ Partial Public Class PessoalMunicipiosService
                 ' run therefore also ends the current run of this letter.
                 Dim key As String = _LetraFalta & "##" & LastFaltaDia.To_ddmmyyyy_ZeroPadded
 
-                If aaa.ContainsKey(key) Then
+                If UltimaDataPorChave.ContainsKey(key) Then
                     ' The run extends only if this date is exactly one day after the run's end.
                     ' For example, F56 on the 3rd, 4th and 5th and again on the 7th gives two
                     ' runs: 3rd to 5th and 7th to 7th.
-                    If DateAdd(DateInterval.Day, 1, aaa(key).Date) = _DataFalta.Date Then
-                        aaa(key) = _DataFalta.Date
+                    If DateAdd(DateInterval.Day, 1, UltimaDataPorChave(key).Date) = _DataFalta.Date Then
+                        UltimaDataPorChave(key) = _DataFalta.Date
                     Else
                         Dim newkey = _LetraFalta & "##" & _DataFalta.To_ddmmyyyy_ZeroPadded
-                        aaa(newkey) = _DataFalta.Date
+                        UltimaDataPorChave(newkey) = _DataFalta.Date
                         LastFaltaDia = _DataFalta.Date
                     End If
                 Else
                     Dim newkey = _LetraFalta & "##" & _DataFalta.To_ddmmyyyy_ZeroPadded
-                    aaa.Add(newkey, _DataFalta.Date)
+                    UltimaDataPorChave.Add(newkey, _DataFalta.Date)
                     LastFaltaDia = _DataFalta.Date
                 End If
 
@@ -100,7 +100,7 @@ Partial Public Class PessoalMunicipiosService
 
             Next
 
-            For Each key In aaa.Keys
+            For Each key In UltimaDataPorChave.Keys
 
                 Dim ArrKey As String() = Split(key, "##")
                 ' Letters missing from the map are skipped without output.
@@ -113,7 +113,7 @@ Partial Public Class PessoalMunicipiosService
                 If _CodFaltaELO = "" Then Continue For 'falta sem codigo ELO
 
                 ' Format is Docente;start;end;code;; with an empty hours field for full days.
-                L.Add(Func.Docente & ";" & ArrKey(1) & ";" & aaa(key).To_ddmmyyyy_ZeroPadded & ";" & _CodFaltaELO & ";;")
+                L.Add(Func.Docente & ";" & ArrKey(1) & ";" & UltimaDataPorChave(key).To_ddmmyyyy_ZeroPadded & ";" & _CodFaltaELO & ";;")
             Next
 
             ' # FALTAS HORAS

@@ -236,13 +236,13 @@ Namespace Pessoal
                     Registo.PessoalDiasSemanaSubRefeicao.Grava(PKPessoal, UtilizadorParaLOG)
                     ' Starts as an empty list, so Grava never receives Nothing when the scale
                     ' table or its XML is missing.
-                    Dim lissss As New List(Of String)
+                    Dim EscaloesXML As New List(Of String)
                     If Not Registo.TabelaEscaloes Is Nothing Then
                         If Not Registo.TabelaEscaloes.EscalaoXML Is Nothing Then
-                            lissss = Registo.TabelaEscaloes.EscalaoXML
+                            EscaloesXML = Registo.TabelaEscaloes.EscalaoXML
                         End If
                     End If
-                    Registo.PessoalEscalo.Grava(PKPessoal, lissss, UtilizadorParaLOG)
+                    Registo.PessoalEscalo.Grava(PKPessoal, EscaloesXML, UtilizadorParaLOG)
                     Registo.PessoalEstagio.Grava(PKPessoal, UtilizadorParaLOG)
                     Registo.PessoalHabilitaco.Grava(PKPessoal, UtilizadorParaLOG)
                     Registo.PessoalSubsidioFamiliar.Grava(PKPessoal, UtilizadorParaLOG)
@@ -838,22 +838,22 @@ Namespace Pessoal
                         End If
 
                         For Each Escalao In LEscaloes
-                            Dim llinn As New GalmelioDal.DALPESSOAL.PessoalEscalo(Escalao.PK_PessoalEscalao)
-                            llinn.IDFuncionario = PessBD.Pk_Pessoal
-                            llinn.IDEscalao = Escalao.FK_Escalao
+                            Dim PessoalEscalao As New GalmelioDal.DALPESSOAL.PessoalEscalo(Escalao.PK_PessoalEscalao)
+                            PessoalEscalao.IDFuncionario = PessBD.Pk_Pessoal
+                            PessoalEscalao.IDEscalao = Escalao.FK_Escalao
                             If Escalao.DataAlteracao = "" Then
-                                llinn.DataAlteracaoHasValue = False
+                                PessoalEscalao.DataAlteracaoHasValue = False
                             Else
                                 ' CDate parses with the current culture, so the date text must be
                                 ' in the server's format.
-                                llinn.DataAlteracao = CDate(Escalao.DataAlteracao).Date
+                                PessoalEscalao.DataAlteracao = CDate(Escalao.DataAlteracao).Date
                             End If
                             If Escalao.DataMudanca = "" Then
-                                llinn.DataPrevistaHasValue = False
+                                PessoalEscalao.DataPrevistaHasValue = False
                             Else
-                                llinn.DataPrevista = CDate(Escalao.DataMudanca).Date
+                                PessoalEscalao.DataPrevista = CDate(Escalao.DataMudanca).Date
                             End If
-                            llinn.Save(UtilizadorParaLOG)
+                            PessoalEscalao.Save(UtilizadorParaLOG)
                         Next
                     End If
 
@@ -1055,16 +1055,16 @@ Namespace Pessoal
                             Habilit.Save(UtilizadorParaLOG)
                             If Not HabilitacaoDocumentoXML Is Nothing Then
                                 For Each DocHabilitacaoXML In HabilitacaoDocumentoXML
-                                    Dim jiii As New GalmelioDal.DALIMAGENS.Pessoal_DocHabilitacao
-                                    jiii = TalroZoExtensions.FromXML(jiii, DocHabilitacaoXML)
+                                    Dim DocHabilitacao As New GalmelioDal.DALIMAGENS.Pessoal_DocHabilitacao
+                                    DocHabilitacao = TalroZoExtensions.FromXML(DocHabilitacao, DocHabilitacaoXML)
                                     ' Only documents whose old parent key matches are re-pointed,
                                     ' to the key the qualification holds after Save. Deletion
                                     ' marks are cleared so the document is visible again.
-                                    If jiii.Fk_PessoalHabilitacao = OLD_PKPessoalHabilitacoes Then
-                                        jiii.Fk_PessoalHabilitacao = Habilit.Pk_PessoalHabilitacoes
-                                        jiii.DeletedOnHasValue = False
-                                        jiii.DeletedBy = ""
-                                        jiii.Save(UtilizadorParaLOG)
+                                    If DocHabilitacao.Fk_PessoalHabilitacao = OLD_PKPessoalHabilitacoes Then
+                                        DocHabilitacao.Fk_PessoalHabilitacao = Habilit.Pk_PessoalHabilitacoes
+                                        DocHabilitacao.DeletedOnHasValue = False
+                                        DocHabilitacao.DeletedBy = ""
+                                        DocHabilitacao.Save(UtilizadorParaLOG)
                                     End If
                                 Next
                             End If
@@ -1115,10 +1115,10 @@ Namespace Pessoal
                                                            New SqlClient.SqlParameter() {MilaLia.Core.SQL.Parameter("ModifiedBy", UtilizadorParaLOG)})
 
                         For Each AvDes In LAvalDesemp
-                            ' KLN holds the evaluation's source key. Its documents and mobility
+                            ' PKAvalDesempenhoOrigem holds the evaluation's source key. Its documents and mobility
                             ' records are matched against it after the evaluation is saved under a
                             ' new key.
-                            Dim KLN As Integer = AvDes.Pk_PessoalAvalDesempenho
+                            Dim PKAvalDesempenhoOrigem As Integer = AvDes.Pk_PessoalAvalDesempenho
                             AvDes.Pk_PessoalAvalDesempenho = 0
                             AvDes.Fk_Pessoal = PessBD.Pk_Pessoal
                             AvDes.DeletedOnHasValue = False
@@ -1128,7 +1128,7 @@ Namespace Pessoal
                                 For Each XMLDocumentoAvaliacaoDesempeho In AvalDesempenhoDocumentoXML
                                     Dim DocAVDes As New GalmelioDal.DALIMAGENS.Pessoal_AvaliacaoDesempenho
                                     DocAVDes = TalroZoExtensions.FromXML(DocAVDes, XMLDocumentoAvaliacaoDesempeho)
-                                    If DocAVDes.Fk_AvaliacaoDesempenho = KLN Then
+                                    If DocAVDes.Fk_AvaliacaoDesempenho = PKAvalDesempenhoOrigem Then
                                         DocAVDes.Fk_AvaliacaoDesempenho = AvDes.Pk_PessoalAvalDesempenho
                                         DocAVDes.DeletedOnHasValue = False
                                         DocAVDes.DeletedBy = ""
@@ -1144,7 +1144,7 @@ Namespace Pessoal
                                     ' nested document loop matches on it and then moves the
                                     ' documents to the key the record holds after saving.
                                     Dim PK_AvDesMobEsc As Integer = esc.Pk_PessoalAvalDesempenhoMobilizaEsc
-                                    If esc.Fk_PessoalAvalDesempenho = KLN Then
+                                    If esc.Fk_PessoalAvalDesempenho = PKAvalDesempenhoOrigem Then
                                         esc.Fk_PessoalAvalDesempenho = AvDes.Pk_PessoalAvalDesempenho
                                         esc.DeletedOnHasValue = False
                                         esc.DeletedBy = ""

@@ -250,14 +250,14 @@ Namespace Pessoal
 
             ' The rubrica's classification, designation and abbreviation come from TabelaRubrica.
             ' It is loaded even when the total is zero.
-            Dim taRuf = New TabelaRubrica(IDRubrica)
+            Dim TabRubrica = New TabelaRubrica(IDRubrica)
 
             ' Each column is rounded on its own, so the columns can differ from
             ' FolhaVencimento_TOTAL by a cent. For example, 10.005 and 10.005 round to 10.01 each,
             ' while their sum rounds to 20.01, not 20.02.
             If Not FolhaVencimento_TOTAL = 0 Then
                 FolhaRubrica = Nothing
-                FolhaRubrica = New DTOFolhaVencDescrRubricas(0, IDRubrica, taRuf.ClassificacaoEconomica, taRuf.Designacao, taRuf.Abreviatura, Docente_S, Retroactivo,
+                FolhaRubrica = New DTOFolhaVencDescrRubricas(0, IDRubrica, TabRubrica.ClassificacaoEconomica, TabRubrica.Designacao, TabRubrica.Abreviatura, Docente_S, Retroactivo,
                                                                 GLOBAL_.UtilService.Arredonda(Folha_F330_Act190, 2), GLOBAL_.UtilService.Arredonda(Folha_F330_Act191, 2),
                                                                 GLOBAL_.UtilService.Arredonda(Folha_F330_Act192, 2), GLOBAL_.UtilService.Arredonda(Folha_F330_Act197, 2),
                                                                 GLOBAL_.UtilService.Arredonda(Folha_F330_Act198, 2), GLOBAL_.UtilService.Arredonda(Folha_F330_Act199, 2),

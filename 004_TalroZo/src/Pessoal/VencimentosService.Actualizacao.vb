@@ -306,7 +306,7 @@ Partial Public Class VencimentosService
 
 
                         ' Tells the correction whether this line carries a 111 quota.
-                        Dim vaecontem111 As Boolean = (LFC.Quota_111 <> 0)
+                        Dim TemVencimentoFF111 As Boolean = (LFC.Quota_111 <> 0)
 
                         If VariacaoRemuneracao <> 0 Or VariacaoQuota <> 0 Or VariacaoContribuicao <> 0 Then
                             Dim RemuneracaoAx As Double = Arredonda(LFC.Remuneracao_111 + LFC._Remuneracao123 + LFC.Remuneracao_242 + VariacaoRemuneracao, 2)
@@ -317,14 +317,14 @@ Partial Public Class VencimentosService
                             Select Case LFC.Codigo_Situacao
 
                                 Case "01"
-                                    UtilCGA.RectificaVencimentoDiferencasFicheiroCGA(LFC.PK_FicheiroCGAValor, DTOV.FK_Pessoal, LFC.FK_Vencimento, vaecontem111, VariacaoRemuneracao, VariacaoQuota, VariacaoContribuicao, RemuneracaoAx, QuotaAx, ContribuicaoAx, LFC.FK_CodigoSituacao, LFC.Codigo_Movimento, LFC.Data_Efeito, LogUtilizadorIP)
+                                    UtilCGA.RectificaVencimentoDiferencasFicheiroCGA(LFC.PK_FicheiroCGAValor, DTOV.FK_Pessoal, LFC.FK_Vencimento, TemVencimentoFF111, VariacaoRemuneracao, VariacaoQuota, VariacaoContribuicao, RemuneracaoAx, QuotaAx, ContribuicaoAx, LFC.FK_CodigoSituacao, LFC.Codigo_Movimento, LFC.Data_Efeito, LogUtilizadorIP)
                                     RectificouAlgumValorVencimentoPrincipal = True
                                     ' Once a line without a 111 quota is corrected, FF_111 is
                                     ' re-pointed to 123 (if that line has a 123 quota) or else
                                     ' 242. Any later "30" line in this loop, and the principal
                                     ' rubric correction after the loop, then use that source
                                     ' instead of 111.
-                                    If Not vaecontem111 Then
+                                    If Not TemVencimentoFF111 Then
                                         If (LFC._Quota123 <> 0) Then
                                             FF_111 = FFService.GetFF_123(AnoVencimento, MesVencimento)
                                         Else
@@ -333,12 +333,12 @@ Partial Public Class VencimentosService
                                     End If
                                 Case "30"
 
-                                    UtilCGA.RectificaVencimentoDiferencasFicheiroCGA(LFC.PK_FicheiroCGAValor, DTOV.FK_Pessoal, LFC.FK_Vencimento, vaecontem111, VariacaoRemuneracao, VariacaoQuota, VariacaoContribuicao, RemuneracaoAx, QuotaAx, ContribuicaoAx, LFC.FK_CodigoSituacao, LFC.Codigo_Movimento, LFC.Data_Efeito, LogUtilizadorIP)
+                                    UtilCGA.RectificaVencimentoDiferencasFicheiroCGA(LFC.PK_FicheiroCGAValor, DTOV.FK_Pessoal, LFC.FK_Vencimento, TemVencimentoFF111, VariacaoRemuneracao, VariacaoQuota, VariacaoContribuicao, RemuneracaoAx, QuotaAx, ContribuicaoAx, LFC.FK_CodigoSituacao, LFC.Codigo_Movimento, LFC.Data_Efeito, LogUtilizadorIP)
                                     'abatimento dos dias/valor das férias feitas nos vencimentos a 111
                                     CheckRetificacaoValorFerias2FF(DTOV.FK_Pessoal, FF_111, DTOV.Ano_Vencimento, DTOV.Mes_Vencimento, VariacaoRemuneracao, LogUtilizadorIP)
 
                                 Case "32"
-                                    UtilCGA.RectificaVencimentoDiferencasFicheiroCGA(LFC.PK_FicheiroCGAValor, DTOV.FK_Pessoal, LFC.FK_Vencimento, vaecontem111, VariacaoRemuneracao, VariacaoQuota, VariacaoContribuicao, RemuneracaoAx, QuotaAx, ContribuicaoAx, LFC.FK_CodigoSituacao, LFC.Codigo_Movimento, LFC.Data_Efeito, LogUtilizadorIP)
+                                    UtilCGA.RectificaVencimentoDiferencasFicheiroCGA(LFC.PK_FicheiroCGAValor, DTOV.FK_Pessoal, LFC.FK_Vencimento, TemVencimentoFF111, VariacaoRemuneracao, VariacaoQuota, VariacaoContribuicao, RemuneracaoAx, QuotaAx, ContribuicaoAx, LFC.FK_CodigoSituacao, LFC.Codigo_Movimento, LFC.Data_Efeito, LogUtilizadorIP)
 
                             End Select
 
