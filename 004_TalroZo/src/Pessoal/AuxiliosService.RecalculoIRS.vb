@@ -226,10 +226,10 @@ Namespace Pessoal
                     oVencimentoFevereiro = oVencimentoServ.DaVencimentoFuncionario(1, FkPessoal, Ano, MesFevereiro, FonteFinanciamentoID, ActividadeID, HorarioSemanal, True, NomeFolhaAuxilioCorrido, IDVencimento, "", MultiMoedaActivo, -1, False, 0, NIFEscola, False)
 
                     'recalculo IRS  (esares do fevereiro antes das alteraçoes da t.vec,abates,etc)
-                    Dim oDescIRS_Antes As DTOVencimentoDesconto = oCargaV.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 5)
+                    Dim oDescIRS_Antes As DTOVencimentoDesconto = oCargaV.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = Descontos_Tipos_Base.IRS)
 
                     'Alteração ao desconto do IRS...
-                    Dim oDescIRS_Alterado As DTOVencimentoDesconto = oVencimentoFevereiro.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 5)
+                    Dim oDescIRS_Alterado As DTOVencimentoDesconto = oVencimentoFevereiro.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = Descontos_Tipos_Base.IRS)
 
 
                     ' LogIsNEW is read once before the loop, so every staff member in this run
@@ -344,12 +344,12 @@ Namespace Pessoal
                     End If
 
                     'recalculo IRS  (esares do fevereiro antes das alteraçoes da t.vec,abates,etc)
-                    Dim oDescIRSSuplementar_Antes As DTOVencimentoDesconto = oCargaV.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 555)
+                    Dim oDescIRSSuplementar_Antes As DTOVencimentoDesconto = oCargaV.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = Descontos_Tipos_Especiais.IRSS)
 
                     ' Unlike the IRS branch, this block holds none of the supplementary components
                     ' at zero except the Christmas part. Valor_Desconto is rebuilt afterwards as
                     ' Math.Floor of the five parts.
-                    Dim oDescIRSSuplementar_Alterado As DTOVencimentoDesconto = oVencimentoFevereiro.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = 555)
+                    Dim oDescIRSSuplementar_Alterado As DTOVencimentoDesconto = oVencimentoFevereiro.Vencimentos_Descontos.FirstOrDefault(Function(x As DTOVencimentoDesconto) x.Tipo_Desconto = Descontos_Tipos_Especiais.IRSS)
 
                     'diferença entre irs calculados de Fev e Jan para ser aplicado ao valor guardado do IRS de Fevereiro
                     Dim ValorDescontoAno_Diff = oDescIRSSuplementar.DTO_DescIRSSuplementar.Valor_Desconto - oDescIRSSuplementar_Antes.DTO_DescIRSSuplementar.Valor_Desconto

@@ -183,7 +183,7 @@ Namespace Pessoal
                 Dim ListaD = UtilService2.DaGuiasDescontosVencimentos(IDEscola, Ano, Mes, FFService.GetFF_111(Ano, ""), False)
 
                 For Each d In ListaD
-                    If d.Tipo_Desconto = 5 OrElse d.Tipo_Desconto = 555 Then
+                    If d.Tipo_Desconto = Descontos_Tipos_Base.IRS OrElse d.Tipo_Desconto = Descontos_Tipos_Especiais.IRSS Then
                         ' Slips whose payment date text has 5 or more characters are left
                         ' unchanged.
                         If d.Data_Pagamento.Length < 5 Then

@@ -261,7 +261,7 @@ Public Class ImpressoesAngolaService
 					TipoAbono = objUtilService.TryGetValue(row("Designacao"), "")
 					' Non-retroactive earnings of type 21 get a suffix from the retroactive
 					' position check for this record.
-					If row.[Try]("TipoAbono", 0) = 21 AndAlso Not row.[Try](Of Boolean)("Retroactivo", False) Then
+					If row.[Try]("TipoAbono", 0) = TiposAbono.IRS AndAlso Not row.[Try](Of Boolean)("Retroactivo", False) Then
 						Dim chamadaCheck As New ImpressoesServiceNew2
 						TipoAbono &= chamadaCheck.CheckReciboVencimentoRetroativosAltPosRemun(listaPks(i), Ano, Mes)
 					End If

@@ -439,7 +439,7 @@ Namespace Pessoal
                     ' and only under the November 2024 rules. listVencimentos(LoopT) is the same
                     ' id as IDVencimento.
                     If TemIRSAjustadoAposNovembro2024 Then
-                        If dr.[Try]("TipoAbono", 0) = 21 AndAlso Not dr.[Try](Of Boolean)("Retroactivo", False) Then
+                        If dr.[Try]("TipoAbono", 0) = TiposAbono.IRS AndAlso Not dr.[Try](Of Boolean)("Retroactivo", False) Then
                             Dim impressoesNew As New ImpressoesServiceNew2
                             Recebimento_Nome &= impressoesNew.CheckReciboVencimentoRetroativosAltPosRemun(listVencimentos(LoopT), Ano, Mes)
                         End If
