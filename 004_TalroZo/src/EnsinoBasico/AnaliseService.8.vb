@@ -1,5 +1,0 @@
-Namespace EnsinoBasico
-Partial Public Class AnaliseService
-
-End Class
-End Namespace
