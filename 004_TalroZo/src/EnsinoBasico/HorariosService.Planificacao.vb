@@ -239,7 +239,7 @@ Partial Public Class HorariosService
             ' Attachments and addenda are deleted by the same key list, -1 included, after the
             ' lesson rows are gone.
             SumariosAnexosService.DeleteAnexosBySumarios(LS)
-            SumariosAdendasService.DeleteAdenda(LS, 2, user, ip) ' 2: the addenda of regular summaries, as ProfessorService.4 deletes them
+            SumariosAdendasService.DeleteAdenda(LS, 2, user, ip) ' 2: the addenda of regular summaries, as ProfessorService.Agenda deletes them
         End If
         ' One log entry covers the whole range, whichever branch ran. It is not written if any
         ' delete above throws.
