@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The values the class migrations of TurmaService compare a school's levels, a new class's
 ''' secretary and the enrolments' situations with. A module, so that files of TalroZo name its
-''' enums bare (TurmaService.4 imports it as TalroZo.utilstypes).
+''' enums bare (TurmaService.MigracaoCiclos imports it as TalroZo.utilstypes).
 ''' </summary>
 Public Module utilstypes
 
