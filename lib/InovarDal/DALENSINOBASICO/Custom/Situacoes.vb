@@ -23,7 +23,7 @@ Public Module Situacoes
         ' A line the student no longer attends (the queries leave out lines in situation 5).
         Invalida = 5
         ' The names the semester reports use, valued as their compiled neighbours' literals:
-        ' 1 and 6 the regular enrolments ("1- Confirmada e 6- Transferida", TurmaServiceNovoLayout.2; EB013_ComFaltasTotais' 1 or 6),
+        ' 1 and 6 the regular enrolments ("1- Confirmada e 6- Transferida", TurmaServiceNovoLayout.Niveis; EB013_ComFaltasTotais' 1 or 6),
         ' 4 the EF/RF retention and 2 the annulled line (Artistico's MELMETOR), 11 the class change that drops
         ' the student from the period's sheet (EB079/EB031_ComFaltasTotais), 3 TR as D_Situacao.
         Ativo = 1
