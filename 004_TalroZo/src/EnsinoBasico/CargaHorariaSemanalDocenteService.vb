@@ -26,11 +26,11 @@ Public Class CargaHorariaSemanalDocenteService
     End Sub
 
     Private Function Get_DataInicioTermo(anoLectivo As Integer) As Tuple(Of Date, Date)
-        Dim icoginSrv = New AnoLectivoService
+        Dim anoLectivoSrv = New AnoLectivoService
         Dim hrsrv = New HorariosService
         Dim util = New GLOBAL_.UtilService
 
-        Dim limPeriodos = icoginSrv.DaDataMinimaMaximaPeriodos({1, 2, 3}.ToList, anoLectivo)
+        Dim limPeriodos = anoLectivoSrv.DaDataMinimaMaximaPeriodos({1, 2, 3}.ToList, anoLectivo)
         Dim inicio = limPeriodos.Min
         Dim termo = limPeriodos.Max
 

@@ -346,8 +346,8 @@ Public Class EventosService
             Dim lnotificationAlunosProf = dt.Distinct("Fk_ProfessorAlunos")
             ' Both sender columns feed one lookup, so whichever id is used below is present in
             ' hashTeachers.
-            Dim iiiid = lnotificationProf.Concat(lnotificationAlunosProf)
-            Dim hashTeachers = UtilService.DaIdentProfs(iiiid.ToList)
+            Dim idsProfessores = lnotificationProf.Concat(lnotificationAlunosProf)
+            Dim hashTeachers = UtilService.DaIdentProfs(idsProfessores.ToList)
             For Each row As DataRow In dt.Rows
                 Dim idProf = row.Try("Fk_ProfessorProfissional", 0)
                 Dim idAlunosProf = row.Try("Fk_ProfessorAlunos", 0)

@@ -69,8 +69,8 @@ Partial Public Class ImpressoesService
         ' A teacher assignment must cover the whole period, starting on or before dataIncio and
         ' ending on or after dataFim. An assignment that starts or ends inside the period is not
         ' matched.
-        Dim qqqq = selectMapaAula & " Where " & Turma.Columns.Pk_Turma & " In " & UtilService.BuildIN(pkturmashorario) & " And " & Disciplina.Columns.Pk_Disciplina & " In " & UtilService.BuildIN(pkdiscis) & " And " & OfertaProfessor.Columns.Inicio & " <= @dataIncio and " & OfertaProfessor.Columns.Fim & " >= @dataFim "
-        Dim taab = SQL.Q(BdItem.Ensino_Basico, qqqq, SQL.Parameter("dataIncio", dataIncio.Date), SQL.Parameter("dataFim", dataFim.Date))
+        Dim sqlAulas = selectMapaAula & " Where " & Turma.Columns.Pk_Turma & " In " & UtilService.BuildIN(pkturmashorario) & " And " & Disciplina.Columns.Pk_Disciplina & " In " & UtilService.BuildIN(pkdiscis) & " And " & OfertaProfessor.Columns.Inicio & " <= @dataIncio and " & OfertaProfessor.Columns.Fim & " >= @dataFim "
+        Dim taab = SQL.Q(BdItem.Ensino_Basico, sqlAulas, SQL.Parameter("dataIncio", dataIncio.Date), SQL.Parameter("dataFim", dataFim.Date))
 
         Dim pkprofs = taab.Distinct("FK_Professor")
 

@@ -51,13 +51,13 @@ Namespace EnsinoBasico
         Function GetListaLinguasEstrangeirasI() As Dictionary(Of Integer, String)
             Dim result As New Dictionary(Of Integer, String)
 
-            Dim qguet As SubSonic.SqlQuery = DALENSINOBASICO.DB.Select(Disciplina.Columns.Pk_Disciplina, Disciplina.Columns.NomeExtenso) _
+            Dim queryLinguas As SubSonic.SqlQuery = DALENSINOBASICO.DB.Select(Disciplina.Columns.Pk_Disciplina, Disciplina.Columns.NomeExtenso) _
                .From(Disciplina.Schema) _
                .InnerJoin(MatrizCurricular.Fk_DisciplinaColumn, Disciplina.Pk_DisciplinaColumn) _
                .InnerJoin(Curso.Pk_CursoColumn, MatrizCurricular.Fk_CursoColumn) _
                .Where(MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).IsEqualTo(22). _
                     And(Curso.Columns.Fk_NivelEnsino).IsEqualTo(3)
-            Dim dst As DataSet = qguet.ExecuteDataSet
+            Dim dst As DataSet = queryLinguas.ExecuteDataSet
 
             ' A discipline used by several curricula returns several rows. Assigning by key keeps
             ' one entry per discipline, with the last name read.
@@ -71,13 +71,13 @@ Namespace EnsinoBasico
         Function GetListaLinguasEstrangeirasII() As Dictionary(Of Integer, String)
             Dim result As New Dictionary(Of Integer, String)
 
-            Dim qguet As SubSonic.SqlQuery = DALENSINOBASICO.DB.Select(Disciplina.Columns.Pk_Disciplina, Disciplina.Columns.NomeExtenso) _
+            Dim queryLinguas As SubSonic.SqlQuery = DALENSINOBASICO.DB.Select(Disciplina.Columns.Pk_Disciplina, Disciplina.Columns.NomeExtenso) _
                .From(Disciplina.Schema) _
                .InnerJoin(MatrizCurricular.Fk_DisciplinaColumn, Disciplina.Pk_DisciplinaColumn) _
                .InnerJoin(Curso.Pk_CursoColumn, MatrizCurricular.Fk_CursoColumn) _
                .Where(MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar).IsEqualTo(24). _
                     And(Curso.Columns.Fk_NivelEnsino).IsEqualTo(4)
-            Dim dst As DataSet = qguet.ExecuteDataSet
+            Dim dst As DataSet = queryLinguas.ExecuteDataSet
 
             For Each rw As DataRow In dst.Tables(0).Rows
                 result(rw.Try(Disciplina.Columns.Pk_Disciplina, 0)) = rw.Try(Disciplina.Columns.NomeExtenso, "")
@@ -339,10 +339,10 @@ Namespace EnsinoBasico
                         totalf += 1
                     End If
 
-                    Dim dwrsre As DataRow() = dtre.Select(Matricula.Columns.Fk_Aluno & " = " & idaluno)
+                    Dim rowsReprovacao As DataRow() = dtre.Select(Matricula.Columns.Fk_Aluno & " = " & idaluno)
                     ' A pupil is a repeater when last year's enrolment had the same year as this
                     ' class. Only the first matching row from last year is checked.
-                    If dwrsre.Length > 0 AndAlso dwrsre(0).Try(Matricula.Columns.Fk_Nivel, 0) = fkAno Then
+                    If rowsReprovacao.Length > 0 AndAlso rowsReprovacao(0).Try(Matricula.Columns.Fk_Nivel, 0) = fkAno Then
                         totalrepetentes += 1
                     End If
 

@@ -232,7 +232,7 @@ Partial Public Class TurmaService
 
         Dim tsnl As TurmaServiceNovoLayout = New TurmaServiceNovoLayout
         ' Classes missing from this map are counted as not being Pre.
-        Dim trunominal As Dictionary(Of Integer, Dictionary(Of NivelEnsino, Boolean)) = tsnl.VerificaAnoTurmaPelasTurmas(pkTurma)
+        Dim niveisPorTurma As Dictionary(Of Integer, Dictionary(Of NivelEnsino, Boolean)) = tsnl.VerificaAnoTurmaPelasTurmas(pkTurma)
 
         For Each Pk As Integer In pkTurma
             ' Always present, because ListarIDsMatriculasDaTurma adds a key for every requested
@@ -243,7 +243,7 @@ Partial Public Class TurmaService
             ' In Pre classes every enrolment counts as passed. Elsewhere only enrolments whose
             ' transit check is true are counted. Example: 20 enrolments with 17 true gives 20 for
             ' Pre and 17 otherwise.
-            If trunominal.ContainsKey(Pk) AndAlso trunominal(Pk)(NivelEnsino.Pre) Then
+            If niveisPorTurma.ContainsKey(Pk) AndAlso niveisPorTurma(Pk)(NivelEnsino.Pre) Then
                 result(Pk) = transitados.Count
             Else
                 result(Pk) = transitados.Where(Function(x) x.Value).Count

@@ -107,23 +107,23 @@ Namespace EnsinoBasico
             Dim turma = New InovarDal.DALENSINOBASICO.Turma(IDTurma)
             'Obtêm o ID do Ano da Turma Atual
             'ver se é para o nível da matrícula ou para o nível
-            Dim NkmNivel As Integer = 0
+            Dim idAno As Integer = 0
             Dim nomeAno As NomeAnoEscolar
             ' Years up to 8 take their name from the enrolment's Fk_Nivel, so FKMatricula is read
             ' only in this branch; above 8 the class's own Fk_Ano is used and FKMatricula is
             ' ignored.
             If turma.Fk_Ano <= 8 Then
                 Dim mat = New InovarDal.DALENSINOBASICO.Matricula(FKMatricula)
-                NkmNivel = mat.Fk_Nivel
+                idAno = mat.Fk_Nivel
             Else
-                NkmNivel = turma.Fk_Ano
+                idAno = turma.Fk_Ano
             End If
-            nomeAno = New NomeAnoEscolar(NkmNivel)
+            nomeAno = New NomeAnoEscolar(idAno)
             'Verifica se tem de abreviar o nome do ano da turma
             If AbreviarNivel Then
-                ' NkmNivel, not turma.Fk_Ano, drives the abbreviated name, so a class year up to 8
+                ' idAno, not turma.Fk_Ano, drives the abbreviated name, so a class year up to 8
                 ' can print the enrolment's level.
-                Dim NomeAnoAbreviado As String = GetNomeAnoAbreviadoTurma(NkmNivel, turma.AnoLectivo, nomeAno)
+                Dim NomeAnoAbreviado As String = GetNomeAnoAbreviadoTurma(idAno, turma.AnoLectivo, nomeAno)
                 Return NomeAnoAbreviado + " - Turma " & turma.Designacao
             Else
                 Return nomeAno.NomeExtensoParaTurma + " - Turma " & turma.Designacao

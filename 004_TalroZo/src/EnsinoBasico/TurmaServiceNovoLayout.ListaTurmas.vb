@@ -209,13 +209,13 @@ Partial Public Class TurmaServiceNovoLayout
             Dim hashAnosTurmas As Dictionary(Of Integer, Dictionary(Of NivelEnsino, Boolean)) = VerificaAnoTurmaPelasTurmas(dt.Distinct(Of Integer)("Pk_Turma"))
 
             For Each dr As DataRow In dt.Rows
-                Dim emuTurma As Dictionary(Of NivelEnsino, Boolean) = hashAnosTurmas(dr.Try(Of Integer)("Pk_Turma"))
+                Dim niveisTurma As Dictionary(Of NivelEnsino, Boolean) = hashAnosTurmas(dr.Try(Of Integer)("Pk_Turma"))
                 Dim decretolei As String = dr.Try(Of String)("DecretoLei")
 
                 ' CEF and Secundario classes show the course name in place of DecretoLei. Item
                 ' throws if VerificaAnoTurmaPelasTurmas leaves either level out of a class's
                 ' dictionary.
-                If emuTurma.Item(NivelEnsino.CEF) OrElse emuTurma.Item(NivelEnsino.Secundario) Then
+                If niveisTurma.Item(NivelEnsino.CEF) OrElse niveisTurma.Item(NivelEnsino.Secundario) Then
                     decretolei = dr.Try(Of String)("Nome")
                 End If
 

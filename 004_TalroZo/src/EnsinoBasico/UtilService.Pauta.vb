@@ -207,10 +207,10 @@ Partial Public Class UtilService
                         Dim descricao = ""
                         ' The compact form keeps the first letter of each space-separated word of
                         ' the description, so a two-word mention becomes two initials.
-                        Dim leterun = MencoesEnum.GetDescription.Split(" "c)
+                        Dim palavras = MencoesEnum.GetDescription.Split(" "c)
 
 
-                        For Each Letra In leterun
+                        For Each Letra In palavras
                             descricao = descricao & Letra(0)
                         Next
 

@@ -183,22 +183,22 @@ Namespace EnsinoBasico.Log
 
                     ' This row id is passed on as the enrolment id (IdMatricula) of the entry.
                     Dim RegistoTabelaID As Integer = row.Try("FK_RegistoTabelaOrigem", 0)
-                    Dim arttr = Split(row.Try("Descricao", ""), ";")
+                    Dim partes = Split(row.Try("Descricao", ""), ";")
 
                     ' Descricao must hold at least 11 ";"-separated "key:value" parts. Fewer parts
                     ' throw IndexOutOfRangeException, and a non-numeric value in an Integer slot
                     ' throws InvalidCastException. Part 3 is never read. Only the text between the
                     ' first and second ":" is kept.
-                    Dim IdAluno As Integer = Split(arttr(0), ":")(1)
-                    Dim NomeAluno = Split(arttr(1), ":")(1)
-                    Dim Processo As Integer = Split(arttr(2), ":")(1)
-                    Dim EscalaoAbonoFamilia As Integer = Split(arttr(4), ":")(1)
-                    Dim Escalao = Split(arttr(5), ":")(1)
-                    Dim FK_Turma As Integer = Split(arttr(6), ":")(1)
-                    Dim NomeTurma = Split(arttr(7), ":")(1)
-                    Dim Ano = Split(arttr(8), ":")(1)
-                    Dim IdAno As Integer = Split(arttr(9), ":")(1)
-                    Dim AnoLectivo As Integer = Split(arttr(10), ":")(1)
+                    Dim IdAluno As Integer = Split(partes(0), ":")(1)
+                    Dim NomeAluno = Split(partes(1), ":")(1)
+                    Dim Processo As Integer = Split(partes(2), ":")(1)
+                    Dim EscalaoAbonoFamilia As Integer = Split(partes(4), ":")(1)
+                    Dim Escalao = Split(partes(5), ":")(1)
+                    Dim FK_Turma As Integer = Split(partes(6), ":")(1)
+                    Dim NomeTurma = Split(partes(7), ":")(1)
+                    Dim Ano = Split(partes(8), ":")(1)
+                    Dim IdAno As Integer = Split(partes(9), ":")(1)
+                    Dim AnoLectivo As Integer = Split(partes(10), ":")(1)
 
 
                     ' A process number of 0 disables this filter. A negative one matches nothing.

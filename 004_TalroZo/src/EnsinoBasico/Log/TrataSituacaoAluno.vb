@@ -52,16 +52,16 @@ Public Class TrataSituacaoAluno
 
                 ' NumeroProcesso is an Integer, so Nothing means 0, and zero turns this filter
                 ' off.
-                Dim aaaa As Boolean = (query.NumeroProcesso > 0 AndAlso identAlunoDAL.NumeroProcesso = query.NumeroProcesso) OrElse query.NumeroProcesso = Nothing
+                Dim filtroProcesso As Boolean = (query.NumeroProcesso > 0 AndAlso identAlunoDAL.NumeroProcesso = query.NumeroProcesso) OrElse query.NumeroProcesso = Nothing
                 ' Each text filter passes when the query field is empty. Otherwise it needs a
                 ' non-empty stored value containing the query, with both sides normalised by
                 ' NormComp2.
-                Dim bbbb As Boolean = (Not query.NomeAluno.NullOrEmpty() AndAlso Not identAlunoDAL.Nome.NullOrEmpty() AndAlso identAlunoDAL.Nome.NormComp2.Contains(query.NomeAluno.NormComp2)) OrElse query.NomeAluno.NullOrEmpty()
-                Dim cccc As Boolean = (Not query.AnoTurma.NullOrEmpty() AndAlso Not nomeAnoEscolar.NomeAbreviadoParaTurma.NullOrEmpty() AndAlso nomeAnoEscolar.NomeAbreviadoParaTurma.NormComp2.Contains(query.AnoTurma.NormComp2)) OrElse query.AnoTurma.NullOrEmpty()
-                Dim dddd As Boolean = (Not query.Turma.NullOrEmpty() AndAlso Not turmaDAL.Designacao.NullOrEmpty() AndAlso turmaDAL.Designacao.NormComp2.Contains(query.Turma.NormComp2)) OrElse query.Turma.NullOrEmpty()
+                Dim filtroNome As Boolean = (Not query.NomeAluno.NullOrEmpty() AndAlso Not identAlunoDAL.Nome.NullOrEmpty() AndAlso identAlunoDAL.Nome.NormComp2.Contains(query.NomeAluno.NormComp2)) OrElse query.NomeAluno.NullOrEmpty()
+                Dim filtroAnoTurma As Boolean = (Not query.AnoTurma.NullOrEmpty() AndAlso Not nomeAnoEscolar.NomeAbreviadoParaTurma.NullOrEmpty() AndAlso nomeAnoEscolar.NomeAbreviadoParaTurma.NormComp2.Contains(query.AnoTurma.NormComp2)) OrElse query.AnoTurma.NullOrEmpty()
+                Dim filtroTurma As Boolean = (Not query.Turma.NullOrEmpty() AndAlso Not turmaDAL.Designacao.NullOrEmpty() AndAlso turmaDAL.Designacao.NormComp2.Contains(query.Turma.NormComp2)) OrElse query.Turma.NullOrEmpty()
 
                 ' A record is kept only when all four filters pass.
-                If Not aaaa OrElse bbbb = False OrElse cccc = False OrElse Not dddd Then : Continue For : End If
+                If Not filtroProcesso OrElse filtroNome = False OrElse filtroAnoTurma = False OrElse Not filtroTurma Then : Continue For : End If
 
                 Dim foo As New DTOLog() With {
                                                 .CreatedBy = item.CreatedBy,
