@@ -332,9 +332,8 @@ Namespace EnsinoBasico
                 sbSql &= " AND " & DALENSINOBASICO.MatrizCurricular.Columns.Fk_Disciplina & " = @idDisciplina"
             End If
 
-            Dim dt As DataTable = Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sbSql, Parameter(Of Integer)("fkMatricula", fkMatricula), Parameter(Of Integer)("Ano", Ano), Parameter(Of Integer)("idDisciplina", idDisciplina))
+            Return Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sbSql, Parameter(Of Integer)("fkMatricula", fkMatricula), Parameter(Of Integer)("Ano", Ano), Parameter(Of Integer)("idDisciplina", idDisciplina))
 
-            Return dt
 
         End Function
 

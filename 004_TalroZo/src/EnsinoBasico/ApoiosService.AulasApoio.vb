@@ -242,8 +242,7 @@ Partial Public Class ApoiosService
 
         ' Keeps only the first row for each PK_Aluno_Em_Apoio value, in row order. A pupil
         ' enrolled through several shifts or classes can produce more than one row.
-        Dim listaFinal = (From lista In resultado Group By PK_Aluno_Em_Apoio = lista.PK_Aluno_Em_Apoio Into Group Select Group.First).ToList()
-        Return listaFinal
+        Return (From lista In resultado Group By PK_Aluno_Em_Apoio = lista.PK_Aluno_Em_Apoio Into Group Select Group.First).ToList()
 
     End Function
 

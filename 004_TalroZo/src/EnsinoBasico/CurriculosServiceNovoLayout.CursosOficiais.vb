@@ -380,9 +380,8 @@ Partial Public Class CurriculosServiceNovoLayout
 
         Dim ano = naeTable.FirstCell(Of String)(GalmelioDal.DALIDENT.NomeAnoEscolar.Columns.NomeExtensoParaTurma)
         ' A year label "A" and subject "B" give "A B".
-        Dim anoDesciplina = ano & " " & nomeDisciplina
+        Return ano & " " & nomeDisciplina
 
-        Return anoDesciplina
     End Function
 
 End Class

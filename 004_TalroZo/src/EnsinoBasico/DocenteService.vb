@@ -23,8 +23,7 @@ Public Class DocenteService
         If bi = "0" OrElse bi = "" Then Return False
         If pkProfessor = 0 Then Return False
         'vai verificar se existe esse bi para outro professor
-        Dim res As Boolean = DB.Select(Professor.Columns.Pk_Professor).From(Professor.Schema).Where(Professor.Columns.Pk_Professor).IsNotEqualTo(pkProfessor).And(Professor.Columns.NumID).IsEqualTo(bi).ExecuteDataSet().Tables(0).Rows.Count > 0
-        Return res
+        Return DB.Select(Professor.Columns.Pk_Professor).From(Professor.Schema).Where(Professor.Columns.Pk_Professor).IsNotEqualTo(pkProfessor).And(Professor.Columns.NumID).IsEqualTo(bi).ExecuteDataSet().Tables(0).Rows.Count > 0
     End Function
 
     Public Function VerificaQuemTemMesmoBI(bi As String, pkProfessor As Integer) As List(Of String)
@@ -55,8 +54,7 @@ Public Class DocenteService
 
     Public Function VerificaNumeroContribuinteDocente(contribuinte As Integer, idProfessor As Integer) As Boolean
         If contribuinte = 0 Then Return False
-        Dim res As Boolean = DB.Select(Professor.Columns.Pk_Professor).From(Professor.Schema).Where(Professor.Columns.Pk_Professor).IsNotEqualTo(idProfessor).And(Professor.Columns.NumeroContribuinte).IsEqualTo(contribuinte).ExecuteDataSet().Tables(0).Rows.Count > 0
-        Return res
+        Return DB.Select(Professor.Columns.Pk_Professor).From(Professor.Schema).Where(Professor.Columns.Pk_Professor).IsNotEqualTo(idProfessor).And(Professor.Columns.NumeroContribuinte).IsEqualTo(contribuinte).ExecuteDataSet().Tables(0).Rows.Count > 0
     End Function
 
     Public Function VerificaQuemTemMesmoNumeroContribuinteDocenteIgnorandoNIFDaEscola(contribuinte As Integer, idProfessor As Integer) As List(Of String)

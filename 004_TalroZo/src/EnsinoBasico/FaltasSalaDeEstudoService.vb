@@ -192,8 +192,7 @@ Public Class FaltasSalaDeEstudoService
     Private Function GetDesignacaoAnoEscolar(idAnoEscolar As Integer) As String
         Dim anoEscolar As New InovarDal.DALIDENT.NomeAnoEscolar(idAnoEscolar)
         ' An unknown year gives an empty name, so the class shows with a leading space.
-        Dim descricao As String = If(anoEscolar.IsNew, "", anoEscolar.Designacao)
-        Return descricao
+        Return If(anoEscolar.IsNew, "", anoEscolar.Designacao)
     End Function
 
 

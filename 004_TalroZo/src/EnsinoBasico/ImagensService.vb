@@ -256,8 +256,7 @@ Public Class ImagensService
     ''' ContentType, with ContentType always an empty string.
     ''' </summary>
     Public Function DaFotoAluno(IDAluno As Integer) As IDataReader
-        Dim idr As IDataReader = DB.Select(DALIMAGENS.Imagem.Columns.ImagemX + " AS [Content], '' AS ContentType").From(DALIMAGENS.Imagem.Schema).Where(DALIMAGENS.Imagem.Columns.Fk_Aluno).IsEqualTo(IDAluno).ExecuteReader()
-        Return idr
+        Return DB.Select(DALIMAGENS.Imagem.Columns.ImagemX + " AS [Content], '' AS ContentType").From(DALIMAGENS.Imagem.Schema).Where(DALIMAGENS.Imagem.Columns.Fk_Aluno).IsEqualTo(IDAluno).ExecuteReader()
     End Function
 
     Public Function GetFotoAlunoAsBase64(IDAluno As Integer) As String
@@ -468,28 +467,23 @@ Public Class ImagensService
     ''' Same Content/ContentType shape and reader ownership as DaFotoAluno.
     ''' </summary>
     Public Function DaFotoLogotipoEscola(IDEscola As Integer) As IDataReader
-        Dim idr As IDataReader = DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.LogotipoEscola + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
-        Return idr
+        Return DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.LogotipoEscola + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
     End Function
 
     Public Function DaFotoLogotipoMinisterio(IDEscola As Integer) As IDataReader
-        Dim idr As IDataReader = DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.LogotipoMinisterio + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
-        Return idr
+        Return DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.LogotipoMinisterio + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
     End Function
 
     Public Function DaFotoLogotipoFundoSocialEuropeu(IDEscola As Integer) As IDataReader
-        Dim idr As IDataReader = DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.LogotipoFundoSocialEuropeu + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
-        Return idr
+        Return DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.LogotipoFundoSocialEuropeu + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
     End Function
 
     Public Function DaReaderCabecalhoOficio(IDEscola As Integer) As IDataReader
-        Dim idr As IDataReader = DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.CabecalhoOficio + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
-        Return idr
+        Return DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.CabecalhoOficio + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
     End Function
 
     Public Function DaReaderRodapeOficio(IDEscola As Integer) As IDataReader
-        Dim idr As IDataReader = DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.RodapeOficio + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
-        Return idr
+        Return DB.Select(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.RodapeOficio + " AS [Content], '' AS ContentType").From(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Schema).Where(DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola).IsEqualTo(IDEscola).ExecuteReader()
     End Function
 
     Public Function DaImagemCabecalhoOficioByte(IDEscola As Integer, Optional ConformeConfiguracao As Boolean = False) As Byte()

@@ -302,9 +302,8 @@ Partial Public Class ImpressoesService
         Next
         ' Rows are sorted by full name, so ordemProcesso changes only the number shown, not the
         ' row order.
-        Dim dt = GLOBAL_.UtilService.SortDT(Of String)(dtRelatorio, "NomeCompleto", True)
+        Return GLOBAL_.UtilService.SortDT(Of String)(dtRelatorio, "NomeCompleto", True)
 
-        Return dt
 
     End Function
 

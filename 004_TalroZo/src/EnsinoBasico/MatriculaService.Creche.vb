@@ -31,8 +31,7 @@ Namespace EnsinoBasico
                 Return New List(Of TalroZo.DALDTOs.DTOEncEducacao)
             End If
 
-            Dim query As List(Of TalroZo.DALDTOs.DTOEncEducacao) = dt.ToTypedList(Of TalroZo.DALDTOs.DTOEncEducacao)()
-            Return query
+            Return dt.ToTypedList(Of TalroZo.DALDTOs.DTOEncEducacao)()
         End Function
 
         Public Shared Function GetSituacaoParaSinteses(ByVal idLM As Integer) As String

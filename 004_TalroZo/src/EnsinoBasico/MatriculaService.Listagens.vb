@@ -286,8 +286,7 @@ Partial Class MatriculaService
             Return New DTONotaProjectoPAF With {.Data = Nothing, .Nota = 0, .Projecto = ""}
         Else
             ' If several records match the student and course, the first one returned is used.
-            Dim habiltacaoPAFVoc = habilitacaoVocacional.FirstOrDefault
-            Return habiltacaoPAFVoc
+            Return habilitacaoVocacional.FirstOrDefault
         End If
     End Function
 

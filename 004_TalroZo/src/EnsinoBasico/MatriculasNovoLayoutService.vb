@@ -57,9 +57,8 @@ Namespace EnsinoBasico
 
             ' The + runs before &, so 2023 gives "2023/2024". The leading space and parentheses
             ' let the label follow a name directly.
-            Dim stringToReturn As String = (" (" & anoLectivo & "/" & anoLectivo + 1 & " - " & New DALIDENT.NomeAnoEscolar(DataRows.Try(row, Matricula.Columns.Fk_Nivel, 0)).NomeAbreviadoParaTurma & " " & turmaAluno.Designacao & ")")
+            Return (" (" & anoLectivo & "/" & anoLectivo + 1 & " - " & New DALIDENT.NomeAnoEscolar(DataRows.Try(row, Matricula.Columns.Fk_Nivel, 0)).NomeAbreviadoParaTurma & " " & turmaAluno.Designacao & ")")
 
-            Return stringToReturn
 
         End Function
 

@@ -69,8 +69,7 @@ Namespace EnsinoBasico
             ' Stored lists separated by "; " are returned with ", ", e.g. "12; 15" becomes "12,
             ' 15". A list already stored with ", " has no "; " and passes through unchanged.
             Dim s = Split(dt.FirstCell(""), "; ")
-            Dim ss = String.Join(", ", s)
-            Return ss
+            Return String.Join(", ", s)
         End Function
 
         Public Function GetAlunosInscritosNaAtividade(idAtiv As Integer, idProf As Integer, anoLetivo As Integer) As String
@@ -81,8 +80,7 @@ Namespace EnsinoBasico
             If dt.Rows.Count = 0 Then Return ""
 
             Dim s = Split(dt.FirstCell(""), "; ")
-            Dim ss = String.Join(", ", s)
-            Return ss
+            Return String.Join(", ", s)
 
         End Function
 

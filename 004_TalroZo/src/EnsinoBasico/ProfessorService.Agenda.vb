@@ -336,9 +336,8 @@ Partial Public Class ProfessorService
 
         ' Except yields distinct values, so a teacher found in several duty sets, or twice in one,
         ' is removed once and never repeated.
-        Dim ProfessoresSemServiço As List(Of Integer) = pksTodosProfs.Except(pksProfsComServico).ToList()
+        Return pksTodosProfs.Except(pksProfsComServico).ToList()
 
-        Return ProfessoresSemServiço
 
     End Function
 

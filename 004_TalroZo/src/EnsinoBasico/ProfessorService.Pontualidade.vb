@@ -232,8 +232,7 @@ Partial Public Class ProfessorService
 #Region " Comportamento Aluno "
 
     Public Function DaEmailDoProfessor(pkprofessor As Integer) As String
-        Dim prof As String = DALIDENT.DB.Select(DALIDENT.Professor.Columns.Email).From(DALIDENT.Professor.Schema).Where(DALIDENT.Professor.Columns.Pk_Professor).IsEqualTo(pkprofessor).ExecuteScalar(Of String)()
-        Return prof
+        Return DALIDENT.DB.Select(DALIDENT.Professor.Columns.Email).From(DALIDENT.Professor.Schema).Where(DALIDENT.Professor.Columns.Pk_Professor).IsEqualTo(pkprofessor).ExecuteScalar(Of String)()
     End Function
 
     Public Sub RegistarComportamentoEnviadoPorEmailParaEncEdc(idRegistoDT As Integer, idComportamento As Integer, user As String, ip As String)

@@ -164,8 +164,7 @@ Partial Public Class ProfessorServiceNovoLayout
         Dim select1 As SubSonic.SqlQuery = DALIDENT.DB.Select(DALIDENT.LigacaoUtilizadorProfessor.Columns.Fk_Professor) _
           .From(DALIDENT.LigacaoUtilizadorProfessor.Schema) _
           .Where(DALIDENT.LigacaoUtilizadorProfessor.Columns.Fk_Utilizador).IsEqualTo(IDUtilizador)
-        Dim result As Integer = select1.ExecuteScalar(Of Integer)()
-        Return result
+        Return select1.ExecuteScalar(Of Integer)()
     End Function
 
     Public Function VerificaLigacaoUtilizadorProfessor(ByVal IDUtilizador As Integer) As Boolean
@@ -175,8 +174,7 @@ Partial Public Class ProfessorServiceNovoLayout
           .Where(DALIDENT.LigacaoUtilizadorProfessor.Columns.Fk_Utilizador).IsEqualTo(IDUtilizador)
         ' Any nonzero count converts to True. COUNT of Fk_Professor skips links whose Fk_Professor
         ' is null, so those rows do not make the result True.
-        Dim result As Boolean = select1.ExecuteScalar(Of Boolean)()
-        Return result
+        Return select1.ExecuteScalar(Of Boolean)()
     End Function
 
     Public Function DaPKProfessorPeloLogin(login As String) As Integer

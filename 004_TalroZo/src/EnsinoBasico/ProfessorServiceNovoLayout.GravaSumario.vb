@@ -28,8 +28,7 @@ Namespace EnsinoBasico
                           SQL.Parameter(Of Integer)("pkDisciplina", pkDisciplina))
             ' A NULL count cell also yields 0 through TryGetValue.
             If t.Rows.Count = 0 Then Return 0
-            Dim n = uti.TryGetValue(Of Integer)(t.Rows(0)("NSumarios"), 0)
-            Return n
+            Return uti.TryGetValue(Of Integer)(t.Rows(0)("NSumarios"), 0)
         End Function
 
         Public Function DaNumeroSumariosDeAteTurmas(ByVal dataInicio As DateTime, ByVal dataTermo As DateTime, ByVal pksTurma As List(Of Integer)) As Dictionary(Of Integer, Integer)

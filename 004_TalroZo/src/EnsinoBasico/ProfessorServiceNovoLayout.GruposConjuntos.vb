@@ -279,9 +279,8 @@ Namespace EnsinoBasico
 
 
             'e aqui basicamente preciso de passar a vacas algo como se nao está em aulas conjuntas, verifica se pode ou nao verificar
-            Dim sumariosSo = SoSumariosVisiveisAoProfessor(sums, pkProfessorQueVe)
+            Return SoSumariosVisiveisAoProfessor(sums, pkProfessorQueVe)
 
-            Return sumariosSo
 
         End Function
 

@@ -16,9 +16,8 @@ Namespace EnsinoBasico
         ''' </summary>
         Public Function GetIDTurmaBy(idDisciplinaSalaDeEstudo As Integer) As Integer
 
-            Dim idTurma = DB.Select(SalaDeEstudo.Columns.Fk_Turma).From(SalaDeEstudo.Schema).InnerJoin(DisciplinasSalaDeEstudo.Fk_SalaDeEstudoColumn, SalaDeEstudo.Pk_SalaDeEstudoColumn).Where(DisciplinasSalaDeEstudo.Columns.Pk_DisciplinasSalaDeEstudo).IsEqualTo(idDisciplinaSalaDeEstudo).ExecuteScalar(Of Integer)
+            Return DB.Select(SalaDeEstudo.Columns.Fk_Turma).From(SalaDeEstudo.Schema).InnerJoin(DisciplinasSalaDeEstudo.Fk_SalaDeEstudoColumn, SalaDeEstudo.Pk_SalaDeEstudoColumn).Where(DisciplinasSalaDeEstudo.Columns.Pk_DisciplinasSalaDeEstudo).IsEqualTo(idDisciplinaSalaDeEstudo).ExecuteScalar(Of Integer)
 
-            Return idTurma
         End Function
 
         '--------------------------------------------------------------------------------------

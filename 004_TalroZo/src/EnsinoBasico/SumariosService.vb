@@ -262,8 +262,7 @@ Namespace EnsinoBasico
                 ' The single-shift number is the shift's starting entry from
                 ' DaNumeroInicialSumarios (0 when it has none) plus the earlier numbered records,
                 ' with no extra 1 added. A starting entry of 10 and 4 earlier records gives 14.
-                Dim numeroSumarioSeguinte = HashOfertaIdNumeroSumarioExistentes.Try(ofertaTurnoIds.First, 0) + FirstCell(Of Integer)(dt, 0)
-                Return numeroSumarioSeguinte
+                Return HashOfertaIdNumeroSumarioExistentes.Try(ofertaTurnoIds.First, 0) + FirstCell(Of Integer)(dt, 0)
             Else
                 ' Shared lessons are grouped by SumarioAulasConjuntas. A group counts only when it
                 ' has one record for every shift passed in, so with 3 shifts a group of 3 counts

@@ -242,8 +242,7 @@ Namespace EnsinoBasico
             If dt.Rows.Count = 0 Then Return 0
             ' With several matching offers, the query has no ORDER BY, so which one is returned is
             ' not fixed. No rows gives 0.
-            Dim s As Integer = (From o In dt.Distinct(OfertaCurricular.Columns.Pk_OfertaCurricular)).FirstOrDefault
-            Return s
+            Return (From o In dt.Distinct(OfertaCurricular.Columns.Pk_OfertaCurricular)).FirstOrDefault
         End Function
 
         Public Function ListarIDProfessorComActivdadeEntreNaTurma(dataInicio As Date, dataTermo As Date, pkTurma As Integer) As List(Of Integer)

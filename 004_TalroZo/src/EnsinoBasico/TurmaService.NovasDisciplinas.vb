@@ -463,9 +463,8 @@ Namespace EnsinoBasico
                 item.Disciplina &= " ({0})".FormatWith(gop.Abreviatura)
             Next
 
-            Dim final = From x In retorno Order By x.Ordem, x.NumeroModulo
+            Return From x In retorno Order By x.Ordem, x.NumeroModulo
 
-            Return final
         End Function
 
         Public Function VerificaSeTurmaEPrimeiroDeVariosAnosCEF(pkTurma As Int32) As Boolean

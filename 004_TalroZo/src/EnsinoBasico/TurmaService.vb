@@ -51,8 +51,7 @@ Namespace EnsinoBasico
             Dim d = turma.Designacao
             ' Unlike DaNomeTurmaComAno, nothing is checked here, so an empty year name still
             ' yields " - " followed by the designation.
-            Dim ret As String = _nomeAno & " - " & turma.Designacao
-            Return ret
+            Return _nomeAno & " - " & turma.Designacao
         End Function
         Public Function DaDesignacaoTurma(pkTurma As Integer) As String
             Dim turma = New Turma(pkTurma)
@@ -61,14 +60,12 @@ Namespace EnsinoBasico
         Public Function DaNomeAnoTurma(pkTurma As Integer) As String
             ' This strips the text " ano", so "7.º ano" becomes "7.º". Replace compares
             ' case-sensitively by default, so " Ano" is left in place.
-            Dim ret = Replace(DaNomeAbreviadoParaTurmaDoAno(pkTurma), " ano", "")
-            Return ret
+            Return Replace(DaNomeAbreviadoParaTurmaDoAno(pkTurma), " ano", "")
         End Function
         Public Function DaNomeAnoTurmaFormatado(pkTurma As Integer) As String
             ' Dots and "º" are removed before ".º" is added back, so "7.º", "7º" and "7" all
             ' become "7.º".
-            Dim ret = DaNomeAnoTurma(pkTurma).Replace(".", "").Replace("º", "").Trim & ".º"
-            Return ret
+            Return DaNomeAnoTurma(pkTurma).Replace(".", "").Replace("º", "").Trim & ".º"
         End Function
         Public Function DaNomeAbreviadoParaTurmaDoAno(pkTurma As Integer) As String
             Dim turma As New Turma(pkTurma)
@@ -170,8 +167,7 @@ Namespace EnsinoBasico
             ' Semesters apply only when school 1 has them enabled and the class year is not
             ' earlier than AnoInicialSemestres. For example, with a start of 2020, a year of 2019
             ' gives False and 2020 gives True.
-            Dim usaSemestres As Boolean = escola.UsaSemestres AndAlso Not ano < escola.AnoInicialSemestres
-            Return usaSemestres
+            Return escola.UsaSemestres AndAlso Not ano < escola.AnoInicialSemestres
         End Function
         Public Shared Function UsaSemetresProfissional(pkTurma As Integer) As Boolean
             ' The column name comes from the regular Turma, while the table and key come from the
@@ -180,8 +176,7 @@ Namespace EnsinoBasico
 
             ' The setting always comes from school 1, whatever the class.
             Dim escola As New Escola(1)
-            Dim usaSemestres As Boolean = escola.UsaSemestres AndAlso Not ano < escola.AnoInicialSemestres
-            Return usaSemestres
+            Return escola.UsaSemestres AndAlso Not ano < escola.AnoInicialSemestres
         End Function
 
 #Region "Turmas dos Alunos"

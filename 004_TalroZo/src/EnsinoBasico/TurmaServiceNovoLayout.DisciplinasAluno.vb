@@ -238,8 +238,7 @@ Namespace EnsinoBasico
 
         Function DaListaDatasETemposDoHorario(pkTurma As Integer, pksOfertaTurno As List(Of Integer), dataInicio As Date, dataTermo As Date) As DataTable
             Dim horarioService As New HorariosService
-            Dim t = horarioService.DaListaDatasETempos(pkTurma, pksOfertaTurno, dataInicio, dataTermo)
-            Return t
+            Return horarioService.DaListaDatasETempos(pkTurma, pksOfertaTurno, dataInicio, dataTermo)
         End Function
         ''' <summary>
         ''' Lists the class's subjects and flags those the student attends. Only shift number 1 is

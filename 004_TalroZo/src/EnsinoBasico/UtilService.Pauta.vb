@@ -217,22 +217,19 @@ Partial Public Class UtilService
                         Return descricao
                     Else
 
-                        Dim descricao = MencoesEnum.GetDescription
+                        Return MencoesEnum.GetDescription
 
-                        Return descricao
                     End If
 
                 Else
 
-                    Dim descricao As String = classificacao
-                    Return descricao
+                    Return classificacao
                 End If
 
                 'Caso nao existe codigo, é uma avaliação qualitativa
                 'Ver TabelaAvaliacaoQualitativa e TabelaAvaliacaoAlinea
             Else
-                Dim descricao As String = classificacao
-                Return descricao
+                Return classificacao
             End If
         End If
 

@@ -367,8 +367,7 @@ Public Class EA031A
         End If
 
 
-        Dim dSort As DataTable = GLOBAL_.UtilService.SortDT(Of Integer)(dList, bySortOrder, True)
-        Return dSort
+        Return GLOBAL_.UtilService.SortDT(Of Integer)(dList, bySortOrder, True)
     End Function
 
 End Class

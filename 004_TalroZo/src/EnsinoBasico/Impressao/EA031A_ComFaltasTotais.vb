@@ -366,9 +366,8 @@ Public Class EA031A_ComFaltasTotais
                 row.AcceptChanges()
             Next
         End If
-        Dim finalTbSorted As DataTable = GLOBAL_.UtilService.SortDT(Of Integer)(finalTb, ordemColuna, True)
+        Return GLOBAL_.UtilService.SortDT(Of Integer)(finalTb, ordemColuna, True)
 
-        Return finalTbSorted
     End Function
 
 End Class

@@ -437,9 +437,8 @@ Public Class EA031_ComFaltasTotais
             Next
         End If
 
-        Dim result As DataTable = GLOBAL_.UtilService.SortDT(Of Integer)(rptTable, orderBy, True)
+        Return GLOBAL_.UtilService.SortDT(Of Integer)(rptTable, orderBy, True)
 
-        Return result
     End Function
 
 End Class

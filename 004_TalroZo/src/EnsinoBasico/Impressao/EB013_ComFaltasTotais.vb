@@ -324,8 +324,7 @@ Namespace EnsinoBasico.Impressao
                 Next
             End If
 
-            Dim DT As DataTable = UtilService.SortDT(Of Integer)(datatable, ordenacao, True)
-            Return DT
+            Return UtilService.SortDT(Of Integer)(datatable, ordenacao, True)
 #End Region
 
         End Function

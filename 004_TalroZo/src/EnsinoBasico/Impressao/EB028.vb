@@ -271,8 +271,7 @@ Public Class EB028
         Next
         result.AcceptChanges()
         ' The result is sorted ascending by Disciplina and returned as a new table.
-        Dim tabelaOrdenada = GLOBAL_.UtilService.SortDataTable(result, "Disciplina", True).ToTable
-        Return tabelaOrdenada
+        Return GLOBAL_.UtilService.SortDataTable(result, "Disciplina", True).ToTable
     End Function
 End Class
 End Namespace

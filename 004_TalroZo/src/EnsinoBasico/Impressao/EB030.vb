@@ -139,9 +139,8 @@ Public Class EB030
             order = If(ordemProcesso, "Num_Proc", "Num_Matric")
         End If
 
-        Dim dt2 = UtilService.SortDT(Of Integer)(dt, order, True)
+        Return UtilService.SortDT(Of Integer)(dt, order, True)
 
-        Return dt2
     End Function
 
 

@@ -463,8 +463,7 @@ Namespace EnsinoBasico.Impressao
 					r.AcceptChanges()
 				Next
 			End If
-			Dim drFinal As DataTable = GLOBAL_.UtilService.SortDT(Of Integer)(dtRetorno, sOrList, True)
-			Return drFinal
+			Return GLOBAL_.UtilService.SortDT(Of Integer)(dtRetorno, sOrList, True)
 		End Function
 
 	End Class

@@ -60,9 +60,8 @@ Namespace EnsinoBasico.Impressao
 			Dim tempos As List(Of Tempo) = ConstroiListaTempos(horario)
 			tempos.RemoveAll(Function(x) (Not util.EHora(x.HoraInicio) OrElse Not util.EHora(x.HoraTermo)))
 
-			Dim dataTable As DataTable = If(novaVersaoHorario, GetHorario_Novo(horario), GetHorario(tempos, horario))
+			Return If(novaVersaoHorario, GetHorario_Novo(horario), GetHorario(tempos, horario))
 
-			Return dataTable
 		End Function
 
 		Private Function GetHorario(tempos As List(Of Tempo), horario As List(Of DTOHorarioDocente)) As DataTable

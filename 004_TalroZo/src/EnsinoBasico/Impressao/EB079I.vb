@@ -397,9 +397,8 @@ Namespace EnsinoBasico.Impressao
             ' enrolment order.
             Dim ordem As String = (If(alfabeticamente, "Nome", If(ordemProcesso, "NumProc", "NumMatric")))
 
-            Dim dtOrdenado As DataTable = GLOBAL_.UtilService.SortDT(Of Integer)(dtRetorno, ordem, True)
+            Return GLOBAL_.UtilService.SortDT(Of Integer)(dtRetorno, ordem, True)
 
-            Return dtOrdenado
         End Function
 
 

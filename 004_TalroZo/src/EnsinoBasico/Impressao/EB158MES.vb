@@ -80,8 +80,7 @@ Public Class EB158MES
             _relatorio.SetToReport(_formula)
             _rBook.AddPage(_relatorio)
         Next
-        Dim _BRet As Byte() = Export(_rBook, data.Formato)
-        Return _BRet
+        Return Export(_rBook, data.Formato)
     End Function
 
 

@@ -21,8 +21,7 @@ Namespace EnsinoBasico.Impressao
         ''' </summary>
         Public Shared Function GetReportEmpty() As Telerik.Reporting.IReportDocument
             Dim dataSourceEmpty As New Relatorios.Alunos.EB231.Dados()
-            Dim report As Telerik.Reporting.IReportDocument = New Relatorios.Alunos.EB231(dataSourceEmpty)
-            Return report
+            Return New Relatorios.Alunos.EB231(dataSourceEmpty)
         End Function
 
         ''' <summary>
@@ -68,9 +67,8 @@ Namespace EnsinoBasico.Impressao
                 .OutrosDados = GetOutrosDados(aluno, _matriculaDadosExtra, matricula.Pk_Matricula)
             }
 
-            Dim report As Telerik.Reporting.IReportDocument = New Relatorios.Alunos.EB231(dataSource)
+            Return New Relatorios.Alunos.EB231(dataSource)
 
-            Return report
         End Function
 
         ''' <summary>

@@ -274,8 +274,7 @@ Namespace EnsinoBasico.Impressao
             Next
 
             ' All students' pages are exported as a single document in the requested content type.
-            Dim exportReport = Export(book, data.ContentType)
-            Return exportReport
+            Return Export(book, data.ContentType)
         End Function
 
         ''' <summary>

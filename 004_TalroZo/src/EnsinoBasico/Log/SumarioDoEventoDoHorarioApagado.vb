@@ -158,8 +158,7 @@ Namespace EnsinoBasico.Log
             Public Function PrettyPrint() As String _
                 Implements I.PrettyPrint
                 ' ServiceStack.Text's Dump writes every DTO member, including those left unset.
-                Dim DumpLog As String = _Data.Dump
-                Return DumpLog
+                Return _Data.Dump
             End Function
 
             Public Property IP As String Implements I.IP

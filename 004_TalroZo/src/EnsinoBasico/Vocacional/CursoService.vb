@@ -506,9 +506,8 @@ Namespace EnsinoBasico.Vocacional
             ' Each module's limit is floored separately before summing, so the yearly total can be
             ' lower than the limit of the combined hours. Example: two modules of 6.67 periods
             ' each give 6 + 6 = 12, not 13.
-            Dim maximoDeFaltasAnuais = modulos.Sum(Function(x) ListarMaximoFaltasModulo(x.Pk_MatrizModuloVocacional, pkTurma))
+            Return modulos.Sum(Function(x) ListarMaximoFaltasModulo(x.Pk_MatrizModuloVocacional, pkTurma))
 
-            Return maximoDeFaltasAnuais
         End Function
         Public Function ListarMaximoFaltasModulo(pkMatrizModuloVocacional As Integer, pkTurma As Integer) As Integer
             Dim modulo As New InovarDal.DALENSINOBASICO.MatrizModuloVocacional(pkMatrizModuloVocacional)

@@ -244,9 +244,8 @@ Namespace EnsinoBasico.MatrizCurricularCurso
 
             Dim colGOD = temp.Load
             ' Only option groups 21, 22, 24 and 43 are offered, mapped from key to abbreviation.
-            Dim c = (From x In colGOD Where {21, 22, 24, 43}.Contains(x.Pk_GrupoOpcaoDisciplinar)).ToDictionary(Function(x) x.Pk_GrupoOpcaoDisciplinar, Function(x) x.Abreviatura)
+            Return (From x In colGOD Where {21, 22, 24, 43}.Contains(x.Pk_GrupoOpcaoDisciplinar)).ToDictionary(Function(x) x.Pk_GrupoOpcaoDisciplinar, Function(x) x.Abreviatura)
 
-            Return c
         End Function
 
         Public Function ListarMatrizCurso(pkCurso As Integer) As List(Of MatrizCurso)
