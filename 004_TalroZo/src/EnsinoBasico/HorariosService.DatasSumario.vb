@@ -46,7 +46,7 @@ DB.Select(Horario.Columns.Pk_Horario & " Pk_Horario",
             For Each row As DataRow In dt.Rows
                 Dim mDia As DateTime = CType(row("Dia"), Date)
                 Dim mHoraInicio As String = CType(row("HoraInicio"), String)
-                Dim mDateTimeCheck = DateTime.Parse(CType(mDia, Date).To_ddmmyyyy_ZeroPadded & " " & mHoraInicio)
+                Dim mDateTimeCheck = DateTime.Parse(mDia.To_ddmmyyyy_ZeroPadded & " " & mHoraInicio)
                 ' Contains needs an exact DateTime match. An occupied entry that differs in
                 ' seconds from the slot start will not exclude it.
                 If mlistOcupados.Contains(mDateTimeCheck) Then
@@ -88,7 +88,7 @@ DB.Select(Horario.Columns.Pk_Horario & " Pk_Horario",
             For Each row As DataRow In dt.Rows
                 Dim mDia As DateTime = CType(row("Dia"), Date)
                 Dim mHoraInicio As String = CType(row("HoraInicio"), String)
-                Dim mDateTimeCheck = DateTime.Parse(CType(mDia, Date).To_ddmmyyyy_ZeroPadded & " " & mHoraInicio)
+                Dim mDateTimeCheck = DateTime.Parse(mDia.To_ddmmyyyy_ZeroPadded & " " & mHoraInicio)
                 If mlistOcupados.Contains(mDateTimeCheck) Then
                     Continue For
                 End If
@@ -322,7 +322,7 @@ DB.Select(Horario.Columns.Pk_Horario & " Pk_Horario",
                 Dim mHoraTermo = dp.Try(Horario.Columns.HoraTermo, "00:00")
 
 
-                Dim mDateTimeCheck = DateTime.Parse(CType(mDia, Date).To_ddmmyyyy_ZeroPadded & " " & mHoraInicio)
+                Dim mDateTimeCheck = DateTime.Parse(mDia.To_ddmmyyyy_ZeroPadded & " " & mHoraInicio)
                 If Not mDateTimeCheck.IsBetween(mintervaloInicio, mintervalotermo) Then
                     Continue For
                 End If

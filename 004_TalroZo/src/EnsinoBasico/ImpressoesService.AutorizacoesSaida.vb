@@ -70,8 +70,8 @@ Namespace EnsinoBasico
                         Dim row As DataRow = dadosOrdenados.Rows(j)
                         ' A null Fk_Aluno or Fk_Ano falls back to key 0, so that key is looked up
                         ' in the dictionaries.
-                        Dim aluno As IdentAluno = identAlunos(row.Try("Fk_Aluno", CInt(0)))
-                        Dim anoEscolar As NomeAnoEscolar = anosEscolares(row.Try("Fk_Ano", CInt(0)))
+                        Dim aluno As IdentAluno = identAlunos(row.Try("Fk_Aluno", 0))
+                        Dim anoEscolar As NomeAnoEscolar = anosEscolares(row.Try("Fk_Ano", 0))
                         Dim img As New Imagem(Imagem.Columns.Fk_Aluno, aluno.Pk_IdentAluno)
                         Dim autorizacaoSaidaLista As New List(Of String)
                         If row.Try("SairAlmoco", False) Then
@@ -172,8 +172,8 @@ Namespace EnsinoBasico
                     Dim items As New List(Of Object)
                     For j = i To i + PorLinha - 1
                         Dim row As DataRow = dados.Rows(j)
-                        Dim aluno As IdentAluno = identAlunos(row.Try("Fk_Aluno", CInt(0)))
-                        Dim anoEscolar As NomeAnoEscolar = anosEscolares(row.Try("Fk_Ano", CInt(0)))
+                        Dim aluno As IdentAluno = identAlunos(row.Try("Fk_Aluno", 0))
+                        Dim anoEscolar As NomeAnoEscolar = anosEscolares(row.Try("Fk_Ano", 0))
                         Dim img As New Imagem(Imagem.Columns.Fk_Aluno, aluno.Pk_IdentAluno)
                         Dim autorizacaoSaidaLista As New List(Of String)
                         If row.Try("SairAlmoco", False) Then
@@ -243,8 +243,8 @@ Namespace EnsinoBasico
                 For Each row As DataRow In dados.Rows
                     ' A null type reads as 0. Type 2 adds " (Exceção)" after the teacher's name.
                     Dim Tipo As Integer = row.Try("Fk_Tipo", 0)
-                    Dim anoEscolar As NomeAnoEscolar = anosEscolares(row.Try("Fk_Ano", CInt(0)))
-                    Dim docente As Professor = docentes(row.Try("Fk_Professor", CInt(0)))
+                    Dim anoEscolar As NomeAnoEscolar = anosEscolares(row.Try("Fk_Ano", 0))
+                    Dim docente As Professor = docentes(row.Try("Fk_Professor", 0))
                     ' A null summary date or creation time shows as 1 January 1900. The lesson
                     ' slot is printed as "start - end", for example "08:30 - 09:20".
                     res.Rows.Add(New Object() {row.Try("DataSumario", New Date(1900, 1, 1)).To_ddmmyyyy_ZeroPadded(), String.Concat(row.Try("HoraInicio", ""), " - ", row.Try("HoraTermo", "")), row.Try("CriadoEm", New Date(1900, 1, 1)),

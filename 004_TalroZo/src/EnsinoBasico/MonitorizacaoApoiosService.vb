@@ -155,7 +155,7 @@ Public Class MonitorizacaoApoiosService
             ' Only lessons that end strictly before dataTermoMinima are listed. A lesson ending at
             ' 10:30 is left out when dataTermoMinima is 10:30 the same day. diaRef is not
             ' truncated here, so any time part stored in Dia is added to ht.
-            eHistorico = CDate(dataHoraFimAula) < dataTermoMinima
+            eHistorico = dataHoraFimAula < dataTermoMinima
             If Not eHistorico Then Continue For
             ' An id missing from either lookup gets a new empty object, so reading the name still
             ' works and yields the object's default.
@@ -323,7 +323,7 @@ Public Class MonitorizacaoApoiosService
             Dim eHistorico As Boolean
             ' Only lessons that end strictly before dataTermoMinima are reported. Ones still
             ' running or in the future are skipped.
-            eHistorico = CDate(dataHoraFimAula) < dataTermoMinima
+            eHistorico = dataHoraFimAula < dataTermoMinima
             If Not eHistorico Then Continue For
             Dim disciplina = hashDisciplinasProfissional.Try(disciplinaId, New DAL.Disciplina)
             Dim professor = hashProfessoresIdent.Try(professorId, New InovarDal.DALIDENT.Professor)
