@@ -133,7 +133,7 @@ Namespace EnsinoBasico
                     End If
                 End If
 
-                If Lists.IsIn(anoId, 5, 6, 7) AndAlso tipoAvaliacaoId = 5 Then 'AOS AOS ATE AO 7º ANO AS AVALIACOES SÃO SEMPRE Qualitativas
+                If Lists.IsIn(anoId, 5, 6, 7) AndAlso tipoAvaliacaoId = EAvaliacaoTipo.Qualitative Then 'AOS AOS ATE AO 7º ANO AS AVALIACOES SÃO SEMPRE Qualitativas
                     Return GetI_S_B_MB()
                 End If
 
@@ -145,11 +145,11 @@ Namespace EnsinoBasico
                 End If
 
                 'Excepções relacionadas com as N/S ao IEP, de acordo com o disposto no nº 1 do artº 24º da portaria 9/2013
-                If tipoAvaliacaoId = 5 AndAlso Lists.IsIn(anoId, 9, 10) AndAlso Not Lists.IsIn(disciplinaId, 5, 13, 14, 15, 16, 17, 18, 19, 20, 36, 168, 170) Then 'Estas disciplinas não têm parte qualitativa no 9 e 10ºano (9 anos de Porto Santo) 
+                If tipoAvaliacaoId = EAvaliacaoTipo.Qualitative AndAlso Lists.IsIn(anoId, 9, 10) AndAlso Not Lists.IsIn(disciplinaId, 5, 13, 14, 15, 16, 17, 18, 19, 20, 36, 168, 170) Then 'Estas disciplinas não têm parte qualitativa no 9 e 10ºano (9 anos de Porto Santo) 
                     Return GetI_S_B_MB()
                 End If
 
-                If tipoAvaliacaoId = 5 AndAlso Lists.IsIn(anoId, 11, 12, 13) AndAlso Not Lists.IsIn(disciplinaId, 5, 13, 14, 15, 16, 20, 29, 30, 31, 32, 33, 34, 168, 170) Then 'Estas disciplinas não têm parte qualitativa no 11ºano (12,13 Porto Santo) 
+                If tipoAvaliacaoId = EAvaliacaoTipo.Qualitative AndAlso Lists.IsIn(anoId, 11, 12, 13) AndAlso Not Lists.IsIn(disciplinaId, 5, 13, 14, 15, 16, 20, 29, 30, 31, 32, 33, 34, 168, 170) Then 'Estas disciplinas não têm parte qualitativa no 11ºano (12,13 Porto Santo) 
                     Return GetI_S_B_MB()
                 End If
             End If

@@ -126,7 +126,7 @@ Public Class CopyParametrosEDominiosService
             oParam.Fk_MatrizCurricular = rowsMatriz.First().Try(GalmelioDal.DALENSINOBASICO.MatrizCurricular.Columns.Pk_MatrizCurricular, 0)
             oParam.OrdemParametro = relacao.OrdemParametro
             oParam.Parametro = relacao.Parametro
-            oParam.AppItem = 2
+            oParam.AppItem = AppItem.EnsinoBasico
             oParam.Save(user)
 
             ' Associar aos anos que a matriz tem
@@ -135,7 +135,7 @@ Public Class CopyParametrosEDominiosService
                 oAno.Fk_AnoEscolar = ano
                 oAno.Disponivel = True
                 oAno.Fk_Parametro = oParam.Pk_ParametroCurriculoDisciplina
-                oAno.AppItem = 2
+                oAno.AppItem = AppItem.EnsinoBasico
                 oAno.Save()
             Next
 
