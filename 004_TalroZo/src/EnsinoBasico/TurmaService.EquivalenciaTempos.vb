@@ -24,12 +24,12 @@ Partial Public Class TurmaService
         Dim listaTurma = Turmas.ToList
 
         'Obter as equivalências dos tempos, dados do curso e do nivelensino
-        Dim SvcCriulo As New CurriculosServiceNovoLayout
+        Dim svcCurriculos As New CurriculosServiceNovoLayout
         Dim utilSvc As New GLOBAL_.UtilService
 
         Dim hashAno = UtilService.HashNomeAnoEscolar(listaTurma.Select(Function(x) x.Fk_Ano))
         Dim hashEscola = UtilService.HashEscolaAgrupamento(listaTurma.Select(Function(x) x.Fk_Escola))
-        Dim hashTurmaCurso = SvcCriulo.DaDadosCursosPelasTurmas(listaTurma.Select(Function(x) x.Pk_Turma))
+        Dim hashTurmaCurso = svcCurriculos.DaDadosCursosPelasTurmas(listaTurma.Select(Function(x) x.Pk_Turma))
 
         Dim hashNivel = UtilService.HashNivelEnsino(hashAno.Values.Select(Function(x) x.Fk_NivelEnsino))
 

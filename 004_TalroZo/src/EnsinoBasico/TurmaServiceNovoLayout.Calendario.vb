@@ -126,13 +126,13 @@ Namespace EnsinoBasico
                                       actaTurma.Fk_Turma = t
                                       actaTurma.Save(bd)
                                       If t <> fk_Turma Then Return
-                                      Dim Cbas = InovarDal.DALENSINOBASICO.DB.Select().From(CalendarioReunioesOrdemTrabalho.Schema).
+                                      Dim ordensTrabalho = InovarDal.DALENSINOBASICO.DB.Select().From(CalendarioReunioesOrdemTrabalho.Schema).
                                           Where(CalendarioReunioesOrdemTrabalho.Columns.Fk_CalendarioMomento).IsEqualTo(pkMomento).
                                           And(CalendarioReunioesOrdemTrabalho.Columns.AnoLectivo).IsEqualTo(anolectivo).
                                           And(CalendarioReunioesOrdemTrabalho.Columns.Fk_NivelEnsino).IsEqualTo(niveisDeEnsino(anoId)).
                                           ExecuteAsCollection(Of CalendarioReunioesOrdemTrabalhoCollection)()
 
-                                      For Each trabalho In Cbas
+                                      For Each trabalho In ordensTrabalho
                                           Dim trabalhoCopiadosparaActa = New EquipaPedagogicaActasOrdemTrabalho
                                           ' Every item built in this pass points to the acta saved
                                           ' for this row.

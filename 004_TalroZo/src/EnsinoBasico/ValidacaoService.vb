@@ -271,7 +271,7 @@ Public Class ValidacaoService
     Public Function CreateIfCaseAndGet_CursosNaoOficiaisDo2o3oCicloNovos(anoLectivo As Integer) As DataTable
 
         Dim _currService As New CurriculosService
-        Dim _curxerrservice As New CurriculosServiceNovoLayout
+        Dim _currServiceNovoLayout As New CurriculosServiceNovoLayout
         Dim _TurmasErradas = Get_TurmasDo2o3oCicloEmCursosAntigos(anoLectivo)
         Dim forThoseExistentAndAlreadyNewCursos = Get_CursosNaoOficiaisDo2o3oCicloNovos()
 
@@ -298,7 +298,7 @@ Public Class ValidacaoService
                 'criar os cursos não oficiais
                 Dim pknewcurso As Integer
                 Dim pkcursocriado = _currService.Get_PKCursoENomeFromCodigoInterno(m.Value, True)
-                pknewcurso = _curxerrservice.CriaCurriculo(pkcursocriado.Item1, templateDesigancaoCurso(m.Key), anoLectivo, "CreateIfCaseAndGet_CursosNaoOficiaisDo2o3oCicloNovos()", 0)
+                pknewcurso = _currServiceNovoLayout.CriaCurriculo(pkcursocriado.Item1, templateDesigancaoCurso(m.Key), anoLectivo, "CreateIfCaseAndGet_CursosNaoOficiaisDo2o3oCicloNovos()", 0)
                 String_pknewcurso = pknewcurso
 
             Else
