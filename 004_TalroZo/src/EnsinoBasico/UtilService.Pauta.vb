@@ -207,32 +207,29 @@ Partial Public Class UtilService
                         Dim descricao = ""
                         ' The compact form keeps the first letter of each space-separated word of
                         ' the description, so a two-word mention becomes two initials.
-                        Dim leterun = MencoesEnum.GetDescription.Split(" "c)
+                        Dim palavras = MencoesEnum.GetDescription.Split(" "c)
 
 
-                        For Each Letra In leterun
+                        For Each Letra In palavras
                             descricao = descricao & Letra(0)
                         Next
 
                         Return descricao
                     Else
 
-                        Dim descricao = MencoesEnum.GetDescription
+                        Return MencoesEnum.GetDescription
 
-                        Return descricao
                     End If
 
                 Else
 
-                    Dim descricao As String = classificacao
-                    Return descricao
+                    Return classificacao
                 End If
 
                 'Caso nao existe codigo, é uma avaliação qualitativa
                 'Ver TabelaAvaliacaoQualitativa e TabelaAvaliacaoAlinea
             Else
-                Dim descricao As String = classificacao
-                Return descricao
+                Return classificacao
             End If
         End If
 
