@@ -7,7 +7,6 @@ Partial Public Class Actualizacoes_Funcoes
     '''' <summary>
     '''' 19/05/2016
     '''' </summary>
-    '''' <remarks>Tarefa 22717</remarks>
     Public Shared Sub VerificaModulosFaltamCursoTecnicoRestauracaoCozinhaPastelaria()
         'Código interno do módulo | Nome do módulo | BD_Código do piloto ao qual está associada a turma:                                                    | TIPO
         '5010                     | Posto de Trabalho - OAT / STC                                                        | 1670 (Cozinha - Modificação - Piloto cozinha 2011.1V_0925) | 5
@@ -73,7 +72,6 @@ Partial Public Class Actualizacoes_Funcoes
     '''' <summary>
     '''' 19/05/2016
     '''' </summary>
-    '''' <remarks>Tarefa 22717</remarks>
     Public Shared Sub VerificaModulosFaltamCursoTecnicoTurismoAmbientalRural()
         'Código interno do módulo | Nome do módulo                                   | BD_Código do piloto ao qual está associada a turma:                        | TIPO
         '5010                     | Posto de Trabalho - OAT / STC                       | 1774 (Turismo - Modificação - Piloto novo módulo 2012.2V_1084) - 1.092 aulas | 5
@@ -189,7 +187,6 @@ Partial Public Class Actualizacoes_Funcoes
     '''' <summary>
     '''' 10/08/2016
     '''' </summary>
-    '''' <remarks>Tarefa 23364</remarks>
     Public Shared Sub VerificaModulosFaltamCursoTecnicoManutencaoIndustrialMecatronicaAutomovel()
         'Código interno do módulo | Nome do módulo                                          | BD_Código do piloto ao qual está associada a turma:                                 | TIPO
         '5010                     | Posto de Trabalho - OAT / STC                         | 1473 (Manutenção Industrial - Modificação - Novo 2014.1V_1319) - 1.092 aulas | 5
@@ -246,7 +243,6 @@ Partial Public Class Actualizacoes_Funcoes
     '''' <summary>
     '''' 10/08/2016
     '''' </summary>
-    '''' <remarks>Tarefa 23288</remarks>
     Public Shared Sub VerificaModulosFaltamCursoTecnicoAuxiliarProtesicoProteseDentaria()
         'Código interno do módulo | Nome do módulo                                             | BD_Código do piloto ao qual está associada a turma:                              | TIPO
         '5010                     | Posto de Trabalho - OAT / STC                         | 1161 (Auxiliar de Prótese Dentária - Modificação- Novo 2014.1V_1340) - 1.092 aulas | 5
@@ -303,7 +299,6 @@ Partial Public Class Actualizacoes_Funcoes
     '''' <summary>
     '''' 10/08/2016
     '''' </summary>
-    '''' <remarks>Tarefa 23292</remarks>
     Public Shared Sub VerificaModulosFaltamCursoTecnicoApoioPsicossocial()
         'Código interno do módulo | Nome do módulo                                    | BD_Código do piloto ao qual está associada a turma:                                        | TIPO
         '5010                     | Posto de Trabalho - OAT / STC                   | 1141 (Apoio Psicossocial - Modificação - Novo 2014.1V_1322) - 1.092 aulas  | 5

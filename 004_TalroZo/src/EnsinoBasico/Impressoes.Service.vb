@@ -172,7 +172,7 @@ Partial Public Class ImpressoesService
 
         ' With either list empty the query is skipped, and the table holds only the extra elements
         ' added below.
-        If lPkTurma.HasItems AndAlso lPKOfertaCurricular.HasItems Then ' Bug 22967: Impresso Mapa111 - Nao existiam docentes no colegio
+        If lPkTurma.HasItems AndAlso lPKOfertaCurricular.HasItems Then ' Impresso Mapa111 - Nao existiam docentes no colegio
 
             Dim dt_disc_prof_SUB As DataTable = Q(SubSonicHelper.ConnString.SubsonicProviderHelpers.Basico, sel, Parameter("ataData", ata.Data.Date))
 
@@ -194,7 +194,7 @@ Partial Public Class ImpressoesService
 
                 disc = r.Try("Disciplina")
 
-                'Bug 27301 - Colocar a categoria da disciplina no caso de uma disciplina existir em mais do que um grupo opções disciplinares
+                'Colocar a categoria da disciplina no caso de uma disciplina existir em mais do que um grupo opções disciplinares
                 idOfertaCurricular = r.Try("Pk_OfertaCurricular", 0)
                 idGrupoOpcaoDisciplinar = r.Try("Fk_GrupoOpcaoDisciplinar", 0)
                 If idGrupoOpcaoDisciplinar > 0 Then

@@ -32,7 +32,7 @@ Namespace EnsinoBasico
 
             Dim objLog As LogService = New LogService(user, ip)
             Dim lPkOfertaCurricular As List(Of Integer) = New List(Of Integer)
-            'Organizar regras #48631
+            'Organizar regras
             Dim turmaSrvNovoLayout As TurmaServiceNovoLayout = New TurmaServiceNovoLayout
             Dim utilSrv As UtilService = New UtilService
             ' The check below indexes this dictionary by NivelEnsino.CEF and

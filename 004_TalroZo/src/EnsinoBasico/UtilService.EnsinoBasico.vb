@@ -43,7 +43,7 @@ Namespace EnsinoBasico
                 ' Only levels 8 and 10 in 2013 and 2014 reach this, because 2015 onwards returned
                 ' above.
                 If New Integer() {8, 10}.Contains(idNivel) AndAlso anoLetivo >= 2013 Then
-                    admitidoExame = "Pendente" ' F2F#3116
+                    admitidoExame = "Pendente"
                 End If
 
                 ' This overload takes the already loaded grade list, so there is no second query.

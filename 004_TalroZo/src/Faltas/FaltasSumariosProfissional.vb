@@ -62,7 +62,7 @@ Public Class FaltasSumariosProfissional
     ''' <remarks></remarks>
     Public Shared Function GetFaltasBySumario(idSumario As Integer, idOfertaTurno As Integer, idProfessor As Integer, idTurma As Integer, idDiscip As Integer, idModulo As Integer, idTempo As Integer, dataSumario As Date, horaInicio As String, horaTermo As String,
                                        aulasConjuntas As String, ofertasTurnos As List(Of Tuple(Of Integer, Integer)), NumPautaTurmaProcesso As Boolean) As List(Of DTOAlunoFaltas)
-        '20/04/22 - verificação se possui aulas conjugadas - !bug 22608
+        '20/04/22 - verificação se possui aulas conjugadas
 
         Dim lstOut As New List(Of DTOAlunoFaltas)
 
@@ -309,8 +309,8 @@ Public Class FaltasSumariosProfissional
             Dim countNaoPontualidade = faltasIsentas.Where(Function(x) x.FK_TipoFalta.IsIn(1, 3, 4)).Count
             Dim countPontualidade = faltasIsentas.Where(Function(x) x.FK_TipoFalta = 5).Count
 
-            ' Em simultâneo, em cada marcação de falta, só pode existir uma interrupção letiva (não pontualidade) [!bug 10117]
-            ' NÃO podem coexistir faltas de pontualidade e outros tipos de interrupção letiva [!bug 14517]
+            ' Em simultâneo, em cada marcação de falta, só pode existir uma interrupção letiva (não pontualidade)
+            ' NÃO podem coexistir faltas de pontualidade e outros tipos de interrupção letiva
             If countNaoPontualidade > 1 Then Continue For
             If countNaoPontualidade > 0 AndAlso countPontualidade > 0 Then Continue For
             If countNaoPontualidade = 0 And countPontualidade = 0 Then Continue For

@@ -423,7 +423,7 @@ Namespace GLOBAL_
               AbonoFamilia = CInt(dr.Item("EscalaoAbonoFamilia"))
             End If
 
-            'Pedido 2012-09-27 - Manter os valores entre 0 e 3 apenas - manter 3 para todos os valores acima
+            'Manter os valores entre 0 e 3 apenas - manter 3 para todos os valores acima
             If AbonoFamilia > 6 Then AbonoFamilia = 0
             If AbonoFamilia > 3 Then AbonoFamilia = 3
 

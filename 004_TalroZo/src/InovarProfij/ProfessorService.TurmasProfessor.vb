@@ -202,7 +202,6 @@ Namespace InovarProfij
 
                     End If
 
-                    '' CON16 VER BUG #6475
                     If DicTurnosProfessor(fk_Turma & "#" & fk_Disciplina).Count = maxTurnos Then
 
                         nomeDisciplina = "<Todos os Turnos (" & r.Try(Of String)("Sigla") & ")>"

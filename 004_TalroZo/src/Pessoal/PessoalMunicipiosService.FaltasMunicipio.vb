@@ -220,7 +220,7 @@ Partial Public Class PessoalMunicipiosService
         ' as it is marked here or by SaveLogMunicipioExpFaltas.
         Query &= "WHERE (" & UtilServ.SQLIsBetweenParam(DALPESSOAL.FaltasFuncionario.Data_FaltaColumn.QualifiedName, "DataInicio", "DataFim") & ") AND (Pessoal.PK_Pessoal IN " & UtilService.BuildIN(LPKSFunc, "") & ") AND (ISNULL(" & DALPESSOAL.FaltasFuncionario.Fk_MunicipioExpFaltasLOGColumn.QualifiedName & ",0) = 0) "
 
-        '#6294 permitir acesso a partir de Agosto de 2023 - data do log
+        'permitir acesso a partir de Agosto de 2023 - data do log
         If DataInicio.Year >= 2023 Then
             ' From 2023 the second branch also brings in absences created inside the window even
             ' when their date is earlier; UNION drops the rows that both branches return.
@@ -238,7 +238,7 @@ Partial Public Class PessoalMunicipiosService
 
         Query &= "ORDER BY Pessoal.NUMPROC, FaltasFuncionarios.Data_Falta, Faltas.Descr"
 
-        '#6294 permitir acesso a partir de Agosto de 2023 - data do log
+        'permitir acesso a partir de Agosto de 2023 - data do log
         Dim DataFim2 As Date = New Date(DataFim.Year, DataFim.Month, DataFim.Day, 23, 59, 59)
         Dim DTFaultasAT As DataTable = SQL.Q(BdItem.Galmelio_Pessoal, Query, SQL.Parameter("DataInicio", DataInicio.Date), SQL.Parameter("DataFim", DataFim.Date), SQL.Parameter("DataFim2", DataFim2))
 
@@ -255,7 +255,7 @@ Partial Public Class PessoalMunicipiosService
             ' Group numbers are handled the same way below.
             LPKsFaltasComcomunicacao.RemoveAll(Function(x) x = 0)
 
-            '20240918 #7082, qd está dia completo e deferida quer municipios quer autofacturacao da segurança SS, a justificacao tem de chegar para o proc ser aceite
+            '20240918, qd está dia completo e deferida quer municipios quer autofacturacao da segurança SS, a justificacao tem de chegar para o proc ser aceite
             Dim lGruposRegFaltasAux As List(Of Integer) = DTFaultasAT.ColumnAsList("GrupoRegistoFalta")
             lGruposRegFaltasAux.RemoveAll(Function(x) x = 0)
 
@@ -308,7 +308,6 @@ Partial Public Class PessoalMunicipiosService
             DeferidoAux = item.Try("Deferido", True)
 
             If Not DeferidoAux Then
-                '20240918 #7082
                 Continue For
             End If
 
@@ -339,7 +338,6 @@ Partial Public Class PessoalMunicipiosService
                 Next
             End If
 
-            '20240918 #7082
             If Not jaExisteAnexosJustificao Then
                 ' Last check: a justification on another absence of the same registration group
                 ' also counts.

@@ -107,7 +107,7 @@ Namespace DAL
             ' per row.
             dtProfessores = servProfessor.GetDadosDocentes(DataTables.Distinct(dsAulasLeccionadas.Tables(0), "PKProfessor").ToList)
 
-            '#3408 - o prof tambem n vai mais vir aqui pois já não vai aparecer na folha de rosto
+            'o prof tambem n vai mais vir aqui pois já não vai aparecer na folha de rosto
             For Each row As Data.DataRow In dtRelacaoLeccionadas.Rows
                 Dim horas, tempos, tempos2 As Double
                 Dim aulas As Int32 = 0

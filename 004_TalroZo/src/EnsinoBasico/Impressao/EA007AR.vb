@@ -179,11 +179,11 @@ Namespace EnsinoBasico.Impressao
             Public Property AlunosId As List(Of Int32) = New List(Of Int32)()
             Public Property Comentario As String
             Public Property MostraMoral As Boolean      'se retirar a disciplina de Formação moral, por lei de religião ou Cidadania!
-            Public Property BoletimNoTitulo As Boolean  'BUG:5293
+            Public Property BoletimNoTitulo As Boolean
             Public Property TituloObservacoes As String
             Public Property TextoRodape As String
-            Public Property MudarEscola As Boolean        'BUG:5739_5596
-            Public Property ApenasDadosDoAlunoEEncEdc As Boolean        'BUG 10007
+            Public Property MudarEscola As Boolean
+            Public Property ApenasDadosDoAlunoEEncEdc As Boolean
         End Class
 
     End Class

@@ -229,19 +229,19 @@ Namespace EnsinoBasico.Impressao
             Public Property TurmaId As Int32
             Public Property AlunosId As List(Of Int32) = New List(Of Int32)()
             Public Property Comentario As String
-            Public Property BoletimNoTitulo As Boolean  'BUG:5293
+            Public Property BoletimNoTitulo As Boolean
             Public Property TituloObservacoes As String
             Public Property TextoRodape As String
             Public Property MostraAnoSeguinte As Boolean       'indica se deve apresentar o ano para o qual transitam os alunos
-            Public Property MudancaEscola As Boolean        'BUG:5739_5596
-            Public Property ApenasDadosDoAlunoEEncEdc As Boolean        'BUG:5739_5596
-            Public Property MostraAutorizacaoSaida As Boolean       'BUG:6283
-            Public Property MostraAutorizacaoSaida_Livre As Boolean     'BUG:6524
-            Public Property MostraAutorizacaoSaida_HoraAlmoco As Boolean    'BUG:6524
-            Public Property MostraAutorizacaoSaida_UltimoTempo As Boolean   'BUG:6524
-            Public Property MostraAutorizacaoSaida_Acompanhado As Boolean   'BUG:6524
-            Public Property MostraAutorizacaoSaida_Furos As Boolean 'BUG:6524
-            Public Property MostraAutorizacaoSaida_Intervalos As Boolean    'BUG:6524
+            Public Property MudancaEscola As Boolean
+            Public Property ApenasDadosDoAlunoEEncEdc As Boolean
+            Public Property MostraAutorizacaoSaida As Boolean
+            Public Property MostraAutorizacaoSaida_Livre As Boolean
+            Public Property MostraAutorizacaoSaida_HoraAlmoco As Boolean
+            Public Property MostraAutorizacaoSaida_UltimoTempo As Boolean
+            Public Property MostraAutorizacaoSaida_Acompanhado As Boolean
+            Public Property MostraAutorizacaoSaida_Furos As Boolean
+            Public Property MostraAutorizacaoSaida_Intervalos As Boolean
         End Class
 
     End Class

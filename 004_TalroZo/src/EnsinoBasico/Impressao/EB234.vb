@@ -74,7 +74,6 @@ Namespace EnsinoBasico.Impressao
         ''' </summary>
         Public Shared Function DaLegendaNotasPerfil(lPerfil As List(Of PerfilDominioParametro)) As String
 
-            'Pedido #355047
             'Adicionar notas descritas na legenda de acordo com as notas escolhidas no Perfil, por disciplina.
 
             'exemplo: "5 - Acima das expectativas"
@@ -261,7 +260,6 @@ Namespace EnsinoBasico.Impressao
         End Function
 
         Public Function ListarPerfilDominios(pkMatricula As Integer, periodo As Integer, intercalar As Boolean, lDisciplinasAluno As List(Of DTODisciplinaAluno), lNotasAlineas As List(Of DTONotaAlineaSinteseAlunoDisciplina)) As List(Of PerfilDominioParametro)
-            'Pedido #97538
             'Alterar relatório para suportar impressão de Perfil de Avaliação mesmo antes das Sínteses estarem finalizadas.
             Dim result As List(Of PerfilDominioParametro) = New List(Of PerfilDominioParametro)()
 

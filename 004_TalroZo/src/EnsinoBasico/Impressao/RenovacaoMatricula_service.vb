@@ -196,7 +196,7 @@ Namespace EnsinoBasico.Impressao
                     ' True only for PDF output.
                     oReport.SetFormula(f, data.ContentType = DownloadContentType.Pdf)
 
-                    ' adicionar questionario #2054
+                    ' adicionar questionario
 
                     Dim resposta = New QRenovacaoService().GetResposta(q.ID, fk_aluno)
 
