@@ -7,7 +7,7 @@ namespace MilaLia.Core.Shared
         Profissional = 1, // CType(1, BdItem) in 004 reads the professional tables
         EnsinoBasico = 2, // CType(2, BdItem) in 004 reads DALENSINOBASICO tables
         Ident = 9, // CType(9, BdItem) in 004 reads DALIDENT.Horario
-        CONTROLO_ACESSOS = 11, // CType(11, BdItem) in 004 reads the ControloAcessos tables
+        CONTROLO_ACESSOS = 11, // 004's access logs and MFA export read the ControloAcessos tables
         MembershipRolesProfiles = 12, // CType(12, BdItem) in 004 reads Utilizador/PerfilDaAplicacao
         Recorrente = 14, // CType(14, BdItem) in 004: "the recurrent database"
         Basico = 15,
