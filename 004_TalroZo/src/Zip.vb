@@ -148,8 +148,9 @@ Public Class Zip
 
         Dim targetFile As String = Path.Combine(targetDir, entryFileName)
         ' The trailing separator stops a sibling such as "out2" from passing the prefix test for
-        ' target "out". The comparison ignores case to match Windows paths.
-        Dim fullDirPath As String = Path.GetFullPath(targetDir & Path.DirectorySeparatorChar)
+        ' target "out". The comparison ignores case to match Windows paths. An empty target
+        ' stands for the current directory, as Path.Combine reads it above.
+        Dim fullDirPath As String = Path.GetFullPath(If(String.IsNullOrEmpty(targetDir), ".", targetDir) & Path.DirectorySeparatorChar)
         Dim fullFilePath As String = Path.GetFullPath(targetFile)
 
         If Not fullFilePath.StartsWith(fullDirPath, StringComparison.OrdinalIgnoreCase) Then
