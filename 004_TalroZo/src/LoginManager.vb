@@ -69,6 +69,7 @@ Public Class LoginManager
 
         Else
             ''Consulta à ligação galmelio
+            If GalmelioMembership.ValidateUser(login, password) = False Then Return False
             Dim dt = SQL.Q(BdItem.Galmelio, "select Login from Utilizador join UtilizadorNoPerfil on PK_Utilizador = FK_Utilizador join PerfilDaAplicacao on FK_PerfilDaAplicacao = PK_PerfilDaAplicacao where upper(PerfilDaAplicacao.Nome) = 'SUPERVISOR'  and FK_Aplicacao = 3 and Login = @login ", sPar)
             Return dt.Rows.Count > 0
         End If
