@@ -39,8 +39,17 @@ Public Class InovarDiretorHelper
       argumentsToAdd("nif") = nifEscola
       argumentsToAdd("bearer") = tk
       Dim uriSource = New Uri(source)
+      If Not IsDiretorHost(uriSource) Then Return ""
       Dim uri = uriSource.AddOrUpdateParameters(argumentsToAdd)
       Return uriSource.GetLeftPart(UriPartial.Path) & uri.Query
+   End Function
+
+   ' The user, and the token with them, go on only to the director application's host: the one named in
+   ' appSettings "InovarDiretor.Url", or this application's own host when none is set.
+   Private Shared Function IsDiretorHost(uriSource As Uri) As Boolean
+      Dim diretorUrl = System.Configuration.ConfigurationManager.AppSettings("InovarDiretor.Url")
+      Dim host = If(Not String.IsNullOrEmpty(diretorUrl), New Uri(diretorUrl).Host, If(System.Web.HttpContext.Current Is Nothing, "", System.Web.HttpContext.Current.Request.Url.Host))
+      Return host <> "" AndAlso String.Equals(uriSource.Host, host, StringComparison.OrdinalIgnoreCase)
    End Function
 
    Private Shared Sub RedirectToInovarDiretor(context As IContext, source As String)
