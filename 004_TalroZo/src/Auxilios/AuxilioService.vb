@@ -120,11 +120,11 @@ Partial Public Class AuxilioService
     End Sub
 
     ''' <summary>
-    ''' pw must equal the server date as year, two-digit month and two-digit day, with no
-    ''' separators. Any other value makes the call do nothing.
+    ''' pw must equal the maintenance password of the day (BriteRix's UtilService.GeraPasswordDiaria).
+    ''' Any other value makes the call do nothing.
     ''' </summary>
     Public Sub Apaga0sMatricula(anoLectivo As Integer, periodo As Integer, importado As Boolean, pw As String)
-        If pw.ToUpper <> Now.Year & (Now.Month).ToString.PadLeft(2, "0") & Now.Day.ToString.PadLeft(2, "0") Then Exit Sub
+        If pw <> BriteRix.DAL.UtilService.GeraPasswordDiaria() Then Exit Sub
         ' periodo is concatenated into the column name, so only 1, 2 or 3 may reach the SQL.
         If Not periodo.IsIn({1, 2, 3}) Then Exit Sub
 
