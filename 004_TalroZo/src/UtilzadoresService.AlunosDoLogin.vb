@@ -57,13 +57,11 @@ Partial Public Class UtilzadoresService
         If idUtilizador = 0 Then Return MensagensExternalAuth.NaoAuthorizado
 
         Dim result As Boolean = False
-        Dim pass As String = ""
         Dim saldedHash As String = ""
         Dim config As New Configuracao(Configuracao.Columns.Fk_Escola, 1)
 
         Try
             saldedHash = PasswordStorage.CreateHash(password)
-            pass = Encrypt(password)
             result = True
         Catch ex As Exception
             result = False
@@ -95,7 +93,7 @@ Partial Public Class UtilzadoresService
 
         If result AndAlso Not (String.IsNullOrEmpty(saldedHash)) Then
             Dim utExt As New InovarDal.DALIDENT.UtilizadorExterno(idUtilizador)
-            utExt.Password = pass
+            utExt.Password = String.Empty
             utExt.SaltedHash = saldedHash
             utExt.Save(UtilService.BuildBySubSonic(user, ip, 50))
 
