@@ -29,7 +29,7 @@ Public Class EmailService
     'Constantes
     Const _smtp = "smtp.gmail.com" 'https://support.google.com/a/answer/176600?hl=pt-PT
     Const _login = "noreply.sender@mail.example"
-    Const _pass = "YOUR_SMTP_PASSWORD"
+    Shared ReadOnly _pass As String = System.Configuration.ConfigurationManager.AppSettings("EmailService.Password") 'the default account's password comes from the config
     Const _port = 587 'https://support.google.com/a/answer/176600?hl=pt-PT
     Const _ssl = True
 
