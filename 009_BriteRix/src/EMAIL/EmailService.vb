@@ -113,7 +113,7 @@ Public Class EmailService
                 footer += vbNewLine & "Esta mensagem foi enviada automaticamente e o endereço de e-mail associado não é válido para resposta, "
                 footer += vbNewLine & "pelo que as mensagens enviadas para este endereço de e-mail não serão processadas."
 
-                Dim message As New System.Net.Mail.MailMessage(emailDe, emailPara, assunto, mensagem & footer)
+                Dim message As New System.Net.Mail.MailMessage(emailFrom, emailPara, assunto, mensagem & footer)
                 message.IsBodyHtml = False
 
                 ' An invalid address makes Bcc.Add throw, so nothing is sent and the message is
