@@ -93,7 +93,7 @@ Public Class NotificaAtualizacoesDuplicadas
 
         Dim smtp As String = "smtp.mailgun.org"
         Dim utilizador As String = "info@mail.empresa.example"
-        Dim password As String = "<SMTP_PASSWORD>"
+        Dim password As String = System.Configuration.ConfigurationManager.AppSettings("NotificaAtualizacoesDuplicadas.Password")
         Dim porta As Integer = 587
         Dim ssl As Boolean = True
         Dim remetente As String = "info@mail.empresa.example"
