@@ -16,4 +16,18 @@ Public Class Avaliacao2025Tests
         Assert.Equal("14", d.MT1)
     End Sub
 
+    <Fact>
+    Public Sub UnjustifiedAbsencesOfBothTypesAreAddedUp()
+        Dim faltas As New DataTable
+        faltas.Columns.Add("Fk_Matricula", GetType(Integer))
+        faltas.Columns.Add("Fk_TipoFalta", GetType(Integer))
+        faltas.Columns.Add("Faltas", GetType(Integer))
+        faltas.Rows.Add(5, 1, 4)
+        faltas.Rows.Add(5, 3, 2)
+
+        Dim d = (New Avaliacao2025).GetDisciplinaAvaliar(Nothing, Nothing, Nothing, faltas, faltas, faltas, 5, 1, 0, "Matemática", "")
+
+        Assert.Equal(6, d.FI1)
+    End Sub
+
 End Class

@@ -295,9 +295,9 @@ Namespace Angola
                 Dim newA As New PorAlunoEPeriodos
                 Dim alunoAvaliacoes As IEnumerable(Of MilaLia.Avaliacoes.V3.Avaliacao) = avaliacoes.Where(Function(x) x.Aluno = CStr(aluno.FK_Aluno))
 
-                ' Absence type 4 goes to FJ, and types 1 and 3 go to FI. Only the first matching
-                ' row's Faltas is read, with 0 as the fallback passed to DataRows.Try. FJ and FI
-                ' stay unset when no row matches.
+                ' Absence type 4 goes to FJ, and types 1 and 3 go to FI. FJ reads the first matching
+                ' row's Faltas and FI adds up the Faltas of its rows, with 0 as the fallback passed
+                ' to DataRows.Try. FJ and FI stay unset when no row matches.
                 Dim fj1 As DataRow() = dt1.Select("Fk_Matricula = " & aluno.PK_Matricula & " AND Fk_TipoFalta = 4")
                 Dim fj2 As DataRow() = dt2.Select("Fk_Matricula = " & aluno.PK_Matricula & " AND Fk_TipoFalta = 4")
                 Dim fj3 As DataRow() = dt3.Select("Fk_Matricula = " & aluno.PK_Matricula & " AND Fk_TipoFalta = 4")
@@ -319,15 +319,15 @@ Namespace Angola
                 End If
 
                 If fi1.Length > 0 Then
-                    newA.FI1 = DataRows.Try(fi1.FirstOrDefault, "Faltas", 0)
+                    newA.FI1 = fi1.Sum(Function(r) DataRows.Try(r, "Faltas", 0))
                 End If
 
                 If fi2.Length > 0 Then
-                    newA.FI2 = DataRows.Try(fi2.FirstOrDefault, "Faltas", 0)
+                    newA.FI2 = fi2.Sum(Function(r) DataRows.Try(r, "Faltas", 0))
                 End If
 
                 If fi3.Length > 0 Then
-                    newA.FI3 = DataRows.Try(fi3.FirstOrDefault, "Faltas", 0)
+                    newA.FI3 = fi3.Sum(Function(r) DataRows.Try(r, "Faltas", 0))
                 End If
 
                 Dim av1 As MilaLia.Avaliacoes.V3.Avaliacao = alunoAvaliacoes.FirstOrDefault(Function(x) x.Momento = "1")
@@ -478,7 +478,7 @@ Namespace Angola
                 da.FJ1 = DataRows.Try(fj1.FirstOrDefault, "Faltas", 0)
             End If
             If fi1.Count > 0 Then
-                da.FI1 = DataRows.Try(fi1.FirstOrDefault, "Faltas", 0)
+                da.FI1 = fi1.Sum(Function(r) DataRows.Try(r, "Faltas", 0))
             End If
             If av1 IsNot Nothing Then
                 Dim actAv1 As ActividadeParaAvaliacao = av1.Actividade.FromJson(Of ActividadeParaAvaliacao)()
@@ -498,7 +498,7 @@ Namespace Angola
                 da.FJ2 = DataRows.Try(fj2.FirstOrDefault, "Faltas", 0)
             End If
             If fi2.Count > 0 Then
-                da.FI2 = DataRows.Try(fi2.FirstOrDefault, "Faltas", 0)
+                da.FI2 = fi2.Sum(Function(r) DataRows.Try(r, "Faltas", 0))
             End If
             If av2 IsNot Nothing Then
                 Dim actAv2 As ActividadeParaAvaliacao = av2.Actividade.FromJson(Of ActividadeParaAvaliacao)()
@@ -518,7 +518,7 @@ Namespace Angola
                 da.FJ3 = DataRows.Try(fj3.FirstOrDefault, "Faltas", 0)
             End If
             If fi3.Count > 0 Then
-                da.FI3 = DataRows.Try(fi3.FirstOrDefault, "Faltas", 0)
+                da.FI3 = fi3.Sum(Function(r) DataRows.Try(r, "Faltas", 0))
             End If
             If av3 IsNot Nothing Then
                 Dim actAv3 As ActividadeParaAvaliacao = av3.Actividade.FromJson(Of ActividadeParaAvaliacao)()

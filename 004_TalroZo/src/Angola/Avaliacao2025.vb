@@ -292,8 +292,8 @@ Namespace Angola
         Dim avsPorMatricula = todasAsAvaliacoesDaTurma.Where(Function(x) x.Aluno = CStr(matricula.FK_Aluno))
 
         ' Rows with Fk_TipoFalta 4 are counted as justified absences (FJ). Rows with types 1 and 3
-        ' are counted as FI. Only the first matching row's "Faltas" value is used, and when no row
-        ' matches, FJ/FI keep their default.
+        ' are counted as FI. FJ takes the first matching row's "Faltas" value and FI adds up the
+        ' values of its rows, and when no row matches, FJ/FI keep their default.
         Dim dr1 = dtFaltas1.Select(String.Concat("Fk_Matricula = ", CStr(matricula.PK_Matricula), " AND Fk_TipoFalta = 4")) ' TipoFalta Justificada = 3 : 4 : 3
         Dim dr2 = dtFaltas2.Select(String.Concat("Fk_Matricula = ", CStr(matricula.PK_Matricula), " AND Fk_TipoFalta = 4")) ' TipoFalta Justificada = 3 : 4 : 3
         Dim dr3 = dtFaltas3.Select(String.Concat("Fk_Matricula = ", CStr(matricula.PK_Matricula), " AND Fk_TipoFalta = 4")) ' TipoFalta Justificada = 3 : 4 : 3
@@ -312,13 +312,13 @@ Namespace Angola
           aluno.FJ3 = dr3.FirstOrDefault().Try("Faltas", 0)
         End If
         If drs1.Length > 0 Then
-          aluno.FI1 = drs1.FirstOrDefault().Try("Faltas", 0)
+          aluno.FI1 = drs1.Sum(Function(r) r.Try("Faltas", 0))
         End If
         If drs2.Length > 0 Then
-          aluno.FI2 = drs2.FirstOrDefault().Try("Faltas", 0)
+          aluno.FI2 = drs2.Sum(Function(r) r.Try("Faltas", 0))
         End If
         If drs3.Length > 0 Then
-          aluno.FI3 = drs3.FirstOrDefault().Try("Faltas", 0)
+          aluno.FI3 = drs3.Sum(Function(r) r.Try("Faltas", 0))
         End If
 
         Dim av1 = avsPorMatricula.FirstOrDefault(Function(x) x.Momento = "1")
@@ -445,7 +445,7 @@ Namespace Angola
         aluno.FJ1 = drsJ1.FirstOrDefault().Try("Faltas", 0)
       End If
       If drsI1.Count > 0 Then
-        aluno.FI1 = drsI1.FirstOrDefault().Try("Faltas", 0)
+        aluno.FI1 = drsI1.Sum(Function(r) r.Try("Faltas", 0))
       End If
       If av1 IsNot Nothing Then
         Dim orig As ActividadeParaAvaliacao = av1.Actividade.FromJson(Of ActividadeParaAvaliacao)()
@@ -464,7 +464,7 @@ Namespace Angola
         aluno.FJ2 = drsJ2.FirstOrDefault().Try("Faltas", 0)
       End If
       If drsI2.Count > 0 Then
-        aluno.FI2 = drsI2.FirstOrDefault().Try("Faltas", 0)
+        aluno.FI2 = drsI2.Sum(Function(r) r.Try("Faltas", 0))
       End If
       If av2 IsNot Nothing Then
         Dim orig As ActividadeParaAvaliacao = av2.Actividade.FromJson(Of ActividadeParaAvaliacao)()
@@ -483,7 +483,7 @@ Namespace Angola
         aluno.FJ3 = drsJ3.FirstOrDefault().Try("Faltas", 0)
       End If
       If drsI3.Count > 0 Then
-        aluno.FI3 = drsI3.FirstOrDefault().Try("Faltas", 0)
+        aluno.FI3 = drsI3.Sum(Function(r) r.Try("Faltas", 0))
       End If
       If av3 IsNot Nothing Then
         Dim orig As ActividadeParaAvaliacao = av3.Actividade.FromJson(Of ActividadeParaAvaliacao)()

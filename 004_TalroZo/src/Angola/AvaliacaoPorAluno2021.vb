@@ -117,12 +117,12 @@ Public Class AvaliacaoPorAluno2021
                 Dim faltasTotalP1_J() As DataRow = dFaltasP1.Select("Fk_Matricula = " & idM & " AND Fk_TipoFalta = 4")
                 Dim faltasTotalP1_I() As DataRow = dFaltasP1.Select("Fk_Matricula = " & idM & " AND Fk_TipoFalta IN (1, 3)")
                 If faltasTotalP1_J.Count > 0 Then
-                    ' Only the first row's Faltas value is read, even when rows for both types 1
-                    ' and 3 exist.
+                    ' Only the first row's Faltas value is read. FI below adds up the rows of types
+                    ' 1 and 3.
                     itemD.FJ1 = Data.DataRows.Try(faltasTotalP1_J.FirstOrDefault, "Faltas", 0)
                 End If
                 If faltasTotalP1_I.Count > 0 Then
-                    itemD.FI1 = Data.DataRows.Try(faltasTotalP1_I.FirstOrDefault, "Faltas", 0)
+                    itemD.FI1 = faltasTotalP1_I.Sum(Function(r) Data.DataRows.Try(r, "Faltas", 0))
                 End If
                 ' When no term-1 record exists, MT1 and AvaliacaoId1 keep their defaults. Whatever
                 ' Id is read here is sent back on the next save for Momento "1".
@@ -149,7 +149,7 @@ Public Class AvaliacaoPorAluno2021
                     itemD.FJ2 = Data.DataRows.Try(faltasTotalP2_J.FirstOrDefault, "Faltas", 0)
                 End If
                 If faltasTotalP2_I.Count > 0 Then
-                    itemD.FI2 = Data.DataRows.Try(faltasTotalP2_I.FirstOrDefault, "Faltas", 0)
+                    itemD.FI2 = faltasTotalP2_I.Sum(Function(r) Data.DataRows.Try(r, "Faltas", 0))
                 End If
                 If av2Avaliacao IsNot Nothing Then
                     Dim avP2Actividade As Avaliacao2021.ActividadeParaAvaliacao = CType(av2Avaliacao, MilaLia.Avaliacoes.V2.Detalhe).Actividade.FromJson(Of Avaliacao2021.ActividadeParaAvaliacao)()
@@ -168,7 +168,7 @@ Public Class AvaliacaoPorAluno2021
                     itemD.FJ3 = Data.DataRows.Try(faltasTotalP3_J.FirstOrDefault, "Faltas", 0)
                 End If
                 If faltasTotalP3_I.Count > 0 Then
-                    itemD.FI3 = Data.DataRows.Try(faltasTotalP3_I.FirstOrDefault, "Faltas", 0)
+                    itemD.FI3 = faltasTotalP3_I.Sum(Function(r) Data.DataRows.Try(r, "Faltas", 0))
                 End If
                 ' Only term 3 carries MFD, EXA, EXAR and MF, which matches the save writing them
                 ' only for Momento "3".
@@ -315,7 +315,7 @@ Public Class AvaliacaoPorAluno2021
                 itemD.FJ1 = Data.DataRows.Try(faltasTotalP1_J.FirstOrDefault, "Faltas", 0)
             End If
             If faltasTotalP1_I.Count > 0 Then
-                itemD.FI1 = Data.DataRows.Try(faltasTotalP1_I.FirstOrDefault, "Faltas", 0)
+                itemD.FI1 = faltasTotalP1_I.Sum(Function(r) Data.DataRows.Try(r, "Faltas", 0))
             End If
             If av1Avaliacao IsNot Nothing Then
                 Dim avP1Actividade As Avaliacao2021.ActividadeParaAvaliacao = CType(av1Avaliacao, MilaLia.Avaliacoes.V2.Detalhe).Actividade.FromJson(Of Avaliacao2021.ActividadeParaAvaliacao)()
@@ -334,7 +334,7 @@ Public Class AvaliacaoPorAluno2021
                 itemD.FJ2 = Data.DataRows.Try(faltasTotalP2_J.FirstOrDefault, "Faltas", 0)
             End If
             If faltasTotalP2_I.Count > 0 Then
-                itemD.FI2 = Data.DataRows.Try(faltasTotalP2_I.FirstOrDefault, "Faltas", 0)
+                itemD.FI2 = faltasTotalP2_I.Sum(Function(r) Data.DataRows.Try(r, "Faltas", 0))
             End If
             If av2Avaliacao IsNot Nothing Then
                 Dim avP2Actividade As Avaliacao2021.ActividadeParaAvaliacao = CType(av2Avaliacao, MilaLia.Avaliacoes.V2.Detalhe).Actividade.FromJson(Of Avaliacao2021.ActividadeParaAvaliacao)()
@@ -353,7 +353,7 @@ Public Class AvaliacaoPorAluno2021
                 itemD.FJ3 = Data.DataRows.Try(faltasTotalP3_J.FirstOrDefault, "Faltas", 0)
             End If
             If faltasTotalP3_I.Count > 0 Then
-                itemD.FI3 = Data.DataRows.Try(faltasTotalP3_I.FirstOrDefault, "Faltas", 0)
+                itemD.FI3 = faltasTotalP3_I.Sum(Function(r) Data.DataRows.Try(r, "Faltas", 0))
             End If
 
             If av3Avaliacao IsNot Nothing Then

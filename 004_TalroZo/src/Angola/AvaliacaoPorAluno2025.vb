@@ -141,13 +141,13 @@ Namespace Angola
                     Dim disc2 As New DisciplinaAvaliar With {.DisciplinaId = idDisciplina, .GrupoId = disciplinaOpcao, .Disciplina = disciplina, .Componente = componente}
 
                     ' Absence type 4 fills the FJ fields and types 1 and 3 fill the FI fields.
-                    ' Only the first matching row's Faltas count is used. When no row matches, the
-                    ' field keeps its default.
+                    ' FJ takes the first matching row's Faltas count and FI adds up the counts of its
+                    ' rows. When no row matches, the field keeps its default.
                     Dim dtFal1 = dtFaltas1.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta = 4")
                     Dim dtFal2 = dtFaltas1.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)")
 
                     If dtFal1.Count > 0 Then disc2.FJ1 = dtFal1.FirstOrDefault.Try("Faltas", 0)
-                    If dtFal2.Count > 0 Then disc2.FI1 = dtFal2.FirstOrDefault.Try("Faltas", 0)
+                    If dtFal2.Count > 0 Then disc2.FI1 = dtFal2.Sum(Function(r) r.Try("Faltas", 0))
 
                     If av1 IsNot Nothing Then
                         ' Actividade is JSON with the term's detail. If it does not yield an
@@ -169,7 +169,7 @@ Namespace Angola
                     dtFal2 = dtFaltas2.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)")
 
                     If dtFal1.Count > 0 Then disc2.FJ2 = dtFal1.FirstOrDefault.Try("Faltas", 0)
-                    If dtFal2.Count > 0 Then disc2.FI2 = dtFal2.FirstOrDefault.Try("Faltas", 0)
+                    If dtFal2.Count > 0 Then disc2.FI2 = dtFal2.Sum(Function(r) r.Try("Faltas", 0))
 
                     If av2 IsNot Nothing Then
                         Dim det = av2.Actividade.FromJson(Of Avaliacao2025.ActividadeParaAvaliacao)
@@ -187,7 +187,7 @@ Namespace Angola
                     dtFal2 = dtFaltas3.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)")
 
                     If dtFal1.Count > 0 Then disc2.FJ3 = dtFal1.FirstOrDefault.Try("Faltas", 0)
-                    If dtFal2.Count > 0 Then disc2.FI3 = dtFal2.FirstOrDefault.Try("Faltas", 0)
+                    If dtFal2.Count > 0 Then disc2.FI3 = dtFal2.Sum(Function(r) r.Try("Faltas", 0))
 
 
                     If av3 IsNot Nothing Then
@@ -376,7 +376,7 @@ Namespace Angola
                 Dim dtFal2 = dtFaltas1.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)")
 
                 If dtFal1.Count > 0 Then disc2.FJ1 = dtFal1.FirstOrDefault.Try("Faltas", 0)
-                If dtFal2.Count > 0 Then disc2.FI1 = dtFal2.FirstOrDefault.Try("Faltas", 0)
+                If dtFal2.Count > 0 Then disc2.FI1 = dtFal2.Sum(Function(r) r.Try("Faltas", 0))
 
                 If av1 IsNot Nothing Then
                     Dim det = av1.Actividade.FromJson(Of Avaliacao2025.ActividadeParaAvaliacao)
@@ -393,7 +393,7 @@ Namespace Angola
                 dtFal2 = dtFaltas2.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)")
 
                 If dtFal1.Count > 0 Then disc2.FJ2 = dtFal1.FirstOrDefault.Try("Faltas", 0)
-                If dtFal2.Count > 0 Then disc2.FI2 = dtFal2.FirstOrDefault.Try("Faltas", 0)
+                If dtFal2.Count > 0 Then disc2.FI2 = dtFal2.Sum(Function(r) r.Try("Faltas", 0))
 
                 If av2 IsNot Nothing Then
                     Dim det = av2.Actividade.FromJson(Of Avaliacao2025.ActividadeParaAvaliacao)
@@ -410,7 +410,7 @@ Namespace Angola
                 dtFal2 = dtFaltas3.Select("Fk_Matricula = " & idMatricula & " AND Fk_TipoFalta IN (1, 3)")
 
                 If dtFal1.Count > 0 Then disc2.FJ3 = dtFal1.FirstOrDefault.Try("Faltas", 0)
-                If dtFal2.Count > 0 Then disc2.FI3 = dtFal2.FirstOrDefault.Try("Faltas", 0)
+                If dtFal2.Count > 0 Then disc2.FI3 = dtFal2.Sum(Function(r) r.Try("Faltas", 0))
 
                 If av3 IsNot Nothing Then
                     Dim det = av3.Actividade.FromJson(Of Avaliacao2025.ActividadeParaAvaliacao)
