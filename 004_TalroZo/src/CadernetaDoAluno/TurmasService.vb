@@ -479,6 +479,7 @@ $" AND {DALENSINOBASICO.ProfessorSumarioDiario.Columns.DataSumario} BETWEEN CONV
                      Where(DALENSINOBASICO.Matricula.Columns.Pk_Matricula).IsEqualTo(idMatricula).
                      And(DALENSINOBASICO.Turma.Columns.AnoLectivo).IsEqualTo(anoLectivo).ExecuteSingle(Of DALENSINOBASICO.Matricula)()
 
+            If m Is Nothing Then Return 0
             Return m.Fk_Turma
 
         End Function
