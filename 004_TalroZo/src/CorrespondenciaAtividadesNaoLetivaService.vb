@@ -41,9 +41,9 @@ Public Class CorrespondenciaAtividadesNaoLetivaService
 
             ' Undated rows (FK_Turma null or 0) are counted whatever their origin app. Rows
             ' tied to a class count only when they come from app and the class is in
-            ' lIdTurmas. lIdTurmas is joined straight into the IN list, so it should hold at
-            ' least one id.
-            Dim sSql As String = $"SELECT FK_Professor, DataSumario, HoraInicio, HoraTermo, D_ActividadesNaoLectivas.correspondeciaoficial FROM P_SumariosActividadesNaoLectivas JOIN D_ActividadesNaoLectivas on FK_ActividadeNaoLectiva = PK_ActividadeNaoLectiva WHERE ISNULL(correspondeciaoficial, 0) > 0 AND DataSumario BETWEEN @DataInicio AND @DataFim AND FK_PROFESSOR in ({String.Join(", ", dicProf.Keys)}) AND ((P_SumariosActividadesNaoLectivas.AplicacaoOrigem = @App and FK_Turma in ({String.Join(",", lIdTurmas)})) or isnull(FK_Turma, 0) = 0)"
+            ' lIdTurmas. An empty or missing lIdTurmas gives the IN list (0), which no class
+            ' matches.
+            Dim sSql As String = $"SELECT FK_Professor, DataSumario, HoraInicio, HoraTermo, D_ActividadesNaoLectivas.correspondeciaoficial FROM P_SumariosActividadesNaoLectivas JOIN D_ActividadesNaoLectivas on FK_ActividadeNaoLectiva = PK_ActividadeNaoLectiva WHERE ISNULL(correspondeciaoficial, 0) > 0 AND DataSumario BETWEEN @DataInicio AND @DataFim AND FK_PROFESSOR in ({String.Join(", ", dicProf.Keys)}) AND ((P_SumariosActividadesNaoLectivas.AplicacaoOrigem = @App and FK_Turma in {UtilService.BuildIN(If(lIdTurmas, New List(Of Integer)), "")}) or isnull(FK_Turma, 0) = 0)"
 
             ' Only the date part of each bound is used, and BETWEEN includes both days.
             Dim dt = SQL.Q(2, sSql, SQL.Parameter(Of DateTime)("DataInicio", DataInicio.Date),
