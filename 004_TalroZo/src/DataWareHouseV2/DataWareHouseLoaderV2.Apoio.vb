@@ -78,10 +78,9 @@ Namespace DataWareHouseV2
 
             Dim apoio As List(Of LoaderHelperDataStructs.Apoio) = New List(Of LoaderHelperDataStructs.Apoio)
             For Each lista In PK_Alunos
-                ' Unlike the regular query, this one selects no teacher column, so
-                ' PK_ProfessorApoio keeps whatever value the Apoio type gives it by default.
                 apoio.AddRange(BriteRix.DAL.DB.Select _
                                (BriteRix.DAL.FichaAlunoApoio.Pk_FichaAlunoApoioColumn.Group("PK_Apoio") _
+                                , BriteRix.DAL.FichaAlunoApoio.Fk_ProfessorApoioColumn.Group("PK_ProfessorApoio") _
                                 , BriteRix.DAL.FichaAlunoApoio.GrupoColumn.Group("Grupo") _
                                 , BriteRix.DAL.FichaAlunoApoio.Fk_AlunoColumn.Group("PK_Aluno") _
                                 , BriteRix.DAL.FichaAlunoApoio.Fk_DisciplinaColumn.Group("PK_Disciplina")) _
