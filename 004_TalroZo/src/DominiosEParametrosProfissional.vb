@@ -503,7 +503,7 @@ Public Class DominiosEParametrosProfissional
                 ' This blanks the title on the domain object itself, and the header row is
                 ' still added with an empty title.
                 If Not mostraDescricaoSemDominio AndAlso String.Equals(dominio.Dominio, "Sem Domínio", StringComparison.OrdinalIgnoreCase) Then dominio.Dominio = ""
-                listaAvaliacao.Add(New NotaDominioParametro(dominio.ID, dominio.Dominio, dominio.Nota, dominio.NotaDescritiva, dominio.NotaPositiva, True, 0))
+                listaAvaliacao.Add(New NotaDominioParametro(dominio.IDDominio, dominio.Dominio, dominio.Nota, dominio.NotaDescritiva, dominio.NotaPositiva, True, 0))
             End If
 
 
@@ -512,8 +512,8 @@ Public Class DominiosEParametrosProfissional
                 ' descriptive grade are dropped. Whitespace-only values are kept.
                 If p.NotaDescritiva = "" Then Continue For
 
-                ' Child rows carry dominio.IDDominio as their parent, while the header row
-                ' above is built from dominio.ID.
+                ' Child rows carry dominio.IDDominio as their parent, the Id of the header row
+                ' above.
                 listaAvaliacao.Add(New NotaDominioParametro(p.IDParametro, p.Parametro, p.Nota, p.NotaDescritiva, p.NotaPositiva, False, dominio.IDDominio))
             Next
 
