@@ -147,7 +147,7 @@ Namespace EnsinoBasico.Impressao
                         .Foto = foto,
                         .Comentario = data.Comentario,
                        .NumProcesso = aluno.NumeroProcesso.ToString,
-                       .Naturalidade = dtoMoradaNaturalidade.Residencia.Freguesia,
+                       .Naturalidade = dtoMoradaNaturalidade.Naturalidade.Freguesia,
                        .ResidenciaAluno = aluno.Residencia,
                        .LocalidadeAluno = codPos.Localidade,
                        .TelefoneAluno = If(aluno.Telemovel = "", aluno.TELEFONE1, aluno.Telemovel),

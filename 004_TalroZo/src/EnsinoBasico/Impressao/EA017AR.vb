@@ -147,7 +147,7 @@ Namespace EnsinoBasico.Impressao
                     .Foto = foto,
                     .Comentario = data.Comentario,
                     .NumProcesso = ident.NumeroProcesso.ToString(),
-                    .Naturalidade = moradaNatAluno.Residencia.Freguesia,
+                    .Naturalidade = moradaNatAluno.Naturalidade.Freguesia,
                     .ResidenciaAluno = ident.Residencia,
                     .LocalidadeAluno = cod.Localidade,
                     .TelefoneAluno = If(ident.Telemovel = "", ident.TELEFONE1, ident.Telemovel),

@@ -113,7 +113,7 @@ Namespace EnsinoBasico.Impressao
                     .Foto = aFoto,
                     .Comentario = data.Comentario,
                     .NumProcesso = aluno.NumeroProcesso.ToString(),
-                    .Naturalidade = dto.Residencia.Freguesia,
+                    .Naturalidade = dto.Naturalidade.Freguesia,
                     .ResidenciaAluno = aluno.Residencia,
                     .LocalidadeAluno = morada.Localidade,
                     .TelefoneAluno = If(aluno.Telemovel = "", aluno.TELEFONE1, aluno.Telemovel),

@@ -161,7 +161,7 @@ Namespace EnsinoBasico.Impressao
                 .LegendaEnquadramento = legendaEnquadramento,
                 .Comentario = data.Comentario,
                 .NumProcesso = identos.NumeroProcesso.ToString,
-                .Naturalidade = DadosResidencia.Residencia.Freguesia,
+                .Naturalidade = DadosResidencia.Naturalidade.Freguesia,
                 .ResidenciaAluno = identos.Residencia,
                 .LocalidadeAluno = dtsCodigoPostal.Localidade,
                 .TelefoneAluno = identos.TELEFONE1,

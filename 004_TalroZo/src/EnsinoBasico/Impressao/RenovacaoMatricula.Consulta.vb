@@ -132,7 +132,7 @@ Partial Public Class RenovacaoMatricula
                                 ,
                                 .NumProcesso = ia.NumeroProcesso.ToString() _
                                 ,
-                                .Naturalidade = y.Residencia.Freguesia _
+                                .Naturalidade = y.Naturalidade.Freguesia _
                                 ,
                                 .ResidenciaAluno = ia.Residencia _
                                 ,

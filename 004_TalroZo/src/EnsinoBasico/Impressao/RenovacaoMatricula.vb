@@ -298,7 +298,7 @@ Namespace EnsinoBasico.Impressao
                 Dim formulaAluno = New EBBM00.Formula With {.Foto = foto,
                                                             .Comentario = data.Comentario,
                                                             .NumProcesso = aluno.NumeroProcesso.ToString(),
-                                                            .Naturalidade = moradaNaturalidadeAluno.Residencia.Freguesia,
+                                                            .Naturalidade = moradaNaturalidadeAluno.Naturalidade.Freguesia,
                                                             .ResidenciaAluno = aluno.Residencia,
                                                             .TelefoneAluno = aluno.TELEFONE1,
                                                             .TelemovelAluno = aluno.Telemovel,

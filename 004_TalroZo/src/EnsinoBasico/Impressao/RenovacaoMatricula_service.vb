@@ -113,7 +113,7 @@ Namespace EnsinoBasico.Impressao
 
 
 
-                f.Naturalidade = dadosAlunoRes.Residencia.Freguesia
+                f.Naturalidade = dadosAlunoRes.Naturalidade.Freguesia
                 f.ResidenciaAluno = aluno.Residencia
                 ' An empty mobile number falls back to TELEFONE1.
                 f.TelefoneAluno = If(aluno.Telemovel = "", aluno.TELEFONE1, aluno.Telemovel)

@@ -159,7 +159,7 @@ Public Class EA12
                 .BoletimNoTitulo = data.BoletimNoTitulo
                 .NomeAluno = aluno.Nome
                 .NumBI = NumBI
-                .Naturalidade = resultado.Residencia.Freguesia
+                .Naturalidade = resultado.Naturalidade.Freguesia
                 .DataNascimento = aluno.Nascimento.To_ddmmyyyy_ZeroPadded
                 .NomePai = aluno.Pai
                 .NomeMae = aluno.Mae

@@ -166,7 +166,7 @@ Public Class EA12AR
             par.NomeAluno = ident.Nome
             par.NumBI = numero_doc
 
-            par.Naturalidade = residencia.Residencia.Freguesia
+            par.Naturalidade = residencia.Naturalidade.Freguesia
             par.DataNascimento = ident.Nascimento.To_ddmmyyyy_ZeroPadded()
             par.NomePai = ident.Pai
             par.NomeMae = ident.Mae
