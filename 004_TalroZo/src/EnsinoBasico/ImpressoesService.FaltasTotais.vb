@@ -93,7 +93,7 @@ Partial Public Class ImpressoesService
         Next
 
         '-- Lista de ident_anosnaTurma
-        Dim lstIDAno = Extensions.Data.DataTables.Distinct(dtMatriculas, "IDAnoNaTurma")
+        Dim lstIDAno = Extensions.Data.DataTables.Distinct(dtMatriculas, "IDAnoNaTurma").Concat(Extensions.Data.DataTables.Distinct(dtMatriculas, "IDNivel")).ToList
         Dim hshAnosNaTurmaIdent As Dictionary(Of Integer, DALIDENT.NomeAnoEscolar) = utilServ.DaListaNomeAnoEscolar(lstIDAno)
 
         '-- Lista de ident_alunos
@@ -137,8 +137,8 @@ Partial Public Class ImpressoesService
 
             Dim identAluno As DALIDENT.IdentAluno = hshIdentAlunos(pkAluno)
             Dim RNivel As DALIDENT.NomeAnoEscolar = hshAnosNaTurmaIdent(CInt(rLinhaMatricula("IDNivel")))
-            ' Both lookups index a dictionary built from IDAnoNaTurma values, so a missing key
-            ' throws KeyNotFoundException.
+            ' Both lookups index a dictionary built from the IDAnoNaTurma and IDNivel values; an
+            ' id with no school-year record throws KeyNotFoundException.
             Dim RAno As DALIDENT.NomeAnoEscolar = hshAnosNaTurmaIdent(CInt(rLinhaMatricula("IDAnoNaTurma")))
 
             '-- Cria dataRow para DT Processamento

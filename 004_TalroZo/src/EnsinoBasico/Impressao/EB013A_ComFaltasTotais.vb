@@ -92,7 +92,7 @@ Public Class EB013A_ComFaltasTotais
             listaDisciplinasAux.Add(disciplina.Pk_Disciplina)
         Next
 
-        Dim listaNomeAnoEscolar = utilServicesGlobal.DaListaNomeAnoEscolar(dtListaMatriculas.Distinct("IDAnoNaTurma"))
+        Dim listaNomeAnoEscolar = utilServicesGlobal.DaListaNomeAnoEscolar(dtListaMatriculas.Distinct("IDAnoNaTurma").Concat(dtListaMatriculas.Distinct("IDNivel")).ToList)
         Dim listaIdentAlunos = UtilService.DaIdentAlunos(dtListaMatriculas.Distinct("IDAluno"))
 
         Dim situacoesMatricula As Dictionary(Of String, List(Of String)) = matriculaNovoLayoutService.DaListaSituacoesLinhaMatriculaPelasOfertasCurriculares(listaIDs, listaOfertas, 1)
