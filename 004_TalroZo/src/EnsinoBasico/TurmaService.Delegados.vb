@@ -154,10 +154,11 @@ Partial Public Class TurmaService
         Dim filtro As New List(Of String)
         lstDescrTurmas.ForEach(Sub(t) filtro.Add(t))
 
-        ' Descriptions are compared with the short grade-level name built above, not with
-        ' Designacao. Each class appears at most once, even when the input repeats a description.
+        ' Descriptions are compared with the class name: the short grade-level name built above,
+        ' a space and Designacao, uppercased (GetNome). Each class appears at most once, even
+        ' when the input repeats a description.
         Dim result As IEnumerable(Of Integer) = (From item In dt
-               Where filtro.Exists(Function(t) item.NomeReduzidoParaTurma = t)
+               Where filtro.Exists(Function(t) item.GetNome() = t)
                Select item.Pk_Turma)
 
         Return If(result Is Nothing, New List(Of Integer), result.ToList)
