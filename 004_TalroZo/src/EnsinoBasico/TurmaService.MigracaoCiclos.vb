@@ -152,11 +152,11 @@ Namespace EnsinoBasico
             'E por fim as tabelas com nível mais acima
 
             ActiveRecord(Of OfertaCurricular).Delete(OfertaCurricular.Columns.Fk_Turma, idTurma)
-            ' The remaining tables are cleared by the same idTurma value, so their order among
-            ' themselves does not depend on the Turma row.
-            ActiveRecord(Of Turma).Delete(idTurma)
+            ' The remaining tables refer to the class by idTurma, so they are cleared before the
+            ' Turma row itself, which goes last.
             ActiveRecord(Of DisciplinaTurmaMISI).Delete(DisciplinaTurmaMISI.Columns.Fk_Turma, idTurma)
             ActiveRecord(Of TempoLectivoTurma).Delete(TempoLectivoTurma.Columns.Fk_Turma, idTurma)
+            ActiveRecord(Of Turma).Delete(idTurma)
 
         End Sub
 
