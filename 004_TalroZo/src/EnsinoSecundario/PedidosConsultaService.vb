@@ -108,13 +108,11 @@ Public Class PedidosConsultaService
     End Sub
 
     Public Shared Sub SavePedidoConsulta(Of T)(emailEE As String, idAluno As Integer, fkMatricula As Integer, dataClass As T, user As String, data As Date, tipo As Tipo, assunto As String, mensagem As String, enviaMensagemPessoalAdministrativo As Boolean)
-        ' When the flag is false, nothing is saved either, not only the message, so the request is
-        ' not recorded.
-        If Not enviaMensagemPessoalAdministrativo Then Return
+        ' The request is always saved; the flag only decides whether the staff are told.
         ' This runs before the message, because the message carries pedido.Id in its extra JSON.
         Dim pedido As ImagensOrmModel.PedidosConsulta = SavePedidoConsulta(emailEE, idAluno, fkMatricula, dataClass, user, data, tipo)
 
-        EnviarMensagemPessoalAdministrativo(pedido, assunto, mensagem)
+        If enviaMensagemPessoalAdministrativo Then EnviarMensagemPessoalAdministrativo(pedido, assunto, mensagem)
     End Sub
 
     Private Shared Function SavePedidoConsulta(Of T)(emailEE As String, idAluno As Integer, fkMatricula As Integer, dataClass As T, user As String, data As Date, tipo As Tipo) As ImagensOrmModel.PedidosConsulta
