@@ -198,7 +198,7 @@ Public Class AccoesDisciplinaresService
                    vbCrLf & " AND " & DALIDENT.RegistoDisciplinar.Columns.AplicacaoOrigem & " = @p1"
         Dim lresults As DataTable = SQL.Q(BdItem.IDENT, SQuery, SQL.Parameter("p1", CInt(app)),
                                           SQL.Parameter("dataInicio", TalroZoExtensions.StartOfDay(dataInicio).Date),
-                                          SQL.Parameter("dataFim", TalroZoExtensions.EndOfDay(dataFim).Date))
+                                          SQL.Parameter("dataFim", TalroZoExtensions.EndOfDay(dataFim)))
 
         For Each r As DataRow In lresults.Rows
             lRegistos.Add(RegistoFromDataRow(r))
