@@ -172,14 +172,16 @@ Namespace GLOBAL_
                 If incluirEFA AndAlso SubSistema.TemEfa() Then
                     ' The placeholder 9999 fills FK_Ano and FK_Nivel because this track has no
                     ' curricular year. The EFA branch below never looks it up. The ids are
-                    ' integers, so they go into the SQL text as a comma list.
+                    ' integers, so they go into the SQL text as a comma list. This track has no
+                    ' school-year column, so a class counts when its dates overlap the year's.
+                    Dim anoEfa As New InovarDal.DALIDENT.AnoLectivo(InovarDal.DALIDENT.AnoLectivo.Columns.Ano, anoLetivo)
                     Dim sqlEfa As String = $"select m.IdAluno FK_Aluno, 9999 FK_Ano, 9999 FK_Nivel, m.Id PK_Matricula, m.DataMatricula DataMatricula, 
 m.IdEncarregadoEduc FK_EncEdu, t.Id PK_Turma, t.Designacao Designacao, t.IdEscola FK_Escola, 8 Aplicacao
 from EFA_Matricula m
 join EFA_Turma t on m.IdTurma = t.Id
-where m.IdAluno in ({l.ToCsv()})"
+where m.IdAluno in ({l.ToCsv()}) and t.Fim >= @dataIni and t.Inicio <= @dataFim"
 
-                    Dim dtEFA = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.EFA, sqlEfa)
+                    Dim dtEFA = MilaLia.Core.SQL.Q(MilaLia.Core.Shared.BdItem.EFA, sqlEfa, MilaLia.Core.SQL.Parameter("dataIni", anoEfa.P1DataInicio.Date), MilaLia.Core.SQL.Parameter("dataFim", anoEfa.P3DataFim.Date))
                     table.Merge(dtEFA)
                 End If
             Next
