@@ -205,7 +205,9 @@ Public Class FiltrosService
             Try
 
                 SQL.X(BdItem.SIGE, q, TIME_OUT, {pAno})
-            Catch ex As Exception
+            Catch ex As Exception When SQL.Q(BdItem.GLOBAL_, "select top 1 1 from L_FiltrosRegular", SQL.EmptyParam).Rows.Count = 0
+                ' The table is rebuilt only while it holds no rows, so no year or subsystem loaded
+                ' before is lost; any other failure reaches the caller.
                 Dim updater As New BDsUpdater(1, New BdItem() {BdItem.GLOBAL_})
                 updater.PrepareUpdates(BdItem.GLOBAL_)
 
