@@ -134,7 +134,7 @@ Namespace GLOBAL_
 
         ''' <summary>
         ''' Returns those ids from lId that have at least one arts-integrated enrolment and no
-        ''' matching entry in CursosArtisticos_CodigoMISI.
+        ''' matching entry in CursosArtisticos_CodigoMISI that is not marked deleted.
         ''' </summary>
         Public Function VerificaSeTemAlunosEnsinoArtisticoIntegradoESemCurso(ByVal lId As List(Of Integer)) As List(Of Integer)
             ' An empty input returns an empty list without querying.
@@ -151,7 +151,7 @@ Namespace GLOBAL_
 
             ' Ids with no match in lcursos are the ones returned.
             For Each idt In dtIdsTurmas
-                Dim curso = lcursos.Find(Function(f) f.Fk_Turma = idt)
+                Dim curso = lcursos.Find(Function(f) f.Fk_Turma = idt AndAlso Not f.DeletedOnHasValue)
                 If Not curso Is Nothing Then
                 Else
                     l.Add(idt)
