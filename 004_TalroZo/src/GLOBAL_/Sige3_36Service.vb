@@ -882,11 +882,9 @@ Namespace GLOBAL_
                         If exportarAutorizacaoSaida Then
                             WSUt.SaidaLivre = True
                             WSUt.SaidaUltimoTempo = True
-                            Try
-                                WSUt.AutorizaSaidaAlmoco = dr("AutorizaAlmoco")
-                            Catch exx As Exception
-
-                            End Try
+                            ' An EFA enrolment holds no lunch authorisation, so EFA students get it
+                            ' with the other exits, as Sige3Service's EFA export gives them.
+                            WSUt.AutorizaSaidaAlmoco = True
                         End If
 
                         Dim resSave = ws.SalvarUtilzador2(WSUt)
