@@ -102,7 +102,8 @@ Public Class ClassificacoesService
 
     ''' <summary>
     ''' Lists the student's subjects in the class with their three term grades and status, ordered
-    ''' by MC.Ordem. Same filter and grouping rules as the module listing.
+    ''' by MC.Ordem. Same filter and grouping rules as the module listing. The subjects added to
+    ''' the student's curriculum follow, with no status filter.
     ''' </summary>
     Public Function DaListaDisciplinasAlunoTurmaComNotas(pkTurma As Integer, pkAluno As Integer, soMatriculado As Boolean) As List(Of DTOUnidadesCurricularesAlunoComNotas)
         Dim res = New List(Of DTOUnidadesCurricularesAlunoComNotas)
@@ -167,6 +168,32 @@ Public Class ClassificacoesService
                                                               Extensions.Data.DataRows.Try(Of Boolean)(dr, DALENSINOBASICO.LinhaMatriculaNota.Columns.Nota3PPositiva, False)
                                                               )
             res.Add(uc)
+        Next
+
+        ' Subjects added to the student's curriculum follow, flagged True. They carry the
+        ' AdicaoCurriculoAluno key where the others carry the grade-line key, and 0 as the
+        ' enrolment-line key.
+        For Each dr As DataRow In dtAc.Rows
+
+            Dim situacao = u.TryGetValue(dr(DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_SituacaoMatricula), 0)
+            Dim descricao = ""
+            If dicSituacoes.ContainsKey(situacao) Then
+                descricao = dicSituacoes(situacao).Descricao
+            End If
+
+            res.Add(New DTOUnidadesCurricularesAlunoComNotas(dr(DALENSINOBASICO.Disciplina.Columns.Pk_Disciplina), dr(DALENSINOBASICO.Disciplina.Columns.NomeExtenso),
+                                                             u.TryGetValue(dr(DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_TipoAvaliacao), 0),
+                                                             Extensions.Data.DataRows.Try(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota1P), u.TryGetValue(dr(DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_Alinea1Periodo), 0),
+                                                             Extensions.Data.DataRows.Try(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota2P), u.TryGetValue(dr(DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_Alinea2Periodo), 0),
+                                                             Extensions.Data.DataRows.Try(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota3P), u.TryGetValue(dr(DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Fk_Alinea3Periodo), 0),
+                                                             u.TryGetValue(dr(DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Pk_AdicaoCurriculoAluno), 0), 0, situacao, descricao,
+                                                             True, False,
+                                                             Extensions.Data.DataRows.Try(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota1PDescricao),
+                                                             Extensions.Data.DataRows.Try(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota2PDescricao),
+                                                             Extensions.Data.DataRows.Try(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota3PDescricao),
+                                                             Extensions.Data.DataRows.Try(Of Boolean)(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota1PPositiva, False),
+                                                             Extensions.Data.DataRows.Try(Of Boolean)(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota2PPositiva, False),
+                                                             Extensions.Data.DataRows.Try(Of Boolean)(dr, DALENSINOBASICO.AdicaoCurriculoAluno.Columns.Nota3PPositiva, False)))
         Next
 
         Return res
