@@ -39,9 +39,11 @@ Public Class FicheirosService
 
         ' Stays Nothing when no row has this key.
         Dim dto As BriteRix.DALDTOs.DTODocumentosSumario = Nothing
+        Dim util As New TalroZo.GLOBAL_.UtilService()
         For Each dr As DataRow In ds.Tables(0).Rows
-            ' No fallback here: a DBNull Descricao or Documento makes the cast throw.
-            dto = New BriteRix.DALDTOs.DTODocumentosSumario(CInt(dr(DocumentosSumariosModulo.Columns.Pk_DocumentoSumarioModulo)), CInt(dr("FK_Sumario")), CStr(dr("NomeFicheiro")), CStr(dr("Descricao")), CType(dr("Documento"), Byte()))
+            ' As in the list, a DBNull Descricao becomes Nothing and a DBNull Documento an empty
+            ' array.
+            dto = New BriteRix.DALDTOs.DTODocumentosSumario(CInt(dr(DocumentosSumariosModulo.Columns.Pk_DocumentoSumarioModulo)), CInt(dr("FK_Sumario")), CStr(dr("NomeFicheiro")), util.TryGetValue(Of String)(dr("Descricao"), Nothing), util.TryGetValue(Of Byte())(dr("Documento"), New Byte() {}))
         Next
 
         Return dto
