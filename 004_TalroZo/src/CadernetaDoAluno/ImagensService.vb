@@ -11,8 +11,8 @@ Public Class ImagensService
     End Sub
 
     ''' <summary>
-    ''' Returns Nothing when no row has this key. Descricao and Documento are converted without a
-    ''' DBNull check, so the row must hold values in them.
+    ''' Returns Nothing when no row has this key. As in the list, a DBNull Descricao becomes Nothing
+    ''' and a DBNull Documento an empty array.
     ''' </summary>
     Public Shared Function DaDadosDocumentoSumarioDiario(ByVal IDDocumentoSumarioDiario As Integer) As BriteRix.DALDTOs.DTODocumentosSumario
         Dim Ds As DataSet
@@ -23,12 +23,13 @@ Public Class ImagensService
         .ExecuteDataSet()
 
         Dim nImagem As BriteRix.DALDTOs.DTODocumentosSumario = Nothing
+        Dim ListaUtils As New GLOBAL_.UtilService
         For Each R As DataRow In Ds.Tables(0).Rows
-            nImagem = New BriteRix.DALDTOs.DTODocumentosSumario(CInt(R("PK_DocumentoSumario")),
-                                                       CInt(R("FK_Sumario")),
+            nImagem = New BriteRix.DALDTOs.DTODocumentosSumario(CInt(R("PK_DocumentoSumarioDiario")),
+                                                       CInt(R("FK_SumarioDiario")),
                                                        CStr(R("NomeFicheiro")),
-                                                       CStr(R("Descricao")),
-                                                       CType(R("Documento"), Byte()))
+                                                       ListaUtils.TryGetValue(Of String)(R("Descricao"), Nothing),
+                                                       ListaUtils.TryGetValue(Of Byte())(R("Documento"), New Byte() {}))
         Next
 
         Return nImagem
