@@ -225,14 +225,15 @@ Partial Public Class FaltasService
     End Function
 
     ''' <summary>
-    ''' Lists student, absence date and turn for a class within an inclusive date range. With
-    ''' preEscolar the module filter is dropped and every module is returned.
+    ''' Lists student, absence date, start time and turn for a class within an inclusive date range.
+    ''' With preEscolar the module filter is dropped and every module is returned.
     ''' </summary>
     Public Function DaListaPksAlunosFaltaramDiaTemposLectivosModulo(ByVal dataInicio As Date, ByVal dataTermo As Date, ByVal pkTurma As Int32, ByVal pkDisciplina As Int32, ByVal preEscolar As Boolean) As DataTable
 
         Dim [Select] As String = DB.Select(
             Matricula.Columns.Fk_Aluno + " AS Fk_Aluno",
             MatriculaFaltaModulo.Columns.DataFalta + " AS DataFalta",
+            MatriculaFaltaModulo.Columns.HoraInicio + " AS HoraInicio",
             LinhaMatriculaModulo.Columns.Fk_OfertaTurnoModulo + " AS Fk_OfertaTurno"
         ).From(MatriculaFaltaModulo.Schema).
         InnerJoin(LinhaMatriculaModulo.Pk_LinhaMatriculaModuloColumn, MatriculaFaltaModulo.Fk_LinhaMatriculaModuloColumn).

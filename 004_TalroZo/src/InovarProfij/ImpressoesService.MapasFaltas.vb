@@ -320,9 +320,10 @@ Namespace InovarProfij
 
                 'Busca uma data row com as faltas
 
-                Dim tempo As Integer = CInt(row("Fk_TempoLectivo"))
+                ' A module absence is stored with the start time of its lesson, not a lesson slot.
+                Dim tempo As String = DataRows.Try(Of String)(row, "HoraInicio", "")
                 Dim filtroFaltas = "DataFalta = '" & dataSumario & "'" & " AND " &
-                                   "Fk_TempoLectivo = " & tempo
+                                   "HoraInicio = '" & tempo & "'"
 
                 Dim listaLinhaFaltas As DataRow()
                 ' Every module of the summaries must be in modulosDoCurso, or the indexer throws.
