@@ -341,10 +341,18 @@ Public Class CurriculosBll
 
     End Sub
 
+    ''' <summary>
+    ''' Opens (True) or closes (False) each course in its school's active year, as
+    ''' AlteraEstadoCursos does for a given year: an open course starts no later than that year and
+    ''' has no end; a closed one ends the year before.
+    ''' </summary>
     Public Sub ChangeStateCursos(dCursos As Dictionary(Of Integer, Boolean))
         Dim dados = New CursoCollection
         For Each kvp In dCursos
             Dim c = New DALENSINOBASICO.Curso(kvp.Key)
+            Dim anoLectivo = New EnsinoBasico.AnoLectivoService().GetAnoLectivoActivo(c.Fk_Escola)
+            If kvp.Value AndAlso c.AnoLectivoInicio > anoLectivo Then c.AnoLectivoInicio = anoLectivo
+            c.AnoLectivoFim = If(kvp.Value, 0, anoLectivo - 1)
             dados.Add(c)
         Next
 
