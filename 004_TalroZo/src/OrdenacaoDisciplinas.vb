@@ -47,9 +47,11 @@ Public Class OrdenacaoDisciplinas
                 OpcaoDisciplinar = " (LEIII)"
             End If
             Dim tipodis = lstTipoDisciplinaOficiais.FirstOrDefault(Function(x) x.Fk_MatrizCurricular = oMatrizOficial.Pk_MatrizCurricular)
+            ' A row with no subject-type row reads as type 0 (component "CC", no group).
+            Dim idTipo As Integer = If(tipodis Is Nothing, 0, tipodis.Fk_TipoDisciplina)
 
-            Dim Componente = (New HabilitacoesService).DaComponenteDisciplina(tipodis.Fk_TipoDisciplina)
-            Dim Grupo = (New HabilitacoesService).DaGrupoDisciplina(tipodis.Fk_TipoDisciplina)
+            Dim Componente = (New HabilitacoesService).DaComponenteDisciplina(idTipo)
+            Dim Grupo = (New HabilitacoesService).DaGrupoDisciplina(idTipo)
             If (Not String.IsNullOrEmpty(Grupo)) Then
                 Grupo = " " & Grupo
             End If
@@ -59,7 +61,7 @@ Public Class OrdenacaoDisciplinas
             lst = lstCursoAssociados.FindAll(Function(x) x.Fk_Disciplina = oMatrizOficial.Fk_Disciplina And x.Fk_GrupoOpcaoDisciplinar = oMatrizOficial.Fk_GrupoOpcaoDisciplinar)
             ' The school row must match on subject, option group and subject type. The first such
             ' row wins, and with no match IdMatriz stays 0.
-            Dim tipoMatriz = lstTipoDisciplina.FirstOrDefault(Function(x) x.Fk_TipoDisciplina = tipodis.Fk_TipoDisciplina And lst.Select(Function(f) f.Pk_MatrizCurricular).Contains(x.Fk_MatrizCurricular))
+            Dim tipoMatriz = lstTipoDisciplina.FirstOrDefault(Function(x) x.Fk_TipoDisciplina = idTipo And lst.Select(Function(f) f.Pk_MatrizCurricular).Contains(x.Fk_MatrizCurricular))
 
             Dim idMatriz As Integer = 0
 
