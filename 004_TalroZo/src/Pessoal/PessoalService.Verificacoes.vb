@@ -237,17 +237,18 @@ Namespace Pessoal
             StSql = DB.Select(PessoalTempoServico.Columns.Escola).From(PessoalTempoServico.Schema).BuildSqlStatement
 
             StSql += "WHERE (" & PessoalTempoServico.Fk_PessoalColumn.QualifiedName & " = @IDFuncionario) "
-            ' Only the start date of each stored period is tested against the range. End dates are
-            ' not compared.
-            StSql += "AND (" & ServiceUtil.SQLIsBetweenParam(PessoalTempoServico.DataInicioColumn.QualifiedName, "DataInicio", "DataFim") & ") "
+            ' The period being edited is not compared with itself.
+            StSql += "AND (" & PessoalTempoServico.Pk_PessoalTempoServicoColumn.QualifiedName & " <> @IDPessoalTempoLectivo) "
+            ' A stored period overlaps when it starts by DataFim and ends on or after DataInicio
+            ' (one with no end date counts as ending on its start date).
+            StSql += "AND (" & ServiceUtil.SQLDateLessOrEqual(PessoalTempoServico.DataInicioColumn.QualifiedName, "DataFim") & ") "
+            StSql += "AND (" & ServiceUtil.SQLDateGreaterOrEqual("ISNULL(" & PessoalTempoServico.DataFimColumn.QualifiedName & ", " & PessoalTempoServico.DataInicioColumn.QualifiedName & ")", "DataInicio") & ") "
             StSql += "GROUP BY " & PessoalTempoServico.Columns.Escola & " "
-            ' A school counts as a conflict only when two or more periods there start inside the
-            ' range. For example, two periods at the same school that both start within
-            ' DataInicio..DataFim give False.
-            StSql += "HAVING (COUNT(" & PessoalTempoServico.Columns.Escola & ") > 1) "
+            ' Any one overlapping period with a school is a conflict.
+            StSql += "HAVING (COUNT(" & PessoalTempoServico.Columns.Escola & ") > 0) "
 
             ' The time of day is dropped so that whole days are compared.
-            Dim Dt As DataTable = SQL.Q(SubsonicProviderHelpers.Pessoal, StSql, SQL.Parameter("IDFuncionario", IDFuncionario), SQL.Parameter("DataInicio", DataInicio.Date), SQL.Parameter("DataFim", DataFim.Date))
+            Dim Dt As DataTable = SQL.Q(SubsonicProviderHelpers.Pessoal, StSql, SQL.Parameter("IDFuncionario", IDFuncionario), SQL.Parameter("IDPessoalTempoLectivo", IDPessoalTempoLectivo), SQL.Parameter("DataInicio", DataInicio.Date), SQL.Parameter("DataFim", DataFim.Date))
 
             If Dt.Rows.Count = 0 Then
                 Return True
