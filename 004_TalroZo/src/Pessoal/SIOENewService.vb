@@ -355,7 +355,7 @@ Public Class SIOENewService
                 dr("Data Ultima Alteração Remuneratoria") = Replace(dr.Try(Of Date)("DataEscalao", New Date(1900, 1, 1)).To_ddmmyyyy_ZeroPadded, "-", "/")
             End If
 
-            If New Integer() {11, 12}.Contains(VinculosCIT) AndAlso Docente = "S" Then
+            If New Integer() {41, 42}.Contains(VinculosCIT) AndAlso Docente = "S" Then
 
                 Dim PVHorarioAnterior As Double = dr.Try("Vencimento Base", 0R)
 
