@@ -1323,14 +1323,16 @@ Namespace Pessoal
                 PessBD.Save(Left(UtilizadorLOG, 50))
 
 
-                ' Any key of zero or more marks the transfer row as handled. Only negative keys
-                ' skip this step.
+                ' Only a stored transfer row is marked as handled. Negative, zero or unknown
+                ' keys skip this step.
                 If Not PKTransferencia < 0 Then
                     Dim rec As New GalmelioDal.DALPESSOAL.D_TransferenciaFuncionario(PKTransferencia)
-                    rec.PedidoTratado = True
-                    rec.DataPedidoTratado = Date.Now
-                    rec.Fk_PessoalTratouPedido = FKPessoalTratouPedido
-                    rec.Save(UtilizadorParaLOG)
+                    If Not rec.IsNew Then
+                        rec.PedidoTratado = True
+                        rec.DataPedidoTratado = Date.Now
+                        rec.Fk_PessoalTratouPedido = FKPessoalTratouPedido
+                        rec.Save(UtilizadorParaLOG)
+                    End If
                 End If
 
 
