@@ -67,10 +67,10 @@ Partial Public Class ValidadorVencService
             End If
 
             Dim total As Double = 0
-            ' File lines are matched on NIF against Pk_Pessoal and summed. With no match the file
+            ' File lines are matched on the employee's key and summed. With no match the file
             ' total stays 0, so any nonzero withholding is reported.
-            If dtoFicheiroIRS.FicheiroIRS_Linhas.Exists(Function(x) x.NIF = Pk_Pessoal) Then
-                total = dtoFicheiroIRS.FicheiroIRS_Linhas.Where(Function(x) x.NIF = Pk_Pessoal).Sum(Function(x) x.Desconto_IRSSuplementar)
+            If dtoFicheiroIRS.FicheiroIRS_Linhas.Exists(Function(x) x.FK_Pessoal = Pk_Pessoal) Then
+                total = dtoFicheiroIRS.FicheiroIRS_Linhas.Where(Function(x) x.FK_Pessoal = Pk_Pessoal).Sum(Function(x) x.Desconto_IRSSuplementar)
             End If
 
             ' Both sides are rounded to 2 decimals before comparing. For example, 100.004 and
