@@ -165,7 +165,7 @@ Namespace SemestresProfissional
                             End If
                             copiados.Add(h)
                         Else
-                            mapeamentoWi(keyStrHoraIndividual).AddRange(d.FK_Professores)
+                            mapeamentoWi(keyStrHoraIndividual) = mapeamentoWi(keyStrHoraIndividual).Concat(d.FK_Professores).ToList()
                         End If
                     Next
 
@@ -415,7 +415,7 @@ Namespace SemestresProfissional
                                 End If
                                 copiados.Add(h)
                             Else
-                                mapeamentoWi(keyStrHoraIndividual).AddRange(tempoDoMapeamento.Item(i.Pk_HorarioDatas))
+                                mapeamentoWi(keyStrHoraIndividual) = mapeamentoWi(keyStrHoraIndividual).Concat(tempoDoMapeamento.Item(i.Pk_HorarioDatas)).ToList()
                             End If
                         End If
                     End If
