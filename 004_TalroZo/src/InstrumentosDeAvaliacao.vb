@@ -410,13 +410,13 @@ Partial Public Class InstrumentosDeAvaliacao
             avl.MaximoBase100 = nota.FimIntervaloMensaoBaseCem
             avl.AplicacaoOrigem = instrumentoAvaliar.AplicacaoOrigem
 
-            ' A failed save leaves that grade's ID unchanged and the loop moves on. The error is
-            ' not rethrown, so the caller gets the instrument back as if every grade had been
-            ' saved.
+            ' A failed save is rethrown, so the caller learns that this grade and the ones after
+            ' it were not saved.
             Try
                 nota.ID = api.GravarAvaliacao(avl)
             Catch ex As Exception
                 Dim message As String = ex.Message
+                Throw
             End Try
         Next
 
