@@ -12,9 +12,10 @@ Partial Public Class AuxiliosService
 
 #Region "Auxilio: Mudar Docente de Livro/Sumários"
     ''' <summary>
-    ''' Moves every reference to IDProfessorOriginal onto IDProfessorFinal in both databases, then
-    ''' fills the _Deleted columns. For example, with 12 and 40, each UPDATE rewrites a column value
-    ''' of 12 to 40 and leaves other teachers untouched.
+    ''' Records IDProfessorOriginal in the _Deleted column of each row that holds it, then moves
+    ''' every reference to IDProfessorOriginal onto IDProfessorFinal in both databases. For example,
+    ''' with 12 and 40, each UPDATE rewrites a column value of 12 to 40 and leaves other teachers
+    ''' untouched.
     ''' </summary>
     Public Sub SwitchDocente(ByVal IDProfessorOriginal As Integer, NomePOriginal As String, _
                              ByVal IDProfessorFinal As Integer, NomePFinal As String, _
@@ -27,6 +28,86 @@ Partial Public Class AuxiliosService
         ' The log entry is written before any UPDATE runs, so it is recorded even when a later
         ' batch throws.
         oLog.SaveLog("AUXILIO UNIFICOU DOCENTE", IP, "Unificou o Docente:'" & NomePOriginal & "' PKOriginal:'" & IDProfessorOriginal & "' com o Docente:'" & NomePFinal & "' PKFinal:'" & IDProfessorFinal & "'", "", Nothing, Utilizador)
+
+        'BDIdent
+        Dim bCalendario As Boolean = False
+        ' Probes whether P_CalendarioReunioesProfissional exists on cnnIdent. Any exception, not
+        ' only a missing table, leaves bCalendario False and skips the calendar updates.
+        Try
+            UtilService.ExecuteSQL(cnnIdent, "SELECT * FROM P_CalendarioReunioesProfissional")
+            bCalendario = True
+        Catch ex As Exception
+            bCalendario = False
+        End Try
+
+        'Marcar como Deleted
+        ' Only the rows that still hold the original teacher are marked, before the moves below
+        ' make them look like the final teacher's own rows.
+        'BD1
+        sql = "UPDATE A_FichaAlunoApoio SET FK_ProfessorApoio_Deleted = " & IDProfessorOriginal & _
+        " WHERE (FK_ProfessorApoio_Deleted IS NULL AND FK_ProfessorApoio = " & IDProfessorOriginal & "); "
+        sql += "UPDATE A_SumarioApoioApagado SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+                " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE A_SumarioApoioIndividual SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE D_CalendarioEpocaRecuperacao SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_ActasDireccaoCurso SET FK_Presidente_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Presidente_Deleted IS NULL AND FK_Presidente = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_ActasDireccaoCurso SET FK_Secretario_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Secretario_Deleted IS NULL AND FK_Secretario = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_EquipaPedagogicaActas SET FK_Presidente_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Presidente_Deleted IS NULL AND FK_Presidente = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_EquipaPedagogicaActas SET FK_Secretario_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Secretario_Deleted IS NULL AND FK_Secretario = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_LinhaMatriculaRegistoAvaliacao SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_MatriculaAlunoFCT SET FK_ProfessorOrientador_Deleted = " & IDProfessorOriginal & _
+                " WHERE (FK_ProfessorOrientador_Deleted IS NULL AND FK_ProfessorOrientador = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_MatriculaAlunoPAP SET FK_ProfessorOrientador_Deleted = " & IDProfessorOriginal & _
+                " WHERE (FK_ProfessorOrientador_Deleted IS NULL AND FK_ProfessorOrientador = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_MatriculaComportamentoAluno SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_ProfessorTurno SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_ProfessorTurno SET FK_ProfessorSubstitui_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_ProfessorSubstitui_Deleted IS NULL AND FK_ProfessorSubstitui = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_Turma SET FK_ProfessorDirectorCurso_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_ProfessorDirectorCurso_Deleted IS NULL AND FK_ProfessorDirectorCurso = " & IDProfessorOriginal & "); "
+        sql += "UPDATE M_Turma SET FK_ProfessorDirectorTurma_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_ProfessorDirectorTurma_Deleted IS NULL AND FK_ProfessorDirectorTurma = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_ProfessorAgenda SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_ProfessorCargaHoraria SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_ProfessorSinteses SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+              " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_ProfessorSintesesFaltas SET FK_ProfessorSintese_Deleted = " & IDProfessorOriginal & _
+              " WHERE (FK_ProfessorSintese_Deleted IS NULL AND FK_ProfessorSintese = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_ProfessorSumario SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+              " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_ProfessorSumarioApagado SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+              " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_ProfessorSumarioLog SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+              " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_ProfessorSumarioLog SET FK_ProfessorInicial_Deleted = " & IDProfessorOriginal & _
+              " WHERE (FK_ProfessorInicial_Deleted IS NULL AND FK_ProfessorInicial = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_SumarioDTurmaDCurso SET FK_Professor_Deleted = " & IDProfessorOriginal & _
+              " WHERE (FK_Professor_Deleted IS NULL AND FK_Professor = " & IDProfessorOriginal & ") "
+        UtilService.ExecuteSQL(cnn, sql)
+
+        'BDIdent
+        sql = "UPDATE P_NotificacaoProfessor SET FK_ProfessorProfissional_Deleted = " & IDProfessorOriginal & _
+              " WHERE (FK_ProfessorProfissional_Deleted IS NULL AND FK_ProfessorProfissional = " & IDProfessorOriginal & "); "
+        sql += "UPDATE P_NotificacaoProfessor SET FK_ProfessorDestinatarioProfissional_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_ProfessorDestinatarioProfissional_Deleted IS NULL AND FK_ProfessorDestinatarioProfissional = " & IDProfessorOriginal & "); "
+        If bCalendario Then
+            sql += "UPDATE P_CalendarioReunioesProfissional SET FK_ProfessorPresidente_Deleted = " & IDProfessorOriginal & _
+               " WHERE (FK_ProfessorPresidente_Deleted IS NULL AND FK_ProfessorPresidente = " & IDProfessorOriginal & "); "
+            sql += "UPDATE P_CalendarioReunioesProfissional SET FK_ProfessorSecretario_Deleted = " & IDProfessorOriginal & _
+                  " WHERE (FK_ProfessorSecretario_Deleted IS NULL AND FK_ProfessorSecretario = " & IDProfessorOriginal & ") "
+        End If
+        UtilService.ExecuteSQL(cnnIdent, sql)
 
         'BD1
         sql = "UPDATE A_FichaAlunoApoio SET FK_ProfessorApoio = " & IDProfessorFinal & _
@@ -83,21 +164,11 @@ Partial Public Class AuxiliosService
               " WHERE (FK_ProfessorInicial = " & IDProfessorOriginal & "); "
         sql += "UPDATE P_SumarioDTurmaDCurso SET FK_Professor = " & IDProfessorFinal & _
               " WHERE (FK_Professor = " & IDProfessorOriginal & ") "
-        ' First batch, on cnn. The cnnIdent batch below is a separate call made only after this
-        ' one returns.
+        ' The moves on cnn. The cnnIdent batch below is a separate call made only after this one
+        ' returns.
         UtilService.ExecuteSQL(cnn, sql)
 
         'BDIdent
-        Dim bCalendario As Boolean = False
-        ' Probes whether P_CalendarioReunioesProfissional exists on cnnIdent. Any exception, not
-        ' only a missing table, leaves bCalendario False and skips the calendar updates.
-        Try
-            UtilService.ExecuteSQL(cnnIdent, "SELECT * FROM P_CalendarioReunioesProfissional")
-            bCalendario = True
-        Catch ex As Exception
-            bCalendario = False
-        End Try
-
         ' These notification tables are reached through cnnIdent, not cnn.
         sql = "UPDATE P_NotificacaoProfessor SET FK_ProfessorProfissional = " & IDProfessorFinal & _
               " WHERE (FK_ProfessorProfissional = " & IDProfessorOriginal & "); "
@@ -112,73 +183,6 @@ Partial Public Class AuxiliosService
                   " WHERE (FK_ProfessorSecretario = " & IDProfessorOriginal & ") "
         End If
         ' If this call fails, the cnn batch above has already been executed by its own call.
-        UtilService.ExecuteSQL(cnnIdent, sql)
-
-        'Marcar como Deleted
-        'BD1
-        sql = "UPDATE A_FichaAlunoApoio SET FK_ProfessorApoio_Deleted = " & IDProfessorOriginal & _
-        " WHERE (FK_ProfessorApoio_Deleted IS NULL); "
-        sql += "UPDATE A_SumarioApoioApagado SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-                " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE A_SumarioApoioIndividual SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE D_CalendarioEpocaRecuperacao SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE M_ActasDireccaoCurso SET FK_Presidente_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Presidente_Deleted IS NULL); "
-        sql += "UPDATE M_ActasDireccaoCurso SET FK_Secretario_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Secretario_Deleted IS NULL); "
-        sql += "UPDATE M_EquipaPedagogicaActas SET FK_Presidente_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Presidente_Deleted IS NULL); "
-        sql += "UPDATE M_EquipaPedagogicaActas SET FK_Secretario_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Secretario_Deleted IS NULL); "
-        sql += "UPDATE M_LinhaMatriculaRegistoAvaliacao SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE M_MatriculaAlunoFCT SET FK_ProfessorOrientador_Deleted = " & IDProfessorOriginal & _
-                " WHERE (FK_ProfessorOrientador_Deleted IS NULL); "
-        sql += "UPDATE M_MatriculaAlunoPAP SET FK_ProfessorOrientador_Deleted = " & IDProfessorOriginal & _
-                " WHERE (FK_ProfessorOrientador_Deleted IS NULL); "
-        sql += "UPDATE M_MatriculaComportamentoAluno SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE M_ProfessorTurno SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE M_ProfessorTurno SET FK_ProfessorSubstitui_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_ProfessorSubstitui_Deleted IS NULL); "
-        sql += "UPDATE M_Turma SET FK_ProfessorDirectorCurso_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_ProfessorDirectorCurso_Deleted IS NULL); "
-        sql += "UPDATE M_Turma SET FK_ProfessorDirectorTurma_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_ProfessorDirectorTurma_Deleted IS NULL); "
-        sql += "UPDATE P_ProfessorAgenda SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE P_ProfessorCargaHoraria SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE P_ProfessorSinteses SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-              " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE P_ProfessorSintesesFaltas SET FK_ProfessorSintese_Deleted = " & IDProfessorOriginal & _
-              " WHERE (FK_ProfessorSintese_Deleted IS NULL); "
-        sql += "UPDATE P_ProfessorSumario SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-              " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE P_ProfessorSumarioApagado SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-              " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE P_ProfessorSumarioLog SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-              " WHERE (FK_Professor_Deleted IS NULL); "
-        sql += "UPDATE P_ProfessorSumarioLog SET FK_ProfessorInicial_Deleted = " & IDProfessorOriginal & _
-              " WHERE (FK_ProfessorInicial_Deleted IS NULL); "
-        sql += "UPDATE P_SumarioDTurmaDCurso SET FK_Professor_Deleted = " & IDProfessorOriginal & _
-              " WHERE (FK_Professor_Deleted IS NULL) "
-        UtilService.ExecuteSQL(cnn, sql)
-
-        'BDIdent
-        sql = "UPDATE P_NotificacaoProfessor SET FK_ProfessorProfissional_Deleted = " & IDProfessorOriginal & _
-              " WHERE (FK_ProfessorProfissional_Deleted IS NULL); "
-        sql += "UPDATE P_NotificacaoProfessor SET FK_ProfessorDestinatarioProfissional_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_ProfessorDestinatarioProfissional_Deleted IS NULL); "
-        If bCalendario Then
-            sql += "UPDATE P_CalendarioReunioesProfissional SET FK_ProfessorPresidente_Deleted = " & IDProfessorOriginal & _
-               " WHERE (FK_ProfessorPresidente_Deleted IS NULL); "
-            sql += "UPDATE P_CalendarioReunioesProfissional SET FK_ProfessorSecretario_Deleted = " & IDProfessorOriginal & _
-                  " WHERE (FK_ProfessorSecretario_Deleted IS NULL) "
-        End If
         UtilService.ExecuteSQL(cnnIdent, sql)
 
     End Sub
