@@ -270,10 +270,9 @@ Partial Public Class ImpressoesService
         'Percorremos a lista de disciplinas e separámos em déces, faltou, recuperou, medidas correctivas e faltou medidas correctivas
         For posicao = 0 To ListaString.Count - 1
             ' Each subject entry is a "#"-separated string with at least five parts. Index 0 is
-            ' matched against IDDisciplina/FK_Disciplina, 2 is passed to the attendance check, the
-            ' OfertaCurricular lookup and the Fk_MatrizCurricular match, 3 is the name shown in
-            ' Disciplina, and 4 is matched against the training component. Index 1 is not used
-            ' here.
+            ' matched against IDDisciplina/FK_Disciplina, 2 is passed to the attendance check and
+            ' the OfertaCurricular lookup, 3 is the name shown in Disciplina, and 4 is matched
+            ' against the training component. Index 1 is not used here.
             Dim IDs() As String = Split(ListaString(posicao), "#")
 
             ' Subjects the student does not attend produce no row at all.
@@ -531,9 +530,9 @@ Partial Public Class ImpressoesService
                 End If
 
                 ' The maxima come from the lookup done once for IDTurma's school year and are
-                ' matched on Fk_MatrizCurricular against IDs(2). Only the first match is used, and
-                ' MaxFaltasGeral stays 0 when nothing matches.
-                Dim MaxFaltasGeral1 As IEnumerable(Of DTOCargaHorariaTurmaCurso) = MaxFaltas.Where(Function(p) p.Fk_MatrizCurricular = Convert.ToInt32(IDs(2)))
+                ' matched on the subject and training component of the row, IDs(0) and IDs(4).
+                ' Only the first match is used, and MaxFaltasGeral stays 0 when nothing matches.
+                Dim MaxFaltasGeral1 As IEnumerable(Of DTOCargaHorariaTurmaCurso) = MaxFaltas.Where(Function(p) p.PK_Disciplina = Convert.ToInt32(IDs(0)) AndAlso p.PK_ComponenteFormacao = Convert.ToInt32(IDs(4)))
                 ' Where never returns Nothing. Count runs the filter once more, and indexing (0)
                 ' runs it again.
                 If MaxFaltasGeral1 IsNot Nothing AndAlso MaxFaltasGeral1.Count <> 0 Then
