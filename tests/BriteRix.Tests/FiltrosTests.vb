@@ -27,4 +27,20 @@ Public Class FiltrosTests
         Assert.Equal({"10.0.0.3"}, porTipo.Select(Function(l) l.Ip))
     End Sub
 
+    <Fact>
+    Public Sub TheFiltersOfParentescoAndItsSiblingsKeepTheRowsOfAKeyColumnWhoseCaseDiffersFromItsProperty()
+        ' The columns are "PK_ParentescoMISI" and "FK_AnoLectivo", the properties Pk_ and Fk_.
+        Dim parentescos As New ParentescoMISICollection
+        parentescos.Add(New ParentescoMISI With {.Pk_ParentescoMISI = 1, .Descricao = "Pai"})
+        parentescos.Add(New ParentescoMISI With {.Pk_ParentescoMISI = 2, .Descricao = "Mae"})
+        parentescos.Where(ParentescoMISI.Columns.Pk_ParentescoMISI, 2).Filter()
+        Assert.Equal({"Mae"}, parentescos.Select(Function(p) p.Descricao))
+
+        Dim tempos As New AnoLectivoTempoLectivoCollection
+        tempos.Add(New AnoLectivoTempoLectivo With {.Fk_AnoLectivo = 7, .Tempo = 1})
+        tempos.Add(New AnoLectivoTempoLectivo With {.Fk_AnoLectivo = 8, .Tempo = 2})
+        tempos.Where(AnoLectivoTempoLectivo.Columns.Fk_AnoLectivo, 8).Filter()
+        Assert.Equal({2}, tempos.Select(Function(t) t.Tempo))
+    End Sub
+
 End Class

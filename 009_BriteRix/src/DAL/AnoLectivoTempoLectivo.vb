@@ -22,9 +22,9 @@ Public Class AnoLectivoTempoLectivoCollection
             Dim item as AnoLectivoTempoLectivo = Me(i)
             For each w as Where in wheres
                 Dim bRemove As Boolean = false
-                ' The Where column name is used as a property name, so it must match a property of
-                ' the item exactly, including case.
-                Dim pi As System.Reflection.PropertyInfo  = item.GetType().GetProperty(w.ColumnName)
+                ' The Where column name is used as a property name of the item, ignoring case, so
+                ' database column names such as "FK_AnoLectivo" also match.
+                Dim pi As System.Reflection.PropertyInfo  = item.GetType().GetProperty(w.ColumnName, System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
                 if (pi.CanRead) Then 
                     Dim val As Object = pi.GetValue(item, Nothing)
                     Select Case w.Comparison

@@ -20,7 +20,7 @@ Public Class ApagouFaltaAlunoCollection
             Dim item as ApagouFaltaAluno = Me(i)
             For each w as Where in wheres
                 Dim bRemove As Boolean = false
-                Dim pi As System.Reflection.PropertyInfo  = item.GetType().GetProperty(w.ColumnName)
+                Dim pi As System.Reflection.PropertyInfo  = item.GetType().GetProperty(w.ColumnName, System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
                 if (pi.CanRead) Then 
                     Dim val As Object = pi.GetValue(item, Nothing)
                     Select Case w.Comparison

@@ -10,7 +10,7 @@ Public Class EmpresaCollection
             Dim item As Empresa = Me(i)
             For Each [where] As Where In Wheres
                 Dim remove As Boolean = False
-                Dim test = item.GetType().GetProperty([where].ColumnName)
+                Dim test = item.GetType().GetProperty([where].ColumnName, System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
                 If test.CanRead Then
                     Dim val = test.GetValue(item, Nothing)
                     Select Case [where].Comparison

@@ -39,9 +39,9 @@ Namespace DAL
 
                     Dim remove As Boolean = False
 
-                    ' Property lookup by name is case-sensitive, so where.ColumnName has to match
-                    ' the property's spelling exactly.
-                    Dim prop As PropertyInfo = item.[GetType]().GetProperty(where.ColumnName)
+                    ' Property lookup by name ignores case, so where.ColumnName may be the database
+                    ' column name, such as "FK_LinhaMatricula".
+                    Dim prop As PropertyInfo = item.[GetType]().GetProperty(where.ColumnName, BindingFlags.IgnoreCase Or BindingFlags.Public Or BindingFlags.Instance)
 
                     If prop.CanRead Then
 

@@ -21,9 +21,9 @@ Namespace DAL
                     Dim p As System.Reflection.PropertyInfo
                     Dim val As Object
                     Dim isMatch As Boolean = False
-                    ' The Where column name is used as a property name, so it must match a public
-                    ' property of MatriculaAlunoPAPJuriActum exactly.
-                    p = item.GetType().GetProperty(test.ColumnName)
+                    ' The Where column name is used as a public property name of
+                    ' MatriculaAlunoPAPJuriActum, ignoring case, so database column names match too.
+                    p = item.GetType().GetProperty(test.ColumnName, System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
                     If p.CanRead Then
                         val = p.GetValue(item, Nothing)
 

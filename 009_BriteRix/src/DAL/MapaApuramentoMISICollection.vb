@@ -25,7 +25,7 @@ Namespace DAL
 				Dim item As MapaApuramentoMISI = Me(i)
 				For Each where As [Where] In wheres
 					Dim compare As Boolean = False
-					Dim myPi As System.Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName)
+					Dim myPi As System.Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName, System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
 					If myPi.CanRead Then
 						Dim val As Object = myPi.GetValue(item, Nothing)
 						Select Case where.Comparison

@@ -25,8 +25,8 @@ Namespace DAL
                  
                 For Each constraint As where In wheres                        
                     Dim shouldDelete as Boolean = False  
-                    ' The constraint's ColumnName must equal a property name of the item.
-                    Dim prop as System.Reflection.PropertyInfo  = item.GetType.GetProperty(constraint.ColumnName)                              
+                    ' The constraint's ColumnName must equal a property name of the item, ignoring case.
+                    Dim prop as System.Reflection.PropertyInfo  = item.GetType.GetProperty(constraint.ColumnName, System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)                              
                     If prop.CanRead Then  
                         Dim ob as object = prop.GetValue(item,nothing)  
                         Dim c as Comparison = Constraint.Comparison   

@@ -29,7 +29,7 @@ Namespace DAL
                 For Each test As Where In wheres
                     Dim shouldDelete As Boolean = False
 
-                    Dim pi As PropertyInfo = item.GetType().GetProperty(test.ColumnName)
+                    Dim pi As PropertyInfo = item.GetType().GetProperty(test.ColumnName, BindingFlags.IgnoreCase Or BindingFlags.Public Or BindingFlags.Instance)
                     If pi.CanRead Then
                         Dim val As Object = pi.GetValue(item, Nothing)
                         Select Case test.Comparison

@@ -31,9 +31,9 @@ Namespace DAL
                     
                     Dim bRemoveIt As Boolean = false
 					
-					' The condition's column name is used as a property name, matched exactly
-					' including case, so it must name a property of OrgaoGestao.
-					Dim pInfo As Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName)
+					' The condition's column name is used as a property name of OrgaoGestao,
+					' ignoring case, so database column names such as "PK_OrgaoGestao" also match.
+					Dim pInfo As Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance)
 
                     If pInfo.CanRead Then
 

@@ -29,9 +29,9 @@ Namespace DAL
                     
                     Dim bRemoveIt As Boolean = false
 					
-					' Where column names are looked up as property names, matched exactly
-					' including case, so they must name a property of ParentescoMISI.
-					Dim pInfo As Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName)
+					' Where column names are looked up as property names of ParentescoMISI, ignoring
+					' case, so database column names such as "PK_ParentescoMISI" also match.
+					Dim pInfo As Reflection.PropertyInfo = item.GetType().GetProperty(where.ColumnName, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance)
 
                     If pInfo.CanRead Then
 

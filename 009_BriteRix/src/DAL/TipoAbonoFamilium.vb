@@ -26,8 +26,8 @@ Public Class TipoAbonoFamiliumCollection
             For Each column As Where In wheres
                 Dim remove As Boolean = False
                 ' Each Where's column name is looked up as a property of the item by reflection,
-                ' so it must name a property exactly as declared here, not the database column.
-                Dim propInfo As System.Reflection.PropertyInfo = item.[GetType]().GetProperty(column.ColumnName)
+                ' ignoring case, so the database column "PK_TipoAbonoFamilia" also matches.
+                Dim propInfo As System.Reflection.PropertyInfo = item.[GetType]().GetProperty(column.ColumnName, System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
                 If propInfo.CanRead Then
                     Dim Value = propInfo.GetValue(item, Nothing)
                     ' Only Equals comparisons are evaluated; a Where with any other comparison
