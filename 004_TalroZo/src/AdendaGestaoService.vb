@@ -320,9 +320,9 @@ Public Class AdendaGestaoService
                 If Not d.ContainsKey(d_.IdAdenda) Then d.Item(d_.IdAdenda) = 0
 
                 Dim marcaEntregue As String = ""
-                ' If there are several delivery rows, only the first one for this addendum is
-                ' checked.
-                Dim resi As InfoExcel = res.FirstOrDefault(Function(x) x.IdAdenda = d_.IdAdenda)
+                ' If there are several delivery rows for this addendum, the first one with a
+                ' delivery date is taken.
+                Dim resi As InfoExcel = res.FirstOrDefault(Function(x) x.IdAdenda = d_.IdAdenda AndAlso x.DataEntrega.Year > 1900)
 
                 ' Dates in or before 1900, including the default Date of year 1, count as not
                 ' handed in.
