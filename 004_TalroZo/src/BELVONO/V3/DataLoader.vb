@@ -373,8 +373,8 @@ Public Class DataLoader
 #Region " mapas "
 
     Private Function GetIdFreguesiaByCodMisi(codfreguesia As String) As Integer
-        ' Blank codes are logged as unmatched and mapped to 0; a code that parses to 0 returns 0
-        ' without logging.
+        ' Blank codes and codes missing from _freguesias are logged as unmatched and mapped to 0;
+        ' a code that parses to 0 returns 0 without logging.
         Dim key As String = Trim(codfreguesia)
         If String.IsNullOrWhiteSpace(codfreguesia) Then
             _logger.Freguesias.Add(key)
@@ -382,7 +382,10 @@ Public Class DataLoader
         End If
         Dim _freguesia = ToInt32(key)
         If _freguesia = 0 Then Return 0
-        ' Direct indexing: a parish code missing from _freguesias raises KeyNotFoundException.
+        If Not _freguesias.ContainsKey(_freguesia) Then
+            _logger.Freguesias.Add(key)
+            Return 0
+        End If
         Dim f = _freguesias(_freguesia)
         ' Keyed by id, so a parish used many times is emitted once.
         _freguesiasGravar(f.IdFreguesia) = f
