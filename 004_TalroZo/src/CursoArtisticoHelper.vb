@@ -183,10 +183,12 @@ Partial Public Class CursoArtisticoHelper
 
         ' The enrolment instrument is used only when the previous subjects have no instrument of
         ' their own. Otherwise the name is empty, so every changed instrument subject is reported.
+        ' A subject missing from the previous ones is compared as an empty name, so it counts as
+        ' changed.
         Dim nomeInstrumentoAnterior = If(Not disciplinasAnteriores.Values.Any(Function(n) ContemTexto(n, "Instrumento -")) AndAlso Not String.IsNullOrWhiteSpace(nomeInstrumentoMatricula), "Instrumento - " & nomeInstrumentoMatricula.Trim, "")
 
         Return (From d In disciplinasTurma
-                Where Not MesmoTexto(disciplinasAnteriores(d.Key), d.Value) _
+                Where Not MesmoTexto(disciplinasAnteriores.Try(d.Key), d.Value) _
                 AndAlso (Not ContemTexto(d.Value, "Instrumento -") OrElse Not MesmoTexto(d.Value, nomeInstrumentoAnterior))
                 Select d.Key).ToList
 
