@@ -104,25 +104,6 @@ Partial Public Class CursoArtisticoHelper
                     anoLecMaximoBasico = hab3Ciclo.AnoLect7Ano
                 End If
 
-                ''''''''''''''''''''''''''''''''''''
-                'Verificar Reprovações Historico ano transato
-                ''''''''''''''''''''''''''''''''''''
-                Dim sqlHistorico = DB.Select("Distinct " & MatrizCurricular.Columns.Fk_Disciplina).
-                From(Matricula.Schema).
-                InnerJoin(Turma.Pk_TurmaColumn, Matricula.Fk_TurmaColumn).
-                InnerJoin(LinhaMatricula.Fk_MatriculaColumn, Matricula.Pk_MatriculaColumn).
-                InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn).
-                InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn).
-                InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, OfertaCurricular.Fk_MatrizCurricularColumn).BuildSqlStatement()
-                sqlHistorico &= " Where " & Turma.Columns.AnoLectivo & " = @anoLet"
-                sqlHistorico &= " And " & Matricula.Columns.Fk_Aluno & " = @pkAluno"
-                sqlHistorico &= " AND " & MatrizCurricular.Columns.Fk_Disciplina & " in " & UtilService.BuildIN(allFKDisciplinas, "")
-
-                ' The history query looks at the previous school year (anoLet - 1).
-                Dim dtMatriculas As DataTable = SQL.Q(ConnString.Basico, sqlHistorico,
-                                                       SQL.Parameter("anoLet", anoLet - 1),
-                                                           SQL.Parameter("pkAluno", fkAluno))
-
                 If pkHabilitacoesBasico = 0 Then
                     Dim avCount = New DTOAvisosArtistico
                     avCount.Nome = row.Try(Of String)("nome", "")
@@ -136,18 +117,6 @@ Partial Public Class CursoArtisticoHelper
                     Dim habilitacao = New InovarDal.DALIDENT.HabilitacoesArtisticoCollection().
                           Where(InovarDal.DALIDENT.HabilitacoesArtistico.Columns.Fk_Habilitacoes_Basico, pkHabilitacoesBasico).
                           Where(InovarDal.DALIDENT.HabilitacoesArtistico.Columns.AnoLetivo, anoLet - 1).Load()
-
-                    ' Warns when enrolled disciplines minus qualifications for that year is at
-                    ' least 2. For example, 5 enrolled and 3 qualified gives 2, so a warning is
-                    ' added.
-                    If dtMatriculas.Rows.Count > 0 AndAlso Not (dtMatriculas.Rows.Count - habilitacao.Count < 2) Then
-                        Dim avCount = New DTOAvisosArtistico
-                        avCount.Nome = row.Try(Of String)("nome", "")
-                        avCount.NrProcesso = row.Try("NumeroProcesso", 0)
-                        avCount.TipoEnsino = ""
-                        avCount.Aviso = "O aluno tem mais de duas reprovações a disciplinas no ano letivo " & CStr(anoLet - 1) & "/" & CStr(anoLet)
-                        lst.Add(avCount)
-                    End If
 
                     ' A discipline in aeqv sets tocaMovUni, which drives the Instrumento warnings.
                     ' One in aequ sets canto, which drives the Classes de Conjunto warning.
@@ -200,6 +169,37 @@ Partial Public Class CursoArtisticoHelper
                             End If
                         End If
                     Next
+
+                    ''''''''''''''''''''''''''''''''''''
+                    'Verificar Reprovações Historico ano transato
+                    ''''''''''''''''''''''''''''''''''''
+                    Dim sqlHistorico = DB.Select("Distinct " & MatrizCurricular.Columns.Fk_Disciplina).
+                    From(Matricula.Schema).
+                    InnerJoin(Turma.Pk_TurmaColumn, Matricula.Fk_TurmaColumn).
+                    InnerJoin(LinhaMatricula.Fk_MatriculaColumn, Matricula.Pk_MatriculaColumn).
+                    InnerJoin(OfertaTurno.Pk_OfertaTurnoColumn, LinhaMatricula.Fk_OfertaTurnoColumn).
+                    InnerJoin(OfertaCurricular.Pk_OfertaCurricularColumn, OfertaTurno.Fk_OfertaCurricularColumn).
+                    InnerJoin(MatrizCurricular.Pk_MatrizCurricularColumn, OfertaCurricular.Fk_MatrizCurricularColumn).BuildSqlStatement()
+                    sqlHistorico &= " Where " & Turma.Columns.AnoLectivo & " = @anoLet"
+                    sqlHistorico &= " And " & Matricula.Columns.Fk_Aluno & " = @pkAluno"
+                    sqlHistorico &= " AND " & MatrizCurricular.Columns.Fk_Disciplina & " in " & UtilService.BuildIN(allFKDisciplinas, "")
+
+                    ' The history query looks at the previous school year (anoLet - 1).
+                    Dim dtMatriculas As DataTable = SQL.Q(ConnString.Basico, sqlHistorico,
+                                                           SQL.Parameter("anoLet", anoLet - 1),
+                                                               SQL.Parameter("pkAluno", fkAluno))
+
+                    ' Warns when enrolled disciplines minus qualifications for that year is at
+                    ' least 2. For example, 5 enrolled and 3 qualified gives 2, so a warning is
+                    ' added.
+                    If dtMatriculas.Rows.Count > 0 AndAlso Not (dtMatriculas.Rows.Count - habilitacao.Count < 2) Then
+                        Dim avCount = New DTOAvisosArtistico
+                        avCount.Nome = row.Try(Of String)("nome", "")
+                        avCount.NrProcesso = row.Try("NumeroProcesso", 0)
+                        avCount.TipoEnsino = ""
+                        avCount.Aviso = "O aluno tem mais de duas reprovações a disciplinas no ano letivo " & CStr(anoLet - 1) & "/" & CStr(anoLet)
+                        lst.Add(avCount)
+                    End If
 
 
                     ' Unlike habilitacao, h2 holds qualifications from every year for this basic
