@@ -35,8 +35,9 @@ Partial Public Class DataWareHouseLoader
         ' One entry per student with support, used both as the absence query filter and for the
         ' student-number lookup.
         Dim alunosComApoio = apoios.Distinct(Function(x) x.PK_Aluno)
-        ' Absences are fetched once for all these students and matched to each support record in
-        ' memory below.
+        ' Absences from this school year's sessions are fetched once for all these students and
+        ' matched to each support record in memory below.
+        Dim anoLectivo As New InovarDal.DALIDENT.AnoLectivo(InovarDal.DALIDENT.AnoLectivo.Columns.Ano, Year)
         Dim SumariosFaltas = InovarDal.DALENSINOBASICO.DB _
                                                                             .Select(InovarDal.DALENSINOBASICO.SumarioFaltaApoioIndividual.Columns.Fk_Aluno _
                                                                                    , InovarDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Fk_Professor _
@@ -46,6 +47,7 @@ Partial Public Class DataWareHouseLoader
                                                                     .InnerJoin(InovarDal.DALENSINOBASICO.SumarioApoioIndividual.Pk_SumarioApoioIndividualColumn _
                                                                                , InovarDal.DALENSINOBASICO.SumarioFaltaApoioIndividual.Fk_SumarioApoioColumn) _
                                     .Where(InovarDal.DALENSINOBASICO.SumarioFaltaApoioIndividual.Columns.Fk_Aluno).In(alunosComApoio) _
+                                    .And(InovarDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.DataSumario).IsBetweenAnd(anoLectivo.P1DataInicio.Date, anoLectivo.P3DataFim.Date) _
                                 .ExecuteDataSet().Tables(0)
         Dim processos = New GLOBAL_.AlunoService().GetProcessosAlunos(alunosComApoio.ToList())
         Dim SumariosFaltasTyped = GLOBAL_.UtilService.ToTypedList(Of LoaderHelperDataStructs.FaltasAlunoApoio)(SumariosFaltas)
@@ -98,6 +100,7 @@ Partial Public Class DataWareHouseLoader
         End If
 
         Dim alunosComApoio = apoios.Distinct(Function(x) x.PK_Aluno)
+        Dim anoLectivo As New InovarDal.DALIDENT.AnoLectivo(InovarDal.DALIDENT.AnoLectivo.Columns.Ano, Year)
         Dim SumariosFaltas = BriteRix.DAL.DB _
                                                                             .Select(BriteRix.DAL.SumarioFaltaApoioIndividual.Columns.Fk_Aluno _
                                                                                    , BriteRix.DAL.SumarioApoioIndividual.Columns.Fk_Professor _
@@ -107,6 +110,7 @@ Partial Public Class DataWareHouseLoader
                                                                     .InnerJoin(BriteRix.DAL.SumarioApoioIndividual.Pk_SumarioApoioIndividualColumn _
                                                                                , BriteRix.DAL.SumarioFaltaApoioIndividual.Fk_SumarioApoioColumn) _
                                     .Where(BriteRix.DAL.SumarioFaltaApoioIndividual.Columns.Fk_Aluno).In(alunosComApoio) _
+                                    .And(BriteRix.DAL.SumarioApoioIndividual.Columns.DataSumario).IsBetweenAnd(anoLectivo.P1DataInicio.Date, anoLectivo.P3DataFim.Date) _
                                 .ExecuteDataSet().Tables(0)
         Dim processos = New GLOBAL_.AlunoService().GetProcessosAlunos(alunosComApoio.ToList())
         Dim SumariosFaltasTyped = GLOBAL_.UtilService.ToTypedList(Of LoaderHelperDataStructs.FaltasAlunoApoio)(SumariosFaltas)

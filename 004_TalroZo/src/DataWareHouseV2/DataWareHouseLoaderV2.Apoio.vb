@@ -41,12 +41,14 @@ Namespace DataWareHouseV2
 
             Dim alunos = apoio.Distinct(Function(x) x.PK_Aluno)
 
-            ' These absence rows are not filtered by school year. Each row is one absence from an
-            ' individual support session, carrying the session's teacher and group.
+            ' Only absences from sessions within this school year are read. Each row is one absence
+            ' from an individual support session, carrying the session's teacher and group.
+            Dim anoLectivo As New DALIDENT.AnoLectivo(DALIDENT.AnoLectivo.Columns.Ano, Year)
             Dim dt = DB.Select(GalmelioDal.DALENSINOBASICO.SumarioFaltaApoioIndividual.Columns.Fk_Aluno, GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Fk_Professor, GalmelioDal.DALENSINOBASICO.SumarioFaltaApoioIndividual.Columns.Fk_Disciplina, GalmelioDal.DALENSINOBASICO.SumarioApoioIndividual.Columns.Grupo) _
                 .From(SumarioFaltaApoioIndividual.Schema) _
                 .InnerJoin(SumarioApoioIndividual.Pk_SumarioApoioIndividualColumn, SumarioFaltaApoioIndividual.Fk_SumarioApoioColumn) _
-                .Where(SumarioFaltaApoioIndividual.Columns.Fk_Aluno).In(alunos).ExecuteDataSet().Tables(0)
+                .Where(SumarioFaltaApoioIndividual.Columns.Fk_Aluno).In(alunos) _
+                .And(SumarioApoioIndividual.Columns.DataSumario).IsBetweenAnd(anoLectivo.P1DataInicio.Date, anoLectivo.P3DataFim.Date).ExecuteDataSet().Tables(0)
 
             Dim processos = New GLOBAL_.AlunoService().GetProcessosAlunos(alunos.ToList)
             Dim highSclItems = GLOBAL_.UtilService.ToTypedList(Of LoaderHelperDataStructs.FaltasAlunoApoio)(dt)
@@ -95,11 +97,13 @@ Namespace DataWareHouseV2
 
             Dim alunos = apoio.Distinct(Function(x) x.PK_Aluno)
 
+            Dim anoLectivo As New DALIDENT.AnoLectivo(DALIDENT.AnoLectivo.Columns.Ano, Year)
             Dim dt = BriteRix.DAL.DB.Select _
                             (BriteRix.DAL.SumarioFaltaApoioIndividual.Columns.Fk_Aluno, BriteRix.DAL.SumarioApoioIndividual.Columns.Fk_Professor, BriteRix.DAL.SumarioFaltaApoioIndividual.Columns.Fk_Disciplina, BriteRix.DAL.SumarioApoioIndividual.Columns.Grupo) _
                             .From(BriteRix.DAL.SumarioFaltaApoioIndividual.Schema) _
                             .InnerJoin(BriteRix.DAL.SumarioApoioIndividual.Pk_SumarioApoioIndividualColumn, BriteRix.DAL.SumarioFaltaApoioIndividual.Fk_SumarioApoioColumn) _
-                            .Where(BriteRix.DAL.SumarioFaltaApoioIndividual.Columns.Fk_Aluno).In(alunos).ExecuteDataSet().Tables(0)
+                            .Where(BriteRix.DAL.SumarioFaltaApoioIndividual.Columns.Fk_Aluno).In(alunos) _
+                            .And(BriteRix.DAL.SumarioApoioIndividual.Columns.DataSumario).IsBetweenAnd(anoLectivo.P1DataInicio.Date, anoLectivo.P3DataFim.Date).ExecuteDataSet().Tables(0)
 
             Dim processos = New GLOBAL_.AlunoService().GetProcessosAlunos(alunos.ToList)
             Dim highSclItems = GLOBAL_.UtilService.ToTypedList(Of LoaderHelperDataStructs.FaltasAlunoApoio)(dt)
