@@ -215,8 +215,12 @@ or (t.Inicio < @P1DataInicio and t.Fim > @P3DataFim)", DALEducacaoFormacaoAdulto
 
 #Region "Query Dets Turma Rec"
 
+        ' The recurrent records key their years by order (14, 15, 16), so the requested recurrent
+        ' levels are translated to those keys, as for the vocational query.
+        Dim niveisRec = LevelEnum.AnosRecorrente.Where(Function(x) niveis.Contains(x.ID)).Select(Function(x) x.Order).ToList()
+
         ' Unlike the vocational query, this one has no teacher join, so recurrent groups carry no
-        ' subjects or teachers. It also filters Fk_Ano by niveis directly.
+        ' subjects or teachers.
         Dim sqlCols2 As String() = {
      "distinct " & InovarRecorrenteDAL.DAL.Disciplina.Columns.Pk_Disciplina, InovarRecorrenteDAL.DAL.Disciplina.Columns.NomeExtenso, InovarRecorrenteDAL.DAL.Disciplina.Columns.Sigla, InovarRecorrenteDAL.DAL.Turma.Columns.Fk_Ano, InovarRecorrenteDAL.DAL.MatrizCurricular.Columns.Fk_GrupoOpcaoDisciplinar,
      InovarRecorrenteDAL.DAL.MatrizCurricular.OrdemColumn.QualifiedName, InovarRecorrenteDAL.DAL.Turma.Columns.Designacao, InovarRecorrenteDAL.DAL.MatrizCurricular.Columns.Fk_Curso, InovarRecorrenteDAL.DAL.Curso.NomeColumn.QualifiedName, InovarRecorrenteDAL.DAL.Turma.Columns.Pk_Turma, InovarRecorrenteDAL.DAL.Turma.Columns.ExportarMISI
@@ -229,7 +233,7 @@ or (t.Inicio < @P1DataInicio and t.Fim > @P3DataFim)", DALEducacaoFormacaoAdulto
             .InnerJoin(InovarRecorrenteDAL.DAL.Disciplina.Pk_DisciplinaColumn, InovarRecorrenteDAL.DAL.MatrizCurricular.Fk_DisciplinaColumn) _
             .InnerJoin(InovarRecorrenteDAL.DAL.OfertaTurno.Fk_OfertaCurricularColumn, InovarRecorrenteDAL.DAL.OfertaCurricular.Pk_OfertaCurricularColumn) _
             .InnerJoin(InovarRecorrenteDAL.DAL.Curso.Pk_CursoColumn, InovarRecorrenteDAL.DAL.MatrizCurricular.Fk_CursoColumn) _
-            .Where(InovarRecorrenteDAL.DAL.Turma.Columns.Fk_Ano).[In](niveis) _
+            .Where(InovarRecorrenteDAL.DAL.Turma.Columns.Fk_Ano).[In](niveisRec) _
             .And(InovarRecorrenteDAL.DAL.Turma.Columns.AnoLectivo).IsEqualTo(Year) _
             .ExecuteDataSet().Tables(0)
 
