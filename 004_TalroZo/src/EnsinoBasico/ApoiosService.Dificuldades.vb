@@ -272,14 +272,14 @@ Partial Public Class ApoiosService
     End Function
 
     ''' <summary>
-    ''' Returns the period's Editavel flag as it is stored. An id of 0 returns False without loading
-    ''' anything.
+    ''' Returns True when the period is not editable (its Editavel flag is off). An id of 0 returns
+    ''' False without loading anything.
     ''' </summary>
     Public Function verificaSeEpocaEstaBloqueada(idEpoca As Integer) As Boolean
         If (idEpoca = 0) Then Return False
 
         Dim epoca = New EpocasLectiva(idEpoca)
-        Return epoca.Editavel
+        Return Not epoca.Editavel
     End Function
 
 End Class
