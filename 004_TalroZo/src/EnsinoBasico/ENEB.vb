@@ -594,6 +594,7 @@ Public Class ENEB
         Dim examesColl As New RegistoExameCollection
 
         Dim aluServ As New AlunoService
+        Dim pksAlunosImportados As New List(Of Integer)
 
         For Each alunoENEB In alunos
 
@@ -601,14 +602,13 @@ Public Class ENEB
 
             If pkAlu = 0 Then Continue For
 
-            ' All exam records of this student, school and year are deleted and logged here. The
-            ' new records are only written by the BatchSave at the end, so a failure before that
-            ' leaves these students with no exam records.
-            Dim allExames = DeleteENEB_PFEB(pkEscola, anoLectivo, pkAlu, user, ip)
+            ' All exam records of this student, school and year are deleted and logged only after
+            ' every student's grades have been read, just before the BatchSave at the end, so a
+            ' failure while reading them leaves the existing records in place.
+            pksAlunosImportados.Add(pkAlu)
 
             For Each pksDisc In alunoENEB.Notas.Select(Function(x) x.PK_Disciplina).Distinct
                 Dim currExame As New RegistoExame
-                Dim currExameBD = allExames.FirstOrDefault(Function(x) pksDisc.Contains(x.Fk_Disciplina))
 
                 For Each notaRow In (From x In alunoENEB.Notas Where pksDisc.Equals(x.PK_Disciplina))
 
@@ -654,6 +654,10 @@ Public Class ENEB
 
                 If currExame.Fk_Aluno <> 0 Then examesColl.Add(currExame)
             Next
+        Next
+
+        For Each pkAlu In pksAlunosImportados
+            DeleteENEB_PFEB(pkEscola, anoLectivo, pkAlu, user, ip)
         Next
 
         examesColl.BatchSave("5710918F-5DF2-4E8F-B94E-D8342B477563")
