@@ -50,6 +50,17 @@ Namespace EnsinoBasico.Log
                     Dim matriculaItem = itemsMatricula.
                         FirstOrDefault(Function(x) CType(x.Obj, Matricula).Pk_Matricula = obj.Fk_Matricula)
                     Dim matricula As Matricula = If(matriculaItem Is Nothing, Nothing, CType(matriculaItem.Obj, Matricula))
+                    dto.Data.CodigoEscola = obj.CodigoEscola
+                    dto.Data.NomeEscola = obj.NomeEscola
+                    If matricula IsNot Nothing Then
+                        Dim aluno As New DALIDENT.IdentAluno(matricula.Fk_Aluno)
+                        dto.Data.NumeroProcesso = aluno.NumeroProcesso
+                        dto.Data.NomeAluno = aluno.Nome
+                        Dim turma As New Turma(matricula.Fk_Turma)
+                        dto.Data.AnoTurma = New DALIDENT.NomeAnoEscolar(turma.Fk_Ano).NomeAbreviadoParaTurma
+                        dto.Data.DesignacaoTurma = turma.Designacao
+                        dto.Data.AnoLetivo = turma.AnoLectivo
+                    End If
                     l.Add(dto)
                 Next itemRaw
             Next item
