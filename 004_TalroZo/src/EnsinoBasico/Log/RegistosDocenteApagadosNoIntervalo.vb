@@ -53,7 +53,8 @@ Friend Class RegistosDocenteApagadosNoIntervalo
                 Dim Disciplina As New DALENSINOBASICO.Disciplina(IdDisciplina)
                 LogDTO.Data.ADisciplina = New DTO.Disciplina With {.IdDisciplina = IdDisciplina,
                                                                    .NomeDisciplina = Disciplina.NomeExtenso}
-                Dim Horario As New DALIDENT.Horario(IdProfessor)
+                Dim IdHorario As Int32 = row.Try(DALIDENT.Horario.Columns.Pk_Horario, 0)
+                Dim Horario As New DALIDENT.Horario(IdHorario)
                 Dim GrupoHorario As New DALIDENT.Horario(Horario.Fk_GrupoOpcaoDisciplinar)
                 LogDTO.Data.OHorario = New DTO.Horario With {.Dia = Horario.Dia,
                                                             .GrupoApoio = GrupoHorario.GrupoApoio,
