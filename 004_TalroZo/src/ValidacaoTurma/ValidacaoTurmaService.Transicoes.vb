@@ -154,7 +154,7 @@ Namespace ValidacaoTurma
                     ' When the recomputed flags differ from the logged ones, the anomaly is
                     ' recorded and the stored flags stay unchanged.
                     If (atualTransita10Ano <> log.ValorActualTransita10Ano) Or (atualTransita11Ano <> log.ValorActualTransita11Ano) Then
-                        listaAnomalias.Add(New RegistoDeValidacao(ident.Nome, ident.NumeroProcesso, turma.Designacao, turma.Fk_Ano, turma.AnoLectivo, Anomalias.ExamesEmPontosHabilitacoes))
+                        listaAnomalias.Add(New RegistoDeValidacao(ident.Nome, ident.NumeroProcesso, turma.Designacao, turma.Fk_Ano, turma.AnoLectivo, Anomalias.AlunosComTransicoesErradas))
                     Else
                         habilitacao.Transita10Ano = atualTransita10Ano
                         habilitacao.Transita11Ano = atualTransita11Ano
