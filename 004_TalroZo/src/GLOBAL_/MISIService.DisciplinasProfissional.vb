@@ -112,7 +112,9 @@ Namespace GLOBAL_
                     dtM.Save(Left(User, 50))
                 End If
             Next
-
+            ' A class with no offer left gets 0 on the keep list, so the NOT IN list below is never
+            ' empty and the class's records are still removed.
+            If lfk_matrizuRecriar.Count = 0 Then lfk_matrizuRecriar.Add(0)
 
             'retira as disciplinas que já não devem estar na turma de profissional
             Dim data1 As DataSet = GalmelioDal.DALENSINOBASICO.DB.Select.From(GalmelioDal.DALENSINOBASICO.DisciplinaTurmaMISI.Schema).Where(GalmelioDal.DALENSINOBASICO.DisciplinaTurmaMISI.Columns.Fk_Turma).IsEqualTo(IDTurma).And(GalmelioDal.DALENSINOBASICO.DisciplinaTurmaMISI.Columns.Fk_MatrizCurricular).NotIn(lfk_matrizuRecriar).And(GalmelioDal.DALENSINOBASICO.DisciplinaTurmaMISI.Columns.AppItem).IsEqualTo([Shared].AppItem.Profissional).ExecuteDataSet()
@@ -285,7 +287,8 @@ Namespace GLOBAL_
         End Function
 
         ''' <summary>
-        ''' Lists classes in the given year that have an enrolled offer without a statistics code.
+        ''' Lists classes in the given year, in any school grouped under IDEscola, that have an
+        ''' enrolled offer without a statistics code.
         ''' </summary>
         Public Function DaListaTurmasSemDisciplinaMISIParaExportacao(ByVal IDEscola As Integer, ByVal AnoLectivo As Integer) As List(Of DALDTOs.DTOTurmas)
             Dim lista As New List(Of DALDTOs.DTOTurmas)
@@ -306,7 +309,9 @@ Namespace GLOBAL_
                                                              "INNER JOIN [dbo].[M_OfertaCurricular] ON [dbo].[M_OfertaTurno].[FK_OfertaCurricular] = [dbo].[M_OfertaCurricular].[PK_OfertaCurricular] " &
                                                              "INNER JOIN [dbo].[M_Turma] ON [dbo].[M_OfertaCurricular].[FK_Turma] = [dbo].[M_Turma].[PK_Turma] " &
                                                              "left Join D_DisciplinaTurmaMISI ON [dbo].[M_OfertaCurricular].[FK_MatrizCurricular] = [dbo].[D_DisciplinaTurmaMISI].[FK_MatrizCurricular] and PK_Turma = [dbo].[D_DisciplinaTurmaMISI].[FK_Turma] " &
-                                                            " Where AnoLectivo = @AnoLectivo and (CodigoMISI = 0 or CodigoMISI is null)", SQL.Parameter(Of Integer)("AnoLectivo", AnoLectivo))
+                                                            " Where AnoLectivo = @AnoLectivo and (CodigoMISI = 0 or CodigoMISI is null)" &
+                                                            " and [dbo].[M_Turma].[FK_Escola] in (select PK_EscolaAgrupamento from " & SQL.GetBdName([Shared].BdItem.Ident) & ".dbo.D_EscolasAgrupamento where FK_Escola = @IdEscola)",
+                                                            SQL.Parameter(Of Integer)("AnoLectivo", AnoLectivo), SQL.Parameter(Of Integer)("IdEscola", IDEscola))
 
             ' Every FK_Ano in dt must be a key here, or the indexer in the loop throws.
             ListaAnosEscolares = util.DaListaNomeAnoEscolar(dt.Distinct(DALENSINOBASICO.Turma.Columns.Fk_Ano))

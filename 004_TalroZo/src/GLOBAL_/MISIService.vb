@@ -399,7 +399,9 @@ Partial Public Class MISIService
             End If
         Next
         ' Matrices collected above are kept. Rows with a null matrix fail the NOT IN test, so they
-        ' are not deleted.
+        ' are not deleted. A class with no offer gets 0 on the list, so it is never empty and the
+        ' class's records are still removed.
+        If ListaMatriz.Count = 0 Then ListaMatriz.Add(0)
         Dim dsDisciplinasToDelete = DALENSINOBASICO.DB.Select() _
                         .From(DisciplinaTurmaMISI.Schema) _
                         .Where(DisciplinaTurmaMISI.Columns.Fk_Turma).IsEqualTo(IDTurma).
