@@ -203,14 +203,16 @@ Partial Public Class TurmasService
                 Dim grupo As Integer = 0
                 ' The module must exist in Cursos_Ufcd, or this lookup throws.
                 Dim disciplinaDescricao = dicUfcd(f.Fk_Disciplina).Ufcd
+                ' The module's abbreviation, with the option suffix, labels the all-shifts entry.
+                Dim sigla As String = dicUfcd(f.Fk_Disciplina).Sigla
 
                 Select Case f.Fk_GrupoOpcaoDisciplinar
                     Case 22
                         disciplinaDescricao = disciplinaDescricao & " (LE1)"
-                        row("Sigla") = row.Try(Of String)("Sigla") & " (LE1)"
+                        sigla = sigla & " (LE1)"
                     Case 24
                         disciplinaDescricao = disciplinaDescricao & " (LE2)"
-                        row("Sigla") = row.Try(Of String)("Sigla") & " (LE2)"
+                        sigla = sigla & " (LE2)"
                 End Select
 
                 If verificaTurnos(f.Fk_OfertaTurno) Then
@@ -260,7 +262,7 @@ Partial Public Class TurmasService
                     numTurno = CInt(listaX(0)("Turnos"))
                 End If
                 If (turmas_Disciplina(f.Fk_Turma & "#" & f.Fk_Disciplina).Count = numTurno) Then
-                    disciplinaDescricao = "<Todos os Turnos (" & row.Try(Of String)("Sigla") & ")>"
+                    disciplinaDescricao = "<Todos os Turnos (" & sigla & ")>"
                     ' Offer shift 0 stands for all shifts. The assignment overwrites, so each
                     ' class and module keeps a single all-shifts entry although every shift row
                     ' reaches here.
