@@ -21,9 +21,9 @@ Partial Public Class TurmasService
         Dim todasNotasModulo As List(Of LinhaMatriculaNotasModulo) = TodasAsNotasDasLinhasMatriculaModulo.In(lstAlunosAvModulo.Select(Function(x) x.FK_LinhaMatricula)).ExecuteAsCollection(Of LinhaMatriculaNotasModuloCollection)().ToList()
 
         Dim lstRet As New List(Of DTOAlunoPropostaAvaliacaoProfij)
-        ' Rows come only from the subject list. Students returned only by the module query get no
-        ' row.
-        For Each aluno As DTOAlunoDaTurmaEUnidadeCurricular In lstAlunosAvDisciplina
+        ' Subject rows come first, then module rows. A module line takes its grades from its
+        ' module grade row, which holds no proposed grades, so those stay empty.
+        For Each aluno As DTOAlunoDaTurmaEUnidadeCurricular In lstAlunosAvDisciplina.Concat(lstAlunosAvModulo)
             ' Grades stay empty strings when the line has no grade row, so students without grades
             ' are still listed.
             Dim notaPropostaAv1P As String = ""
@@ -34,7 +34,14 @@ Partial Public Class TurmasService
             Dim notaAv3P As String = ""
 
             'Vamos tentar obter as notas da Av
-            If todasNotasLinhas.Exists(Function(x) x.Fk_LinhaMatricula = aluno.FK_LinhaMatricula) Then
+            If aluno.IsModulo Then
+                Dim linhaNotaModulo As LinhaMatriculaNotasModulo = todasNotasModulo.Find(Function(x) x.Fk_LinhaMatriculaModulo = aluno.FK_LinhaMatricula)
+                If linhaNotaModulo IsNot Nothing Then
+                    notaAv1P = linhaNotaModulo.Nota1P
+                    notaAv2P = linhaNotaModulo.Nota2P
+                    notaAv3P = linhaNotaModulo.Nota3P
+                End If
+            ElseIf todasNotasLinhas.Exists(Function(x) x.Fk_LinhaMatricula = aluno.FK_LinhaMatricula) Then
                 ' When several grade rows share the same line, only the first one returned is
                 ' used.
                 Dim linhaMatNota As LinhaMatriculaNota = todasNotasLinhas.Where(Function(x) x.Fk_LinhaMatricula = aluno.FK_LinhaMatricula)(0)
