@@ -1142,25 +1142,27 @@ Namespace Pessoal
                                     esc = TalroZoExtensions.FromXML(esc, XMLEscMob)
                                     ' The mobility record's source key is taken before Save. The
                                     ' nested document loop matches on it and then moves the
-                                    ' documents to the key the record holds after saving.
+                                    ' documents to the key the record holds after saving. It runs
+                                    ' only for the record saved under this evaluation, so each
+                                    ' document is saved once.
                                     Dim PK_AvDesMobEsc As Integer = esc.Pk_PessoalAvalDesempenhoMobilizaEsc
                                     If esc.Fk_PessoalAvalDesempenho = PKAvalDesempenhoOrigem Then
                                         esc.Fk_PessoalAvalDesempenho = AvDes.Pk_PessoalAvalDesempenho
                                         esc.DeletedOnHasValue = False
                                         esc.DeletedBy = ""
                                         esc.Save(UtilizadorParaLOG)
-                                    End If
-                                    If Not AvalDesempEscMobDocumentoXML Is Nothing Then
-                                        For Each XMLEscMobDoc In AvalDesempEscMobDocumentoXML
-                                            Dim DocEscMobAV As New GalmelioDal.DALIMAGENS.Pessoal_AvaliacaoDesempenho
-                                            DocEscMobAV = TalroZoExtensions.FromXML(DocEscMobAV, XMLEscMobDoc)
-                                            If DocEscMobAV.Fk_PessoalAvalDesempMobilizaEsc = PK_AvDesMobEsc Then
-                                                DocEscMobAV.Fk_PessoalAvalDesempMobilizaEsc = esc.Pk_PessoalAvalDesempenhoMobilizaEsc
-                                                DocEscMobAV.DeletedOnHasValue = False
-                                                DocEscMobAV.DeletedBy = ""
-                                                DocEscMobAV.Save(UtilizadorParaLOG)
-                                            End If
-                                        Next
+                                        If Not AvalDesempEscMobDocumentoXML Is Nothing Then
+                                            For Each XMLEscMobDoc In AvalDesempEscMobDocumentoXML
+                                                Dim DocEscMobAV As New GalmelioDal.DALIMAGENS.Pessoal_AvaliacaoDesempenho
+                                                DocEscMobAV = TalroZoExtensions.FromXML(DocEscMobAV, XMLEscMobDoc)
+                                                If DocEscMobAV.Fk_PessoalAvalDesempMobilizaEsc = PK_AvDesMobEsc Then
+                                                    DocEscMobAV.Fk_PessoalAvalDesempMobilizaEsc = esc.Pk_PessoalAvalDesempenhoMobilizaEsc
+                                                    DocEscMobAV.DeletedOnHasValue = False
+                                                    DocEscMobAV.DeletedBy = ""
+                                                    DocEscMobAV.Save(UtilizadorParaLOG)
+                                                End If
+                                            Next
+                                        End If
                                     End If
                                 Next
                             End If
