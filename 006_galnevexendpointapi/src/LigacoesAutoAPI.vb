@@ -22,12 +22,8 @@ Public Class LigacoesAutoAPI
     End Function
 
     Private Function SaveEnderecosEndPoint(app As Core.Shared.AppItem, lig As LigacoesAutomaticas) As Responses.Negotiation.Negotiator
-        Dim api = New Core.ApiEndPoint
-        Dim mp = New Core.ModelPersistence
-        For Each item In lig.lEnderecos
-            api.Set(item.AppId, If(item.URL Is Nothing, "", item.URL))
-        Next
-        mp.Set(LigacoesAutoService.BuildKey(app), Newtonsoft.Json.JsonConvert.SerializeObject(lig))
+        Dim lInvalid = LigacoesAutoService.SaveEnderecosWithValidation(app, lig)
+        If lInvalid IsNot Nothing AndAlso lInvalid.Any Then Return Negotiate.WithStatusCode(HttpStatusCode.BadRequest).WithContentType("application/json").WithModel(lInvalid)
         Return Negotiate.WithStatusCode(HttpStatusCode.OK)
     End Function
 

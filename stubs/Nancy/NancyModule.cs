@@ -10,6 +10,7 @@ namespace Nancy
     public enum HttpStatusCode
     {
         OK = 200,
+        BadRequest = 400,
         NotFound = 404,
         InternalServerError = 500
     }

@@ -76,6 +76,15 @@ Public Class LigacoesAutoAPITests
         Assert.Equal(expected, answer.Item2)
     End Sub
 
+    <Fact>
+    Public Sub PostEnderecos_InvalidUrl_Answers400WithoutSaving()
+        ' No SQL Server here: reaching the store would answer 500.
+        Dim answer = Send("POST", "api/ligacoesautoapi/" & CInt(AppItem.MilaLia),
+                          "{""lEnderecos"":[{""AppId"":" & CInt(AppItem.Alunos) & ",""URL"":""not an address""}]}")
+        Assert.Equal(400, answer.Item1)
+        Assert.Contains("not an address", answer.Item2)
+    End Sub
+
     <Theory>
     <InlineData("GET", "api/ligacoesautoapi/unknown/1")>
     <InlineData("GET", "api/ligacoesautoapi/enderecos/abc")>
