@@ -311,9 +311,11 @@ Public Class Zip
         End If
 
         Dim memStr As MemoryStream = New MemoryStream()
-        ' Every entry, not only the first, is appended in archive order to the same stream.
+        ' Only the first file entry is copied; folder entries before it are skipped.
         For Each entry As ICSharpCode.SharpZipLib.Zip.ZipEntry In zipInStream
+            If Not entry.IsFile Then Continue For
             Zip.CopyStreams(zipInStream.GetInputStream(entry), memStr)
+            Exit For
         Next
 
         ' The stream position is left at the end, so a caller must seek to 0 before reading.
