@@ -181,10 +181,9 @@ Namespace DAL
             Next
 
             If IncluirFaltasRecupera Then
-                If MatrizesRecupera.Count > 0 Then
+                If FaltasRecuperaTotal.Rows.Count > 0 Then
                     ' Matrices that have recovered absences but no absences in the period get
-                    ' their own rows, with zero totals. This only runs when at least one subject
-                    ' had absences.
+                    ' their own rows, with zero totals, also when no subject had absences.
                     Dim drsFaltasRec() As DataRow = FaltasRecuperaTotal.Select("IDMatricula = " & IDMatricula & " AND IDMatriz NOT IN " & UtilService.BuildIN(MatrizesRecupera, "") & "")
                     Dim MatrizesRestantes As New List(Of Integer)
                     If drsFaltasRec.Count > 0 Then
