@@ -157,14 +157,15 @@ Partial Public Class ProfissionalApoiosService
 
             Dim lFaltasAluno As List(Of SumarioFaltaApoioIndividual) = dFaltas.Try(idAluno, New List(Of SumarioFaltaApoioIndividual))
             ' The same student can come from several enrolment rows. The later row replaces the
-            ' earlier DTO but takes over its absence list first.
+            ' earlier DTO but takes over its absence list, which already holds the student's absences.
             If dtoResult.ContainsKey(idAluno) Then
                 'Aqui assumimos que o tipo de falta, não é modificado atraves de apoios, logo para fazermos update para UI ter presente.
                 dtoFalta.Faltas = dtoResult(idAluno).Faltas
+            Else
+                For Each f As SumarioFaltaApoioIndividual In lFaltasAluno
+                    dtoFalta.AddFalta(f.Pk_SumarioFaltaApoioIndividual, f.Fk_TipoFalta)
+                Next
             End If
-            For Each f As SumarioFaltaApoioIndividual In lFaltasAluno
-                dtoFalta.AddFalta(f.Pk_SumarioFaltaApoioIndividual, f.Fk_TipoFalta)
-            Next
             dtoResult(idAluno) = dtoFalta
         Next
         Return dtoResult.Values.ToList
