@@ -291,7 +291,7 @@ Public Class SumariosService
     ''' </summary>
     Public Function DaIdSumario(schedule As DTOHorarioDocenteConjunto) As Integer
 
-        Dim dadosSumario = DaDadosSumarioExistente(schedule)
+        Dim dadosSumario = DaDadosSumarioExistente(schedule, schedule.FK_Turma, schedule.FK_OfertaTurno)
 
         If dadosSumario Is Nothing OrElse dadosSumario.Pk_ProfessorSumario = 0 Then
 
@@ -305,7 +305,7 @@ Public Class SumariosService
 
     End Function
 
-    Private Function DaDadosSumarioExistente(schedule As DTOHorarioDocenteConjunto) As DadosSumarioExistente
+    Private Function DaDadosSumarioExistente(schedule As DTOHorarioDocenteConjunto, pkTurma As Integer, pkOfertaTurno As Integer) As DadosSumarioExistente
 
         ' Only professional-course schedules are looked up; other kinds return Nothing, which
         ' callers read as "no summary".
@@ -329,8 +329,8 @@ Public Class SumariosService
         Return Q(1,
                  strSql,
                  Parameter("pkDisciplina", schedule.FK_Disciplina),
-                 Parameter("pkTurma", schedule.FK_Turma),
-                 Parameter("pkOfertaTurno", schedule.FK_OfertaTurno),
+                 Parameter("pkTurma", pkTurma),
+                 Parameter("pkOfertaTurno", pkOfertaTurno),
                  Parameter("horaInicio", schedule.HoraInicio)
                  ).ToTypedList(Of DadosSumarioExistente).FirstOrDefault
 
@@ -384,6 +384,7 @@ Public Class SumariosService
                 ' event's start and end, both ends included. The loop stops at the first group
                 ' whose summary is filled.
                 Dim sumario = lista.FirstOrDefault(Function(x) x.DataSumario.TimeOfDay >= schedule.DataInicio.TimeOfDay AndAlso x.DataSumario.TimeOfDay <= schedule.DataTermo.TimeOfDay)
+                If sumario Is Nothing Then Continue For
 
                 eventStatus.IsFilled = sumario.Pk_SumarioApoio > 0
 
@@ -405,7 +406,7 @@ Public Class SumariosService
                 ' The first existing summary found ends the loop and sets the status. Its addendum
                 ' is looked up with kind 1, the same kind used when deleting class-summary
                 ' addenda.
-                Dim dadosSumario = DaDadosSumarioExistente(schedule)
+                Dim dadosSumario = DaDadosSumarioExistente(schedule, oft.Item1, oft.Item2)
 
                 If dadosSumario IsNot Nothing AndAlso dadosSumario.Pk_ProfessorSumario <> 0 Then
 
