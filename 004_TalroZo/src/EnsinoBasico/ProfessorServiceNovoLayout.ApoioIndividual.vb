@@ -98,13 +98,14 @@ Partial Public Class ProfessorServiceNovoLayout
             'Preserva as fatas já adicionadas para não perder as fatas (pkFalta) adicionadas anteriormente
             If resultsStrucReady.ContainsKey(IDMatricula) Then
                 ' Absences already attached from an earlier row of the same student are carried
-                ' over before this row's absences are added, so a repeated row does not drop
-                ' absence keys.
+                ' over, and already hold this student's absences, so a repeated row neither drops
+                ' nor repeats absence keys.
                 f.Faltas = resultsStrucReady(IDMatricula).Faltas
+            Else
+                For Each sf In faltasAluno
+                    f.AddFalta(sf.Pk_SumarioFaltaApoioIndividual, sf.Fk_TipoFalta)
+                Next
             End If
-            For Each sf In faltasAluno
-                f.AddFalta(sf.Pk_SumarioFaltaApoioIndividual, sf.Fk_TipoFalta)
-            Next
 
             ' Results are keyed by student id, so a student returned in several rows ends up as
             ' one entry; the last row decides dates, situation and the terminado flag.
