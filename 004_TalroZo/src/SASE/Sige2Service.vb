@@ -801,7 +801,7 @@ Public Class Sige2Service
             Return
         End If
         'Seleciona as vendas do produto no Sige2 para sincronizar
-        sSQL = "SELECT LinhaProduto.ProdutoID AS IDProduto, Recibo.Data, SUM(LinhaProduto.Qtd) AS SaidasQT, SUM(Recibo.Valor) AS ValorRecibo, Produto.Stock "
+        sSQL = "SELECT LinhaProduto.ProdutoID AS IDProduto, Recibo.Data, SUM(LinhaProduto.Qtd) AS SaidasQT, SUM(LinhaProduto.Qtd * Produto.Preço) AS ValorRecibo, Produto.Stock "
         sSQL &= "FROM Recibo INNER JOIN LinhaProduto ON Recibo.ReciboID = LinhaProduto.ReciboID INNER JOIN Produto ON LinhaProduto.ProdutoID = Produto.ProdutoID "
         sSQL &= "WHERE (Recibo.Data >= CONVERT(DATETIME, @DataInicio, 105) AND Recibo.Data < CONVERT(DATETIME, @DataFim, 105)) AND (LinhaProduto.ProdutoID = @FKProdutoSige) "
         sSQL &= "GROUP BY LinhaProduto.ProdutoID, Recibo.Data, Produto.Stock "
