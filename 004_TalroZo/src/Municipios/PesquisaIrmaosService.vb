@@ -28,8 +28,8 @@ Namespace Municipios
                 End If
             End If
 
-            Dim numIdeeInt As Integer = 0
-            If IsNumeric(numIDEE) Then numIdeeInt = CInt(numIDEE)
+            Dim numIdeeInt As Long = 0
+            If IsNumeric(numIDEE) Then numIdeeInt = CLng(numIDEE)
 
             Dim codEscolaInt As Integer = Q([Shared].BdItem.Escola, "select PK_EscolaAgrupamento from D_EscolasAgrupamento where CodigoEscolaMISI = " & codEscola).FirstCell(Of Integer)(0)
 
