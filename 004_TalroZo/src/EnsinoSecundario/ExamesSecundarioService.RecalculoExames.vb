@@ -229,10 +229,10 @@ Partial Public Class ExamesSecundarioService
                     End If
 
                     Dim lmns As New LinhaMatriculaNotasSecundario(pkLmnes)
-                    ' CodExame is compared as a string, so "7" counts as greater than "60" while
-                    ' "100" does not. The flag is true when the same student has, for the same
+                    ' CodExame is compared as a number, so "547" counts as greater than 60 while
+                    ' "7" does not. The flag is true when the same student has, for the same
                     ' CodDisciplina, any level-2 exam whose code passes that comparison.
-                    Dim temRegExame As Boolean = esActuais.ToList().FindAll(Function(x) x.Fk_Aluno = e.Fk_Aluno AndAlso x.CodDisciplina = e.CodDisciplina AndAlso x.Fk_Nivel = 2 AndAlso x.CodExame > "60").Any(Function(x) x.Fk_Nivel = 2 AndAlso x.CodExame > "60")
+                    Dim temRegExame As Boolean = esActuais.ToList().FindAll(Function(x) x.Fk_Aluno = e.Fk_Aluno AndAlso x.CodDisciplina = e.CodDisciplina AndAlso x.Fk_Nivel = 2 AndAlso uService.CDouble(x.CodExame) > 60).Any(Function(x) x.Fk_Nivel = 2 AndAlso uService.CDouble(x.CodExame) > 60)
                     lmns.TemRegistoExame = temRegExame
 
 
