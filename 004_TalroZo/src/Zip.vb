@@ -239,8 +239,8 @@ Public Class Zip
             Return Nothing
         End If
 
-        ' ASCII encoding turns every non-ASCII character into "?".
-        Dim enc = New System.Text.ASCIIEncoding()
+        ' UTF-8 encoding keeps accented and other non-ASCII characters.
+        Dim enc = New System.Text.UTF8Encoding()
         Dim buffer As Byte() = enc.GetBytes(json)
 
         Using memStream = New System.IO.MemoryStream()
@@ -304,22 +304,27 @@ Public Class Zip
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function DeCompressFirstEntry(zipFilePath As String, x As String, password As String) As IO.Stream
-        Dim zipInStream = New ICSharpCode.SharpZipLib.Zip.ZipFile(zipFilePath)
+        ' The archive and the entry's stream are closed on the way out, so the zip file is not
+        ' left locked.
+        Using zipInStream = New ICSharpCode.SharpZipLib.Zip.ZipFile(zipFilePath)
 
-        If Not String.IsNullOrEmpty(password) Then
-            zipInStream.Password = password
-        End If
+            If Not String.IsNullOrEmpty(password) Then
+                zipInStream.Password = password
+            End If
 
-        Dim memStr As MemoryStream = New MemoryStream()
-        ' Only the first file entry is copied; folder entries before it are skipped.
-        For Each entry As ICSharpCode.SharpZipLib.Zip.ZipEntry In zipInStream
-            If Not entry.IsFile Then Continue For
-            Zip.CopyStreams(zipInStream.GetInputStream(entry), memStr)
-            Exit For
-        Next
+            Dim memStr As MemoryStream = New MemoryStream()
+            ' Only the first file entry is copied; folder entries before it are skipped.
+            For Each entry As ICSharpCode.SharpZipLib.Zip.ZipEntry In zipInStream
+                If Not entry.IsFile Then Continue For
+                Using innerStream = zipInStream.GetInputStream(entry)
+                    Zip.CopyStreams(innerStream, memStr)
+                End Using
+                Exit For
+            Next
 
-        ' The stream position is left at the end, so a caller must seek to 0 before reading.
-        Return memStr
+            ' The stream position is left at the end, so a caller must seek to 0 before reading.
+            Return memStr
+        End Using
 
     End Function
 
