@@ -125,6 +125,10 @@ Partial Public Class ImpressoesService
                     TotalH = 1
                 End If
 
+                ' P_Faltas is Total as a percentage of the lessons given times the class's students,
+                ' and stays 0 when either count is 0.
+                If totalAulas > 0 And numAlunosTurma > 0 Then numAluno = Math.Round((totalFaltasJustificadas + totalFaltasInjustificadas) * 100 / (totalAulas * numAlunosTurma), 2)
+
                 ' Values are positional and must follow the column order defined above. Total is
                 ' the sum of the two counts.
                 dtbMapa043.Rows.Add({StrURetirarLetraProf, totalFaltasJustificadas, totalFaltasInjustificadas, totalFaltasJustificadas + totalFaltasInjustificadas, totalAulas, numAluno, numAlunosTurma, Math.Round(TotalH, 2)})
