@@ -200,21 +200,17 @@ Namespace Angola
                             disc2.MAC3 = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.MAC)
                             disc2.PT3 = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.PT)
 
-                            ' MFD and MF are rounded to whole numbers, half away from zero, so
-                            ' 13.5 becomes 14 and 12.49 becomes 12. A blank value is passed
-                            ' through unchanged. A non-blank value that is not numeric makes CDbl
-                            ' throw. GetAluno rounds MFD to two decimals and does not round MF, so
-                            ' the class list and the single-student view can show different
-                            ' values.
-                            Dim mfd = If(String.IsNullOrWhiteSpace(det.MFD), det.MFD, Math.Round(CDbl(det.MFD), 0, MidpointRounding.AwayFromZero).ToString)
+                            ' MFD is rounded to two decimals, half away from zero, so 13.456
+                            ' becomes 13.46, and MF is taken as stored; GetAluno reads both the
+                            ' same way. A blank MFD is passed through unchanged. A non-blank value
+                            ' that is not numeric makes CDbl throw.
+                            Dim mfd = If(String.IsNullOrWhiteSpace(det.MFD), det.MFD, Math.Round(CDbl(det.MFD), 2, MidpointRounding.AwayFromZero).ToString)
 
                             disc2.MFD = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(mfd)
                             disc2.EXA = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.EXA)
                             disc2.EXAR = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.EXAR)
 
-                            Dim mf = If(String.IsNullOrWhiteSpace(det.MF), det.MF, Math.Round(CDbl(det.MF), 0, MidpointRounding.AwayFromZero).ToString)
-
-                            disc2.MF = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(mf)
+                            disc2.MF = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.MF)
                         End If
                     End If
 
@@ -421,13 +417,13 @@ Namespace Angola
                         disc2.MAC3 = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.MAC)
                         disc2.PT3 = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.PT)
 
-                        ' MFD is rounded to two decimals here, so 13.456 becomes 13.46. The class
-                        ' listing in GetAlunosDaTurma rounds the same value to a whole number.
+                        ' MFD is rounded to two decimals here, so 13.456 becomes 13.46, as in the
+                        ' class listing in GetAlunosDaTurma.
                         Dim mfd = If(String.IsNullOrWhiteSpace(det.MFD), det.MFD, Math.Round(CDbl(det.MFD), 2, MidpointRounding.AwayFromZero).ToString)
                         disc2.MFD = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(mfd)
                         disc2.EXA = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.EXA)
                         disc2.EXAR = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.EXAR)
-                        ' MF is converted as stored, with no rounding, unlike in GetAlunosDaTurma.
+                        ' MF is converted as stored, with no rounding, as in GetAlunosDaTurma.
                         disc2.MF = AvaliacaoBase(Of Avaliacao2025.PorAlunoEPeriodos, Avaliacao2025.ActividadeParaAvaliacao, Avaliacao2025.AvaliacaoDisciplina).ChangeFromDoubleToString(det.MF)
                     End If
                 End If
