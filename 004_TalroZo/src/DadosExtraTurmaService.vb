@@ -211,8 +211,10 @@ Public Class DadosExtraTurmaService
             list_orgs = DataAcessFactorys.OrganizacaoFactory.GetByAnoLetivo(anoLetivo)
         End If
 
-        ' The target organisation is matched to the source organisation by Tipo.
+        ' The target organisation is matched to the source organisation by Tipo. When the target
+        ' year has none of that Tipo, the class is left with no organisation and no periods.
         Dim o1 = list_orgs.FirstOrDefault(Function(x) x.Tipo = org.Tipo)
+        If o1 Is Nothing Then Return New DataStructRegular.ConfigTurmaAvaliacaoSemestres With {.UsaProposta = cts.UsaProposta}
         Dim periodos = DataAcessFactorys.OrganizacaoFactory.GetPeriodoByIdOrganizacao(o1.Id)
 
         cts.IdOrganizacao = o1.Id
