@@ -30,8 +30,9 @@ Public Class ManuaisService
 
     ''' <summary>
     ''' Maps each manual ID to a single ManualEscolarAnoLetivo row; IDs with no row get no key.
+    ''' Given IDAno, only the rows of that school year are kept.
     ''' </summary>
-    Public Function HashManuaisAnosLetivos(IDsManuais As IEnumerable(Of Integer)) As Dictionary(Of Integer, ManualEscolarAnoLetivo)
+    Public Function HashManuaisAnosLetivos(IDsManuais As IEnumerable(Of Integer), Optional IDAno As Integer? = Nothing) As Dictionary(Of Integer, ManualEscolarAnoLetivo)
         Dim Dic As Dictionary(Of Integer, ManualEscolarAnoLetivo) = New Dictionary(Of Integer, ManualEscolarAnoLetivo)
         ' An empty ID list returns an empty dictionary without running a query.
         If Not IDsManuais.Any() Then Return Dic
@@ -42,6 +43,7 @@ Public Class ManuaisService
                     .ExecuteAsCollection(Of ManualEscolarAnoLetivoCollection)
 
         For Each ManualAnoLetivo In Manuais
+            If IDAno.HasValue AndAlso ManualAnoLetivo.Fk_AnoEscolar <> IDAno.Value Then Continue For
             ' When a manual has several rows, each one overwrites the previous, so the last row
             ' returned is kept.
             Dic(ManualAnoLetivo.Fk_ManualEscolar) = ManualAnoLetivo
@@ -94,11 +96,10 @@ Public Class ManuaisService
         Next
 
         ' Distinct keeps a manual that appears in several joined rows to one entry in the IN list.
-        Dim dic = HashManuaisAnosLetivos(MansAl.Select(Function(x) x.Pk_ManualEscolar).Distinct)
+        Dim dic = HashManuaisAnosLetivos(MansAl.Select(Function(x) x.Pk_ManualEscolar).Distinct, IDAno)
 
-        ' Only manuals with a key in dic are returned. School, Profissional, Recorrente,
-        ' UnidadesIniciais and AnoLetivo come from the row kept in dic, which need not be the row
-        ' matched by IDAno.
+        ' Only manuals with a key in dic are returned. The link ID, school, Profissional,
+        ' Recorrente, UnidadesIniciais and AnoLetivo come from the manual's row of IDAno kept in dic.
         Dim manuaisDisp = From Manual In MansAl
                           Where dic.ContainsKey(Manual.Pk_ManualEscolar)
                           Select New Models.Manual With {
@@ -152,8 +153,7 @@ Public Class ManuaisService
                     .Where(ManualEscolarAnoLetivo.Columns.Fk_AnoEscolar).In(IDsAno) _
                     .ExecuteAsCollection(Of ManualEscolarCollection)
 
-        ' The per-school fields below come from the single row per manual kept by
-        ' HashManuaisAnosLetivos.
+        ' The per-school fields below come from the manual's row of each requested ID in links.
         Dim dicManAL = HashManuaisAnosLetivos(Manuais.Distinct(ManualEscolar.Columns.Pk_ManualEscolar))
 
         Dim links = DB.Select().From(ManualEscolarAnoLetivo.Schema) _
@@ -167,7 +167,8 @@ Public Class ManuaisService
             ' Preco and PrecoStr use the manual's reference price here, not the per-year price
             ' used by the single-year overload; Ativo is filled only here.
             Dic(ID) = (From Manual In Manuais.GroupBy(Function(m) m.Pk_ManualEscolar).Select(Function(g) g.First())
-                           Where dicManAL.ContainsKey(Manual.Pk_ManualEscolar) AndAlso links.Any(Function(l) l.Fk_ManualEscolar = Manual.Pk_ManualEscolar AndAlso l.Fk_AnoEscolar = ID)
+                           Let link = links.FirstOrDefault(Function(l) l.Fk_ManualEscolar = Manual.Pk_ManualEscolar AndAlso l.Fk_AnoEscolar = ID)
+                           Where dicManAL.ContainsKey(Manual.Pk_ManualEscolar) AndAlso link IsNot Nothing
                            Select New Models.Manual With {
                               .Fk_AnoEscolarRef = Manual.Fk_AnoEscolarRefer,
                               .Disponivel = Manual.EstaDisponivel,
@@ -175,17 +176,17 @@ Public Class ManuaisService
                               .Codigo = Manual.Codigo,
                               .Disciplina = Manual.Disciplina,
                               .Editora = Manual.Editora,
-                              .IDEscola = dicManAL(Manual.Pk_ManualEscolar).Fk_EscolaAgrupamento,
+                              .IDEscola = link.Fk_EscolaAgrupamento,
                               .IDManual = Manual.Pk_ManualEscolar,
                               .ISBN = Manual.Isbn,
                               .Preco = Manual.PrecoReferencia,
                               .PrecoStr = Manual.PrecoReferencia.ToString,
-                              .Profissional = dicManAL(Manual.Pk_ManualEscolar).Profissional,
-                              .Recorrente = dicManAL(Manual.Pk_ManualEscolar).Recorrente,
+                              .Profissional = link.Profissional,
+                              .Recorrente = link.Recorrente,
                               .Titulo = Manual.Titulo,
-                              .UnidadesIniciais = dicManAL(Manual.Pk_ManualEscolar).UnidadesIniciais,
-                              .AnoLetivo = dicManAL(Manual.Pk_ManualEscolar).AnoLectivo,
-                              .Ativo = dicManAL(Manual.Pk_ManualEscolar).Ativo
+                              .UnidadesIniciais = link.UnidadesIniciais,
+                              .AnoLetivo = link.AnoLectivo,
+                              .Ativo = link.Ativo
                           }).ToList()
         Next
 
