@@ -182,16 +182,15 @@ Public Class AvaliacaoPorAluno2021
                         itemD.PT3 = AvaliacaoBase(Of Avaliacao2021.PorAlunoEPeriodos, Avaliacao2021.ActividadeParaAvaliacao, Avaliacao2021.AvaliacaoDisciplina).ChangeFromDoubleToString(avP3Actividade.PT)
 
                         ' A blank MFD is passed through unchanged, so CDbl never sees empty text.
-                        ' A non-numeric value makes CDbl throw. Otherwise it rounds to a whole
-                        ' number away from zero: 9.5 becomes 10 and 10.5 becomes 11, where
-                        ' banker's rounding would give 10.
-                        Dim MFD2 As String = If(String.IsNullOrWhiteSpace(avP3Actividade.MFD), avP3Actividade.MFD, Math.Round(CDbl(avP3Actividade.MFD), 0, MidpointRounding.AwayFromZero).ToString())
+                        ' A non-numeric value makes CDbl throw. Otherwise it keeps two decimals,
+                        ' rounded away from zero, as in the single-student view: 12.125 becomes
+                        ' 12.13.
+                        Dim MFD2 As String = If(String.IsNullOrWhiteSpace(avP3Actividade.MFD), avP3Actividade.MFD, Math.Round(CDbl(avP3Actividade.MFD), 2, MidpointRounding.AwayFromZero).ToString())
                         itemD.MFD = AvaliacaoBase(Of Avaliacao2021.PorAlunoEPeriodos, Avaliacao2021.ActividadeParaAvaliacao, Avaliacao2021.AvaliacaoDisciplina).ChangeFromDoubleToString(MFD2)
                         itemD.EXA = AvaliacaoBase(Of Avaliacao2021.PorAlunoEPeriodos, Avaliacao2021.ActividadeParaAvaliacao, Avaliacao2021.AvaliacaoDisciplina).ChangeFromDoubleToString(avP3Actividade.EXA)
                         itemD.EXAR = AvaliacaoBase(Of Avaliacao2021.PorAlunoEPeriodos, Avaliacao2021.ActividadeParaAvaliacao, Avaliacao2021.AvaliacaoDisciplina).ChangeFromDoubleToString(avP3Actividade.EXAR)
-                        ' MF is rounded to a whole number in the same way, for example 13.5
-                        ' becomes 14.
-                        Dim MF As String = If(String.IsNullOrWhiteSpace(avP3Actividade.MF), avP3Actividade.MF, Math.Round(CDbl(avP3Actividade.MF), 0, MidpointRounding.AwayFromZero).ToString())
+                        ' MF is passed on without rounding, as in the single-student view.
+                        Dim MF As String = avP3Actividade.MF
                         itemD.MF = AvaliacaoBase(Of Avaliacao2021.PorAlunoEPeriodos, Avaliacao2021.ActividadeParaAvaliacao, Avaliacao2021.AvaliacaoDisciplina).ChangeFromDoubleToString(MF)
                     End If
                 End If
